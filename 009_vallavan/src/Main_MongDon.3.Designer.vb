@@ -1,0 +1,4 @@
+Partial Class Main_MongDon
+    Inherits System.Windows.Forms.Form
+
+End Class

@@ -1,0 +1,4 @@
+Partial Class main_thang
+    Inherits System.Windows.Forms.Form
+
+End Class

@@ -1,0 +1,6 @@
+using static lorlaVik.AutoCad.EDs;
+using static lorlaVik.AutoCad.XmlExtensions;
+
+namespace PrireTia
+{
+}

@@ -1,0 +1,29 @@
+using System.Resources;
+using System.Security.Policy;
+using System.Windows.Forms;
+using Autodesk.AutoCAD.EditorInput;
+using Autodesk.AutoCAD.Runtime;
+using Autodesk.AutoCAD.Windows;
+using Autodesk.AutoCAD.Windows.ToolPalette;
+using lorlaVik;
+using lorlaVik.Controls;
+
+[assembly: CommandClass(typeof(PrireTia.MyPlugin))]
+[assembly: ExtensionApplication(typeof(PrireTia.MyPlugin))]
+
+namespace PrireTia
+{
+    /// <summary>
+    /// Registers the add-in with AutoCAD; startup and shutdown need no work.
+    /// </summary>
+    public class MyPlugin : IExtensionApplication
+    {
+        void IExtensionApplication.Initialize()
+        {
+        }
+
+        void IExtensionApplication.Terminate()
+        {
+        }
+    }
+}

@@ -1,0 +1,9 @@
+namespace PrireTia
+{
+    class Readme
+    {
+        public Readme()
+        {
+        }
+    }
+}

@@ -1,0 +1,9 @@
+namespace lorlaVik.General
+{
+    /// <summary>
+    /// No members.
+    /// </summary>
+    internal class CollectionExtensions
+    {
+    }
+}

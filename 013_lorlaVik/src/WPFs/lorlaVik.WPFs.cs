@@ -1,0 +1,11 @@
+namespace lorlaVik.WPFs
+{
+    /// <summary>
+    /// Optional behaviours a window can opt into.
+    /// </summary>
+    public enum WindowFeature
+    {
+        PressESC,
+        SaveAndLoadState
+    }
+}

@@ -1,0 +1,9 @@
+namespace lorlaVik._00.Initial
+{
+    /// <summary>
+    /// No members.
+    /// </summary>
+    internal class DefaultMycommands
+    {
+    }
+}

@@ -1,0 +1,54 @@
+Partial Class frmMainPFD
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents picModel As System.Windows.Forms.PictureBox
+    Friend WithEvents btnSetting As System.Windows.Forms.Button
+    Friend WithEvents Button7 As System.Windows.Forms.Button
+    Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
+    Friend WithEvents tapGEO As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBox7 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents txtGEO_H As System.Windows.Forms.TextBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents txtGEO_Lx As System.Windows.Forms.TextBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents txtGEO_Ly As System.Windows.Forms.TextBox
+    Friend WithEvents butGEO_Select_Lx_Ly As System.Windows.Forms.Button
+    Friend WithEvents grpGEO_Lx1_Ly1 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents txtGEO_Lx1 As System.Windows.Forms.TextBox
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents txtGEO_Ly1 As System.Windows.Forms.TextBox
+    Friend WithEvents butGEO_Select_Lx1_Ly1 As System.Windows.Forms.Button
+    Friend WithEvents chkGEO_Beam_Right As System.Windows.Forms.CheckBox
+    Friend WithEvents grpGEO_Beam_Right As System.Windows.Forms.GroupBox
+    Friend WithEvents butGEO_Select_Beam_Right As System.Windows.Forms.Button
+    Friend WithEvents txtGEO_Beam_HR As System.Windows.Forms.TextBox
+    Friend WithEvents txtGEO_Beam_YR As System.Windows.Forms.TextBox
+    Friend WithEvents txtGEO_Beam_BR As System.Windows.Forms.TextBox
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents chkGEO_Beam_Left As System.Windows.Forms.CheckBox
+    Friend WithEvents grpGEO_Beam_Left As System.Windows.Forms.GroupBox
+    Friend WithEvents butGEO_Select_Beam_Left As System.Windows.Forms.Button
+    Friend WithEvents txtGEO_Beam_HL As System.Windows.Forms.TextBox
+    Friend WithEvents txtGEO_Beam_YL As System.Windows.Forms.TextBox
+    Friend WithEvents txtGEO_Beam_BL As System.Windows.Forms.TextBox
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents chkGEO_Beam_Down As System.Windows.Forms.CheckBox
+    Friend WithEvents grpGEO_Beam_Down As System.Windows.Forms.GroupBox
+    Friend WithEvents butGEO_Select_Beam_Down As System.Windows.Forms.Button
+    Friend WithEvents txtGEO_Beam_HD As System.Windows.Forms.TextBox
+    Friend WithEvents txtGEO_Beam_XD As System.Windows.Forms.TextBox
+    Friend WithEvents txtGEO_Beam_BD As System.Windows.Forms.TextBox
+    Friend WithEvents chkGEO_Beam_Up As System.Windows.Forms.CheckBox
+    Friend WithEvents grpGEO_Beam_Up As System.Windows.Forms.GroupBox
+    Friend WithEvents butGEO_Select_Beam_Up As System.Windows.Forms.Button
+    Friend WithEvents txtGEO_Beam_HU As System.Windows.Forms.TextBox
+    Friend WithEvents txtGEO_Beam_XU As System.Windows.Forms.TextBox
+    Friend WithEvents txtGEO_Beam_BU As System.Windows.Forms.TextBox
+    Friend WithEvents grpGEO_Shape_Type As System.Windows.Forms.GroupBox
+    Friend WithEvents picGEO_Shape_Type_4 As System.Windows.Forms.PictureBox
+    Friend WithEvents radGEO_Shape_Type_4 As System.Windows.Forms.RadioButton
+    Friend WithEvents picGEO_Shape_Type_3 As System.Windows.Forms.PictureBox
+End Class

@@ -1,0 +1,57 @@
+Partial Class frmMainPFD
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents picGEO_Shape_Type_3 As System.Windows.Forms.PictureBox
+    Friend WithEvents radGEO_Shape_Type_3 As System.Windows.Forms.RadioButton
+    Friend WithEvents picGEO_Shape_Type_2 As System.Windows.Forms.PictureBox
+    Friend WithEvents picGEO_Shape_Type_1 As System.Windows.Forms.PictureBox
+    Friend WithEvents radGEO_Shape_Type_2 As System.Windows.Forms.RadioButton
+    Friend WithEvents radGEO_Shape_Type_1 As System.Windows.Forms.RadioButton
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents radGEO_Shape_6_canh As System.Windows.Forms.RadioButton
+    Friend WithEvents radGEO_Shape_5_canh As System.Windows.Forms.RadioButton
+    Friend WithEvents radGEO_Shape_4_canh As System.Windows.Forms.RadioButton
+    Friend WithEvents TabPage2 As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
+    Friend WithEvents butPile_Clear As System.Windows.Forms.Button
+    Friend WithEvents dataPILE_Pile As System.Windows.Forms.DataGridView
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents txtPILE_Section_Size As System.Windows.Forms.TextBox
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents cboPILE_Section_Type As System.Windows.Forms.ComboBox
+    Friend WithEvents Label19 As System.Windows.Forms.Label
+    Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
+    Friend WithEvents cboCOL_NCy As System.Windows.Forms.ComboBox
+    Friend WithEvents cboCOL_NCx As System.Windows.Forms.ComboBox
+    Friend WithEvents txtCOL_A3 As System.Windows.Forms.TextBox
+    Friend WithEvents Label22 As System.Windows.Forms.Label
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents cboCOL_Fi3 As System.Windows.Forms.ComboBox
+    Friend WithEvents grpCOL_Fi2 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents cboCOL_Fi2 As System.Windows.Forms.ComboBox
+    Friend WithEvents GroupBox4 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label17 As System.Windows.Forms.Label
+    Friend WithEvents cboCOL_Fi1 As System.Windows.Forms.ComboBox
+    Friend WithEvents chkCOL_isNotSingle As System.Windows.Forms.CheckBox
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents txtCOL_Y As System.Windows.Forms.TextBox
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents txtCOL_X As System.Windows.Forms.TextBox
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents txtCOL_Cy As System.Windows.Forms.TextBox
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents txtCOL_Cx As System.Windows.Forms.TextBox
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents lstCOL_col As System.Windows.Forms.ListBox
+    Friend WithEvents TabPage3 As System.Windows.Forms.TabPage
+    Friend WithEvents grpBAR_Top As System.Windows.Forms.GroupBox
+    Friend WithEvents txtBAR_Ayt As System.Windows.Forms.TextBox
+    Friend WithEvents cboBAR_Fyt As System.Windows.Forms.ComboBox
+    Friend WithEvents txtBAR_Axt As System.Windows.Forms.TextBox
+    Friend WithEvents cboBAR_Fxt As System.Windows.Forms.ComboBox
+    Friend WithEvents grpBAR_Basement_Floor As System.Windows.Forms.GroupBox
+    Friend WithEvents txtBAR_Basement_Floor_Thick As System.Windows.Forms.TextBox
+    Friend WithEvents chkBAR_isHaveTypical As System.Windows.Forms.CheckBox
+End Class

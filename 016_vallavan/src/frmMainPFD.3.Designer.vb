@@ -1,0 +1,54 @@
+Partial Class frmMainPFD
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents chkBAR_isHaveTop As System.Windows.Forms.CheckBox
+    Friend WithEvents chkBAR_isHaveMid As System.Windows.Forms.CheckBox
+    Friend WithEvents chkBAR_isHaveBasementsFloor As System.Windows.Forms.CheckBox
+    Friend WithEvents txtBar_Chieu_Dai_Be_Moc_Thep_Lop_Duoi As TextBox
+    Friend WithEvents grpBAR_Typical As GroupBox
+    Friend WithEvents txtBAR_At As TextBox
+    Friend WithEvents cboBAR_Ft As ComboBox
+    Friend WithEvents grpBAR_Mid As GroupBox
+    Friend WithEvents txtBAR_Am As TextBox
+    Friend WithEvents cboBAR_Fm As ComboBox
+    Friend WithEvents GroupBox5 As GroupBox
+    Friend WithEvents txtBAR_Ayb As TextBox
+    Friend WithEvents Label25 As Label
+    Friend WithEvents cboBAR_Fyb As ComboBox
+    Friend WithEvents Label26 As Label
+    Friend WithEvents txtBAR_Axb As TextBox
+    Friend WithEvents Label24 As Label
+    Friend WithEvents cboBAR_Fxb As ComboBox
+    Friend WithEvents Label23 As Label
+    Friend WithEvents TabPage4 As TabPage
+    Friend WithEvents GroupBox10 As GroupBox
+    Friend WithEvents radGEI_Phuong_Chinh_Y As RadioButton
+    Friend WithEvents radGEI_Phuong_Chinh_X As RadioButton
+    Friend WithEvents GroupBox9 As GroupBox
+    Friend WithEvents txtGEI_ht As TextBox
+    Friend WithEvents Label37 As Label
+    Friend WithEvents txtGEI_Lap_Lenght As TextBox
+    Friend WithEvents Label36 As Label
+    Friend WithEvents radGEI_is_lap_at_mid As RadioButton
+    Friend WithEvents radGEI_is_lap_at_bottom As RadioButton
+    Friend WithEvents txtGEI_EL As TextBox
+    Friend WithEvents Label35 As Label
+    Friend WithEvents GroupBox8 As GroupBox
+    Friend WithEvents radGEI_isYSection As RadioButton
+    Friend WithEvents radGEI_isXSection As RadioButton
+    Friend WithEvents txtGEI_Label As TextBox
+    Friend WithEvents Label1 As Label
+    Friend WithEvents Button8 As Button
+    Friend WithEvents Button9 As Button
+    Friend WithEvents Button10 As Button
+    Friend WithEvents Button1 As Button
+    Friend WithEvents Button2 As Button
+    Friend WithEvents Button12 As Button
+    Friend WithEvents Button4 As Button
+    Friend WithEvents Button5 As Button
+    Friend WithEvents Button11 As Button
+    Friend WithEvents Button15 As Button
+    Friend WithEvents Button13 As Button
+    Friend WithEvents GroupBox11 As GroupBox
+    Friend WithEvents Label39 As Label
+End Class

@@ -1,0 +1,1796 @@
+Partial Class frm_MBKC
+    Inherits System.Windows.Forms.Form
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frm_MBKC))
+        Me.GroupBox3 = New System.Windows.Forms.GroupBox()
+        Me.TrackBar1 = New System.Windows.Forms.TrackBar()
+        Me.btn_Restore = New System.Windows.Forms.Button()
+        Me.btn_ThuNho = New System.Windows.Forms.Button()
+        Me.lb_pixel = New System.Windows.Forms.Label()
+        Me.btn_PhongTo = New System.Windows.Forms.Button()
+        Me.GroupBox2 = New System.Windows.Forms.GroupBox()
+        Me.tbYName = New System.Windows.Forms.TextBox()
+        Me.btn_del_all_y = New System.Windows.Forms.Button()
+        Me.btn_Get_data_y = New System.Windows.Forms.Button()
+        Me.btnSuaY = New System.Windows.Forms.Button()
+        Me.Liv_Y = New System.Windows.Forms.ListView()
+        Me.ColumnHeader1 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
+        Me.ColumnHeader2 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
+        Me.ColumnHeader3 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
+        Me.ColumnHeader10 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
+        Me.ColumnHeader11 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
+        Me.ColumnHeader12 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
+        Me.txt_kcY = New System.Windows.Forms.TextBox()
+        Me.btnXoaY = New System.Windows.Forms.Button()
+        Me.Label8 = New System.Windows.Forms.Label()
+        Me.btnThemY = New System.Windows.Forms.Button()
+        Me.txt_B1Y = New System.Windows.Forms.TextBox()
+        Me.Label2 = New System.Windows.Forms.Label()
+        Me.txt_HY = New System.Windows.Forms.TextBox()
+        Me.Label5 = New System.Windows.Forms.Label()
+        Me.txt_BY = New System.Windows.Forms.TextBox()
+        Me.Label7 = New System.Windows.Forms.Label()
+        Me.GroupBox1 = New System.Windows.Forms.GroupBox()
+        Me.tbXName = New System.Windows.Forms.TextBox()
+        Me.btn_del_all_x = New System.Windows.Forms.Button()
+        Me.btn_Get_data_x = New System.Windows.Forms.Button()
+        Me.btnSuaX = New System.Windows.Forms.Button()
+        Me.Liv_X = New System.Windows.Forms.ListView()
+        Me.ColumnHeader5 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
+        Me.ColumnHeader6 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
+        Me.ColumnHeader7 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
+        Me.ColumnHeader4 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
+        Me.ColumnHeader8 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
+        Me.ColumnHeader9 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
+        Me.txt_kcX = New System.Windows.Forms.TextBox()
+        Me.btnXoaX = New System.Windows.Forms.Button()
+        Me.Label6 = New System.Windows.Forms.Label()
+        Me.btnThemX = New System.Windows.Forms.Button()
+        Me.txt_B1X = New System.Windows.Forms.TextBox()
+        Me.Label4 = New System.Windows.Forms.Label()
+        Me.txt_HX = New System.Windows.Forms.TextBox()
+        Me.Label3 = New System.Windows.Forms.Label()
+        Me.txt_BX = New System.Windows.Forms.TextBox()
+        Me.Label1 = New System.Windows.Forms.Label()
+        Me.CB_Xuat_dam = New System.Windows.Forms.CheckBox()
+        Me.CB_Ten_dam = New System.Windows.Forms.CheckBox()
+        Me.TabControl1 = New System.Windows.Forms.TabControl()
+        Me.Tab_MB = New System.Windows.Forms.TabPage()
+        Me.lbl_toa_do = New System.Windows.Forms.Label()
+        Me.PicXY = New System.Windows.Forms.PictureBox()
+        Me.Tab_BD = New System.Windows.Forms.TabPage()
+        Me.GroupBox4 = New System.Windows.Forms.GroupBox()
+        Me.btn_del_all_z = New System.Windows.Forms.Button()
+        Me.btn_Get_data_z = New System.Windows.Forms.Button()
+        Me.btnSuaZ = New System.Windows.Forms.Button()
+        Me.Liv_Z = New System.Windows.Forms.ListView()
+        Me.ColumnHeader14 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
+        Me.ColumnHeader15 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
+        Me.ColumnHeader16 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
+        Me.ColumnHeader17 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
+        Me.ColumnHeader18 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
+        Me.ColumnHeader25 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
+        Me.txt_kcZ = New System.Windows.Forms.TextBox()
+        Me.btnXoaZ = New System.Windows.Forms.Button()
+        Me.Label11 = New System.Windows.Forms.Label()
+        Me.btnThemZ = New System.Windows.Forms.Button()
+        Me.Pic_Z = New System.Windows.Forms.PictureBox()
+        Me.GroupBox5 = New System.Windows.Forms.GroupBox()
+        Me.btn_del_all_H = New System.Windows.Forms.Button()
+        Me.txt_Y1_Cot = New System.Windows.Forms.TextBox()
+        Me.Label9 = New System.Windows.Forms.Label()
+        Me.btn_lay_cao_do_cot = New System.Windows.Forms.Button()
+        Me.txt_X1_Cot = New System.Windows.Forms.TextBox()
+        Me.Label13 = New System.Windows.Forms.Label()
+        Me.txt_Y_Cot = New System.Windows.Forms.TextBox()
+        Me.Label14 = New System.Windows.Forms.Label()
+        Me.txt_X_Cot = New System.Windows.Forms.TextBox()
+        Me.Label15 = New System.Windows.Forms.Label()
+        Me.btn_Sua_tang = New System.Windows.Forms.Button()
+        Me.txt_Cao_Cot = New System.Windows.Forms.TextBox()
+        Me.btn_Xoa_tang = New System.Windows.Forms.Button()
+        Me.Label16 = New System.Windows.Forms.Label()
+        Me.btn_Them_tang = New System.Windows.Forms.Button()
+        Me.brn_copy_ra_excel = New System.Windows.Forms.Button()
+        Me.btn_xuat_mb_cot = New System.Windows.Forms.Button()
+        Me.Data = New System.Windows.Forms.DataGridView()
+        Me.DataGridViewTextBoxColumn1 = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.Column1 = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.Column2 = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.Column3 = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.Column4 = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.btn_tk_mb_cot = New System.Windows.Forms.Button()
+        Me.GroupBox7 = New System.Windows.Forms.GroupBox()
+        Me.btn_Y1cot = New System.Windows.Forms.Button()
+        Me.btn_Ycot = New System.Windows.Forms.Button()
+        Me.btn_X1cot = New System.Windows.Forms.Button()
+        Me.btn_Xcot = New System.Windows.Forms.Button()
+        Me.btn_hoan_thien_MB_cot = New System.Windows.Forms.Button()
+        Me.btn_chuyen_MB_sxcad = New System.Windows.Forms.Button()
+        Me.tbTienTo = New System.Windows.Forms.TextBox()
+        Me.Label19 = New System.Windows.Forms.Label()
+        Me.Label20 = New System.Windows.Forms.Label()
+        Me.txt_Y1cot = New System.Windows.Forms.TextBox()
+        Me.btn_chen_cot = New System.Windows.Forms.Button()
+        Me.btn_chen_nhieu_cot = New System.Windows.Forms.Button()
+        Me.txt_X1cot = New System.Windows.Forms.TextBox()
+        Me.Label21 = New System.Windows.Forms.Label()
+        Me.txt_Xcot = New System.Windows.Forms.TextBox()
+        Me.Label22 = New System.Windows.Forms.Label()
+        Me.Label23 = New System.Windows.Forms.Label()
+        Me.txt_Ycot = New System.Windows.Forms.TextBox()
+        Me.btn_copy_excel = New System.Windows.Forms.Button()
+        Me.btn_layKL = New System.Windows.Forms.Button()
+        Me.btn_xuat_excel = New System.Windows.Forms.Button()
+        Me.Data123 = New System.Windows.Forms.DataGridView()
+        Me.STT = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.NoiDung = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.DonVi = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.Cong = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.ToolStrip1 = New System.Windows.Forms.ToolStrip()
+        Me.ts_Open = New System.Windows.Forms.ToolStripLabel()
+        Me.ToolStripSeparator1 = New System.Windows.Forms.ToolStripSeparator()
+        Me.ts_Save = New System.Windows.Forms.ToolStripLabel()
+        Me.ToolStripSeparator2 = New System.Windows.Forms.ToolStripSeparator()
+        Me.TS_SaveAs = New System.Windows.Forms.ToolStripLabel()
+        Me.ToolStripSeparator5 = New System.Windows.Forms.ToolStripSeparator()
+        Me.tsb_zalo = New System.Windows.Forms.ToolStripLabel()
+        Me.ToolStripSeparator4 = New System.Windows.Forms.ToolStripSeparator()
+        Me.tsb_facebook = New System.Windows.Forms.ToolStripLabel()
+        Me.ToolStripSeparator6 = New System.Windows.Forms.ToolStripSeparator()
+        Me.tsb_youtube = New System.Windows.Forms.ToolStripLabel()
+        Me.ToolStripSeparator3 = New System.Windows.Forms.ToolStripSeparator()
+        Me.tsb_web = New System.Windows.Forms.ToolStripLabel()
+        Me.ToolStripSeparator8 = New System.Windows.Forms.ToolStripSeparator()
+        Me.tsb_cad = New System.Windows.Forms.ToolStripLabel()
+        Me.ToolStripSeparator7 = New System.Windows.Forms.ToolStripSeparator()
+        Me.tsb_link_video = New System.Windows.Forms.ToolStripLabel()
+        Me.btn_xuat_ban_ve = New System.Windows.Forms.Button()
+        Me.tylebvLuoi = New System.Windows.Forms.TextBox()
+        Me.Label10 = New System.Windows.Forms.Label()
+        Me.bXuatLuoiTang = New System.Windows.Forms.Button()
+        Me.bChonViTriMB3d = New System.Windows.Forms.Button()
+        Me.chkXZ = New System.Windows.Forms.CheckBox()
+        Me.GroupBox3.SuspendLayout()
+        CType(Me.TrackBar1, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.GroupBox2.SuspendLayout()
+        Me.GroupBox1.SuspendLayout()
+        Me.TabControl1.SuspendLayout()
+        Me.Tab_MB.SuspendLayout()
+        CType(Me.PicXY, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.Tab_BD.SuspendLayout()
+        Me.GroupBox4.SuspendLayout()
+        CType(Me.Pic_Z, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.GroupBox5.SuspendLayout()
+        CType(Me.Data, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.GroupBox7.SuspendLayout()
+        CType(Me.Data123, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.ToolStrip1.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'GroupBox3
+        '
+        Me.GroupBox3.Controls.Add(Me.TrackBar1)
+        Me.GroupBox3.Controls.Add(Me.btn_Restore)
+        Me.GroupBox3.Controls.Add(Me.btn_ThuNho)
+        Me.GroupBox3.Controls.Add(Me.lb_pixel)
+        Me.GroupBox3.Controls.Add(Me.btn_PhongTo)
+        Me.GroupBox3.Location = New System.Drawing.Point(17, 30)
+        Me.GroupBox3.Name = "GroupBox3"
+        Me.GroupBox3.Size = New System.Drawing.Size(37, 26)
+        Me.GroupBox3.TabIndex = 105
+        Me.GroupBox3.TabStop = False
+        '
+        'TrackBar1
+        '
+        Me.TrackBar1.Cursor = System.Windows.Forms.Cursors.UpArrow
+        Me.TrackBar1.Location = New System.Drawing.Point(40, 27)
+        Me.TrackBar1.Name = "TrackBar1"
+        Me.TrackBar1.Size = New System.Drawing.Size(245, 45)
+        Me.TrackBar1.TabIndex = 50
+        '
+        'btn_Restore
+        '
+        Me.btn_Restore.BackColor = System.Drawing.SystemColors.Control
+        Me.btn_Restore.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.btn_Restore.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btn_Restore.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btn_Restore.ForeColor = System.Drawing.Color.Black
+        Me.btn_Restore.Location = New System.Drawing.Point(327, 35)
+        Me.btn_Restore.Name = "btn_Restore"
+        Me.btn_Restore.Size = New System.Drawing.Size(67, 32)
+        Me.btn_Restore.TabIndex = 48
+        Me.btn_Restore.Text = "Restore"
+        Me.btn_Restore.UseVisualStyleBackColor = False
+        '
+        'btn_ThuNho
+        '
+        Me.btn_ThuNho.BackColor = System.Drawing.SystemColors.Control
+        Me.btn_ThuNho.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.btn_ThuNho.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btn_ThuNho.Font = New System.Drawing.Font("Microsoft Sans Serif", 14.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btn_ThuNho.ForeColor = System.Drawing.Color.Black
+        Me.btn_ThuNho.Location = New System.Drawing.Point(4, 35)
+        Me.btn_ThuNho.Name = "btn_ThuNho"
+        Me.btn_ThuNho.Size = New System.Drawing.Size(30, 31)
+        Me.btn_ThuNho.TabIndex = 44
+        Me.btn_ThuNho.Text = "-"
+        Me.btn_ThuNho.UseVisualStyleBackColor = False
+        '
+        'lb_pixel
+        '
+        Me.lb_pixel.AutoSize = True
+        Me.lb_pixel.ForeColor = System.Drawing.Color.White
+        Me.lb_pixel.Location = New System.Drawing.Point(397, 45)
+        Me.lb_pixel.Name = "lb_pixel"
+        Me.lb_pixel.Size = New System.Drawing.Size(96, 13)
+        Me.lb_pixel.TabIndex = 47
+        Me.lb_pixel.Text = "Tọa độ : (000,000)"
+        '
+        'btn_PhongTo
+        '
+        Me.btn_PhongTo.BackColor = System.Drawing.SystemColors.Control
+        Me.btn_PhongTo.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.btn_PhongTo.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btn_PhongTo.Font = New System.Drawing.Font("Microsoft Sans Serif", 14.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btn_PhongTo.ForeColor = System.Drawing.Color.Black
+        Me.btn_PhongTo.Location = New System.Drawing.Point(291, 33)
+        Me.btn_PhongTo.Name = "btn_PhongTo"
+        Me.btn_PhongTo.Size = New System.Drawing.Size(30, 32)
+        Me.btn_PhongTo.TabIndex = 45
+        Me.btn_PhongTo.Text = "+"
+        Me.btn_PhongTo.UseVisualStyleBackColor = False
+        '
+        'GroupBox2
+        '
+        Me.GroupBox2.Controls.Add(Me.tbYName)
+        Me.GroupBox2.Controls.Add(Me.btn_del_all_y)
+        Me.GroupBox2.Controls.Add(Me.btn_Get_data_y)
+        Me.GroupBox2.Controls.Add(Me.btnSuaY)
+        Me.GroupBox2.Controls.Add(Me.Liv_Y)
+        Me.GroupBox2.Controls.Add(Me.txt_kcY)
+        Me.GroupBox2.Controls.Add(Me.btnXoaY)
+        Me.GroupBox2.Controls.Add(Me.Label8)
+        Me.GroupBox2.Controls.Add(Me.btnThemY)
+        Me.GroupBox2.ForeColor = System.Drawing.Color.White
+        Me.GroupBox2.Location = New System.Drawing.Point(5, 261)
+        Me.GroupBox2.Name = "GroupBox2"
+        Me.GroupBox2.Size = New System.Drawing.Size(297, 249)
+        Me.GroupBox2.TabIndex = 103
+        Me.GroupBox2.TabStop = False
+        Me.GroupBox2.Text = "Hệ trục theo phương Y"
+        '
+        'tbYName
+        '
+        Me.tbYName.Location = New System.Drawing.Point(229, 20)
+        Me.tbYName.Name = "tbYName"
+        Me.tbYName.Size = New System.Drawing.Size(58, 20)
+        Me.tbYName.TabIndex = 49
+        Me.tbYName.Tag = "Khong_Luu"
+        Me.tbYName.Text = "A"
+        '
+        'btn_del_all_y
+        '
+        Me.btn_del_all_y.BackColor = System.Drawing.SystemColors.Control
+        Me.btn_del_all_y.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btn_del_all_y.ForeColor = System.Drawing.Color.Black
+        Me.btn_del_all_y.Image = CType(resources.GetObject("btn_del_all_y.Image"), System.Drawing.Image)
+        Me.btn_del_all_y.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.btn_del_all_y.Location = New System.Drawing.Point(227, 156)
+        Me.btn_del_all_y.Name = "btn_del_all_y"
+        Me.btn_del_all_y.Size = New System.Drawing.Size(60, 30)
+        Me.btn_del_all_y.TabIndex = 43
+        Me.btn_del_all_y.Text = "Xóa hết"
+        Me.btn_del_all_y.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.btn_del_all_y.UseVisualStyleBackColor = False
+        '
+        'btn_Get_data_y
+        '
+        Me.btn_Get_data_y.BackColor = System.Drawing.SystemColors.Control
+        Me.btn_Get_data_y.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btn_Get_data_y.ForeColor = System.Drawing.Color.Black
+        Me.btn_Get_data_y.Image = CType(resources.GetObject("btn_Get_data_y.Image"), System.Drawing.Image)
+        Me.btn_Get_data_y.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.btn_Get_data_y.Location = New System.Drawing.Point(8, 208)
+        Me.btn_Get_data_y.Name = "btn_Get_data_y"
+        Me.btn_Get_data_y.Size = New System.Drawing.Size(92, 30)
+        Me.btn_Get_data_y.TabIndex = 42
+        Me.btn_Get_data_y.Text = "Lấy trục Y"
+        Me.btn_Get_data_y.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.btn_Get_data_y.UseVisualStyleBackColor = False
+        '
+        'btnSuaY
+        '
+        Me.btnSuaY.BackColor = System.Drawing.SystemColors.Control
+        Me.btnSuaY.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btnSuaY.ForeColor = System.Drawing.Color.Black
+        Me.btnSuaY.Image = CType(resources.GetObject("btnSuaY.Image"), System.Drawing.Image)
+        Me.btnSuaY.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.btnSuaY.Location = New System.Drawing.Point(227, 68)
+        Me.btnSuaY.Name = "btnSuaY"
+        Me.btnSuaY.Size = New System.Drawing.Size(60, 30)
+        Me.btnSuaY.TabIndex = 34
+        Me.btnSuaY.Text = "Sửa"
+        Me.btnSuaY.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.btnSuaY.UseVisualStyleBackColor = False
+        '
+        'Liv_Y
+        '
+        Me.Liv_Y.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.ColumnHeader1, Me.ColumnHeader2, Me.ColumnHeader3, Me.ColumnHeader10, Me.ColumnHeader11, Me.ColumnHeader12})
+        Me.Liv_Y.FullRowSelect = True
+        Me.Liv_Y.GridLines = True
+        Me.Liv_Y.HideSelection = False
+        Me.Liv_Y.Location = New System.Drawing.Point(6, 46)
+        Me.Liv_Y.Name = "Liv_Y"
+        Me.Liv_Y.Size = New System.Drawing.Size(215, 157)
+        Me.Liv_Y.TabIndex = 29
+        Me.Liv_Y.UseCompatibleStateImageBehavior = False
+        Me.Liv_Y.View = System.Windows.Forms.View.Details
+        '
+        'ColumnHeader1
+        '
+        Me.ColumnHeader1.Text = "Trục"
+        Me.ColumnHeader1.Width = 35
+        '
+        'ColumnHeader2
+        '
+        Me.ColumnHeader2.Text = "Khoảng cách"
+        Me.ColumnHeader2.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
+        Me.ColumnHeader2.Width = 80
+        '
+        'ColumnHeader3
+        '
+        Me.ColumnHeader3.Text = "Tọa độ"
+        Me.ColumnHeader3.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
+        Me.ColumnHeader3.Width = 95
+        '
+        'ColumnHeader10
+        '
+        Me.ColumnHeader10.Text = "Bdầm"
+        '
+        'ColumnHeader11
+        '
+        Me.ColumnHeader11.Text = "Hdầm"
+        '
+        'ColumnHeader12
+        '
+        Me.ColumnHeader12.Text = "B1"
+        '
+        'txt_kcY
+        '
+        Me.txt_kcY.Location = New System.Drawing.Point(126, 19)
+        Me.txt_kcY.Name = "txt_kcY"
+        Me.txt_kcY.Size = New System.Drawing.Size(95, 20)
+        Me.txt_kcY.TabIndex = 33
+        Me.txt_kcY.Text = "4000"
+        '
+        'btnXoaY
+        '
+        Me.btnXoaY.BackColor = System.Drawing.SystemColors.Control
+        Me.btnXoaY.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btnXoaY.ForeColor = System.Drawing.Color.Black
+        Me.btnXoaY.Image = CType(resources.GetObject("btnXoaY.Image"), System.Drawing.Image)
+        Me.btnXoaY.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.btnXoaY.Location = New System.Drawing.Point(227, 112)
+        Me.btnXoaY.Name = "btnXoaY"
+        Me.btnXoaY.Size = New System.Drawing.Size(60, 30)
+        Me.btnXoaY.TabIndex = 27
+        Me.btnXoaY.Text = "Xóa"
+        Me.btnXoaY.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.btnXoaY.UseVisualStyleBackColor = False
+        '
+        'Label8
+        '
+        Me.Label8.AutoSize = True
+        Me.Label8.Location = New System.Drawing.Point(5, 23)
+        Me.Label8.Name = "Label8"
+        Me.Label8.Size = New System.Drawing.Size(95, 13)
+        Me.Label8.TabIndex = 32
+        Me.Label8.Text = "Khoảng cách trục:"
+        '
+        'btnThemY
+        '
+        Me.btnThemY.BackColor = System.Drawing.SystemColors.Control
+        Me.btnThemY.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btnThemY.ForeColor = System.Drawing.Color.Black
+        Me.btnThemY.Image = CType(resources.GetObject("btnThemY.Image"), System.Drawing.Image)
+        Me.btnThemY.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.btnThemY.Location = New System.Drawing.Point(115, 209)
+        Me.btnThemY.Name = "btnThemY"
+        Me.btnThemY.Size = New System.Drawing.Size(106, 30)
+        Me.btnThemY.TabIndex = 17
+        Me.btnThemY.Text = "Thêm trục"
+        Me.btnThemY.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.btnThemY.UseVisualStyleBackColor = False
+        '
+        'txt_B1Y
+        '
+        Me.txt_B1Y.Location = New System.Drawing.Point(247, 211)
+        Me.txt_B1Y.Name = "txt_B1Y"
+        Me.txt_B1Y.Size = New System.Drawing.Size(42, 20)
+        Me.txt_B1Y.TabIndex = 40
+        Me.txt_B1Y.Text = "100"
+        '
+        'Label2
+        '
+        Me.Label2.AutoSize = True
+        Me.Label2.Location = New System.Drawing.Point(213, 214)
+        Me.Label2.Name = "Label2"
+        Me.Label2.Size = New System.Drawing.Size(29, 13)
+        Me.Label2.TabIndex = 39
+        Me.Label2.Text = "- B1:"
+        '
+        'txt_HY
+        '
+        Me.txt_HY.Location = New System.Drawing.Point(164, 211)
+        Me.txt_HY.Name = "txt_HY"
+        Me.txt_HY.Size = New System.Drawing.Size(42, 20)
+        Me.txt_HY.TabIndex = 38
+        Me.txt_HY.Text = "400"
+        '
+        'Label5
+        '
+        Me.Label5.AutoSize = True
+        Me.Label5.Location = New System.Drawing.Point(121, 214)
+        Me.Label5.Name = "Label5"
+        Me.Label5.Size = New System.Drawing.Size(44, 13)
+        Me.Label5.TabIndex = 37
+        Me.Label5.Text = "- Hdầm:"
+        '
+        'txt_BY
+        '
+        Me.txt_BY.Location = New System.Drawing.Point(71, 211)
+        Me.txt_BY.Name = "txt_BY"
+        Me.txt_BY.Size = New System.Drawing.Size(42, 20)
+        Me.txt_BY.TabIndex = 36
+        Me.txt_BY.Text = "200"
+        '
+        'Label7
+        '
+        Me.Label7.AutoSize = True
+        Me.Label7.Location = New System.Drawing.Point(28, 214)
+        Me.Label7.Name = "Label7"
+        Me.Label7.Size = New System.Drawing.Size(43, 13)
+        Me.Label7.TabIndex = 35
+        Me.Label7.Text = "- Bdầm:"
+        '
+        'GroupBox1
+        '
+        Me.GroupBox1.Controls.Add(Me.tbXName)
+        Me.GroupBox1.Controls.Add(Me.btn_del_all_x)
+        Me.GroupBox1.Controls.Add(Me.btn_Get_data_x)
+        Me.GroupBox1.Controls.Add(Me.btnSuaX)
+        Me.GroupBox1.Controls.Add(Me.Liv_X)
+        Me.GroupBox1.Controls.Add(Me.txt_kcX)
+        Me.GroupBox1.Controls.Add(Me.btnXoaX)
+        Me.GroupBox1.Controls.Add(Me.Label6)
+        Me.GroupBox1.Controls.Add(Me.btnThemX)
+        Me.GroupBox1.ForeColor = System.Drawing.Color.White
+        Me.GroupBox1.Location = New System.Drawing.Point(5, 6)
+        Me.GroupBox1.Name = "GroupBox1"
+        Me.GroupBox1.Size = New System.Drawing.Size(297, 249)
+        Me.GroupBox1.TabIndex = 102
+        Me.GroupBox1.TabStop = False
+        Me.GroupBox1.Text = "Hệ trục theo phương X"
+        '
+        'tbXName
+        '
+        Me.tbXName.Location = New System.Drawing.Point(229, 22)
+        Me.tbXName.Name = "tbXName"
+        Me.tbXName.Size = New System.Drawing.Size(58, 20)
+        Me.tbXName.TabIndex = 49
+        Me.tbXName.Tag = "Khong_Luu"
+        Me.tbXName.Text = "1"
+        '
+        'btn_del_all_x
+        '
+        Me.btn_del_all_x.BackColor = System.Drawing.SystemColors.Control
+        Me.btn_del_all_x.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btn_del_all_x.ForeColor = System.Drawing.Color.Black
+        Me.btn_del_all_x.Image = CType(resources.GetObject("btn_del_all_x.Image"), System.Drawing.Image)
+        Me.btn_del_all_x.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.btn_del_all_x.Location = New System.Drawing.Point(228, 160)
+        Me.btn_del_all_x.Name = "btn_del_all_x"
+        Me.btn_del_all_x.Size = New System.Drawing.Size(60, 30)
+        Me.btn_del_all_x.TabIndex = 42
+        Me.btn_del_all_x.Text = "Xóa hết"
+        Me.btn_del_all_x.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.btn_del_all_x.UseVisualStyleBackColor = False
+        '
+        'btn_Get_data_x
+        '
+        Me.btn_Get_data_x.BackColor = System.Drawing.SystemColors.Control
+        Me.btn_Get_data_x.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btn_Get_data_x.ForeColor = System.Drawing.Color.Black
+        Me.btn_Get_data_x.Image = CType(resources.GetObject("btn_Get_data_x.Image"), System.Drawing.Image)
+        Me.btn_Get_data_x.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.btn_Get_data_x.Location = New System.Drawing.Point(6, 208)
+        Me.btn_Get_data_x.Name = "btn_Get_data_x"
+        Me.btn_Get_data_x.Size = New System.Drawing.Size(92, 30)
+        Me.btn_Get_data_x.TabIndex = 41
+        Me.btn_Get_data_x.Text = "Lấy trục X"
+        Me.btn_Get_data_x.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.btn_Get_data_x.UseVisualStyleBackColor = False
+        '
+        'btnSuaX
+        '
+        Me.btnSuaX.BackColor = System.Drawing.SystemColors.Control
+        Me.btnSuaX.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btnSuaX.ForeColor = System.Drawing.Color.Black
+        Me.btnSuaX.Image = CType(resources.GetObject("btnSuaX.Image"), System.Drawing.Image)
+        Me.btnSuaX.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.btnSuaX.Location = New System.Drawing.Point(228, 65)
+        Me.btnSuaX.Name = "btnSuaX"
+        Me.btnSuaX.Size = New System.Drawing.Size(60, 30)
+        Me.btnSuaX.TabIndex = 34
+        Me.btnSuaX.Text = "Sửa"
+        Me.btnSuaX.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.btnSuaX.UseVisualStyleBackColor = False
+        '
+        'Liv_X
+        '
+        Me.Liv_X.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.ColumnHeader5, Me.ColumnHeader6, Me.ColumnHeader7, Me.ColumnHeader4, Me.ColumnHeader8, Me.ColumnHeader9})
+        Me.Liv_X.FullRowSelect = True
+        Me.Liv_X.GridLines = True
+        Me.Liv_X.HideSelection = False
+        Me.Liv_X.Location = New System.Drawing.Point(6, 46)
+        Me.Liv_X.Name = "Liv_X"
+        Me.Liv_X.Size = New System.Drawing.Size(215, 157)
+        Me.Liv_X.TabIndex = 29
+        Me.Liv_X.UseCompatibleStateImageBehavior = False
+        Me.Liv_X.View = System.Windows.Forms.View.Details
+        '
+        'ColumnHeader5
+        '
+        Me.ColumnHeader5.Text = "Trục"
+        Me.ColumnHeader5.Width = 35
+        '
+        'ColumnHeader6
+        '
+        Me.ColumnHeader6.Text = "Khoảng cách"
+        Me.ColumnHeader6.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
+        Me.ColumnHeader6.Width = 80
+        '
+        'ColumnHeader7
+        '
+        Me.ColumnHeader7.Text = "Tọa độ"
+        Me.ColumnHeader7.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
+        Me.ColumnHeader7.Width = 95
+        '
+        'ColumnHeader4
+        '
+        Me.ColumnHeader4.Text = "Bdầm"
+        '
+        'ColumnHeader8
+        '
+        Me.ColumnHeader8.Text = "Hdầm"
+        '
+        'ColumnHeader9
+        '
+        Me.ColumnHeader9.Text = "B1"
+        '
+        'txt_kcX
+        '
+        Me.txt_kcX.Location = New System.Drawing.Point(126, 20)
+        Me.txt_kcX.Name = "txt_kcX"
+        Me.txt_kcX.Size = New System.Drawing.Size(95, 20)
+        Me.txt_kcX.TabIndex = 33
+        Me.txt_kcX.Text = "3600"
+        '
+        'btnXoaX
+        '
+        Me.btnXoaX.BackColor = System.Drawing.SystemColors.Control
+        Me.btnXoaX.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btnXoaX.ForeColor = System.Drawing.Color.Black
+        Me.btnXoaX.Image = CType(resources.GetObject("btnXoaX.Image"), System.Drawing.Image)
+        Me.btnXoaX.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.btnXoaX.Location = New System.Drawing.Point(228, 111)
+        Me.btnXoaX.Name = "btnXoaX"
+        Me.btnXoaX.Size = New System.Drawing.Size(60, 30)
+        Me.btnXoaX.TabIndex = 27
+        Me.btnXoaX.Text = "Xóa"
+        Me.btnXoaX.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.btnXoaX.UseVisualStyleBackColor = False
+        '
+        'Label6
+        '
+        Me.Label6.AutoSize = True
+        Me.Label6.Location = New System.Drawing.Point(5, 23)
+        Me.Label6.Name = "Label6"
+        Me.Label6.Size = New System.Drawing.Size(95, 13)
+        Me.Label6.TabIndex = 32
+        Me.Label6.Text = "Khoảng cách trục:"
+        '
+        'btnThemX
+        '
+        Me.btnThemX.BackColor = System.Drawing.SystemColors.Control
+        Me.btnThemX.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btnThemX.ForeColor = System.Drawing.Color.Black
+        Me.btnThemX.Image = CType(resources.GetObject("btnThemX.Image"), System.Drawing.Image)
+        Me.btnThemX.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.btnThemX.Location = New System.Drawing.Point(115, 209)
+        Me.btnThemX.Name = "btnThemX"
+        Me.btnThemX.Size = New System.Drawing.Size(106, 30)
+        Me.btnThemX.TabIndex = 17
+        Me.btnThemX.Text = "Thêm trục"
+        Me.btnThemX.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.btnThemX.UseVisualStyleBackColor = False
+        '
+        'txt_B1X
+        '
+        Me.txt_B1X.Location = New System.Drawing.Point(247, 168)
+        Me.txt_B1X.Name = "txt_B1X"
+        Me.txt_B1X.Size = New System.Drawing.Size(42, 20)
+        Me.txt_B1X.TabIndex = 40
+        Me.txt_B1X.Text = "125"
+        '
+        'Label4
+        '
+        Me.Label4.AutoSize = True
+        Me.Label4.Location = New System.Drawing.Point(213, 171)
+        Me.Label4.Name = "Label4"
+        Me.Label4.Size = New System.Drawing.Size(29, 13)
+        Me.Label4.TabIndex = 39
+        Me.Label4.Text = "- B1:"
+        '
+        'txt_HX
+        '
+        Me.txt_HX.Location = New System.Drawing.Point(164, 168)
+        Me.txt_HX.Name = "txt_HX"
+        Me.txt_HX.Size = New System.Drawing.Size(42, 20)
+        Me.txt_HX.TabIndex = 38
+        Me.txt_HX.Text = "500"
+        '
+        'Label3
+        '
+        Me.Label3.AutoSize = True
+        Me.Label3.Location = New System.Drawing.Point(121, 171)
+        Me.Label3.Name = "Label3"
+        Me.Label3.Size = New System.Drawing.Size(44, 13)
+        Me.Label3.TabIndex = 37
+        Me.Label3.Text = "- Hdầm:"
+        '
+        'txt_BX
+        '
+        Me.txt_BX.Location = New System.Drawing.Point(71, 168)
+        Me.txt_BX.Name = "txt_BX"
+        Me.txt_BX.Size = New System.Drawing.Size(42, 20)
+        Me.txt_BX.TabIndex = 36
+        Me.txt_BX.Text = "250"
+        '
+        'Label1
+        '
+        Me.Label1.AutoSize = True
+        Me.Label1.Location = New System.Drawing.Point(28, 171)
+        Me.Label1.Name = "Label1"
+        Me.Label1.Size = New System.Drawing.Size(43, 13)
+        Me.Label1.TabIndex = 35
+        Me.Label1.Text = "- Bdầm:"
+        '
+        'CB_Xuat_dam
+        '
+        Me.CB_Xuat_dam.AutoSize = True
+        Me.CB_Xuat_dam.Checked = True
+        Me.CB_Xuat_dam.CheckState = System.Windows.Forms.CheckState.Checked
+        Me.CB_Xuat_dam.ForeColor = System.Drawing.Color.Yellow
+        Me.CB_Xuat_dam.Location = New System.Drawing.Point(1324, 307)
+        Me.CB_Xuat_dam.Margin = New System.Windows.Forms.Padding(2)
+        Me.CB_Xuat_dam.Name = "CB_Xuat_dam"
+        Me.CB_Xuat_dam.Size = New System.Drawing.Size(144, 17)
+        Me.CB_Xuat_dam.TabIndex = 107
+        Me.CB_Xuat_dam.Text = "Có xuất dầm ra mặt bằng"
+        Me.CB_Xuat_dam.UseVisualStyleBackColor = True
+        '
+        'CB_Ten_dam
+        '
+        Me.CB_Ten_dam.AutoSize = True
+        Me.CB_Ten_dam.Checked = True
+        Me.CB_Ten_dam.CheckState = System.Windows.Forms.CheckState.Checked
+        Me.CB_Ten_dam.ForeColor = System.Drawing.Color.Yellow
+        Me.CB_Ten_dam.Location = New System.Drawing.Point(1510, 307)
+        Me.CB_Ten_dam.Margin = New System.Windows.Forms.Padding(2)
+        Me.CB_Ten_dam.Name = "CB_Ten_dam"
+        Me.CB_Ten_dam.Size = New System.Drawing.Size(103, 17)
+        Me.CB_Ten_dam.TabIndex = 108
+        Me.CB_Ten_dam.Text = "Có xuất tên dầm"
+        Me.CB_Ten_dam.UseVisualStyleBackColor = True
+        '
+        'TabControl1
+        '
+        Me.TabControl1.Controls.Add(Me.Tab_MB)
+        Me.TabControl1.Controls.Add(Me.Tab_BD)
+        Me.TabControl1.Location = New System.Drawing.Point(0, 38)
+        Me.TabControl1.Margin = New System.Windows.Forms.Padding(2)
+        Me.TabControl1.Name = "TabControl1"
+        Me.TabControl1.SelectedIndex = 0
+        Me.TabControl1.Size = New System.Drawing.Size(950, 538)
+        Me.TabControl1.TabIndex = 123
+        '
+        'Tab_MB
+        '
+        Me.Tab_MB.BackColor = System.Drawing.Color.FromArgb(CType(CType(59, Byte), Integer), CType(CType(68, Byte), Integer), CType(CType(83, Byte), Integer))
+        Me.Tab_MB.Controls.Add(Me.lbl_toa_do)
+        Me.Tab_MB.Controls.Add(Me.GroupBox1)
+        Me.Tab_MB.Controls.Add(Me.GroupBox2)
+        Me.Tab_MB.Controls.Add(Me.PicXY)
+        Me.Tab_MB.Location = New System.Drawing.Point(4, 22)
+        Me.Tab_MB.Margin = New System.Windows.Forms.Padding(2)
+        Me.Tab_MB.Name = "Tab_MB"
+        Me.Tab_MB.Padding = New System.Windows.Forms.Padding(2)
+        Me.Tab_MB.Size = New System.Drawing.Size(942, 512)
+        Me.Tab_MB.TabIndex = 0
+        Me.Tab_MB.Text = "Mặt bằng lưới trục"
+        '
+        'lbl_toa_do
+        '
+        Me.lbl_toa_do.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.lbl_toa_do.AutoSize = True
+        Me.lbl_toa_do.BackColor = System.Drawing.Color.FromArgb(CType(CType(33, Byte), Integer), CType(CType(40, Byte), Integer), CType(CType(48, Byte), Integer))
+        Me.lbl_toa_do.ForeColor = System.Drawing.Color.White
+        Me.lbl_toa_do.Location = New System.Drawing.Point(318, 487)
+        Me.lbl_toa_do.Name = "lbl_toa_do"
+        Me.lbl_toa_do.Size = New System.Drawing.Size(16, 13)
+        Me.lbl_toa_do.TabIndex = 229
+        Me.lbl_toa_do.Text = "..."
+        '
+        'PicXY
+        '
+        Me.PicXY.BackColor = System.Drawing.Color.FromArgb(CType(CType(33, Byte), Integer), CType(CType(40, Byte), Integer), CType(CType(48, Byte), Integer))
+        Me.PicXY.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
+        Me.PicXY.Cursor = System.Windows.Forms.Cursors.Cross
+        Me.PicXY.Location = New System.Drawing.Point(308, 11)
+        Me.PicXY.Name = "PicXY"
+        Me.PicXY.Size = New System.Drawing.Size(632, 499)
+        Me.PicXY.TabIndex = 104
+        Me.PicXY.TabStop = False
+        '
+        'Tab_BD
+        '
+        Me.Tab_BD.BackColor = System.Drawing.Color.FromArgb(CType(CType(59, Byte), Integer), CType(CType(68, Byte), Integer), CType(CType(83, Byte), Integer))
+        Me.Tab_BD.Controls.Add(Me.chkXZ)
+        Me.Tab_BD.Controls.Add(Me.GroupBox4)
+        Me.Tab_BD.Controls.Add(Me.bChonViTriMB3d)
+        Me.Tab_BD.Controls.Add(Me.Pic_Z)
+        Me.Tab_BD.Controls.Add(Me.bXuatLuoiTang)
+        Me.Tab_BD.Location = New System.Drawing.Point(4, 22)
+        Me.Tab_BD.Name = "Tab_BD"
+        Me.Tab_BD.Padding = New System.Windows.Forms.Padding(3)
+        Me.Tab_BD.Size = New System.Drawing.Size(942, 512)
+        Me.Tab_BD.TabIndex = 1
+        Me.Tab_BD.Text = "Mặt đứng"
+        '
+        'GroupBox4
+        '
+        Me.GroupBox4.Controls.Add(Me.btn_del_all_z)
+        Me.GroupBox4.Controls.Add(Me.btn_Get_data_z)
+        Me.GroupBox4.Controls.Add(Me.btnSuaZ)
+        Me.GroupBox4.Controls.Add(Me.Liv_Z)
+        Me.GroupBox4.Controls.Add(Me.txt_kcZ)
+        Me.GroupBox4.Controls.Add(Me.btnXoaZ)
+        Me.GroupBox4.Controls.Add(Me.Label11)
+        Me.GroupBox4.Controls.Add(Me.btnThemZ)
+        Me.GroupBox4.ForeColor = System.Drawing.Color.White
+        Me.GroupBox4.Location = New System.Drawing.Point(5, 5)
+        Me.GroupBox4.Name = "GroupBox4"
+        Me.GroupBox4.Size = New System.Drawing.Size(297, 392)
+        Me.GroupBox4.TabIndex = 105
+        Me.GroupBox4.TabStop = False
+        Me.GroupBox4.Text = "Hệ trục theo phương Z"
+        '
+        'btn_del_all_z
+        '
+        Me.btn_del_all_z.BackColor = System.Drawing.SystemColors.Control
+        Me.btn_del_all_z.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btn_del_all_z.ForeColor = System.Drawing.Color.Black
+        Me.btn_del_all_z.Image = CType(resources.GetObject("btn_del_all_z.Image"), System.Drawing.Image)
+        Me.btn_del_all_z.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.btn_del_all_z.Location = New System.Drawing.Point(228, 160)
+        Me.btn_del_all_z.Name = "btn_del_all_z"
+        Me.btn_del_all_z.Size = New System.Drawing.Size(60, 30)
+        Me.btn_del_all_z.TabIndex = 42
+        Me.btn_del_all_z.Text = "Xóa hết"
+        Me.btn_del_all_z.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.btn_del_all_z.UseVisualStyleBackColor = False
+        '
+        'btn_Get_data_z
+        '
+        Me.btn_Get_data_z.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.btn_Get_data_z.BackColor = System.Drawing.SystemColors.Control
+        Me.btn_Get_data_z.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btn_Get_data_z.ForeColor = System.Drawing.Color.Black
+        Me.btn_Get_data_z.Image = CType(resources.GetObject("btn_Get_data_z.Image"), System.Drawing.Image)
+        Me.btn_Get_data_z.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.btn_Get_data_z.Location = New System.Drawing.Point(6, 351)
+        Me.btn_Get_data_z.Name = "btn_Get_data_z"
+        Me.btn_Get_data_z.Size = New System.Drawing.Size(92, 30)
+        Me.btn_Get_data_z.TabIndex = 41
+        Me.btn_Get_data_z.Text = "Lấy trục Z"
+        Me.btn_Get_data_z.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.btn_Get_data_z.UseVisualStyleBackColor = False
+        '
+        'btnSuaZ
+        '
+        Me.btnSuaZ.BackColor = System.Drawing.SystemColors.Control
+        Me.btnSuaZ.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btnSuaZ.ForeColor = System.Drawing.Color.Black
+        Me.btnSuaZ.Image = CType(resources.GetObject("btnSuaZ.Image"), System.Drawing.Image)
+        Me.btnSuaZ.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.btnSuaZ.Location = New System.Drawing.Point(228, 65)
+        Me.btnSuaZ.Name = "btnSuaZ"
+        Me.btnSuaZ.Size = New System.Drawing.Size(60, 30)
+        Me.btnSuaZ.TabIndex = 34
+        Me.btnSuaZ.Text = "Sửa"
+        Me.btnSuaZ.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.btnSuaZ.UseVisualStyleBackColor = False
+        '
+        'Liv_Z
+        '
+        Me.Liv_Z.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+            Or System.Windows.Forms.AnchorStyles.Left) _
+            Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.Liv_Z.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.ColumnHeader14, Me.ColumnHeader15, Me.ColumnHeader16, Me.ColumnHeader17, Me.ColumnHeader18, Me.ColumnHeader25})
+        Me.Liv_Z.FullRowSelect = True
+        Me.Liv_Z.GridLines = True
+        Me.Liv_Z.HideSelection = False
+        Me.Liv_Z.Location = New System.Drawing.Point(6, 46)
+        Me.Liv_Z.Name = "Liv_Z"
+        Me.Liv_Z.Size = New System.Drawing.Size(215, 300)
+        Me.Liv_Z.TabIndex = 29
+        Me.Liv_Z.UseCompatibleStateImageBehavior = False
+        Me.Liv_Z.View = System.Windows.Forms.View.Details
+        '
+        'ColumnHeader14
+        '
+        Me.ColumnHeader14.Text = "Trục"
+        Me.ColumnHeader14.Width = 35
+        '
+        'ColumnHeader15
+        '
+        Me.ColumnHeader15.Text = "Khoảng cách"
+        Me.ColumnHeader15.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
+        Me.ColumnHeader15.Width = 80
+        '
+        'ColumnHeader16
+        '
+        Me.ColumnHeader16.Text = "Cao độ"
+        Me.ColumnHeader16.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
+        Me.ColumnHeader16.Width = 95
+        '
+        'ColumnHeader17
+        '
+        Me.ColumnHeader17.Text = "Bdầm"
+        '
+        'ColumnHeader18
+        '
+        Me.ColumnHeader18.Text = "Hdầm"
+        '
+        'ColumnHeader25
+        '
+        Me.ColumnHeader25.Text = "B1"
+        '
+        'txt_kcZ
+        '
+        Me.txt_kcZ.Location = New System.Drawing.Point(126, 20)
+        Me.txt_kcZ.Name = "txt_kcZ"
+        Me.txt_kcZ.Size = New System.Drawing.Size(95, 20)
+        Me.txt_kcZ.TabIndex = 33
+        Me.txt_kcZ.Text = "3600"
+        '
+        'btnXoaZ
+        '
+        Me.btnXoaZ.BackColor = System.Drawing.SystemColors.Control
+        Me.btnXoaZ.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btnXoaZ.ForeColor = System.Drawing.Color.Black
+        Me.btnXoaZ.Image = CType(resources.GetObject("btnXoaZ.Image"), System.Drawing.Image)
+        Me.btnXoaZ.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.btnXoaZ.Location = New System.Drawing.Point(228, 111)
+        Me.btnXoaZ.Name = "btnXoaZ"
+        Me.btnXoaZ.Size = New System.Drawing.Size(60, 30)
+        Me.btnXoaZ.TabIndex = 27
+        Me.btnXoaZ.Text = "Xóa"
+        Me.btnXoaZ.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.btnXoaZ.UseVisualStyleBackColor = False
+        '
+        'Label11
+        '
+        Me.Label11.AutoSize = True
+        Me.Label11.Location = New System.Drawing.Point(5, 23)
+        Me.Label11.Name = "Label11"
+        Me.Label11.Size = New System.Drawing.Size(95, 13)
+        Me.Label11.TabIndex = 32
+        Me.Label11.Text = "Khoảng cách trục:"
+        '
+        'btnThemZ
+        '
+        Me.btnThemZ.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.btnThemZ.BackColor = System.Drawing.SystemColors.Control
+        Me.btnThemZ.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btnThemZ.ForeColor = System.Drawing.Color.Black
+        Me.btnThemZ.Image = CType(resources.GetObject("btnThemZ.Image"), System.Drawing.Image)
+        Me.btnThemZ.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.btnThemZ.Location = New System.Drawing.Point(115, 352)
+        Me.btnThemZ.Name = "btnThemZ"
+        Me.btnThemZ.Size = New System.Drawing.Size(106, 30)
+        Me.btnThemZ.TabIndex = 17
+        Me.btnThemZ.Text = "Thêm trục"
+        Me.btnThemZ.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.btnThemZ.UseVisualStyleBackColor = False
+        '
+        'Pic_Z
+        '
+        Me.Pic_Z.BackColor = System.Drawing.Color.FromArgb(CType(CType(33, Byte), Integer), CType(CType(40, Byte), Integer), CType(CType(48, Byte), Integer))
+        Me.Pic_Z.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
+        Me.Pic_Z.Cursor = System.Windows.Forms.Cursors.Cross
+        Me.Pic_Z.Location = New System.Drawing.Point(308, 11)
+        Me.Pic_Z.Name = "Pic_Z"
+        Me.Pic_Z.Size = New System.Drawing.Size(628, 495)
+        Me.Pic_Z.TabIndex = 105
+        Me.Pic_Z.TabStop = False
+        '
+        'GroupBox5
+        '
+        Me.GroupBox5.Controls.Add(Me.btn_del_all_H)
+        Me.GroupBox5.Controls.Add(Me.txt_Y1_Cot)
+        Me.GroupBox5.Controls.Add(Me.Label9)
+        Me.GroupBox5.Controls.Add(Me.btn_lay_cao_do_cot)
+        Me.GroupBox5.Controls.Add(Me.txt_X1_Cot)
+        Me.GroupBox5.Controls.Add(Me.Label13)
+        Me.GroupBox5.Controls.Add(Me.txt_Y_Cot)
+        Me.GroupBox5.Controls.Add(Me.Label14)
+        Me.GroupBox5.Controls.Add(Me.txt_X_Cot)
+        Me.GroupBox5.Controls.Add(Me.Label15)
+        Me.GroupBox5.Controls.Add(Me.btn_Sua_tang)
+        Me.GroupBox5.Controls.Add(Me.txt_Cao_Cot)
+        Me.GroupBox5.Controls.Add(Me.btn_Xoa_tang)
+        Me.GroupBox5.Controls.Add(Me.Label16)
+        Me.GroupBox5.Controls.Add(Me.btn_Them_tang)
+        Me.GroupBox5.ForeColor = System.Drawing.Color.White
+        Me.GroupBox5.Location = New System.Drawing.Point(1316, 34)
+        Me.GroupBox5.Name = "GroupBox5"
+        Me.GroupBox5.Size = New System.Drawing.Size(414, 249)
+        Me.GroupBox5.TabIndex = 107
+        Me.GroupBox5.TabStop = False
+        Me.GroupBox5.Text = "Chiều cao tầng"
+        '
+        'btn_del_all_H
+        '
+        Me.btn_del_all_H.BackColor = System.Drawing.SystemColors.Control
+        Me.btn_del_all_H.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btn_del_all_H.ForeColor = System.Drawing.Color.Black
+        Me.btn_del_all_H.Location = New System.Drawing.Point(343, 208)
+        Me.btn_del_all_H.Name = "btn_del_all_H"
+        Me.btn_del_all_H.Size = New System.Drawing.Size(60, 30)
+        Me.btn_del_all_H.TabIndex = 45
+        Me.btn_del_all_H.Text = "Xóa hết"
+        Me.btn_del_all_H.UseVisualStyleBackColor = False
+        '
+        'txt_Y1_Cot
+        '
+        Me.txt_Y1_Cot.Location = New System.Drawing.Point(381, 21)
+        Me.txt_Y1_Cot.Name = "txt_Y1_Cot"
+        Me.txt_Y1_Cot.Size = New System.Drawing.Size(28, 20)
+        Me.txt_Y1_Cot.TabIndex = 44
+        Me.txt_Y1_Cot.Text = "125"
+        '
+        'Label9
+        '
+        Me.Label9.AutoSize = True
+        Me.Label9.Location = New System.Drawing.Point(347, 24)
+        Me.Label9.Name = "Label9"
+        Me.Label9.Size = New System.Drawing.Size(29, 13)
+        Me.Label9.TabIndex = 43
+        Me.Label9.Text = "- Y1:"
+        '
+        'btn_lay_cao_do_cot
+        '
+        Me.btn_lay_cao_do_cot.BackColor = System.Drawing.SystemColors.Control
+        Me.btn_lay_cao_do_cot.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btn_lay_cao_do_cot.ForeColor = System.Drawing.Color.Black
+        Me.btn_lay_cao_do_cot.Location = New System.Drawing.Point(8, 208)
+        Me.btn_lay_cao_do_cot.Name = "btn_lay_cao_do_cot"
+        Me.btn_lay_cao_do_cot.Size = New System.Drawing.Size(92, 30)
+        Me.btn_lay_cao_do_cot.TabIndex = 42
+        Me.btn_lay_cao_do_cot.Text = "Lấy cao độ tầng"
+        Me.btn_lay_cao_do_cot.UseVisualStyleBackColor = False
+        '
+        'txt_X1_Cot
+        '
+        Me.txt_X1_Cot.Location = New System.Drawing.Point(314, 20)
+        Me.txt_X1_Cot.Name = "txt_X1_Cot"
+        Me.txt_X1_Cot.Size = New System.Drawing.Size(28, 20)
+        Me.txt_X1_Cot.TabIndex = 40
+        Me.txt_X1_Cot.Text = "150"
+        '
+        'Label13
+        '
+        Me.Label13.AutoSize = True
+        Me.Label13.Location = New System.Drawing.Point(280, 23)
+        Me.Label13.Name = "Label13"
+        Me.Label13.Size = New System.Drawing.Size(29, 13)
+        Me.Label13.TabIndex = 39
+        Me.Label13.Text = "- X1:"
+        '
+        'txt_Y_Cot
+        '
+        Me.txt_Y_Cot.Location = New System.Drawing.Point(246, 20)
+        Me.txt_Y_Cot.Name = "txt_Y_Cot"
+        Me.txt_Y_Cot.Size = New System.Drawing.Size(28, 20)
+        Me.txt_Y_Cot.TabIndex = 38
+        Me.txt_Y_Cot.Text = "250"
+        '
+        'Label14
+        '
+        Me.Label14.AutoSize = True
+        Me.Label14.Location = New System.Drawing.Point(206, 23)
+        Me.Label14.Name = "Label14"
+        Me.Label14.Size = New System.Drawing.Size(38, 13)
+        Me.Label14.TabIndex = 37
+        Me.Label14.Text = "- Ycột:"
+        '
+        'txt_X_Cot
+        '
+        Me.txt_X_Cot.Location = New System.Drawing.Point(175, 20)
+        Me.txt_X_Cot.Name = "txt_X_Cot"
+        Me.txt_X_Cot.Size = New System.Drawing.Size(28, 20)
+        Me.txt_X_Cot.TabIndex = 36
+        Me.txt_X_Cot.Text = "300"
+        '
+        'Label15
+        '
+        Me.Label15.AutoSize = True
+        Me.Label15.Location = New System.Drawing.Point(134, 23)
+        Me.Label15.Name = "Label15"
+        Me.Label15.Size = New System.Drawing.Size(38, 13)
+        Me.Label15.TabIndex = 35
+        Me.Label15.Text = "- Xcột:"
+        '
+        'btn_Sua_tang
+        '
+        Me.btn_Sua_tang.BackColor = System.Drawing.SystemColors.Control
+        Me.btn_Sua_tang.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btn_Sua_tang.ForeColor = System.Drawing.Color.Black
+        Me.btn_Sua_tang.Location = New System.Drawing.Point(194, 209)
+        Me.btn_Sua_tang.Name = "btn_Sua_tang"
+        Me.btn_Sua_tang.Size = New System.Drawing.Size(60, 30)
+        Me.btn_Sua_tang.TabIndex = 34
+        Me.btn_Sua_tang.Text = "Sửa"
+        Me.btn_Sua_tang.UseVisualStyleBackColor = False
+        '
+        'txt_Cao_Cot
+        '
+        Me.txt_Cao_Cot.Location = New System.Drawing.Point(88, 20)
+        Me.txt_Cao_Cot.Name = "txt_Cao_Cot"
+        Me.txt_Cao_Cot.Size = New System.Drawing.Size(42, 20)
+        Me.txt_Cao_Cot.TabIndex = 33
+        Me.txt_Cao_Cot.Text = "3900"
+        '
+        'btn_Xoa_tang
+        '
+        Me.btn_Xoa_tang.BackColor = System.Drawing.SystemColors.Control
+        Me.btn_Xoa_tang.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btn_Xoa_tang.ForeColor = System.Drawing.Color.Black
+        Me.btn_Xoa_tang.Location = New System.Drawing.Point(268, 209)
+        Me.btn_Xoa_tang.Name = "btn_Xoa_tang"
+        Me.btn_Xoa_tang.Size = New System.Drawing.Size(60, 30)
+        Me.btn_Xoa_tang.TabIndex = 27
+        Me.btn_Xoa_tang.Text = "Xóa"
+        Me.btn_Xoa_tang.UseVisualStyleBackColor = False
+        '
+        'Label16
+        '
+        Me.Label16.AutoSize = True
+        Me.Label16.Location = New System.Drawing.Point(5, 23)
+        Me.Label16.Name = "Label16"
+        Me.Label16.Size = New System.Drawing.Size(79, 13)
+        Me.Label16.TabIndex = 32
+        Me.Label16.Text = "Chiều cao tầng"
+        '
+        'btn_Them_tang
+        '
+        Me.btn_Them_tang.BackColor = System.Drawing.SystemColors.Control
+        Me.btn_Them_tang.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btn_Them_tang.ForeColor = System.Drawing.Color.Black
+        Me.btn_Them_tang.Location = New System.Drawing.Point(121, 209)
+        Me.btn_Them_tang.Name = "btn_Them_tang"
+        Me.btn_Them_tang.Size = New System.Drawing.Size(60, 30)
+        Me.btn_Them_tang.TabIndex = 17
+        Me.btn_Them_tang.Text = "Thêm"
+        Me.btn_Them_tang.UseVisualStyleBackColor = False
+        '
+        'brn_copy_ra_excel
+        '
+        Me.brn_copy_ra_excel.BackColor = System.Drawing.SystemColors.Control
+        Me.brn_copy_ra_excel.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.brn_copy_ra_excel.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.brn_copy_ra_excel.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.brn_copy_ra_excel.ForeColor = System.Drawing.Color.Black
+        Me.brn_copy_ra_excel.Location = New System.Drawing.Point(639, 198)
+        Me.brn_copy_ra_excel.Name = "brn_copy_ra_excel"
+        Me.brn_copy_ra_excel.Size = New System.Drawing.Size(124, 42)
+        Me.brn_copy_ra_excel.TabIndex = 122
+        Me.brn_copy_ra_excel.Text = "(5)Copy ra Excel"
+        Me.brn_copy_ra_excel.UseVisualStyleBackColor = False
+        '
+        'btn_xuat_mb_cot
+        '
+        Me.btn_xuat_mb_cot.BackColor = System.Drawing.SystemColors.Control
+        Me.btn_xuat_mb_cot.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.btn_xuat_mb_cot.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btn_xuat_mb_cot.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btn_xuat_mb_cot.ForeColor = System.Drawing.Color.Black
+        Me.btn_xuat_mb_cot.Location = New System.Drawing.Point(639, 142)
+        Me.btn_xuat_mb_cot.Name = "btn_xuat_mb_cot"
+        Me.btn_xuat_mb_cot.Size = New System.Drawing.Size(124, 42)
+        Me.btn_xuat_mb_cot.TabIndex = 121
+        Me.btn_xuat_mb_cot.Text = "(4)Xuất bảng thống kê ra AutoCAD"
+        Me.btn_xuat_mb_cot.UseVisualStyleBackColor = False
+        '
+        'Data
+        '
+        Me.Data.AllowUserToAddRows = False
+        Me.Data.AllowUserToDeleteRows = False
+        Me.Data.AllowUserToOrderColumns = True
+        Me.Data.AllowUserToResizeRows = False
+        Me.Data.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+            Or System.Windows.Forms.AnchorStyles.Left) _
+            Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.Data.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.AllCells
+        Me.Data.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
+        Me.Data.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.DataGridViewTextBoxColumn1, Me.Column1, Me.Column2, Me.Column3, Me.Column4})
+        Me.Data.Location = New System.Drawing.Point(308, 18)
+        Me.Data.Margin = New System.Windows.Forms.Padding(2)
+        Me.Data.Name = "Data"
+        Me.Data.RowHeadersVisible = False
+        Me.Data.RowHeadersWidth = 62
+        Me.Data.RowTemplate.Height = 28
+        Me.Data.Size = New System.Drawing.Size(0, 0)
+        Me.Data.TabIndex = 115
+        '
+        'DataGridViewTextBoxColumn1
+        '
+        Me.DataGridViewTextBoxColumn1.HeaderText = "STT"
+        Me.DataGridViewTextBoxColumn1.MinimumWidth = 8
+        Me.DataGridViewTextBoxColumn1.Name = "DataGridViewTextBoxColumn1"
+        Me.DataGridViewTextBoxColumn1.Width = 53
+        '
+        'Column1
+        '
+        Me.Column1.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.Fill
+        Me.Column1.HeaderText = "Tên Cấu kiện"
+        Me.Column1.MinimumWidth = 8
+        Me.Column1.Name = "Column1"
+        '
+        'Column2
+        '
+        Me.Column2.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.Fill
+        Me.Column2.HeaderText = "Dài"
+        Me.Column2.MinimumWidth = 8
+        Me.Column2.Name = "Column2"
+        '
+        'Column3
+        '
+        Me.Column3.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.Fill
+        Me.Column3.HeaderText = "Rộng"
+        Me.Column3.MinimumWidth = 8
+        Me.Column3.Name = "Column3"
+        '
+        'Column4
+        '
+        Me.Column4.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.Fill
+        Me.Column4.HeaderText = "Số lượng"
+        Me.Column4.MinimumWidth = 8
+        Me.Column4.Name = "Column4"
+        '
+        'btn_tk_mb_cot
+        '
+        Me.btn_tk_mb_cot.BackColor = System.Drawing.SystemColors.Control
+        Me.btn_tk_mb_cot.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.btn_tk_mb_cot.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btn_tk_mb_cot.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btn_tk_mb_cot.ForeColor = System.Drawing.Color.Black
+        Me.btn_tk_mb_cot.Location = New System.Drawing.Point(769, 142)
+        Me.btn_tk_mb_cot.Name = "btn_tk_mb_cot"
+        Me.btn_tk_mb_cot.Size = New System.Drawing.Size(124, 42)
+        Me.btn_tk_mb_cot.TabIndex = 120
+        Me.btn_tk_mb_cot.Text = "(3)Thống kê MB cột"
+        Me.btn_tk_mb_cot.UseVisualStyleBackColor = False
+        '
+        'GroupBox7
+        '
+        Me.GroupBox7.Controls.Add(Me.btn_Y1cot)
+        Me.GroupBox7.Controls.Add(Me.btn_Ycot)
+        Me.GroupBox7.Controls.Add(Me.txt_B1Y)
+        Me.GroupBox7.Controls.Add(Me.btn_X1cot)
+        Me.GroupBox7.Controls.Add(Me.brn_copy_ra_excel)
+        Me.GroupBox7.Controls.Add(Me.Label2)
+        Me.GroupBox7.Controls.Add(Me.btn_xuat_mb_cot)
+        Me.GroupBox7.Controls.Add(Me.btn_Xcot)
+        Me.GroupBox7.Controls.Add(Me.btn_tk_mb_cot)
+        Me.GroupBox7.Controls.Add(Me.txt_B1X)
+        Me.GroupBox7.Controls.Add(Me.btn_hoan_thien_MB_cot)
+        Me.GroupBox7.Controls.Add(Me.txt_HY)
+        Me.GroupBox7.Controls.Add(Me.btn_chuyen_MB_sxcad)
+        Me.GroupBox7.Controls.Add(Me.Label4)
+        Me.GroupBox7.Controls.Add(Me.tbTienTo)
+        Me.GroupBox7.Controls.Add(Me.Label5)
+        Me.GroupBox7.Controls.Add(Me.Label19)
+        Me.GroupBox7.Controls.Add(Me.txt_BY)
+        Me.GroupBox7.Controls.Add(Me.GroupBox3)
+        Me.GroupBox7.Controls.Add(Me.Data)
+        Me.GroupBox7.Controls.Add(Me.txt_HX)
+        Me.GroupBox7.Controls.Add(Me.Label20)
+        Me.GroupBox7.Controls.Add(Me.Label7)
+        Me.GroupBox7.Controls.Add(Me.txt_Y1cot)
+        Me.GroupBox7.Controls.Add(Me.btn_chen_cot)
+        Me.GroupBox7.Controls.Add(Me.Label3)
+        Me.GroupBox7.Controls.Add(Me.btn_chen_nhieu_cot)
+        Me.GroupBox7.Controls.Add(Me.txt_X1cot)
+        Me.GroupBox7.Controls.Add(Me.txt_BX)
+        Me.GroupBox7.Controls.Add(Me.Label21)
+        Me.GroupBox7.Controls.Add(Me.txt_Xcot)
+        Me.GroupBox7.Controls.Add(Me.Label1)
+        Me.GroupBox7.Controls.Add(Me.Label22)
+        Me.GroupBox7.Controls.Add(Me.Label23)
+        Me.GroupBox7.Controls.Add(Me.txt_Ycot)
+        Me.GroupBox7.ForeColor = System.Drawing.Color.White
+        Me.GroupBox7.Location = New System.Drawing.Point(985, 529)
+        Me.GroupBox7.Name = "GroupBox7"
+        Me.GroupBox7.Size = New System.Drawing.Size(25, 12)
+        Me.GroupBox7.TabIndex = 114
+        Me.GroupBox7.TabStop = False
+        Me.GroupBox7.Text = "Bố trí cột"
+        '
+        'btn_Y1cot
+        '
+        Me.btn_Y1cot.BackColor = System.Drawing.SystemColors.Control
+        Me.btn_Y1cot.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.btn_Y1cot.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btn_Y1cot.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btn_Y1cot.ForeColor = System.Drawing.Color.Black
+        Me.btn_Y1cot.Location = New System.Drawing.Point(552, 97)
+        Me.btn_Y1cot.Name = "btn_Y1cot"
+        Me.btn_Y1cot.Size = New System.Drawing.Size(30, 23)
+        Me.btn_Y1cot.TabIndex = 126
+        Me.btn_Y1cot.Text = "..."
+        Me.btn_Y1cot.UseVisualStyleBackColor = False
+        '
+        'btn_Ycot
+        '
+        Me.btn_Ycot.BackColor = System.Drawing.SystemColors.Control
+        Me.btn_Ycot.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.btn_Ycot.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btn_Ycot.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btn_Ycot.ForeColor = System.Drawing.Color.Black
+        Me.btn_Ycot.Location = New System.Drawing.Point(552, 62)
+        Me.btn_Ycot.Name = "btn_Ycot"
+        Me.btn_Ycot.Size = New System.Drawing.Size(30, 23)
+        Me.btn_Ycot.TabIndex = 125
+        Me.btn_Ycot.Text = "..."
+        Me.btn_Ycot.UseVisualStyleBackColor = False
+        '
+        'btn_X1cot
+        '
+        Me.btn_X1cot.BackColor = System.Drawing.SystemColors.Control
+        Me.btn_X1cot.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.btn_X1cot.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btn_X1cot.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btn_X1cot.ForeColor = System.Drawing.Color.Black
+        Me.btn_X1cot.Location = New System.Drawing.Point(250, 97)
+        Me.btn_X1cot.Name = "btn_X1cot"
+        Me.btn_X1cot.Size = New System.Drawing.Size(30, 23)
+        Me.btn_X1cot.TabIndex = 124
+        Me.btn_X1cot.Text = "..."
+        Me.btn_X1cot.UseVisualStyleBackColor = False
+        '
+        'btn_Xcot
+        '
+        Me.btn_Xcot.BackColor = System.Drawing.SystemColors.Control
+        Me.btn_Xcot.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.btn_Xcot.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btn_Xcot.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btn_Xcot.ForeColor = System.Drawing.Color.Black
+        Me.btn_Xcot.Location = New System.Drawing.Point(250, 62)
+        Me.btn_Xcot.Name = "btn_Xcot"
+        Me.btn_Xcot.Size = New System.Drawing.Size(30, 23)
+        Me.btn_Xcot.TabIndex = 123
+        Me.btn_Xcot.Text = "..."
+        Me.btn_Xcot.UseVisualStyleBackColor = False
+        '
+        'btn_hoan_thien_MB_cot
+        '
+        Me.btn_hoan_thien_MB_cot.BackColor = System.Drawing.SystemColors.Control
+        Me.btn_hoan_thien_MB_cot.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.btn_hoan_thien_MB_cot.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btn_hoan_thien_MB_cot.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btn_hoan_thien_MB_cot.ForeColor = System.Drawing.Color.Black
+        Me.btn_hoan_thien_MB_cot.Location = New System.Drawing.Point(796, 78)
+        Me.btn_hoan_thien_MB_cot.Name = "btn_hoan_thien_MB_cot"
+        Me.btn_hoan_thien_MB_cot.Size = New System.Drawing.Size(110, 42)
+        Me.btn_hoan_thien_MB_cot.TabIndex = 122
+        Me.btn_hoan_thien_MB_cot.Text = "(2) Hoàn thiện mặt bằng cột"
+        Me.btn_hoan_thien_MB_cot.UseVisualStyleBackColor = False
+        '
+        'btn_chuyen_MB_sxcad
+        '
+        Me.btn_chuyen_MB_sxcad.BackColor = System.Drawing.SystemColors.Control
+        Me.btn_chuyen_MB_sxcad.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.btn_chuyen_MB_sxcad.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btn_chuyen_MB_sxcad.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btn_chuyen_MB_sxcad.ForeColor = System.Drawing.Color.Black
+        Me.btn_chuyen_MB_sxcad.Location = New System.Drawing.Point(796, 22)
+        Me.btn_chuyen_MB_sxcad.Name = "btn_chuyen_MB_sxcad"
+        Me.btn_chuyen_MB_sxcad.Size = New System.Drawing.Size(110, 42)
+        Me.btn_chuyen_MB_sxcad.TabIndex = 121
+        Me.btn_chuyen_MB_sxcad.Text = "(1) Chuyển MB cột sang sxCAD"
+        Me.btn_chuyen_MB_sxcad.UseVisualStyleBackColor = False
+        '
+        'tbTienTo
+        '
+        Me.tbTienTo.Location = New System.Drawing.Point(165, 30)
+        Me.tbTienTo.Name = "tbTienTo"
+        Me.tbTienTo.Size = New System.Drawing.Size(79, 20)
+        Me.tbTienTo.TabIndex = 118
+        Me.tbTienTo.Text = "C"
+        '
+        'Label19
+        '
+        Me.Label19.AutoSize = True
+        Me.Label19.Location = New System.Drawing.Point(28, 33)
+        Me.Label19.Name = "Label19"
+        Me.Label19.Size = New System.Drawing.Size(70, 13)
+        Me.Label19.TabIndex = 119
+        Me.Label19.Text = "- Tên tiền tố :"
+        '
+        'Label20
+        '
+        Me.Label20.AutoSize = True
+        Me.Label20.Location = New System.Drawing.Point(330, 103)
+        Me.Label20.Name = "Label20"
+        Me.Label20.Size = New System.Drawing.Size(113, 13)
+        Me.Label20.TabIndex = 115
+        Me.Label20.Text = "- Mép dưới đến trục Y:"
+        '
+        'txt_Y1cot
+        '
+        Me.txt_Y1cot.Location = New System.Drawing.Point(467, 99)
+        Me.txt_Y1cot.Name = "txt_Y1cot"
+        Me.txt_Y1cot.Size = New System.Drawing.Size(79, 20)
+        Me.txt_Y1cot.TabIndex = 114
+        Me.txt_Y1cot.Text = "200"
+        '
+        'btn_chen_cot
+        '
+        Me.btn_chen_cot.BackColor = System.Drawing.SystemColors.Control
+        Me.btn_chen_cot.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.btn_chen_cot.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btn_chen_cot.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btn_chen_cot.ForeColor = System.Drawing.Color.Black
+        Me.btn_chen_cot.Location = New System.Drawing.Point(665, 78)
+        Me.btn_chen_cot.Name = "btn_chen_cot"
+        Me.btn_chen_cot.Size = New System.Drawing.Size(110, 42)
+        Me.btn_chen_cot.TabIndex = 117
+        Me.btn_chen_cot.Text = "Chèn từng cột"
+        Me.btn_chen_cot.UseVisualStyleBackColor = False
+        '
+        'btn_chen_nhieu_cot
+        '
+        Me.btn_chen_nhieu_cot.BackColor = System.Drawing.SystemColors.Control
+        Me.btn_chen_nhieu_cot.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.btn_chen_nhieu_cot.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btn_chen_nhieu_cot.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btn_chen_nhieu_cot.ForeColor = System.Drawing.Color.Black
+        Me.btn_chen_nhieu_cot.Location = New System.Drawing.Point(665, 22)
+        Me.btn_chen_nhieu_cot.Name = "btn_chen_nhieu_cot"
+        Me.btn_chen_nhieu_cot.Size = New System.Drawing.Size(110, 42)
+        Me.btn_chen_nhieu_cot.TabIndex = 116
+        Me.btn_chen_nhieu_cot.Text = "Chèn nhiều cột"
+        Me.btn_chen_nhieu_cot.UseVisualStyleBackColor = False
+        '
+        'txt_X1cot
+        '
+        Me.txt_X1cot.Location = New System.Drawing.Point(165, 99)
+        Me.txt_X1cot.Name = "txt_X1cot"
+        Me.txt_X1cot.Size = New System.Drawing.Size(79, 20)
+        Me.txt_X1cot.TabIndex = 112
+        Me.txt_X1cot.Text = "150"
+        '
+        'Label21
+        '
+        Me.Label21.AutoSize = True
+        Me.Label21.Location = New System.Drawing.Point(28, 102)
+        Me.Label21.Name = "Label21"
+        Me.Label21.Size = New System.Drawing.Size(107, 13)
+        Me.Label21.TabIndex = 113
+        Me.Label21.Text = "- Mép trái đến trục X:"
+        '
+        'txt_Xcot
+        '
+        Me.txt_Xcot.Location = New System.Drawing.Point(165, 65)
+        Me.txt_Xcot.Name = "txt_Xcot"
+        Me.txt_Xcot.Size = New System.Drawing.Size(79, 20)
+        Me.txt_Xcot.TabIndex = 108
+        Me.txt_Xcot.Text = "300"
+        '
+        'Label22
+        '
+        Me.Label22.AutoSize = True
+        Me.Label22.Location = New System.Drawing.Point(330, 69)
+        Me.Label22.Name = "Label22"
+        Me.Label22.Size = New System.Drawing.Size(119, 13)
+        Me.Label22.TabIndex = 111
+        Me.Label22.Text = "- Chiều rộng cạnh Ycột:"
+        '
+        'Label23
+        '
+        Me.Label23.AutoSize = True
+        Me.Label23.Location = New System.Drawing.Point(28, 68)
+        Me.Label23.Name = "Label23"
+        Me.Label23.Size = New System.Drawing.Size(122, 13)
+        Me.Label23.TabIndex = 109
+        Me.Label23.Text = "- Chiều rộng cạnh Xcột :"
+        '
+        'txt_Ycot
+        '
+        Me.txt_Ycot.Location = New System.Drawing.Point(467, 65)
+        Me.txt_Ycot.Name = "txt_Ycot"
+        Me.txt_Ycot.Size = New System.Drawing.Size(79, 20)
+        Me.txt_Ycot.TabIndex = 110
+        Me.txt_Ycot.Text = "400"
+        '
+        'btn_copy_excel
+        '
+        Me.btn_copy_excel.BackColor = System.Drawing.Color.FromArgb(CType(CType(33, Byte), Integer), CType(CType(40, Byte), Integer), CType(CType(48, Byte), Integer))
+        Me.btn_copy_excel.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.btn_copy_excel.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btn_copy_excel.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btn_copy_excel.ForeColor = System.Drawing.Color.White
+        Me.btn_copy_excel.Location = New System.Drawing.Point(1625, 540)
+        Me.btn_copy_excel.Name = "btn_copy_excel"
+        Me.btn_copy_excel.Size = New System.Drawing.Size(115, 40)
+        Me.btn_copy_excel.TabIndex = 111
+        Me.btn_copy_excel.Text = "Copy to Excel"
+        Me.btn_copy_excel.UseVisualStyleBackColor = False
+        '
+        'btn_layKL
+        '
+        Me.btn_layKL.BackColor = System.Drawing.Color.FromArgb(CType(CType(33, Byte), Integer), CType(CType(40, Byte), Integer), CType(CType(48, Byte), Integer))
+        Me.btn_layKL.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.btn_layKL.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btn_layKL.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btn_layKL.ForeColor = System.Drawing.Color.White
+        Me.btn_layKL.Location = New System.Drawing.Point(1369, 540)
+        Me.btn_layKL.Name = "btn_layKL"
+        Me.btn_layKL.Size = New System.Drawing.Size(115, 40)
+        Me.btn_layKL.TabIndex = 110
+        Me.btn_layKL.Text = "Lấy khối lượng từ bản vẽ"
+        Me.btn_layKL.UseVisualStyleBackColor = False
+        '
+        'btn_xuat_excel
+        '
+        Me.btn_xuat_excel.BackColor = System.Drawing.Color.FromArgb(CType(CType(33, Byte), Integer), CType(CType(40, Byte), Integer), CType(CType(48, Byte), Integer))
+        Me.btn_xuat_excel.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.btn_xuat_excel.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btn_xuat_excel.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btn_xuat_excel.ForeColor = System.Drawing.Color.White
+        Me.btn_xuat_excel.Location = New System.Drawing.Point(1496, 540)
+        Me.btn_xuat_excel.Name = "btn_xuat_excel"
+        Me.btn_xuat_excel.Size = New System.Drawing.Size(115, 40)
+        Me.btn_xuat_excel.TabIndex = 109
+        Me.btn_xuat_excel.Text = "Xuất ra Excel"
+        Me.btn_xuat_excel.UseVisualStyleBackColor = False
+        '
+        'Data123
+        '
+        Me.Data123.AllowUserToAddRows = False
+        Me.Data123.AllowUserToDeleteRows = False
+        Me.Data123.AllowUserToOrderColumns = True
+        Me.Data123.AllowUserToResizeRows = False
+        Me.Data123.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+            Or System.Windows.Forms.AnchorStyles.Left) _
+            Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.Data123.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
+        Me.Data123.ColumnHeadersVisible = False
+        Me.Data123.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.STT, Me.NoiDung, Me.DonVi, Me.Cong})
+        Me.Data123.Location = New System.Drawing.Point(1365, 586)
+        Me.Data123.Margin = New System.Windows.Forms.Padding(2)
+        Me.Data123.Name = "Data123"
+        Me.Data123.RowHeadersVisible = False
+        Me.Data123.RowHeadersWidth = 62
+        Me.Data123.RowTemplate.Height = 28
+        Me.Data123.Size = New System.Drawing.Size(0, 14)
+        Me.Data123.TabIndex = 108
+        '
+        'STT
+        '
+        Me.STT.HeaderText = "STT"
+        Me.STT.MinimumWidth = 8
+        Me.STT.Name = "STT"
+        Me.STT.Width = 150
+        '
+        'NoiDung
+        '
+        Me.NoiDung.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.Fill
+        Me.NoiDung.HeaderText = "Nội Dung"
+        Me.NoiDung.MinimumWidth = 8
+        Me.NoiDung.Name = "NoiDung"
+        '
+        'DonVi
+        '
+        Me.DonVi.HeaderText = "Đơn vị"
+        Me.DonVi.MinimumWidth = 8
+        Me.DonVi.Name = "DonVi"
+        Me.DonVi.Width = 150
+        '
+        'Cong
+        '
+        Me.Cong.HeaderText = "Cộng"
+        Me.Cong.MinimumWidth = 8
+        Me.Cong.Name = "Cong"
+        Me.Cong.Width = 150
+        '
+        'ToolStrip1
+        '
+        Me.ToolStrip1.ImageScalingSize = New System.Drawing.Size(30, 30)
+        Me.ToolStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ts_Open, Me.ToolStripSeparator1, Me.ts_Save, Me.ToolStripSeparator2, Me.TS_SaveAs, Me.ToolStripSeparator5, Me.tsb_zalo, Me.ToolStripSeparator4, Me.tsb_facebook, Me.ToolStripSeparator6, Me.tsb_youtube, Me.ToolStripSeparator3, Me.tsb_web, Me.ToolStripSeparator8, Me.tsb_cad, Me.ToolStripSeparator7, Me.tsb_link_video})
+        Me.ToolStrip1.Location = New System.Drawing.Point(0, 0)
+        Me.ToolStrip1.Name = "ToolStrip1"
+        Me.ToolStrip1.Size = New System.Drawing.Size(1068, 33)
+        Me.ToolStrip1.TabIndex = 199
+        Me.ToolStrip1.Text = "ToolStrip1"
+        '
+        'ts_Open
+        '
+        Me.ts_Open.ForeColor = System.Drawing.Color.Black
+        Me.ts_Open.Image = CType(resources.GetObject("ts_Open.Image"), System.Drawing.Image)
+        Me.ts_Open.ImageScaling = System.Windows.Forms.ToolStripItemImageScaling.None
+        Me.ts_Open.Name = "ts_Open"
+        Me.ts_Open.Size = New System.Drawing.Size(61, 30)
+        Me.ts_Open.Text = "Open"
+        '
+        'ToolStripSeparator1
+        '
+        Me.ToolStripSeparator1.Name = "ToolStripSeparator1"
+        Me.ToolStripSeparator1.Size = New System.Drawing.Size(6, 33)
+        '
+        'ts_Save
+        '
+        Me.ts_Save.ForeColor = System.Drawing.Color.Black
+        Me.ts_Save.Image = CType(resources.GetObject("ts_Save.Image"), System.Drawing.Image)
+        Me.ts_Save.Name = "ts_Save"
+        Me.ts_Save.Size = New System.Drawing.Size(61, 30)
+        Me.ts_Save.Text = "Save"
+        '
+        'ToolStripSeparator2
+        '
+        Me.ToolStripSeparator2.Name = "ToolStripSeparator2"
+        Me.ToolStripSeparator2.Size = New System.Drawing.Size(6, 33)
+        '
+        'TS_SaveAs
+        '
+        Me.TS_SaveAs.ForeColor = System.Drawing.Color.Black
+        Me.TS_SaveAs.Image = CType(resources.GetObject("TS_SaveAs.Image"), System.Drawing.Image)
+        Me.TS_SaveAs.Name = "TS_SaveAs"
+        Me.TS_SaveAs.Size = New System.Drawing.Size(77, 30)
+        Me.TS_SaveAs.Text = "Save As"
+        '
+        'ToolStripSeparator5
+        '
+        Me.ToolStripSeparator5.Name = "ToolStripSeparator5"
+        Me.ToolStripSeparator5.Size = New System.Drawing.Size(6, 33)
+        '
+        'tsb_zalo
+        '
+        Me.tsb_zalo.ForeColor = System.Drawing.Color.Black
+        Me.tsb_zalo.Image = CType(resources.GetObject("tsb_zalo.Image"), System.Drawing.Image)
+        Me.tsb_zalo.Name = "tsb_zalo"
+        Me.tsb_zalo.Size = New System.Drawing.Size(60, 30)
+        Me.tsb_zalo.Text = "Zalo"
+        '
+        'ToolStripSeparator4
+        '
+        Me.ToolStripSeparator4.Name = "ToolStripSeparator4"
+        Me.ToolStripSeparator4.Size = New System.Drawing.Size(6, 33)
+        '
+        'tsb_facebook
+        '
+        Me.tsb_facebook.ForeColor = System.Drawing.Color.Black
+        Me.tsb_facebook.Image = CType(resources.GetObject("tsb_facebook.Image"), System.Drawing.Image)
+        Me.tsb_facebook.Name = "tsb_facebook"
+        Me.tsb_facebook.Size = New System.Drawing.Size(88, 30)
+        Me.tsb_facebook.Text = "Facebook"
+        '
+        'ToolStripSeparator6
+        '
+        Me.ToolStripSeparator6.Name = "ToolStripSeparator6"
+        Me.ToolStripSeparator6.Size = New System.Drawing.Size(6, 33)
+        '
+        'tsb_youtube
+        '
+        Me.tsb_youtube.ForeColor = System.Drawing.Color.Black
+        Me.tsb_youtube.Image = CType(resources.GetObject("tsb_youtube.Image"), System.Drawing.Image)
+        Me.tsb_youtube.Name = "tsb_youtube"
+        Me.tsb_youtube.Size = New System.Drawing.Size(114, 30)
+        Me.tsb_youtube.Text = "Video Youtube"
+        '
+        'ToolStripSeparator3
+        '
+        Me.ToolStripSeparator3.Name = "ToolStripSeparator3"
+        Me.ToolStripSeparator3.Size = New System.Drawing.Size(6, 33)
+        '
+        'tsb_web
+        '
+        Me.tsb_web.ForeColor = System.Drawing.Color.Black
+        Me.tsb_web.Image = CType(resources.GetObject("tsb_web.Image"), System.Drawing.Image)
+        Me.tsb_web.Name = "tsb_web"
+        Me.tsb_web.Size = New System.Drawing.Size(98, 30)
+        Me.tsb_web.Text = "Web sxCAD"
+        '
+        'ToolStripSeparator8
+        '
+        Me.ToolStripSeparator8.Name = "ToolStripSeparator8"
+        Me.ToolStripSeparator8.Size = New System.Drawing.Size(6, 33)
+        '
+        'tsb_cad
+        '
+        Me.tsb_cad.ForeColor = System.Drawing.Color.Black
+        Me.tsb_cad.Image = CType(resources.GetObject("tsb_cad.Image"), System.Drawing.Image)
+        Me.tsb_cad.Name = "tsb_cad"
+        Me.tsb_cad.Size = New System.Drawing.Size(87, 30)
+        Me.tsb_cad.Text = "AutoCAD"
+        '
+        'ToolStripSeparator7
+        '
+        Me.ToolStripSeparator7.Name = "ToolStripSeparator7"
+        Me.ToolStripSeparator7.Size = New System.Drawing.Size(6, 33)
+        '
+        'tsb_link_video
+        '
+        Me.tsb_link_video.Font = New System.Drawing.Font("Segoe UI Semibold", 12.0!, CType((System.Drawing.FontStyle.Bold Or System.Drawing.FontStyle.Italic), System.Drawing.FontStyle), System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.tsb_link_video.ForeColor = System.Drawing.Color.Blue
+        Me.tsb_link_video.Image = CType(resources.GetObject("tsb_link_video.Image"), System.Drawing.Image)
+        Me.tsb_link_video.Name = "tsb_link_video"
+        Me.tsb_link_video.Size = New System.Drawing.Size(214, 30)
+        Me.tsb_link_video.Text = "Link video hướng dẫn  ..."
+        '
+        'btn_xuat_ban_ve
+        '
+        Me.btn_xuat_ban_ve.BackColor = System.Drawing.Color.FromArgb(CType(CType(33, Byte), Integer), CType(CType(40, Byte), Integer), CType(CType(48, Byte), Integer))
+        Me.btn_xuat_ban_ve.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.btn_xuat_ban_ve.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btn_xuat_ban_ve.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btn_xuat_ban_ve.ForeColor = System.Drawing.Color.Lime
+        Me.btn_xuat_ban_ve.Image = My.Resources.Resources.dwg
+        Me.btn_xuat_ban_ve.ImageAlign = System.Drawing.ContentAlignment.TopCenter
+        Me.btn_xuat_ban_ve.Location = New System.Drawing.Point(959, 513)
+        Me.btn_xuat_ban_ve.Name = "btn_xuat_ban_ve"
+        Me.btn_xuat_ban_ve.Size = New System.Drawing.Size(97, 57)
+        Me.btn_xuat_ban_ve.TabIndex = 211
+        Me.btn_xuat_ban_ve.Text = "Xuất lưới trục"
+        Me.btn_xuat_ban_ve.TextAlign = System.Drawing.ContentAlignment.BottomCenter
+        Me.btn_xuat_ban_ve.UseVisualStyleBackColor = False
+        '
+        'tylebvLuoi
+        '
+        Me.tylebvLuoi.Location = New System.Drawing.Point(961, 99)
+        Me.tylebvLuoi.Name = "tylebvLuoi"
+        Me.tylebvLuoi.Size = New System.Drawing.Size(95, 20)
+        Me.tylebvLuoi.TabIndex = 50
+        Me.tylebvLuoi.Text = "200"
+        '
+        'Label10
+        '
+        Me.Label10.AutoSize = True
+        Me.Label10.ForeColor = System.Drawing.Color.White
+        Me.Label10.Location = New System.Drawing.Point(961, 71)
+        Me.Label10.Name = "Label10"
+        Me.Label10.Size = New System.Drawing.Size(68, 13)
+        Me.Label10.TabIndex = 50
+        Me.Label10.Text = "Tỷ lệ MB lưới"
+        '
+        'bXuatLuoiTang
+        '
+        Me.bXuatLuoiTang.BackColor = System.Drawing.Color.FromArgb(CType(CType(33, Byte), Integer), CType(CType(40, Byte), Integer), CType(CType(48, Byte), Integer))
+        Me.bXuatLuoiTang.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.bXuatLuoiTang.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.bXuatLuoiTang.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.bXuatLuoiTang.ForeColor = System.Drawing.Color.Lime
+        Me.bXuatLuoiTang.Image = My.Resources.Resources.dwg
+        Me.bXuatLuoiTang.ImageAlign = System.Drawing.ContentAlignment.TopCenter
+        Me.bXuatLuoiTang.Location = New System.Drawing.Point(177, 447)
+        Me.bXuatLuoiTang.Name = "bXuatLuoiTang"
+        Me.bXuatLuoiTang.Size = New System.Drawing.Size(120, 57)
+        Me.bXuatLuoiTang.TabIndex = 212
+        Me.bXuatLuoiTang.Text = "Xuất lưới Tầng"
+        Me.bXuatLuoiTang.TextAlign = System.Drawing.ContentAlignment.BottomCenter
+        Me.bXuatLuoiTang.UseVisualStyleBackColor = False
+        '
+        'bChonViTriMB3d
+        '
+        Me.bChonViTriMB3d.BackColor = System.Drawing.Color.FromArgb(CType(CType(33, Byte), Integer), CType(CType(40, Byte), Integer), CType(CType(48, Byte), Integer))
+        Me.bChonViTriMB3d.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.bChonViTriMB3d.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.bChonViTriMB3d.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.bChonViTriMB3d.ForeColor = System.Drawing.Color.Lime
+        Me.bChonViTriMB3d.Image = My.Resources.Resources.dwg
+        Me.bChonViTriMB3d.ImageAlign = System.Drawing.ContentAlignment.TopCenter
+        Me.bChonViTriMB3d.Location = New System.Drawing.Point(31, 447)
+        Me.bChonViTriMB3d.Name = "bChonViTriMB3d"
+        Me.bChonViTriMB3d.Size = New System.Drawing.Size(120, 57)
+        Me.bChonViTriMB3d.TabIndex = 213
+        Me.bChonViTriMB3d.Text = "ĐỊnh vị Gốc 3D"
+        Me.bChonViTriMB3d.TextAlign = System.Drawing.ContentAlignment.BottomCenter
+        Me.bChonViTriMB3d.UseVisualStyleBackColor = False
+        '
+        'chkXZ
+        '
+        Me.chkXZ.AutoSize = True
+        Me.chkXZ.Checked = True
+        Me.chkXZ.CheckState = System.Windows.Forms.CheckState.Checked
+        Me.chkXZ.ForeColor = System.Drawing.Color.White
+        Me.chkXZ.Location = New System.Drawing.Point(31, 414)
+        Me.chkXZ.Name = "chkXZ"
+        Me.chkXZ.Size = New System.Drawing.Size(136, 17)
+        Me.chkXZ.TabIndex = 214
+        Me.chkXZ.Text = "Thể hiện lưới phương X"
+        Me.chkXZ.UseVisualStyleBackColor = True
+        '
+        'frm_MBKC
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.BackColor = System.Drawing.Color.FromArgb(CType(CType(59, Byte), Integer), CType(CType(68, Byte), Integer), CType(CType(83, Byte), Integer))
+        Me.ClientSize = New System.Drawing.Size(1068, 576)
+        Me.Controls.Add(Me.Label10)
+        Me.Controls.Add(Me.tylebvLuoi)
+        Me.Controls.Add(Me.btn_xuat_ban_ve)
+        Me.Controls.Add(Me.ToolStrip1)
+        Me.Controls.Add(Me.btn_copy_excel)
+        Me.Controls.Add(Me.btn_xuat_excel)
+        Me.Controls.Add(Me.btn_layKL)
+        Me.Controls.Add(Me.GroupBox5)
+        Me.Controls.Add(Me.Data123)
+        Me.Controls.Add(Me.GroupBox7)
+        Me.Controls.Add(Me.TabControl1)
+        Me.Controls.Add(Me.CB_Ten_dam)
+        Me.Controls.Add(Me.CB_Xuat_dam)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
+        Me.Margin = New System.Windows.Forms.Padding(2)
+        Me.MaximizeBox = False
+        Me.Name = "frm_MBKC"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "sxCAD - Vẽ nhanh lưới trục | www.cadtools.example | www.builder.example"
+        Me.GroupBox3.ResumeLayout(False)
+        Me.GroupBox3.PerformLayout()
+        CType(Me.TrackBar1, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.GroupBox2.ResumeLayout(False)
+        Me.GroupBox2.PerformLayout()
+        Me.GroupBox1.ResumeLayout(False)
+        Me.GroupBox1.PerformLayout()
+        Me.TabControl1.ResumeLayout(False)
+        Me.Tab_MB.ResumeLayout(False)
+        Me.Tab_MB.PerformLayout()
+        CType(Me.PicXY, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.Tab_BD.ResumeLayout(False)
+        Me.Tab_BD.PerformLayout()
+        Me.GroupBox4.ResumeLayout(False)
+        Me.GroupBox4.PerformLayout()
+        CType(Me.Pic_Z, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.GroupBox5.ResumeLayout(False)
+        Me.GroupBox5.PerformLayout()
+        CType(Me.Data, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.GroupBox7.ResumeLayout(False)
+        Me.GroupBox7.PerformLayout()
+        CType(Me.Data123, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ToolStrip1.ResumeLayout(False)
+        Me.ToolStrip1.PerformLayout()
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+
+End Class
