@@ -426,6 +426,15 @@ namespace CutSteelResultReporter
         /// 1000 mm of 20 mm diameter gives 2.466.
         /// </summary>
         public static double GetWeight(this Plank plank, double b = -1) => Math.Round((b > 0 ? b : plank.plankLength) * plank.diameter * plank.diameter * Math.PI * 7850 * 1e-9 / 4, 3);
+        // Moved here from PlankExts, whose WPF brushes the calculation must not need.
+        /// <summary>
+        /// Strictly less than the tolerance. With 0.001, 2.0 and 2.0005 are equal but 2.0 and 2.002
+        /// are not. NaN on either side always gives false.
+        /// </summary>
+        public static bool Eq(this double a, double b, double tolerance = 0.001)
+        {
+            return Math.Abs(a - b) < tolerance;
+        }
         public static bool Eq(this string a, string Cuts) => (a ?? "").Trim().ToUpper() == (Cuts ?? "").Trim().ToUpper();
         public static bool Eq(this Plank a, Plank Cuts) => a.plankLength.Eq(Cuts.plankLength) && Eq(a.Name, Cuts.Name);
         /// <summary>

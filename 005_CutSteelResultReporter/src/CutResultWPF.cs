@@ -11,7 +11,6 @@ using System.Windows.Media.Effects;
 using System.Windows.Threading;
 using System.IO;
 using CutSteelResultReporter;
-using CutSteelsxCAD;
 
 using ofd = System.Windows.Forms.OpenFileDialog;
 using sfd = System.Windows.Forms.SaveFileDialog;

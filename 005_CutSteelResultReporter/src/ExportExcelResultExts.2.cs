@@ -41,7 +41,6 @@ namespace CutSteelResultReporter
 
             Thread.Sleep(10);
 
-            Type? typ = Type.GetTypeFromProgID(_xlClassId, true);
             dynamic? xlMy = null;
             try
             {
@@ -51,7 +50,7 @@ namespace CutSteelResultReporter
             }
             catch
             {
-                xlMy = Activator.CreateInstance(typ, true);
+                xlMy = Microsoft.VisualBasic.Interaction.CreateObject(_xlClassId);
             }
 
             if (xlMy == null)

@@ -3,7 +3,7 @@ using Microsoft.Office.Interop.Excel;
 
 namespace CutSteelResultReporter
 {
-	internal static class ExportExcelResultExts
+	internal static partial class ExportExcelResultExts
 	{
 		/// <summary>
 		/// Draws continuous lines on every outer edge and inner divider of the range, then widens

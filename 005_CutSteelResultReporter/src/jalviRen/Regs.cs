@@ -4,11 +4,6 @@ using CutSteelResultReporter;
 using Microsoft.Win32;
 
 namespace jalviRen;
-public enum RegTFType
-{
-    TrueFalse,
-    YesNo,
-}
 public static partial class Regs
 {
     /// <summary>

@@ -67,14 +67,6 @@ namespace CutSteelResultReporter
         }
 
         /// <summary>
-        /// Strictly less than the tolerance. With 0.001, 2.0 and 2.0005 are equal but 2.0 and 2.002
-        /// are not. NaN on either side always gives false.
-        /// </summary>
-        public static bool Eq(this double a, double b, double tolerance = 0.001)
-        {
-            return Math.Abs(a - b) < tolerance;
-        }
-        /// <summary>
         /// Fills the list box with planks and allows Shift/Ctrl multi-selection.
         /// </summary>
         public static void Load(this System.Windows.Controls.ListBox lb, List<Plank> rus, Window parent)

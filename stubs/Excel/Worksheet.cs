@@ -1,0 +1,31 @@
+// Plain stand-in for Excel's Worksheet (Excel can't be had here), over a ClosedXML worksheet.
+using ClosedXML.Excel;
+
+namespace Microsoft.Office.Interop.Excel
+{
+    public partial class Worksheet
+    {
+        internal readonly IXLWorksheet Sheet;
+        private readonly Workbook wb;
+
+        internal Worksheet(Workbook wb, IXLWorksheet sheet)
+        {
+            this.wb = wb;
+            Sheet = sheet;
+        }
+
+        public string Name { get => Sheet.Name; set => Sheet.Name = value; }
+
+        /// <summary>All cells of the sheet; Cells[row, column] gives one of them.</summary>
+        public Range Cells => new Range(Sheet, 1, 1, XLHelper.MaxRowNumber, XLHelper.MaxColumnNumber);
+
+        /// <summary>Range[cell1, cell2] or Range["A1:D9"].</summary>
+        public Range Range => Cells;
+
+        public void Activate()
+        {
+            wb.ActiveSheet = this;
+            wb.Application.ActiveWorkbook = wb;
+        }
+    }
+}
