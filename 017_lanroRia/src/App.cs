@@ -31,7 +31,7 @@ namespace lanroRia
                     "cmdImportDirect2DbxCAD", 
                     "Nhập mặt bằng\nCAD 3D", 
                     executingAssemblyPath, 
-                    "lanroRia.ImportDirect2DCommand");
+                    "lanroRia.ImportCommand");
                 btnData.ToolTip = "Tự động nhập cấu kiện dựa trên dữ liệu quét trực tiếp từ 2D Mặt Bằng Kết Cấu từ vallaVan xuất ra.";
                 
                 PushButtonData btnExportData = new PushButtonData(

@@ -3,9 +3,6 @@ using System.Linq;
 using Autodesk.Revit.UI;
 using Autodesk.Revit.UI.Selection;
 using Autodesk.Revit.DB;
-using lanroRia.Core;
-using lanroRia.Models;
-using lanroRia.Forms;
 
 namespace lanroRia
 {

@@ -141,22 +141,7 @@ namespace lanroRia
                                     // thickness H. Those with fewer than 3 points fall back to a
                                     // sized pad family instance.
                                     FloorType fType = GetOrDuplicateFloorType(doc, el.H / UNIT_FT_TO_MM, true);
-                                    CurveLoop boundarySim = new CurveLoop();
-                                    for (int i = 0; i < el.Points.Count; i++)
-                                    {
-                                        double p1x = el.Points[i].X / UNIT_FT_TO_MM;
-                                        double p1y = el.Points[i].Y / UNIT_FT_TO_MM;
-                                        int nextIdx = (i + 1) % el.Points.Count;
-                                        double p2x = el.Points[nextIdx].X / UNIT_FT_TO_MM;
-                                        double p2y = el.Points[nextIdx].Y / UNIT_FT_TO_MM;
-                                        XYZ pt1 = new XYZ(p1x, p1y, el.Z / UNIT_FT_TO_MM);
-                                        XYZ pt2 = new XYZ(p2x, p2y, el.Z / UNIT_FT_TO_MM);
-                                        // Edges of 0.01 ft or less are left out, so repeated
-                                        // points or a closing point equal to the first do not
-                                        // create degenerate lines.
-                                        if (pt1.DistanceTo(pt2) > 0.01) boundarySim.Append(Line.CreateBound(pt1, pt2));
-                                    }
-                                    List<CurveLoop> loops = new List<CurveLoop> { boundarySim };
+                                    List<CurveLoop> loops = new List<CurveLoop> { PolygonLoop(el) };
                                     Floor fnd = Floor.Create(doc, loops, fType.Id, targetLevel.Id);
                                     SetParameter(fnd, BuiltInParameter.FLOOR_HEIGHTABOVELEVEL_PARAM, el.Z / UNIT_FT_TO_MM - targetLevel.Elevation);
                                     importedCount++;
@@ -187,6 +172,14 @@ namespace lanroRia
                             else if (el.Type == "Slab")
                             {
                                 FloorType fType = GetOrDuplicateFloorType(doc, el.Thickness / UNIT_FT_TO_MM, false);
+                                // The exporter gives a slab as its outline Points (and no B or L).
+                                if (el.Points != null && el.Points.Count >= 3)
+                                {
+                                    Floor polySlab = Floor.Create(doc, new List<CurveLoop> { PolygonLoop(el) }, fType.Id, targetLevel.Id);
+                                    SetParameter(polySlab, BuiltInParameter.FLOOR_HEIGHTABOVELEVEL_PARAM, el.Z / UNIT_FT_TO_MM - targetLevel.Elevation);
+                                    importedCount++;
+                                    continue;
+                                }
                                 CurveLoop boundarySimple = new CurveLoop();
                                 // B spans X and L spans Y, centred on (X, Y). For example, B =
                                 // 4000 gives a half-width of about 6.56 ft.
@@ -407,6 +400,29 @@ namespace lanroRia
                 newType.SetCompoundStructure(cs);
             }
             return newType;
+        }
+
+        /// <summary>
+        /// The element's Points, in millimetres, as a closed loop at its Z.
+        /// </summary>
+        private static CurveLoop PolygonLoop(ElementData el)
+        {
+            CurveLoop boundarySim = new CurveLoop();
+            for (int i = 0; i < el.Points.Count; i++)
+            {
+                double p1x = el.Points[i].X / UNIT_FT_TO_MM;
+                double p1y = el.Points[i].Y / UNIT_FT_TO_MM;
+                int nextIdx = (i + 1) % el.Points.Count;
+                double p2x = el.Points[nextIdx].X / UNIT_FT_TO_MM;
+                double p2y = el.Points[nextIdx].Y / UNIT_FT_TO_MM;
+                XYZ pt1 = new XYZ(p1x, p1y, el.Z / UNIT_FT_TO_MM);
+                XYZ pt2 = new XYZ(p2x, p2y, el.Z / UNIT_FT_TO_MM);
+                // Edges of 0.01 ft or less are left out, so repeated
+                // points or a closing point equal to the first do not
+                // create degenerate lines.
+                if (pt1.DistanceTo(pt2) > 0.01) boundarySim.Append(Line.CreateBound(pt1, pt2));
+            }
+            return boundarySim;
         }
 
         private static Level GetClosestLevel(double targetZ, ref Dictionary<double, Level> mapLevels, ref List<Level> existingLevels)
