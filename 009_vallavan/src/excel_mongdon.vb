@@ -11,7 +11,7 @@ Public Class excel_mongdon
     Sub Set_Range_Value(ByVal tSheet As Object,
                         ByVal Column_Label As String,
                         ByVal Row_Num As Integer,
-                        ByVal tValue)
+                        ByVal tValue As Object)
 
         ' Joins the column and row into an A1-style address, for example "B" and 6 give "B6".
         Column_Label = Column_Label + CStr(Row_Num)
@@ -42,7 +42,7 @@ Public Class excel_mongdon
                     Dim objtLine As Line = objt
                     Dim dbObj As DBObject = tx.GetObject(objtLine.ObjectId, OpenMode.ForRead)
                     Dim rb As ResultBuffer = dbObj.GetXDataForApplication(XData_mongdon)
-                    If rb <> Nothing Then
+                    If rb IsNot Nothing Then
                         Dim mStr As String = ""
                         Dim arrData As String()
                         Dim B1, D1, H1, A1, B11, B12, T1, H11, diennuocduc As Decimal

@@ -37,10 +37,7 @@ Partial Public Class frm_MongBang
 #Region "Khai norlazo bien"
     ' Tao buiderBitmap
     ' Thiet lap bo cuc
-    Dim y As Integer                ' ban kinh cho hinh chu nhat bang dan tron canh 
-    Dim r As Integer                         ' ban kinh vong tron cot thep
     Dim maxsl As Integer                    'so luong cot thep lon nhat
-    Dim drag As Boolean
     Dim dragCursor As System.Drawing.Point
     Dim dragForm As System.Drawing.Point
 #End Region

@@ -91,7 +91,7 @@ Module mdl_demo_day
 
             Dim arrText = result.Split(Environment.NewLine.ToCharArray, StringSplitOptions.RemoveEmptyEntries)
 
-            For Each text In arrText
+            For Each text As String In arrText
 
                 Dim itemInfo = New LicenseInfo().ParseTextToObject(text)
                 If itemInfo IsNot Nothing Then

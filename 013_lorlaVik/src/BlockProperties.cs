@@ -2,7 +2,6 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using System.Collections.Generic;
 using System;
-using Autodesk.AutoCAD.Publishing;
 
 namespace lorlaVik
 {

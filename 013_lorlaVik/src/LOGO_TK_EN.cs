@@ -200,7 +200,7 @@ namespace lorlaVik
 					
 				}
 			}
-			catch (Exception)
+			catch (System.Exception)
 			{
 				
 			}

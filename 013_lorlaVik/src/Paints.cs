@@ -48,7 +48,7 @@ namespace lorlaVik
                 clrs = Color.FromArgb((int)r, (int)g, (int)b);
 
             }
-            catch (Exception e) { Princ($"Paints.FromIndex: {e.Message} {colIndex}/{layerindex}"); }
+            catch (Exception e) { AutoCad.EDs.Princ($"Paints.FromIndex: {e.Message} {colIndex}/{layerindex}"); }
             return clrs;
         }
         public static void Line(System.Drawing.Graphics G, Color col, double x1, double y1, double x2, double y2, double width)

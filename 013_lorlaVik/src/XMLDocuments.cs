@@ -4,7 +4,6 @@ using System.IO;
 using System.Text;
 using System.Windows;
 using Autodesk.AutoCAD.DatabaseServices;
-using AcSys = Autodesk.AutoCAD.Internal.DocumentCollectionExtension;
 using lorlaVik.AutoCad;
 
 namespace lorlaVik

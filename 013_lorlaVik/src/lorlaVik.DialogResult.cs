@@ -8,6 +8,8 @@ namespace lorlaVik
         YesNo,
         TrueFalse,
         N01,
-        CoKhong
+        CoKhong,
+        HKCU,
+        Local
     }
 }

@@ -7,7 +7,6 @@ using System.Collections.Generic;
 using System.Linq;
 using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.Internal;
-using Autodesk.AutoCAD.BoundaryRepresentation;
 
 namespace lorlaVik
 {

@@ -407,7 +407,7 @@ Partial Public Class Main_Dam_Mat_Cat
             ' Ve_dam_mat_cat, and SetLayerColor_SETUP and Close run only after drawing and the
             ' thank-you message.
             Me.Hide()
-            Khoi_Tao_Moi_Truong_Do_Hoa()
+            Khoi_Tao_sxcad()
             Create_Dim_Style_Sub()
 
             Ve_dam_mat_cat()

@@ -17,9 +17,9 @@ Partial Public Class Main_Dam_Mat_Cat
         ' leaves its result at 0. Drawing then runs to the end with those zeros instead of
         ' stopping.
         On Error Resume Next
-        ' The picked point is stored in mdl_mongdon.pt. Every section coordinate below is relative
+        ' The picked point is stored in mdl_ve.pt. Every section coordinate below is relative
         ' to pt.X, pt.Y, with x=0 the left face and y=0 the underside.
-        Call mdl_mongdon.ChonDiemChen(Point3d.Origin, mdl_mongdon.pt, "Chọn vị trí đặt mặt cắt dầm...")
+        Call mdl_ve.ChonDiemChen(Point3d.Origin, mdl_ve.pt, "Chọn vị trí đặt mặt cắt dầm...")
 
         ' Fields are read as Decimal. The geometry below passes them through Convert.ToInt32,
         ' which rounds half to even, so fractional entries are drawn at whole units.
@@ -70,20 +70,20 @@ Partial Public Class Main_Dam_Mat_Cat
             S1 = 0
             ' This closes the left face over the slab depth Hs. The outline below leaves x=0 open
             ' between H - H2 - Hs and H - H2.
-            Call mdl_mongdon.Addline1(0, Convert.ToInt32(H - H2 - Hs), 0, Convert.ToInt32(H - H2), "LA.BT", pt.X, pt.Y)
+            Call mdl_ve.Addline1(0, Convert.ToInt32(H - H2 - Hs), 0, Convert.ToInt32(H - H2), "LA.BT", pt.X, pt.Y)
             S2 = 50
-            Call mdl_mongdon.NetCatY(Convert.ToInt32(B + S2), Convert.ToInt32(H - H1 - Hs), Convert.ToInt32(B + S2), Convert.ToInt32(H - H1), "LA.KHAC", 10, pt.X, pt.Y)
+            Call mdl_ve.NetCatY(Convert.ToInt32(B + S2), Convert.ToInt32(H - H1 - Hs), Convert.ToInt32(B + S2), Convert.ToInt32(H - H1), "LA.KHAC", 10, pt.X, pt.Y)
         Else
             If Khong_san.Checked = True Then
                 S1 = 0
                 S2 = 0
-                Call mdl_mongdon.Addline1(0, Convert.ToInt32(H - H2 - Hs), 0, Convert.ToInt32(H - H2), "LA.BT", pt.X, pt.Y)
-                Call mdl_mongdon.Addline1(Convert.ToInt32(B), Convert.ToInt32(H - H1 - Hs), Convert.ToInt32(B), Convert.ToInt32(H - H1), "LA.BT", pt.X, pt.Y)
+                Call mdl_ve.Addline1(0, Convert.ToInt32(H - H2 - Hs), 0, Convert.ToInt32(H - H2), "LA.BT", pt.X, pt.Y)
+                Call mdl_ve.Addline1(Convert.ToInt32(B), Convert.ToInt32(H - H1 - Hs), Convert.ToInt32(B), Convert.ToInt32(H - H1), "LA.BT", pt.X, pt.Y)
             Else
                 S1 = 50
                 S2 = 50
-                Call mdl_mongdon.NetCatY(Convert.ToInt32(0 - S1), Convert.ToInt32(H - H2 - Hs), Convert.ToInt32(0 - S1), Convert.ToInt32(H - H2), "LA.KHAC", 10, pt.X, pt.Y)
-                Call mdl_mongdon.NetCatY(Convert.ToInt32(B + S2), Convert.ToInt32(H - H1 - Hs), Convert.ToInt32(B + S2), Convert.ToInt32(H - H1), "LA.KHAC", 10, pt.X, pt.Y)
+                Call mdl_ve.NetCatY(Convert.ToInt32(0 - S1), Convert.ToInt32(H - H2 - Hs), Convert.ToInt32(0 - S1), Convert.ToInt32(H - H2), "LA.KHAC", 10, pt.X, pt.Y)
+                Call mdl_ve.NetCatY(Convert.ToInt32(B + S2), Convert.ToInt32(H - H1 - Hs), Convert.ToInt32(B + S2), Convert.ToInt32(H - H1), "LA.KHAC", 10, pt.X, pt.Y)
             End If
         End If
         ' The outline runs around from the origin in this order: the bottom, then the right face
@@ -91,37 +91,37 @@ Partial Public Class Main_Dam_Mat_Cat
         ' face from H - H1 to the top. Then the top edge, the left face down to H - H2, the left
         ' stub, and the left face back to 0. Each face is left open across its slab depth; the
         ' branch above closes it or ends the slab in a break line.
-        Call mdl_mongdon.Addline1(0, 0, Convert.ToInt32(B), 0, "LA.BT", pt.X, pt.Y)
-        Call mdl_mongdon.Addline1(Convert.ToInt32(B), 0, Convert.ToInt32(B), Convert.ToInt32(H - H1 - Hs), "LA.BT", pt.X, pt.Y)
-        Call mdl_mongdon.Addline1(Convert.ToInt32(B), Convert.ToInt32(H - H1 - Hs), Convert.ToInt32(B + S2), Convert.ToInt32(H - H1 - Hs), "LA.BT", pt.X, pt.Y)
-        Call mdl_mongdon.Addline1(Convert.ToInt32(B + S2), Convert.ToInt32(H - H1), Convert.ToInt32(B), Convert.ToInt32(H - H1), "LA.BT", pt.X, pt.Y)
-        Call mdl_mongdon.Addline1(Convert.ToInt32(B), Convert.ToInt32(H - H1), Convert.ToInt32(B), Convert.ToInt32(H), "LA.BT", pt.X, pt.Y)
-        Call mdl_mongdon.Addline1(Convert.ToInt32(B), Convert.ToInt32(H), 0, Convert.ToInt32(H), "LA.BT", pt.X, pt.Y)
-        Call mdl_mongdon.Addline1(0, Convert.ToInt32(H), 0, Convert.ToInt32(H - H2), "LA.BT", pt.X, pt.Y)
-        Call mdl_mongdon.Addline1(0, Convert.ToInt32(H - H2), Convert.ToInt32(-S1), Convert.ToInt32(H - H2), "LA.BT", pt.X, pt.Y)
-        Call mdl_mongdon.Addline1(Convert.ToInt32(-S1), Convert.ToInt32(H - H2 - Hs), 0, Convert.ToInt32(H - H2 - Hs), "LA.BT", pt.X, pt.Y)
-        Call mdl_mongdon.Addline1(0, Convert.ToInt32(H - H2 - Hs), 0, 0, "LA.BT", pt.X, pt.Y)
-        Call mdl_mongdon.VeDaiHCN(0, 0, Convert.ToInt32(B), Convert.ToInt32(H), "LA.TD", 2, Convert.ToDouble(cover), pt.X, pt.Y)
+        Call mdl_ve.Addline1(0, 0, Convert.ToInt32(B), 0, "LA.BT", pt.X, pt.Y)
+        Call mdl_ve.Addline1(Convert.ToInt32(B), 0, Convert.ToInt32(B), Convert.ToInt32(H - H1 - Hs), "LA.BT", pt.X, pt.Y)
+        Call mdl_ve.Addline1(Convert.ToInt32(B), Convert.ToInt32(H - H1 - Hs), Convert.ToInt32(B + S2), Convert.ToInt32(H - H1 - Hs), "LA.BT", pt.X, pt.Y)
+        Call mdl_ve.Addline1(Convert.ToInt32(B + S2), Convert.ToInt32(H - H1), Convert.ToInt32(B), Convert.ToInt32(H - H1), "LA.BT", pt.X, pt.Y)
+        Call mdl_ve.Addline1(Convert.ToInt32(B), Convert.ToInt32(H - H1), Convert.ToInt32(B), Convert.ToInt32(H), "LA.BT", pt.X, pt.Y)
+        Call mdl_ve.Addline1(Convert.ToInt32(B), Convert.ToInt32(H), 0, Convert.ToInt32(H), "LA.BT", pt.X, pt.Y)
+        Call mdl_ve.Addline1(0, Convert.ToInt32(H), 0, Convert.ToInt32(H - H2), "LA.BT", pt.X, pt.Y)
+        Call mdl_ve.Addline1(0, Convert.ToInt32(H - H2), Convert.ToInt32(-S1), Convert.ToInt32(H - H2), "LA.BT", pt.X, pt.Y)
+        Call mdl_ve.Addline1(Convert.ToInt32(-S1), Convert.ToInt32(H - H2 - Hs), 0, Convert.ToInt32(H - H2 - Hs), "LA.BT", pt.X, pt.Y)
+        Call mdl_ve.Addline1(0, Convert.ToInt32(H - H2 - Hs), 0, 0, "LA.BT", pt.X, pt.Y)
+        Call mdl_ve.VeDaiHCN(0, 0, Convert.ToInt32(B), Convert.ToInt32(H), "LA.TD", 2, Convert.ToDouble(cover), pt.X, pt.Y)
 
 
         ' Bar centres sit 15 inside the cover line on each side, and the spread passed is B -
         ' 2×cover - 30. With B=220 and cover=25 the first bar is at x=40, and 40 + 140 = 180
         ' equals B - cover - 15. That is the x the leaders at 113–114 start from.
-        Call mdl_mongdon.Hacth_Array2(Convert.ToInt32(cover + 15), Convert.ToInt32(H - cover - 15), 10, "LA.TD", "LA.TC", Convert.ToInt32(As1), 0, Convert.ToInt32(B - 2 * cover - 30), 0, pt.X, pt.Y)
-        Call mdl_mongdon.Hacth_Array2(Convert.ToInt32(cover + 15), Convert.ToInt32(cover + 15), 10, "LA.TD", "LA.TC", Convert.ToInt32(As2), 0, Convert.ToInt32(B - 2 * cover - 30), 0, pt.X, pt.Y)
+        Call mdl_ve.Hacth_Array2(Convert.ToInt32(cover + 15), Convert.ToInt32(H - cover - 15), 10, "LA.TD", "LA.TC", Convert.ToInt32(As1), 0, Convert.ToInt32(B - 2 * cover - 30), 0, pt.X, pt.Y)
+        Call mdl_ve.Hacth_Array2(Convert.ToInt32(cover + 15), Convert.ToInt32(cover + 15), 10, "LA.TD", "LA.TC", Convert.ToInt32(As2), 0, Convert.ToInt32(B - 2 * cover - 30), 0, pt.X, pt.Y)
         ' Layers 3 and 4 follow their check boxes independently. With both unchecked, neither is
         ' drawn.
         If (Check_thep3.Checked) And (Check_thep4.Checked) Then
             ' The second layers sit 40 closer to mid-depth than the first: top at H - cover - 55,
             ' bottom at cover + 55. The leaders at 130 and 136 start from these same y values.
-            Call mdl_mongdon.Hacth_Array2(Convert.ToInt32(cover + 15), Convert.ToInt32(H - cover - 15 - 40), 10, "LA.TD", "LA.TC", Convert.ToInt32(As3), 0, Convert.ToInt32(B - 2 * cover - 30), 0, pt.X, pt.Y)
-            Call mdl_mongdon.Hacth_Array2(Convert.ToInt32(cover + 15), Convert.ToInt32(cover + 15 + 40), 10, "LA.TD", "LA.TC", Convert.ToInt32(As4), 0, Convert.ToInt32(B - 2 * cover - 30), 0, pt.X, pt.Y)
+            Call mdl_ve.Hacth_Array2(Convert.ToInt32(cover + 15), Convert.ToInt32(H - cover - 15 - 40), 10, "LA.TD", "LA.TC", Convert.ToInt32(As3), 0, Convert.ToInt32(B - 2 * cover - 30), 0, pt.X, pt.Y)
+            Call mdl_ve.Hacth_Array2(Convert.ToInt32(cover + 15), Convert.ToInt32(cover + 15 + 40), 10, "LA.TD", "LA.TC", Convert.ToInt32(As4), 0, Convert.ToInt32(B - 2 * cover - 30), 0, pt.X, pt.Y)
         Else
             If (Check_thep3.Checked) And (Check_thep4.Checked = False) Then
-                Call mdl_mongdon.Hacth_Array2(Convert.ToInt32(cover + 15), Convert.ToInt32(H - cover - 15 - 40), 10, "LA.TD", "LA.TC", Convert.ToInt32(As3), 0, Convert.ToInt32(B - 2 * cover - 30), 0, pt.X, pt.Y)
+                Call mdl_ve.Hacth_Array2(Convert.ToInt32(cover + 15), Convert.ToInt32(H - cover - 15 - 40), 10, "LA.TD", "LA.TC", Convert.ToInt32(As3), 0, Convert.ToInt32(B - 2 * cover - 30), 0, pt.X, pt.Y)
             Else
                 If (Check_thep3.Checked = False) And (Check_thep4.Checked = True) Then
-                    Call mdl_mongdon.Hacth_Array2(Convert.ToInt32(cover + 15), Convert.ToInt32(cover + 15 + 40), 10, "LA.TD", "LA.TC", Convert.ToInt32(As4), 0, Convert.ToInt32(B - 2 * cover - 30), 0, pt.X, pt.Y)
+                    Call mdl_ve.Hacth_Array2(Convert.ToInt32(cover + 15), Convert.ToInt32(cover + 15 + 40), 10, "LA.TD", "LA.TC", Convert.ToInt32(As4), 0, Convert.ToInt32(B - 2 * cover - 30), 0, pt.X, pt.Y)
                 Else
 
                 End If
@@ -130,79 +130,79 @@ Partial Public Class Main_Dam_Mat_Cat
         If Check_thep6.Checked Then
             ' Side bars go at mid-height. Convert.ToInt32 rounds H/2 half to even, so H=453 places
             ' them at 226 and H=455 at 228. The tie line is 9 above them, and the leader rises 50.
-            Call mdl_mongdon.Hacth_Array2(Convert.ToInt32(cover + 15), Convert.ToInt32(H / 2), 10, "LA.TC", "LA.TC", Convert.ToInt32(As6), 0, Convert.ToInt32(B - 2 * cover - 30), 0, pt.X, pt.Y)
-            Call mdl_mongdon.AddPL22(Convert.ToInt32(cover + 15), Convert.ToInt32(H / 2 + 9), Convert.ToInt32(B - cover - 15), Convert.ToInt32(H / 2 + 9), "LA.TC", 2, pt.X, pt.Y)
-            Call mdl_mongdon.Addline1(Convert.ToInt32(cover + 15), Convert.ToInt32(H / 2), Convert.ToInt32(cover + 15), Convert.ToInt32(H / 2 + 50), "LA.KHAC", pt.X, pt.Y)
-            Call mdl_mongdon.Addline1(Convert.ToInt32(B - cover - 15), Convert.ToInt32(H / 2), Convert.ToInt32(B - cover - 15), Convert.ToInt32(H / 2 + 50), "LA.KHAC", pt.X, pt.Y)
-            Call mdl_mongdon.Addline1(Convert.ToInt32(B - cover - 15), Convert.ToInt32(H / 2 + 50), -500, Convert.ToInt32(H / 2 + 50), "LA.KHAC", pt.X, pt.Y)
+            Call mdl_ve.Hacth_Array2(Convert.ToInt32(cover + 15), Convert.ToInt32(H / 2), 10, "LA.TC", "LA.TC", Convert.ToInt32(As6), 0, Convert.ToInt32(B - 2 * cover - 30), 0, pt.X, pt.Y)
+            Call mdl_ve.AddPL22(Convert.ToInt32(cover + 15), Convert.ToInt32(H / 2 + 9), Convert.ToInt32(B - cover - 15), Convert.ToInt32(H / 2 + 9), "LA.TC", 2, pt.X, pt.Y)
+            Call mdl_ve.Addline1(Convert.ToInt32(cover + 15), Convert.ToInt32(H / 2), Convert.ToInt32(cover + 15), Convert.ToInt32(H / 2 + 50), "LA.KHAC", pt.X, pt.Y)
+            Call mdl_ve.Addline1(Convert.ToInt32(B - cover - 15), Convert.ToInt32(H / 2), Convert.ToInt32(B - cover - 15), Convert.ToInt32(H / 2 + 50), "LA.KHAC", pt.X, pt.Y)
+            Call mdl_ve.Addline1(Convert.ToInt32(B - cover - 15), Convert.ToInt32(H / 2 + 50), -500, Convert.ToInt32(H / 2 + 50), "LA.KHAC", pt.X, pt.Y)
             ' This uses the same spacing as the bar 1 bubble, moved 250 further left: the leader
             ' ends at -500 and the centre is at -562.
-            Call mdlMongBang.Duong_Tron(-562, Convert.ToInt32(H / 2 + 50), pt.X, pt.Y, 62, "LA.KHAC")
+            Call mdl_ve.Duong_Tron(-562, Convert.ToInt32(H / 2 + 50), pt.X, pt.Y, 62, "LA.KHAC")
             ' One bubble marked "5,6" covers both the side bars and their tie, labelled T6(T7). In
             ' the schedule they are rows 5 and 6.
-            Call mdl_mongdon.AddTextok(-601, Convert.ToInt32(H / 2 + 50 - 31), "5,6", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
-            Call mdl_mongdon.AddTextok(-485, Convert.ToInt32(H / 2 + 50 + 15), T6 & "(" & T7 & ")", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+            Call mdl_ve.AddTextok(-601, Convert.ToInt32(H / 2 + 50 - 31), "5,6", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+            Call mdl_ve.AddTextok(-485, Convert.ToInt32(H / 2 + 50 + 15), T6 & "(" & T7 & ")", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
         Else
 
         End If
         ' Leaders for bar 1 rise from the outer bar centres to H + 100, and those for bar 2 at 119
         ' drop to -100. Both sets of marks therefore sit 100 clear of the section.
-        Call mdl_mongdon.Addline1(Convert.ToInt32(cover + 15), Convert.ToInt32(H - cover - 15), Convert.ToInt32(cover + 15), Convert.ToInt32(H + 100), "LA.KHAC", pt.X, pt.Y)
-        Call mdl_mongdon.Addline1(Convert.ToInt32(B - cover - 15), Convert.ToInt32(H - cover - 15), Convert.ToInt32(B - cover - 15), Convert.ToInt32(H + 100), "LA.KHAC", pt.X, pt.Y)
-        Call mdl_mongdon.Addline1(Convert.ToInt32(B - cover - 15), Convert.ToInt32(H + 100), -250, Convert.ToInt32(H + 100), "LA.KHAC", pt.X, pt.Y)
+        Call mdl_ve.Addline1(Convert.ToInt32(cover + 15), Convert.ToInt32(H - cover - 15), Convert.ToInt32(cover + 15), Convert.ToInt32(H + 100), "LA.KHAC", pt.X, pt.Y)
+        Call mdl_ve.Addline1(Convert.ToInt32(B - cover - 15), Convert.ToInt32(H - cover - 15), Convert.ToInt32(B - cover - 15), Convert.ToInt32(H + 100), "LA.KHAC", pt.X, pt.Y)
+        Call mdl_ve.Addline1(Convert.ToInt32(B - cover - 15), Convert.ToInt32(H + 100), -250, Convert.ToInt32(H + 100), "LA.KHAC", pt.X, pt.Y)
         ' The bubble centre is 62 left of the leader end and its radius is 62, so the leader
         ' ending at -250 stops on the bubble edge (-312 + 62). The mark text sits 19 left of and
         ' 31 below the centre. The bar label starts at -235, 15 above the leader.
-        Call mdlMongBang.Duong_Tron(-312, Convert.ToInt32(H + 100), pt.X, pt.Y, 62, "LA.KHAC")
-        Call mdl_mongdon.AddTextok(-331, Convert.ToInt32(H + 100 - 31), "1", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
-        Call mdl_mongdon.AddTextok(-235, Convert.ToInt32(H + 100 + 15), T1, 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
-        Call mdl_mongdon.Addline1(Convert.ToInt32(cover + 15), Convert.ToInt32(cover + 15), Convert.ToInt32(cover + 15), -100, "LA.KHAC", pt.X, pt.Y)
-        Call mdl_mongdon.Addline1(Convert.ToInt32(B - cover - 15), Convert.ToInt32(cover + 15), Convert.ToInt32(B - cover - 15), -100, "LA.KHAC", pt.X, pt.Y)
-        Call mdl_mongdon.Addline1(Convert.ToInt32(B - cover - 15), -100, -250, -100, "LA.KHAC", pt.X, pt.Y)
-        Call mdlMongBang.Duong_Tron(-312, -100, pt.X, pt.Y, 62, "LA.KHAC")
-        Call mdl_mongdon.AddTextok(-331, -131, "2", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
-        Call mdl_mongdon.AddTextok(-235, -85, T2, 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+        Call mdl_ve.Duong_Tron(-312, Convert.ToInt32(H + 100), pt.X, pt.Y, 62, "LA.KHAC")
+        Call mdl_ve.AddTextok(-331, Convert.ToInt32(H + 100 - 31), "1", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+        Call mdl_ve.AddTextok(-235, Convert.ToInt32(H + 100 + 15), T1, 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+        Call mdl_ve.Addline1(Convert.ToInt32(cover + 15), Convert.ToInt32(cover + 15), Convert.ToInt32(cover + 15), -100, "LA.KHAC", pt.X, pt.Y)
+        Call mdl_ve.Addline1(Convert.ToInt32(B - cover - 15), Convert.ToInt32(cover + 15), Convert.ToInt32(B - cover - 15), -100, "LA.KHAC", pt.X, pt.Y)
+        Call mdl_ve.Addline1(Convert.ToInt32(B - cover - 15), -100, -250, -100, "LA.KHAC", pt.X, pt.Y)
+        Call mdl_ve.Duong_Tron(-312, -100, pt.X, pt.Y, 62, "LA.KHAC")
+        Call mdl_ve.AddTextok(-331, -131, "2", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+        Call mdl_ve.AddTextok(-235, -85, T2, 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
         ' The stirrup leader starts at x = B - cover, the stirrup's right leg, at a fixed y=90 for
         ' every beam height.
-        Call mdl_mongdon.Addline1(Convert.ToInt32(B - cover), 90, Convert.ToInt32(B + 400), 90, "LA.KHAC", pt.X, pt.Y)
+        Call mdl_ve.Addline1(Convert.ToInt32(B - cover), 90, Convert.ToInt32(B + 400), 90, "LA.KHAC", pt.X, pt.Y)
         ' Right-hand bubble: the leader ends at B + 400 and the centre is 62.5 past it. B + 400 +
         ' 62.5 stays Decimal here, while the text position next to it goes through
         ' Convert.ToInt32.
-        Call mdlMongBang.Duong_Tron(B + 400 + 62.5, 90, pt.X, pt.Y, 62, "LA.KHAC")
-        Call mdl_mongdon.AddTextok(Convert.ToInt32(B + 400 + 39), 90 - 31, "D", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
-        Call mdl_mongdon.AddTextok(Convert.ToInt32(B + 15), 90 + 15, T5, 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+        Call mdl_ve.Duong_Tron(B + 400 + 62.5, 90, pt.X, pt.Y, 62, "LA.KHAC")
+        Call mdl_ve.AddTextok(Convert.ToInt32(B + 400 + 39), 90 - 31, "D", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+        Call mdl_ve.AddTextok(Convert.ToInt32(B + 15), 90 + 15, T5, 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
         If (Check_thep3.Checked) And (Check_thep4.Checked) Then
             ' The second-layer leaders start at the second-layer bar centres and run 50 toward
             ' mid-depth before turning out. Bar 3 is labelled on the right at B + 400, bar 4 on
             ' the left at -250.
-            Call mdl_mongdon.Addline1(Convert.ToInt32(cover + 15), Convert.ToInt32(H - cover - 55), Convert.ToInt32(cover + 15), Convert.ToInt32(H - cover - 55 - 50), "LA.KHAC", pt.X, pt.Y)
-            Call mdl_mongdon.Addline1(Convert.ToInt32(B - cover - 15), Convert.ToInt32(H - cover - 55), Convert.ToInt32(B - cover - 15), Convert.ToInt32(H - cover - 55 - 50), "LA.KHAC", pt.X, pt.Y)
-            Call mdl_mongdon.Addline1(Convert.ToInt32(cover + 15), Convert.ToInt32(H - cover - 55 - 50), Convert.ToInt32(B + 400), Convert.ToInt32(H - cover - 55 - 50), "LA.KHAC", pt.X, pt.Y)
-            Call mdlMongBang.Duong_Tron(B + 400 + 62.5, Convert.ToInt32(H - cover - 55 - 50), pt.X, pt.Y, 62, "LA.KHAC")
-            Call mdl_mongdon.AddTextok(Convert.ToInt32(B + 400 + 39), Convert.ToInt32(H - cover - 55 - 50 - 31), "3", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
-            Call mdl_mongdon.AddTextok(Convert.ToInt32(B + 150), Convert.ToInt32(H - cover - 55 - 50 + 15), T3, 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
-            Call mdl_mongdon.Addline1(Convert.ToInt32(cover + 15), Convert.ToInt32(cover + 55), Convert.ToInt32(cover + 15), Convert.ToInt32(cover + 55 + 50), "LA.KHAC", pt.X, pt.Y)
-            Call mdl_mongdon.Addline1(Convert.ToInt32(B - cover - 15), Convert.ToInt32(cover + 55), Convert.ToInt32(B - cover - 15), Convert.ToInt32(cover + 55 + 50), "LA.KHAC", pt.X, pt.Y)
-            Call mdl_mongdon.Addline1(Convert.ToInt32(B - cover - 15), Convert.ToInt32(cover + 55 + 50), -250, Convert.ToInt32(cover + 55 + 50), "LA.KHAC", pt.X, pt.Y)
-            Call mdlMongBang.Duong_Tron(-312, Convert.ToInt32(cover + 55 + 50), pt.X, pt.Y, 62, "LA.KHAC")
-            Call mdl_mongdon.AddTextok(-331, Convert.ToInt32(cover + 55 + 50 - 31), "4", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
-            Call mdl_mongdon.AddTextok(-235, Convert.ToInt32(cover + 55 + 50 + 15), T4, 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+            Call mdl_ve.Addline1(Convert.ToInt32(cover + 15), Convert.ToInt32(H - cover - 55), Convert.ToInt32(cover + 15), Convert.ToInt32(H - cover - 55 - 50), "LA.KHAC", pt.X, pt.Y)
+            Call mdl_ve.Addline1(Convert.ToInt32(B - cover - 15), Convert.ToInt32(H - cover - 55), Convert.ToInt32(B - cover - 15), Convert.ToInt32(H - cover - 55 - 50), "LA.KHAC", pt.X, pt.Y)
+            Call mdl_ve.Addline1(Convert.ToInt32(cover + 15), Convert.ToInt32(H - cover - 55 - 50), Convert.ToInt32(B + 400), Convert.ToInt32(H - cover - 55 - 50), "LA.KHAC", pt.X, pt.Y)
+            Call mdl_ve.Duong_Tron(B + 400 + 62.5, Convert.ToInt32(H - cover - 55 - 50), pt.X, pt.Y, 62, "LA.KHAC")
+            Call mdl_ve.AddTextok(Convert.ToInt32(B + 400 + 39), Convert.ToInt32(H - cover - 55 - 50 - 31), "3", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+            Call mdl_ve.AddTextok(Convert.ToInt32(B + 150), Convert.ToInt32(H - cover - 55 - 50 + 15), T3, 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+            Call mdl_ve.Addline1(Convert.ToInt32(cover + 15), Convert.ToInt32(cover + 55), Convert.ToInt32(cover + 15), Convert.ToInt32(cover + 55 + 50), "LA.KHAC", pt.X, pt.Y)
+            Call mdl_ve.Addline1(Convert.ToInt32(B - cover - 15), Convert.ToInt32(cover + 55), Convert.ToInt32(B - cover - 15), Convert.ToInt32(cover + 55 + 50), "LA.KHAC", pt.X, pt.Y)
+            Call mdl_ve.Addline1(Convert.ToInt32(B - cover - 15), Convert.ToInt32(cover + 55 + 50), -250, Convert.ToInt32(cover + 55 + 50), "LA.KHAC", pt.X, pt.Y)
+            Call mdl_ve.Duong_Tron(-312, Convert.ToInt32(cover + 55 + 50), pt.X, pt.Y, 62, "LA.KHAC")
+            Call mdl_ve.AddTextok(-331, Convert.ToInt32(cover + 55 + 50 - 31), "4", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+            Call mdl_ve.AddTextok(-235, Convert.ToInt32(cover + 55 + 50 + 15), T4, 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
         Else
             If (Check_thep3.Checked) And (Check_thep4.Checked = False) Then
-                Call mdl_mongdon.Addline1(Convert.ToInt32(cover + 15), Convert.ToInt32(H - cover - 55), Convert.ToInt32(cover + 15), Convert.ToInt32(H - cover - 55 - 50), "LA.KHAC", pt.X, pt.Y)
-                Call mdl_mongdon.Addline1(Convert.ToInt32(B - cover - 15), Convert.ToInt32(H - cover - 55), Convert.ToInt32(B - cover - 15), Convert.ToInt32(H - cover - 55 - 50), "LA.KHAC", pt.X, pt.Y)
-                Call mdl_mongdon.Addline1(Convert.ToInt32(cover + 15), Convert.ToInt32(H - cover - 55 - 50), Convert.ToInt32(B + 400), Convert.ToInt32(H - cover - 55 - 50), "LA.KHAC", pt.X, pt.Y)
-                Call mdlMongBang.Duong_Tron(B + 400 + 62.5, Convert.ToInt32(H - cover - 55 - 50), pt.X, pt.Y, 62, "LA.KHAC")
-                Call mdl_mongdon.AddTextok(Convert.ToInt32(B + 400 + 39), Convert.ToInt32(H - cover - 55 - 50 - 31), "3", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
-                Call mdl_mongdon.AddTextok(Convert.ToInt32(B + 150), Convert.ToInt32(H - cover - 55 - 50 + 15), T3, 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+                Call mdl_ve.Addline1(Convert.ToInt32(cover + 15), Convert.ToInt32(H - cover - 55), Convert.ToInt32(cover + 15), Convert.ToInt32(H - cover - 55 - 50), "LA.KHAC", pt.X, pt.Y)
+                Call mdl_ve.Addline1(Convert.ToInt32(B - cover - 15), Convert.ToInt32(H - cover - 55), Convert.ToInt32(B - cover - 15), Convert.ToInt32(H - cover - 55 - 50), "LA.KHAC", pt.X, pt.Y)
+                Call mdl_ve.Addline1(Convert.ToInt32(cover + 15), Convert.ToInt32(H - cover - 55 - 50), Convert.ToInt32(B + 400), Convert.ToInt32(H - cover - 55 - 50), "LA.KHAC", pt.X, pt.Y)
+                Call mdl_ve.Duong_Tron(B + 400 + 62.5, Convert.ToInt32(H - cover - 55 - 50), pt.X, pt.Y, 62, "LA.KHAC")
+                Call mdl_ve.AddTextok(Convert.ToInt32(B + 400 + 39), Convert.ToInt32(H - cover - 55 - 50 - 31), "3", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+                Call mdl_ve.AddTextok(Convert.ToInt32(B + 150), Convert.ToInt32(H - cover - 55 - 50 + 15), T3, 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
             Else
                 If (Check_thep3.Checked = False) And (Check_thep4.Checked) Then
-                    Call mdl_mongdon.Addline1(Convert.ToInt32(cover + 15), Convert.ToInt32(cover + 55), Convert.ToInt32(cover + 15), Convert.ToInt32(cover + 55 + 50), "LA.KHAC", pt.X, pt.Y)
-                    Call mdl_mongdon.Addline1(Convert.ToInt32(B - cover - 15), Convert.ToInt32(cover + 55), Convert.ToInt32(B - cover - 15), Convert.ToInt32(cover + 55 + 50), "LA.KHAC", pt.X, pt.Y)
-                    Call mdl_mongdon.Addline1(Convert.ToInt32(B - cover - 15), Convert.ToInt32(cover + 55 + 50), -250, Convert.ToInt32(cover + 55 + 50), "LA.KHAC", pt.X, pt.Y)
-                    Call mdlMongBang.Duong_Tron(-312, Convert.ToInt32(cover + 55 + 50), pt.X, pt.Y, 62, "LA.KHAC")
-                    Call mdl_mongdon.AddTextok(-331, Convert.ToInt32(cover + 55 + 50 - 31), "4", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
-                    Call mdl_mongdon.AddTextok(-235, Convert.ToInt32(cover + 55 + 50 + 15), T4, 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+                    Call mdl_ve.Addline1(Convert.ToInt32(cover + 15), Convert.ToInt32(cover + 55), Convert.ToInt32(cover + 15), Convert.ToInt32(cover + 55 + 50), "LA.KHAC", pt.X, pt.Y)
+                    Call mdl_ve.Addline1(Convert.ToInt32(B - cover - 15), Convert.ToInt32(cover + 55), Convert.ToInt32(B - cover - 15), Convert.ToInt32(cover + 55 + 50), "LA.KHAC", pt.X, pt.Y)
+                    Call mdl_ve.Addline1(Convert.ToInt32(B - cover - 15), Convert.ToInt32(cover + 55 + 50), -250, Convert.ToInt32(cover + 55 + 50), "LA.KHAC", pt.X, pt.Y)
+                    Call mdl_ve.Duong_Tron(-312, Convert.ToInt32(cover + 55 + 50), pt.X, pt.Y, 62, "LA.KHAC")
+                    Call mdl_ve.AddTextok(-331, Convert.ToInt32(cover + 55 + 50 - 31), "4", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+                    Call mdl_ve.AddTextok(-235, Convert.ToInt32(cover + 55 + 50 + 15), T4, 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
                 Else
 
                 End If
@@ -212,27 +212,27 @@ Partial Public Class Main_Dam_Mat_Cat
 
         ' The axis line runs through x=B1, measured from the left face, and extends 250 past the
         ' section at both ends.
-        Call mdl_mongdon.Addline3(Convert.ToInt32(B1), -250, Convert.ToInt32(B1), Convert.ToInt32(H + 250), "LA.TRUC", "ByLayer", 0.03, pt.X, pt.Y)
+        Call mdl_ve.Addline3(Convert.ToInt32(B1), -250, Convert.ToInt32(B1), Convert.ToInt32(H + 250), "LA.TRUC", "ByLayer", 0.03, pt.X, pt.Y)
 
         ' The B1 dimension is drawn only for a nonzero B1; a zero offset would put both measured
         ' points at x=0.
         If B1 = 0 Then
 
         Else
-            Call mdl_mongdon.Dim_X_Up(0, -300, Convert.ToInt32(B1), -300, 0, -250, 0, pt.X, pt.Y)
+            Call mdl_Add_Dim_cao_chu.Dim_X_Up(0, -300, Convert.ToInt32(B1), -300, 0, -250, 0, pt.X, pt.Y)
 
         End If
 
 
         ' The full-width dimension uses the same y=-300 points as the B1 dimension. It passes -350
         ' where that one passes -250.
-        Call mdl_mongdon.Dim_X_Up(0, -300, Convert.ToInt32(B), -300, 0, -350, 0, pt.X, pt.Y)
+        Call mdl_Add_Dim_cao_chu.Dim_X_Up(0, -300, Convert.ToInt32(B), -300, 0, -350, 0, pt.X, pt.Y)
 
         ' The height dimension sits at x = B + 675, 150 clear of the right-hand bubbles, which end
         ' near B + 525 (B + 400 + 62.5 + 62).
-        Call mdl_mongdon.Dim_Y_Left(Convert.ToInt32(B + 525 + 150), 0, Convert.ToInt32(B + 525 + 150), Convert.ToInt32(H), Convert.ToInt32(B + 525 + 150), 0, 90, pt.X, pt.Y)
+        Call mdl_Add_Dim_cao_chu.Dim_Y_Left(Convert.ToInt32(B + 525 + 150), 0, Convert.ToInt32(B + 525 + 150), Convert.ToInt32(H), Convert.ToInt32(B + 525 + 150), 0, 90, pt.X, pt.Y)
         ' %%u is the AutoCAD underline toggle, so the whole title line is underlined.
-        Call mdl_mongdon.AddTextok(-300, -500, "%%u" & "DẦM " & ten & " " & "(SL: " & SoLuong & " " & "L=" & L & ")", 70, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+        Call mdl_ve.AddTextok(-300, -500, "%%u" & "DẦM " & ten & " " & "(SL: " & SoLuong & " " & "L=" & L & ")", 70, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
 
         ' The schedule is placed 2000 to the right of the picked point. Grid lines use p1 and p2
         ' rounded by Convert.ToInt32, while the Add_TK_* rows receive them unrounded.
@@ -240,8 +240,8 @@ Partial Public Class Main_Dam_Mat_Cat
         Dim p2 As Decimal = pt.Y
         ' NewProject gets the block name and the template path before Insert_Block1 refers to the
         ' block by that name. The block goes 150 left of and 440 above the schedule origin.
-        Call mdl_mongdon.NewProject("TIEUDE.BTKD", "Data\Template.dwg")
-        Call mdl_mongdon.Insert_Block1(-150, 440, "TIEUDE.BTKD", Convert.ToInt32(p1), Convert.ToInt32(p2))
+        Call mdl_ve.NewProject("TIEUDE.BTKD", "Data\Template.dwg")
+        Call mdl_ve.Insert_Block1(-150, 440, "TIEUDE.BTKD", Convert.ToInt32(p1), Convert.ToInt32(p2))
 
         Dim tong As Decimal = CDec(tongcheck.Text)
 
@@ -257,23 +257,23 @@ Partial Public Class Main_Dam_Mat_Cat
 
         ' Column boundaries are at x = -150, 0, 100, 705, 830, 1050, 1175, 1300, 1520 and 1740.
         ' The row rules in each tong branch are drawn against these same x values.
-        Call mdl_mongdon.Addline1(-150, 90, -150, Convert.ToInt32(-(180 + (sach * 90))), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
-        Call mdl_mongdon.Addline1(0, 90, 0, Convert.ToInt32(-(180 + (sach * 90))), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
-        Call mdl_mongdon.Addline1(100, 90, 100, Convert.ToInt32(-(180 + (sach * 90))), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+        Call mdl_ve.Addline1(-150, 90, -150, Convert.ToInt32(-(180 + (sach * 90))), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+        Call mdl_ve.Addline1(0, 90, 0, Convert.ToInt32(-(180 + (sach * 90))), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+        Call mdl_ve.Addline1(100, 90, 100, Convert.ToInt32(-(180 + (sach * 90))), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
 
-        Call mdl_mongdon.Addline1(705, 90, 705, Convert.ToInt32(-(180 + (sach * 90))), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
-        Call mdl_mongdon.Addline1(830, 90, 830, Convert.ToInt32(-(180 + (sach * 90))), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+        Call mdl_ve.Addline1(705, 90, 705, Convert.ToInt32(-(180 + (sach * 90))), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+        Call mdl_ve.Addline1(830, 90, 830, Convert.ToInt32(-(180 + (sach * 90))), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
 
-        Call mdl_mongdon.Addline1(1050, 90, 1050, Convert.ToInt32(-(180 + (sach * 90))), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
-        Call mdl_mongdon.Addline1(1175, 90, 1175, Convert.ToInt32(-(180 + (sach * 90))), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
-        Call mdl_mongdon.Addline1(1300, 90, 1300, Convert.ToInt32(-(180 + (sach * 90))), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+        Call mdl_ve.Addline1(1050, 90, 1050, Convert.ToInt32(-(180 + (sach * 90))), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+        Call mdl_ve.Addline1(1175, 90, 1175, Convert.ToInt32(-(180 + (sach * 90))), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+        Call mdl_ve.Addline1(1300, 90, 1300, Convert.ToInt32(-(180 + (sach * 90))), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
 
-        Call mdl_mongdon.Addline1(1520, 90, 1520, Convert.ToInt32(-(180 + (sach * 90))), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
-        Call mdl_mongdon.Addline1(1740, 90, 1740, Convert.ToInt32(-(180 + (sach * 90))), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+        Call mdl_ve.Addline1(1520, 90, 1520, Convert.ToInt32(-(180 + (sach * 90))), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+        Call mdl_ve.Addline1(1740, 90, 1740, Convert.ToInt32(-(180 + (sach * 90))), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
 
         ' The beam name and count are written rotated 90° in the -150–0 column, which the row
         ' rules leave undivided.
-        Call mdl_mongdon.AddTextok(-60, -140, ten & " " & "(SL: " & SoLuong & ")", 25, "LA.TEXT", 0.7, 90, Convert.ToInt32(p1), Convert.ToInt32(p2))
+        Call mdl_ve.AddTextok(-60, -140, ten & " " & "(SL: " & SoLuong & ")", 25, "LA.TEXT", 0.7, 90, Convert.ToInt32(p1), Convert.ToInt32(p2))
 
 
         ' tong selects the schedule layout. Values 0, 1 and 2 split further on As6, and 3 draws
@@ -283,12 +283,12 @@ Partial Public Class Main_Dam_Mat_Cat
             For i As Decimal = 0 To 1
                 ' Row rules cross only 0–100 and 705–1740, leaving the -150–0 and 100–705 columns
                 ' undivided. The closing rule at -90 × i2 spans the full -150 to 1740.
-                Call mdl_mongdon.Addline1(0, Convert.ToInt32(-90 * i), 100, Convert.ToInt32(-90 * i), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
-                Call mdl_mongdon.Addline1(705, Convert.ToInt32(-90 * i), 1740, Convert.ToInt32(-90 * i), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+                Call mdl_ve.Addline1(0, Convert.ToInt32(-90 * i), 100, Convert.ToInt32(-90 * i), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+                Call mdl_ve.Addline1(705, Convert.ToInt32(-90 * i), 1740, Convert.ToInt32(-90 * i), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
             Next
 
             Dim i2 As Decimal = 2
-            Call mdl_mongdon.Addline1(-150, Convert.ToInt32(-90 * i2), 1740, Convert.ToInt32(-90 * i2), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+            Call mdl_ve.Addline1(-150, Convert.ToInt32(-90 * i2), 1740, Convert.ToInt32(-90 * i2), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
 
             ' heso is the same in every branch, and every weight below uses it as at 229.
             Dim heso As Decimal = 0.00000616537558266997D
@@ -308,7 +308,7 @@ Partial Public Class Main_Dam_Mat_Cat
             ' beams and diameter 20 that is 6850 × 6 × 400 × heso ≈ 101.36.
             Dim tren_dam_1 As Decimal = Math.Round(Trong_luong_1 * heso * F_dam_1 ^ 2, 2)
 
-            Call mdl_mongdon.Add_TK_Type8_Ex_MD(p1, p2, 1, N_dam_1, M_dam_1, N_dam_1, F_dam_1, so_luong_1, SoLuong)
+            Call mdl_ve.Add_TK_Type8_Ex_MD(p1, p2, 1, N_dam_1, M_dam_1, N_dam_1, F_dam_1, so_luong_1, SoLuong)
 
             Dim M_dam_2 As Decimal = L - 2 * cover
             Dim N_dam_2 As Decimal = As22
@@ -318,7 +318,7 @@ Partial Public Class Main_Dam_Mat_Cat
             Dim Trong_luong_2 As Decimal = ChiSoDamTren_2 * dai_thep_2
             Dim tren_dam_2 As Decimal = Math.Round(Trong_luong_2 * heso * N_dam_2 ^ 2, 2)
 
-            Call mdl_mongdon.Add_TK_Type1_Ex_MD(p1, p2 - 90, 2, ChiSoDamTren_2, N_dam_2, so_luong_2, SoLuong)
+            Call mdl_ve.Add_TK_Type1_Ex_MD(p1, p2 - 90, 2, ChiSoDamTren_2, N_dam_2, so_luong_2, SoLuong)
 
             Dim M_dam_3 As Decimal = L - 2 * cover
             Dim N_dam_3 As Decimal = H - 2 * cover
@@ -334,7 +334,7 @@ Partial Public Class Main_Dam_Mat_Cat
             If As3 = 0 Then
 
             Else
-                Call mdl_mongdon.Add_TK_Type8_Ex_MD(p1, p2 - 180, 3, N_dam_3, M_dam_3, N_dam_3, F_dam_3, so_luong_3, SoLuong)
+                Call mdl_ve.Add_TK_Type8_Ex_MD(p1, p2 - 180, 3, N_dam_3, M_dam_3, N_dam_3, F_dam_3, so_luong_3, SoLuong)
 
             End If
 
@@ -349,7 +349,7 @@ Partial Public Class Main_Dam_Mat_Cat
             If As4 = 0 Then
 
             Else
-                Call mdl_mongdon.Add_TK_Type1_Ex_MD(p1, p2 - 270, 4, ChiSoDamTren_4, N_dam_4, so_luong_4, SoLuong)
+                Call mdl_ve.Add_TK_Type1_Ex_MD(p1, p2 - 270, 4, ChiSoDamTren_4, N_dam_4, so_luong_4, SoLuong)
 
             End If
 
@@ -382,7 +382,7 @@ Partial Public Class Main_Dam_Mat_Cat
 
             ' The stirrup row uses "D" as its mark. Type13 receives N_dam_5 and M_dam_5, R_5, the
             ' diameter, and h2_5 as the count per beam.
-            Call mdl_mongdon.Add_TK_Type13_Ex_MD(p1, p2 - 180, "D", N_dam_5, M_dam_5, R_5, B2_5, h2_5, SoLuong)
+            Call mdl_ve.Add_TK_Type13_Ex_MD(p1, p2 - 180, "D", N_dam_5, M_dam_5, R_5, B2_5, h2_5, SoLuong)
 
 
             ' Side bars run L - 2×cover, like bars 2 and 4. so_luong_66 is the count per beam, and
@@ -399,7 +399,7 @@ Partial Public Class Main_Dam_Mat_Cat
             If As6 = 0 Then
 
             Else
-                Call mdl_mongdon.Add_TK_Type1_Ex_MD(p1, p2 - 360, 5, ChiSoDamTren_6, N_dam_6, so_luong_66, SoLuong)
+                Call mdl_ve.Add_TK_Type1_Ex_MD(p1, p2 - 360, 5, ChiSoDamTren_6, N_dam_6, so_luong_66, SoLuong)
 
             End If
 
@@ -418,7 +418,7 @@ Partial Public Class Main_Dam_Mat_Cat
             If As6 = 0 Then
 
             Else
-                Call mdl_mongdon.Add_TK_Type3333_Ex(p1, p2 - 450, 6, R_7, 50, N_dam_7, So_7, SoLuong)
+                Call mdl_ve.Add_TK_Type3333_Ex(p1, p2 - 450, 6, R_7, 50, N_dam_7, So_7, SoLuong)
 
             End If
 
@@ -429,12 +429,12 @@ Partial Public Class Main_Dam_Mat_Cat
             If As6 = 0 Then
 
                 For i As Decimal = 0 To 2
-                    Call mdl_mongdon.Addline1(0, Convert.ToInt32(-90 * i), 100, Convert.ToInt32(-90 * i), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
-                    Call mdl_mongdon.Addline1(705, Convert.ToInt32(-90 * i), 1740, Convert.ToInt32(-90 * i), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+                    Call mdl_ve.Addline1(0, Convert.ToInt32(-90 * i), 100, Convert.ToInt32(-90 * i), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+                    Call mdl_ve.Addline1(705, Convert.ToInt32(-90 * i), 1740, Convert.ToInt32(-90 * i), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
                 Next
 
                 Dim i2 As Decimal = 3
-                Call mdl_mongdon.Addline1(-150, Convert.ToInt32(-90 * i2), 1740, Convert.ToInt32(-90 * i2), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+                Call mdl_ve.Addline1(-150, Convert.ToInt32(-90 * i2), 1740, Convert.ToInt32(-90 * i2), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
 
                 Dim heso As Decimal = 0.00000616537558266997D
                 Dim M_dam_1 As Decimal = L - 2 * cover
@@ -446,7 +446,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 Dim Trong_luong_1 As Decimal = Duong_kinh_1 * dai_thep_1
                 Dim tren_dam_1 As Decimal = Math.Round(Trong_luong_1 * heso * F_dam_1 ^ 2, 2)
 
-                Call mdl_mongdon.Add_TK_Type8_Ex_MD(p1, p2, 1, N_dam_1, M_dam_1, N_dam_1, F_dam_1, so_luong_1, SoLuong)
+                Call mdl_ve.Add_TK_Type8_Ex_MD(p1, p2, 1, N_dam_1, M_dam_1, N_dam_1, F_dam_1, so_luong_1, SoLuong)
 
                 Dim M_dam_2 As Decimal = L - 2 * cover
                 Dim N_dam_2 As Decimal = As22
@@ -456,7 +456,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 Dim Trong_luong_2 As Decimal = ChiSoDamTren_2 * dai_thep_2
                 Dim tren_dam_2 As Decimal = Math.Round(Trong_luong_2 * heso * N_dam_2 ^ 2, 2)
 
-                Call mdl_mongdon.Add_TK_Type1_Ex_MD(p1, p2 - 90, 2, ChiSoDamTren_2, N_dam_2, so_luong_2, SoLuong)
+                Call mdl_ve.Add_TK_Type1_Ex_MD(p1, p2 - 90, 2, ChiSoDamTren_2, N_dam_2, so_luong_2, SoLuong)
 
                 Dim M_dam_3 As Decimal = L - 2 * cover
                 Dim N_dam_3 As Decimal = H - 2 * cover
@@ -470,7 +470,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 If As3 = 0 Then
 
                 Else
-                    Call mdl_mongdon.Add_TK_Type8_Ex_MD(p1, p2 - 270, 3, N_dam_3, M_dam_3, N_dam_3, F_dam_3, so_luong_3, SoLuong)
+                    Call mdl_ve.Add_TK_Type8_Ex_MD(p1, p2 - 270, 3, N_dam_3, M_dam_3, N_dam_3, F_dam_3, so_luong_3, SoLuong)
 
                 End If
 
@@ -485,7 +485,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 If As4 = 0 Then
 
                 Else
-                    Call mdl_mongdon.Add_TK_Type1_Ex_MD(p1, p2 - 270, 4, ChiSoDamTren_4, N_dam_4, so_luong_4, SoLuong)
+                    Call mdl_ve.Add_TK_Type1_Ex_MD(p1, p2 - 270, 4, ChiSoDamTren_4, N_dam_4, so_luong_4, SoLuong)
 
                 End If
 
@@ -508,7 +508,7 @@ Partial Public Class Main_Dam_Mat_Cat
                     End If
                 End If
 
-                Call mdl_mongdon.Add_TK_Type13_Ex_MD(p1, p2 - 180, "D", N_dam_5, M_dam_5, R_5, B2_5, h2_5, SoLuong)
+                Call mdl_ve.Add_TK_Type13_Ex_MD(p1, p2 - 180, "D", N_dam_5, M_dam_5, R_5, B2_5, h2_5, SoLuong)
 
                 Dim M_dam_6 As Decimal = L - 2 * cover
                 Dim N_dam_6 As Decimal = As66
@@ -521,7 +521,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 If As6 = 0 Then
 
                 Else
-                    Call mdl_mongdon.Add_TK_Type1_Ex_MD(p1, p2 - 360, 5, ChiSoDamTren_6, N_dam_6, so_luong_66, SoLuong)
+                    Call mdl_ve.Add_TK_Type1_Ex_MD(p1, p2 - 360, 5, ChiSoDamTren_6, N_dam_6, so_luong_66, SoLuong)
 
                 End If
 
@@ -536,7 +536,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 If As6 = 0 Then
 
                 Else
-                    Call mdl_mongdon.Add_TK_Type3333_Ex(p1, p2 - 450, 6, R_7, 50, N_dam_7, So_7, SoLuong)
+                    Call mdl_ve.Add_TK_Type3333_Ex(p1, p2 - 450, 6, R_7, 50, N_dam_7, So_7, SoLuong)
 
                 End If
 
@@ -545,12 +545,12 @@ Partial Public Class Main_Dam_Mat_Cat
                 ' With side bars there is one more row: rules run for i = 0 to 3 and close at
                 ' -360.
                 For i As Decimal = 0 To 3
-                    Call mdl_mongdon.Addline1(0, Convert.ToInt32(-90 * i), 100, Convert.ToInt32(-90 * i), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
-                    Call mdl_mongdon.Addline1(705, Convert.ToInt32(-90 * i), 1740, Convert.ToInt32(-90 * i), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+                    Call mdl_ve.Addline1(0, Convert.ToInt32(-90 * i), 100, Convert.ToInt32(-90 * i), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+                    Call mdl_ve.Addline1(705, Convert.ToInt32(-90 * i), 1740, Convert.ToInt32(-90 * i), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
                 Next
 
                 Dim i2 As Decimal = 4
-                Call mdl_mongdon.Addline1(-150, Convert.ToInt32(-90 * i2), 1740, Convert.ToInt32(-90 * i2), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+                Call mdl_ve.Addline1(-150, Convert.ToInt32(-90 * i2), 1740, Convert.ToInt32(-90 * i2), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
 
                 Dim heso As Decimal = 0.00000616537558266997D
                 Dim M_dam_1 As Decimal = L - 2 * cover
@@ -562,7 +562,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 Dim Trong_luong_1 As Decimal = Duong_kinh_1 * dai_thep_1
                 Dim tren_dam_1 As Decimal = Math.Round(Trong_luong_1 * heso * F_dam_1 ^ 2, 2)
 
-                Call mdl_mongdon.Add_TK_Type8_Ex_MD(p1, p2, 1, N_dam_1, M_dam_1, N_dam_1, F_dam_1, so_luong_1, SoLuong)
+                Call mdl_ve.Add_TK_Type8_Ex_MD(p1, p2, 1, N_dam_1, M_dam_1, N_dam_1, F_dam_1, so_luong_1, SoLuong)
 
                 Dim M_dam_2 As Decimal = L - 2 * cover
                 Dim N_dam_2 As Decimal = As22
@@ -572,7 +572,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 Dim Trong_luong_2 As Decimal = ChiSoDamTren_2 * dai_thep_2
                 Dim tren_dam_2 As Decimal = Math.Round(Trong_luong_2 * heso * N_dam_2 ^ 2, 2)
 
-                Call mdl_mongdon.Add_TK_Type1_Ex_MD(p1, p2 - 90, 2, ChiSoDamTren_2, N_dam_2, so_luong_2, SoLuong)
+                Call mdl_ve.Add_TK_Type1_Ex_MD(p1, p2 - 90, 2, ChiSoDamTren_2, N_dam_2, so_luong_2, SoLuong)
 
                 Dim M_dam_3 As Decimal = L - 2 * cover
                 Dim N_dam_3 As Decimal = H - 2 * cover
@@ -586,7 +586,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 If As3 = 0 Then
 
                 Else
-                    Call mdl_mongdon.Add_TK_Type8_Ex_MD(p1, p2 - 270, 3, N_dam_3, M_dam_3, N_dam_3, F_dam_3, so_luong_3, SoLuong)
+                    Call mdl_ve.Add_TK_Type8_Ex_MD(p1, p2 - 270, 3, N_dam_3, M_dam_3, N_dam_3, F_dam_3, so_luong_3, SoLuong)
 
                 End If
 
@@ -601,7 +601,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 If As4 = 0 Then
 
                 Else
-                    Call mdl_mongdon.Add_TK_Type1_Ex_MD(p1, p2 - 270, 4, ChiSoDamTren_4, N_dam_4, so_luong_4, SoLuong)
+                    Call mdl_ve.Add_TK_Type1_Ex_MD(p1, p2 - 270, 4, ChiSoDamTren_4, N_dam_4, so_luong_4, SoLuong)
 
                 End If
 
@@ -624,7 +624,7 @@ Partial Public Class Main_Dam_Mat_Cat
                     End If
                 End If
 
-                Call mdl_mongdon.Add_TK_Type13_Ex_MD(p1, p2 - 180, "D", N_dam_5, M_dam_5, R_5, B2_5, h2_5, SoLuong)
+                Call mdl_ve.Add_TK_Type13_Ex_MD(p1, p2 - 180, "D", N_dam_5, M_dam_5, R_5, B2_5, h2_5, SoLuong)
 
                 Dim M_dam_6 As Decimal = L - 2 * cover
                 Dim N_dam_6 As Decimal = As66
@@ -637,7 +637,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 If As6 = 0 Then
 
                 Else
-                    Call mdl_mongdon.Add_TK_Type1_Ex_MD(p1, p2 - 270, 5, ChiSoDamTren_6, N_dam_6, so_luong_66, SoLuong)
+                    Call mdl_ve.Add_TK_Type1_Ex_MD(p1, p2 - 270, 5, ChiSoDamTren_6, N_dam_6, so_luong_66, SoLuong)
 
                 End If
 
@@ -652,7 +652,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 If As6 = 0 Then
 
                 Else
-                    Call mdl_mongdon.Add_TK_Type3333_Ex(p1, p2 - 360, 6, R_7, 50, N_dam_7, So_7, SoLuong)
+                    Call mdl_ve.Add_TK_Type3333_Ex(p1, p2 - 360, 6, R_7, 50, N_dam_7, So_7, SoLuong)
 
                 End If
             End If
@@ -663,12 +663,12 @@ Partial Public Class Main_Dam_Mat_Cat
             If As6 = 0 Then
 
                 For i As Decimal = 0 To 3
-                    Call mdl_mongdon.Addline1(0, Convert.ToInt32(-90 * i), 100, Convert.ToInt32(-90 * i), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
-                    Call mdl_mongdon.Addline1(705, Convert.ToInt32(-90 * i), 1740, Convert.ToInt32(-90 * i), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+                    Call mdl_ve.Addline1(0, Convert.ToInt32(-90 * i), 100, Convert.ToInt32(-90 * i), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+                    Call mdl_ve.Addline1(705, Convert.ToInt32(-90 * i), 1740, Convert.ToInt32(-90 * i), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
                 Next
 
                 Dim i2 As Decimal = 4
-                Call mdl_mongdon.Addline1(-150, Convert.ToInt32(-90 * i2), 1740, Convert.ToInt32(-90 * i2), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+                Call mdl_ve.Addline1(-150, Convert.ToInt32(-90 * i2), 1740, Convert.ToInt32(-90 * i2), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
 
                 Dim heso As Decimal = 0.00000616537558266997D
                 Dim M_dam_1 As Decimal = L - 2 * cover
@@ -680,7 +680,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 Dim Trong_luong_1 As Decimal = Duong_kinh_1 * dai_thep_1
                 Dim tren_dam_1 As Decimal = Math.Round(Trong_luong_1 * heso * F_dam_1 ^ 2, 2)
 
-                Call mdl_mongdon.Add_TK_Type8_Ex_MD(p1, p2, 1, N_dam_1, M_dam_1, N_dam_1, F_dam_1, so_luong_1, SoLuong)
+                Call mdl_ve.Add_TK_Type8_Ex_MD(p1, p2, 1, N_dam_1, M_dam_1, N_dam_1, F_dam_1, so_luong_1, SoLuong)
 
                 Dim M_dam_2 As Decimal = L - 2 * cover
                 Dim N_dam_2 As Decimal = As22
@@ -690,7 +690,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 Dim Trong_luong_2 As Decimal = ChiSoDamTren_2 * dai_thep_2
                 Dim tren_dam_2 As Decimal = Math.Round(Trong_luong_2 * heso * N_dam_2 ^ 2, 2)
 
-                Call mdl_mongdon.Add_TK_Type1_Ex_MD(p1, p2 - 90, 2, ChiSoDamTren_2, N_dam_2, so_luong_2, SoLuong)
+                Call mdl_ve.Add_TK_Type1_Ex_MD(p1, p2 - 90, 2, ChiSoDamTren_2, N_dam_2, so_luong_2, SoLuong)
 
                 Dim M_dam_3 As Decimal = L - 2 * cover
                 Dim N_dam_3 As Decimal = H - 2 * cover
@@ -704,7 +704,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 If As3 = 0 Then
 
                 Else
-                    Call mdl_mongdon.Add_TK_Type8_Ex_MD(p1, p2 - 270, 3, N_dam_3, M_dam_3, N_dam_3, F_dam_3, so_luong_3, SoLuong)
+                    Call mdl_ve.Add_TK_Type8_Ex_MD(p1, p2 - 270, 3, N_dam_3, M_dam_3, N_dam_3, F_dam_3, so_luong_3, SoLuong)
 
                 End If
 
@@ -719,7 +719,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 If As4 = 0 Then
 
                 Else
-                    Call mdl_mongdon.Add_TK_Type1_Ex_MD(p1, p2 - 360, 4, ChiSoDamTren_4, N_dam_4, so_luong_4, SoLuong)
+                    Call mdl_ve.Add_TK_Type1_Ex_MD(p1, p2 - 360, 4, ChiSoDamTren_4, N_dam_4, so_luong_4, SoLuong)
 
                 End If
 
@@ -742,7 +742,7 @@ Partial Public Class Main_Dam_Mat_Cat
                     End If
                 End If
 
-                Call mdl_mongdon.Add_TK_Type13_Ex_MD(p1, p2 - 180, "D", N_dam_5, M_dam_5, R_5, B2_5, h2_5, SoLuong)
+                Call mdl_ve.Add_TK_Type13_Ex_MD(p1, p2 - 180, "D", N_dam_5, M_dam_5, R_5, B2_5, h2_5, SoLuong)
 
                 Dim M_dam_6 As Decimal = L - 2 * cover
                 Dim N_dam_6 As Decimal = As66
@@ -755,7 +755,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 If As6 = 0 Then
 
                 Else
-                    Call mdl_mongdon.Add_TK_Type1_Ex_MD(p1, p2 - 360, 5, ChiSoDamTren_6, N_dam_6, so_luong_66, SoLuong)
+                    Call mdl_ve.Add_TK_Type1_Ex_MD(p1, p2 - 360, 5, ChiSoDamTren_6, N_dam_6, so_luong_66, SoLuong)
 
                 End If
 
@@ -770,7 +770,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 If As6 = 0 Then
 
                 Else
-                    Call mdl_mongdon.Add_TK_Type3333_Ex(p1, p2 - 450, 6, R_7, 50, N_dam_7, So_7, SoLuong)
+                    Call mdl_ve.Add_TK_Type3333_Ex(p1, p2 - 450, 6, R_7, 50, N_dam_7, So_7, SoLuong)
 
                 End If
 
@@ -780,12 +780,12 @@ Partial Public Class Main_Dam_Mat_Cat
 
                 ' tong = 2 with side bars: rules run for i = 0 to 4 and close at -450.
                 For i As Decimal = 0 To 4
-                    Call mdl_mongdon.Addline1(0, Convert.ToInt32(-90 * i), 100, Convert.ToInt32(-90 * i), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
-                    Call mdl_mongdon.Addline1(705, Convert.ToInt32(-90 * i), 1740, Convert.ToInt32(-90 * i), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+                    Call mdl_ve.Addline1(0, Convert.ToInt32(-90 * i), 100, Convert.ToInt32(-90 * i), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+                    Call mdl_ve.Addline1(705, Convert.ToInt32(-90 * i), 1740, Convert.ToInt32(-90 * i), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
                 Next
 
                 Dim i2 As Decimal = 5
-                Call mdl_mongdon.Addline1(-150, Convert.ToInt32(-90 * i2), 1740, Convert.ToInt32(-90 * i2), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+                Call mdl_ve.Addline1(-150, Convert.ToInt32(-90 * i2), 1740, Convert.ToInt32(-90 * i2), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
 
                 Dim heso As Decimal = 0.00000616537558266997D
                 Dim M_dam_1 As Decimal = L - 2 * cover
@@ -797,7 +797,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 Dim Trong_luong_1 As Decimal = Duong_kinh_1 * dai_thep_1
                 Dim tren_dam_1 As Decimal = Math.Round(Trong_luong_1 * heso * F_dam_1 ^ 2, 2)
 
-                Call mdl_mongdon.Add_TK_Type8_Ex_MD(p1, p2, 1, N_dam_1, M_dam_1, N_dam_1, F_dam_1, so_luong_1, SoLuong)
+                Call mdl_ve.Add_TK_Type8_Ex_MD(p1, p2, 1, N_dam_1, M_dam_1, N_dam_1, F_dam_1, so_luong_1, SoLuong)
 
                 Dim M_dam_2 As Decimal = L - 2 * cover
                 Dim N_dam_2 As Decimal = As22
@@ -807,7 +807,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 Dim Trong_luong_2 As Decimal = ChiSoDamTren_2 * dai_thep_2
                 Dim tren_dam_2 As Decimal = Math.Round(Trong_luong_2 * heso * N_dam_2 ^ 2, 2)
 
-                Call mdl_mongdon.Add_TK_Type1_Ex_MD(p1, p2 - 90, 2, ChiSoDamTren_2, N_dam_2, so_luong_2, SoLuong)
+                Call mdl_ve.Add_TK_Type1_Ex_MD(p1, p2 - 90, 2, ChiSoDamTren_2, N_dam_2, so_luong_2, SoLuong)
 
                 Dim M_dam_3 As Decimal = L - 2 * cover
                 Dim N_dam_3 As Decimal = H - 2 * cover
@@ -821,7 +821,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 If As3 = 0 Then
 
                 Else
-                    Call mdl_mongdon.Add_TK_Type8_Ex_MD(p1, p2 - 270, 3, N_dam_3, M_dam_3, N_dam_3, F_dam_3, so_luong_3, SoLuong)
+                    Call mdl_ve.Add_TK_Type8_Ex_MD(p1, p2 - 270, 3, N_dam_3, M_dam_3, N_dam_3, F_dam_3, so_luong_3, SoLuong)
 
                 End If
 
@@ -836,7 +836,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 If As4 = 0 Then
 
                 Else
-                    Call mdl_mongdon.Add_TK_Type1_Ex_MD(p1, p2 - 270, 4, ChiSoDamTren_4, N_dam_4, so_luong_4, SoLuong)
+                    Call mdl_ve.Add_TK_Type1_Ex_MD(p1, p2 - 270, 4, ChiSoDamTren_4, N_dam_4, so_luong_4, SoLuong)
 
                 End If
 
@@ -859,7 +859,7 @@ Partial Public Class Main_Dam_Mat_Cat
                     End If
                 End If
 
-                Call mdl_mongdon.Add_TK_Type13_Ex_MD(p1, p2 - 180, "D", N_dam_5, M_dam_5, R_5, B2_5, h2_5, SoLuong)
+                Call mdl_ve.Add_TK_Type13_Ex_MD(p1, p2 - 180, "D", N_dam_5, M_dam_5, R_5, B2_5, h2_5, SoLuong)
 
                 Dim M_dam_6 As Decimal = L - 2 * cover
                 Dim N_dam_6 As Decimal = As66
@@ -872,7 +872,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 If As6 = 0 Then
 
                 Else
-                    Call mdl_mongdon.Add_TK_Type1_Ex_MD(p1, p2 - 360, 5, ChiSoDamTren_6, N_dam_6, so_luong_66, SoLuong)
+                    Call mdl_ve.Add_TK_Type1_Ex_MD(p1, p2 - 360, 5, ChiSoDamTren_6, N_dam_6, so_luong_66, SoLuong)
 
                 End If
 
@@ -887,7 +887,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 If As6 = 0 Then
 
                 Else
-                    Call mdl_mongdon.Add_TK_Type3333_Ex(p1, p2 - 450, 6, R_7, 50, N_dam_7, So_7, SoLuong)
+                    Call mdl_ve.Add_TK_Type3333_Ex(p1, p2 - 450, 6, R_7, 50, N_dam_7, So_7, SoLuong)
 
                 End If
 
@@ -898,28 +898,28 @@ Partial Public Class Main_Dam_Mat_Cat
 
             ' This layout draws its own column lines down to a fixed -540, over those already
             ' drawn at 194–206. It also draws six row rules whatever the value of As6.
-            Call mdl_mongdon.Addline1(-150, 90, -150, -540, "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
-            Call mdl_mongdon.Addline1(0, 90, 0, -540, "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
-            Call mdl_mongdon.Addline1(100, 90, 100, -540, "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+            Call mdl_ve.Addline1(-150, 90, -150, -540, "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+            Call mdl_ve.Addline1(0, 90, 0, -540, "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+            Call mdl_ve.Addline1(100, 90, 100, -540, "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
 
-            Call mdl_mongdon.Addline1(705, 90, 705, -540, "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
-            Call mdl_mongdon.Addline1(830, 90, 830, -540, "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+            Call mdl_ve.Addline1(705, 90, 705, -540, "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+            Call mdl_ve.Addline1(830, 90, 830, -540, "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
 
-            Call mdl_mongdon.Addline1(1050, 90, 1050, -540, "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
-            Call mdl_mongdon.Addline1(1175, 90, 1175, -540, "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+            Call mdl_ve.Addline1(1050, 90, 1050, -540, "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+            Call mdl_ve.Addline1(1175, 90, 1175, -540, "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
 
-            Call mdl_mongdon.Addline1(1300, 90, 1300, -540, "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
-            Call mdl_mongdon.Addline1(1520, 90, 1520, -540, "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
-            Call mdl_mongdon.Addline1(1740, 90, 1740, -540, "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+            Call mdl_ve.Addline1(1300, 90, 1300, -540, "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+            Call mdl_ve.Addline1(1520, 90, 1520, -540, "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+            Call mdl_ve.Addline1(1740, 90, 1740, -540, "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
 
             For i As Decimal = 0 To 5
-                Call mdl_mongdon.Addline1(0, Convert.ToInt32(-90 * i), 100, Convert.ToInt32(-90 * i), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
-                Call mdl_mongdon.Addline1(705, Convert.ToInt32(-90 * i), 1740, Convert.ToInt32(-90 * i), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+                Call mdl_ve.Addline1(0, Convert.ToInt32(-90 * i), 100, Convert.ToInt32(-90 * i), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+                Call mdl_ve.Addline1(705, Convert.ToInt32(-90 * i), 1740, Convert.ToInt32(-90 * i), "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
             Next
 
-            Call mdl_mongdon.Addline1(-150, -540, 1740, -540, "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
+            Call mdl_ve.Addline1(-150, -540, 1740, -540, "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
             ' A second rotated label, prefixed "DẦM ", goes lower in the same column at y=-300.
-            Call mdl_mongdon.AddTextok(-60, -300, "DẦM " & ten & " " & "(SL: " & SoLuong & ")", 25, "LA.TEXT", 0.7, 90, Convert.ToInt32(p1), Convert.ToInt32(p2))
+            Call mdl_ve.AddTextok(-60, -300, "DẦM " & ten & " " & "(SL: " & SoLuong & ")", 25, "LA.TEXT", 0.7, 90, Convert.ToInt32(p1), Convert.ToInt32(p2))
 
             Dim heso As Decimal = 0.00000616537558266997D
             Dim M_dam_1 As Decimal = L - 2 * cover
@@ -931,7 +931,7 @@ Partial Public Class Main_Dam_Mat_Cat
             Dim Trong_luong_1 As Decimal = Duong_kinh_1 * dai_thep_1
             Dim tren_dam_1 As Decimal = Math.Round(Trong_luong_1 * heso * F_dam_1 ^ 2, 2)
 
-            Call mdl_mongdon.Add_TK_Type8_Ex_MD(p1, p2, 1, N_dam_1, M_dam_1, N_dam_1, F_dam_1, so_luong_1, SoLuong)
+            Call mdl_ve.Add_TK_Type8_Ex_MD(p1, p2, 1, N_dam_1, M_dam_1, N_dam_1, F_dam_1, so_luong_1, SoLuong)
 
             Dim M_dam_2 As Decimal = L - 2 * cover
             Dim N_dam_2 As Decimal = As22
@@ -941,7 +941,7 @@ Partial Public Class Main_Dam_Mat_Cat
             Dim Trong_luong_2 As Decimal = ChiSoDamTren_2 * dai_thep_2
             Dim tren_dam_2 As Decimal = Math.Round(Trong_luong_2 * heso * N_dam_2 ^ 2, 2)
 
-            Call mdl_mongdon.Add_TK_Type1_Ex_MD(p1, p2 - 90, 2, ChiSoDamTren_2, N_dam_2, so_luong_2, SoLuong)
+            Call mdl_ve.Add_TK_Type1_Ex_MD(p1, p2 - 90, 2, ChiSoDamTren_2, N_dam_2, so_luong_2, SoLuong)
 
             Dim M_dam_3 As Decimal = L - 2 * cover
             Dim N_dam_3 As Decimal = H - 2 * cover
@@ -955,7 +955,7 @@ Partial Public Class Main_Dam_Mat_Cat
             If As3 = 0 Then
 
             Else
-                Call mdl_mongdon.Add_TK_Type8_Ex_MD(p1, p2 - 180, 3, N_dam_3, M_dam_3, N_dam_3, F_dam_3, so_luong_3, SoLuong)
+                Call mdl_ve.Add_TK_Type8_Ex_MD(p1, p2 - 180, 3, N_dam_3, M_dam_3, N_dam_3, F_dam_3, so_luong_3, SoLuong)
 
             End If
 
@@ -970,7 +970,7 @@ Partial Public Class Main_Dam_Mat_Cat
             If As4 = 0 Then
 
             Else
-                Call mdl_mongdon.Add_TK_Type1_Ex_MD(p1, p2 - 270, 4, ChiSoDamTren_4, N_dam_4, so_luong_4, SoLuong)
+                Call mdl_ve.Add_TK_Type1_Ex_MD(p1, p2 - 270, 4, ChiSoDamTren_4, N_dam_4, so_luong_4, SoLuong)
 
             End If
 
@@ -993,7 +993,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 End If
             End If
 
-            Call mdl_mongdon.Add_TK_Type13_Ex_MD(p1, p2 - 540, "D", N_dam_5, M_dam_5, R_5, B2_5, h2_5, SoLuong)
+            Call mdl_ve.Add_TK_Type13_Ex_MD(p1, p2 - 540, "D", N_dam_5, M_dam_5, R_5, B2_5, h2_5, SoLuong)
 
 
             Dim M_dam_6 As Decimal = L - 2 * cover
@@ -1007,7 +1007,7 @@ Partial Public Class Main_Dam_Mat_Cat
             If As6 = 0 Then
 
             Else
-                Call mdl_mongdon.Add_TK_Type1_Ex_MD(p1, p2 - 360, 5, ChiSoDamTren_6, N_dam_6, so_luong_66, SoLuong)
+                Call mdl_ve.Add_TK_Type1_Ex_MD(p1, p2 - 360, 5, ChiSoDamTren_6, N_dam_6, so_luong_66, SoLuong)
 
             End If
 
@@ -1022,7 +1022,7 @@ Partial Public Class Main_Dam_Mat_Cat
             If As6 = 0 Then
 
             Else
-                Call mdl_mongdon.Add_TK_Type3333_Ex(p1, p2 - 450, 6, R_7, 50, N_dam_7, So_7, SoLuong)
+                Call mdl_ve.Add_TK_Type3333_Ex(p1, p2 - 450, 6, R_7, 50, N_dam_7, So_7, SoLuong)
 
             End If
         Else

@@ -115,7 +115,7 @@ Public Class frmGetBeamDIM
         If File.Exists(fileAxis) Then File.Delete(fileAxis)
         ' The record length is taken from element 0, so it must be the same structure type as the
         ' records written.
-        FileOpen(stream, fileAxis, OpenMode.Random, OpenAccess.Write, OpenShare.Default, Len(Beam_DIM_Span_List(0)))
+        FileOpen(stream, fileAxis, Microsoft.VisualBasic.OpenMode.Random, OpenAccess.Write, OpenShare.Default, Len(Beam_DIM_Span_List(0)))
 
         Dim j As Integer
         Dim TD_DIM_Span As STR_BEAM_DIM_SPAN_INFO
@@ -133,7 +133,7 @@ Public Class frmGetBeamDIM
         ' Ghi file Thông tin Gối dầm
         stream = FreeFile()
         If File.Exists(fileSupport) Then File.Delete(fileSupport)
-        FileOpen(stream, fileSupport, OpenMode.Random, OpenAccess.Write, OpenShare.Default, Len(Beam_DIM_SUP_List(0)))
+        FileOpen(stream, fileSupport, Microsoft.VisualBasic.OpenMode.Random, OpenAccess.Write, OpenShare.Default, Len(Beam_DIM_SUP_List(0)))
 
         Dim i As Integer
         Dim TD_DIM_Sup As STR_BEAM_DIM_SUP_INFO

@@ -157,7 +157,7 @@ Module mdl_so_ttbv
     ''' Returns the index of the nearest table colour to the given colour. The alpha channel is
     ''' ignored.
     ''' </summary>
-    Function GetACIfromRGB(ByVal color As System.Drawing.Color) As Short
+    Private Function GetACIfromRGB(ByVal color As System.Drawing.Color) As Short
         Dim r As Short = color.R
         Dim g As Short = color.G
         Dim b As Short = color.B

@@ -8,7 +8,7 @@ Public Class Active
 
             ''kiểm tra chuỗi nhập
             txtMa_Su_Dung.Enabled = False
-            If Not mdl_usb.IsConnectedToInternet() Then
+            If Not MyHelpers.CheckInternetConnection() Then
 
                 MsgBox("Để kích hoạt bản quyền sxcad yêu cầu phải có kết nối Internet.", MsgBoxStyle.Exclamation, "Thông báo!")
                 txtMa_Su_Dung.Enabled = True

@@ -90,7 +90,7 @@ Public Class Active_main
     End Sub
 
     Private Sub btn_dang_ky_Click(sender As Object, e As EventArgs) Handles btn_dang_ky.Click
-        If mdl_usb.IsConnectedToInternet() Then
+        If MyHelpers.CheckInternetConnection() Then
             Dim registerForm As New Dang_ky_online()
             registerForm.ShowDialog()
             If registerForm.isRegisterSuccessed = True Then
@@ -102,7 +102,7 @@ Public Class Active_main
     End Sub
 
     Private Sub btn_dang_nhap_Click(sender As Object, e As EventArgs) Handles btn_dang_nhap.Click
-        If mdl_usb.IsConnectedToInternet() Then
+        If MyHelpers.CheckInternetConnection() Then
             Dim frmLogin As New Dang_Nhap_Online()
             frmLogin.ShowDialog()
             If frmLogin.LoginSuccessed = True Then
@@ -115,7 +115,7 @@ Public Class Active_main
 
     Private Sub btn_dang_xuat_Click(sender As Object, e As EventArgs) Handles btn_dang_xuat.Click
         If String.IsNullOrEmpty(Constants.username) Then
-            If mdl_usb.IsConnectedToInternet() Then
+            If MyHelpers.CheckInternetConnection() Then
                 Dim frmLogin As New Dang_Nhap_Online()
                 frmLogin.ShowDialog()
                 If frmLogin.LoginSuccessed = True Then
@@ -161,10 +161,10 @@ Public Class Active_main
                     strActive = "Còn lại " & Convert.ToInt32(responseData.Data.songay) & " ngày sử dụng."
                 End If
 
-                If mdl_usb.Kiem_Tra_Ban_Quyen1() Then
+                If VallavanGuardWrapper.KiemTraUSB() Then
                     txt_thong_tin_ban_quyen.Text = "Bạn đang sử dụng bản quyền khóa USB phần mềm sxCAD chính hãng!"
                 Else
-                    If mdl_usb.Kiem_Tra_Ban_Quyen() Then
+                    If VallavanGuardWrapper.KiemTraHDD() Then
                         txt_thong_tin_ban_quyen.Text = "Bạn đang sử dụng bản quyền phần mềm sxCAD chính hãng!"
                     Else
                         Dim umResponseDatas = APIHelper.SendPostRequestWithFallback(Of ResponsedData)("/checkAccLoginCurrentPC", New With {.username = Constants.username, .macaddress = macaddress, .app_name = Constants.APP_NAME})
@@ -181,10 +181,10 @@ Public Class Active_main
                 End If
             End If
         Else
-            If mdl_usb.Kiem_Tra_Ban_Quyen1() Then
+            If VallavanGuardWrapper.KiemTraUSB() Then
                 txt_thong_tin_ban_quyen.Text = "Bạn đang sử dụng bản quyền khóa USB phần mềm sxCAD chính hãng!"
             Else
-                If mdl_usb.Kiem_Tra_Ban_Quyen() Then
+                If VallavanGuardWrapper.KiemTraHDD() Then
                     txt_thong_tin_ban_quyen.Text = "Bạn đang sử dụng bản quyền phần mềm sxCAD chính hãng!"
                 Else
                     txt_thong_tin_ban_quyen.Text = "Click ĐĂNG KÝ MỚI (chưa có tài khoản) / ĐĂNG NHẬP (đã có tài khoản)"
@@ -205,7 +205,7 @@ Public Class Active_main
     End Sub
 
     Public Function Kiem_Tra_Ban_Quyen99() As Boolean
-        If mdl_usb.Kiem_Tra_Ban_Quyen1() OrElse mdl_usb.Kiem_Tra_Ban_Quyen() Then
+        If VallavanGuardWrapper.KiemTraUSB() OrElse VallavanGuardWrapper.KiemTraHDD() Then
             If Constants.SoNgayConLai > 0 Then
                 GiaHanNotifier.KiemTraVaThongNorlazo(Constants.SoNgayConLai)
             End If
@@ -247,7 +247,7 @@ Public Class Active_main
     End Function
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
-        If mdl_usb.IsConnectedToInternet() Then
+        If MyHelpers.CheckInternetConnection() Then
             Dim frmChangePass As New Doi_Mat_Khau()
             frmChangePass.ShowDialog()
         Else
@@ -427,7 +427,7 @@ Public Class Active_main
 
     Private Sub bGiaHanBanQuyen_Click(sender As Object, e As EventArgs) Handles bGiaHanBanQuyen.Click
         If String.IsNullOrEmpty(Constants.username) Then
-            If mdl_usb.IsConnectedToInternet() Then
+            If MyHelpers.CheckInternetConnection() Then
                 Dim frmLogin As New Dang_Nhap_Online()
                 frmLogin.ShowDialog()
                 If frmLogin.LoginSuccessed = True Then

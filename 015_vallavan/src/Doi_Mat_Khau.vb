@@ -36,8 +36,8 @@ Public Class Doi_Mat_Khau
         If Constants.username = Nothing Then
             Constants.username = tbUser.Text.Trim
         End If
-        passold = mdl_usb.md5(passold)
-        passnew = mdl_usb.md5(passnew)
+        passold = AESHelper.MD55(passold)
+        passnew = AESHelper.MD55(passnew)
 
         Try
             Dim responsed As ResponsedData = APIHelper.SendPostRequestWithFallback(Of ResponsedData)("/changePassword", New With {.username = Constants.username, .password_old = passold, .password_new = passnew})

@@ -58,6 +58,7 @@ Partial Public Class Main_mong_doi
     Friend WithEvents cao As DataGridViewTextBoxColumn
 
     <Autodesk.AutoCAD.Runtime.CommandMethod("MOD_SXCAD")>
+    <Autodesk.AutoCAD.Runtime.CommandMethod("MOD_VALLAVAN")>
     Public Sub Ve_mong_doi()
 
         Dim Dialog As New Main_mong_doi()

@@ -370,7 +370,7 @@ Partial Public Class Main_mong_doi
 
                 'D
                 If (thep_duoi_x.Checked = False) Then
-                    AddPL4(toadoCT + 70, toadoCTy + 60, toadoCT + 30, toadoCTy + 30, toadocx1 - 30, toadocy1 + 30, toadocx1 - 70, toadocy1 + 60, LA_TC(), 0, False, goc_X, goc_Y + 30, vbNullString)
+                    AddPL4(toadoCT + 70, toadoCTy + 60, toadoCT + 30, toadoCTy + 30, toadocx1 - 30, toadocy1 + 30, toadocx1 - 70, toadocy1 + 60, LA_TC(), 0, False, goc_X, goc_Y + 30, Nothing)
 
                     ' Bar-2 dots go at 200 spacing over the length less 80 at each end, with no
                     ' rounding. Example: length 3000 gives (3000 - 160) / 200 + 1 = 15.2.

@@ -21,6 +21,7 @@ Inherits System.Windows.Forms.Form
     Public DKL As List(Of DuToan.DinhMuc) = New List(Of DuToan.DinhMuc)
     Dim DGT As List(Of DuToan.DinhMuc) = New List(Of DuToan.DinhMuc)
     Public KYHIEU As String = "MOD"
+    Dim lastMousePosition As Point
     Private Shared _xlClassId As String = "Excel.Application"
 
     Public Sub New()

@@ -76,7 +76,7 @@ Partial Public Class Mong_bang_new
         Checkbox_ok()
         Dim ve_form_mong As New Ve_form_MongBang
         ve_form_mong.Ve_Form_MongBang(PicMB, Liv_MB, txt_Trai, txt_Phai, cob_dam_mep.Checked)
-        Khoi_Tao_vallavan()
+        Khoi_Tao_sxcad()
     End Sub
 
     Private Sub Main_mong_bang_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing

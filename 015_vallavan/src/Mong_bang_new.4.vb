@@ -429,7 +429,7 @@ Partial Public Class Mong_bang_new
     Private Sub bVe1CC_Click(sender As Object, e As EventArgs) Handles bVe1CC.Click
         ' Changing the drawing from a form event needs the document lock. The Using releases it on
         ' every way out, including the early Exit Sub.
-        Using docLock As DocumentLock = EDs.DOC().LockDocument()
+        Using docLock As Autodesk.AutoCAD.ApplicationServices.DocumentLock = EDs.DOC().LockDocument()
 
             'Tắt Form
             Me.Hide()

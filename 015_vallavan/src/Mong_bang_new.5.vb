@@ -269,7 +269,7 @@ Public Class Ve_form_MongBang
         Dim Tong_cao As Double = A1 + A2 + A3 + Bw
 
         '**************** *****************************************
-        Dim ve_pic As New ve_pic_form_vallavan(PicMB, Tong_dai_w, Tong_cao)
+        Dim ve_pic As New ve_pic_form_sxcad(PicMB, Tong_dai_w, Tong_cao)
 
         Dim p0, p1, p2, p3, p4, p5, p6, p7, p8, p9, p10, p11, p12, p13 As Double
         Dim p14, p15, p16, p17, p18, p19, p20, p21, p22, p23, p24, p25, p26, p27 As Double

@@ -9,6 +9,9 @@ Partial Public Class frmMainPFD
     Private components As System.ComponentModel.IContainer
 
     Private drag As Boolean = False
+    Private lastMousePosition As Point
+    Private dragCursor As Point
+    Private dragForm As Point
     ''' <summary>
     ''' Shared, so every open instance of this window uses the same rotation position.
     ''' </summary>

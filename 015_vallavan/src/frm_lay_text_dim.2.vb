@@ -10,45 +10,6 @@ Imports Autodesk.AutoCAD.Runtime
 Partial Public Class frm_lay_text_dim
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents Button10 As Button
-    Friend WithEvents cob_lay10 As ComboBox
-    Friend WithEvents Button9 As Button
-    Friend WithEvents cob_lay9 As ComboBox
-    Friend WithEvents Button8 As Button
-    Friend WithEvents cob_lay8 As ComboBox
-    Friend WithEvents Button7 As Button
-    Friend WithEvents cob_lay7 As ComboBox
-    Friend WithEvents Button6 As Button
-    Friend WithEvents cob_lay6 As ComboBox
-    Friend WithEvents Button5 As Button
-    Friend WithEvents cob_lay5 As ComboBox
-    Friend WithEvents Button4 As Button
-    Friend WithEvents cob_lay4 As ComboBox
-    Friend WithEvents Button3 As Button
-    Friend WithEvents cob_lay3 As ComboBox
-    Friend WithEvents Button2 As Button
-    Friend WithEvents cob_lay2 As ComboBox
-    Friend WithEvents Button1 As Button
-    Friend WithEvents cob_lay1 As ComboBox
-    Friend WithEvents btnColor10 As Button
-    Friend WithEvents cbx10 As ComboBox
-    Friend WithEvents btnColor9 As Button
-    Friend WithEvents cbx9 As ComboBox
-    Friend WithEvents btnColor8 As Button
-    Friend WithEvents cbx8 As ComboBox
-    Friend WithEvents btnColor7 As Button
-    Friend WithEvents cbx7 As ComboBox
-    Friend WithEvents btnColor6 As Button
-    Friend WithEvents cbx6 As ComboBox
-    Friend WithEvents btnColor5 As Button
-    Friend WithEvents cbx5 As ComboBox
-    Friend WithEvents btnColor4 As Button
-    Friend WithEvents cbx4 As ComboBox
-    Friend WithEvents btnColor3 As Button
-    Friend WithEvents cbx3 As ComboBox
-    Friend WithEvents btnColor2 As Button
-    Friend WithEvents cbx2 As ComboBox
-
     'Add 10 layer to combobox
     Sub Add_ten_layer_cob()
 
@@ -407,7 +368,7 @@ Partial Public Class frm_lay_text_dim
         ' The button holds only an RGB value, so the dialog is seeded with an index colour
         ' computed from it by GetACIfromRGB. The dialog opens on that index colour, not on the
         ' exact RGB.
-        colorDialog.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(ColorMethod.ByAci, mdl_setup_vallavan.GetACIfromRGB(btnColor1.BackColor))
+        colorDialog.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(ColorMethod.ByAci, mdl_setup_sxcad.GetACIfromRGB(btnColor1.BackColor))
         ' ColorValue keeps only the RGB of the choice, so whether the user picked an index or a
         ' true colour is not kept on the button. Cancel leaves the colour unchanged.
         Dim ketQua As DialogResult = colorDialog.ShowDialog()
@@ -424,11 +385,11 @@ Partial Public Class frm_lay_text_dim
     ''' This works like btnColor1_Click for swatch 2. The ten colour handlers differ only in the
     ''' button they read and write.
     ''' </summary>
-    Private Sub btnColor2_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnColor2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnColor2.Click
         ' Hiển thị hộp thoại chọn màu
         Dim colorDialog As New Autodesk.AutoCAD.Windows.ColorDialog()
         colorDialog.IncludeByBlockByLayer = False ' Ẩn các lựa chọn "By Block" and "By Layer"
-        colorDialog.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(ColorMethod.ByAci, mdl_setup_vallavan.GetACIfromRGB(btnColor2.BackColor))
+        colorDialog.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(ColorMethod.ByAci, mdl_setup_sxcad.GetACIfromRGB(btnColor2.BackColor))
         Dim ketQua As DialogResult = colorDialog.ShowDialog()
 
         ' Kiểm tra kết quả
@@ -438,11 +399,11 @@ Partial Public Class frm_lay_text_dim
         End If
     End Sub
 
-    Private Sub btnColor3_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnColor3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnColor3.Click
         ' Hiển thị hộp thoại chọn màu
         Dim colorDialog As New Autodesk.AutoCAD.Windows.ColorDialog()
         colorDialog.IncludeByBlockByLayer = False ' Ẩn các lựa chọn "By Block" and "By Layer"
-        colorDialog.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(ColorMethod.ByAci, mdl_setup_vallavan.GetACIfromRGB(btnColor3.BackColor))
+        colorDialog.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(ColorMethod.ByAci, mdl_setup_sxcad.GetACIfromRGB(btnColor3.BackColor))
         Dim ketQua As DialogResult = colorDialog.ShowDialog()
 
         ' Kiểm tra kết quả
@@ -452,11 +413,11 @@ Partial Public Class frm_lay_text_dim
         End If
     End Sub
 
-    Private Sub btnColor4_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnColor4_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnColor4.Click
         ' Hiển thị hộp thoại chọn màu
         Dim colorDialog As New Autodesk.AutoCAD.Windows.ColorDialog()
         colorDialog.IncludeByBlockByLayer = False ' Ẩn các lựa chọn "By Block" and "By Layer"
-        colorDialog.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(ColorMethod.ByAci, mdl_setup_vallavan.GetACIfromRGB(btnColor4.BackColor))
+        colorDialog.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(ColorMethod.ByAci, mdl_setup_sxcad.GetACIfromRGB(btnColor4.BackColor))
         Dim ketQua As DialogResult = colorDialog.ShowDialog()
 
         ' Kiểm tra kết quả
@@ -466,11 +427,11 @@ Partial Public Class frm_lay_text_dim
         End If
     End Sub
 
-    Private Sub btnColor5_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnColor5_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnColor5.Click
         ' Hiển thị hộp thoại chọn màu
         Dim colorDialog As New Autodesk.AutoCAD.Windows.ColorDialog()
         colorDialog.IncludeByBlockByLayer = False ' Ẩn các lựa chọn "By Block" and "By Layer"
-        colorDialog.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(ColorMethod.ByAci, mdl_setup_vallavan.GetACIfromRGB(btnColor5.BackColor))
+        colorDialog.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(ColorMethod.ByAci, mdl_setup_sxcad.GetACIfromRGB(btnColor5.BackColor))
         Dim ketQua As DialogResult = colorDialog.ShowDialog()
 
         ' Kiểm tra kết quả
@@ -480,11 +441,11 @@ Partial Public Class frm_lay_text_dim
         End If
     End Sub
 
-    Private Sub btnColor6_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnColor6_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnColor6.Click
         ' Hiển thị hộp thoại chọn màu
         Dim colorDialog As New Autodesk.AutoCAD.Windows.ColorDialog()
         colorDialog.IncludeByBlockByLayer = False ' Ẩn các lựa chọn "By Block" and "By Layer"
-        colorDialog.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(ColorMethod.ByAci, mdl_setup_vallavan.GetACIfromRGB(btnColor6.BackColor))
+        colorDialog.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(ColorMethod.ByAci, mdl_setup_sxcad.GetACIfromRGB(btnColor6.BackColor))
         Dim ketQua As DialogResult = colorDialog.ShowDialog()
 
         ' Kiểm tra kết quả
@@ -494,11 +455,11 @@ Partial Public Class frm_lay_text_dim
         End If
     End Sub
 
-    Private Sub btnColor7_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnColor7_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnColor7.Click
         ' Hiển thị hộp thoại chọn màu
         Dim colorDialog As New Autodesk.AutoCAD.Windows.ColorDialog()
         colorDialog.IncludeByBlockByLayer = False ' Ẩn các lựa chọn "By Block" and "By Layer"
-        colorDialog.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(ColorMethod.ByAci, mdl_setup_vallavan.GetACIfromRGB(btnColor7.BackColor))
+        colorDialog.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(ColorMethod.ByAci, mdl_setup_sxcad.GetACIfromRGB(btnColor7.BackColor))
         Dim ketQua As DialogResult = colorDialog.ShowDialog()
 
         ' Kiểm tra kết quả
@@ -508,11 +469,11 @@ Partial Public Class frm_lay_text_dim
         End If
     End Sub
 
-    Private Sub btnColor8_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnColor8_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnColor8.Click
         ' Hiển thị hộp thoại chọn màu
         Dim colorDialog As New Autodesk.AutoCAD.Windows.ColorDialog()
         colorDialog.IncludeByBlockByLayer = False ' Ẩn các lựa chọn "By Block" and "By Layer"
-        colorDialog.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(ColorMethod.ByAci, mdl_setup_vallavan.GetACIfromRGB(btnColor8.BackColor))
+        colorDialog.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(ColorMethod.ByAci, mdl_setup_sxcad.GetACIfromRGB(btnColor8.BackColor))
         Dim ketQua As DialogResult = colorDialog.ShowDialog()
 
         ' Kiểm tra kết quả
@@ -522,11 +483,11 @@ Partial Public Class frm_lay_text_dim
         End If
     End Sub
 
-    Private Sub btnColor9_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnColor9_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnColor9.Click
         ' Hiển thị hộp thoại chọn màu
         Dim colorDialog As New Autodesk.AutoCAD.Windows.ColorDialog()
         colorDialog.IncludeByBlockByLayer = False ' Ẩn các lựa chọn "By Block" and "By Layer"
-        colorDialog.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(ColorMethod.ByAci, mdl_setup_vallavan.GetACIfromRGB(btnColor9.BackColor))
+        colorDialog.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(ColorMethod.ByAci, mdl_setup_sxcad.GetACIfromRGB(btnColor9.BackColor))
         Dim ketQua As DialogResult = colorDialog.ShowDialog()
 
         ' Kiểm tra kết quả
@@ -536,11 +497,11 @@ Partial Public Class frm_lay_text_dim
         End If
     End Sub
 
-    Private Sub btnColor10_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnColor10_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnColor10.Click
         ' Hiển thị hộp thoại chọn màu
         Dim colorDialog As New Autodesk.AutoCAD.Windows.ColorDialog()
         colorDialog.IncludeByBlockByLayer = False ' Ẩn các lựa chọn "By Block" and "By Layer"
-        colorDialog.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(ColorMethod.ByAci, mdl_setup_vallavan.GetACIfromRGB(btnColor10.BackColor))
+        colorDialog.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(ColorMethod.ByAci, mdl_setup_sxcad.GetACIfromRGB(btnColor10.BackColor))
         Dim ketQua As DialogResult = colorDialog.ShowDialog()
 
         ' Kiểm tra kết quả
@@ -563,39 +524,39 @@ Partial Public Class frm_lay_text_dim
     ''' This works like cbx1_SelectedIndexChanged for cbx2 and btnColor2. The cbx handlers differ
     ''' only in the box and swatch they pair.
     ''' </summary>
-    Private Sub cbx2_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cbx2_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbx2.SelectedIndexChanged
         ChangeButtonColor(cbx2.Text, btnColor2)
     End Sub
 
-    Private Sub cbx3_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cbx3_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbx3.SelectedIndexChanged
         ChangeButtonColor(cbx3.Text, btnColor3)
     End Sub
 
-    Private Sub cbx4_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cbx4_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbx4.SelectedIndexChanged
         ChangeButtonColor(cbx4.Text, btnColor4)
     End Sub
 
-    Private Sub cbx5_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cbx5_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbx5.SelectedIndexChanged
         ChangeButtonColor(cbx5.Text, btnColor5)
     End Sub
 
-    Private Sub cbx6_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cbx6_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbx6.SelectedIndexChanged
         ChangeButtonColor(cbx6.Text, btnColor6)
     End Sub
 
-    Private Sub cbx7_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cbx7_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbx7.SelectedIndexChanged
         ChangeButtonColor(cbx7.Text, btnColor7)
     End Sub
 
-    Private Sub cbx8_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cbx8_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbx8.SelectedIndexChanged
         ChangeButtonColor(cbx8.Text, btnColor8)
     End Sub
 
-    Private Sub cbx9_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cbx9_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbx9.SelectedIndexChanged
         ChangeButtonColor(cbx9.Text, btnColor9)
     End Sub
 
-    Private Sub cbx10_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cbx10_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbx10.SelectedIndexChanged
         ChangeButtonColor(cbx10.Text, btnColor10)
     End Sub
 

@@ -204,27 +204,11 @@ Partial Public Class frm_lay_text_dim
             End Using
         End Using
     End Sub
-    ''' <summary>
-    ''' There is no Handles clause, so this runs only if it is attached to FormClosing with
-    ''' AddHandler.
-    ''' </summary>
-    Private Sub frm_lay_text_dim_FormClosing(sender As Object, e As FormClosingEventArgs)
+    Private Sub frm_lay_text_dim_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
 
         Dim key As String = "LAY_TEXT_DIM"
         SaveFormSertting(Me, key)
 
     End Sub
 
-End Class
-''' <summary>
-''' Serializable so a Layer can be serialized.
-''' </summary>
-<Serializable()>
-Class Layer
-    Public Name As String
-    Public Color As System.Drawing.Color
-    Public Sub New(_name As String, _color As System.Drawing.Color)
-        Name = _name
-        Color = _color
-    End Sub
 End Class

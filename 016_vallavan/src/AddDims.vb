@@ -23,7 +23,7 @@ Module AddDims
         ' empty list throws here.
         pts = pts.OrderBy(Function(x) x.DistanceTo(New Point3d(pts(0).X - 10000000000.0, pts(0).Y - 10000000000.0, 0))).ToList()
         Dim ang As Double = pts(0).GetAngleTo(pts(pts.Count - 1))
-        Dim pt As Point3d = If(Eq(pts(0).X, pts.Last.X, 0.1), Coords.Polar(pts(0), 0, 500), Coords.PolarDown(pts(0), ang + Math.PI / 2, 500))
+        Dim pt As Point3d = If(Maths.Eq(pts(0).X, pts.Last.X, 0.1), Coords.Polar(pts(0), 0, 500), Coords.PolarDown(pts(0), ang + Math.PI / 2, 500))
         Dim ds As ObjectId = Tbls.Search(HostApplicationServices.WorkingDatabase, SYS_DIMSTYLE_SXC & text_hight_luoi_truc_mb(), Tbls.TBType.DimStyle)
         For i As Integer = 0 To pts.Count - 1 - 1
             Dim dm As RotatedDimension = New RotatedDimension(ang, pts(i), pts(i + 1), pt, "", ds)
@@ -48,7 +48,7 @@ Module AddDims
         Dim p1 As Point3d = DimLinePoint1(dm)
         Dim p2 As Point3d = DimLinePoint2(dm)
         Dim near As Point3d = pt.Near(p1, p2)
-        Place(dm, If(Eq(near.DistanceTo(p1), 0, 0.1), DimLocation.Start, DimLocation.End))
+        Place(dm, If(Maths.Eq(near.DistanceTo(p1), 0, 0.1), DimLocation.Start, DimLocation.End))
     End Sub
 
     Public Sub Move(ByVal ent As Curve, ByVal pt As Point3d)

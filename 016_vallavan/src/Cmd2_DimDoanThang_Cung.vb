@@ -45,7 +45,7 @@ Public Class Cmd2_DimDoanThang_Cung
 
         ' The wildcard matches every entity type whose name ends in LINE, plus ARC. Anything that
         ' is not a Line, Arc or Curve is skipped in the loop below.
-        Dim selFilter As New Autodesk.AutoCAD.EditorInput.SelectionFilter(New TypedValue() { New Autodesk.AutoCAD.DatabaseServices.TypedValue(CType(Autodesk.AutoCAD.Runtime.DxfCode.Start, Integer), "*LINE,ARC")})
+        Dim selFilter As New Autodesk.AutoCAD.EditorInput.SelectionFilter(New TypedValue() { New Autodesk.AutoCAD.DatabaseServices.TypedValue(CType(Autodesk.AutoCAD.DatabaseServices.DxfCode.Start, Integer), "*LINE,ARC")})
         
         Dim opts As New PromptSelectionOptions()
         opts.MessageForAdding = MoTaLoiNhac()

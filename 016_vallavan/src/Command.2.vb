@@ -41,8 +41,8 @@ Public Class Command
     Public Sub KiemTraDoLechHW()
         Dim s1 = MyHelpers.HDD_SERIAL
         Dim m1 = AESHelper.GetAllMacAddresses()
-        Dim s2 = SxcadGuardWrapper.GetHDDSerial()
-        Dim m2 = SxcadGuardWrapper.GetMacAddresses()
+        Dim s2 = VallavanGuardWrapper.GetHDDSerial()
+        Dim m2 = VallavanGuardWrapper.GetMacAddresses()
 
         ' This uses plain string equality, so values that differ only in case or separators are
         ' reported as a mismatch.
@@ -208,21 +208,21 @@ Public Class Command
     End Sub
 
     <CommandMethod("GIAHAN_SXCAD")> Public Sub Gia_Han_ban_quyen()
-        OpenShell(Module_sxcad.link_Gia_Han_ban_quyen)
+        OpenShell(Module_vallavan.link_Gia_Han_ban_quyen)
     End Sub
 
     <CommandMethod("ZALO_SXCAD")> Public Sub Zalo_Group()
-        OpenShell(Module_sxcad.link_ZL)
+        OpenShell(Module_vallavan.link_ZL)
     End Sub
     <CommandMethod("ZLA_SXCAD")> Public Sub Zalo_Admin()
-        OpenShell(Module_sxcad.link_ZL_m)
+        OpenShell(Module_vallavan.link_ZL_m)
     End Sub
 
     <CommandMethod("KCT_ZCAD_SXCAD")> Public Sub web_Zcad()
-        OpenShell(Module_sxcad.link_web_Zcad)
+        OpenShell(Module_vallavan.link_web_Zcad)
     End Sub
     <CommandMethod("HUONGDAN_SXCAD")> Public Sub DocHelp()
-        MoLink(Module_sxcad.link_Excel_huong_dan)
+        MoLink(Module_vallavan.link_Excel_huong_dan)
     End Sub
 
     Public Sub MoLink(url As String)

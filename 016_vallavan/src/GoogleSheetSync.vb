@@ -7,7 +7,7 @@ Public Class GoogleSheetSync
 
     ' --- C?U HÌNH ---
     ' URL b?n v?а copy ? Bu?c 4
-    Public Const SCRIPT_URL As String = "https://script.google.com/macros/s/YOUR_DEPLOYMENT_ID/exec"
+    Public Shared ReadOnly SCRIPT_URL As String = My.Settings.ScoreSyncUrl
     ' ----------------
 
     ' H àm g?i d? li?u (Ch?y ng?m)

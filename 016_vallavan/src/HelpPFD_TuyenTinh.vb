@@ -205,7 +205,7 @@ Friend Class HelpPFD_TuyenTinh
         Return dict
     End Function
 
-    Public Shared Sub InsertLinearGroup(ByRef TK_Num2 As Integer, TK_List2 As Thong_Ke_Info(), _
+    Public Shared Sub InsertLinearGroup(ByRef TK_Num2 As Integer, TK_List2 As molThongKe2.Thong_Ke_Info(), _
                               lengths As List(Of Double), _
                               F As Integer, _
                               Bend_length As Double, _

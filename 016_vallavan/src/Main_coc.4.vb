@@ -83,12 +83,12 @@ Partial Public Class Main_coc
 #Region "Load"
 
 
-    Private Sub Main_coc_Load(sender As Object, e As EventArgs)
+    Private Sub Main_coc_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         RestoreFormSetting(Me)
         Khoi_Tao_sxcad()
     End Sub
 
-    Private Sub Main_coc_FormClosing(sender As Object, e As FormClosingEventArgs)
+    Private Sub Main_coc_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         SaveFormSertting(Me, "COCEP")
 
     End Sub

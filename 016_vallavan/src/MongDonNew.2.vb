@@ -20,7 +20,7 @@ Partial Public Class MongDonNew
 
   End Sub
 
-  Private Sub MongDonNew_Load(sender As Object, e As EventArgs)
+  Private Sub MongDonNew_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
     RestoreFormSetting(Me)
     Khoi_Tao_sxcad()

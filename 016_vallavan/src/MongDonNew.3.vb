@@ -9,7 +9,7 @@ Partial Public Class MongDonNew
     ''' closes the form.
     ''' </summary>
     Private Sub btn_vemong_Click(sender As Object, e As EventArgs) Handles btn_vemong.Click
-        mdl_setup_vallavan.Khoi_Tao_vallavan()
+        mdl_setup_sxcad.Khoi_Tao_sxcad()
         Dim nSLCx As Integer
         ' TryParse rejects empty, decimal and non-numeric text. Zero passes the even test. A
         ' negative odd count gives a nonzero remainder and is rejected.

@@ -315,6 +315,14 @@ Public Class RecInfo
         mong.KL_MD()
         Return mong
     End Function
+    ''' <summary>
+    ''' True when the other outline has the same footing sizes and steel (to 0.1), so both count as one footing type.
+    ''' </summary>
+    Public Function IsEquals(other As RecInfo) As Boolean
+        Dim a() As Double = {Btl, Xmong, Ymong, Hdm1, Hcm, Hcom, Xcot1, Ycot1, thep}
+        Dim b() As Double = {other.Btl, other.Xmong, other.Ymong, other.Hdm1, other.Hcm, other.Hcom, other.Xcot1, other.Ycot1, other.thep}
+        Return a.Zip(b, Function(x, y) Math.Round(x, 1) = Math.Round(y, 1)).All(Function(t) t)
+    End Function
 
 
 End Class

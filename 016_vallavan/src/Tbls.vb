@@ -35,7 +35,7 @@ Module Tbls
 	''' An entity not yet in a database has no Database, so the working one is used. Only DBText is
 	''' changed, and only when the style exists.
 	''' </summary>
-	Public Sub SetTextStyle(e As Autodesk.AutoCAD.DatabaseServices.Entity, Optional def As String = "Standard")
+	<System.Runtime.CompilerServices.Extension> Public Sub SetTextStyle(e As Autodesk.AutoCAD.DatabaseServices.Entity, Optional def As String = "Standard")
 		Dim db As Database = e.Database
 		If db Is Nothing Then db = HostApplicationServices.WorkingDatabase
 		Dim idts As ObjectId = Search(db, def, TBType.TextStyle)
@@ -136,7 +136,7 @@ Module Tbls
 	''' The layer is created in the working database, not in ent's. If AddLayer returns Null, the
 	''' entity keeps its layer.
 	''' </summary>
-	Public Sub SetLayer(ent As Autodesk.AutoCAD.DatabaseServices.Entity, la As String)
+	<System.Runtime.CompilerServices.Extension> Public Sub SetLayer(ent As Autodesk.AutoCAD.DatabaseServices.Entity, la As String)
 		Dim idlayer = AddLayer(HostApplicationServices.WorkingDatabase, la, True, 0, "CONTINUOUS", False)
 		Try
 			If ent IsNot Nothing AndAlso idlayer <> ObjectId.Null Then ent.LayerId = idlayer

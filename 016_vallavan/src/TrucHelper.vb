@@ -296,6 +296,7 @@ Public Module TrucHelper
     <Serializable>
     Public Class CoCot
         Public Ten_CC As String
+        Public Ten_MB As String ' the strip footing the stub was added to
         Public SL_CC As Double
         Public Xcc As Double
         Public Ycc As Double
@@ -647,6 +648,7 @@ Public Module TrucHelper
         ' With no selection Ten_MB is Nothing and the link step is skipped. lb_MB itself must not
         ' be Nothing.
         If Not String.IsNullOrEmpty(Ten_MB) Then
+            newCC.Ten_MB = Ten_MB
             Dim mb As MongBangNew = mdl_MongBangNew.SYS_LIST_MB.FirstOrDefault(Function(x) x.TenCK = Ten_MB)
             If mb IsNot Nothing Then
                 ' The selected foundation gets a copy of the entire global stub list, not only

@@ -445,6 +445,18 @@ Partial Public Module VallavanGuardWrapper
     
     #Region "Helper Methods"
     
+    Private Function IsDllAvailable() As Boolean
+        ' Tried once; a failed load (no DLL, or no kernel32 on this system) counts as not available.
+        If Not _dllLoaded.HasValue Then
+            Try
+                _dllLoaded = LoadLibrary(DLL_NAME) <> IntPtr.Zero
+            Catch
+                _dllLoaded = False
+            End Try
+        End If
+        Return _dllLoaded.Value
+    End Function
+
     ''' <summary>
     ''' Fallback neu DLL khong load: thu muc chua assembly
     ''' </summary>

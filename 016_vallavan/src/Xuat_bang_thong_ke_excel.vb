@@ -99,7 +99,7 @@ Public Class Xuat_bang_thong_ke_excel
         Dim xlApp As Microsoft.Office.Interop.Excel.Application
         ' With throwOnError True this throws when the ProgID is not registered, and that happens
         ' before the Try below.
-        Dim xlType As Type = System.Type.GetTypeFromProgID(_xlClassId, True)
+        Dim xlType As Type = sxCAD.Marshal2.GetTypeFromProgID(_xlClassId, True)
         Try
             ' If Excel is already running, get the active instance
             xlApp = vallaVan.Marshal2.GetActiveObject(_xlClassId)

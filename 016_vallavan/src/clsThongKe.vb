@@ -306,7 +306,7 @@ Public Class clsThongKe
                     End If
                 Else
                     ' With several blocks selected, one dialog sets shared values for all of them.
-                    Dim Tket As New frm_thongke
+                    Dim Tket As New frm_edit_tk
                     Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(Tket)
                     If SYS_Dialog_Reponse = "" Then Exit Sub
                     ' If every field is left empty or zero, nothing is changed.

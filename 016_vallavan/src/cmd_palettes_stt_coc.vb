@@ -30,7 +30,7 @@ Public Class cmd_palettes_cut
                 Return True
             End Function
         AddHandler Application.DocumentManager.DocumentDestroyed,
-                Function(s As Object, e As DocumentCollectionEventArgs)
+                Function(s As Object, e As DocumentDestroyedEventArgs)
                     Return wasVisible = Me.Visible
                 End Function
     End Sub

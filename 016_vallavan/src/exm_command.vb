@@ -82,7 +82,7 @@ Public Class cls_ScaleBanVe
         If obv.Status <> PromptStatus.OK OrElse obv.Value Is Nothing OrElse obv.Value.Count = 0 Then Return
         Dim Ply As Polyline = Curves.FromExtents(ext)
         Dim dbs As DBObjectCollection = TrimOutSide.TrimOutside(Ply, ThuVien_Scale.Clone(ThuVien_Scale.IDS(obv.Value)))
-        Tbls.SetLayer(Ply, mdl_setup_vallavan.LA_TRUC())
+        Tbls.SetLayer(Ply, mdl_setup_sxcad.LA_TRUC())
         Ply.LinetypeScale = 30
         Ply.ColorIndex = 1
         ThuVien_Scale.SetLinetype(Ply, "ByLayer")

@@ -30,7 +30,7 @@ Public Class frmMain1
 
     Private Sub butPlan_All_Click(sender As Object, e As EventArgs) Handles butPlan_All.Click
 
-        Call Khoi_Tao_vallavan()
+        Call Khoi_Tao_sxcad()
 
         Dim Objform As New Active_main
         Dim Status_trial As Boolean = Objform.Kiem_Tra_Ban_Quyen99
@@ -61,7 +61,7 @@ Public Class frmMain1
 
     Private Sub butBeam_Selected_Click(sender As Object, e As EventArgs) Handles butBeam_Selected.Click
 
-        Call Khoi_Tao_vallavan()
+        Call Khoi_Tao_sxcad()
 
         Dim Objform As New Active_main
         Dim Status_trial As Boolean = Objform.Kiem_Tra_Ban_Quyen99
@@ -327,7 +327,7 @@ Public Class frmMain1
     End Sub
 
     Private Sub butPlan_Selected_Click_1(sender As Object, e As EventArgs) Handles butPlan_Selected.Click
-        Call Khoi_Tao_vallavan()
+        Call Khoi_Tao_sxcad()
         ' Check the selection before indexing, because SelectedIndex -1 would give plan 0.
         If lstPlan.SelectedIndex < 0 Then Call MsgBox("Chưa chọn tầng!", MsgBoxStyle.Information, "Thông báo!") : Exit Sub
 

@@ -18,7 +18,7 @@ Partial Public Class frm_lay_text_dim
             aForm.Show()
         End Using
     End Sub
-    Private Sub frm_lay_text_dim_Load(sender As System.Object, e As System.EventArgs)
+    Private Sub frm_lay_text_dim_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         ' The layer combos are filled before the saved settings are restored.
         Add_ten_layer_cob()
         RestoreFormSetting(Me)

@@ -148,7 +148,7 @@ Public Class main_detail
         If txtL1.Text = "" Then
             MsgBox("Bạn chưa nhập chiều dài thanh thép", 64, "Thông báo!")
         Else
-            Khoi_Tao_vallavan()
+            Khoi_Tao_sxcad()
             Me.Hide()
             ' The dialog is hidden so the user can pick in the drawing. When SYS_GET_OUT2 is set
             ' after the pick, the dialog comes back and nothing is drawn.
@@ -316,7 +316,7 @@ Public Class main_detail
         Dim L1 As Decimal
         Dim L2 As Decimal
         Dim L3 As Decimal
-        Khoi_Tao_vallavan()
+        Khoi_Tao_sxcad()
         Call ChonDiemChen(Point3d.Origin, pt, New String() {"Chọn vị trí đặt thông tin thép"})
         If Thep_loai2.Checked = True Then
             L1 = txtL1.Text

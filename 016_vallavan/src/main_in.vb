@@ -85,7 +85,7 @@ Public Class main_in
             cboMediaName.Items.Add(SYS_Canonical_Media_List(i).B_ShowName)
         Next
         ' Reselects the saved paper size if the new plotter offers it by the same shown name.
-        Form_Select_Combo_by_Item(cboMediaName, SYS_Config_in.B_MediaName.Trim)
+        Form_Select_Combo_by_Item_in(cboMediaName, SYS_Config_in.B_MediaName.Trim)
     End Sub
 
     Private Sub Panel1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)

@@ -26,7 +26,7 @@ Partial Module mdl_ve
     ''' </summary>
     Public Sub Add_TK_Ex(X, Y, tkID, SH, L1, L2, L3, L4, L5, L6, L7, M, R, D, H, DK, DAI, SL1, SLA, DT, TL)
 
-        Dim dwg As Document = Application.DocumentManager.MdiActiveDocument
+        Dim dwg As Document = autocad.DocumentManager.MdiActiveDocument
         Dim db As Database = dwg.Database
         ' There is no Catch here, so an error leaves the Using block without Commit and nothing is
         ' added to the drawing.
@@ -150,7 +150,7 @@ Partial Module mdl_ve
          , x10 As Integer, y10 As Integer, x11 As Integer, y11 As Integer, x12 As Integer, y12 As Integer,
                 lays As String, daypoly As Integer, KhepKin As Boolean, x0 As Integer, y0 As Integer)
         Try
-            Dim dwg As Document = Application.DocumentManager.MdiActiveDocument
+            Dim dwg As Document = autocad.DocumentManager.MdiActiveDocument
             Dim db As Database = dwg.Database
 
 
@@ -164,18 +164,18 @@ Partial Module mdl_ve
                 ply.SetDatabaseDefaults()
                 ' Every vertex is offset by the base point: (100, 50) with base (1000, 2000)
                 ' becomes (1100, 2050). The sums are Integer arithmetic.
-                ply.AddVertexAt(0, New Geometry.Point2d(x1 + x0, y1 + y0), 0, 0, 0)
-                ply.AddVertexAt(1, New Geometry.Point2d(x2 + x0, y2 + y0), 0, 0, 0)
-                ply.AddVertexAt(2, New Geometry.Point2d(x3 + x0, y3 + y0), 0, 0, 0)
-                ply.AddVertexAt(3, New Geometry.Point2d(x4 + x0, y4 + y0), 0, 0, 0)
-                ply.AddVertexAt(4, New Geometry.Point2d(x5 + x0, y5 + y0), 0, 0, 0)
-                ply.AddVertexAt(5, New Geometry.Point2d(x6 + x0, y6 + y0), 0, 0, 0)
-                ply.AddVertexAt(6, New Geometry.Point2d(x7 + x0, y7 + y0), 0, 0, 0)
-                ply.AddVertexAt(7, New Geometry.Point2d(x8 + x0, y8 + y0), 0, 0, 0)
-                ply.AddVertexAt(8, New Geometry.Point2d(x9 + x0, y9 + y0), 0, 0, 0)
-                ply.AddVertexAt(9, New Geometry.Point2d(x10 + x0, y10 + y0), 0, 0, 0)
-                ply.AddVertexAt(10, New Geometry.Point2d(x11 + x0, y11 + y0), 0, 0, 0)
-                ply.AddVertexAt(11, New Geometry.Point2d(x12 + x0, y12 + y0), 0, 0, 0)
+                ply.AddVertexAt(0, New Point2d(x1 + x0, y1 + y0), 0, 0, 0)
+                ply.AddVertexAt(1, New Point2d(x2 + x0, y2 + y0), 0, 0, 0)
+                ply.AddVertexAt(2, New Point2d(x3 + x0, y3 + y0), 0, 0, 0)
+                ply.AddVertexAt(3, New Point2d(x4 + x0, y4 + y0), 0, 0, 0)
+                ply.AddVertexAt(4, New Point2d(x5 + x0, y5 + y0), 0, 0, 0)
+                ply.AddVertexAt(5, New Point2d(x6 + x0, y6 + y0), 0, 0, 0)
+                ply.AddVertexAt(6, New Point2d(x7 + x0, y7 + y0), 0, 0, 0)
+                ply.AddVertexAt(7, New Point2d(x8 + x0, y8 + y0), 0, 0, 0)
+                ply.AddVertexAt(8, New Point2d(x9 + x0, y9 + y0), 0, 0, 0)
+                ply.AddVertexAt(9, New Point2d(x10 + x0, y10 + y0), 0, 0, 0)
+                ply.AddVertexAt(10, New Point2d(x11 + x0, y11 + y0), 0, 0, 0)
+                ply.AddVertexAt(11, New Point2d(x12 + x0, y12 + y0), 0, 0, 0)
 
                 ' Width is set only at the last vertex, so it appears only on the closing segment
                 ' back to vertex 0 when KhepKin is True. All other segments keep width 0.
@@ -218,7 +218,7 @@ Partial Module mdl_ve
          , x20 As Double, y20 As Double,
                 lays As String, daypoly As Double, KhepKin As Boolean, x0 As Double, y0 As Double, Optional rb As ResultBuffer = Nothing)
         Try
-            Dim dwg As Document = Application.DocumentManager.MdiActiveDocument
+            Dim dwg As Document = autocad.DocumentManager.MdiActiveDocument
             Dim db As Database = dwg.Database
             Using tr As Transaction = db.TransactionManager.StartTransaction()
                 Dim bt As BlockTable
@@ -229,26 +229,26 @@ Partial Module mdl_ve
 
                 ply.SetDatabaseDefaults()
                 ' Vertex k is (xk + x0, yk + y0). For example, x1 = 2.5 with x0 = 10 gives 12.5.
-                ply.AddVertexAt(0, New Geometry.Point2d(x1 + x0, y1 + y0), 0, 0, 0)
-                ply.AddVertexAt(1, New Geometry.Point2d(x2 + x0, y2 + y0), 0, 0, 0)
-                ply.AddVertexAt(2, New Geometry.Point2d(x3 + x0, y3 + y0), 0, 0, 0)
-                ply.AddVertexAt(3, New Geometry.Point2d(x4 + x0, y4 + y0), 0, 0, 0)
-                ply.AddVertexAt(4, New Geometry.Point2d(x5 + x0, y5 + y0), 0, 0, 0)
-                ply.AddVertexAt(5, New Geometry.Point2d(x6 + x0, y6 + y0), 0, 0, 0)
-                ply.AddVertexAt(6, New Geometry.Point2d(x7 + x0, y7 + y0), 0, 0, 0)
-                ply.AddVertexAt(7, New Geometry.Point2d(x8 + x0, y8 + y0), 0, 0, 0)
-                ply.AddVertexAt(8, New Geometry.Point2d(x9 + x0, y9 + y0), 0, 0, 0)
-                ply.AddVertexAt(9, New Geometry.Point2d(x10 + x0, y10 + y0), 0, 0, 0)
-                ply.AddVertexAt(10, New Geometry.Point2d(x11 + x0, y11 + y0), 0, 0, 0)
-                ply.AddVertexAt(11, New Geometry.Point2d(x12 + x0, y12 + y0), 0, 0, 0)
-                ply.AddVertexAt(12, New Geometry.Point2d(x13 + x0, y13 + y0), 0, 0, 0)
-                ply.AddVertexAt(13, New Geometry.Point2d(x14 + x0, y14 + y0), 0, 0, 0)
-                ply.AddVertexAt(14, New Geometry.Point2d(x15 + x0, y15 + y0), 0, 0, 0)
-                ply.AddVertexAt(15, New Geometry.Point2d(x16 + x0, y16 + y0), 0, 0, 0)
-                ply.AddVertexAt(16, New Geometry.Point2d(x17 + x0, y17 + y0), 0, 0, 0)
-                ply.AddVertexAt(17, New Geometry.Point2d(x18 + x0, y18 + y0), 0, 0, 0)
-                ply.AddVertexAt(18, New Geometry.Point2d(x19 + x0, y19 + y0), 0, 0, 0)
-                ply.AddVertexAt(19, New Geometry.Point2d(x20 + x0, y20 + y0), 0, 0, 0)
+                ply.AddVertexAt(0, New Point2d(x1 + x0, y1 + y0), 0, 0, 0)
+                ply.AddVertexAt(1, New Point2d(x2 + x0, y2 + y0), 0, 0, 0)
+                ply.AddVertexAt(2, New Point2d(x3 + x0, y3 + y0), 0, 0, 0)
+                ply.AddVertexAt(3, New Point2d(x4 + x0, y4 + y0), 0, 0, 0)
+                ply.AddVertexAt(4, New Point2d(x5 + x0, y5 + y0), 0, 0, 0)
+                ply.AddVertexAt(5, New Point2d(x6 + x0, y6 + y0), 0, 0, 0)
+                ply.AddVertexAt(6, New Point2d(x7 + x0, y7 + y0), 0, 0, 0)
+                ply.AddVertexAt(7, New Point2d(x8 + x0, y8 + y0), 0, 0, 0)
+                ply.AddVertexAt(8, New Point2d(x9 + x0, y9 + y0), 0, 0, 0)
+                ply.AddVertexAt(9, New Point2d(x10 + x0, y10 + y0), 0, 0, 0)
+                ply.AddVertexAt(10, New Point2d(x11 + x0, y11 + y0), 0, 0, 0)
+                ply.AddVertexAt(11, New Point2d(x12 + x0, y12 + y0), 0, 0, 0)
+                ply.AddVertexAt(12, New Point2d(x13 + x0, y13 + y0), 0, 0, 0)
+                ply.AddVertexAt(13, New Point2d(x14 + x0, y14 + y0), 0, 0, 0)
+                ply.AddVertexAt(14, New Point2d(x15 + x0, y15 + y0), 0, 0, 0)
+                ply.AddVertexAt(15, New Point2d(x16 + x0, y16 + y0), 0, 0, 0)
+                ply.AddVertexAt(16, New Point2d(x17 + x0, y17 + y0), 0, 0, 0)
+                ply.AddVertexAt(17, New Point2d(x18 + x0, y18 + y0), 0, 0, 0)
+                ply.AddVertexAt(18, New Point2d(x19 + x0, y19 + y0), 0, 0, 0)
+                ply.AddVertexAt(19, New Point2d(x20 + x0, y20 + y0), 0, 0, 0)
 
                 ' Index 19 is the last vertex, so daypoly applies only to the closing segment when
                 ' KhepKin is True.
@@ -290,7 +290,7 @@ Partial Module mdl_ve
          , x22 As Integer, y22 As Integer, x23 As Integer, y23 As Integer,
                 lays As String, daypoly As Integer, KhepKin As Boolean, x0 As Integer, y0 As Integer, Optional rb As ResultBuffer = Nothing)
         Try
-            Dim dwg As Document = Application.DocumentManager.MdiActiveDocument
+            Dim dwg As Document = autocad.DocumentManager.MdiActiveDocument
             Dim db As Database = dwg.Database
             Using tr As Transaction = db.TransactionManager.StartTransaction()
                 Dim bt As BlockTable
@@ -302,29 +302,29 @@ Partial Module mdl_ve
                 ply.SetDatabaseDefaults()
                 ' Vertex order follows the parameter order. Swapping any two pairs changes the
                 ' shape, not just the start point.
-                ply.AddVertexAt(0, New Geometry.Point2d(x1 + x0, y1 + y0), 0, 0, 0)
-                ply.AddVertexAt(1, New Geometry.Point2d(x2 + x0, y2 + y0), 0, 0, 0)
-                ply.AddVertexAt(2, New Geometry.Point2d(x3 + x0, y3 + y0), 0, 0, 0)
-                ply.AddVertexAt(3, New Geometry.Point2d(x4 + x0, y4 + y0), 0, 0, 0)
-                ply.AddVertexAt(4, New Geometry.Point2d(x5 + x0, y5 + y0), 0, 0, 0)
-                ply.AddVertexAt(5, New Geometry.Point2d(x6 + x0, y6 + y0), 0, 0, 0)
-                ply.AddVertexAt(6, New Geometry.Point2d(x7 + x0, y7 + y0), 0, 0, 0)
-                ply.AddVertexAt(7, New Geometry.Point2d(x8 + x0, y8 + y0), 0, 0, 0)
-                ply.AddVertexAt(8, New Geometry.Point2d(x9 + x0, y9 + y0), 0, 0, 0)
-                ply.AddVertexAt(9, New Geometry.Point2d(x10 + x0, y10 + y0), 0, 0, 0)
-                ply.AddVertexAt(10, New Geometry.Point2d(x11 + x0, y11 + y0), 0, 0, 0)
-                ply.AddVertexAt(11, New Geometry.Point2d(x12 + x0, y12 + y0), 0, 0, 0)
-                ply.AddVertexAt(12, New Geometry.Point2d(x13 + x0, y13 + y0), 0, 0, 0)
-                ply.AddVertexAt(13, New Geometry.Point2d(x14 + x0, y14 + y0), 0, 0, 0)
-                ply.AddVertexAt(14, New Geometry.Point2d(x15 + x0, y15 + y0), 0, 0, 0)
-                ply.AddVertexAt(15, New Geometry.Point2d(x16 + x0, y16 + y0), 0, 0, 0)
-                ply.AddVertexAt(16, New Geometry.Point2d(x17 + x0, y17 + y0), 0, 0, 0)
-                ply.AddVertexAt(17, New Geometry.Point2d(x18 + x0, y18 + y0), 0, 0, 0)
-                ply.AddVertexAt(18, New Geometry.Point2d(x19 + x0, y19 + y0), 0, 0, 0)
-                ply.AddVertexAt(19, New Geometry.Point2d(x20 + x0, y20 + y0), 0, 0, 0)
-                ply.AddVertexAt(20, New Geometry.Point2d(x21 + x0, y21 + y0), 0, 0, 0)
-                ply.AddVertexAt(21, New Geometry.Point2d(x22 + x0, y22 + y0), 0, 0, 0)
-                ply.AddVertexAt(22, New Geometry.Point2d(x23 + x0, y23 + y0), 0, 0, 0)
+                ply.AddVertexAt(0, New Point2d(x1 + x0, y1 + y0), 0, 0, 0)
+                ply.AddVertexAt(1, New Point2d(x2 + x0, y2 + y0), 0, 0, 0)
+                ply.AddVertexAt(2, New Point2d(x3 + x0, y3 + y0), 0, 0, 0)
+                ply.AddVertexAt(3, New Point2d(x4 + x0, y4 + y0), 0, 0, 0)
+                ply.AddVertexAt(4, New Point2d(x5 + x0, y5 + y0), 0, 0, 0)
+                ply.AddVertexAt(5, New Point2d(x6 + x0, y6 + y0), 0, 0, 0)
+                ply.AddVertexAt(6, New Point2d(x7 + x0, y7 + y0), 0, 0, 0)
+                ply.AddVertexAt(7, New Point2d(x8 + x0, y8 + y0), 0, 0, 0)
+                ply.AddVertexAt(8, New Point2d(x9 + x0, y9 + y0), 0, 0, 0)
+                ply.AddVertexAt(9, New Point2d(x10 + x0, y10 + y0), 0, 0, 0)
+                ply.AddVertexAt(10, New Point2d(x11 + x0, y11 + y0), 0, 0, 0)
+                ply.AddVertexAt(11, New Point2d(x12 + x0, y12 + y0), 0, 0, 0)
+                ply.AddVertexAt(12, New Point2d(x13 + x0, y13 + y0), 0, 0, 0)
+                ply.AddVertexAt(13, New Point2d(x14 + x0, y14 + y0), 0, 0, 0)
+                ply.AddVertexAt(14, New Point2d(x15 + x0, y15 + y0), 0, 0, 0)
+                ply.AddVertexAt(15, New Point2d(x16 + x0, y16 + y0), 0, 0, 0)
+                ply.AddVertexAt(16, New Point2d(x17 + x0, y17 + y0), 0, 0, 0)
+                ply.AddVertexAt(17, New Point2d(x18 + x0, y18 + y0), 0, 0, 0)
+                ply.AddVertexAt(18, New Point2d(x19 + x0, y19 + y0), 0, 0, 0)
+                ply.AddVertexAt(19, New Point2d(x20 + x0, y20 + y0), 0, 0, 0)
+                ply.AddVertexAt(20, New Point2d(x21 + x0, y21 + y0), 0, 0, 0)
+                ply.AddVertexAt(21, New Point2d(x22 + x0, y22 + y0), 0, 0, 0)
+                ply.AddVertexAt(22, New Point2d(x23 + x0, y23 + y0), 0, 0, 0)
                 ' Index 22 is the last vertex, so the width shows only on the closing segment of a
                 ' closed polyline.
                 ply.SetStartWidthAt(22, daypoly)

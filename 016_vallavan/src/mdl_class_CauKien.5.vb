@@ -119,7 +119,7 @@ Partial Public Module mdl_class_CauKien
             ' Here the slab part is multiplied by Soluong_cot. In VK_Cot it is subtracted once.
             BT_Cot = Soluong_cot * ((H_cot * X_cot * Y_cot) - (Soluong_san * H_san * X_cot * Y_cot))
             VK_Cots = Soluong_cot & "*" & H_cot & "*" & 2 & "*" & "(" & X_cot & "+" & Y_cot & ")" & "-" & Soluong_san & "*" & H_san & "*" & 2 & "*" & "(" & X_cot & "+" & Y_cot & ")"
-            THEP_Cots = "Thép chính, thép đai: " & ToStr(thep_chinh, 2) & "+" & ToStr(thep_dai, 2)
+            THEP_Cots = "Thép chính, thép đai: " & Draws.ToStr(thep_chinh, 2) & "+" & Draws.ToStr(thep_dai, 2)
             BT_COTs = Soluong_cot & "*" & "(" & H_cot & "*" & X_cot & "*" & Y_cot & "-" & Soluong_san & "*" & H_san & "*" & X_cot & "*" & Y_cot & ")"
         End Sub
         ''' <summary>
@@ -136,7 +136,7 @@ Partial Public Module mdl_class_CauKien
             ' value leaves THEP_Cot and THEP_Cots from the previous call.
             If LuaChon = 1 Then
                 THEP_Cot = thep_chinh + thep_dai
-                THEP_Cots = "Thép chính, thép đai: " & ToStr(thep_chinh, 2) & "+" & ToStr(thep_dai, 2)
+                THEP_Cots = "Thép chính, thép đai: " & Draws.ToStr(thep_chinh, 2) & "+" & Draws.ToStr(thep_dai, 2)
             ElseIf LuaChon = 2 Then
                 THEP_Cot = Trong_luong
                 THEP_Cots = "Thép chính, thép đai: " & Trong_luong

@@ -12,7 +12,7 @@ Module mdl_dung_chung_du_toan
         Dim OLE As String = "Excel.Application"
         ' An empty grid returns before any Excel instance is started or attached.
         If DataGRV.Rows.Count = 0 Then Exit Sub
-        Dim objXLType As Type = Type.GetTypeFromProgID(OLE, True)
+        Dim objXLType As Type = sxCAD.Marshal2.GetTypeFromProgID(OLE, True)
         Dim objXL As Excel.Application = Nothing
         Try
             ' Get an existing instance   
@@ -112,7 +112,7 @@ Module mdl_dung_chung_du_toan
         Dim OLE As String = "Excel.Application"
         ' An empty grid returns before any Excel instance is started or attached.
         If DataGRV.Rows.Count = 0 Then Exit Sub
-        Dim objXLType As Type = Type.GetTypeFromProgID(OLE, True)
+        Dim objXLType As Type = sxCAD.Marshal2.GetTypeFromProgID(OLE, True)
         Dim objXL As Excel.Application = Nothing
         Try
             ' Get an existing instance   
@@ -252,7 +252,7 @@ Module mdl_dung_chung_du_toan
         Dim OLE As String = "Excel.Application"
         ' An empty grid returns before any Excel instance is started or attached.
         If DataGRV.Rows.Count = 0 Then Exit Sub
-        Dim objXLType As Type = Type.GetTypeFromProgID(OLE, True)
+        Dim objXLType As Type = sxCAD.Marshal2.GetTypeFromProgID(OLE, True)
         Dim objXL As Excel.Application = Nothing
         Try
             ' Get an existing instance   

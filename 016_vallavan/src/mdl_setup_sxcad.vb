@@ -844,7 +844,7 @@ Module mdl_setup_sxcad
             Dim targetPath As String = System.Reflection.Assembly.GetExecutingAssembly().Location
             Dim parentDir = System.IO.Directory.GetParent(targetPath).ToString
             ' Adds a trailing backslash if needed before "Data\FontDay.dwg" is appended.
-            If Tao_Thep.StringExtensions.Right(parentDir, 1) <> "\" Then parentDir = parentDir & "\"
+            If Right(parentDir, 1) <> "\" Then parentDir = parentDir & "\"
             Dim FileDwg As String = parentDir & "Data\FontDay.dwg"
 
             If Not File.Exists(FileDwg) Then
@@ -884,7 +884,7 @@ Module mdl_setup_sxcad
             Dim sdb As Database = New Database(False, True)
             Dim targetPath As String = System.Reflection.Assembly.GetExecutingAssembly().Location
             Dim parentDir = System.IO.Directory.GetParent(targetPath).ToString
-            If Tao_Thep.StringExtensions.Right(parentDir, 1) <> "\" Then parentDir = parentDir & "\"
+            If Right(parentDir, 1) <> "\" Then parentDir = parentDir & "\"
             Dim FileDwg As String = parentDir & "Data\FontManh.dwg"
 
             If Not File.Exists(FileDwg) Then

@@ -203,7 +203,7 @@ Module mdl_webhook_chatbot
             ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
 
             ' 2. URL Webhook n8n
-            Dim n8nWebhookUrl As String = "https://n8n.example/webhook/YOUR_PROJECT_CHAT_WEBHOOK_ID"
+            Dim n8nWebhookUrl As String = My.Settings.WebhookBaseUrl & "YOUR_PROJECT_CHAT_WEBHOOK_ID"
 
             ' 3. Đọc dữ liệu dự án từ file JSON
             Dim userdata As JObject = CType(Doc_Json(), JObject)
@@ -264,15 +264,15 @@ Module mdl_webhook_chatbot
             ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
 
             ' 2. URL Webhook n8n
-            Dim n8nWebhookUrl As String = "https://n8n.example/webhook/chathuongdan_sxcad"
+            Dim n8nWebhookUrl As String = My.Settings.WebhookBaseUrl & "chathuongdan_sxcad"
 
             ' When both flags are set, isTieuChuan wins and the norms webhook is not used.
             If isTieuChuan Then
-                n8nWebhookUrl = "https://n8n.example/webhook/YOUR_STANDARDS_WEBHOOK_ID"
+                n8nWebhookUrl = My.Settings.WebhookBaseUrl & "YOUR_STANDARDS_WEBHOOK_ID"
             ElseIf isDinhMuc Then
-                n8nWebhookUrl = "https://n8n.example/webhook/YOUR_NORMS_WEBHOOK_ID"
+                n8nWebhookUrl = My.Settings.WebhookBaseUrl & "YOUR_NORMS_WEBHOOK_ID"
             Else
-                n8nWebhookUrl = "https://n8n.example/webhook/chathuongdan_sxcad"
+                n8nWebhookUrl = My.Settings.WebhookBaseUrl & "chathuongdan_sxcad"
             End If
 
             ' 3. Payload đơn giản chỉ chứa câu hỏi
@@ -338,7 +338,7 @@ Module mdl_webhook_chatbot
             ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
 
             ' 2. URL Webhook n8n
-            Dim n8nWebhookUrl As String = "https://n8n.example/webhook/YOUR_TRANSLATE_WEBHOOK_ID"
+            Dim n8nWebhookUrl As String = My.Settings.WebhookBaseUrl & "YOUR_TRANSLATE_WEBHOOK_ID"
 
             ' 3. Payload đơn giản chỉ chứa nội dung
             Dim payloadObj As New JObject()

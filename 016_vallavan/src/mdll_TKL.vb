@@ -186,7 +186,7 @@ Module mdll_TKL
         If dv Is Nothing OrElse dv.Count = 0 Then Exit Sub
         ' The ProgID is resolved with throwOnError outside the Try. If Excel is not registered,
         ' this throws to the caller instead of reaching the message below.
-        Dim tp As Type = Type.GetTypeFromProgID(ExcelApp, True)
+        Dim tp As Type = sxCAD.Marshal2.GetTypeFromProgID(ExcelApp, True)
         Dim app As Microsoft.Office.Interop.Excel.Application = Nothing
         Try
             ' This reuses a running Excel instance, and starts a new one only if none is found.
@@ -294,7 +294,7 @@ Module mdll_TKL
         Dim dv As DataView = TryCast(DataGRD.ItemsSource, DataView)
         If dv Is Nothing OrElse dv.Count = 0 Then Exit Sub
 
-        Dim tp As Type = Type.GetTypeFromProgID(ExcelApp, True)
+        Dim tp As Type = sxCAD.Marshal2.GetTypeFromProgID(ExcelApp, True)
         Dim app As Microsoft.Office.Interop.Excel.Application = Nothing
         Try
             app = CType(sxCAD.Marshal2.GetActiveObject(ExcelApp),
@@ -407,7 +407,7 @@ Module mdll_TKL
             Exit Sub
         End If
         Dim ExcelApp As String = "Excel.Application"
-        Dim tp As Type = Type.GetTypeFromProgID(ExcelApp, True)
+        Dim tp As Type = sxCAD.Marshal2.GetTypeFromProgID(ExcelApp, True)
         Dim app As Microsoft.Office.Interop.Excel.Application = Nothing
         Try
             app = CType(sxCAD.Marshal2.GetActiveObject(ExcelApp),

@@ -223,7 +223,7 @@ Partial Module molDraw
                         ' Round rounds halves to even, while the three-zone branch uses Int, which
                         ' floors. D_A1 and E_A2 must be non-zero; a zero spacing fails the count.
                         ' Example: 5900/150 = 39.33 gives 39 + 1 = 40 stirrups.
-                        num = num + Round(A1 / .D_A1) + 1
+                        num = num + Math.Round(A1 / .D_A1) + 1
                     Else ''#trr Bo Dai a,l1,l2
                         Dim L21 As Decimal = XR_Node(j - 1)
                         Dim L12 As Decimal = XL_Node(j)
@@ -428,7 +428,7 @@ Partial Module molDraw
                             ' +1 per span. Example: a 6000 span, spacing 400 and two layers give
                             ' 15 * 2 = 30.
                             For k = Bar_Typical_Mid_List(j).D_SNode + 1 To Bar_Typical_Mid_List(j).E_ENode
-                                A = A + Round(Span_List(k).A_Lenght / SYS_Bar_Typical_Mid_Stirrup_A) * Bar_Typical_Mid_List(j).C_Layer_Quantity
+                                A = A + Math.Round(Span_List(k).A_Lenght / SYS_Bar_Typical_Mid_Stirrup_A) * Bar_Typical_Mid_List(j).C_Layer_Quantity
                             Next
                             .E_SL += A
                         End With
@@ -462,7 +462,7 @@ Partial Module molDraw
                                 ' the divisor. Start and end nodes use 4 for top and 5 for top2,
                                 ' and bottom uses SYS_Bar_Div_Bottom. Example: 6000 with
                                 ' SYS_CONKE_A1 = 500 gives Round(3) + 1 = 4.
-                                Dim re_A As Integer = Round(A2 / (4 * SYS_CONKE_A1)) + 1
+                                Dim re_A As Integer = Math.Round(A2 / (4 * SYS_CONKE_A1)) + 1
                                 .E_SL += re_A
                             End With
                         End If
@@ -476,7 +476,7 @@ Partial Module molDraw
                                 .G_L2 = Span_List(j).B_Section.A_B - 2 * SYS_Bar_Ao
                                 'stirrup everage befor
                                 Dim A2 As Decimal = X_ClearSpan(j)
-                                Dim re_A As Integer = Round(A2 / (5 * SYS_CONKE_A1)) + 1
+                                Dim re_A As Integer = Math.Round(A2 / (5 * SYS_CONKE_A1)) + 1
                                 .E_SL += re_A
                             End With
                         End If
@@ -490,7 +490,7 @@ Partial Module molDraw
                                 .G_L2 = Span_List(j).B_Section.A_B - 2 * SYS_Bar_Ao
                                 'stirrup everage befor
                                 Dim A2 As Decimal = X_ClearSpan(j)
-                                Dim re_A As Integer = Round(A2 / (SYS_Bar_Div_Bottom * SYS_CONKE_A1)) + 1
+                                Dim re_A As Integer = Math.Round(A2 / (SYS_Bar_Div_Bottom * SYS_CONKE_A1)) + 1
                                 .E_SL += re_A
                             End With
                         End If
@@ -504,7 +504,7 @@ Partial Module molDraw
                                 .G_L2 = Span_List(j).B_Section.A_B - 2 * SYS_Bar_Ao
                                 'stirrup everage befor
                                 Dim A2 As Decimal = X_ClearSpan(j)
-                                Dim re_A As Integer = Round(A2 / (SYS_Bar_Div_Bottom * SYS_CONKE_A1)) + 1
+                                Dim re_A As Integer = Math.Round(A2 / (SYS_Bar_Div_Bottom * SYS_CONKE_A1)) + 1
                                 .E_SL += re_A
                             End With
                         End If
@@ -520,7 +520,7 @@ Partial Module molDraw
                                 'stirrup everage befor
                                 Dim A2 As Decimal = X_ClearSpan(j)
                                 ' Middle-node top uses half the span. Example: 6000/1000 + 1 = 7.
-                                Dim re_A As Integer = Round(A2 / (2 * SYS_CONKE_A1)) + 1
+                                Dim re_A As Integer = Math.Round(A2 / (2 * SYS_CONKE_A1)) + 1
                                 .E_SL += re_A
                             End With
                         End If
@@ -536,7 +536,7 @@ Partial Module molDraw
                                 Dim A2 As Decimal = X_ClearSpan(j)
                                 ' Dividing by 0.6 * SYS_CONKE_A1 makes this the densest count.
                                 ' Example: 6000/300 + 1 = 21.
-                                Dim re_A As Integer = Round(A2 / (0.6 * SYS_CONKE_A1)) + 1
+                                Dim re_A As Integer = Math.Round(A2 / (0.6 * SYS_CONKE_A1)) + 1
                                 .E_SL += re_A
                             End With
                         End If
@@ -553,7 +553,7 @@ Partial Module molDraw
                                 ' The middle bottom covers the share of the span left by the two
                                 ' end shares. Example: SYS_Bar_Div_Bottom = 4, a 6000 span and
                                 ' SYS_CONKE_A1 = 500 give 6000*2/2000 + 1 = 7.
-                                Dim re_A As Integer = Round(A2 * (SYS_Bar_Div_Bottom - 2) / (SYS_Bar_Div_Bottom * SYS_CONKE_A1)) + 1
+                                Dim re_A As Integer = Math.Round(A2 * (SYS_Bar_Div_Bottom - 2) / (SYS_Bar_Div_Bottom * SYS_CONKE_A1)) + 1
                                 .E_SL += re_A
                             End With
                         End If
@@ -567,7 +567,7 @@ Partial Module molDraw
                                 .G_L2 = Span_List(j).B_Section.A_B - 2 * SYS_Bar_Ao
                                 'stirrup everage befor
                                 Dim A2 As Decimal = X_ClearSpan(j)
-                                Dim re_A As Integer = Round(A2 * (SYS_Bar_Div_Bottom - 2) / (SYS_Bar_Div_Bottom * SYS_CONKE_A1)) + 1
+                                Dim re_A As Integer = Math.Round(A2 * (SYS_Bar_Div_Bottom - 2) / (SYS_Bar_Div_Bottom * SYS_CONKE_A1)) + 1
                                 .E_SL += re_A
                             End With
                         End If
@@ -582,7 +582,7 @@ Partial Module molDraw
                                 .G_L2 = Span_List(j).B_Section.A_B - 2 * SYS_Bar_Ao
                                 'stirrup everage befor
                                 Dim A2 As Decimal = X_ClearSpan(j)
-                                Dim re_A As Integer = Round(A2 / (4 * SYS_CONKE_A1)) + 1
+                                Dim re_A As Integer = Math.Round(A2 / (4 * SYS_CONKE_A1)) + 1
                                 .E_SL += re_A
                             End With
                         End If
@@ -596,7 +596,7 @@ Partial Module molDraw
                                 .G_L2 = Span_List(j).B_Section.A_B - 2 * SYS_Bar_Ao
                                 'stirrup everage befor
                                 Dim A2 As Decimal = X_ClearSpan(j)
-                                Dim re_A As Integer = Round(A2 / (5 * SYS_CONKE_A1)) + 1
+                                Dim re_A As Integer = Math.Round(A2 / (5 * SYS_CONKE_A1)) + 1
                                 .E_SL += re_A
                             End With
                         End If
@@ -610,7 +610,7 @@ Partial Module molDraw
                                 .G_L2 = Span_List(j).B_Section.A_B - 2 * SYS_Bar_Ao
                                 'stirrup everage befor
                                 Dim A2 As Decimal = X_ClearSpan(j)
-                                Dim re_A As Integer = Round(A2 / (SYS_Bar_Div_Bottom * SYS_CONKE_A1)) + 1
+                                Dim re_A As Integer = Math.Round(A2 / (SYS_Bar_Div_Bottom * SYS_CONKE_A1)) + 1
                                 .E_SL += re_A
                             End With
                         End If
@@ -624,7 +624,7 @@ Partial Module molDraw
                                 .G_L2 = Span_List(j).B_Section.A_B - 2 * SYS_Bar_Ao
                                 'stirrup everage befor
                                 Dim A2 As Decimal = X_ClearSpan(j)
-                                Dim re_A As Integer = Round(A2 / (SYS_Bar_Div_Bottom * SYS_CONKE_A1)) + 1
+                                Dim re_A As Integer = Math.Round(A2 / (SYS_Bar_Div_Bottom * SYS_CONKE_A1)) + 1
                                 .E_SL += re_A
                             End With
                         End If

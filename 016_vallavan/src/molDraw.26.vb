@@ -261,7 +261,7 @@ Partial Module molDraw
                 ' 15 + 15 = 45.
                 Num = ToInt32(L / .D_A1)
             Else
-                Num = Round(CDbl(L) * 0.25 / CDbl(.D_A1)) * 2 + Round(CDbl(L) * 0.5 / CDbl(.E_A2))
+                Num = Math.Round(CDbl(L) * 0.25 / CDbl(.D_A1)) * 2 + Math.Round(CDbl(L) * 0.5 / CDbl(.E_A2))
             End If
             ' A and HoC are set only for bar types 3, 4, 6, 7 and 8, and stay 0 for any other
             ' type. Each is a fraction of the width inside both covers, plus 20.

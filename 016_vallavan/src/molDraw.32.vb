@@ -13,7 +13,7 @@ Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD
 Imports Microsoft.VisualBasic.FileIO
 Imports Microsoft.Win32
-Partial Public Module molDraw
+Partial Module molDraw
 
     ''' <summary>
     ''' Draws the mid-height side bars and the links that tie them. Xo, Yo is the top centre of the

@@ -67,7 +67,7 @@ Module molFile2
         Project_Save()
     End Sub
     Public Sub Project_Open2()
-        Dim new_open_file As New OpenFileDialog
+        Dim new_open_file As New System.Windows.Forms.OpenFileDialog
         With new_open_file
             .FileName = ""
             .RestoreDirectory = True

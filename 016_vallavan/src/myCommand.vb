@@ -56,7 +56,7 @@ Public Class myCommand
 
         If E_Flag = True Then
 
-            Call Khoi_Tao_vallavan()
+            Call Khoi_Tao_sxcad()
 
             'Load Config khi bắt đầu
             Call Load_Config_Info()
@@ -377,7 +377,7 @@ Public Class myCommand
         SYS_GET_OUT = False
 
         ' If initialisation sets the exit flag, the command stops before any point is asked for.
-        Call Khoi_Tao_vallavan()
+        Call Khoi_Tao_sxcad()
         If SYS_GET_OUT = True Then Exit Sub
 
         E_P1 = Get_Point("Điểm thứ 1: ")
@@ -395,7 +395,7 @@ Public Class myCommand
         Dim E_P1 As Point3d, E_P2 As Point3d
         SYS_GET_OUT = False
 
-        Call Khoi_Tao_vallavan()
+        Call Khoi_Tao_sxcad()
         If SYS_GET_OUT = True Then Exit Sub
 
         E_P1 = Get_Point("Điểm thứ 1: ")
@@ -413,7 +413,7 @@ Public Class myCommand
         Dim E_P1 As Point3d, E_P2 As Point3d
         SYS_GET_OUT = False
 
-        Call Khoi_Tao_vallavan()
+        Call Khoi_Tao_sxcad()
         If SYS_GET_OUT = True Then Exit Sub
 
         E_P1 = Get_Point("Điểm thứ 1: ")

@@ -21,6 +21,7 @@ namespace Microsoft.Office.Interop.Excel
         public Workbook ActiveWorkbook { get; internal set; }
         public Worksheet ActiveSheet => ActiveWorkbook?.ActiveSheet;
         public Sheets Worksheets => ActiveWorkbook?.Worksheets;
+        public string Caption { get; set; } = "Excel";
         public bool ScreenUpdating { get; set; } = true;
         public bool DisplayAlerts { get; set; } = true;
 
@@ -36,6 +37,13 @@ namespace Microsoft.Office.Interop.Excel
                     foreach (Workbook wb in Workbooks)
                         Console.WriteLine("Excel: " + wb.Show());
             }
+        }
+
+        /// <summary>Ends the application: its workbooks close unsaved, and it is no longer the running one.</summary>
+        public void Quit()
+        {
+            while (Workbooks.Count > 0) Workbooks[1].Close();
+            if (Running == this) Running = null;
         }
 
         /// <summary>

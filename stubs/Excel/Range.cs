@@ -23,29 +23,58 @@ namespace Microsoft.Office.Interop.Excel
 
         internal IXLRange Block => Sheet.Range(Row1, Col1, Row2, Col2);
 
+        /// <summary>The style of the block; a single cell's own style (a one-cell ClosedXML range keeps a style of its own).</summary>
+        private IXLStyle Styled => Row1 == Row2 && Col1 == Col2 ? Sheet.Cell(Row1, Col1).Style : Block.Style;
+
         /// <summary>
-        /// [row, column] counts from this range's first cell; [cell1, cell2] spans two ranges; ["A1:D9"] is an address.
+        /// [row, column] counts from this range's first cell; [cell1, cell2] spans two ranges; ["A1:D9"] is an address;
+        /// Rows[i] and Columns[i] give the i-th row or column of the block. As Excel's, the item is an object, and
+        /// setting it sets its value.
         /// </summary>
-        public Range this[object a, object b = null]
+        public dynamic this[object a, object b = null]
         {
-            get
+            get => At(a, b);
+            set => At(a, b).Value = value;
+        }
+
+        private Range At(object a, object b)
+        {
+            if (a is Range r1)
             {
-                if (a is Range r1)
-                {
-                    var r2 = b as Range ?? r1;
-                    return new Range(Sheet, Math.Min(r1.Row1, r2.Row1), Math.Min(r1.Col1, r2.Col1), Math.Max(r1.Row2, r2.Row2), Math.Max(r1.Col2, r2.Col2));
-                }
-                if (a is string address)
-                {
-                    var x = Sheet.Range(b is string to ? address + ":" + to : address).RangeAddress;
-                    return new Range(Sheet, x.FirstAddress.RowNumber, x.FirstAddress.ColumnNumber, x.LastAddress.RowNumber, x.LastAddress.ColumnNumber);
-                }
-                int row = Row1 + Convert.ToInt32(a) - 1, col = Col1 + Convert.ToInt32(b ?? 1) - 1;
-                return new Range(Sheet, row, col, row, col);
+                var r2 = b as Range ?? r1;
+                return new Range(Sheet, Math.Min(r1.Row1, r2.Row1), Math.Min(r1.Col1, r2.Col1), Math.Max(r1.Row2, r2.Row2), Math.Max(r1.Col2, r2.Col2));
             }
+            if (a is string first && b is Range last) return At(At(first, null), last);
+            if (a is string address)
+            {
+                var x = Sheet.Range(b is string to ? address + ":" + to : address).RangeAddress;
+                return new Range(Sheet, x.FirstAddress.RowNumber, x.FirstAddress.ColumnNumber, x.LastAddress.RowNumber, x.LastAddress.ColumnNumber);
+            }
+            if (b == null && by == 'k') { int c = Col1 + Convert.ToInt32(a) - 1; return new Range(Sheet, Row1, c, Row2, c); }
+            if (b == null && by == 'r') { int r = Row1 + Convert.ToInt32(a) - 1; return new Range(Sheet, r, Col1, r, Col2); }
+            int row = Row1 + Convert.ToInt32(a) - 1, col = Col1 + Convert.ToInt32(b ?? 1) - 1;
+            return new Range(Sheet, row, col, row, col);
         }
 
         public Range Cells => new Range(Sheet, Row1, Col1, Row2, Col2);
+
+        /// <summary>xlCellTypeLastCell: the last used row and column of the sheet, as one cell.</summary>
+        public Range SpecialCells(XlCellType Type, object Value = null)
+        {
+            var last = Sheet.LastCellUsed();
+            return last == null ? new Range(Sheet, 1, 1, 1, 1)
+                : new Range(Sheet, Sheet.LastRowUsed().RowNumber(), Sheet.LastColumnUsed().ColumnNumber(), Sheet.LastRowUsed().RowNumber(), Sheet.LastColumnUsed().ColumnNumber());
+        }
+        public Worksheet Parent => new Worksheet(Workbook.Of.TryGetValue(Sheet.Workbook, out var wb) ? wb : null, Sheet);
+
+        /// <summary>The A1 address, "$B$5" or "$A$1:$D$9" (absolute unless asked otherwise).</summary>
+        public string Address(object RowAbsolute = null, object ColumnAbsolute = null, XlReferenceStyle ReferenceStyle = XlReferenceStyle.xlA1,
+            object External = null, object RelativeTo = null)
+        {
+            string r = Convert.ToBoolean(RowAbsolute ?? true) ? "$" : "", c = Convert.ToBoolean(ColumnAbsolute ?? true) ? "$" : "";
+            string first = c + XLHelper.GetColumnLetterFromNumber(Col1) + r + Row1;
+            return Row1 == Row2 && Col1 == Col2 ? first : first + ":" + c + XLHelper.GetColumnLetterFromNumber(Col2) + r + Row2;
+        }
         public Range Rows => new Range(Sheet, Row1, Col1, Row2, Col2, 'r');
         public Range Columns => new Range(Sheet, Row1, Col1, Row2, Col2, 'k');
         public int Row => Row1;
@@ -87,6 +116,20 @@ namespace Microsoft.Office.Interop.Excel
 
         public object Value2 { get => Value; set => Value = value; }
 
+        /// <summary>The A1 formula of the first cell; setting it writes it to every cell.</summary>
+        public object Formula
+        {
+            get => Sheet.Cell(Row1, Col1).FormulaA1;
+            set { for (int r = Row1; r <= Row2; r++) for (int c = Col1; c <= Col2; c++) Sheet.Cell(r, c).FormulaA1 = Convert.ToString(value); }
+        }
+
+        /// <summary>An array formula over the range.</summary>
+        public object FormulaArray
+        {
+            get => Sheet.Cell(Row1, Col1).FormulaA1;
+            set => Block.FormulaArrayA1 = Convert.ToString(value);
+        }
+
         private static object Read(IXLCell cell)
         {
             var v = cell.Value;
@@ -121,15 +164,15 @@ namespace Microsoft.Office.Interop.Excel
             else Sheet.Columns(Col1, Col2).AdjustToContents(Row1, Row2);
         }
 
-        public Font Font => new Font(Block.Style.Font);
+        public Font Font => new Font(Styled.Font);
 
         /// <summary>Excel's named style of the range; here its font is the range's own.</summary>
         public Range Style => this;
 
         public object HorizontalAlignment
         {
-            get => Block.Style.Alignment.Horizontal;
-            set => Block.Style.Alignment.Horizontal =
+            get => Styled.Alignment.Horizontal;
+            set => Styled.Alignment.Horizontal =
                 (XlHAlign)Convert.ToInt32(value) == XlHAlign.xlHAlignCenter ? XLAlignmentHorizontalValues.Center
                 : (XlHAlign)Convert.ToInt32(value) == XlHAlign.xlHAlignLeft ? XLAlignmentHorizontalValues.Left
                 : (XlHAlign)Convert.ToInt32(value) == XlHAlign.xlHAlignRight ? XLAlignmentHorizontalValues.Right
@@ -138,8 +181,8 @@ namespace Microsoft.Office.Interop.Excel
 
         public object VerticalAlignment
         {
-            get => Block.Style.Alignment.Vertical;
-            set => Block.Style.Alignment.Vertical =
+            get => Styled.Alignment.Vertical;
+            set => Styled.Alignment.Vertical =
                 (XlVAlign)Convert.ToInt32(value) == XlVAlign.xlVAlignCenter ? XLAlignmentVerticalValues.Center
                 : (XlVAlign)Convert.ToInt32(value) == XlVAlign.xlVAlignTop ? XLAlignmentVerticalValues.Top
                 : XLAlignmentVerticalValues.Bottom;
@@ -147,8 +190,8 @@ namespace Microsoft.Office.Interop.Excel
 
         public object WrapText
         {
-            get => Block.Style.Alignment.WrapText;
-            set => Block.Style.Alignment.WrapText = Convert.ToBoolean(value);
+            get => Styled.Alignment.WrapText;
+            set => Styled.Alignment.WrapText = Convert.ToBoolean(value);
         }
 
         public Borders Borders => new Borders(this);

@@ -19,6 +19,21 @@ namespace Microsoft.Office.Interop.Excel
         /// <summary>All cells of the sheet; Cells[row, column] gives one of them.</summary>
         public Range Cells => new Range(Sheet, 1, 1, XLHelper.MaxRowNumber, XLHelper.MaxColumnNumber);
 
+        public Range Rows => Cells.Rows;
+        public Range Columns => Cells.Columns;
+
+        /// <summary>The block from the first to the last used cell (A1 on an empty sheet).</summary>
+        public Range UsedRange
+        {
+            get
+            {
+                var used = Sheet.RangeUsed();
+                if (used == null) return new Range(Sheet, 1, 1, 1, 1);
+                var a = used.RangeAddress;
+                return new Range(Sheet, a.FirstAddress.RowNumber, a.FirstAddress.ColumnNumber, a.LastAddress.RowNumber, a.LastAddress.ColumnNumber);
+            }
+        }
+
         /// <summary>Range[cell1, cell2] or Range["A1:D9"].</summary>
         public Range Range => Cells;
 

@@ -133,10 +133,10 @@ public partial class AutoTOC : System.Windows.Controls.UserControl
         gridLine.Height = 25;
 
         cmdUtils.AssignCMDAsync(gbMain);
-        WPFs.AssignExpander(gbMain, kpath, 1, grSettings, grTextSettings, grFrames);
+        lorlaVik.WPFs.WPFExtensions.AssignExpander(gbMain, kpath, 1, grSettings, grTextSettings, grFrames);
 
-        grDefine.lbShortCut1.MouseLeftButtonUp += OpenSaveDefinesfile_MouseLeftButtonUp;
-        grDefine.lbShortCut2.MouseLeftButtonUp += SaveDefinesfile_MouseLeftButtonUp;
+        grDefine.lbBTN1.MouseLeftButtonUp += OpenSaveDefinesfile_MouseLeftButtonUp;
+        grDefine.lbBTN2.MouseLeftButtonUp += SaveDefinesfile_MouseLeftButtonUp;
         grDefine.lbShortCut.Cursor = System.Windows.Input.Cursors.Hand;
         grDefine.lbShortCut.MouseLeftButtonUp += RefreshNew_MouseLeftButtonUp;
         // The binding context is set last, after every property control exists.
@@ -420,7 +420,7 @@ public partial class AutoTOC : System.Windows.Controls.UserControl
         // change the drawing.
         using (Curs.Document.LockDocument())
         {
-            lorlaVik.AutoCad.MarkupItem.ClearMarkup();
+            lorlaVik.AutoCad.Debug.MarkupItem.ClearMarkup();
             MyCommands.GKATDR();
         }
     }

@@ -13,7 +13,6 @@ using AcadApp = Autodesk.AutoCAD.ApplicationServices.Application;
 using EVVEFEN;
 using lorlaVik.AutoCad;
 using lorlaVik;
-using lorlaVik.UI;
 
 namespace AutoToc
 {

@@ -16,7 +16,7 @@ namespace AutoToc
     /// Command entry points; state is held in statics shared across documents because commands run
     /// in session context.
     /// </summary>
-    public class MyCommands
+    public partial class MyCommands
     {
         public static WDSave CurrentWDS = null;
         public static List<BlockToPlot> CurrentBLS = [];

@@ -40,7 +40,7 @@ namespace AutoToc
             {
                 ret = JsonConvert.DeserializeObject<T>(str, _JsonSerializerSettings);
             }
-            catch (Exception ee)
+            catch (System.Exception ee)
             {
                 EDs.Princ("JsonConverters.ToObject ee=" + ee, "");
                 ret = new T();
@@ -97,7 +97,7 @@ namespace AutoToc
                     }
                 }
             }
-            catch (Exception ex) { System.Diagnostics.Debug.Print("GetObjectId: " + ex.Message); }
+            catch (System.Exception ex) { System.Diagnostics.Debug.Print("GetObjectId: " + ex.Message); }
             return ObjectId.Null;
         }
     }
@@ -120,7 +120,7 @@ namespace AutoToc
             else if (value is ObjectId idd)
             {
                 JObject o = (JObject)t;
-                o.AddFirst(new JProperty("Handle", idd.Handle.ToString()));
+                o["Handle"] = idd.Handle.ToString();
                 o.WriteTo(writer);
             }
             else
@@ -158,6 +158,7 @@ namespace AutoToc
                             reader.Read();
                             propertyDict.AddPoint(reader.ReadPoint3d());
                         }
+                        else { reader.Read(); reader.Skip(); }
                         reader.Read();
                     }
                     #endregion
@@ -182,6 +183,7 @@ namespace AutoToc
                         reader.Read();
 
                         propertyDict.Add(propertyName, reader.Value);
+                        reader.Skip();
                         reader.Read();
                     }
 

@@ -4,7 +4,6 @@ using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Runtime;
 using lorlaVik;
 using lorlaVik.AutoCad;
-using sxCAD2015_2024;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -39,7 +38,7 @@ namespace AutoToc {
 				if (MultipleSelect) {
 					string inBlk = Gets.GetBlock(Defs.Vie());
 					while (!string.IsNullOrEmpty(inBlk)) {
-						WriteLine("\nSelected block name: " + inBlk);
+						EDs.WriteLine("\nSelected block name: " + inBlk);
 						// SelectedNames is a "|"-joined list, and duplicates are skipped before
 						// joining again, e.g. "A|B" plus "B" stays "A|B".
 						var lst = SelectedNames.Split("|").ToList();
@@ -110,7 +109,7 @@ namespace AutoToc {
 			Editor acDocEd = acDoc.Editor;
 			Database acCurDb = acDoc.Database;
 			var BlockAll = new List<BlockToPlot>();
-			Princ("CountingPlotIntheSame: PlotWhat=" + findWhat.ToString());
+			EDs.Princ("CountingPlotIntheSame: PlotWhat=" + findWhat.ToString());
 			if (findWhat == FindWhat.Files) {
 				return new List<BlockToPlot>();
 			} else if ((findWhat == FindWhat.View || findWhat == FindWhat.Layout)) {
@@ -149,7 +148,7 @@ namespace AutoToc {
 					}
 					if (Regs.Get(Defs.kpath, "SortManualSelect", true, RegTFType.YesNo))
 						BlockAll = SortPlotOrders.SortPlotOrder(BlockAll, "", false);
-					WriteLine($"Found total: {BlockAll.Count} plot windows");
+					EDs.WriteLine($"Found total: {BlockAll.Count} plot windows");
 				}
 			} else {
 				if (findWhat == FindWhat.BlockInLayout) {
@@ -256,7 +255,7 @@ namespace AutoToc {
 					}
 					acTrans.Commit();
 				}
-				WriteLine($"Found total: {list.Count} plot windows");
+				EDs.WriteLine($"Found total: {list.Count} plot windows");
 			}
 			return list;
 		}

@@ -20,8 +20,8 @@ internal static class CreateTableExts
     {
         Autodesk.AutoCAD.ApplicationServices.Document doc = AcAp.DocumentManager.MdiActiveDocument;
         AcDb.Database db = doc.Database;
-        AcDb.ObjectId textStyle = AutoCad.Tbls.AddTextStyle(Regs.Get<string>(Defs.kpath, "TextStyle", "MIVELIA.GKBD.TextStyle"), "times.ttf");
-        if (textStyle == AcDb.ObjectId.Null) textStyle = AutoCad.Tbls.Search(db, "Standard", AutoCad.Tbls.TBType.TextStyle);
+        AcDb.ObjectId textStyle = db.AddTextStyle(Regs.Get<string>(Defs.kpath, "TextStyle", "MIVELIA.GKBD.TextStyle"), "times.ttf");
+        if (textStyle == AcDb.ObjectId.Null) textStyle = AutoCad.Tbls.Search(db, "Standard", TBType.TextStyle);
         double textheight = Regs.Get<double>(kpath, "TextHeight", 1);
         int nrow = contents.Count;
         int ncol = contents.Max(x => x.Count);
@@ -79,7 +79,7 @@ internal static class CreateTableExts
             // Field text falls back to plain contents when fcontents is null or shorter than
             // contents.
             string[] _fcontents = fcontents != null && fcontents.Count > i ? fcontents[i].ToArray() : contents[i].ToArray();
-            if (_fcontents.Length < _contents.Length) for (int j = _fcontents.Length; j < _contents.Length; j++) _fcontents.Add(_contents[j]);
+            if (_fcontents.Length < _contents.Length) _fcontents = _fcontents.Concat(_contents.Skip(_fcontents.Length)).ToArray();
             for (int j = 0; j < ncol && j < _contents.Length; j++)
             {
                 table.Cells[idx + i, j].TextHeight = textheight;
@@ -120,10 +120,10 @@ internal static class CreateTableExts
     public static AcDb.DBObjectCollection CreateTable(Point3d pt, bool usefield, List<List<string>> _contents, List<List<string>> _fcontents, List<List<AcDb.ObjectId>> idss, List<string> header, string title, string keypath, ref double rheight, bool stt = true)
     {
         AcDb.Database db = AcDb.HostApplicationServices.WorkingDatabase;
-        AcDb.ObjectId textStyle = AutoCad.Tbls.AddTextStyle(Regs.Get<string>(Defs.kpath, "TextStyle", "MIVELIA.GKBD.TextStyle"), "times.ttf");
-        if (textStyle == AcDb.ObjectId.Null) textStyle = AutoCad.Tbls.Search(db, "Standard", AutoCad.Tbls.TBType.TextStyle);
+        AcDb.ObjectId textStyle = db.AddTextStyle(Regs.Get<string>(Defs.kpath, "TextStyle", "MIVELIA.GKBD.TextStyle"), "times.ttf");
+        if (textStyle == AcDb.ObjectId.Null) textStyle = AutoCad.Tbls.Search(db, "Standard", TBType.TextStyle);
         double xepsbasic = Math.Max(0.001, Regs.Get<double>(keypath, "TextHeight", 1));
-        AcDb.ObjectId layer = AutoCad.Tbls.AddLayer(db, Regs.Get<string>(keypath, "TextLayer", "0"));
+        AcDb.ObjectId layer = db.AddLayer(Regs.Get<string>(keypath, "TextLayer", "0"));
         AcDb.DBObjectCollection res = [];
         // Only the outer lists are copied; the header is inserted into these copies, but the inner
         // row lists are shared with the caller and receive the serial column in place.

@@ -3,7 +3,6 @@ using Autodesk.AutoCAD.Runtime;
 using lorlaVik;
 using Microsoft.Win32;
 using Newtonsoft.Json;
-using sxCAD2015_2024;
 using System.Collections.Generic;
 using System.Windows;
 using System.Windows.Controls;

@@ -1,7 +1,7 @@
 using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.DatabaseServices;
-using lorlaVik; using static lorlaVik.Core;
-using lorlaVik.AutoCad; using static lorlaVik.AutoCad.Utilization;
+using lorlaVik;
+using lorlaVik.AutoCad;
 
 namespace AutoToc
 {

@@ -42,7 +42,7 @@ namespace AutoToc
             {
                 if (BlockReference != null)
                 {
-                    return Trans(Extents3d, BlockReference.BlockTransform);
+                    return Extents3d.Trans(BlockReference.BlockTransform);
                 }
                 else
                 {

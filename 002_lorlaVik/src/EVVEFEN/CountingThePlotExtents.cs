@@ -6,7 +6,7 @@ using Autodesk.AutoCAD.PlottingServices;
 using Autodesk.AutoCAD.Windows;
 using lorlaVik;
 using lorlaVik.AutoCad;
-using vallavan;
+using Active_main = vallavan.Active_main;
 using System;
 using System.Collections.Generic;
 using System.Linq;

@@ -3,7 +3,6 @@ using Autodesk.AutoCAD.PlottingServices;
 
 
 using Application = Autodesk.AutoCAD.ApplicationServices.Core.Application;
-using AutoCad = lorlaVik.AutoCad;
 using LayoutManager = Autodesk.AutoCAD.DatabaseServices.LayoutManager;
 
 namespace EVVEFEN
@@ -79,9 +78,9 @@ namespace EVVEFEN
 				pe.BeginPlot(ppd, null);
 				// The document is named after the drawing, and it is sent to a file only when
 				// tofile is not empty.
-				pe.BeginDocument(plotInfo, AutoCad.Files.GetFileNameWithoutExtension(filename), null, 1, tofile != "", filesave);
+				pe.BeginDocument(plotInfo, lorlaVik.IO.Files.GetFileNameWithoutExtension(filename), null, 1, tofile != "", filesave);
 			}
-			ppd.set_PlotMsgString(PlotMessageIndex.SheetSetProgressCaption, "Plotting: " + AutoCad.Files.GetFileNameWithoutExtension(filename) + "-" + layout.LayoutName + "-" + numSheet.ToString("00"));
+			ppd.set_PlotMsgString(PlotMessageIndex.SheetSetProgressCaption, "Plotting: " + lorlaVik.IO.Files.GetFileNameWithoutExtension(filename) + "-" + layout.LayoutName + "-" + numSheet.ToString("00"));
 			ppd.OnBeginSheet();
 			ppd.LowerSheetProgressRange = 0;
 			ppd.UpperSheetProgressRange = 100;

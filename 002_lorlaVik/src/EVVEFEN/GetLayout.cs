@@ -155,7 +155,7 @@ internal static class ConfirmRegions
                     ext1.AddPoint(p3);
                     // Removal builds on earlier windows, and the markup is redrawn each time so
                     // the remaining sheets stay visible.
-                    outbls = outbls.Where(x => !GeometryExtensions.MiddleCenter(x.Extents3d).Inside(ext1)).ToList();
+                    outbls = outbls.Where(x => !x.Extents3d.MiddleCenter().Inside(ext1)).ToList();
                     MarkupItem.ClearMarkup();
                     outbls.MarkupView(true);
                 } else
@@ -214,7 +214,7 @@ internal static class ConfirmRegions
                     Extents3d ext1 = new Extents3d();
                     ext1.AddPoint(p);
                     ext1.AddPoint(p3);
-                    outbls = outbls.Where(x => GeometryExtensions.MiddleCenter(x.Extents3d).Inside(ext1)).ToList();
+                    outbls = outbls.Where(x => x.Extents3d.MiddleCenter().Inside(ext1)).ToList();
                     MarkupItem.ClearMarkup();
                     outbls.MarkupView(true);
                     // Only one inclusion window is applied. The loop ends right after filtering.

@@ -61,8 +61,8 @@ namespace EVVEFEN
         }
 
         [CommandMethod("sxCadPT", CommandFlags.Redraw)]
-        public void cmdPDFPT() { CountingThePlotExtents.PublishCurrent(); }
-        public static void PDFPT() { CountingThePlotExtents.PublishCurrent(); }
+        public void cmdPDFPT() { CountingThePlotExtents.PublishCurrent(FindWhat.FindAll); }
+        public static void PDFPT() { CountingThePlotExtents.PublishCurrent(FindWhat.FindAll); }
 
         [CommandMethod("sxCadPB", CommandFlags.UsePickSet | CommandFlags.Redraw)]
         public void cmdPDFPB()

@@ -12,7 +12,6 @@ using System.Collections.Specialized;
 using System.Linq;
 
 using Application = Autodesk.AutoCAD.ApplicationServices.Core.Application;
-using AutoCad = lorlaVik.AutoCad;
 
 namespace EVVEFEN
 {

@@ -13,7 +13,7 @@ namespace EVVEFEN
           /// name gives an empty, case-insensitive map, but the map built here uses the default,
           /// case-sensitive comparer. On any error, the names gathered so far are returned.
           /// </summary>
-          public static Dictionary<string, string> GetMedianames(string pc3DeviceName)
+          public static Dictionary<string, string> GetMedianames(this string pc3DeviceName)
           {
 			if (string.IsNullOrEmpty(pc3DeviceName)) return new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
                var mediaNames = new Dictionary<string, string>();

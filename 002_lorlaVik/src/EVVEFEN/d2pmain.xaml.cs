@@ -8,8 +8,6 @@ using EVVEFEN;
 using lorlaVik;
 using lorlaVik.AutoCad;
 using lorlaVik.Controls;
-using lorlaVik.Controls.Oldies;
-using lorlaVik.DrawingTools;
 using Newtonsoft.Json;
 using System;
 using System.Collections.Generic;
@@ -144,13 +142,13 @@ namespace EVVEFEN
                 // above 0.00001, such as "Fit to paper" or "None", shows "Scaling".
                 ScaleFactor.TB.TextChanged += (s1, e1) => lastlb.Content = ScaleFactor.Value.ToDouble() > 0.00001 ? "Scale 1/" : "Scaling";
 
-                PlotCentered = Palettes.AddProperty<DarkCombobox>(grPageSetup, kpath, "PlotCentered", "Yes", "Bản in chính giữa", EN_Title: "PlotCentered", MultiLine: false, hideTBifLB: false, PlotCenteredList.ToArray());
-                PlotToFile = Palettes.AddProperty<DarkCombobox>(grPageSetup, kpath, "PlotToFile", false, "In thành file", EN_Title: "Plot to file", false, true, "Auto", "Yes", "No");
+                PlotCentered = Palettes.AddProperty<DarkCombobox>(grPageSetup, kpath, "PlotCentered", "Yes", "Bản in chính giữa", "PlotCentered", false, false, PlotCenteredList.ToArray());
+                PlotToFile = Palettes.AddProperty<DarkCombobox>(grPageSetup, kpath, "PlotToFile", false, "In thành file", "Plot to file", false, true, "Auto", "Yes", "No");
                 // The copies row is shown only while plot-to-file is not true. The catch covers
                 // the first TextChanged that fires before NumberPlot has been added.
                 PlotToFile.TB.TextChanged += (s1, e1) => { try { Palettes.ShowThisRow(NumberPlot, !PlotToFile.TB.Text.IsTrue()); } catch { } };
 
-                NumberPlot = Palettes.AddProperty<TextBoxWithGetDist>(grPageSetup, kpath, "NumberPlot", 1, "Số lượng bản in", hideTBifLB: true);
+                NumberPlot = Palettes.AddProperty<TextBoxWithGetDist>(grPageSetup, kpath, "NumberPlot", 1, "Số lượng bản in", "", false, true);
                 // Sets the copies row visibility once at load, because the handler only runs on
                 // later text changes.
                 Palettes.ShowThisRow(NumberPlot, !PlotToFile.TB.Text.IsTrue());
@@ -198,7 +196,7 @@ namespace EVVEFEN
                 };
 
                 cmdUtils.AssignCMDAsync(gbMain, "", "");
-                WPFs.AssignExpander(gbMain, kpath, grPageSetup);
+                lorlaVik.WPFs.WPFExtensions.AssignExpander(gbMain, kpath, grPageSetup);
             }
             catch { }
         }
@@ -276,7 +274,7 @@ namespace EVVEFEN
                     re = JsonConvert.DeserializeObject<List<BlockToPlot>>(s);
 
                 }
-                catch (Exception ee) { lorlaVik.AutoCad.EDs.Princ("ee=" + ee); }
+                catch (System.Exception ee) { lorlaVik.AutoCad.EDs.Princ("ee=" + ee); }
             }
             return re;
         }

@@ -331,7 +331,7 @@ namespace lorlaVik.AutoCad
                 {
                     // Attribute definitions are left out of the explode result since they were
                     // already turned into text above; invisible parts are also skipped.
-                    if (!(obj is AttributeDefinition) && obj.Visible)
+                    if (!(obj is AttributeDefinition) && obj is Entity ent && ent.Visible)
                         dbsr.Add(obj);
                 }
                 if (invetred)

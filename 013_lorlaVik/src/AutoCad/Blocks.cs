@@ -4,7 +4,6 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using AcApp = Autodesk.AutoCAD.ApplicationServices.Core.Application;
 using Acx = Autodesk.AutoCAD.Runtime.DisposableWrapper;
-using static lorlaVik.AutoCad.Acad;
 
 
 namespace lorlaVik.AutoCad

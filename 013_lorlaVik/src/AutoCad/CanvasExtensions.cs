@@ -22,7 +22,7 @@ namespace lorlaVik.AutoCad
         /// <summary>
         /// Convert BYLAYER colorindex to Brush
         /// </summary>
-        public static System.Windows.Media.SolidColorBrush ConvertToBrush(this short p) => new System.Windows.Media.SolidColorBrush(Paints.FromIndex(p, p));
+        public static System.Windows.Media.SolidColorBrush ConvertToBrush(this short p) => new System.Windows.Media.SolidColorBrush(Paints.FromIndex((int)p, (int)p));
         #endregion
 
 
@@ -174,7 +174,7 @@ namespace lorlaVik.AutoCad
             // Scaling about the extents minimum keeps that corner fixed, so the displacement in
             // mt2 can move it to the target position.
             var mt = Matrix3d.Scaling(1 / scale, ext.MinPoint);
-            var mt2 = Matrix3d.NoTransformation;
+            var mt2 = Matrix3d.Identity;
 
             // Centres along the axis with spare room and leaves the other axis at 0. Width is the
             // slack axis when Wid/Wid0 < Hei/Hei0. With a 50 wide by 200 high drawing on a 100 by

@@ -9,7 +9,6 @@ using System.Windows;
 using System.Windows.Input;
 using static lorlaVik.AutoCad.Blocks;
 
-using static lorlaVik.AutoCad.GraphicExtensions;
 
 
 namespace lorlaVik.AutoCad

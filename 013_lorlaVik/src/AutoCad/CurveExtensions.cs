@@ -20,7 +20,7 @@ namespace lorlaVik.AutoCad
         /// Returns null when p2 lies on the segment p1–p3 within 1e-10, since three collinear
         /// points define no circular arc.
         /// </summary>
-        public static Arc NewArc(this Point3d p1, Point3d p2, Point3d p3) => Point3dExtensions.Inside(p2, p1, p3, 1e-10) ? null : Curve.CreateFromGeCurve(new CircularArc3d(p1, p2, p3)) as Arc;
+        public static Arc NewArc(this Point3d p1, Point3d p2, Point3d p3) => GeometryExtensions.Inside(p2, p1, p3, 1e-10) ? null : Curve.CreateFromGeCurve(new CircularArc3d(p1, p2, p3)) as Arc;
         /// <summary>
         /// Removes curves that lie on an earlier curve within tol. For a pair (i, j) with i &lt; j,
         /// only the later curve j is dropped, so the first of two duplicates survives. The cost is
@@ -154,7 +154,7 @@ namespace lorlaVik.AutoCad
             DBObjectCollection o2 = cv.GetOffsetCurves(-offset);
             foreach (DBObject d in o2)
                 o1.Add(d);
-            return o1.ToList().ToList<Curve>();
+            return o1.ToList<Curve>();
         }
         /// <summary>
         /// convert curve to a polyline with start and end point of the curve
@@ -1277,7 +1277,7 @@ namespace lorlaVik.AutoCad
                 return def;
             }
         }
-        public static Point3d MidPoint(this Line ln, double d = 0.5) => ln.StartPoint.Polar3d(ln.EndPoint, d * ln.Length);
+        public static Point3d MidPoint(this Line ln, double d = 0.5) => ln.StartPoint.Polar(ln.EndPoint, d * ln.Length);
         public static Point3d MidPoint(this Curve cv, double d = 0.5) => cv.Length() > 1e-10 ? cv.GetPointAtDist(d * cv.Length()) : cv.StartPoint;
         /// <summary>
         /// Walks dbs once, in order, chaining curves whose ends exactly equal the current start or

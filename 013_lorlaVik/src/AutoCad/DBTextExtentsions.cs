@@ -3,7 +3,6 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using System.Text.RegularExpressions;
 using System;
-using lorlaVik.Extensions;
 
 namespace lorlaVik.AutoCad
 {

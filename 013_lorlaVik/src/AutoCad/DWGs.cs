@@ -115,7 +115,7 @@ namespace lorlaVik.AutoCad
                     // check every non-anonymous, non-layout block in the drawing
                     if (!btr.IsLayout && !btr.IsAnonymous && (filter != "" ? btr.Name.ToUpper().Contains(filter.ToUpper()) : true))
                     {
-                        var refpath = db.ExtractBlockThumbnail(btr.Name, bmpPath, tr, bt);
+                        var refpath = Tbls.ExtractBlockThumbnail(btr.Name, bmpPath, tr, bt);
                         // Only thumbnails that were actually written to disk are reported.
                         if (System.IO.File.Exists(refpath)) res.Add(refpath);
                     }
@@ -154,7 +154,7 @@ namespace lorlaVik.AutoCad
                     // check every non-anonymous, non-layout block in the drawing
                     if (!btr.IsLayout && !btr.IsAnonymous && blocknames.Contains(btr.Name))
                     {
-                        var refpath = db.ExtractBlockThumbnail(btr.Name, bmpPath, tr, bt);
+                        var refpath = Tbls.ExtractBlockThumbnail(btr.Name, bmpPath, tr, bt);
                         if (System.IO.File.Exists(refpath)) res.Add(refpath);
                     }
                 }
@@ -188,7 +188,7 @@ namespace lorlaVik.AutoCad
                     {
                         // Same as CrateThumbnail(List<string>, ...) but saves preview icons from
                         // the working database.
-                        var refpath = db.ExtractPreviewIcon(btr.Name, bmpPath, tr, bt);
+                        var refpath = Tbls.ExtractPreviewIcon(btr.Name, bmpPath, tr, bt);
                         if (System.IO.File.Exists(refpath)) res.Add(refpath);
                     }
                 }

@@ -15,9 +15,6 @@ namespace lorlaVik.AutoCad
     using Autodesk.AutoCAD.PlottingServices;
     using Autodesk.AutoCAD.Runtime;
     using Autodesk.AutoCAD.Windows;
-    using lorlaVik.Forms.enums;
-    using lorlaVik.ui.Command.Renames;
-    using lorlaVik.Extensions;
 
     /// <summary>
     /// A extension class to manage functions related to database objects.

@@ -4,8 +4,6 @@ namespace lorlaVik.AutoCad
     using Autodesk.AutoCAD.Geometry;
     using Autodesk.AutoCAD.Windows.Data;
     using Autodesk.AutoCAD.Colors;
-    using lorlaVik.ui.Command.Renames;
-using lorlaVik.Extensions;
 
     /// <summary>
     /// A extension class to manage functions related to debugging drawing entities.

@@ -1,13 +1,9 @@
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.Runtime;
-using FuzzyFind;
-using lorlaVik.AutoCad.Extends;
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using static lorlaVik.AutoCad.Extends.Curves;
-using static lorlaVik.AutoCad.Extends.lisp;
 
 namespace lorlaVik.AutoCad
 {

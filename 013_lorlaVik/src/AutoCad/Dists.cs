@@ -1,7 +1,5 @@
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
-using lorlaVik.AutoCad.Extends;
-using static lorlaVik.AutoCad.Extends.lisp;
 
 namespace lorlaVik.AutoCad
 {

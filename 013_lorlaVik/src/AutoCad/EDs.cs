@@ -7,7 +7,6 @@ using System.Linq;
 using System.Linq.Expressions;
 
 using WinForms = System.Windows.Forms;
-using Microsoft.WindowsAPICodePack.Dialogs;
 
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
@@ -23,8 +22,6 @@ using M4 = Autodesk.AutoCAD.Geometry.Matrix3d;
 using G = Autodesk.AutoCAD.Geometry;
 using T = Autodesk.AutoCAD.DatabaseServices.DBText;
 
-using lorlaVik.AutoCad.List;
-using lorlaVik.BasicMaths;
 
 namespace lorlaVik.AutoCad
 {
@@ -305,7 +302,7 @@ namespace lorlaVik.AutoCad
                 // Every printed message is also kept in Messages, which is never cleared here, so
                 // it grows for the whole session.
                 Messages.Add(msg);
-                Debug.Print(msg);
+                System.Diagnostics.Debug.Print(msg);
                 Ed ed = Curs.Editor;
                 if (ed != null) ed.WriteMessage(msg);
             }

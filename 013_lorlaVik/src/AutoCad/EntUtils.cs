@@ -36,7 +36,7 @@ namespace lorlaVik.AutoCad
         /// <summary>
         /// 取實體幾何中心點，實體尺寸要有寬高，如塊、圖檔等
         /// </summary>
-        public static Point3d GeometryCenter(DBObject d)
+        public static Point3d GeometryCenter(this DBObject d)
         {
             Entity ent = d as Entity;
             // Bounds.Value throws when the entity has no extents, so this overload needs an entity
@@ -402,13 +402,8 @@ namespace lorlaVik.AutoCad
 
     }
 
-    public static class GeometryExtensions
+    public static partial class GeometryExtensions
     {
-        public static bool InsideP(this Point3d pt, Extents3d ext2)
-        {
-            return Coords.Inside(pt, new Point3dCollection { ext2.MaxPoint, ext2.TopLeft(), ext2.MinPoint, ext2.BottomRight() });
-        }
-
         /// <summary>
         /// ext1 與 ext2 範圍相交
         /// </summary>
@@ -440,16 +435,6 @@ namespace lorlaVik.AutoCad
             var p1 = new List<Point3d> { ext1.MaxPoint, ext1.TopLeft(), ext1.MinPoint, ext1.BottomRight(), ext1.MaxPoint, ext1.Center(), ext1.MinPoint };
             var p2 = new List<Point3d> { ext2.MaxPoint, ext2.TopLeft(), ext2.MinPoint, ext2.BottomRight(), ext2.MaxPoint, ext2.Center(), ext2.MinPoint };
             return p1.CrossP(p2);
-        }
-
-        public static Point3dCollection Bound(this Extents3d ext)
-        {
-            return new Point3dCollection() { ext.MinPoint, ext.BottomRight(), ext.MaxPoint, ext.TopLeft() };
-        }
-
-        public static Point3dCollection Bound(this Entity ext)
-        {
-            return new Point3dCollection() { ext.MinPoint(), ext.BottomRight(), ext.MaxPoint(), ext.TopLeft() };
         }
     }
 

@@ -4,7 +4,6 @@ using lorlaVik.AutoCad;
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using lorlaVik.AutoCad.Utility;
 
 namespace lorlaVik.AutoCad
 {

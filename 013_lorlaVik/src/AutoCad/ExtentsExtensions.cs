@@ -3,8 +3,6 @@ using System.Collections.Generic;
 using System.Linq;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
-using lorlaVik.Extensions;
-using lorlaVik.Models;
 
 namespace lorlaVik.AutoCad
 {

@@ -10,7 +10,6 @@ namespace lorlaVik.AutoCad {
     using System.IO;
     using System.Linq;
     using System.Windows.Forms;
-    using Microsoft.WindowsAPICodePack.Dialogs;
     using Application = Autodesk.AutoCAD.ApplicationServices.Core.Application;
 
     internal static class Plotters {

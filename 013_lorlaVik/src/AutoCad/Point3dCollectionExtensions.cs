@@ -1,6 +1,5 @@
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
-using lh.AutoCad;
 using System;
 using System.Collections;
 using System.Collections.Generic;

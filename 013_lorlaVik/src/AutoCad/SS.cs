@@ -2,8 +2,6 @@ using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Geometry;
-using lorlaVik.Exceptions;
-using Helper.Utils;
 using System;
 using System.Collections.Generic;
 using System.Linq;

@@ -73,7 +73,7 @@ namespace lorlaVik.AutoCad
             {
                 if (ent != null && id != ObjectId.Null) ent.LayerId = id;
             }
-            catch (Exception e)
+            catch (System.Exception e)
             {
                 EDs.Princ($"SetLayer Error: {e.Message}");
             }

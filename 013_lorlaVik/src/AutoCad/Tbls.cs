@@ -3,7 +3,6 @@ using Autodesk.AutoCAD.ApplicationServices.Core;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Geometry;
-using Autodesk.AutoCAD.Publishing;
 using Autodesk.AutoCAD.Windows.Data;
 using lorlaVik.AutoCad.BaseObject;
 using lorlaVik.IO;

@@ -7,22 +7,19 @@ using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.Runtime;
 using NetTopologySuite.Operation.Polygonize;
-using static lorlaVik.AutoCad.AutoHatch;
 using static lorlaVik.AutoCad.Curves;
 using NTSGeometries = NetTopologySuite.Geometries;
 using static lorlaVik.AutoCad.CurveExtensions;
 using static lorlaVik.AutoCad.Point3dCollectionExtensions;
 using static lorlaVik.AutoCad.DBObjectCollectionExtensions;
 using lorlaVik.AutoCad.ObjectExtents;
-using static lorlaVik.AutoCad.lhChamfer;
 using Microsoft.Win32;
-using static lorlaVik.AutoCad.AutoAcad;
 
 namespace lorlaVik.AutoCad
 {
     public static class Topos
     {
-        public static List<DBObjectCollection> CurveToRegion(DBObjectCollection inputdbs, int smooth = 10)
+        public static List<DBObjectCollection> CurveToRegion(this DBObjectCollection inputdbs, int smooth = 10)
         {
             Point3dCollection pts = new Point3dCollection();
             List<double> dS = new List<double>();
@@ -270,7 +267,7 @@ namespace lorlaVik.AutoCad
             return ptss2;
         }
         public static List<Point3dCollection> ExplodeToLines<T>(this List<T> dbs) where T : Curve
-                => ToCollection(dbs.ToList<DBObject>()).ExplodeToLines();
+                => dbs.ToList<DBObject>().ToCollection().ExplodeToLines();
         public static List<Point3dCollection> ExplodeToLines(this DBObjectCollection dbs)
         {
             int n = 10; // Độ path của curve
@@ -311,7 +308,7 @@ namespace lorlaVik.AutoCad
             return lstpts;
         }
 
-        public static DBObjectCollection CurveToPolygonizer(DBObjectCollection dbs, int smooth)
+        public static DBObjectCollection CurveToPolygonizer(this DBObjectCollection dbs, int smooth)
         {
             Point3dCollection pts = new Point3dCollection();
             List<double> dS = new List<double>();

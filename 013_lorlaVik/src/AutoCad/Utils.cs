@@ -261,7 +261,7 @@ namespace lorlaVik.AutoCad
                     if (princ) EDs.Princ("sourceProp.Name=" + sourceProp.Name + "=" + sourceProp.GetValue(source, null)?.ToString()
                         + " dest=" + destval?.ToString() + "/" + setv.GetValue(dest, null)?.ToString() + "(" + setv.PropertyType?.ToString() + ")");
                 }
-                catch (Exception exc)
+                catch (System.Exception exc)
                 {
                     if (princ) EDs.Princ("Error at: " + sourceProp.Name + " " + sourceProp.GetValue(source, null)?.ToString() + "\n" + exc.Message);
                 }

@@ -60,7 +60,7 @@ public static class XmlIOs {
                     XElement xe = XElement.Parse(str);
                     obj.ReadXML(xe); 
                 } catch (Exception ex2) {
-                    Debug.Print("ReadXML error: str=" + str + "\n" + ex2.Message);
+                    System.Diagnostics.Debug.Print("ReadXML error: str=" + str + "\n" + ex2.Message);
                 }
             } else {
                 try {
@@ -93,14 +93,14 @@ public static class XmlIOs {
         // A null element leaves obj untouched.
         if (x == null) return;
 
-        if (debug) Debug.Print("\nReadXML: GetType=" + obj.GetType() + " Namespace=" + obj.GetType().Namespace
+        if (debug) System.Diagnostics.Debug.Print("\nReadXML: GetType=" + obj.GetType() + " Namespace=" + obj.GetType().Namespace
             + " isPoint3d=" + (obj is Point3d).ToString());
         switch (obj) {
             case Point3d a:
                 debug = true;
-                Debug.Print("X=" + x.GetAttribute("X", 0.0));
+                System.Diagnostics.Debug.Print("X=" + x.GetAttribute("X", 0.0));
                 obj = new Point3d(x.GetAttribute("X", 0.0), x.GetAttribute("Y", 0.0), x.GetAttribute("Z", 0.0));
-                Debug.Print("return obj=" + obj);
+                System.Diagnostics.Debug.Print("return obj=" + obj);
                 break;
 
             // List<T>
@@ -112,7 +112,7 @@ public static class XmlIOs {
                 foreach (XElement d in x.Elements()) {
                     object o1 = Activator.CreateInstance(argType);
                     o1.ReadXML(d);
-                    if (debug) Debug.Print("  prepare add o1= " + o1 + "\n from d=" + d);
+                    if (debug) System.Diagnostics.Debug.Print("  prepare add o1= " + o1 + "\n from d=" + d);
                     obj.GetType().GetMethod("Add").Invoke(obj, [o1]);
                 }
                 break;
@@ -122,22 +122,22 @@ public static class XmlIOs {
                 // takes precedence over a child element with the same name.
                 var props = obj.GetType().GetProperties().Where(x1 => x1.CanWrite);
                 foreach (PropertyInfo p in props) {
-                    if (debug) Debug.Print("ReadXML: p.Name=" + p.Name + " p.PropertyType.Name=" + p.PropertyType.Name);
+                    if (debug) System.Diagnostics.Debug.Print("ReadXML: p.Name=" + p.Name + " p.PropertyType.Name=" + p.PropertyType.Name);
                     object o = null;
                     if (x.Attribute(p.Name) != null) {
                         var val = x.Attribute(p.Name).Value;
-                        if (debug) Debug.Print("ReadXML: Has attribute Value=" + val);
+                        if (debug) System.Diagnostics.Debug.Print("ReadXML: Has attribute Value=" + val);
                         o = XmlExtensions.ConvertToValue(p, val);
                     } else {
                         var ele = x.Element(p.Name);
                         if (ele != null) {
-                            if (debug) Debug.Print("ReadXML: elements!=null at " + p.Name + " " + ele.ToString().Substring(0, Math.Min(100, ele.ToString().Length)) + "...");
+                            if (debug) System.Diagnostics.Debug.Print("ReadXML: elements!=null at " + p.Name + " " + ele.ToString().Substring(0, Math.Min(100, ele.ToString().Length)) + "...");
                             switch (p.PropertyType.Name) {
                                 // The match is on the type name containing "List`1". The property
                                 // receives a freshly created list, which replaces any list it
                                 // already held.
                                 case var value when value.Contains("List`1"):
-                                    if (debug) Debug.Print("ReadXML: p.PropertyType.Name.Contains List`1 ");
+                                    if (debug) System.Diagnostics.Debug.Print("ReadXML: p.PropertyType.Name.Contains List`1 ");
 
                                     Type type = p.PropertyType.GetGenericArguments().First();
                                     o = Activator.CreateInstance(p.PropertyType);
@@ -170,15 +170,15 @@ public static class XmlIOs {
                                                     if (o1 is not null) o.GetType().GetMethod("Add").Invoke(o, [o1]);
                                                 }
                                             } else {
-                                                if (debug) Debug.Print("create new o=" + o.GetType());
+                                                if (debug) System.Diagnostics.Debug.Print("create new o=" + o.GetType());
 
 
                                                 #region
 
-                                                if (debug) Debug.Print(" ReadXML p=" + p.Name + " " + p.PropertyType + " BaseType=" +
+                                                if (debug) System.Diagnostics.Debug.Print(" ReadXML p=" + p.Name + " " + p.PropertyType + " BaseType=" +
                                                     p.PropertyType.GetGenericArguments().First() +
                                                     " IsGenericType=" + p.PropertyType.BaseType.IsGenericType);
-                                                if (debug) Debug.Print(" list.GetType()=" + o.GetType() + " elements.Elements()=" +
+                                                if (debug) System.Diagnostics.Debug.Print(" list.GetType()=" + o.GetType() + " elements.Elements()=" +
                                                     ele.Elements().Count());
                                                 #endregion
 
@@ -186,12 +186,12 @@ public static class XmlIOs {
                                                 foreach (XElement d in ele.Elements()) {
                                                     #region
 
-                                                    if (debug) Debug.Print("d=" + i++);
-                                                    if (debug) Debug.Print("new type = " + type);
+                                                    if (debug) System.Diagnostics.Debug.Print("d=" + i++);
+                                                    if (debug) System.Diagnostics.Debug.Print("new type = " + type);
                                                     #endregion
 
                                                     #region
-                                                    if (debug) Debug.Print("preparing CreateInstance");
+                                                    if (debug) System.Diagnostics.Debug.Print("preparing CreateInstance");
                                                     #endregion
 
                                                     // The item type needs a public parameterless
@@ -199,14 +199,14 @@ public static class XmlIOs {
                                                     var o1 = Activator.CreateInstance(type);
 
                                                     #region
-                                                    if (debug) Debug.Print("OK o1=" + o1);
-                                                    if (debug) Debug.Print("o1 prepare readxml o1.type=" + o1.GetType());
+                                                    if (debug) System.Diagnostics.Debug.Print("OK o1=" + o1);
+                                                    if (debug) System.Diagnostics.Debug.Print("o1 prepare readxml o1.type=" + o1.GetType());
                                                     #endregion
 
                                                     o1.ReadXML(d);
 
                                                     #region
-                                                    if (debug) Debug.Print("  prepare add o1= " + o1 + "\n from d=" + d);
+                                                    if (debug) System.Diagnostics.Debug.Print("  prepare add o1= " + o1 + "\n from d=" + d);
                                                     #endregion
                                                     o.GetType().GetMethod("Add").Invoke(o, [o1]);
                                                 }
@@ -222,9 +222,9 @@ public static class XmlIOs {
                                     break;
                             }
                         } else if (p.PropertyType.Namespace.Any("lorlaVik", obj.GetType().Namespace)) {
-                            if (debug) Debug.Print("ReadXML: elements=null Has attribute " + p.PropertyType.FullName);
+                            if (debug) System.Diagnostics.Debug.Print("ReadXML: elements=null Has attribute " + p.PropertyType.FullName);
                             ele = x.Element(p.PropertyType.FullName);
-                            if (debug) Debug.Print(" => ele=" + (ele != null ? ele.ToString() : "x=" + x));
+                            if (debug) System.Diagnostics.Debug.Print(" => ele=" + (ele != null ? ele.ToString() : "x=" + x));
                             if (ele != null) {
                                 o = Activator.CreateInstance(p.PropertyType);
                                 o.ReadXML(ele);
@@ -234,7 +234,7 @@ public static class XmlIOs {
                     // A null result leaves the property's current value in place.
                     if (o != null) p.SetValue(obj, o);
                 }
-                if (debug) Debug.Print("\nReadXML=" + obj.GetType() + " " + obj.GetType().Namespace + "\n\n");
+                if (debug) System.Diagnostics.Debug.Print("\nReadXML=" + obj.GetType() + " " + obj.GetType().Namespace + "\n\n");
                 break;
 
         }

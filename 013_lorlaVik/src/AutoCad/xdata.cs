@@ -1,4 +1,3 @@
-using lorlaVik.Draws.Plines;
 using Autodesk.AutoCAD.ApplicationServices.Core;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;

@@ -88,7 +88,7 @@ namespace lorlaVik.Controls
             else if (pt == PickType.Clear) BTN.Content = (label != "" ? label : "🗙");
             else BTN.Content = (label != "" ? label : "🗘");
             // The tooltip stays unset only when no tooltip is given and the pick type is Nothing.
-            if (tooltip != "" || CurrentPickType != PickType.Nothing) BTN.ToolTip = (tooltip != "" ? tooltip : "Click to get " + CurrentPickType.ToString());
+            if (tooltip != "" || CurrentPickType != PickType.None) BTN.ToolTip = (tooltip != "" ? tooltip : "Click to get " + CurrentPickType.ToString());
 
             Filter1 = filter;
         }
@@ -105,7 +105,7 @@ namespace lorlaVik.Controls
             else if (pt == PickType.Distance || pt == PickType.Coordinates) BTN2.Content = (label != "" ? label : "⌱");
             else if (pt == PickType.Clear) BTN2.Content = (label != "" ? label : "🗙");
             else BTN2.Content = (label != "" ? label : "🗘");
-            if (tooltip != "" || CurrentPickType2 != PickType.Nothing) BTN2.ToolTip = (tooltip != "" ? tooltip : "Click to get " + CurrentPickType2.ToString());
+            if (tooltip != "" || CurrentPickType2 != PickType.None) BTN2.ToolTip = (tooltip != "" ? tooltip : "Click to get " + CurrentPickType2.ToString());
             Filter2 = filter;
         }
 

@@ -12,7 +12,6 @@ using Application = Autodesk.AutoCAD.ApplicationServices.Core.Application;
 using Document = Autodesk.AutoCAD.ApplicationServices.Document;
 using Autodesk.AutoCAD.Internal;
 using Autodesk.AutoCAD.GraphicsInterface;
-using static Autodesk.AutoCAD.GraphicsInterface.Demand;
 
 namespace lorlaVik.Controls
 {

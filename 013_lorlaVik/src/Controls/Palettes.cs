@@ -3,8 +3,6 @@ using lorlaVik.AutoCad;
 using lorlaVik.Controls;
 using lorlaVik.AutoCad.BaseObject;
 using lorlaVik.WPFs;
-using Microsoft.WindowsAPICodePack.Dialogs;
-using Microsoft.WindowsAPICodePack.Shell.PropertySystem;
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -19,7 +17,6 @@ using static lorlaVik.Controls.Palettes;
 using lorlaVik.AutoCad.BaseObject;
 using System.Windows.Markup;
 using static System.Net.Mime.MediaTypeNames;
-using lorlaVik.AutoCad.ViewModel;
 #endregion
 namespace lorlaVik.Controls
 {

@@ -13,26 +13,6 @@ using lorlaVik.AutoCad;
 namespace lorlaVik.Controls
 {
     /// <summary>
-    /// Selects what the button beside the text box does when clicked; each control keeps one value
-    /// per button.
-    /// </summary>
-    public enum PickType
-    {
-        None,
-        Distance,
-        Coordinates,
-        Angle,
-        BlockName,
-        GetFile,
-        Textstring,
-        Layername,
-        LineWeight,
-        LineType,
-        Clear,
-        Copy,
-        MultipleLayername
-    }
-    /// <summary>
     /// Interaction logic for TextBoxWithGetDist.xaml
     /// </summary>
     public partial class TextBoxWithGetDist : selleMex

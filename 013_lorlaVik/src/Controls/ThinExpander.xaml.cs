@@ -16,8 +16,6 @@ namespace lorlaVik.Controls
         
         public ThinExpander()
         {
-            InitializeComponent();
-            
             // Binding to itself lets the template bind to StrokeOpacity.
             this.DataContext = this;
         }

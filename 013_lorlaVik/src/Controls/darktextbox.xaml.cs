@@ -1,5 +1,4 @@
 using lorlaVik.AutoCad;
-using lorlaVik.Controls.Settings;
 
 using System;
 using System.Linq;
@@ -19,7 +18,7 @@ using Polyline = Autodesk.AutoCAD.DatabaseServices.Polyline;
 using DataTable = System.Data.DataTable;
 using Image = System.Windows.Controls.Image;
 using lorlaVik.IO;
-using lorlaVik.Regs;
+using static lorlaVik.Regs;
 
 namespace lorlaVik.Controls
 {

@@ -2,7 +2,6 @@ using System.Windows;
 using System.Windows.Media.Animation;
 using System.Windows.Controls;
 using Point = System.Windows.Point;
-using lorlaVik.Controls.Settings;
 
 namespace lorlaVik.Controls
 {

@@ -1,5 +1,4 @@
 using System.Windows.Controls;
-using lorlaVik.Controls.Settings;
 
 namespace lorlaVik.Controls
 {

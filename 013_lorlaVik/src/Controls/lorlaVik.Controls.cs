@@ -22,6 +22,7 @@ namespace lorlaVik.Controls
         GetFile,
         GetSavePath,
         lhColor,
-        OpenFolder
+        OpenFolder,
+        MultipleBlockName
     }
 }

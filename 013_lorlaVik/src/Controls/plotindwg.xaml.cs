@@ -1,6 +1,5 @@
 using lorlaVik.AutoCad;
 using lorlaVik.WPFs;
-using LicenseHandling;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -88,7 +87,7 @@ namespace lorlaVik.Controls
             // "None" is put first so plot style can be left unset.
             if (!plotstylenames.Contains("None")) plotstylenames.Insert(0, "None");
             // Plot styles are listed by file name only.
-            PlotSytle = grE2.AddProperty<DarkCombobox>(i++, "Nét in PlotStyle", "Lựa chọn PlotStyle", x, Regs.Get(kpath, x), false, false, plotstylenames.Select(p => System.IO.Path.GetFileName(p)).ToArray());
+            PlotSytle = grE2.AddProperty<DarkCombobox>(i++, "Nét in PlotStyle", "Lựa chọn PlotStyle", x, Regs.Get(kpath, x, ""), false, false, plotstylenames.Select(p => System.IO.Path.GetFileName(p)).ToArray());
             PlotSytle.kpath = kpath;
             InputPros.Add(x, PlotSytle);
             

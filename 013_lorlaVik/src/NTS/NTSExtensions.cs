@@ -44,9 +44,9 @@ namespace lorlaVik.NTS
                         recs.Add(b.Curve);
                         // The cheap CanIntersectsWith test runs first so IsLieOn only sees curves
                         // near the outline.
-                        src
+                        matchids.AddIfs(src
                             .Where(x => x.CanIntersectsWith(pl) && x.IsLieOn(pl))
-                                .Select(x => x.ObjectId).AddIfs(matchids);
+                                .Select(x => x.ObjectId));
                     }
                 }
                 tr.Commit();

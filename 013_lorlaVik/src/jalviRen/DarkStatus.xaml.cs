@@ -1,6 +1,5 @@
 using Autodesk.AutoCAD.Runtime;
 using lorlaVik.AutoCad;
-using jalviRen;
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Input;
@@ -8,7 +7,7 @@ using System.Windows.Media.Animation;
 using ComboBox = System.Windows.Controls.ComboBox;
 using DialogResult = System.Windows.Forms.DialogResult;
 
-namespace jalviRen
+namespace lorlaVik.Controls
 {
     /// <summary>
     /// Interaction logic for DarkStatus.xaml

@@ -90,6 +90,7 @@ Module TinhDonGia
     ''' Shallow copy by property name. T needs a parameterless constructor and every property needs
     ''' a setter. Lists such as VLNCM stay shared, so Calculate assigns a new one.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Function Clone(Of T)(ByVal S As T) As T
         Dim s1 = Activator.CreateInstance(GetType(T))
         For Each p1 In S.GetType.GetProperties

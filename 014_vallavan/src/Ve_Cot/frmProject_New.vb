@@ -101,13 +101,9 @@ Public Class frmProject_New
     End Sub
 
     Private Sub bNewProject_Click(sender As System.Object, e As System.EventArgs) Handles bNewProject.Click
-        ' The button's DialogResult closes the form after this runs. Uniform data is built only
-        ' when no storeys exist yet, so data from the detail editor is kept.
-        If Data_Story_Num = 0 Then
-            Call Story_Data_Uniform()
-        Else
-
-        End If
+        ' The button's DialogResult closes the form after this runs. The stories are built from
+        ' the typed count and height (the detail editor closes this form itself).
+        Call Story_Data_Uniform()
     End Sub
 
     Private Sub bEditDetailStory_Click(sender As System.Object, e As System.EventArgs) Handles bEditDetailStory.Click

@@ -20,10 +20,10 @@ Module TaiFileDinhMuc
                     If strings2.Count > 5 AndAlso strings2(0) = "" Then
                         ' GT, LN and VAT rows are skipped and are not kept as components.
                         If strings2(2).ToUpper <> "GT" AndAlso strings2(2).ToUpper <> "LN" AndAlso strings2(2).ToUpper <> "VAT" Then
-                            Dim vl As New DinhMuc With {.MaHieu = strings2(2), .TenCongViec = strings2(3), .DonVi = strings2(4), .DM = Maths.CDouble(strings2(5)), .HeSo = 1}
+                            Dim vl As New DinhMuc With {.MaHieu = strings2(2), .TenCongViec = strings2(3), .DonVi = strings2(4), .DM = Maths.CDouble(strings2(5), 0), .HeSo = 1}
                             ' A comma in the coefficient is turned into a dot, so "1,2" reads as
                             ' 1.2.
-                            If strings2.Count > 7 Then vl.HeSo = Maths.CDouble(strings2(7).Replace(",", ".").Trim)
+                            If strings2.Count > 7 Then vl.HeSo = Maths.CDouble(strings2(7).Replace(",", ".").Trim, 0)
                             dm.VLNCM.Add(vl)
                             ' The exact code NC is labour. Any other code containing V or TT is
                             ' material, and everything else counts as machine.
@@ -83,7 +83,7 @@ Module TaiFileDinhMuc
             Dim strings = elems.Select(Function(x) x.Trim).ToList
             If strings(0) = "" Then Continue For
             If strings.Count >= 5 Then
-                Dim dm As New DinhMuc With {.STT = strings(0), .MaHieu = strings(1), .TenCongViec = strings(2), .DonVi = strings(3), .KhoiLuong = Maths.CDouble(strings(4).Replace(",", "."))}
+                Dim dm As New DinhMuc With {.STT = strings(0), .MaHieu = strings(1), .TenCongViec = strings(2), .DonVi = strings(3), .KhoiLuong = Maths.CDouble(strings(4).Replace(",", "."), 0)}
                 ds.Add(dm)
             End If
         Next
@@ -121,7 +121,7 @@ Module TaiFileDinhMuc
             If strings.Count >= 5 Then
                 ' Commas are dropped as thousands separators, so "1,250,000" reads as 1250000. The
                 ' same value fills both DonGia and GiaThang.
-                Dim dm As New DinhMuc With {.STT = strings(0), .MaHieu = strings(1), .TenCongViec = strings(2), .DonVi = strings(3), .DonGia = Maths.CDouble(strings(4).Replace(",", "")), .GiaThang = Maths.CDouble(strings(4).Replace(",", ""))}
+                Dim dm As New DinhMuc With {.STT = strings(0), .MaHieu = strings(1), .TenCongViec = strings(2), .DonVi = strings(3), .DonGia = Maths.CDouble(strings(4).Replace(",", ""), 0), .GiaThang = Maths.CDouble(strings(4).Replace(",", ""), 0)}
 
                 If strings(1).ToUpper = "NC" Then
                     dm.LoaiDinhMuc = LoaiDinhMuc.NC

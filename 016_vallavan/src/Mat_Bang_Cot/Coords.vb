@@ -16,12 +16,12 @@ Module Coords
     ''' Direction is the plan angle from basepoint to pt, and Z stays at basepoint.Z. A negative
     ''' distance lands on the opposite side of basepoint.
     ''' </summary>
-    Public Function Polar(basepoint As Point3d, pt As Point3d, distance As Double) As Point3d
+    <System.Runtime.CompilerServices.Extension> Public Function Polar(basepoint As Point3d, pt As Point3d, distance As Double) As Point3d
         Dim angle = GetAngleTo(basepoint, pt)
         Polar = New Point3d(basepoint.X + distance * Math.Cos(angle), basepoint.Y + distance * Math.Sin(angle), basepoint.Z)
     End Function
 
-    Public Function Polar(basepoint As Point3d, angle As Double, distance As Double) As Point3d
+    <System.Runtime.CompilerServices.Extension> Public Function Polar(basepoint As Point3d, angle As Double, distance As Double) As Point3d
         Polar = New Point3d(basepoint.X + distance * Math.Cos(angle), basepoint.Y + distance * Math.Sin(angle), basepoint.Z)
     End Function
 
@@ -30,7 +30,7 @@ Module Coords
     ''' distance. For a horizontal angle both candidates have equal Y, so the angle + π side is
     ''' used. Example: angle 0, distance 5 from (0,0) gives (-5,0).
     ''' </summary>
-    Public Function PolarUp(basepoint As Point3d, angle As Double, distance As Double) As Point3d
+    <System.Runtime.CompilerServices.Extension> Public Function PolarUp(basepoint As Point3d, angle As Double, distance As Double) As Point3d
         Dim pt = Polar(basepoint, angle, Maths.Abs(distance))
         Dim pt2 = Polar(basepoint, angle + Math.PI, Maths.Abs(distance))
         Return If(pt.Y > pt2.Y, Polar(basepoint, angle, distance), Polar(basepoint, angle + Math.PI, distance))
@@ -39,7 +39,7 @@ Module Coords
     ''' <summary>
     ''' Mirror of PolarUp that picks the lower Y. Equal Y also falls to the angle + π side.
     ''' </summary>
-    Public Function PolarDown(basepoint As Point3d, angle As Double, distance As Double) As Point3d
+    <System.Runtime.CompilerServices.Extension> Public Function PolarDown(basepoint As Point3d, angle As Double, distance As Double) As Point3d
         Dim pt = Polar(basepoint, angle, Maths.Abs(distance))
         Dim pt2 = Polar(basepoint, angle + Math.PI, Maths.Abs(distance))
         Return If(pt.Y < pt2.Y, Polar(basepoint, angle, distance), Polar(basepoint, angle + Math.PI, distance))
@@ -49,7 +49,7 @@ Module Coords
     ''' param is the fraction of the way from p1: 0.5 is the middle, 0.25 a quarter, and 0 returns
     ''' p1.
     ''' </summary>
-    Public Function MidPointTo(p1 As Point3d, p2 As Point3d, Optional param As Double = 0.5) As Point3d
+    <System.Runtime.CompilerServices.Extension> Public Function MidPointTo(p1 As Point3d, p2 As Point3d, Optional param As Double = 0.5) As Point3d
         Return Coords.Polar(p1, p2, param * p1.DistanceTo(p2))
     End Function
 
@@ -57,14 +57,14 @@ Module Coords
     ''' The vector is flattened onto the XY plane, so Z differences are ignored. The angle is
     ''' measured counter-clockwise from +X.
     ''' </summary>
-    Public Function GetAngleTo(pt1 As Point3d, pt2 As Point3d) As Double
+    <System.Runtime.CompilerServices.Extension> Public Function GetAngleTo(pt1 As Point3d, pt2 As Point3d) As Double
         Return pt1.GetVectorTo(pt2).Convert2d(New Plane).Angle
     End Function
 
     ''' <summary>
     ''' On a tie p1 is returned.
     ''' </summary>
-    Public Function Near(givenpt As Point3d, p1 As Point3d, p2 As Point3d) As Point3d
+    <System.Runtime.CompilerServices.Extension> Public Function Near(givenpt As Point3d, p1 As Point3d, p2 As Point3d) As Point3d
         Near = p1
         If p2.DistanceTo(givenpt) < p1.DistanceTo(givenpt) Then
             Near = p2
@@ -74,14 +74,14 @@ Module Coords
     ''' <summary>
     ''' On a tie p1 is returned.
     ''' </summary>
-    Public Function Far(givenpt As Point3d, p1 As Point3d, p2 As Point3d) As Point3d
+    <System.Runtime.CompilerServices.Extension> Public Function Far(givenpt As Point3d, p1 As Point3d, p2 As Point3d) As Point3d
         Far = p1
         If p2.DistanceTo(givenpt) > p1.DistanceTo(givenpt) Then
             Far = p2
         End If
     End Function
 
-    Public Function Move(p3 As Point3d, Optional x As Double = 0, Optional y As Double = 0, Optional z As Double = 0) As Point3d
+    <System.Runtime.CompilerServices.Extension> Public Function Move(p3 As Point3d, Optional x As Double = 0, Optional y As Double = 0, Optional z As Double = 0) As Point3d
         Dim p4 As New Point3d(p3.X + x, p3.Y + y, p3.Z + z)
         Return p4
     End Function

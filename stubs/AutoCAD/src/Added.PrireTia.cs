@@ -15,3 +15,40 @@ namespace Autodesk.AutoCAD.DatabaseServices
         }
     }
 }
+
+namespace Autodesk.AutoCAD.Geometry
+{
+    /// <summary>A surface of a face: no modeller here, so only the types and their plain parameters.</summary>
+    public partial class Surface
+    {
+        public Interval[] GetEnvelope() => new[] { new Interval(0, 1, 1e-10), new Interval(0, 1, 1e-10) };
+    }
+    public partial class ExternalBoundedSurface : Surface
+    {
+        public bool IsCylinder => BaseSurface is Cylinder;
+        public Surface BaseSurface { get; set; }
+    }
+    public partial class Cylinder : Surface
+    {
+        public bool IsClosed() => true;
+    }
+    public partial class PointOnSurface
+    {
+        readonly Surface surface;
+        public PointOnSurface(Surface surface, Point2d param) { this.surface = surface; }
+        public Vector3d GetNormal(Point2d param) => Vector3d.ZAxis;
+        public Point3d GetPoint(Point2d param) => new Point3d(param.X, param.Y, 0);
+    }
+}
+
+namespace Autodesk.AutoCAD.BoundaryRepresentation
+{
+    public partial class Brep
+    {
+        public Brep(Autodesk.AutoCAD.DatabaseServices.FullSubentityPath path) : this((Autodesk.AutoCAD.DatabaseServices.Entity)path.GetObjectIds()[0].GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)) { }
+    }
+    public partial class Face
+    {
+        public Autodesk.AutoCAD.Geometry.Surface Surface => null;
+    }
+}

@@ -1,8 +1,9 @@
 // Plotting.cs - part of the AutoCAD stand-in, written for the lorlaVik plug-in (EVVEFEN/AutoToc): a plain
 // stand-in for the plotter device. One device, "DWG to PDF.pc3", with a few ISO paper sizes; plot settings
 // and validators keep what the callers set; the publish engine writes each sheet as one PDF page (the
-// curves of the plotted layout inside the plot window, scaled to the paper, with PDFsharp); the preview
-// engine asks on the command line how the preview ends (Plot/Next/Previous/Cancel).
+// curves of the plotted layout inside the plot window, scaled to the paper, with PDFsharp) and records the
+// sheet in PlotEngine.Plotted and on the command line; the preview engine asks on the command line how the
+// preview ends (Plot/Next/Previous/Cancel).
 using System;
 using System.Collections.Generic;
 using System.Collections.Specialized;
@@ -211,8 +212,17 @@ namespace Autodesk.AutoCAD.PlottingServices
                 if (parameters is PreviewEndPlotInfo pi) pi.Status = st;
                 return;
             }
-            if (page?.ValidatedSettings != null) DrawPage(pdf.AddPage(), page);
+            if (page?.ValidatedSettings == null) return;
+            DrawPage(pdf.AddPage(), page);
+            var s = page.ValidatedSettings;
+            string line = $"{s.PlotConfigurationName} | {s.CanonicalMediaName} | {((Layout)page.Layout.GetObject(OpenMode.ForRead)).LayoutName} | "
+                + (s.PlotType == PlotType.Window ? $"window ({s.PlotWindowArea.MinPoint.X},{s.PlotWindowArea.MinPoint.Y})-({s.PlotWindowArea.MaxPoint.X},{s.PlotWindowArea.MaxPoint.Y})" : s.PlotType.ToString())
+                + " | " + (file ?? "-");
+            Plotted.Add(line);
+            ApplicationServices.Application.DocumentManager.MdiActiveDocument?.Editor.WriteMessage("\nPlot: " + line);
         }
+        /// <summary>One line per plotted sheet: device | paper | layout | window | file (or -).</summary>
+        public static List<string> Plotted { get; } = new List<string>();
         public void EndDocument(object parameters)
         {
             if (!preview && file != null && pdf.PageCount > 0) pdf.Save(file);

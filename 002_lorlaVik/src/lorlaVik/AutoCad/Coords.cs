@@ -501,7 +501,7 @@ namespace lorlaVik.AutoCad
         /// <summary>
         /// Z is always 0. Example: (0,0,5) and (4,2,1) give (2,1,0).
         /// </summary>
-        public static Point3d MidPoint(Point3d p1, Point3d p2)
+        public static Point3d MidPoint(this Point3d p1, Point3d p2)
         {
             Point3d pt = new Point3d((p1.X + p2.X) * 0.5, (p1.Y + p2.Y) * 0.5, 0);
             return pt;
@@ -510,7 +510,7 @@ namespace lorlaVik.AutoCad
         {
             return MidPoint(ln.StartPoint, ln.EndPoint);
         }
-        public static Point3d MidPoint(Extents3d ext)
+        public static Point3d MidPoint(this Extents3d ext)
         {
             return new Point3d(0.5 * (ext.MaxPoint.X + ext.MinPoint.X), 0.5 * (ext.MaxPoint.Y + ext.MinPoint.Y), 0);
         }
@@ -592,7 +592,7 @@ namespace lorlaVik.AutoCad
             return new Point3d(pt.X, pt.Y, 0);
         }
 
-        public static Point2dCollection To2dCollection(Point3dCollection pts)
+        public static Point2dCollection To2dCollection(this Point3dCollection pts)
         {
             Point2dCollection pts2 = new Point2dCollection();
             foreach (Point3d pt in pts)
@@ -621,7 +621,7 @@ namespace lorlaVik.AutoCad
         /// <summary>
         /// 取出物件的四至座標
         /// </summary>
-        public static Point3dCollection Get(DBObject obj)
+        public static Point3dCollection Get(this DBObject obj)
         {
             var docEd = Acap.DocumentManager.MdiActiveDocument.Editor;
             var oc2wc = docEd.CurrentUserCoordinateSystem;

@@ -12,7 +12,7 @@ namespace lorlaVik.AutoCad
     /// Helpers that build, join, split, offset and measure curves; the objects they create belong
     /// to the caller.
     /// </summary>
-    public static class Curves
+    public static partial class Curves
     {
         #region Hatch
         /// <summary>

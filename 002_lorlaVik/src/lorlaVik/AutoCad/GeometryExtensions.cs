@@ -5,7 +5,7 @@ using AcAp = Autodesk.AutoCAD.ApplicationServices.Application;
 
 namespace lorlaVik.AutoCad
 {
-    public static class GeometryExtensions
+    public static partial class GeometryExtensions
     {
         #region 위치
         /// <summary>
@@ -45,49 +45,12 @@ namespace lorlaVik.AutoCad
 
         }
 
-        public static Point3d MiddleCenter(this Extents3d ext)
-        {
-            // Unlike Center, this sets Z to 0.
-            return new Point3d(0.5 * (ext.MaxPoint.X + ext.MinPoint.X), 0.5 * (ext.MinPoint.Y + ext.MaxPoint.Y), 0);
-        }
-
-        public static Point3d MiddleLeft(this Extents3d ext)
-        {
-            return new Point3d(ext.MinPoint.X, 0.5 * (ext.MinPoint.Y + ext.MaxPoint.Y), 0);
-        }
-        public static Point3d MiddleRight(this Extents3d ext)
-        {
-            return new Point3d(ext.MaxPoint.X, 0.5 * (ext.MinPoint.Y + ext.MaxPoint.Y), 0);
-        }
-        /// <summary>
-        /// The derived corner and middle points all use Z = 0, while TopRight and BottomLeft return
-        /// the stored points with their own Z.
-        /// </summary>
-        public static Point3d TopLeft(this Extents3d ext)
-        {
-            return new Point3d(ext.MinPoint.X, ext.MaxPoint.Y, 0);
-        }
-
-        public static Point3d TopCenter(this Extents3d ext)
-        {
-            return new Point3d(0.5 * (ext.MinPoint.X + ext.MaxPoint.X), ext.MaxPoint.Y, 0);
-        }
-
-        public static Point3d BottomCenter(this Extents3d ext)
-        {
-            return new Point3d(0.5 * (ext.MinPoint.X + ext.MaxPoint.X), ext.MinPoint.Y, 0);
-        }
 
 
-        public static Point3d TopRight(this Extents3d ext)
-        {
-            return ext.MaxPoint;
-        }
 
-        public static Point3d BottomRight(this Extents3d ext)
-        {
-            return new Point3d(ext.MaxPoint.X, ext.MinPoint.Y, 0);
-        }
+
+
+
 
         /// <summary>
         /// The corners run counter-clockwise from the bottom-left.
@@ -113,10 +76,6 @@ namespace lorlaVik.AutoCad
             };
         }
 
-        public static Point3d BottomLeft(this Extents3d ext)
-        {
-            return ext.MinPoint;
-        }
         #endregion 
 
         #region 기하학
@@ -186,11 +145,6 @@ namespace lorlaVik.AutoCad
             return p.TransformBy(Matrix3d.Scaling(scale, center));
         }
 
-        public static Point3d Center(this Extents3d ext)
-        {
-            // This is the midpoint of the box and includes Z.
-            return ext.MaxPoint.MidPointTo(ext.MinPoint, 0.5);
-        }
 
         /// <summary>
         /// This is true when this box lies within extother in X and Y. Edges that touch count as
@@ -202,14 +156,6 @@ namespace lorlaVik.AutoCad
                 && extother.MaxPoint.X >= ext.MaxPoint.X && extother.MaxPoint.Y >= ext.MaxPoint.Y;
         }
 
-        public static bool Inside(this Point3d ext, Extents3d extother)
-        {
-            bool ins = false;
-            if (extother.MinPoint.X <= ext.X && extother.MinPoint.Y <= ext.Y
-                && extother.MaxPoint.X >= ext.X && extother.MaxPoint.Y >= ext.Y)
-                ins = true;
-            return ins;
-        }
 
         /// <summary>
         /// A point lies on the segment p1–p2 when its distances to the ends add up to the segment's

@@ -95,17 +95,6 @@ namespace lorlaVik.AutoCad
             return !thatpts.Any(x => !x.Inside(pts.ToCollection()));
         }
 
-        public static List<Point3d> Coordinates(this Extents3d ext)
-        {
-            return new List<Point3d>() { ext.MinPoint, ext.TopLeft(), ext.MaxPoint, ext.BottomRight() };
-        }
-        /// <summary>
-        /// Closed ring of the four box corners that repeats MinPoint at the end.
-        /// </summary>
-        public static List<Point3d> CoordinatesFull(this Extents3d ext)
-        {
-            return new List<Point3d>() { ext.MinPoint, ext.TopLeft(), ext.MaxPoint, ext.BottomRight(), ext.MinPoint};
-        }
         public static bool IsLeft(this Point3d check, Point3d a, Point3d b)
         {
 
@@ -238,13 +227,6 @@ namespace lorlaVik.AutoCad
         {
             return p.Near(pts.ToList());
         }
-        /// <summary>
-        /// Count() may enumerate the source a second time before ToArray.
-        /// </summary>
-        public static Point3dCollection ToCollection(this IEnumerable<Point3d> dbs)
-        {
-            return dbs.Count() > 0 ? new Point3dCollection(dbs.ToArray()) : new Point3dCollection();
-        }
 
         /// <summary>
         /// Nearest point farther than tol from p; if none qualifies, returns the farthest point.
@@ -298,10 +280,6 @@ namespace lorlaVik.AutoCad
         {
             foreach (Point3d pt in ptsthat)
                 pts.Add(pt);
-        }
-        public static List<Point3d> ToList(this Point3dCollection pts)
-        {
-            return pts.ToArray().ToList();
         }
         public static Point3d[] ToArray(this Point3dCollection pts)
         {

@@ -52,22 +52,22 @@ namespace lorlaVik.AutoCad.BaseObject
             // and W2p.
             W1 = Blocks.DoubleProperty(br, "W1", 0);
             W2 = Blocks.DoubleProperty(br, "W2", 0);
-            W1p = Point3dExtensions.Move(Point3d.Origin, W1, 0, 0).TransformBy(BlockTransform);
-            W2p = Point3dExtensions.Move(Point3d.Origin, W2, 0, 0).TransformBy(BlockTransform);
+            W1p = GeometryExtensions.Move(Point3d.Origin, W1, 0, 0).TransformBy(BlockTransform);
+            W2p = GeometryExtensions.Move(Point3d.Origin, W2, 0, 0).TransformBy(BlockTransform);
             // Pup50 and Pdown50 start at the origin, so they end up 50 units above and below the
             // insertion point in block space.
-            Pup50 = Point3dExtensions.Move(Pup50, 0, 50, 0).TransformBy(BlockTransform);
-            Pdown50 = Point3dExtensions.Move(Pdown50, 0, -50, 0).TransformBy(BlockTransform);
+            Pup50 = GeometryExtensions.Move(Pup50, 0, 50, 0).TransformBy(BlockTransform);
+            Pdown50 = GeometryExtensions.Move(Pdown50, 0, -50, 0).TransformBy(BlockTransform);
             // Local point (Width, 0, 0) mapped to world; with Width 0 it equals Position and
             // Normal becomes a zero-length vector.
-            EndPoint = Point3dExtensions.Move(Point3d.Origin, Width, 0, 0).TransformBy(BlockTransform);
+            EndPoint = GeometryExtensions.Move(Point3d.Origin, Width, 0, 0).TransformBy(BlockTransform);
             // Halfway between Position and EndPoint, e.g. Position (0,0) and EndPoint (3000,0)
             // give (1500,0).
             MidPoint = Point3dExtensions.MidPointTo(EndPoint, Position, 0.5);
             Normal = Position.GetVectorTo(EndPoint).GetNormal();
             // Top of the panel along local Y; NormalUp is its unit direction, subject to the same
             // zero-Height case.
-            EndPointUp = Point3dExtensions.Move(Point3d.Origin, 0, Height, 0).TransformBy(BlockTransform);
+            EndPointUp = GeometryExtensions.Move(Point3d.Origin, 0, Height, 0).TransformBy(BlockTransform);
             NormalUp = Position.GetVectorTo(EndPointUp).GetNormal();
         }
     }

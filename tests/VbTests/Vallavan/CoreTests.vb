@@ -1,0 +1,153 @@
+Imports System.Reflection
+Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.Geometry
+Imports Autodesk.AutoCAD.Colors
+Imports AcStandIn
+Imports vallavan
+
+' The core of the vallavan plug-in (start, LISP wrappers, support, setup, licence), run on the
+' AutoCAD stand-in's drawing as the runner does. Requests go to a closed port of this machine.
+<Collection("vallavan")>
+Public Class CoreTests
+
+    Public Sub New()
+        Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:9")
+        Host.TakeQueued()
+    End Sub
+
+    Private Shared ReadOnly Property PluginDir As String
+        Get
+            Return Path.GetDirectoryName(GetType(MyCAD).Assembly.Location)
+        End Get
+    End Property
+
+    Private Shared Function Db() As Database
+        Return Application.DocumentManager.MdiActiveDocument.Database
+    End Function
+
+    Private Shared Function Add(ent As Entity) As ObjectId
+        Using tr = Db().TransactionManager.StartTransaction()
+            Dim ms = CType(tr.GetObject(Db().CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
+            Dim id = ms.AppendEntity(ent)
+            tr.AddNewlyCreatedDBObject(ent, True)
+            tr.Commit()
+            Return id
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub Initialize_sets_the_plugin_folder()
+        Dim app As New MyCAD()
+        app.Initialize()
+        Assert.Equal(PluginDir, MyCAD.ThisPath)
+    End Sub
+
+    ' Each LISP wrapper writes its program and queues a load of it plus the command it defines.
+    <Theory>
+    <InlineData("DD_LSP")>
+    <InlineData("CD_LSP")>
+    <InlineData("CAN_LE_TEXT")>
+    <InlineData("TINH_DIEN_TICH")>
+    <InlineData("COPYTANGDAN")>
+    <InlineData("CONGNHAN")>
+    <InlineData("CATDAMGIAO")>
+    <InlineData("THONGKETHEP")>
+    <InlineData("THAYCHU")>
+    <InlineData("NETCAT")>
+    <InlineData("Noiline")>
+    <InlineData("Danhthutubanve")>
+    <InlineData("TextToExcel")>
+    <InlineData("TextATT2text")>
+    <InlineData("COUNT_BLOCK")>
+    Public Sub Lisp_wrapper_writes_the_program_defining_the_queued_command(method As String)
+        Directory.CreateDirectory(Path.Combine(PluginDir, "Data"))
+        GetType(Command_Lisp).GetMethod(method).Invoke(New Command_Lisp(), Nothing)
+
+        Dim queued = Host.TakeQueued().Single()
+        Dim m = Text.RegularExpressions.Regex.Match(queued, "^\(Load ""([^""]+)""\) _(\w+) $")
+        Assert.True(m.Success, queued)
+        Dim file = m.Groups(1).Value
+        Assert.EndsWith("/Data/Temp_lsp.sxc", file)
+        Dim lisp = IO.File.ReadAllText(Path.Combine(PluginDir, "Data", "Temp_lsp.sxc"))
+        Assert.Matches("(?i)\(DEFUN C:" & m.Groups(2).Value & "[\s(]", lisp)
+    End Sub
+
+    <Fact>
+    Public Sub TTT_moves_entities_to_layer_0_keeping_their_layer_colour()
+        Using tr = Db().TransactionManager.StartTransaction()
+            Dim lt = CType(tr.GetObject(Db().LayerTableId, OpenMode.ForWrite), LayerTable)
+            If Not lt.Has("VV_RED") Then
+                Dim la As New LayerTableRecord With {.Name = "VV_RED", .Color = Color.FromColorIndex(ColorMethod.ByAci, 1)}
+                lt.Add(la)
+                tr.AddNewlyCreatedDBObject(la, True)
+            End If
+            tr.Commit()
+        End Using
+        Dim byLayer = Add(New Line(Point3d.Origin, New Point3d(10, 0, 0)) With {.Layer = "VV_RED"})
+        Dim own = Add(New Line(Point3d.Origin, New Point3d(0, 10, 0)) With {.Layer = "VV_RED", .ColorIndex = 5})
+
+        Call New test_Lenh_moi().ConvertAllToLayer0KeepColor()
+
+        Using tr = Db().TransactionManager.StartTransaction()
+            Dim a = CType(tr.GetObject(byLayer, OpenMode.ForRead), Entity)
+            Dim b = CType(tr.GetObject(own, OpenMode.ForRead), Entity)
+            Assert.Equal("0", a.Layer)
+            Assert.Equal(1, a.ColorIndex)
+            Assert.Equal("0", b.Layer)
+            Assert.Equal(5, b.ColorIndex)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FLAT_sets_Z_of_points_only()
+        Dim pt = Add(New DBPoint(New Point3d(1, 2, 30)))
+        Dim ln = Add(New Line(New Point3d(0, 0, 5), New Point3d(1, 1, 5)))
+        Host.AddAnswers({"pick " & Host.SpaceEntities(Db()).Count() - 1 & " " & Host.SpaceEntities(Db()).Count()})
+        Host.TakeQueued()
+
+        Call New test_Lenh_moi().FlattenToZero()
+
+        Using tr = Db().TransactionManager.StartTransaction()
+            Assert.Equal(New Point3d(1, 2, 0), CType(tr.GetObject(pt, OpenMode.ForRead), DBPoint).Position)
+            Assert.Equal(5.0, CType(tr.GetObject(ln, OpenMode.ForRead), Line).StartPoint.Z)
+        End Using
+    End Sub
+
+    ' VERSION_SXCAD asks for Update.exe only when the server's version is newer than the local one.
+    <Theory>
+    <InlineData("1.9", "1.10", 1)>
+    <InlineData("1.2", "1.2.0", 0)>
+    <InlineData("3.1", "3.0.9", -1)>
+    Public Sub Version_compare_counts_parts_as_numbers(local As String, remote As String, expected As Integer)
+        Dim compare = GetType(Command).GetMethod("CompareVersions", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Assert.Equal(expected, CInt(compare.Invoke(New Command(), {local, remote})))
+    End Sub
+
+    <Fact>
+    Public Sub VERSION_SXCAD_fails_when_the_update_server_is_unreachable()
+        Assert.Throws(Of Net.WebException)(Sub() Call New Command().Update_moi())
+    End Sub
+
+    ' The licence stays in force: no guard DLL, no key and no server here.
+    <Fact>
+    Public Sub Licence_check_refuses()
+        Assert.False(New Active_main().Kiem_Tra_Ban_Quyen99())
+        Assert.False(VallavanGuardWrapper.KiemTraBanQuyen())
+        Assert.False(VallavanGuardWrapper.KiemTraUSB())
+        Assert.False(VallavanGuardWrapper.KiemTraHDD())
+    End Sub
+
+    ' Setup makes the plug-in's layers, named and coloured from its settings, in the working drawing.
+    <Fact>
+    Public Sub Setup_creates_the_configured_layers()
+        mdl_setup_sxcad.Khoi_Tao_layer()
+
+        Using tr = Db().TransactionManager.StartTransaction()
+            Dim lt = CType(tr.GetObject(Db().LayerTableId, OpenMode.ForRead), LayerTable)
+            Assert.True(lt.Has(mdl_setup_sxcad.LA_TRUC()))
+            Dim la = CType(tr.GetObject(lt(mdl_setup_sxcad.LA_TRUC()), OpenMode.ForRead), LayerTableRecord)
+            Assert.Equal(CShort(mdl_setup_sxcad.LA_COLOR_TRUC()), la.Color.ColorIndex)
+        End Using
+    End Sub
+End Class

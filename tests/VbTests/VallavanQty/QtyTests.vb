@@ -1,0 +1,199 @@
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.Geometry
+Imports AcStandIn
+Imports vallavan
+Imports vallavan.DuToan
+Imports Xl = Microsoft.Office.Interop.Excel
+
+' Quantities and estimates of the vallavan plug-in (area qty), run on the AutoCAD stand-in's drawing
+' as the runner runs them: prompts are answered from Host's answer list.
+<Collection("vallavan")>
+Public Class QtyTests
+
+    Public Sub New()
+        Host.TakeQueued()
+        Using tr = Db().TransactionManager.StartTransaction()
+            For Each e In Host.SpaceEntities(Db()).ToList()
+                CType(tr.GetObject(e.ObjectId, OpenMode.ForWrite), Entity).Erase()
+            Next
+            tr.Commit()
+        End Using
+    End Sub
+
+    Private Shared Function Db() As Database
+        Return Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
+    End Function
+
+    Private Shared Sub Draw(ParamArray lines As String())
+        For Each l In lines
+            Host.AddDrawingLine(Db(), l)
+        Next
+    End Sub
+
+    Private Shared Function Texts() As List(Of String)
+        Return Host.SpaceEntities(Db()).OfType(Of DBText)().Select(Function(t) t.TextString).ToList()
+    End Function
+
+    Private Shared Function Output(run As Action) As String
+        Dim old = Console.Out, sw As New StringWriter()
+        Console.SetOut(sw)
+        Try
+            run()
+        Finally
+            Console.SetOut(old)
+        End Try
+        Return sw.ToString()
+    End Function
+
+    ' TKAF_VALLAVAN: one row per layer, sorted by name, whose field sums the areas of that layer's shapes.
+    <Fact>
+    Public Sub TKAF_draws_one_area_field_row_per_layer_in_name_order()
+        Draw("layer TUONG 3", "layer SAN 1", "pline 0,0 4000,0 4000,3000 0,3000 closed layer=TUONG",
+             "circle 10000,0 1000 layer=SAN", "pline 0,5000 2000,5000 2000,6000 0,6000 closed layer=SAN", "line 0,0 5,5 layer=SAN")
+        Host.AddAnswers({"all", "0,-5000"})
+        Call New Cmd_TKAF().Execute()
+
+        Dim rows = Texts().Where(Function(t) t.StartsWith("S=")).ToList()
+        Assert.Equal(2, rows.Count)
+        Assert.Equal(2, Text.RegularExpressions.Regex.Matches(rows(0), "\.Area>%").Count)
+        Assert.Equal(1, Text.RegularExpressions.Regex.Matches(rows(1), "\.Area>%").Count)
+        Assert.StartsWith("S=%<\AcExpr (0+%<\AcObjProp Object(%<\_ObjId ", rows(0))
+        Assert.EndsWith(")*0.00000100 \f ""%lu2%pr3"">% m2", rows(0))
+        Dim names = Texts()
+        Assert.True(names.IndexOf("SAN") < names.IndexOf("TUONG"))
+        Assert.Equal({"REGEN" & vbCr}, Host.TakeQueued())
+    End Sub
+
+    ' TKLF_VALLAVAN: each curve adds the length its type has (arc length, circumference, length).
+    <Fact>
+    Public Sub TKLF_sums_each_curve_by_the_length_of_its_type()
+        Draw("layer THEP 2", "line 0,0 1000,0 layer=THEP", "circle 5000,0 500 layer=THEP", "arc 0,5000 500 0 90 layer=THEP")
+        Host.AddAnswers({"all", "0,-5000"})
+        Call New Cmd_TKLF().Execute()
+
+        Dim row = Texts().Single(Function(t) t.Contains("AcExpr"))
+        Assert.Contains(").Length>%", row)
+        Assert.Contains(").Circumference>%", row)
+        Assert.Contains(").ArcLength>%", row)
+    End Sub
+
+    ' A cancelled selection draws nothing.
+    <Fact>
+    Public Sub TKAF_cancelled_selection_draws_nothing()
+        Draw("circle 0,0 100")
+        Host.AddAnswers({"esc"})
+        Call New Cmd_TKAF().Execute()
+        Assert.Empty(Texts())
+    End Sub
+
+    ' TESTQTO: the solid's QTO XData is read back and the concrete and formwork are computed from it.
+    <Fact>
+    Public Sub TESTQTO_computes_the_quantities_of_a_column_solid_from_its_xdata()
+        Dim solid As New Solid3d()
+        Using tr = Db().TransactionManager.StartTransaction()
+            Dim ms = CType(tr.GetObject(Db().CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
+            ms.AppendEntity(solid)
+            tr.AddNewlyCreatedDBObject(solid, True)
+            QtoXdataConsts.WriteQtoXdata(solid, QtoXdataConsts.TYPE_COLUMN, "300|400|3000|0|120000")
+            tr.Commit()
+        End Using
+        Host.AddAnswers({"pick 1"})
+        Dim said = Output(Sub() Call New CmdDebugQto().TestQto())
+
+        Assert.Contains("[TESTQTO] Type: column, RawData: 300|400|3000|0|120000", said)
+        Dim r = QtoCalculator.Calculate(New QtoXdataConsts.QtoData With {.TypeKey = "column", .RawData = "300|400|3000|0|120000"})
+        Assert.Equal(0.36, r.BeTong, 6)
+        Assert.Equal(4.2, r.VanKhuon, 6)
+        Assert.Contains("[TESTQTO] Calc -> BT: " & r.BeTong & ", VK: " & r.VanKhuon, said)
+    End Sub
+
+    ' A round column (4th value not 0) takes the circle's section; too few values or an unknown type give Nothing.
+    <Fact>
+    Public Sub Qto_round_column_short_data_and_unknown_type()
+        Dim round = QtoCalculator.Calculate(New QtoXdataConsts.QtoData With {.TypeKey = "column", .RawData = "400|400|3000|1|0"})
+        Assert.Equal(Math.PI * 0.2 * 0.2 * 3, round.BeTong, 6)
+        Assert.Equal(Math.PI * 0.4 * 3, round.VanKhuon, 6)
+        Assert.Null(QtoCalculator.Calculate(New QtoXdataConsts.QtoData With {.TypeKey = "beam", .RawData = "200|400|5000"}))
+        Assert.Null(QtoCalculator.Calculate(New QtoXdataConsts.QtoData With {.TypeKey = "roof", .RawData = "1|2|3|4|5"}))
+    End Sub
+
+    ' The estimate: norms, prices and quantities from the shipped files; the unit price is the norm's
+    ' materials, labour and machines at the price list, raised by the indirect cost, profit and VAT.
+    <Fact>
+    Public Sub Estimate_prices_the_quantities_from_the_norm_and_price_files()
+        Dim dms = TaiFileDinhMuc.TaiFile()
+        Dim dgt = TaiFileDinhMuc.TaiFileGiaThang()
+        Dim dkl = TaiFileDinhMuc.TaiFileKhoiLuong()
+        Assert.Equal("MÓNG ĐƠN", dms(7).HangMuc)
+        Assert.Equal("MÓNG CỌC", dms(105).HangMuc)
+
+        TinhDonGia.Calculate(dkl, dms, dgt, 5, 6, 10)
+
+        Dim bt = dkl.Single(Function(x) x.MaHieu = "DM.008")
+        Dim direct = 1.025 * 1350000 + 0.5 * 300000 + 0.02 * 2500000
+        Assert.Equal(direct * 1.05 * 1.06 * 1.1, bt.DonGia, 3)
+        Assert.Equal(bt.DonGia * 6.4, bt.ThanhTien, 3)
+        Assert.Equal(6.4 * 1.025, bt.VLNCM.Single(Function(x) x.MaHieu = "V.BT250").KhoiLuong, 6)
+        Dim labour = dgt.Single(Function(x) x.MaHieu = "NC")
+        Assert.Equal(12.5 * 0.5 + 1.2 * 0.5 + 6.4 * 0.5, labour.KhoiLuong, 6)
+        Assert.Equal(labour.KhoiLuong * 300000, labour.ThanhTien, 3)
+    End Sub
+
+    ' A resource of the norms that the price list lacks is added to the list at no price.
+    <Fact>
+    Public Sub Estimate_adds_unpriced_resources_to_the_price_list()
+        Dim dms = TaiFileDinhMuc.TaiFile()
+        Dim dgt = TaiFileDinhMuc.TaiFileGiaThang().Where(Function(x) x.MaHieu <> "M.MAY").ToList()
+        Dim dkl = TaiFileDinhMuc.TaiFileKhoiLuong()
+        TinhDonGia.Calculate(dkl, dms, dgt, 0, 0, 0)
+
+        Dim machine = dgt.Single(Function(x) x.MaHieu = "M.MAY")
+        Assert.Equal(0, machine.GiaThang)
+        Assert.Equal(12.5 * 0.02 + 6.4 * 0.02, machine.KhoiLuong, 6)
+        Assert.Equal(12.5 * 0.5 * 300000, dkl(0).ThanhTien, 3)
+    End Sub
+
+    ' Norms that share a code are told apart by their names, read without Vietnamese marks.
+    <Fact>
+    Public Sub Estimate_tells_norms_of_one_code_apart_by_name()
+        Dim nc As New DinhMuc With {.MaHieu = "NC", .DM = 1, .HeSo = 1}
+        Dim dms As New List(Of DinhMuc) From {
+            New DinhMuc With {.MaHieu = "AF.1", .TenCongViec = "Bê tông móng", .VLNCM = New List(Of DinhMuc) From {nc}},
+            New DinhMuc With {.MaHieu = "AF.1", .TenCongViec = "Bê tông cột", .VLNCM = New List(Of DinhMuc) From {New DinhMuc With {.MaHieu = "NC", .DM = 2, .HeSo = 1}}}}
+        Dim dgt As New List(Of DinhMuc) From {New DinhMuc With {.MaHieu = "NC", .GiaThang = 100}}
+        Dim dkl As New List(Of DinhMuc) From {New DinhMuc With {.MaHieu = "af.1", .TenCongViec = "BE TONG COT", .KhoiLuong = 3}}
+        TinhDonGia.Calculate(dkl, dms, dgt, 0, 0, 0)
+        Assert.Equal(200, dkl(0).DonGia, 6)
+        Assert.Equal(600, dkl(0).ThanhTien, 6)
+    End Sub
+
+    ' Quantities given in order are paired with the norms by position, on copies of the norms.
+    <Fact>
+    Public Sub Quantities_pair_with_copies_of_the_norms_by_position()
+        Dim dms = TaiFileDinhMuc.TaiFile()
+        Dim dkl = TaiFileDinhMuc.TaiFileKhoiLuong(dms, New List(Of Double) From {2, 3})
+        Assert.Equal({"DM.001", "DM.002"}, dkl.Select(Function(x) x.MaHieu))
+        Assert.Equal({2.0, 3.0}, dkl.Select(Function(x) x.KhoiLuong))
+        Assert.Equal(0, dms(0).KhoiLuong)
+    End Sub
+
+    ' The quantity grid goes to a new Excel workbook, cell by cell, with its first row as a bold header.
+    <Fact>
+    Public Sub Quantity_grid_is_exported_to_a_new_workbook()
+        Using grid As New Windows.Forms.DataGridView()
+            grid.AllowUserToAddRows = False
+            For i = 1 To 12
+                grid.Columns.Add("c" & i, "c" & i)
+            Next
+            grid.Rows.Add("STT", "Mã hiệu", "Nội dung", "Đơn vị", "Khối lượng")
+            grid.Rows.Add("1", "DM.008", "Bê tông móng", "m3", "6.4")
+            mdl_dung_chung_du_toan.Xuat_tl_excel_New251224(grid)
+        End Using
+
+        Dim ws = CType(Xl.Application.Running.ActiveWorkbook.Worksheets(1), Xl.Worksheet)
+        Assert.Equal("DM.008", ws.Cells(2, 2).Value)
+        Assert.Equal("6.4", ws.Cells(2, 5).Value)
+        Assert.Equal(True, ws.Cells(1, 3).Font.Bold)
+        Assert.True(Xl.Application.Running.Visible)
+    End Sub
+End Class

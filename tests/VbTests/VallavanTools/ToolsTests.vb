@@ -1,0 +1,191 @@
+Imports System.Net
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.Geometry
+Imports AcStandIn
+Imports Newtonsoft.Json
+Imports vallavan
+
+' The drawing tools of the vallavan plug-in (area tools), run on the AutoCAD stand-in's drawing as
+' the runner runs them: prompts are answered from Host's answer list, message boxes by the dialog
+' driver.
+<Collection("vallavan")>
+Public Class ToolsTests
+
+    Public Sub New()
+        Host.TakeQueued()
+        Host.StartDialogDriver()
+        Using tr = Db().TransactionManager.StartTransaction()
+            For Each e In Host.SpaceEntities(Db()).ToList()
+                CType(tr.GetObject(e.ObjectId, OpenMode.ForWrite), Entity).Erase()
+            Next
+            tr.Commit()
+        End Using
+    End Sub
+
+    Private Shared Function Db() As Database
+        Return Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
+    End Function
+
+    Private Shared Sub Draw(ParamArray lines As String())
+        For Each l In lines
+            Host.AddDrawingLine(Db(), l)
+        Next
+    End Sub
+
+    Private Shared Function Ents(Of T As Entity)() As List(Of T)
+        Return Host.SpaceEntities(Db()).OfType(Of T)().ToList()
+    End Function
+
+    Private Shared Function Add(ent As Entity) As ObjectId
+        Using tr = Db().TransactionManager.StartTransaction()
+            Dim ms = CType(tr.GetObject(Db().CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
+            Dim id = ms.AppendEntity(ent)
+            tr.AddNewlyCreatedDBObject(ent, True)
+            tr.Commit()
+            Return id
+        End Using
+    End Function
+
+    ' BRU_VALLAVAN: the block becomes its own lines, and each visible attribute a plain text.
+    <Fact>
+    Public Sub BRU_explodes_blocks_and_keeps_attribute_values_as_text()
+        Draw("block KHUNG 0,0", "line 0,0 100,0", "attdef SO 10,10 2.5 X", "endblock", "insert KHUNG 50,50 SO=A-01")
+        Host.AddAnswers({"all"})
+        Call New BRU_VALLAVAN_Command().BruVallavan()
+        Assert.Empty(Ents(Of BlockReference)())
+        Dim ln = Assert.Single(Ents(Of Line)())
+        Assert.Equal(New Point3d(150, 50, 0), ln.EndPoint)
+        Assert.Equal("A-01", Assert.Single(Ents(Of DBText)()).TextString)
+    End Sub
+
+    ' VVI_SXCAD marks a print window with a diagonal line on layer LA.IN.
+    <Fact>
+    Public Sub VVI_marks_a_print_window()
+        Host.AddAnswers({"0,0", "420,297"})
+        Call New Class_IN().Ve_Vung_In()
+        Host.TakeQueued()
+        Dim ln = Assert.Single(Ents(Of Line)())
+        Assert.Equal("LA.IN", ln.Layer)
+        Assert.Equal(New Point3d(420, 297, 0), ln.EndPoint)
+    End Sub
+
+    ' PLA_SXCAD_CU finds its windows from the LA.IN diagonals (straight lines and other layers
+    ' mark nothing) and plots them row by row from the top, left to right in a row.
+    <Fact>
+    Public Sub PLA_windows_come_from_marks_in_reading_order()
+        Draw("line 500,10 920,300 layer=LA.IN", "line 420,297 0,0 layer=LA.IN", "line 0,-400 420,-103 layer=LA.IN",
+             "line 0,500 420,500 layer=LA.IN", "line 0,600 420,900")
+        Dim found As Boolean
+        Dim list = mdl_In.Get_Window_List(found)
+        Assert.True(found)
+        mdl_In.Sap_Xep_Window_List(list)
+        Dim corners = list.Cast(Of mdl_In.WINDOW_INFO)().Select(Function(w) w.A_P1).ToList()
+        Assert.Equal({New Point2d(0, 0), New Point2d(500, 10), New Point2d(0, -400)}, corners)
+    End Sub
+
+    ' 4T_VALLAVAN: one aligned dimension per line and one arc dimension per arc.
+    <Fact>
+    Public Sub Dim_4T_dimensions_lines_and_arcs()
+        Draw("line 0,0 1000,0", "arc 3000,0 500 0 90")
+        Host.AddAnswers({"all"})
+        Call New Cmd2_DimDoanThang_Cung().GetType().GetMethods().Single(Function(m) m.GetCustomAttributes(GetType(Autodesk.AutoCAD.Runtime.CommandMethodAttribute), False).Any()).Invoke(New Cmd2_DimDoanThang_Cung(), Nothing)
+        Assert.Equal(1000, Assert.Single(Ents(Of AlignedDimension)()).Measurement, 6)
+        Assert.Single(Ents(Of ArcDimension)())
+    End Sub
+
+    ' R1_VALLAVAN writes "<>\X<count>%%c<diameter>a<spacing>" on each dimension; R2_VALLAVAN sums
+    ' the counts per diameter into one text.
+    <Fact>
+    Public Sub R1_counts_bars_and_R2_totals_them()
+        Add(New AlignedDimension(New Point3d(0, 0, 0), New Point3d(1000, 0, 0), New Point3d(0, 100, 0), "", Db().Dimstyle))
+        Add(New AlignedDimension(New Point3d(0, 500, 0), New Point3d(2100, 500, 0), New Point3d(0, 600, 0), "", Db().Dimstyle))
+        Host.AddAnswers({"8", "200", "all"})
+        Call New Cmd1_TinhSoLuongDai_Dim().R1()
+        Dim texts = Ents(Of AlignedDimension)().Select(Function(d) d.DimensionText).ToList()
+        Assert.Equal({"<>\X5%%c8a200", "<>\X11%%c8a200"}, texts)
+
+        Host.AddAnswers({"all", "0,-1000"})
+        Call New Cmd1_TinhSoLuongDai_Dim().R2()
+        Assert.Equal("16Ø8   ", Assert.Single(Ents(Of DBText)()).TextString)
+    End Sub
+
+    ' TLL_VALLAVAN's "Chuyển Layer": a checked row renames its layer and gives it the row's colour;
+    ' an unchecked row changes nothing.
+    <Fact>
+    Public Sub TLL_layer_rows_rename_checked_layers_only()
+        Draw("layer OLD1", "layer OLD2", "line 0,0 10,0 layer=OLD1", "line 0,5 10,5 layer=OLD2")
+        Using f As New frm_lay_text_dim()
+            f.Show()
+            f.cob_lay1.Text = "OLD1" : f.cbx1.Text = "NEW1" : f.CheckBox1.Checked = True
+            f.btnColor1.BackColor = System.Drawing.Color.FromArgb(255, 0, 0)
+            f.cob_lay2.Text = "OLD2" : f.cbx2.Text = "NEW2" : f.CheckBox2.Checked = False
+            Host.AddAnswers({"click OK"})
+            f.btn_Chuyen.PerformClick()
+        End Using
+        Dim layers = Ents(Of Line)().Select(Function(l) l.Layer).ToList()
+        Assert.Equal({"NEW1", "OLD2"}, layers)
+        Using tr = Db().TransactionManager.StartTransaction()
+            Dim lt = CType(tr.GetObject(Db().LayerTableId, OpenMode.ForRead), LayerTable)
+            Assert.Equal(1, CType(tr.GetObject(lt("NEW1"), OpenMode.ForRead), LayerTableRecord).Color.ColorIndex)
+        End Using
+    End Sub
+
+    ' TTBV's sheet list: a row holds the number, the name and the code of one sheet.
+    <Fact>
+    Public Sub TTBV_row_writes_number_name_and_code()
+        mdl_so_ttbv.AddRow(0, 0, "1", "MẶT BẰNG MÓNG", "KC-01")
+        Dim texts = Ents(Of DBText)()
+        Assert.Equal({"1", "MẶT BẰNG MÓNG", "KC-01"}, texts.Select(Function(t) t.TextString).ToArray())
+        Assert.Equal(New Point3d(5, -2.5, 0), texts(0).AlignmentPoint)
+    End Sub
+
+    ' BIRD_VALLAVAN keeps the player in a Key=Value file; an unreadable number falls back to 0.
+    <Fact>
+    Public Sub Bird_player_data_survives_save_and_load()
+        Dim mgr As New ScoreManager()
+        mgr.SaveData(New PlayerData With {.Name = "An", .Email = "an@mail.example", .HighScore = 42, .IsSoundOn = False})
+        Dim back = mgr.LoadData()
+        Assert.Equal({"An", "an@mail.example", "42", "False"}, {back.Name, back.Email, CStr(back.HighScore), CStr(back.IsSoundOn)})
+
+        Dim file = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "VallavanBird", "playerdata.sxc")
+        IO.File.WriteAllText(file, "Name=B" & vbLf & "HighScore=many" & vbLf & "Email=x=y")
+        back = mgr.LoadData()
+        Assert.Equal({"B", "0", "engineer@mail.example"}, {back.Name, CStr(back.HighScore), back.Email})
+    End Sub
+
+    ' The high score goes as JSON to the address of the ScoreSyncUrl setting (this machine).
+    <Fact>
+    Public Sub Bird_score_is_posted_to_the_configured_address()
+        Dim proxy = WebRequest.DefaultWebProxy
+        WebRequest.DefaultWebProxy = Nothing
+        Using listener As New HttpListener()
+            listener.Prefixes.Add("http://127.0.0.1:5678/webhook/")
+            listener.Start()
+            Dim got = listener.GetContextAsync()
+            GoogleSheetSync.SyncData(New PlayerData With {.Name = "An", .HighScore = 7})
+            Assert.True(got.Wait(10000))
+            Dim body = New StreamReader(got.Result.Request.InputStream).ReadToEnd()
+            got.Result.Response.Close()
+            Assert.Equal("/webhook/score", got.Result.Request.Url.AbsolutePath)
+            Assert.Equal(7, CInt(Linq.JObject.Parse(body)("score")))
+        End Using
+        WebRequest.DefaultWebProxy = proxy
+    End Sub
+
+    ' SXCAD_QL's command list: the shipped file loads, and a command keeps its steps under the
+    ' file's own keys ("step", not the property name).
+    <Fact>
+    Public Sub Command_list_file_loads_and_keeps_its_keys()
+        Dim shipped = JsonConvert.DeserializeObject(Of CommandsData)(IO.File.ReadAllText(Path.Combine(Path.GetDirectoryName(GetType(CommandsData).Assembly.Location), "Data", "sxcad_commands.json")))
+        Assert.Empty(shipped.Commands)
+        Dim c As New CommandItem With {.Name = "TLL_VALLAVAN"}
+        c.Usage.Steps.Add(New CommandStep With {.StepNumber = 2, .Instruction = "Chọn layer"})
+        shipped.Commands.Add(c)
+        Dim json = JsonConvert.SerializeObject(shipped)
+        Assert.Contains("""step"":2", json)
+        Assert.Equal(2, JsonConvert.DeserializeObject(Of CommandsData)(json).Commands(0).Usage.Steps(0).StepNumber)
+    End Sub
+End Class
