@@ -10,20 +10,20 @@ Public Class frmBarCapacity
     Private Sub butOK_Click(sender As Object, e As EventArgs) Handles butOK.Click
 
         Try
-            molSYS_VAR.Config_Bar_Capacity_List.Item(1).A_B = TextBox1.Text
-            molSYS_VAR.Config_Bar_Capacity_List.Item(1).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox1.SelectedItem)
-            molSYS_VAR.Config_Bar_Capacity_List.Item(2).A_B = TextBox2.Text
-            molSYS_VAR.Config_Bar_Capacity_List.Item(2).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox2.SelectedItem)
-            molSYS_VAR.Config_Bar_Capacity_List.Item(3).A_B = TextBox3.Text
-            molSYS_VAR.Config_Bar_Capacity_List.Item(3).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox3.SelectedItem)
-            molSYS_VAR.Config_Bar_Capacity_List.Item(4).A_B = TextBox4.Text
-            molSYS_VAR.Config_Bar_Capacity_List.Item(4).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox4.SelectedItem)
-            molSYS_VAR.Config_Bar_Capacity_List.Item(5).A_B = TextBox5.Text
-            molSYS_VAR.Config_Bar_Capacity_List.Item(5).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox5.SelectedItem)
-            molSYS_VAR.Config_Bar_Capacity_List.Item(6).A_B = TextBox6.Text
-            molSYS_VAR.Config_Bar_Capacity_List.Item(6).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox6.SelectedItem)
-            molSYS_VAR.Config_Bar_Capacity_List.Item(7).A_B = TextBox7.Text
-            molSYS_VAR.Config_Bar_Capacity_List.Item(7).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox7.SelectedItem)
+            molSYS_VAR.Config_Bar_Capacity_List(1).A_B = TextBox1.Text
+            molSYS_VAR.Config_Bar_Capacity_List(1).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox1.SelectedItem)
+            molSYS_VAR.Config_Bar_Capacity_List(2).A_B = TextBox2.Text
+            molSYS_VAR.Config_Bar_Capacity_List(2).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox2.SelectedItem)
+            molSYS_VAR.Config_Bar_Capacity_List(3).A_B = TextBox3.Text
+            molSYS_VAR.Config_Bar_Capacity_List(3).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox3.SelectedItem)
+            molSYS_VAR.Config_Bar_Capacity_List(4).A_B = TextBox4.Text
+            molSYS_VAR.Config_Bar_Capacity_List(4).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox4.SelectedItem)
+            molSYS_VAR.Config_Bar_Capacity_List(5).A_B = TextBox5.Text
+            molSYS_VAR.Config_Bar_Capacity_List(5).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox5.SelectedItem)
+            molSYS_VAR.Config_Bar_Capacity_List(6).A_B = TextBox6.Text
+            molSYS_VAR.Config_Bar_Capacity_List(6).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox6.SelectedItem)
+            molSYS_VAR.Config_Bar_Capacity_List(7).A_B = TextBox7.Text
+            molSYS_VAR.Config_Bar_Capacity_List(7).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox7.SelectedItem)
             ' The save runs only after all seven rows have been assigned. If any line above
             ' throws, the save and the close are skipped and the form stays open with no message.
             ' Rows assigned before the failing line keep their new values in memory.
@@ -60,20 +60,20 @@ Public Class frmBarCapacity
     ''' </summary>
     Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button4.Click
         Try
-            molSYS_VAR.Config_Bar_Capacity_List.Item(1).A_B = TextBox1.Text
-            molSYS_VAR.Config_Bar_Capacity_List.Item(1).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox1.SelectedItem)
-            molSYS_VAR.Config_Bar_Capacity_List.Item(2).A_B = TextBox2.Text
-            molSYS_VAR.Config_Bar_Capacity_List.Item(2).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox2.SelectedItem)
-            molSYS_VAR.Config_Bar_Capacity_List.Item(3).A_B = TextBox3.Text
-            molSYS_VAR.Config_Bar_Capacity_List.Item(3).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox3.SelectedItem)
-            molSYS_VAR.Config_Bar_Capacity_List.Item(4).A_B = TextBox4.Text
-            molSYS_VAR.Config_Bar_Capacity_List.Item(4).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox4.SelectedItem)
-            molSYS_VAR.Config_Bar_Capacity_List.Item(5).A_B = TextBox5.Text
-            molSYS_VAR.Config_Bar_Capacity_List.Item(5).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox5.SelectedItem)
-            molSYS_VAR.Config_Bar_Capacity_List.Item(6).A_B = TextBox6.Text
-            molSYS_VAR.Config_Bar_Capacity_List.Item(6).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox6.SelectedItem)
-            molSYS_VAR.Config_Bar_Capacity_List.Item(7).A_B = TextBox7.Text
-            molSYS_VAR.Config_Bar_Capacity_List.Item(7).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox7.SelectedItem)
+            molSYS_VAR.Config_Bar_Capacity_List(1).A_B = TextBox1.Text
+            molSYS_VAR.Config_Bar_Capacity_List(1).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox1.SelectedItem)
+            molSYS_VAR.Config_Bar_Capacity_List(2).A_B = TextBox2.Text
+            molSYS_VAR.Config_Bar_Capacity_List(2).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox2.SelectedItem)
+            molSYS_VAR.Config_Bar_Capacity_List(3).A_B = TextBox3.Text
+            molSYS_VAR.Config_Bar_Capacity_List(3).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox3.SelectedItem)
+            molSYS_VAR.Config_Bar_Capacity_List(4).A_B = TextBox4.Text
+            molSYS_VAR.Config_Bar_Capacity_List(4).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox4.SelectedItem)
+            molSYS_VAR.Config_Bar_Capacity_List(5).A_B = TextBox5.Text
+            molSYS_VAR.Config_Bar_Capacity_List(5).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox5.SelectedItem)
+            molSYS_VAR.Config_Bar_Capacity_List(6).A_B = TextBox6.Text
+            molSYS_VAR.Config_Bar_Capacity_List(6).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox6.SelectedItem)
+            molSYS_VAR.Config_Bar_Capacity_List(7).A_B = TextBox7.Text
+            molSYS_VAR.Config_Bar_Capacity_List(7).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox7.SelectedItem)
             molFile.Save_Config_Bar_Capatity()
             Me.Close()
         Catch ex As Exception

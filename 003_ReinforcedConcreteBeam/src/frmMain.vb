@@ -51,6 +51,17 @@ Public Class frmMain
     End Sub
     Private Sub frmMain_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Call Form_Default()
+        ' The .cbd file type that Ghiregedit registers passes the project file, in quotes.
+        If Command() <> "" Then
+            Dim Open_Done As Boolean
+            Project_Open_Ex(Command().Trim().Trim(""""c), Open_Done)
+            If Open_Done = False Then
+                MsgBox("Đọc file không thành công!", MsgBoxStyle.Critical, "Thông báo!")
+                Exit Sub
+            End If
+            Relist_Plan_List()
+            SYS_File_Name = Command().Trim().Trim(""""c)
+        End If
     End Sub
 
     Private Sub cboPlan_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboPlan.SelectedIndexChanged

@@ -320,7 +320,7 @@ Public Class frmColumn_Add
         Me.WindowState = FormWindowState.Minimized
     End Sub
 
-    Private Sub btnDong_Click(sender As Object, e As EventArgs) Handles btnDong.Click
+    Private Sub btnDong_Click(sender As Object, e As EventArgs) Handles btnDong.Click, Button1.Click
         Me.Close()
     End Sub
 

@@ -43,7 +43,16 @@ Public Class frmMain
     Private Sub frmMain_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
             If Command() <> "" Then
-                Command()
+                ' The registered .ccd file type passes the project file, in quotes.
+                SYS_FILE_PROJECT = Command().Trim().Trim(""""c)
+                Dim tOpen_Done As Boolean
+                Project_Open_Ex(SYS_FILE_PROJECT, tOpen_Done)
+                If tOpen_Done = False Then
+                    MsgBox("Đọc file không thành công!", vbInformation, "Thông báo!")
+                    Exit Sub
+                End If
+                ReList_Column_List()
+                Draw_General_Model()
             End If
         Catch ex As Exception
         End Try

@@ -17,6 +17,7 @@ Module molSYS_TYPE
         <VBFixedString(50)> Dim A_Label As String
         Dim B_Height As Decimal
         Dim C_Level As Decimal
+        Dim D_Beam As Decimal
     End Structure
 
     ''' <summary>
