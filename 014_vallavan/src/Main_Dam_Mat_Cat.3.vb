@@ -140,8 +140,8 @@ Partial Public Class Main_Dam_Mat_Cat
             Call mdl_ve.Duong_Tron(-562, Convert.ToInt32(H / 2 + 50), pt.X, pt.Y, 62, "LA.KHAC")
             ' One bubble marked "5,6" covers both the side bars and their tie, labelled T6(T7). In
             ' the schedule they are rows 5 and 6.
-            Call mdl_ve.AddTextok(-601, Convert.ToInt32(H / 2 + 50 - 31), "5,6", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
-            Call mdl_ve.AddTextok(-485, Convert.ToInt32(H / 2 + 50 + 15), T6 & "(" & T7 & ")", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+            Call mdl_ve.AddTextSXC(-601, Convert.ToInt32(H / 2 + 50 - 31), "5,6", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+            Call mdl_ve.AddTextSXC(-485, Convert.ToInt32(H / 2 + 50 + 15), T6 & "(" & T7 & ")", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
         Else
 
         End If
@@ -154,14 +154,14 @@ Partial Public Class Main_Dam_Mat_Cat
         ' ending at -250 stops on the bubble edge (-312 + 62). The mark text sits 19 left of and
         ' 31 below the centre. The bar label starts at -235, 15 above the leader.
         Call mdl_ve.Duong_Tron(-312, Convert.ToInt32(H + 100), pt.X, pt.Y, 62, "LA.KHAC")
-        Call mdl_ve.AddTextok(-331, Convert.ToInt32(H + 100 - 31), "1", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
-        Call mdl_ve.AddTextok(-235, Convert.ToInt32(H + 100 + 15), T1, 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+        Call mdl_ve.AddTextSXC(-331, Convert.ToInt32(H + 100 - 31), "1", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+        Call mdl_ve.AddTextSXC(-235, Convert.ToInt32(H + 100 + 15), T1, 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
         Call mdl_ve.Addline1(Convert.ToInt32(cover + 15), Convert.ToInt32(cover + 15), Convert.ToInt32(cover + 15), -100, "LA.KHAC", pt.X, pt.Y)
         Call mdl_ve.Addline1(Convert.ToInt32(B - cover - 15), Convert.ToInt32(cover + 15), Convert.ToInt32(B - cover - 15), -100, "LA.KHAC", pt.X, pt.Y)
         Call mdl_ve.Addline1(Convert.ToInt32(B - cover - 15), -100, -250, -100, "LA.KHAC", pt.X, pt.Y)
         Call mdl_ve.Duong_Tron(-312, -100, pt.X, pt.Y, 62, "LA.KHAC")
-        Call mdl_ve.AddTextok(-331, -131, "2", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
-        Call mdl_ve.AddTextok(-235, -85, T2, 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+        Call mdl_ve.AddTextSXC(-331, -131, "2", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+        Call mdl_ve.AddTextSXC(-235, -85, T2, 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
         ' The stirrup leader starts at x = B - cover, the stirrup's right leg, at a fixed y=90 for
         ' every beam height.
         Call mdl_ve.Addline1(Convert.ToInt32(B - cover), 90, Convert.ToInt32(B + 400), 90, "LA.KHAC", pt.X, pt.Y)
@@ -169,8 +169,8 @@ Partial Public Class Main_Dam_Mat_Cat
         ' 62.5 stays Decimal here, while the text position next to it goes through
         ' Convert.ToInt32.
         Call mdl_ve.Duong_Tron(B + 400 + 62.5, 90, pt.X, pt.Y, 62, "LA.KHAC")
-        Call mdl_ve.AddTextok(Convert.ToInt32(B + 400 + 39), 90 - 31, "D", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
-        Call mdl_ve.AddTextok(Convert.ToInt32(B + 15), 90 + 15, T5, 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+        Call mdl_ve.AddTextSXC(Convert.ToInt32(B + 400 + 39), 90 - 31, "D", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+        Call mdl_ve.AddTextSXC(Convert.ToInt32(B + 15), 90 + 15, T5, 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
         If (Check_thep3.Checked) And (Check_thep4.Checked) Then
             ' The second-layer leaders start at the second-layer bar centres and run 50 toward
             ' mid-depth before turning out. Bar 3 is labelled on the right at B + 400, bar 4 on
@@ -179,30 +179,30 @@ Partial Public Class Main_Dam_Mat_Cat
             Call mdl_ve.Addline1(Convert.ToInt32(B - cover - 15), Convert.ToInt32(H - cover - 55), Convert.ToInt32(B - cover - 15), Convert.ToInt32(H - cover - 55 - 50), "LA.KHAC", pt.X, pt.Y)
             Call mdl_ve.Addline1(Convert.ToInt32(cover + 15), Convert.ToInt32(H - cover - 55 - 50), Convert.ToInt32(B + 400), Convert.ToInt32(H - cover - 55 - 50), "LA.KHAC", pt.X, pt.Y)
             Call mdl_ve.Duong_Tron(B + 400 + 62.5, Convert.ToInt32(H - cover - 55 - 50), pt.X, pt.Y, 62, "LA.KHAC")
-            Call mdl_ve.AddTextok(Convert.ToInt32(B + 400 + 39), Convert.ToInt32(H - cover - 55 - 50 - 31), "3", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
-            Call mdl_ve.AddTextok(Convert.ToInt32(B + 150), Convert.ToInt32(H - cover - 55 - 50 + 15), T3, 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+            Call mdl_ve.AddTextSXC(Convert.ToInt32(B + 400 + 39), Convert.ToInt32(H - cover - 55 - 50 - 31), "3", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+            Call mdl_ve.AddTextSXC(Convert.ToInt32(B + 150), Convert.ToInt32(H - cover - 55 - 50 + 15), T3, 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
             Call mdl_ve.Addline1(Convert.ToInt32(cover + 15), Convert.ToInt32(cover + 55), Convert.ToInt32(cover + 15), Convert.ToInt32(cover + 55 + 50), "LA.KHAC", pt.X, pt.Y)
             Call mdl_ve.Addline1(Convert.ToInt32(B - cover - 15), Convert.ToInt32(cover + 55), Convert.ToInt32(B - cover - 15), Convert.ToInt32(cover + 55 + 50), "LA.KHAC", pt.X, pt.Y)
             Call mdl_ve.Addline1(Convert.ToInt32(B - cover - 15), Convert.ToInt32(cover + 55 + 50), -250, Convert.ToInt32(cover + 55 + 50), "LA.KHAC", pt.X, pt.Y)
             Call mdl_ve.Duong_Tron(-312, Convert.ToInt32(cover + 55 + 50), pt.X, pt.Y, 62, "LA.KHAC")
-            Call mdl_ve.AddTextok(-331, Convert.ToInt32(cover + 55 + 50 - 31), "4", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
-            Call mdl_ve.AddTextok(-235, Convert.ToInt32(cover + 55 + 50 + 15), T4, 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+            Call mdl_ve.AddTextSXC(-331, Convert.ToInt32(cover + 55 + 50 - 31), "4", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+            Call mdl_ve.AddTextSXC(-235, Convert.ToInt32(cover + 55 + 50 + 15), T4, 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
         Else
             If (Check_thep3.Checked) And (Check_thep4.Checked = False) Then
                 Call mdl_ve.Addline1(Convert.ToInt32(cover + 15), Convert.ToInt32(H - cover - 55), Convert.ToInt32(cover + 15), Convert.ToInt32(H - cover - 55 - 50), "LA.KHAC", pt.X, pt.Y)
                 Call mdl_ve.Addline1(Convert.ToInt32(B - cover - 15), Convert.ToInt32(H - cover - 55), Convert.ToInt32(B - cover - 15), Convert.ToInt32(H - cover - 55 - 50), "LA.KHAC", pt.X, pt.Y)
                 Call mdl_ve.Addline1(Convert.ToInt32(cover + 15), Convert.ToInt32(H - cover - 55 - 50), Convert.ToInt32(B + 400), Convert.ToInt32(H - cover - 55 - 50), "LA.KHAC", pt.X, pt.Y)
                 Call mdl_ve.Duong_Tron(B + 400 + 62.5, Convert.ToInt32(H - cover - 55 - 50), pt.X, pt.Y, 62, "LA.KHAC")
-                Call mdl_ve.AddTextok(Convert.ToInt32(B + 400 + 39), Convert.ToInt32(H - cover - 55 - 50 - 31), "3", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
-                Call mdl_ve.AddTextok(Convert.ToInt32(B + 150), Convert.ToInt32(H - cover - 55 - 50 + 15), T3, 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+                Call mdl_ve.AddTextSXC(Convert.ToInt32(B + 400 + 39), Convert.ToInt32(H - cover - 55 - 50 - 31), "3", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+                Call mdl_ve.AddTextSXC(Convert.ToInt32(B + 150), Convert.ToInt32(H - cover - 55 - 50 + 15), T3, 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
             Else
                 If (Check_thep3.Checked = False) And (Check_thep4.Checked) Then
                     Call mdl_ve.Addline1(Convert.ToInt32(cover + 15), Convert.ToInt32(cover + 55), Convert.ToInt32(cover + 15), Convert.ToInt32(cover + 55 + 50), "LA.KHAC", pt.X, pt.Y)
                     Call mdl_ve.Addline1(Convert.ToInt32(B - cover - 15), Convert.ToInt32(cover + 55), Convert.ToInt32(B - cover - 15), Convert.ToInt32(cover + 55 + 50), "LA.KHAC", pt.X, pt.Y)
                     Call mdl_ve.Addline1(Convert.ToInt32(B - cover - 15), Convert.ToInt32(cover + 55 + 50), -250, Convert.ToInt32(cover + 55 + 50), "LA.KHAC", pt.X, pt.Y)
                     Call mdl_ve.Duong_Tron(-312, Convert.ToInt32(cover + 55 + 50), pt.X, pt.Y, 62, "LA.KHAC")
-                    Call mdl_ve.AddTextok(-331, Convert.ToInt32(cover + 55 + 50 - 31), "4", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
-                    Call mdl_ve.AddTextok(-235, Convert.ToInt32(cover + 55 + 50 + 15), T4, 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+                    Call mdl_ve.AddTextSXC(-331, Convert.ToInt32(cover + 55 + 50 - 31), "4", 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+                    Call mdl_ve.AddTextSXC(-235, Convert.ToInt32(cover + 55 + 50 + 15), T4, 65, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
                 Else
 
                 End If
@@ -232,7 +232,7 @@ Partial Public Class Main_Dam_Mat_Cat
         ' near B + 525 (B + 400 + 62.5 + 62).
         Call mdl_Add_Dim_cao_chu.Dim_Y_Left(Convert.ToInt32(B + 525 + 150), 0, Convert.ToInt32(B + 525 + 150), Convert.ToInt32(H), Convert.ToInt32(B + 525 + 150), 0, 90, pt.X, pt.Y)
         ' %%u is the AutoCAD underline toggle, so the whole title line is underlined.
-        Call mdl_ve.AddTextok(-300, -500, "%%u" & "DẦM " & ten & " " & "(SL: " & SoLuong & " " & "L=" & L & ")", 70, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+        Call mdl_ve.AddTextSXC(-300, -500, "%%u" & "DẦM " & ten & " " & "(SL: " & SoLuong & " " & "L=" & L & ")", 70, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
 
         ' The schedule is placed 2000 to the right of the picked point. Grid lines use p1 and p2
         ' rounded by Convert.ToInt32, while the Add_TK_* rows receive them unrounded.
@@ -240,7 +240,7 @@ Partial Public Class Main_Dam_Mat_Cat
         Dim p2 As Decimal = pt.Y
         ' NewProject gets the block name and the template path before Insert_Block1 refers to the
         ' block by that name. The block goes 150 left of and 440 above the schedule origin.
-        Call mdl_ve.NewProject("TIEUDE.BTKD", "Data\Template.dwg")
+        Call Mat_Bang_Dam.DrawGrids2.NewProject("TIEUDE.BTKD", "Data\Template.dwg")
         Call mdl_ve.Insert_Block1(-150, 440, "TIEUDE.BTKD", Convert.ToInt32(p1), Convert.ToInt32(p2))
 
         Dim tong As Decimal = CDec(tongcheck.Text)
@@ -273,7 +273,7 @@ Partial Public Class Main_Dam_Mat_Cat
 
         ' The beam name and count are written rotated 90° in the -150–0 column, which the row
         ' rules leave undivided.
-        Call mdl_ve.AddTextok(-60, -140, ten & " " & "(SL: " & SoLuong & ")", 25, "LA.TEXT", 0.7, 90, Convert.ToInt32(p1), Convert.ToInt32(p2))
+        Call mdl_ve.AddTextSXC(-60, -140, ten & " " & "(SL: " & SoLuong & ")", 25, "LA.TEXT", 0.7, 90, Convert.ToInt32(p1), Convert.ToInt32(p2))
 
 
         ' tong selects the schedule layout. Values 0, 1 and 2 split further on As6, and 3 draws
@@ -919,7 +919,7 @@ Partial Public Class Main_Dam_Mat_Cat
 
             Call mdl_ve.Addline1(-150, -540, 1740, -540, "LA.BT", Convert.ToInt32(p1), Convert.ToInt32(p2))
             ' A second rotated label, prefixed "DẦM ", goes lower in the same column at y=-300.
-            Call mdl_ve.AddTextok(-60, -300, "DẦM " & ten & " " & "(SL: " & SoLuong & ")", 25, "LA.TEXT", 0.7, 90, Convert.ToInt32(p1), Convert.ToInt32(p2))
+            Call mdl_ve.AddTextSXC(-60, -300, "DẦM " & ten & " " & "(SL: " & SoLuong & ")", 25, "LA.TEXT", 0.7, 90, Convert.ToInt32(p1), Convert.ToInt32(p2))
 
             Dim heso As Decimal = 0.00000616537558266997D
             Dim M_dam_1 As Decimal = L - 2 * cover

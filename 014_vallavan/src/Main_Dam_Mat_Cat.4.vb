@@ -402,7 +402,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 Dim pY0 As Decimal = pt.Y - (i * 630)
                 Dim pY1 As Decimal = pt.Y - 630
                 'Insert block select
-                NewProject("TIEUDE.BTKD", "Data\Template.dwg")
+                Mat_Bang_Dam.DrawGrids2.NewProject("TIEUDE.BTKD", "Data\Template.dwg")
                 Insert_Block1(-150, 440, "TIEUDE.BTKD", pX1, pY1)
                 '
                 Addline1(-150, 90, -150, -540, "LA.BT", pX1, pY0)
@@ -424,7 +424,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 Addline1(-150, -540, 1740, -540, "LA.BT", pX1, pY0)
                 ' The beam label is rotated 90 degrees and centred in the leftmost column, between
                 ' x = -150 and 0.
-                AddTextok(-60, -300, "DẦM D" & tendam & " (SL: " & sl_dam & ")", 25, "LA.TEXT", 0.7, 90, pX1, pY0)
+                AddTextSXC(-60, -300, "DẦM D" & tendam & " (SL: " & sl_dam & ")", 25, "LA.TEXT", 0.7, 90, pX1, pY0)
 
                 '
                 Dim r As Decimal = 0.00000616537558266997D
@@ -543,7 +543,7 @@ Partial Public Class Main_Dam_Mat_Cat
                     Add_TK_Type3333_Ex(pX1, pY0 - 15 * 30, 6, w111111111, 50, d7, L2, sl_dam)
                 End If
                 '----TÊN MẶT CẮT DẦM   
-                NewProject("TEN_MAT_CAT_DAM_ATT", "Data\Template.dwg")
+                Mat_Bang_Dam.DrawGrids2.NewProject("TEN_MAT_CAT_DAM_ATT", "Data\Template.dwg")
                 ' %%u is the AutoCAD text code that turns on underlining. The title is placed at
                 ' the first line of the group and shows the beam name and L.
                 THAYTENBLOCKATT_DAM(New Point3d(pX, pY, 0), "TEN_MAT_CAT_DAM_ATT", "MAT_CAT_DAM", "%%uDẦM D" & tendam & "(L=" & L & ")")

@@ -20,9 +20,9 @@ Public Module BarDetailsvsPlankExts
 
         ' Only cuts that are neither plank nor waste go into the mark, each as "count*[name]", so
         ' two of A and one of B give "2*[A]+1*[B]".
-        bd.Mark = String.Join("+", bar.Cuts.Where(Function(x) x.PlankType <> CutSteelResultReporter.PlankType.plank AndAlso Not x.PlankType = CutSteelResultReporter.PlankType.waste).Select(Function(x) x.count.ToString & "*[" & x.Name & "]"))
+        bd.Mark = String.Join("+", bar.Cuts.Where(Function(x) x.PlankType <> CutSteelResultReporter.PlankType.LK AndAlso Not x.PlankType = CutSteelResultReporter.PlankType.W).Select(Function(x) x.count.ToString & "*[" & x.Name & "]"))
         ' Same filter as Mark, so the descriptions line up with the mark parts.
-        bd.cutinfor = String.Join("+", bar.Cuts.Where(Function(x) x.PlankType <> CutSteelResultReporter.PlankType.plank AndAlso Not x.PlankType = CutSteelResultReporter.PlankType.waste).Select(Function(x) x.CutInfor))
+        bd.cutinfor = String.Join("+", bar.Cuts.Where(Function(x) x.PlankType <> CutSteelResultReporter.PlankType.LK AndAlso Not x.PlankType = CutSteelResultReporter.PlankType.W).Select(Function(x) x.CutInfor))
         bd.CK = bar.Name
         bd.Diameter = bar.diameter
         bd.Length = bar.plankLength * 0.001
@@ -30,7 +30,7 @@ Public Module BarDetailsvsPlankExts
         bd.TotalNum = bar.count
         bd.Cuts = bar.Cuts
         ' Plank-typed cuts only; 1.0 makes the sum floating-point, so 3000 + 4500 gives 7.5.
-        bd.MinLength = bar.Cuts.Where(Function(x) x.PlankType = CutSteelResultReporter.PlankType.plank).Sum(Function(x) 1.0 * x.plankLength) * 0.001
+        bd.MinLength = bar.Cuts.Where(Function(x) x.PlankType = CutSteelResultReporter.PlankType.LK).Sum(Function(x) 1.0 * x.plankLength) * 0.001
         Return bd
     End Function
 End Module

@@ -25,7 +25,7 @@ Public Class ChenThepWPF
 
     Private Sub btn_VeThep_Click(sender As Object, e As RoutedEventArgs)
         Using DOCKhoa As DocumentLock = EDs.DOC.LockDocument()
-            Khoi_Tao_vallavan()
+            Khoi_Tao_sxcad()
             sys_ChenThep.TenCK = txt_TenCK.Text
             sys_ChenThep.KHThep = txt_KHThep.Text
             sys_ChenThep.SLCK = ToDouble(txt_SLCK.Text, 0)
@@ -61,7 +61,7 @@ Public Class ChenThepWPF
 
     Private Sub btn_VeGhiChu_Click(sender As Object, e As RoutedEventArgs)
         Using DOCKhoa As DocumentLock = EDs.DOC.LockDocument()
-            Khoi_Tao_vallavan()
+            Khoi_Tao_sxcad()
             sys_ChenThep.TenCK = txt_TenCK.Text
             sys_ChenThep.KHThep = txt_KHThep.Text
             sys_ChenThep.SLCK = ToDouble(txt_SLCK.Text, 0)
@@ -89,7 +89,7 @@ Public Class ChenThepWPF
 
     Private Sub btn_VeDaiVuong_Click(sender As Object, e As RoutedEventArgs)
         Using DOCKhoa As DocumentLock = EDs.DOC.LockDocument()
-            Khoi_Tao_vallavan()
+            Khoi_Tao_sxcad()
             sys_ChenThep.TenCK = txt_TenCK.Text
             sys_ChenThep.KHThep = txt_KHThep.Text
             sys_ChenThep.SLCK = ToDouble(txt_SLCK.Text, 0)

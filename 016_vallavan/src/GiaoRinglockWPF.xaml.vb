@@ -6,7 +6,7 @@ Public Class GiaoRinglockWPF
     ''' Fills each combo box with its fixed choices, then passes the remembered controls to the
     ''' settings helper. WPF can raise Loaded more than once, so this may run again.
     ''' </summary>
-    Private Sub UserControl_Loaded(sender As Object, e As RoutedEventArgs)
+    Private Sub UserControl_Loaded(sender As Object, e As System.Windows.RoutedEventArgs)
         Dim lstBuocGiao As New List(Of String) From {"1200x900x600", "1200x900", "1200x600", "900x600"}
         cbBuocGiao.ItemsSource = lstBuocGiao
         Dim lstBuocGiaoDam As New List(Of String) From {"1200x1200", "900x1200", "600x1200", "600x900", "600x600", "900x900"}
@@ -26,7 +26,7 @@ Public Class GiaoRinglockWPF
                                        "SXCAD.MBD", MyBase.GetType().Name)
     End Sub
 
-    Private Sub btnVRS_Click(sender As Object, e As RoutedEventArgs) Handles btnVRS.Click
+    Private Sub btnVRS_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles btnVRS.Click
         ' With no drawing open there is no document to send to, so the click does nothing.
         If (Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument IsNot Nothing) Then
             ' The trailing space acts as Enter and starts the command. It is queued and runs after
@@ -35,17 +35,17 @@ Public Class GiaoRinglockWPF
             Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.SendStringToExecute("VRS1_SXCAD ", True, False, False)
         End If
     End Sub
-    Private Sub btnVRD_Click(sender As Object, e As RoutedEventArgs) Handles btnVRD.Click
+    Private Sub btnVRD_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles btnVRD.Click
         If (Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument IsNot Nothing) Then
             Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.SendStringToExecute("VRD1_SXCAD ", True, False, False)
         End If
     End Sub
-    Private Sub btnVTG_Click(sender As Object, e As RoutedEventArgs) Handles btnVTG.Click
+    Private Sub btnVTG_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles btnVTG.Click
         If (Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument IsNot Nothing) Then
             Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.SendStringToExecute("VTG1_SXCAD ", True, False, False)
         End If
     End Sub
-    Private Sub btnXG1_Click(sender As Object, e As RoutedEventArgs) Handles btnXG1.Click
+    Private Sub btnXG1_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles btnXG1.Click
         Dim act As New Active_main
         ' When this returns False, the dialog is shown modally and no command is sent.
         If act.Kiem_Tra_Ban_Quyen99 = False Then
@@ -58,7 +58,7 @@ Public Class GiaoRinglockWPF
             Application.DocumentManager.MdiActiveDocument.SendStringToExecute("THXG1_SXCAD ", True, False, False)
         End If
     End Sub
-    Private Sub btnXG2_Click(sender As Object, e As RoutedEventArgs) Handles btnXG2.Click
+    Private Sub btnXG2_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles btnXG2.Click
         Dim act As New Active_main
         If act.Kiem_Tra_Ban_Quyen99 = False Then
             Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(act)
@@ -68,7 +68,7 @@ Public Class GiaoRinglockWPF
             Application.DocumentManager.MdiActiveDocument.SendStringToExecute("THXG21_SXCAD ", True, False, False)
         End If
     End Sub
-    Private Sub btnXGDam_Click(sender As Object, e As RoutedEventArgs) Handles btnXGDam.Click
+    Private Sub btnXGDam_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles btnXGDam.Click
         Dim act As New Active_main
         If act.Kiem_Tra_Ban_Quyen99 = False Then
             Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(act)
@@ -78,7 +78,7 @@ Public Class GiaoRinglockWPF
             Application.DocumentManager.MdiActiveDocument.SendStringToExecute("THXGDAM1_SXCAD ", True, False, False)
         End If
     End Sub
-    Private Sub btnMCSan_Click(sender As Object, e As RoutedEventArgs) Handles btnMCSan.Click
+    Private Sub btnMCSan_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles btnMCSan.Click
         Dim act As New Active_main
         If act.Kiem_Tra_Ban_Quyen99 = False Then
             Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(act)
@@ -88,12 +88,12 @@ Public Class GiaoRinglockWPF
             Application.DocumentManager.MdiActiveDocument.SendStringToExecute("MCSAN1_SXCAD ", True, False, False)
         End If
     End Sub
-    Private Sub btnMCDam_Click(sender As Object, e As RoutedEventArgs) Handles btnMCDam.Click
+    Private Sub btnMCDam_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles btnMCDam.Click
         If Application.DocumentManager.MdiActiveDocument IsNot Nothing Then
             Application.DocumentManager.MdiActiveDocument.SendStringToExecute("MCDAM1_SXCAD ", True, False, False)
         End If
     End Sub
-    Private Sub btnRVSan_Click(sender As Object, e As RoutedEventArgs) Handles btnRVSan.Click
+    Private Sub btnRVSan_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles btnRVSan.Click
         Dim act As New Active_main
         If act.Kiem_Tra_Ban_Quyen99 = False Then
             Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(act)
@@ -103,7 +103,7 @@ Public Class GiaoRinglockWPF
             Application.DocumentManager.MdiActiveDocument.SendStringToExecute("RVS_SXCAD ", True, False, False)
         End If
     End Sub
-    Private Sub btnRVDam_Click(sender As Object, e As RoutedEventArgs) Handles btnRVDam.Click
+    Private Sub btnRVDam_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles btnRVDam.Click
         Dim act As New Active_main
         If act.Kiem_Tra_Ban_Quyen99 = False Then
             Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(act)

@@ -113,7 +113,7 @@ Module Thong_ke_thep_cot
             ' With TextCenter, the AlignmentPoint, not Position, decides where the text sits.
             acText.AlignmentPoint = New Point3d(Xo + 70, Y, 0)
             acText.Layer = LA_TEXT()
-            SET_TEXT_STYLE(acText, tbl("STEXT"))
+            Ve_Cot.mdl2.SET_TEXT_STYLE(acText, tbl("STEXT"))
             acText.WidthFactor = 0.7
             btr.AppendEntity(acText)
             tr.AddNewlyCreatedDBObject(acText, True)
@@ -128,7 +128,7 @@ Module Thong_ke_thep_cot
             acText1.HorizontalMode = TextHorizontalMode.TextCenter
             acText1.AlignmentPoint = New Point3d(Xo + 120, Y, 0)
             acText1.Layer = LA_TEXT()
-            SET_TEXT_STYLE(acText1, tbl("STEXT"))
+            Ve_Cot.mdl2.SET_TEXT_STYLE(acText1, tbl("STEXT"))
             acText1.WidthFactor = 0.7
             acText1.ColorIndex = 7
             btr.AppendEntity(acText1)

@@ -113,7 +113,7 @@ Module TrimOutSide
                                         ' Blocks are exploded and trimmed recursively, and their
                                         ' pieces are merged into the result.
                                         Dim exploded As DBObjectCollection = RegionExts.Burst(blkRef)
-                                        CmdTaoMatCatDams.Add(result, TrimOutside(pl, exploded))
+                                        DBObjectCollections.Add(result, TrimOutside(pl, exploded))
                                     End If
                                     If ent.Database IsNot Nothing Then ent.Erase(True)
                                 End If

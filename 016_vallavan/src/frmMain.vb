@@ -22,7 +22,7 @@ Public Class frmMain
     End Sub
 
     Private Sub butPageSize_Setup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butPageSize_Setup.Click
-        Dim frm As New frmConfig_PageSize
+        Dim frm As New Ve_Cot.frmConfig_PageSize
         With frm
             'Load du lieu
             .lstPageSize.Items.Clear()
@@ -63,7 +63,7 @@ Public Class frmMain
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Ve.Click
         'Kiểm tra bản quyền vallaVan
-        Khoi_Tao_vallavan()
+        Khoi_Tao_sxcad()
         Dim frm As New Active_main
         ' If the licence check fails, only the licence dialog is shown. No settings are written
         ' and this dialog stays open.

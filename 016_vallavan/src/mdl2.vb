@@ -2,7 +2,6 @@ Imports Autodesk.AutoCAD
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Colors
-Imports Microsoft.VisualBasic
 Imports System.Math
 Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.EditorInput
@@ -908,7 +907,7 @@ Module mdl2
             Dim pTex As New DBText()
             pTex.SetDatabaseDefaults()
             pTex.Position = New Point3d(X, Y, 0)
-            SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
+            Ve_Cot.mdl2.SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
             pTex.Height = SYS_D_TextH_SMc
             pTex.TextString = tText
             ' 3 / 4 is 0.75 in VB, because / always divides as floating point.
@@ -937,7 +936,7 @@ Module mdl2
             Dim pTex As New DBText()
             pTex.SetDatabaseDefaults()
             pTex.Position = New Point3d(X, Y, 0)
-            SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
+            Ve_Cot.mdl2.SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
             pTex.Height = tHeight
             pTex.TextString = tText
             pTex.WidthFactor = 3 / 4
@@ -965,7 +964,7 @@ Module mdl2
             Dim pTex As New DBText()
             pTex.SetDatabaseDefaults()
             pTex.Position = New Point3d(X, Y, 0)
-            SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
+            Ve_Cot.mdl2.SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
             pTex.Height = SYS_D_TextH_SMc
             pTex.TextString = tText
             pTex.WidthFactor = 3 / 4
@@ -995,7 +994,7 @@ Module mdl2
             ' Rotation PI/2 turns the text to read bottom to top.
             pTex.Rotation = PI / 2
             pTex.Position = New Point3d(X, Y, 0)
-            SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
+            Ve_Cot.mdl2.SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
             pTex.Height = SYS_D_TextH_SMc
             pTex.TextString = tText
             pTex.WidthFactor = 3 / 4
@@ -1030,7 +1029,7 @@ Module mdl2
             pTex.SetDatabaseDefaults()
             pTex.HorizontalMode = TextHorizontalMode.TextCenter
             pTex.AlignmentPoint = New Point3d(X, Y, 0)
-            SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
+            Ve_Cot.mdl2.SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
             pTex.Height = SYS_D_TextH_SMc
             pTex.TextString = tText
             pTex.WidthFactor = 3 / 4
@@ -1062,7 +1061,7 @@ Module mdl2
             pTex.SetDatabaseDefaults()
             pTex.HorizontalMode = TextHorizontalMode.TextRight
             pTex.AlignmentPoint = New Point3d(X, Y, 0)
-            SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
+            Ve_Cot.mdl2.SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
             pTex.Height = SYS_D_TextH_SMc
             pTex.TextString = tText
             pTex.WidthFactor = 3 / 4
@@ -1092,7 +1091,7 @@ Module mdl2
             pTex.Rotation = PI / 2
             pTex.HorizontalMode = TextHorizontalMode.TextRight
             pTex.AlignmentPoint = New Point3d(X, Y, 0)
-            SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
+            Ve_Cot.mdl2.SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
             pTex.Height = SYS_D_TextH_SMc
             pTex.TextString = tText
             pTex.WidthFactor = 3 / 4
@@ -1121,7 +1120,7 @@ Module mdl2
             pTex.SetDatabaseDefaults()
             pTex.HorizontalMode = TextHorizontalMode.TextCenter
             pTex.AlignmentPoint = New Point3d(X, Y, 0)
-            SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
+            Ve_Cot.mdl2.SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
             pTex.Height = SYS_D_TextH_MIDc
             pTex.TextString = tText
             pTex.WidthFactor = 3 / 4
@@ -1155,7 +1154,7 @@ Module mdl2
             pTex.HorizontalMode = TextHorizontalMode.TextCenter
             pTex.VerticalMode = TextVerticalMode.TextVerticalMid
             pTex.AlignmentPoint = New Point3d(X, Y, 0)
-            SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
+            Ve_Cot.mdl2.SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
             pTex.Height = SYS_D_TextH_MIDc
             pTex.TextString = tText
             pTex.WidthFactor = 3 / 4
@@ -1188,7 +1187,7 @@ Module mdl2
             Dim pTex As New DBText()
             pTex.SetDatabaseDefaults()
             pTex.Position = New Point3d(X, Y, 0)
-            SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
+            Ve_Cot.mdl2.SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
             pTex.Height = SYS_D_TextH_BIGc
             pTex.TextString = tText
             pTex.WidthFactor = WF
@@ -1217,7 +1216,7 @@ Module mdl2
             pTex.SetDatabaseDefaults()
             pTex.HorizontalMode = TextHorizontalMode.TextCenter
             pTex.AlignmentPoint = New Point3d(X, Y, 0)
-            SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
+            Ve_Cot.mdl2.SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
             pTex.Height = SYS_D_TextH_BIGc
             pTex.TextString = tText
             pTex.WidthFactor = 3 / 4
@@ -1247,7 +1246,7 @@ Module mdl2
             pTex.SetDatabaseDefaults()
             pTex.HorizontalMode = TextHorizontalMode.TextCenter
             pTex.AlignmentPoint = New Point3d(X, Y, 0)
-            SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
+            Ve_Cot.mdl2.SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
             pTex.Height = SYS_D_TextH_BIGc
             pTex.TextString = tText
             pTex.WidthFactor = WF
@@ -1281,7 +1280,7 @@ Module mdl2
             pTex.Rotation = PI / 2
             pTex.HorizontalMode = TextHorizontalMode.TextCenter
             pTex.AlignmentPoint = New Point3d(X, Y, 0)
-            SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
+            Ve_Cot.mdl2.SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
             pTex.Height = SYS_D_TextH_BIGc
             pTex.TextString = tText
             pTex.WidthFactor = 3 / 4
@@ -1316,7 +1315,7 @@ Module mdl2
             pTex.HorizontalMode = TextHorizontalMode.TextCenter
             pTex.VerticalMode = TextVerticalMode.TextVerticalMid
             pTex.AlignmentPoint = New Point3d(X, Y, 0)
-            SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
+            Ve_Cot.mdl2.SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
             pTex.Height = SYS_D_TextH_SMc
             pTex.TextString = tText
             pTex.Layer = LA_TEXT()
@@ -1351,7 +1350,7 @@ Module mdl2
             pTex.HorizontalMode = TextHorizontalMode.TextCenter
             pTex.VerticalMode = TextVerticalMode.TextVerticalMid
             pTex.AlignmentPoint = New Point3d(X, Y, 0)
-            SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
+            Ve_Cot.mdl2.SET_TEXT_STYLE(pTex, pTxsty("STEXT"))
             pTex.Height = SYS_D_TextH_SMc
             pTex.TextString = tText
             pTex.Layer = LA_TEXT()

@@ -1,5 +1,4 @@
 Imports Microsoft.VisualBasic.FileIO.FileSystem
-Imports Microsoft.Win32
 Imports System.Windows.Forms
 
 Module mdl3

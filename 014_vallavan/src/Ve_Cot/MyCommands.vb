@@ -20,7 +20,7 @@ Namespace Ve_Cot
                 ' Nothing is drawn when the dialog is cancelled or no columns are defined.
                 If (Data_Column_Num > 0) Then
 
-                    Call rcc_draw_Columns(False)
+                    Call mdl8.rcc_draw_Columns(False)
 
 
                 End If
@@ -37,7 +37,7 @@ Namespace Ve_Cot
 
                 If (Data_Column_Num > 0) Then
 
-                    Call rcc_draw_Columns(False)
+                    Call mdl8.rcc_draw_Columns(False)
 
 
                 End If
@@ -54,7 +54,7 @@ Namespace Ve_Cot
 
                 If (Data_Column_Num > 0) Then
 
-                    Call rcc_draw_Columns(False)
+                    Call mdl8.rcc_draw_Columns(False)
 
 
                 End If

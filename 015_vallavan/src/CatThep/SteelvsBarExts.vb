@@ -2,7 +2,7 @@ Imports System.Runtime.CompilerServices
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
-Imports vallavan.CutSteelResultReporter
+Imports CutSteelResultReporter
 Imports vallavan.ExternalPrograms
 Imports vallavan.Mat_Bang_Dam
 Imports vallavan.sxBasic
@@ -155,9 +155,9 @@ Module SteelvsBarExts
             Dim indx1 = 0
             For Each g In CutResultWPF.BestCut.Planks.GroupBy(Function(x) x.diameter)
                 Dim totaWeight1 = Aggregate da In g Into Sum(da.TotalCount * da.plankLength)
-                ' Only Cut-type pieces count as waste here, each weighted by its plank count.
-                Dim totalCutWeight = Aggregate da In g Into Sum(Aggregate c In da.Cuts Where c.PlankType = PlankType.cut Into Sum(da.count * c.wasted))
-                Dim totaWasteWeight = Aggregate da In g Into Sum(Aggregate c In da.Cuts Where c.PlankType = PlankType.WasteCut Into Sum(da.count * c.plankLength))
+                ' Only Normal (cut) pieces count as waste here, each weighted by its plank count.
+                Dim totalCutWeight = Aggregate da In g Into Sum(Aggregate c In da.Cuts Where c.PlankType = PlankType.Normal Into Sum(da.count * c.wasted))
+                Dim totaWasteWeight = Aggregate da In g Into Sum(Aggregate c In da.Cuts Where c.PlankType = PlankType.W Into Sum(da.count * c.plankLength))
                 ' The last column is waste over stock length; for example, 6 over 120 shows 5.00%.
                 Dim text1 = g.Key & vbTab & CutPlankExts.GetWeight(g.FirstOrDefault, totaWeight1) & vbTab & CutPlankExts.GetWeight(g.FirstOrDefault, totaWeight1 + totalCutWeight) & vbTab & (totalCutWeight / totaWeight1).ToString("0.00%")
                 BangSoSanhLuongThep.Add(text1)

@@ -93,7 +93,7 @@ Namespace CatThep
         End Function
 
         ''' <summary>
-        ''' Draws an already cut bar from Cuts. Original-type entries are not drawn as pieces; their
+        ''' Draws an already cut bar from Cuts. LK-type (stock) entries are not drawn as pieces; their
         ''' plankLength adds up to the remainder. Cut lengths are used unscaled here.
         ''' </summary>
         Public Function DrawBar(bar As BarDetail, keypath As String) As DBObjectCollection
@@ -101,7 +101,7 @@ Namespace CatThep
             Dim textsize = Math.Max(100, Regs.Get(keypath, "TextHeight", 200.0))
             Dim from As New Point3d(0, 0, 0)
             Dim interval As Double = 2000
-            For Each item In bar.Cuts.Where(Function(x) x.PlankType <> PlankType.Original)
+            For Each item In bar.Cuts.Where(Function(x) x.PlankType <> PlankType.LK)
                 Dim len = item.realCount * item.plankLength
                 Dim lst As New List(Of Entity)
                 For i As Double = 0 To item.realCount - 1
@@ -112,15 +112,15 @@ Namespace CatThep
                 Tbls.SetLayer(line, Mdl_setup_vallavan.LA_TC)
                 lst.Add(line)
                 Try
-                    ' 256 is ByLayer. Scrap is 2 and Max is 6. A diameter off by more than 0.1
+                    ' 256 is ByLayer. W (waste) is 2 and F is 6. A diameter off by more than 0.1
                     ' gives 4. Otherwise exact length gives 3, shorter gives 30 and longer gives
                     ' 150.
                     line.ColorIndex = 256
-                    If item.PlankType = PlankType.Scrap Then
+                    If item.PlankType = PlankType.W Then
                         line.ColorIndex = 2
-                    ElseIf item.PlankType = PlankType.Original Then
+                    ElseIf item.PlankType = PlankType.LK Then
                         line.ColorIndex = 1
-                    ElseIf item.PlankType = PlankType.Max Then
+                    ElseIf item.PlankType = PlankType.F Then
                         line.ColorIndex = 6
                     ElseIf Not Maths.Eq(item.diameter, bar.Diameter, 0.1) Then
                         line.ColorIndex = 4
@@ -152,7 +152,7 @@ Namespace CatThep
             Next
             Dim circ As New Circle(New Point3d(interval, 0, 0), Vector3d.ZAxis, 50)
             res.Add(circ)
-            Dim rest As Double = bar.Cuts.Sum(Function(x) If(x.PlankType = PlankType.Original, x.plankLength, 0))
+            Dim rest As Double = bar.Cuts.Sum(Function(x) If(x.PlankType = PlankType.LK, x.plankLength, 0))
             ' A remainder of 1 or less draws only the end circle.
             If rest > 1 Then
                 Dim line2 As New Line(New Point3d(interval, 0, 0), New Point3d(CutBarExts.maxLength1() * 1000 + 2000, 0, 0)) With {.ColorIndex = 1}

@@ -5,6 +5,7 @@ Module ReadFromAccess
     ''' Returns only the tables named in needs, never Access system tables, and returns Nothing if
     ''' the file cannot be opened.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Public Function ReadFrom(FilePath As String, ByVal needs As List(Of String)) As DataSet
         Try
             Dim fileConnect = "Provider=Microsoft.ACE.OLEDB.12.0;data source=" & FilePath, ds As New DataSet

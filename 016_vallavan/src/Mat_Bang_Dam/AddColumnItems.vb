@@ -48,7 +48,7 @@ Namespace Mat_Bang_Dam
 				txtPos -= nVec.RotateBy(PI / 2, Vector3d.ZAxis) * 220
 			Next
 			' Whichever tick point lies farther from the shelf end becomes the first vertex.
-			Dim polyLine As Polyline = FromVertexs({If(SecondtPoint.DistanceTo(uPoint) > SecondtPoint.DistanceTo(dPoint), uPoint, dPoint), StartPoint, FirstPoint, SecondtPoint})
+			Dim polyLine As Polyline = Curves.FromVertexs({If(SecondtPoint.DistanceTo(uPoint) > SecondtPoint.DistanceTo(dPoint), uPoint, dPoint), StartPoint, FirstPoint, SecondtPoint})
 			polyLine.ColorIndex = 9
 			polyLine.SetLayer(LA_DIM)
 			polyLine.AddXdata("MIVELIA.VHH.COL.LEA", {id, start, second})
@@ -65,7 +65,7 @@ Namespace Mat_Bang_Dam
 			' When the first and last points share X within 0.1, the chain is vertical and the
 			' dimension line sits 500 to the right; otherwise it is 500 off to the side,
 			' perpendicular to the chain.
-			Dim gpPoint As Point3d = If(Eq(pts(0).X, pts.Last.X, 0.1), pts(0).Polar(0, 500), pts(0).PolarDown(ang + PI / 2, 500))
+			Dim gpPoint As Point3d = If(Maths.Eq(pts(0).X, pts.Last.X, 0.1), pts(0).Polar(0, 500), pts(0).PolarDown(ang + PI / 2, 500))
 			Dim imOId As ObjectId = Search(HostApplicationServices.WorkingDatabase, "SDIM25", TBType.DimStyle)
 			For i = 0 To pts.Count - 2
 				Dim ct As Double = ang + PI / 2
@@ -91,7 +91,7 @@ Namespace Mat_Bang_Dam
 			Dim p1 As Point3d = DimLinePoint1(dm)
 			Dim p2 As Point3d = DimLinePoint2(dm)
 			Dim first = Coords.Near(pt, p1, p2)
-			Place(dm, If(Eq(first.DistanceTo(p1), 0, 0.1), DimLocation.Start, DimLocation.End), If(dist < 0, 0.25 * dm.Measurement, dist))
+			Place(dm, If(Maths.Eq(first.DistanceTo(p1), 0, 0.1), DimLocation.Start, DimLocation.End), If(dist < 0, 0.25 * dm.Measurement, dist))
 		End Sub
 		Function DimLinePoint1(dm As RotatedDimension) As Point3d
 			' The second point is snapped to p1 ± Measurement along Rotation, so the line stays

@@ -278,12 +278,14 @@ Public Module BeamInforExtensions
         ' coincide.
         Return p1.Dist2d(GetUpperLeft(p1, p2)) < 0.00001
     End Function
+    <System.Runtime.CompilerServices.Extension>
     Public Function GetUpperLeft(p1 As Point3d, p2 As Point3d) As Point3d
         ' Picks the point with the smaller X. When the X values are within 1e-5, it picks the one
         ' whose Y is lower by more than 0.001, otherwise p2. So (0,5) and (0,2) give (0,2).
         Return If(p1.X < p2.X - 0.00001, p1, If(p1.X.Eq(p2.X, 0.00001), If(p1.Y < p2.Y - 0.001, p1, p2), p2))
     End Function
 
+    <System.Runtime.CompilerServices.Extension>
     Public Function GetLowerRight(p1 As Point3d, p2 As Point3d) As Point3d
 
         Return Coords.Far(GetUpperLeft(p1, p2), p1, p2)

@@ -15,6 +15,7 @@ Module CloneObjects
         Next
         Return d
     End Function
+    <System.Runtime.CompilerServices.Extension>
     Public Sub CopyPropertiesTo(Of T, TU)(ByVal source As T, ByVal dest As TU, ByVal princ As Boolean, ParamArray excepts As String())
 
         ' Only readable source and writable destination public instance properties take part.

@@ -65,20 +65,11 @@ Partial Public Module CmdTaoMatCatDams
         Dim db1 As New DBObjectCollection
         For Each ie As Entity In dbs
             If ie IsNot Nothing Then
-                Add(db1, Curves.Explode(ie))
+                DBObjectCollections.Add(db1, Curves.Explode(ie))
             End If
         Next
         Return db1
     End Function
-    ''' <summary>
-    ''' Appends the contents of dbs0 to dbs. dbs0 is not emptied, so the same objects end up in both
-    ''' collections.
-    ''' </summary>
-    Public Sub Add(dbs As DBObjectCollection, dbs0 As DBObjectCollection)
-        For Each db0 As DBObject In dbs0
-            dbs.Add(db0)
-        Next
-    End Sub
 
     ''' <summary>
     ''' Draws one rectangle for each beam whose axis line crosses the cut. The rectangle runs

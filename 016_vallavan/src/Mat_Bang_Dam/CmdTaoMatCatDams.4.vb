@@ -141,7 +141,7 @@ Partial Public Module CmdTaoMatCatDams
                             Dim ptGhiChu = New Point3d((pts(0).X + pts(1).X) / 2, pInsertTop.Y - stReg.Level - 25, 0)
                             ' An odd bar count, meaning SL1 mod 2 is not within 0.1 of 0, moves
                             ' the note 50 to the left. An even count keeps the note at mid-span.
-                            If Not Eq((dautruc) Mod 2, 0, 0.1) Then
+                            If Not Maths.Eq((dautruc) Mod 2, 0, 0.1) Then
                                 ptGhiChu = ptGhiChu.Move(-50, 0, 0)
                             End If
                             Dim ghichu = GhiChuThepTop1(acDoc, ptGhiChu, stReg, height, True)
@@ -169,7 +169,7 @@ Partial Public Module CmdTaoMatCatDams
                         Dim dktruc = ConverStringToDouble(stR.SteelInfor.SL1)
                         ' Exactly two crossings are needed: listPoi(0) is the left end of the bar
                         ' span and listPoi(1) is the right end.
-                        Dim listPoi = ToList(GetIntersectionTwoEntity(stR.Boundary, lnTop, Intersect.OnBothOperands)).OrderBy(Function(p) p.X).ToList()
+                        Dim listPoi = DBObjectCollections.ToList(GetIntersectionTwoEntity(stR.Boundary, lnTop, Intersect.OnBothOperands)).OrderBy(Function(p) p.X).ToList()
                         If listPoi.Count = 2 Then
                             listPoi = listPoi.OrderBy(Function(p) p.X).ToList()
                             Dim lineDrawL = New Line(listPoi(0), listPoi(1))
@@ -202,7 +202,7 @@ Partial Public Module CmdTaoMatCatDams
                             If listLine_LADoc_AN.Count = 0 Then Continue For
 
                             For Each line_AN In listLine_LADoc_AN
-                                Dim intercc = Intersects(New Line(ptStart, ptEnd), line_AN, Intersect.OnBothOperands)
+                                Dim intercc = Curves.Intersects(New Line(ptStart, ptEnd), line_AN, Intersect.OnBothOperands)
                                 If intercc.Count = 1 Then
                                     Dim ptCot1 = New Point3d
                                     Dim pcotOld As Double = 0
@@ -268,8 +268,8 @@ Partial Public Module CmdTaoMatCatDams
                                             ' span once split it. Exactly two faces are needed;
                                             ' otherwise this axis line draws nothing and the loop
                                             ' tries the next one.
-                                            Dim cungPoi = Intersects(New Line(listPoi(0), listPoi(1)), cung, Intersect.OnBothOperands)
-                                            If cungPoi.Count = 1 Then listPointCot.AddRange(ToList(cungPoi))
+                                            Dim cungPoi = Curves.Intersects(New Line(listPoi(0), listPoi(1)), cung, Intersect.OnBothOperands)
+                                            If cungPoi.Count = 1 Then listPointCot.AddRange(DBObjectCollections.ToList(cungPoi))
                                         Next
                                         listPointCot = listPointCot.OrderBy(Function(p) p.X).ToList
                                         If listPointCot.Count = 2 Then
@@ -413,7 +413,7 @@ Partial Public Module CmdTaoMatCatDams
 
                     'Thép Trục Đáy
                     For Each stR In botSteelRegion1.OrderBy(Function(p) p.Boundary.GetCenterObject.X).ToList
-                        Dim listPoi = ToList(GetIntersectionTwoEntity(stR.Boundary, lnBot, Intersect.OnBothOperands)).OrderBy(Function(p) p.X).ToList()
+                        Dim listPoi = DBObjectCollections.ToList(GetIntersectionTwoEntity(stR.Boundary, lnBot, Intersect.OnBothOperands)).OrderBy(Function(p) p.X).ToList()
                         If listPoi.Count = 2 Then
                             Dim listGridLevel As New List(Of GridInfor)
 
@@ -426,10 +426,10 @@ Partial Public Module CmdTaoMatCatDams
                                 ' sorting, each pair of neighbouring points becomes one bar
                                 ' segment.
                                 If BottomSteelplan.LowerFloors.Exists(Function(x) x Is edgeBoundary.Boundary) Then
-                                    Dim pts = ToList(GetIntersectionTwoEntity(edgeBoundary.Boundary, gridLine, Intersect.OnBothOperands)).OrderBy(Function(p) p.X).ToList
+                                    Dim pts = DBObjectCollections.ToList(GetIntersectionTwoEntity(edgeBoundary.Boundary, gridLine, Intersect.OnBothOperands)).OrderBy(Function(p) p.X).ToList
                                     If Not pts.Count < 2 Then pts.ForEach(Sub(p) listGridLevel.Add(New GridInfor(p, edgeBoundary.Level)))
                                 ElseIf Not BottomSteelplan.Holes.Exists(Function(x) x Is edgeBoundary.Boundary) Then
-                                    Dim pts = ToList(GetIntersectionTwoEntity(edgeBoundary.Boundary, gridLine, Intersect.OnBothOperands)).OrderBy(Function(p) p.X).ToList
+                                    Dim pts = DBObjectCollections.ToList(GetIntersectionTwoEntity(edgeBoundary.Boundary, gridLine, Intersect.OnBothOperands)).OrderBy(Function(p) p.X).ToList
                                     If Not pts.Count < 2 Then pts.ForEach(Sub(p) listGridLevel.Add(New GridInfor(p, 0)))
                                 End If
                             Next
@@ -496,7 +496,7 @@ Partial Public Module CmdTaoMatCatDams
                             ' note 50 to the left.
                             Dim dautruc = ConverStringToDouble(stR.SteelInfor.SL1)
                             Dim ptGhiChu = New Point3d((listPoi(0).X + listPoi(1).X) / 2, pInsertBot.Y - threshold - stR.Level + 25, 0)
-                            If Not Eq((dautruc) Mod 2, 0, 0.1) Then
+                            If Not Maths.Eq((dautruc) Mod 2, 0, 0.1) Then
                                 ptGhiChu = ptGhiChu.Move(-50, 0, 0)
                             End If
                             Dim ghichu = GhiChuThepBot1(acDoc, ptGhiChu, stR, height, True)
@@ -510,7 +510,7 @@ Partial Public Module CmdTaoMatCatDams
 
                         Dim dktruc = ConverStringToDouble(stR.SteelInfor.SL1)
                         Dim thickness = stR.Thickness
-                        Dim listPoi = ToList(GetIntersectionTwoEntity(stR.Boundary, lnBot, Intersect.OnBothOperands)).OrderBy(Function(p) p.X).ToList()
+                        Dim listPoi = DBObjectCollections.ToList(GetIntersectionTwoEntity(stR.Boundary, lnBot, Intersect.OnBothOperands)).OrderBy(Function(p) p.X).ToList()
                         If listPoi.Count = 2 Then
                             Dim listPolyDouColumn As New List(Of Polyline)
                             ' Bottom dots run from 25 in to 25 short of the far end. For example,
@@ -633,7 +633,7 @@ Partial Public Module CmdTaoMatCatDams
                             ents.Add(pl)
                             Dim dautruc = ConverStringToDouble(stReg.SteelInfor.SL1)
                             Dim ptGhiChu = New Point3d(pInsertTop.X + stReg.Level + 25, (pts(0).Y + pts(1).Y) / 2, 0)
-                            If Not Eq((dautruc) Mod 2, 0, 0.1) Then
+                            If Not Maths.Eq((dautruc) Mod 2, 0, 0.1) Then
                                 ' An odd bar count moves the note 50 down instead of to the left.
                                 ptGhiChu = ptGhiChu.Move(0, -50, 0)
                             End If
@@ -658,7 +658,7 @@ Partial Public Module CmdTaoMatCatDams
 
                     For Each stR In topSteelRegion2
                         Dim dktruc = ConverStringToDouble(stR.SteelInfor.SL1)
-                        Dim listPoi = ToList(GetIntersectionTwoEntity(stR.Boundary, lnTop, Intersect.OnBothOperands)).OrderBy(Function(p) p.Y).ToList()
+                        Dim listPoi = DBObjectCollections.ToList(GetIntersectionTwoEntity(stR.Boundary, lnTop, Intersect.OnBothOperands)).OrderBy(Function(p) p.Y).ToList()
                         If listPoi.Count = 2 Then
                             listPoi = listPoi.OrderBy(Function(p) p.Y).ToList()
                             Dim ptStart = New Point3d(listPoi(0).X, listPoi(0).Y - 300, 0)
@@ -687,7 +687,7 @@ Partial Public Module CmdTaoMatCatDams
                             If listLine_LADoc_AN.Count = 0 Then Continue For
 
                             For Each line_AN In listLine_LADoc_AN
-                                Dim intercc = Intersects(New Line(ptStart, ptEnd), line_AN, Intersect.OnBothOperands)
+                                Dim intercc = Curves.Intersects(New Line(ptStart, ptEnd), line_AN, Intersect.OnBothOperands)
                                 If intercc.Count = 1 Then
                                     Dim ptCot1 = New Point3d
                                     Dim pcotOld As Double = 0
@@ -734,8 +734,8 @@ Partial Public Module CmdTaoMatCatDams
                                     Else
                                         Dim listPointCot As New List(Of Point3d)
                                         For Each cung In listLineBeTong
-                                            Dim cungPoi = Intersects(New Line(listPoi(0), listPoi(1)), cung, Intersect.OnBothOperands)
-                                            If cungPoi.Count = 1 Then listPointCot.AddRange(ToList(cungPoi))
+                                            Dim cungPoi = Curves.Intersects(New Line(listPoi(0), listPoi(1)), cung, Intersect.OnBothOperands)
+                                            If cungPoi.Count = 1 Then listPointCot.AddRange(DBObjectCollections.ToList(cungPoi))
                                         Next
                                         listPointCot = listPointCot.OrderBy(Function(p) p.Y).ToList
                                         If listPointCot.Count = 2 Then
@@ -855,7 +855,7 @@ Partial Public Module CmdTaoMatCatDams
                     'Thép Trục Đáy
                     For Each stR In botSteelRegion1.OrderBy(Function(p) p.Boundary.GetCenterObject.X).ToList
                         ' Crossings are sorted by Y, so listPoi(0) is the lower end of the bar.
-                        Dim listPoi = ToList(GetIntersectionTwoEntity(stR.Boundary, lnBot, Intersect.OnBothOperands)).OrderBy(Function(p) p.Y).ToList()
+                        Dim listPoi = DBObjectCollections.ToList(GetIntersectionTwoEntity(stR.Boundary, lnBot, Intersect.OnBothOperands)).OrderBy(Function(p) p.Y).ToList()
                         If listPoi.Count = 2 Then
                             Dim listGridLevel As New List(Of GridInfor)
 
@@ -863,10 +863,10 @@ Partial Public Module CmdTaoMatCatDams
 
                             For Each edgeBoundary In BottomSteelplan.EdgeBoundariesAndThicknessAnhLevel
                                 If BottomSteelplan.LowerFloors.Exists(Function(x) x Is edgeBoundary.Boundary) Then
-                                    Dim pts = ToList(GetIntersectionTwoEntity(edgeBoundary.Boundary, gridLine, Intersect.OnBothOperands)).OrderBy(Function(p) p.Y).ToList
+                                    Dim pts = DBObjectCollections.ToList(GetIntersectionTwoEntity(edgeBoundary.Boundary, gridLine, Intersect.OnBothOperands)).OrderBy(Function(p) p.Y).ToList
                                     If Not pts.Count < 2 Then pts.ForEach(Sub(p) listGridLevel.Add(New GridInfor(p, edgeBoundary.Level)))
                                 ElseIf Not BottomSteelplan.Holes.Exists(Function(x) x Is edgeBoundary.Boundary) Then
-                                    Dim pts = ToList(GetIntersectionTwoEntity(edgeBoundary.Boundary, gridLine, Intersect.OnBothOperands)).OrderBy(Function(p) p.X).ToList
+                                    Dim pts = DBObjectCollections.ToList(GetIntersectionTwoEntity(edgeBoundary.Boundary, gridLine, Intersect.OnBothOperands)).OrderBy(Function(p) p.X).ToList
                                     If Not pts.Count < 2 Then pts.ForEach(Sub(p) listGridLevel.Add(New GridInfor(p, 0)))
                                 End If
                             Next
@@ -923,7 +923,7 @@ Partial Public Module CmdTaoMatCatDams
                             Dim thepGhiChu = New Point3d(pInsertBot.X + threshold + stR.Level - 25, (listPoi(0).Y + listPoi(1).Y) / 2, 0)
                             Dim daybllh = ConverStringToDouble(stR.SteelInfor.SL1)
                             ' An odd bar count moves the bottom note 50 down.
-                            If Not Eq((daybllh) Mod 2, 0, 0.1) Then
+                            If Not Maths.Eq((daybllh) Mod 2, 0, 0.1) Then
                                 thepGhiChu = thepGhiChu.Move(0, -50, 0)
                             End If
                             Dim ghichu = GhiChuThepBot1(acDoc, thepGhiChu, stR, height, False)
@@ -938,7 +938,7 @@ Partial Public Module CmdTaoMatCatDams
 
                         Dim dktruc = ConverStringToDouble(stR.SteelInfor.SL1)
                         Dim thickness = stR.Thickness
-                        Dim listPoi = ToList(GetIntersectionTwoEntity(stR.Boundary, lnBot, Intersect.OnBothOperands)).OrderBy(Function(p) p.Y).ToList()
+                        Dim listPoi = DBObjectCollections.ToList(GetIntersectionTwoEntity(stR.Boundary, lnBot, Intersect.OnBothOperands)).OrderBy(Function(p) p.Y).ToList()
                         If listPoi.Count = 2 Then
                             Dim listPolyDouColumn As New List(Of Polyline)
                             ' Dots run from 25 in to 25 short along Y, with no clamp at the far

@@ -20,6 +20,7 @@ Module Coords
         p = If(ln.StartPoint.X > ln.EndPoint.X, ln.StartPoint, ln.EndPoint)
         Return p
     End Function
+    <System.Runtime.CompilerServices.Extension>
     Public Function Bottom(ln As Autodesk.AutoCAD.DatabaseServices.Line) As Point3d
         Return Bottom(ln.StartPoint, ln.EndPoint)
     End Function
@@ -315,6 +316,7 @@ Module Coords
         Return Toado
     End Function
     ' = = = 7
+    <System.Runtime.CompilerServices.Extension>
     Public Function Polar(ByVal basepoint As Point3d, ByVal pt1 As Point3d, ByVal pt2 As Point3d, ByVal distance As Double) As Point3d
         Return Polar(basepoint, Angle2d(pt1, pt2), distance)
     End Function
@@ -355,6 +357,7 @@ Module Coords
         Return res
     End Function
 
+    <System.Runtime.CompilerServices.Extension>
     Public Sub [Set](obj As DBObject, pts As Point3dCollection, Optional tr As Transaction = Nothing)
         Dim ucs = acadApp.DocumentManager.MdiActiveDocument.Editor.CurrentUserCoordinateSystem
         ' UpgradeOpen throws if obj is already open for write. That exception is swallowed so both

@@ -35,7 +35,7 @@ Module CopyMatBangTheps
                             If Not ent.Bounds.HasValue Then Continue For
                             Exts.AddExtents(ent.Bounds.Value)
                             Crv = TryCast(ent, Curve)
-                            If Crv IsNot Nothing AndAlso Crv.Layer.Any(mdl_setup_vallavan.LA_BT()) Then ListObjOverrides.Add(Crv.ObjectId)
+                            If Crv IsNot Nothing AndAlso Crv.Layer.Any(mdl_setup_sxcad.LA_BT()) Then ListObjOverrides.Add(Crv.ObjectId)
                             ' Entities already tagged with this application are still counted in
                             ' the extents and boundary check but are not copied.
                             If ent.GetXDataForApplication("MIVELIA.MBD.BEA") IsNot Nothing Then Continue For
@@ -50,7 +50,7 @@ Module CopyMatBangTheps
                             If id.IsErased Then Continue For
                             Crv = TryCast(tr.GetObject(id, OpenMode.ForRead), Curve)
                             If Crv Is Nothing Then Continue For
-                            If Crv.Layer.Any(mdl_setup_vallavan.LA_BT()) Then
+                            If Crv.Layer.Any(mdl_setup_sxcad.LA_BT()) Then
                                 ' Lines are cloned whole. Other curves are exploded so region
                                 ' building sees individual segments.
                                 If Crv.GetType = GetType(Line) Then

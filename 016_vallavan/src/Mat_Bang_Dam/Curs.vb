@@ -6,6 +6,7 @@ Imports System.ComponentModel
 
 Namespace Mat_Bang_Dam
 Module Curs
+    <System.Runtime.CompilerServices.Extension>
     Function StartTransaction(db As Database) As Transaction
         ' A Nothing database falls back to the working database; the caller owns the returned
         ' transaction and must commit or dispose it.

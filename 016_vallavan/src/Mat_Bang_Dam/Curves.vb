@@ -6,16 +6,19 @@ Imports Autodesk.AutoCAD.Geometry
 Namespace Mat_Bang_Dam
 Public Module Curves
     '-----------------------------------------------------------------------------------------
+    <System.Runtime.CompilerServices.Extension>
     Public Function RecOffset(ln As Line, left As Double, right As Double) As Polyline
         Dim pl = FromVertexs(ln.StartPoint, ln.EndPoint)
         Dim rc = WallInforExtensions.RecOffset(pl, left, right)
         Return rc
     End Function
+    <System.Runtime.CompilerServices.Extension>
     Public Function RecOffset(_p1 As Point3d, _p2 As Point3d, left As Double, Optional extend As Boolean = False, Optional closed As Boolean = True) As Polyline
         Dim pts = RecOffsetTo(_p1, _p2, left, -If(extend, 1, 0), False)
         Dim pl = FromVertexs(pts.ToArray)
         Return pl
     End Function
+    <System.Runtime.CompilerServices.Extension>
     Public Function RecOffsetTo(_p1 As Point3d, _p2 As Point3d, left As Double, Optional extend As Double = 0, Optional closed As Boolean = True) As List(Of Point3d)
         Dim p1 = _p1
         Dim p2 = _p2
@@ -38,6 +41,7 @@ Public Module Curves
         Dim pts As New List(Of Point3d) From {pt1, pt2, pt4, pt3}
         Return pts
     End Function
+    <System.Runtime.CompilerServices.Extension>
     Public Function AngleAtPoint(cv As Curve, pt As Point3d) As Double
         Dim ang As Double
         Try
@@ -427,6 +431,7 @@ line1:
         End If
         Return coors
     End Function
+    <System.Runtime.CompilerServices.Extension>
     Function FromExtents(MinPoint As Point3d, MaxPoint As Point3d) As Polyline
         ' The last vertex repeats the first to close the outline, and Closed stays False.
         ' FromExtents2Closed uses four vertices with Closed set instead. Z is dropped in both.
@@ -435,6 +440,7 @@ line1:
                              )
         Return rc
     End Function
+    <System.Runtime.CompilerServices.Extension>
     Function FromExtents2Closed(MinPoint As Point3d, MaxPoint As Point3d) As Polyline
         Dim rc = FromVertexs(MinPoint, New Point3d(MinPoint.X, MaxPoint.Y, 0),
             MaxPoint, New Point3d(MaxPoint.X, MinPoint.Y, 0))
@@ -747,7 +753,7 @@ line1:
                     If reg1 IsNot Nothing Then
                         ' Regions cannot be chained, so each one is turned into its own polylines
                         ' and added to the result.
-                        CmdTaoMatCatDams.Add(rc, GetPolylines(reg1))
+                        DBObjectCollections.Add(rc, GetPolylines(reg1))
                         cvs.Remove(reg1)
                     End If
                 Next
@@ -771,7 +777,7 @@ line1:
             If reg1 IsNot Nothing Then
                 ' Loops from nested regions are added to the pieces before they are chained
                 ' together with a tolerance of 0.01.
-                CmdTaoMatCatDams.Add(cvs, GetPolylines(reg1))
+                DBObjectCollections.Add(cvs, GetPolylines(reg1))
             End If
         Next
         Return TryCombine(cvs, False, 0.01)
@@ -889,7 +895,7 @@ line1:
                     If reg1 IsNot Nothing Then
                         ' Nested regions are turned into polylines recursively and disposed once
                         ' done.
-                        CmdTaoMatCatDams.Add(rc, ToPolyline(reg1))
+                        DBObjectCollections.Add(rc, ToPolyline(reg1))
                         cvs.Remove(reg1)
                         reg1.Dispose()
                     End If

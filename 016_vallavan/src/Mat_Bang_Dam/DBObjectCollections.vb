@@ -36,6 +36,26 @@ Module DBObjectCollections
 
         Return result.Where(predicate).ToList()
     End Function
+    ''' <summary>
+    ''' Appends the contents of dbs0 to dbs. dbs0 is not emptied, so the same objects end up in both
+    ''' collections.
+    ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
+    Public Sub Add(dbs As DBObjectCollection, dbs0 As DBObjectCollection)
+        For Each db0 As DBObject In dbs0
+            dbs.Add(db0)
+        Next
+    End Sub
+    <System.Runtime.CompilerServices.Extension>
+    Public Sub Add(dbs As DBObjectCollection, ParamArray dbs0 As DBObject())
+        For Each db0 As DBObject In dbs0
+            dbs.Add(db0)
+        Next
+    End Sub
+    <Runtime.CompilerServices.Extension()>
+    Public Function ToList(Of T As DBObject)(ByVal dbs As IEnumerable(Of DBObject), Optional ByVal predicate As Func(Of T, Boolean) = Nothing) As List(Of T)
+        Return ToList(Of T)(ToCollection(dbs), predicate)
+    End Function
     <Runtime.CompilerServices.Extension()>
     Public Function ToCollection(Of T As DBObject)(ByVal dbs As IEnumerable(Of T)) As DBObjectCollection
         ' An empty input gives a new empty collection instead of going through the array copy.

@@ -52,7 +52,7 @@ Class DimKhoangCachVoids
                                 ' The sum-of-distances test keeps only intersections lying between
                                 ' the two bar ends, and the 10-unit minimum skips a bar end that
                                 ' already sits on an edge.
-                                If pt.Dist2d(p1) > 10 AndAlso Eq(line.Length, p1.DistanceTo(line.StartPoint) + p1.DistanceTo(line.EndPoint)) Then
+                                If pt.Dist2d(p1) > 10 AndAlso Maths.Eq(line.Length, p1.DistanceTo(line.StartPoint) + p1.DistanceTo(line.EndPoint)) Then
                                     Dim [dim] = New RotatedDimension(pt.GetAngleTo(p1),
                                                                    pt, p1,
                                                                    Autodesk.AutoCAD.Geometry.Point3d.Origin.Move(0, 250 / blScale, 0).TransformBy(bref.BlockTransform),
@@ -62,7 +62,7 @@ Class DimKhoangCachVoids
                                 End If
                                 pt = line.EndPoint
                                 p1 = pt.Near(gpts)
-                                If pt.Dist2d(p1) > 10 AndAlso Eq(line.Length, p1.DistanceTo(line.StartPoint) + p1.DistanceTo(line.EndPoint)) Then
+                                If pt.Dist2d(p1) > 10 AndAlso Maths.Eq(line.Length, p1.DistanceTo(line.StartPoint) + p1.DistanceTo(line.EndPoint)) Then
                                     Dim [dim] = New RotatedDimension(pt.GetAngleTo(p1),
                                                                    pt, p1,
                                                                    Autodesk.AutoCAD.Geometry.Point3d.Origin.Move(0, 250 / blScale, 0).TransformBy(bref.BlockTransform),
@@ -75,7 +75,7 @@ Class DimKhoangCachVoids
                                 ' end chosen by Coords.Far.
                                 Dim pt = gpts(0)
                                 Dim p1 = Coords.Far(pt, line.StartPoint, line.EndPoint)
-                                If pt.Dist2d(p1) > 10 AndAlso Eq(line.Length, p1.DistanceTo(line.StartPoint) + p1.DistanceTo(line.EndPoint)) Then
+                                If pt.Dist2d(p1) > 10 AndAlso Maths.Eq(line.Length, p1.DistanceTo(line.StartPoint) + p1.DistanceTo(line.EndPoint)) Then
                                     Dim [dim] = New RotatedDimension(pt.GetAngleTo(p1),
                                                                    pt, p1,
                                                                    Autodesk.AutoCAD.Geometry.Point3d.Origin.Move(0, 250 / blScale, 0).TransformBy(bref.BlockTransform),

@@ -107,7 +107,7 @@ Module DocBangTongHopThep
                     .Steels = New List(Of SteelInfor)}
 
                 'Kiem tra thep theo tung dam
-                For Each th As BlockReference In dsth.Where(Function(x) Inside(x.Bounds.Value.Center.Y, btt.Bounds.Value.MinPoint.Y, btt.Bounds.Value.MaxPoint.Y))
+                For Each th As BlockReference In dsth.Where(Function(x) Maths.Inside(x.Bounds.Value.Center.Y, btt.Bounds.Value.MinPoint.Y, btt.Bounds.Value.MaxPoint.Y))
                     ' A bar joins every heading whose vertical extent contains the bar's centre Y,
                     ' so overlapping headings can both claim the same bar.
                     dsthavb.Add(th)

@@ -213,6 +213,7 @@ Module DocMatBangDam
         Return result
     End Function
 
+    <System.Runtime.CompilerServices.Extension>
     Public Function Clone(ByVal that As BeamInfor) As BeamInfor
         Dim result As New BeamInfor
         result.Line = TryCast(that.Line.Clone, Line)

@@ -72,7 +72,7 @@ Namespace Mat_Bang_Dam
                             ' the midpoint, so it lies on the beam. Name B1 with 300x600 reads
                             ' "B1?-(300x600)".
                             Dim rtd As New RotatedDimension(ag, p11, p12, p11.MidPointTo(p12, 0.5), ctv.Name & "?-(" & ctv.B & "x" & ctv.H & ")", dimStyleId)
-                            rtd.SetLayer(mdl_setup_vallavan.LA_DIM)
+                            rtd.SetLayer(mdl_setup_sxcad.LA_DIM)
                             ' Later commands rebuild the beam from this dimension with
                             ' BeamInfor.ReadFrom.
                             ctv.SaveTo(rtd)
@@ -159,7 +159,7 @@ Namespace Mat_Bang_Dam
                                                                     End Function)
                         If byy IsNot Nothing Then
                             truc.AddXdata("MIVELIA.MBD.GRI", "ByBeam", byy.ObjectId)
-                            truc.SetLayer(mdl_setup_vallavan.LA_TRUC)
+                            truc.SetLayer(mdl_setup_sxcad.LA_TRUC)
                         End If
                     Next
 

@@ -122,7 +122,7 @@ Namespace Mat_Bang_Dam
 
 		Public Function GenerateColumns(cl As ColumnInfor) As DBObjectCollection
 			Dim res As New DBObjectCollection
-			Dim pl As Polyline = FromExtents(Point3d.Origin, New Point3d(cl.B, cl.H, 0))
+			Dim pl As Polyline = Curves.FromExtents(Point3d.Origin, New Point3d(cl.B, cl.H, 0))
 			' The rectangle is shifted so the column's location point lies Left from its left edge
 			' and Bottom from its bottom edge. For example, with B=400, H=600, Left=200 and
 			' Bottom=300, it spans (-200,-300) to (200,300).

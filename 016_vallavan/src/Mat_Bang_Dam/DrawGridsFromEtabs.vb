@@ -24,7 +24,7 @@ Module DrawGridsFromEtabs
     End Function
     Public Function DrawGrids(wpf As SanEtabsWPF, m3d As Matrix3d, tr As Transaction, btr As BlockTableRecord) As List(Of Curve)
 
-        mdl_setup_vallavan.Khoi_Tao_vallavan()
+        mdl_setup_sxcad.Khoi_Tao_sxcad()
 
         Dim res As List(Of Curve) = New List(Of Curve)
 
@@ -68,7 +68,7 @@ Module DrawGridsFromEtabs
             ' Drawing a copy leaves the returned curves untransformed.
             Dim newCv As Line = New Line(cv.StartPoint, cv.EndPoint)
             newCv.TransformBy(m3d)
-            newCv.SetLayer(mdl_setup_vallavan.LA_TRUC)
+            newCv.SetLayer(mdl_setup_sxcad.LA_TRUC)
             newCv.ToDatabase(tr, btr)
 
             Xdatas.AddXdata(newCv, "MIVELIA.MBD.GRI", "MIVELIA.MBD.GRI")
@@ -81,7 +81,7 @@ Module DrawGridsFromEtabs
     End Function
     Public Function DrawGrid1s(wpf As SanEtabsWPF, m3d As Matrix3d, tr As Transaction, btr As BlockTableRecord) As List(Of Curve)
 
-        mdl_setup_vallavan.Khoi_Tao_vallavan()
+        mdl_setup_sxcad.Khoi_Tao_sxcad()
 
         Dim res As List(Of Curve) = New List(Of Curve)
 
@@ -110,7 +110,7 @@ Module DrawGridsFromEtabs
         For Each cv In res
             Dim newCv As Line = New Line(cv.StartPoint, cv.EndPoint)
             newCv.TransformBy(m3d)
-            newCv.SetLayer(mdl_setup_vallavan.LA_TRUC)
+            newCv.SetLayer(mdl_setup_sxcad.LA_TRUC)
             newCv.ToDatabase(tr, btr)
 
             Xdatas.AddXdata(newCv, "MIVELIA.MBD.GRI", "MIVELIA.MBD.GRI")
@@ -315,6 +315,7 @@ Module DrawGridsFromEtabs
 
     End Function
 
+    <System.Runtime.CompilerServices.Extension>
     Public Function IsCodirectionalTo(cv As Curve, cv1 As Curve, Optional tol As Double = 0.0001) As Boolean
         Dim a1 As Double = Angle(cv)
         Dim a2 As Double = Angle(cv1)

@@ -66,7 +66,7 @@ Module DrawMBGMOffsets
                     If Curves.Length(cv) < 10 Then Continue For
                     Dim ang = cv.StartPoint.GetAngleTo(cv.EndPoint)
                     ' The angle is within 45 degrees of 0 or of pi.
-                    Dim IsRightDim = ang > Math.PI * 1.75 OrElse ang < Math.PI * 0.25 OrElse Inside(ang, Math.PI * 0.75, Math.PI * 1.25)
+                    Dim IsRightDim = ang > Math.PI * 1.75 OrElse ang < Math.PI * 0.25 OrElse Coords.Inside(ang, Math.PI * 0.75, Math.PI * 1.25)
                     Dim upl = BeamInforExtensions.GetUpperLeft(cv.StartPoint, cv.EndPoint)
                     Dim lor = BeamInforExtensions.GetLowerRight(cv.StartPoint, cv.EndPoint)
 
@@ -138,7 +138,7 @@ Module DrawMBGMOffsets
         Dim cenlines As New List(Of Curve) ' >> Cac duong tam dam
         Dim dbs As List(Of Curve) = Curves.BreakInSets(mcvs, 0.001)
         EDs.Princ(vbLf & "FindCenterLines: dbs=" & dbs.Count & " / mcvs=" & mcvs.Count, "")
-        For Each eq In dbs
+        For Each eq As Curve In dbs
             ' The segment itself always matches its own end, so a count above 1 means another
             ' segment touches that end within 0.1. Both ends must touch one.
             If dbs.Where(Function(x) x.StartPoint.Dist2d(eq.StartPoint).Eq(0, 0.1) OrElse x.EndPoint.Dist2d(eq.StartPoint).Eq(0, 0.1)).Count > 1 AndAlso

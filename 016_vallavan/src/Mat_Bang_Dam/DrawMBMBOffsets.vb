@@ -60,7 +60,7 @@ Module DrawMBMBOffsets
                     Dim angl = pli.StartPoint.GetAngleTo(pli.EndPoint)
                     ' True when the line runs within 45 degrees of horizontal, either direction;
                     ' those beams take the BHx width, all others BHy.
-                    Dim as1 As Boolean = (angl > (315 * Math.PI / 180)) OrElse (angl < 0.25 * Math.PI) OrElse Inside(angl, 0.75 * Math.PI, 1.25 * Math.PI)
+                    Dim as1 As Boolean = (angl > (315 * Math.PI / 180)) OrElse (angl < 0.25 * Math.PI) OrElse Coords.Inside(angl, 0.75 * Math.PI, 1.25 * Math.PI)
                     Dim p1 = GetUpperLeft(pli.StartPoint, pli.EndPoint)
                     Dim p2 = GetLowerRight(pli.StartPoint, pli.EndPoint)
                     Dim [dim] As New RotatedDimension(angl, p1, p2, p1.MidPointTo(p2, 0.5), cl.GetTXT(), dim1)
@@ -129,11 +129,11 @@ Module DrawMBMBOffsets
 
         For Each c In dbs
             Dim ss1 = (From x As Curve In dbs
-                       Where Eq(x.StartPoint.Dist2d(c.StartPoint), 0, 0.1) OrElse
-                       Eq(x.EndPoint.Dist2d(c.StartPoint), 0, 0.1)).ToList
+                       Where Maths.Eq(x.StartPoint.Dist2d(c.StartPoint), 0, 0.1) OrElse
+                       Maths.Eq(x.EndPoint.Dist2d(c.StartPoint), 0, 0.1)).ToList
             Dim ss2 = (From x As Autodesk.AutoCAD.DatabaseServices.Curve In dbs
-                       Where Eq(x.StartPoint.Dist2d(c.EndPoint), 0, 0.1) OrElse
-                       Eq(x.EndPoint.Dist2d(c.EndPoint), 0, 0.1)).ToList
+                       Where Maths.Eq(x.StartPoint.Dist2d(c.EndPoint), 0, 0.1) OrElse
+                       Maths.Eq(x.EndPoint.Dist2d(c.EndPoint), 0, 0.1)).ToList
             ' Both lists include c itself, so a count above 1 means another piece meets that end
             ' within 0.1; free-ended pieces are dropped.
             If ss1.Count > 1 AndAlso ss2.Count > 1 Then

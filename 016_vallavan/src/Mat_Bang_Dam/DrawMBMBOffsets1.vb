@@ -38,7 +38,7 @@ Module DrawMBMBOffsets1
                     Dim ga As Double = brw.StartPoint.GetAngleTo(brw.EndPoint)
                     ' Directions within 45° of 0 or π count as horizontal and take the BHx height;
                     ' all others take BHy.
-                    Dim isx As Boolean = ga > Math.PI * 1.75 OrElse ga < Math.PI * 0.25 OrElse Inside(ga, Math.PI * 3 / 4, Math.PI * 5 / 4)
+                    Dim isx As Boolean = ga > Math.PI * 1.75 OrElse ga < Math.PI * 0.25 OrElse Coords.Inside(ga, Math.PI * 3 / 4, Math.PI * 5 / 4)
                     Dim ul As Point3d = brw.StartPoint.GetUpperLeft(brw.EndPoint)
                     Dim lr As Point3d = brw.StartPoint.GetLowerRight(brw.EndPoint)
                     Dim mbd As New RotatedDimension(ga, ul, lr, ul.MidPointTo(lr, 0.5), cl.GetTXT, oID)

@@ -60,7 +60,7 @@ Namespace Mat_Bang_Dam
                             ' example 0.2π (36°) is horizontal and 0.5π is not.
                             Dim kt_ngang As Boolean = (ang > 1.75 * Math.PI) OrElse
                                 (ang < 0.25 * Math.PI) OrElse
-                                Inside(ang, 0.75 * Math.PI, 1.25 * Math.PI)
+                                Coords.Inside(ang, 0.75 * Math.PI, 1.25 * Math.PI)
                             Dim pu = cv.StartPoint.GetUpperLeft(cv.EndPoint)
                             Dim pr = cv.StartPoint.GetLowerRight(cv.EndPoint)
                             ' Both extension points come from the curve's own corners, and the

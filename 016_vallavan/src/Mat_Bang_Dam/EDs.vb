@@ -11,6 +11,7 @@ Public Module EDs
     Public notdevelop As Boolean = False
     Public isDeveloper As Boolean = True
 
+    <System.Runtime.CompilerServices.Extension>
     Private Function CMDShortenName(name As String) As String
         ' The "_." prefix makes AutoCAD use the global command name and the built-in definition,
         ' even if the command was redefined.
@@ -22,13 +23,16 @@ Public Module EDs
     ''' Z is dropped and extra points follow, separated by spaces. For example, (1,2,5) with (3,4,0)
     ''' gives "1,2 3,4".
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Public Function ToXY(pt As Point3d, ParamArray pts() As Point3d) As String
         Return pt.X & "," & pt.Y & If(pts IsNot Nothing AndAlso pts.Length <> 0, " " & pts.ToString(" ", Function(x) Princ(x)), "")
     End Function
+    <System.Runtime.CompilerServices.Extension>
     Public Function ToXY(pts As Point3dCollection) As String
         Return pts.ToList.ToString(" ", Function(x) Princ(x))
     End Function
 
+    <System.Runtime.CompilerServices.Extension>
     Public Function ToXY(pts As IEnumerable(Of Point3d)) As String
         Return pts.ToString(" ", Function(x) Princ(x))
     End Function
@@ -36,10 +40,12 @@ Public Module EDs
 
 
 #Region "Princ Point3d"
+    <System.Runtime.CompilerServices.Extension>
     Public Function Princ(pt As Point3d, ParamArray pts() As Point3d) As String
         Return pt.X & "," & pt.Y & If(pts IsNot Nothing AndAlso pts.Length <> 0, " " & pts.ToString(" ", Function(x) Princ(x)), "")
     End Function
 
+    <System.Runtime.CompilerServices.Extension>
     Public Function Princ(pts As IEnumerable(Of Point3d)) As String
         Return pts.ToString(" ", Function(x) Princ(x))
     End Function
@@ -47,6 +53,7 @@ Public Module EDs
 
 
 #Region "Thuoc tinh ENtity"
+    <System.Runtime.CompilerServices.Extension>
     Public Function ToXY(ent As Entity) As String
         If ent Is Nothing Then
             Return ""
@@ -75,6 +82,7 @@ Public Module EDs
 
 #Region "Selects Entities"
 
+    <System.Runtime.CompilerServices.Extension>
     Private Function ToSelectionFilter(pairs() As Object) As SelectionFilter
         Dim fvals As New List(Of TypedValue)
 
@@ -94,6 +102,7 @@ Public Module EDs
 
         Return New SelectionFilter(fvals.ToArray)
     End Function
+    <System.Runtime.CompilerServices.Extension>
     Public Function SelectCrossingPolygon(ed As Editor, pts As Point3dCollection, ParamArray pairs() As Object) As List(Of ObjectId)
 
         ' Fewer than four points gives an empty list without prompting. The ring is closed by
@@ -115,12 +124,14 @@ Public Module EDs
 
     End Function
 
+    <System.Runtime.CompilerServices.Extension>
     Public Function SelectCrossingPolygon(ed As Editor, eds As Extents3d, ParamArray pairs() As Object) As List(Of ObjectId)
         ' CoordinatesFull already gives five closed points, so the count check passes and no point
         ' is appended.
         Return SelectCrossingPolygon(ed, eds.CoordinatesFull.ToCollection, pairs)
     End Function
 
+    <System.Runtime.CompilerServices.Extension>
     Public Function SelectAll(ed As Editor, ParamArray pairs() As Object) As List(Of ObjectId)
         Dim _PromptSelectionResult As PromptSelectionResult = ed.SelectAll(ToSelectionFilter(pairs))
         If _PromptSelectionResult.Status = PromptStatus.OK Then
@@ -129,6 +140,7 @@ Public Module EDs
         Return New List(Of ObjectId)
     End Function
 
+    <System.Runtime.CompilerServices.Extension>
     Public Function [Select](ed As Editor, ParamArray pairs() As Object) As List(Of ObjectId)
         Dim _PromptSelectionResult As PromptSelectionResult = ed.GetSelection(ToSelectionFilter(pairs))
         If _PromptSelectionResult.Status = PromptStatus.OK Then
@@ -159,6 +171,7 @@ Public Module EDs
     ''' <summary>
     ''' Output is suppressed while notdevelop is True; WriteLine always writes.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Public Sub Princ(o As Object, Optional name As String = "")
         If notdevelop = True Then
             Exit Sub
@@ -170,6 +183,7 @@ Public Module EDs
     ''' Type checks are exact, so Single, Long or a subclass prints with "(UnKnown Type)". o must
     ''' not be Nothing, because GetType is called on it. Points print only X and Y.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Public Sub WriteLine(o As Object, Optional name As String = "")
         Dim edt As Editor = Core.Application.DocumentManager.MdiActiveDocument.Editor
         If o.GetType Is GetType(Point3d) Then

@@ -45,6 +45,7 @@ Public Module ExtensionMethod
         Return result
     End Function
 
+    <System.Runtime.CompilerServices.Extension>
     Public Function Clone(ByVal id As ObjectId) As DBObject
         Dim obj As DBObject = Nothing
         Using tr As Transaction = HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
@@ -59,6 +60,7 @@ Public Module ExtensionMethod
         Return obj
     End Function
 
+    <System.Runtime.CompilerServices.Extension>
     Public Function ConverToEntity(ByVal objectIdCollection As ObjectIdCollection) As List(Of Entity)
         Dim docCurrent As ACSM.Document = ACSM.Core.Application.DocumentManager.MdiActiveDocument
         Dim ed As Editor = docCurrent.Editor
@@ -85,6 +87,7 @@ Public Module ExtensionMethod
         Return entities
     End Function
 
+    <System.Runtime.CompilerServices.Extension>
     Public Function ConverToObjectIdCollection(Of T)(entities As List(Of T)) As ObjectIdCollection
         Dim docCurrent As ACSM.Document = ACSM.Core.Application.DocumentManager.MdiActiveDocument
         Dim ed As Editor = docCurrent.Editor
@@ -106,6 +109,7 @@ Public Module ExtensionMethod
         Return objectIdCollection
     End Function
 
+    <System.Runtime.CompilerServices.Extension>
     Public Function ConverToEntity(ByVal objectId As ObjectId) As Entity
         Dim docCurrent As ACSM.Document = ACSM.Core.Application.DocumentManager.MdiActiveDocument
         Dim ed As Editor = docCurrent.Editor
@@ -121,6 +125,7 @@ Public Module ExtensionMethod
     ''' <summary>
     ''' Tìm trung điểm của 2 điểm.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Public Function GetCenterObject(ByVal entity As Entity) As Point3d
         Dim docCurrent As ACSM.Document = ACSM.Core.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = docCurrent.Database
@@ -140,6 +145,7 @@ Public Module ExtensionMethod
     ''' <summary>
     ''' Lấy chiều dài theo trục X.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Public Function GetDistanceX(ByVal entity As Entity, Optional ByVal roundValue As Integer = 0) As Double
         Dim docCurrent As ACSM.Document = ACSM.Core.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = docCurrent.Database
@@ -161,6 +167,7 @@ Public Module ExtensionMethod
     ''' <summary>
     ''' Lấy chiều dài theo trục Y.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Public Function GetDistanceY(ByVal entity As Entity, Optional ByVal roundValue As Integer = 0) As Double
         Dim docCurrent As ACSM.Document = ACSM.Core.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = docCurrent.Database
@@ -179,6 +186,7 @@ Public Module ExtensionMethod
     ''' <summary>
     ''' Chuyển đổi dạng String to Double.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Public Function ConverStringToDouble(ByVal text As String) As Double
 
         Dim value As Double = 0
@@ -191,6 +199,7 @@ Public Module ExtensionMethod
     ''' <summary>
     ''' Di chuyển một tập các đối tượng.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Public Sub MoveList(Of T)(ByVal entities As List(Of T), ByVal point1 As Point3d, ByVal point2 As Point3d)
         Dim docCurrent As ACSM.Document = ACSM.Core.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = docCurrent.Database
@@ -216,6 +225,7 @@ Public Module ExtensionMethod
     ''' <summary>
     ''' Scale tập hợp đối tượng.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Public Sub ScaleList(Of T)(ByVal entities As List(Of T), ByVal point As Point3d, ByVal scaleVal As Double)
         Dim docCurrent As ACSM.Document = ACSM.Core.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = docCurrent.Database

@@ -206,6 +206,7 @@ Module FCExtends
             TimGiaoCat.MinDist(c1.GetPointAtDist((Curves.Length(c1) * 0.5) + delta), parent, False) < tol AndAlso
             TimGiaoCat.MinDist(c1.GetPointAtDist((Curves.Length(c1) * 0.5) + delta), parent, False) < tol
     End Function
+    <System.Runtime.CompilerServices.Extension>
     Public Sub MCRTryExtend(cv As Curve, p As Point3d)
         ' The end nearer p is the one that moves.
         Dim flag = p.DistanceTo(cv.StartPoint) < p.DistanceTo(cv.EndPoint)

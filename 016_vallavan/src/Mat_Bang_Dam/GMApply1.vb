@@ -105,6 +105,7 @@ Module GMApply1
         End If
         Throw New Autodesk.AutoCAD.Runtime.Exception("GetConnectedPoint not have ConnectedPoint")
     End Function
+    <System.Runtime.CompilerServices.Extension>
     Private Function IsCodirectionalTo(l1 As Line, l2 As Line) As Boolean
         Dim p1 = l1.StartPoint
         Dim v1 = p1.GetVectorTo(l1.EndPoint)

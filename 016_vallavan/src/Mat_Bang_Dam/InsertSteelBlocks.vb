@@ -46,10 +46,10 @@ Public Module InsertSteelBlocks
 
         Dim db = HostApplicationServices.WorkingDatabase
         Dim id = Tbls.Search(db, blkname, Tbls.TBType.Block)
-        ' The block is searched again after Khoi_Tao_vallavan. If it is still absent, ObjectId.Null
+        ' The block is searched again after Khoi_Tao_sxcad. If it is still absent, ObjectId.Null
         ' is returned and nothing is drawn.
         If id = ObjectId.Null Then
-            Call Khoi_Tao_vallavan()
+            Call Khoi_Tao_sxcad()
             id = Tbls.Search(db, blkname, Tbls.TBType.Block)
         End If
         If id = ObjectId.Null Then Exit Function
@@ -81,14 +81,14 @@ Public Module InsertSteelBlocks
             Dim p0 = br.Position
             Dim p1 = br.Position.Polar(br.Rotation, 1000)
             br.SetPros("D1", right_up_d1, "D2", left_down_d2)
-            If Not Eq(moveup, 0) Then
+            If Not Maths.Eq(moveup, 0) Then
                 'Offset block up or down
                 Dim pc1 = br.Position
                 Dim l1 = moveup * (right_up_d1 + left_down_d2)
                 Dim pc2 = pc1 + l1 * Vector3d.YAxis.TransformBy(br.BlockTransform).GetNormal()
                 ' When the local Y offset would point straight along +X, the sign is flipped so
                 ' the block moves toward -X instead.
-                If Eq(pc2.Y, br.Position.Y) AndAlso pc2.X > br.Position.X Then _
+                If Maths.Eq(pc2.Y, br.Position.Y) AndAlso pc2.X > br.Position.X Then _
                     moveup = -moveup
 
                 ' D1 and D2 are re-measured from the moved point, so their sum stays fixed.
@@ -113,6 +113,7 @@ Public Module InsertSteelBlocks
 
     End Function
 
+    <System.Runtime.CompilerServices.Extension>
     Public Function ToNorth(br As BlockReference) As Boolean
         Dim a = br.Rotation
         ' Flips a bar that points into the left half-plane by PI so the symbol reads upright, e.g.
@@ -303,9 +304,9 @@ Public Module InsertSteelBlocks
         ' marked.
         If leftCv Is Nothing OrElse rightCv Is Nothing Then
             Princ("left=" & leftCv.ToXY & " right=" & rightCv.ToXY)
-            Markup(New List(Of Point3d) From {midPt, endPt})
-            Markup(steelCv.ConvertToList())
-            Markup(plan.Edges)
+            MarkupExtensions.Markup(New List(Of Point3d) From {midPt, endPt})
+            MarkupExtensions.Markup(steelCv.ConvertToList())
+            MarkupExtensions.Markup(plan.Edges)
         End If
 
         If Not leftCv Is Nothing AndAlso Not rightCv Is Nothing Then
@@ -322,7 +323,7 @@ Public Module InsertSteelBlocks
     ''' 5+6.7, which is outside.
     ''' </summary>
     Public Function InsideP(p As Point3d, p1 As Point3d, p2 As Point3d, Optional tol As Double = 0.001) As Boolean
-        Return Eq(p.Dist2d(p1) + p.Dist2d(p2), p1.Dist2d(p2), tol)
+        Return Maths.Eq(p.Dist2d(p1) + p.Dist2d(p2), p1.Dist2d(p2), tol)
     End Function
 
 End Module

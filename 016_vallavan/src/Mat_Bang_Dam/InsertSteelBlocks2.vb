@@ -42,7 +42,7 @@ Public Module InsertSteelBlocks2
         ' the first block's id is returned.
         If SYS_BAR_TYPE = 7 Or SYS_BAR_TYPE = 8 Then
             Dim pt2 = GetUpperLeft1(cv.StartPoint, cv.EndPoint)
-            Move(ln1, MidPoint(cv))
+            Move(ln1, Coords.MidPoint(cv))
 
             InsertSteel2(ln1, Xname, "6" & SYS_A_Symbol & SYS_Config_SAN.E_Khoang_cach_thep_cau_tao,
                          Curves.Length(cv).ToString("0.##"),
@@ -137,7 +137,7 @@ Public Module InsertSteelBlocks2
         Dim db = Adb.HostApplicationServices.WorkingDatabase
         Dim blkID = db.Search(blkname, Tbls.TBType.Block)
 
-        If blkID = Adb.ObjectId.Null Then Khoi_Tao_vallavan()
+        If blkID = Adb.ObjectId.Null Then Khoi_Tao_sxcad()
 
         '-------------------------------------------------------------
 
@@ -148,7 +148,7 @@ Public Module InsertSteelBlocks2
         '-------------------------------------------------------------
         Using tr = db.StartTransaction
             Dim c_btr = TryCast(tr.GetObject(db.CurrentSpaceId, Adb.OpenMode.ForWrite), Adb.BlockTableRecord)
-            Dim br As New Adb.BlockReference(MidPoint(cv), blkID)
+            Dim br As New Adb.BlockReference(Coords.MidPoint(cv), blkID)
             ' The block is rotated to the curve tangent at the insertion point, the curve's
             ' midpoint.
             Dim v1 = cv.GetFirstDerivative(br.Position.GetClosestPointTo(cv, False))

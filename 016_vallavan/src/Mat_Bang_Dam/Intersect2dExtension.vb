@@ -83,6 +83,7 @@ Module Intersect2dExtension
     ''' Returns True at the first pair of segments that cross within both. If either list is empty,
     ''' it returns False.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Private Function IntersVector(lsA As List(Of VectorLine), lsB As List(Of VectorLine)) As Boolean
         For Each ia In lsA
             For Each ib In lsB
@@ -116,6 +117,7 @@ Module Intersect2dExtension
     ''' <returns>
     ''' True if an intersection happens.
     ''' </returns>
+    <System.Runtime.CompilerServices.Extension>
     Private Function LineSegementsIntersect(p As Vector, p2 As Vector, q As Vector, q2 As Vector, ByRef intersection As Vector, Optional tp As Intersect = Intersect.OnBothOperands,
                                             Optional considerCollinearOverlapAsIntersect As Boolean = False) As Boolean
         ' The NaN default is what every failing path hands back to the caller.

@@ -61,7 +61,7 @@ Partial Public Class KLTuong2WPF
             ' The document is locked because the layer table is written from a modeless panel.
             Using DOC.LockDocument
                 AddLayer(HostApplicationServices.WorkingDatabase, "LA.Wall", True, 4, "CONTINUOUS", False)
-                Dim p As Polyline = FromVertexs(ln.StartPoint, ln.EndPoint)
+                Dim p As Polyline = Curves.FromVertexs(ln.StartPoint, ln.EndPoint)
                 SetLayer(p, "LA.Wall")
                 ' Without toDatabase the polyline is only built and layered, and nothing is added
                 ' to the drawing.
@@ -88,7 +88,7 @@ Partial Public Class KLTuong2WPF
                               .ItemSegmentType = ItemSegmentType.Wall})
         ' Drawing units are millimetres, so height goes back up by 1000: a 4500 line with H=3.3
         ' gives a 4500 by 3300 rectangle with Dai=4.5 and Rong=3.3.
-        FLS.Items.Last.Rectangle = New Rectangle With {.Curve = FromExtents(
+        FLS.Items.Last.Rectangle = New Rectangle With {.Curve = Curves.FromExtents(
             ln.StartPoint,
             ln.StartPoint.Move(ln.Length, 1000 * FLS.Items.Last.H, 0)),
                 .Dai = ln.Length * 0.001,
@@ -120,7 +120,7 @@ Partial Public Class KLTuong2WPF
             ln.ColorIndex = 256
             Using DOC.LockDocument
                 AddLayer(HostApplicationServices.WorkingDatabase, "LA.Column", True, 1, "CONTINUOUS", False)
-                Dim p As Polyline = FromVertexs(ln.StartPoint, ln.EndPoint)
+                Dim p As Polyline = Curves.FromVertexs(ln.StartPoint, ln.EndPoint)
                 SetLayer(p, "LA.Column")
                 If toDatabase Then p.ToDatabase(Nothing, Nothing, -1)
             End Using
@@ -141,7 +141,7 @@ Partial Public Class KLTuong2WPF
         If Maths.CInt(tbSoLuongTuong.Text, 0) > 0 Then
             FLS.Items.Last.Count = Maths.CInt(tbSoLuongTuong.Text, 0)
         End If
-        FLS.Items.Last.Rectangle = New Rectangle With {.Curve = FromExtents(
+        FLS.Items.Last.Rectangle = New Rectangle With {.Curve = Curves.FromExtents(
             ln.StartPoint,
             ln.StartPoint.Move(ln.Length, 1000 * FLS.Items.Last.H, 0)),
                 .Dai = ln.Length * 0.001,
@@ -169,7 +169,7 @@ Partial Public Class KLTuong2WPF
             ln.ColorIndex = 256
             Using DOC.LockDocument
                 AddLayer(HostApplicationServices.WorkingDatabase, "LA.Door", True, 11, "CONTINUOUS", False)
-                Dim p As Polyline = FromVertexs(ln.StartPoint, ln.EndPoint)
+                Dim p As Polyline = Curves.FromVertexs(ln.StartPoint, ln.EndPoint)
                 SetLayer(p, "LA.Door")
                 If toDatabase Then p.ToDatabase(Nothing, Nothing, -1)
             End Using
@@ -185,7 +185,7 @@ Partial Public Class KLTuong2WPF
                               .T = 0.001 * If(ToDouble(tbChieuDayTuong.Text, 0) > 1, ToDouble(tbChieuDayTuong.Text, 0), 220),
                               .H = If(ToDouble(tbChieuCaoCua.Text, 0) > 0.1, ToDouble(tbChieuCaoCua.Text, 0), 3.3),
                               .ItemSegmentType = ItemSegmentType.Door})
-        FLS.Items.Last.Rectangle = New Rectangle With {.Curve = FromExtents(
+        FLS.Items.Last.Rectangle = New Rectangle With {.Curve = Curves.FromExtents(
             ln.StartPoint,
             ln.StartPoint.Move(ln.Length, 1000 * FLS.Items.Last.H, 0)),
                 .Dai = ln.Length * 0.001,

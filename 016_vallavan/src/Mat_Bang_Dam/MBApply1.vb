@@ -209,6 +209,7 @@ Module MBApply1
         If cv1.EndPoint.DistanceTo(cv.StartPoint) <= tol OrElse cv1.EndPoint.DistanceTo(cv.EndPoint) <= tol Then Return cv1.EndPoint
         Throw New Autodesk.AutoCAD.Runtime.Exception("GetConnectedPoint not have ConnectedPoint")
     End Function
+    <System.Runtime.CompilerServices.Extension>
     Private Function IsCodirectionalTo(l1 As Line, l2 As Line) As Boolean
         Dim pk1 As Point3d = l1.StartPoint
         Dim v1 As Vector3d = pk1.GetVectorTo(l1.EndPoint)

@@ -45,9 +45,9 @@ Module Make3dMongThang
 						Dim x = MongDonInfor.ReadFrom(curv)
 						If x IsNot Nothing Then czz.Add(x)
 					Else
-						If Object.Equals(ent.Layer, mdl_setup_vallavan.LA_BT) Then
+						If Object.Equals(ent.Layer, mdl_setup_sxcad.LA_BT) Then
 							czz_mb.Add(curv)
-						ElseIf Object.Equals(ent.Layer, mdl_setup_vallavan.LA_KHAC) Then
+						ElseIf Object.Equals(ent.Layer, mdl_setup_sxcad.LA_KHAC) Then
 							czz_khac.Add(curv)
 						End If
 					End If
@@ -166,7 +166,7 @@ Module Make3dMongThang
 				sd.CreateSweptSolid(rg, ln, New SweepOptions)
 				sd.TransformBy(Matrix3d.Displacement(sd.MassProperties.Centroid.GetVectorTo(Curves.MidPoint(ln))))
 				If sd IsNot Nothing Then
-					Tbls.SetLayer(sd, mdl_setup_vallavan.LA_BT)
+					Tbls.SetLayer(sd, mdl_setup_sxcad.LA_BT)
 					Xdatas.AddXdata(sd, "MIVELIA.MBD.MongDonInfor.3DSOLID", {mb, ln.StartPoint, ln.EndPoint})
 					sd.ColorIndex = color
 					sd.ToDatabase(tr, btr)
@@ -188,6 +188,7 @@ Module Make3dMongThang
 		End If
 		Return Nothing
 	End Function
+	<System.Runtime.CompilerServices.Extension>
 	Public Function ToRegion(mb As Curve) As Region
 		Try
 			Dim ss = Region.CreateFromCurves(Curves.Explode(mb))

@@ -22,6 +22,7 @@ Module MarkupExtensions1
         AllMarkups = New List(Of MarkupOverrides)
     End Sub
 
+    <System.Runtime.CompilerServices.Extension>
     Public Sub MarkupColor(Of T As DatabaseServices.Entity)(ents As List(Of T), sht As Short, Optional mkh As MarkupOverrides.MarkupHow = MarkupOverrides.MarkupHow.Highlight, Optional clear As MarkupOverrides.ClearWhen = MarkupOverrides.ClearWhen.AnyCommand)
         ' Set before construction because rectangles and clones take the color then; the value
         ' also stays for later calls. sht is an ACI color index.
@@ -32,6 +33,7 @@ Module MarkupExtensions1
 
         AllMarkups.Add(markups)
     End Sub
+    <System.Runtime.CompilerServices.Extension>
     Public Sub MarkupColor(Of T As DatabaseServices.Entity)(ents As T, sht As Short, Optional mkh As MarkupOverrides.MarkupHow = MarkupOverrides.MarkupHow.Highlight, Optional clear As MarkupOverrides.ClearWhen = MarkupOverrides.ClearWhen.AnyCommand)
         MarkupOverrides.Color = Color.FromColorIndex(ColorMethod.ByAci, sht)
         Dim markups As New MarkupOverrides(ents.ConvertToList.Cast(Of DatabaseServices.Entity).ToList, mkh)
@@ -63,6 +65,7 @@ Module MarkupExtensions1
         markups.Draw()
         AllMarkups.Add(markups)
     End Sub
+    <System.Runtime.CompilerServices.Extension>
     Public Sub MarkupColor(pts As Point3d, sht As Short, Optional viewscale As Double = 0.01, Optional min As Double = -1, Optional max As Double = -1)
         MarkupOverrides.ColorCC = Color.FromColorIndex(ColorMethod.ByAci, sht)
         Dim markups As New MarkupOverrides(New List(Of Point3d) From {pts}, viewscale, min, max)

@@ -21,7 +21,7 @@ Public Class MarkupItem
 
 
     Private m_mrkers As New List(Of DatabaseServices.Entity)
-    Private intColl As New IntegerCollection
+    Private intColl As New Geometry.IntegerCollection
 
     Public Sub New()
 

@@ -44,7 +44,7 @@ Public Class MarkupOverrides
     Public TransientDrawingMode As TransientDrawingMode = TransientDrawingMode.DirectTopmost
     Private m_mrkers As New List(Of DatabaseServices.Entity)
     Private m_Circles As New List(Of DatabaseServices.Circle)
-    Private intColl As New IntegerCollection
+    Private intColl As New Geometry.IntegerCollection
 
     Public Sub New()
 

@@ -534,7 +534,7 @@ Public Class MatCatDam
             pline.AddVertexAt(1, New Point2d(center.X - radius, center.Y), 1, 0, 0)
             pline.Closed = True
             pline.ConstantWidth = Math.Abs(externalDiameter - internalDiameter)
-            pline.SetLayer(mdl_setup_vallavan.LA_TD)
+            pline.SetLayer(mdl_setup_sxcad.LA_TD)
 
             ' ACI 256 is ByLayer, so the donut takes its colour from the layer set just above.
             pline.ColorIndex = 256

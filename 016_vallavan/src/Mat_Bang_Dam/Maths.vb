@@ -2,6 +2,7 @@ Imports System.ComponentModel
 
 Namespace Mat_Bang_Dam
 Public Module Maths
+    Public Const HALFPI As Double = Math.PI / 2
 
     Public Const PI = 3.141592653589793
     Public Const Pi05 = PI / 2
@@ -19,6 +20,7 @@ Public Module Maths
     ''' </summary>
     ''' <param name="d"></param>
     ''' <returns></returns>
+    <System.Runtime.CompilerServices.Extension>
     Public Function IsZero(d As Double) As Boolean
         ' Absolute test against 1E-10, so it does not scale with the size of d. Eq uses its own
         ' tolerance instead.
@@ -52,6 +54,7 @@ Public Module Maths
     ''' <param name="val1"></param>
     ''' <param name="val2"></param>
     ''' <returns></returns>
+    <System.Runtime.CompilerServices.Extension>
     Public Function Inside(a As Double, val1 As Double, val2 As Double) As Boolean
         ' Both ends are inclusive, and the bounds may be given in either order.
         Return a <= Math.Max(val1, val2) AndAlso a >= Math.Min(val1, val2)
@@ -64,10 +67,17 @@ Public Module Maths
     ''' <param name="value">giá trị so sánh</param>
     ''' <param name="epxilon">sai số</param>
     ''' <returns></returns>
+    <System.Runtime.CompilerServices.Extension>
     Public Function Eq(a As Double, value As Double, Optional epxilon As Double = 0.1) As Boolean
         ' Both ends are open, so Eq(2.5, 2, 0.5) is False. The default tolerance is 0.1, not
         ' Epsilon.
         Return a > value - epxilon AndAlso a < value + epxilon
+    End Function
+
+    ''' <summary>Text equal ignoring case; Nothing equals only Nothing.</summary>
+    <System.Runtime.CompilerServices.Extension>
+    Public Function Eq(a As String, b As String) As Boolean
+        Return String.Equals(a, b, StringComparison.OrdinalIgnoreCase)
     End Function
 
     ''' <summary>
@@ -75,6 +85,7 @@ Public Module Maths
     ''' </summary>
     ''' <param name="d"></param>
     ''' <returns></returns>
+    <System.Runtime.CompilerServices.Extension>
     Public Function Abs(d As Double) As Double
         Return Math.Abs(d)
     End Function
@@ -85,18 +96,21 @@ Public Module Maths
     ''' <param name="minimum">min</param>
     ''' <param name="maximum">max</param>
     ''' <returns></returns>
+    <System.Runtime.CompilerServices.Extension>
     Public Function GetRandomNumber(minimum As Double, maximum As Double) As Double
         ' NextDouble is in [0, 1), so the result lies in [minimum, maximum) when minimum <
         ' maximum.
         Return random.NextDouble() * (maximum - minimum) + minimum
     End Function
 
+    <System.Runtime.CompilerServices.Extension>
     Public Function IsDouble(obj As Object) As Boolean
         Dim out As Double = 0.0
         ' Nothing has no ToString, so this throws instead of returning False.
         Return Double.TryParse(obj.ToString, out)
     End Function
 
+    <System.Runtime.CompilerServices.Extension>
     Public Function IsInteger(obj As Object) As Boolean
         Dim out As Integer = 0
         Return Integer.TryParse(obj, out)
@@ -108,6 +122,7 @@ Public Module Maths
     ''' <param name="text"></param>
     ''' <param name="increment">số lượng tăng/giảm</param>
     ''' <returns></returns>
+    <System.Runtime.CompilerServices.Extension>
     Public Function Increase(text As String, Optional increment As Integer = 1) As String
         Dim _result = text
         ' Text with no digit gets "1" appended, even when increment is 0.
@@ -172,6 +187,7 @@ Public Module Maths
     ''' <param name="obj"></param>
     ''' <param name="def">giá trị mặc định khi chuyển đổi bị lỗi</param>
     ''' <returns></returns>
+    <System.Runtime.CompilerServices.Extension>
     Public Function CFloat(obj As Object, def As Single) As Single
         Dim out As Single = def
         Try
@@ -190,6 +206,7 @@ Public Module Maths
     ''' <param name="obj"></param>
     ''' <param name="def">giá trị mặc định khi chuyển đổi bị lỗi</param>
     ''' <returns></returns>
+    <System.Runtime.CompilerServices.Extension>
     Public Function CDouble(obj As Object, Optional def As Double = 0.0) As Double
         Dim out As Double = def
         Try
@@ -204,6 +221,7 @@ Public Module Maths
     ''' <param name="obj"></param>
     ''' <param name="def">giá trị mặc định khi chuyển đổi bị lỗi</param>
     ''' <returns></returns>
+    <System.Runtime.CompilerServices.Extension>
     Public Function ToDouble(obj As String, Optional def As Double = 0.0) As Double
         ' Nothing returns def before ToString can throw.
         If obj Is Nothing Then
@@ -223,6 +241,7 @@ Public Module Maths
     ''' <param name="str"></param>
     ''' <param name="def">giá trị mặc định khi chuyển đổi bị lỗi</param>
     ''' <returns></returns>
+    <System.Runtime.CompilerServices.Extension>
     Public Function [CInt](str As Object, Optional def As Integer = 0) As Integer
         Dim out As Integer = def
         ' There is no Try here, so Nothing throws, unlike ToInt.
@@ -236,6 +255,7 @@ Public Module Maths
     ''' <param name="str"></param>
     ''' <param name="def">giá trị mặc định khi chuyển đổi bị lỗi</param>
     ''' <returns></returns>
+    <System.Runtime.CompilerServices.Extension>
     Public Function ToInt(str As String, Optional def As Integer = 0) As Integer
         Dim out As Integer = def
         ' TryParse returns False for Nothing, so def is returned.
@@ -248,7 +268,7 @@ Public Module Maths
     ''' </summary>
     ''' <param name="obj"></param>
     ''' <returns></returns>
-    Function Princ(obj As Object) As String
+    Private Function Princ(obj As Object) As String
         Dim s As String = ""
         ' Only String, Integer and Double give text. Any other type gives "", and Nothing throws.
         If obj.GetType() = GetType(String) Then
@@ -266,6 +286,7 @@ Public Module Maths
     ''' </summary>
     ''' <param name="a"></param>
     ''' <param name="b"></param>
+    <System.Runtime.CompilerServices.Extension>
     Public Sub Swap(ByRef a As Double, ByRef b As Double)
         Dim temp As Double = a
         a = b
@@ -279,6 +300,7 @@ Public Module Maths
     ''' <param name="list">đối tượng IList</param>
     ''' <param name="indexA">vị trí thứ 1</param>
     ''' <param name="indexB">vị trí thứ 2</param>
+    <System.Runtime.CompilerServices.Extension>
     Public Sub Swap(Of T)(ByVal list As IList(Of T), ByVal indexA As Integer, ByVal indexB As Integer)
         Dim temp As T = list(indexA)
         list(indexA) = list(indexB)
@@ -290,6 +312,7 @@ Public Module Maths
     ''' </summary>
     ''' <param name="number"></param>
     ''' <returns></returns>
+    <System.Runtime.CompilerServices.Extension>
     Public Function GetDecimal(number As String) As Integer
         ' Counts everything after the first ".", trailing zeros included, so "1.250" gives 3.
         Return number.Substring(number.IndexOf(".") + 1).Length
@@ -301,6 +324,7 @@ Public Module Maths
     ''' <param name="d"></param>
     ''' <param name="percent">tỷ lệ làm tròn phần trăm</param>
     ''' <returns></returns>
+    <System.Runtime.CompilerServices.Extension>
     Public Function Round(ByVal d As Double, ByVal percent As Double) As Double
         ' A zero step would divide by zero.
         If percent = 0 Then
@@ -317,6 +341,7 @@ Public Module Maths
     ''' </summary>
     ''' <param name="KeyCode"></param>
     ''' <returns></returns>
+    <System.Runtime.CompilerServices.Extension>
     Public Function NextKeyCode(KeyCode As String) As String
         ' Each byte is the ASCII code of a character. Digits and capitals each roll over within
         ' their own range, for example "A9" becomes "B0" and "AZ" becomes "BA". An empty code has

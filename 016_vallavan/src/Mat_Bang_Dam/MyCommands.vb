@@ -66,7 +66,7 @@ Public Class MyCommands
 
         Dim plans As List(Of Plan) = ed.GetPlans(Nothing)
 
-        Khoi_Tao_vallavan()
+        Khoi_Tao_sxcad()
         cmdReadSTables.InitDics()
 
         Dim ckInfor As New List(Of CauKienInfor)

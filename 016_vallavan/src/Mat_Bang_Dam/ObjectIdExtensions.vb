@@ -13,7 +13,7 @@ Module ObjectIdExtensions
         Dim ids As List(Of ObjectId) = New List(Of ObjectId)()
 
         ' Handles that do not resolve are dropped. Order is kept and duplicates are not removed.
-        For Each asm In strs.SplitDefault
+        For Each asm In ThuVienScale.ThuVien_Scale.SplitDefault(strs, StringSplitOptions.RemoveEmptyEntries)
             Dim id = asm.GetObjectId(db)
             If id <> ObjectId.Null Then
                 ids.Add(id)
@@ -457,6 +457,7 @@ Module ObjectIdExtensions
 
     End Function
 
+    <System.Runtime.CompilerServices.Extension>
     Private Sub ZoomWin(min As Point3d, max As Point3d)
 
         Dim doc As Document = Core.Application.DocumentManager.MdiActiveDocument

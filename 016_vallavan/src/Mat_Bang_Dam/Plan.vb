@@ -54,13 +54,13 @@ Public Class Plan
         If Edges.Any Then
             Try
                 'Curve => Region => Curve
-                Dim list As List(Of Region) = ToList(Of Region)(ToList(Region.CreateFromCurves(ToCollection(Edges))), Nothing) ' Region
+                Dim list As List(Of Region) = DBObjectCollections.ToList(Of Region)(DBObjectCollections.ToList(Region.CreateFromCurves(DBObjectCollections.ToCollection(Edges))), Nothing) ' Region
                 list = list.OrderBy(Function(x) x.Area).ToList
                 For Each reg In list
                     ' Regions within 5% of the outline's area are taken as the outline itself and
                     ' skipped. The tolerance scales with the region, e.g. 50 for an area of 1000.
-                    If Eq(reg.Area, Boundary.Area, 0.05 * reg.Area) Then Continue For ' Bỏ các vật thể lớn bằng Boundary
-                    Dim col As DBObjectCollection = TryCombine(Explode(reg), False, 0.01)
+                    If Maths.Eq(reg.Area, Boundary.Area, 0.05 * reg.Area) Then Continue For ' Bỏ các vật thể lớn bằng Boundary
+                    Dim col As DBObjectCollection = TryCombine(Curves.Explode(reg), False, 0.01)
                     edgeCurve = TryCast(col(0), Curve)
                     If col.Count > 0 AndAlso edgeCurve IsNot Nothing Then
                         EdgeBoundaries.Add(edgeCurve)
@@ -69,14 +69,14 @@ Public Class Plan
             Catch ex As Exception
                 ' If region creation throws, the edges are combined directly and only curves with
                 ' positive area are kept. This replaces anything added before the failure.
-                EdgeBoundaries = ToList(Of Curve)(ToList(TryCombine(ToCollection(Edges), False, 0.01)), Nothing).Where(Function(x) x.Area > 0).ToList
+                EdgeBoundaries = DBObjectCollections.ToList(Of Curve)(DBObjectCollections.ToList(TryCombine(DBObjectCollections.ToCollection(Edges), False, 0.01)), Nothing).Where(Function(x) x.Area > 0).ToList
             End Try
             If EdgeBoundaries.Count > 0 Then
                 EdgeBoundariesAndThicknessAnhLevel = New List(Of PlanRegion)
                 For Each objBoundary In EdgeBoundaries
                     ' A stored region matches when its bounding-box centre lies within 10 drawing
                     ' units, so its thickness and level carry over.
-                    Dim item = EdgeBoundariesAndThicknessAnhLevels.FirstOrDefault(Function(x) Dist2d(x.Boundary.Bounds.Value.MiddleCenter, objBoundary.Bounds.Value.MiddleCenter) < 10)
+                    Dim item = EdgeBoundariesAndThicknessAnhLevels.FirstOrDefault(Function(x) Point3dExtensions.Dist2d(x.Boundary.Bounds.Value.MiddleCenter, objBoundary.Bounds.Value.MiddleCenter) < 10)
                     If item IsNot Nothing Then
                         EdgeBoundariesAndThicknessAnhLevel.Add(New PlanRegion(objBoundary, item.Thickness, item.Level, ""))
                     Else

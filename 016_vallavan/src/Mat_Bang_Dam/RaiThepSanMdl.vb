@@ -70,7 +70,7 @@ Module RaiThepSanMdl
             Dim A1P3 = Coords.Intersect1(D1P4, D1P4 + vt1, D1P2, D1P2 + vt2)
             Dim A1P4 = Coords.Intersect1(D1P3, D1P3 + vt1, D1P2, D1P2 + vt2)
 
-            Dim FirstBoundary = FromVertexs(A1P1, A1P2, A1P3, A1P4, A1P1)
+            Dim FirstBoundary = Curves.FromVertexs(A1P1, A1P2, A1P3, A1P4, A1P1)
 
             Dim steel1 = New SteelInfor(
                                 plockref,
@@ -179,7 +179,7 @@ Module RaiThepSanMdl
                     If steel1.L1 > 1 AndAlso Not cutStart Then supp2.Insert(0, LL + udir2 * steel1.L1)
                     If steel1.L3 > 1 AndAlso Not cutEnd Then supp2.Add(UR + udir2 * steel1.L3)
 
-                    Dim ca = FromVertexs(supp2.ToArray)
+                    Dim ca = Curves.FromVertexs(supp2.ToArray)
                     Dim ss1 = steel1.Clone
                     ss1.CauKien = tenCK
                     ss1.SL1 = "1"

@@ -189,7 +189,7 @@ Module ReadExcelDatas
                 ' Both beam ends must agree in Z by Eq(…, 1), and the first end must match the
                 ' floor elevation by Eq(…, 100). Sloped beams and beams on other levels are
                 ' dropped.
-                If Floor IsNot Nothing AndAlso pt0 IsNot Nothing AndAlso pt9 IsNot Nothing AndAlso Eq(pt0.Z, pt9.Z, 1) AndAlso Eq(pt0.Z, Floor.Elevation, 100) Then
+                If Floor IsNot Nothing AndAlso pt0 IsNot Nothing AndAlso pt9 IsNot Nothing AndAlso Maths.Eq(pt0.Z, pt9.Z, 1) AndAlso Maths.Eq(pt0.Z, Floor.Elevation, 100) Then
                     ' Beam sizes come from the same section assignment list used for columns,
                     ' matched by storey and label.
                     Dim col = Columns_NoDef.FirstOrDefault(Function(x) x.Story = Floor.Name AndAlso x.Label = line(2))

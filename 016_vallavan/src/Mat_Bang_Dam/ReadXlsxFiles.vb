@@ -8,6 +8,7 @@ Module ReadXlsxFiles
     ''' The extension check is case-sensitive, so ".XLSX" gets no reader and returns Nothing.
     ''' Exceptions are logged and also return Nothing.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Public Function ReadFrom(FilePath As String) As DataSet
         Try
             Dim reader As IExcelDataReader = Nothing

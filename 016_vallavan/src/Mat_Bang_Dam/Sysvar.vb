@@ -16,6 +16,7 @@ Namespace Mat_Bang_Dam
             Return DBObjectCollections.ToList(Of Curve)(DBObjectCollections.ToList(b), Nothing)
         End Function
 
+        <System.Runtime.CompilerServices.Extension>
         Public Function ToPolyline(ext As Extents3d) As Polyline
             Return FromExtents(ext.MinPoint, ext.MaxPoint)
         End Function
@@ -50,6 +51,7 @@ Namespace Mat_Bang_Dam
             Return Convert.ToDouble(Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable("VIEWSIZE"))
         End Function
 
+        <System.Runtime.CompilerServices.Extension>
         Public Sub [Set](sysvar As String, value As Object)
             Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable(sysvar, value)
         End Sub

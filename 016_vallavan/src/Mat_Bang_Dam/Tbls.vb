@@ -42,6 +42,7 @@ Module Tbls
     ''' acad.lin. If that fails, it is loaded from the linetype file embedded in the resources. The
     ''' entity is changed only when the linetype ends up in the table.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Public Sub SetLinetype(e As Entity, def As String)
         Dim db = HostApplicationServices.WorkingDatabase
         Dim id As ObjectId = Tbls.Search(db, def, TBType.LineType)
@@ -659,6 +660,7 @@ Module Tbls
     ''' Returns ObjectId.Null for a missing entry, except for the dimension style and linetype cases
     ''' handled below.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Public Function Search(db As Database, entryname As String, tp As TBType) As ObjectId
         Dim result As ObjectId = ObjectId.Null
         Using Transaction = db.TransactionManager.StartTransaction

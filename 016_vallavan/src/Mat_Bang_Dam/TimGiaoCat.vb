@@ -31,6 +31,7 @@ Module TimGiaoCat
         Next
         Return pts
     End Function
+    <System.Runtime.CompilerServices.Extension>
     Public Function IntersectWithTol(e As Curve, other As Curve, tol As Double) As Point3dCollection
         Dim pts1 As List(Of Point3d) = ToList(IntersectWith(e, other, Intersect.ExtendBoth))
         Dim pts As List(Of Point3d) = (From x In pts1 Where MinDist(e, x) < tol AndAlso MinDist(other, x) < tol).ToList()
@@ -42,10 +43,12 @@ Module TimGiaoCat
         e.IntersectWith(other, its, New Plane(), pts, IntPtr.Zero, IntPtr.Zero)
         Return pts
     End Function
+    <System.Runtime.CompilerServices.Extension>
     Public Function MinDist(cv As Curve, p As Point3d, Optional extend As Boolean = False) As Double
         ' extend False measures to the curve itself, not to its extension.
         Return p.DistanceTo(cv.GetClosestPointTo(p, extend))
     End Function
+    <System.Runtime.CompilerServices.Extension>
     Public Function MinDist(p As Point3d, cv As Curve, Optional extend As Boolean = False) As Double
         Return p.DistanceTo(cv.GetClosestPointTo(p, extend))
     End Function

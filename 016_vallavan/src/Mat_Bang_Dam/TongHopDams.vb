@@ -247,28 +247,28 @@ Module TongHopDams
         Dim bm = beams.FirstOrDefault(Function(x) Not x.isCount AndAlso
                                       x.Line.IsConnectedTo(ln.EndPoint, 0.000001) AndAlso
                                       Maths.Eq(ln.Length + x.Line.Length,
-                                               ln.StartPoint.DistanceTo(Far(ln.EndPoint, x.Line.StartPoint, x.Line.EndPoint)), 0.01))
+                                               ln.StartPoint.DistanceTo(Point3dExtensions.Far(ln.EndPoint, x.Line.StartPoint, x.Line.EndPoint)), 0.01))
         While bm IsNot Nothing
             bm.isCount = True
-            ln.EndPoint = Far(ln.EndPoint, bm.Line.StartPoint, bm.Line.EndPoint)
+            ln.EndPoint = Point3dExtensions.Far(ln.EndPoint, bm.Line.StartPoint, bm.Line.EndPoint)
             bm = beams.FirstOrDefault(Function(x) Not x.isCount AndAlso
                                       x.Line.IsConnectedTo(ln.EndPoint, 0.000001) AndAlso
                                       Maths.Eq(ln.Length + x.Line.Length,
-                                               ln.StartPoint.DistanceTo(Far(ln.EndPoint, x.Line.StartPoint, x.Line.EndPoint)), 0.01))
+                                               ln.StartPoint.DistanceTo(Point3dExtensions.Far(ln.EndPoint, x.Line.StartPoint, x.Line.EndPoint)), 0.01))
         End While
         ' Reversing lets the same loop grow the other end; ln is left reversed.
         ln.ReverseCurve()
         bm = beams.FirstOrDefault(Function(x) Not x.isCount AndAlso
                                       x.Line.IsConnectedTo(ln.EndPoint, 0.000001) AndAlso
                                       Maths.Eq(ln.Length + x.Line.Length,
-                                               ln.StartPoint.DistanceTo(Far(ln.EndPoint, x.Line.StartPoint, x.Line.EndPoint)), 0.01))
+                                               ln.StartPoint.DistanceTo(Point3dExtensions.Far(ln.EndPoint, x.Line.StartPoint, x.Line.EndPoint)), 0.01))
         While bm IsNot Nothing
             bm.isCount = True
-            ln.EndPoint = Far(ln.EndPoint, bm.Line.StartPoint, bm.Line.EndPoint)
+            ln.EndPoint = Point3dExtensions.Far(ln.EndPoint, bm.Line.StartPoint, bm.Line.EndPoint)
             bm = beams.FirstOrDefault(Function(x) Not x.isCount AndAlso
                                       x.Line.IsConnectedTo(ln.EndPoint, 0.000001) AndAlso
                                       Maths.Eq(ln.Length + x.Line.Length,
-                                               ln.StartPoint.DistanceTo(Far(ln.EndPoint, x.Line.StartPoint, x.Line.EndPoint)), 0.01))
+                                               ln.StartPoint.DistanceTo(Point3dExtensions.Far(ln.EndPoint, x.Line.StartPoint, x.Line.EndPoint)), 0.01))
         End While
 
     End Sub
@@ -314,7 +314,7 @@ Module TongHopDams
                         rgs = rgs.OrderBy(Function(x) x.Area).ToList
                         ' The largest region is taken as the slab outline.
                         Dim cover = rgs.LastOrDefault
-                        Dim exploded = Explode(cover)
+                        Dim exploded = Curves.Explode(cover)
                         Dim comb = TryCombine(exploded, False, 0.01)
                         lineP = TryCast(comb(0), Curve)
                         If comb.Count > 0 AndAlso lineP IsNot Nothing Then
@@ -324,7 +324,7 @@ Module TongHopDams
                             Dim plans = GetPlans(ed, ConvertToList(lineP.ObjectId), idsl, idss, idsBea, ids)
                             If plans.Any Then
                                 Dim bounds = plans.FirstOrDefault
-                                Markup(ConvertToList(Of Curve)(bounds.Boundary), Autodesk.AutoCAD.GraphicsInterface.TransientDrawingMode.Main, MarkupHow.Highlight, ClearWhen.AnyCommand)
+                                MarkupExtensions.Markup(ConvertToList(Of Curve)(bounds.Boundary), Autodesk.AutoCAD.GraphicsInterface.TransientDrawingMode.Main, MarkupHow.Highlight, ClearWhen.AnyCommand)
 
                                 For Each pt In ents
                                     ' A line counts as lying on an edge when both ends are equally

@@ -412,7 +412,7 @@ Module TongHopMongs
         ' This first search also requires the midpoints to be more than a quarter of ln's length
         ' apart, so a piece lying over the same place is not taken as a continuation.
         Dim mw0 = beams.FirstOrDefault(Function(m) ln <> m.Line _
-                                                    AndAlso Dist2d(MidPoint(ln), MidPoint(m.Line)) > 0.25 * ln.Length _
+                                                    AndAlso Point3dExtensions.Dist2d(Coords.MidPoint(ln), Coords.MidPoint(m.Line)) > 0.25 * ln.Length _
                                                     AndAlso IsConnectedTo(m.Line, ln.EndPoint) _
                                                     AndAlso Maths.Eq(ln.Length + m.Line.Length, ln.StartPoint.DistanceTo(Coords.Far(ln.EndPoint, m.Line.StartPoint, m.Line.EndPoint)), 1))
 

@@ -77,8 +77,8 @@ Public Class TonghopCot
                     ' The first matching group absorbs the outline. Sizes go through Eq with 0.1,
                     ' and circles never merge with polylines.
                     Dim c2 = pls.FirstOrDefault(Function(x) x.Name = col.Name.Trim _
-                                                    AndAlso Eq(x.B, col.B, 0.1) _
-                                                    AndAlso Eq(x.H, col.H, 0.1) _
+                                                    AndAlso Maths.Eq(x.B, col.B, 0.1) _
+                                                    AndAlso Maths.Eq(x.H, col.H, 0.1) _
                                                     AndAlso x.Circle = col.Circle)
                     If c2 IsNot Nothing Then
                         c2.Count += 1

@@ -10,6 +10,7 @@ Module UTCrossingGM
     ''' layer, trims the crossing curves, and returns the dimension ids plus the ids of the curves
     ''' that remain. Already-erased ids are skipped.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Public Function UT_CrossingTrimGM(ids As List(Of ObjectId)) As ObjectIdCollection
         Princ("UT_CrossingTrim: ids=" & ids.Count, "")
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument

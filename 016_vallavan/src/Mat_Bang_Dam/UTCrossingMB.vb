@@ -82,7 +82,7 @@ Module UTCrossingMB
 
             ' OnBothOperands counts only points lying on both curves, with no extension. Crossings
             ' are found only against the other collected curves.
-            Dim ipts = IntersectWith(cv, cvs.Where(Function(x) x <> cv).ToList, Intersect.OnBothOperands, 0.001).ToList
+            Dim ipts = Curves.IntersectWith(cv, cvs.Where(Function(x) x <> cv).ToList, Intersect.OnBothOperands, 0.001).ToList
             Dim subCvs = BreakByPoints(cv, ipts)
             ' A single piece means no crossing was found, so the original curve is kept.
             If subCvs.Count = 1 Then

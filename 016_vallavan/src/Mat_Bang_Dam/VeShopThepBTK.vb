@@ -93,7 +93,7 @@ Module VeShopThepBTK
         Dim offsetY As Double = 0
 
         Using dl As DocumentLock = doc.LockDocument()
-            Khoi_Tao_vallavan()
+            Khoi_Tao_sxcad()
 
             Using tr As Transaction = db.TransactionManager.StartTransaction()
                 Dim btr As BlockTableRecord =

@@ -7,9 +7,11 @@ Module Xdatas
     ''' e must be open for write. The buffer begins with the app name, so the data is stored under
     ''' that registered app.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Public Sub AddXdata(e As DBObject, appname As String, ParamArray objs() As Object)
         e.XData = InitXdata(appname, objs)
     End Sub
+    <System.Runtime.CompilerServices.Extension>
     Public Function InitXdata(appname As String, ParamArray objs() As Object) As ResultBuffer
         ' The app name has to be in the RegAppTable before XData that names it can be set, so it
         ' is registered first.
@@ -20,6 +22,7 @@ Module Xdatas
         Append(rb, objs)
         Return rb
     End Function
+    <System.Runtime.CompilerServices.Extension>
     Public Sub Append(rb As ResultBuffer, ParamArray objs() As Object)
         For Each o In objs
             ' Nothing is written as an empty string so that every later value keeps its position
@@ -50,6 +53,7 @@ Module Xdatas
             End If
         Next
     End Sub
+    <System.Runtime.CompilerServices.Extension>
     Public Sub AddRegApp(appname As String)
         Dim db As Database = HostApplicationServices.WorkingDatabase
         Using tr As Transaction = db.TransactionManager.StartTransaction()
@@ -64,6 +68,7 @@ Module Xdatas
             tr.Commit()
         End Using
     End Sub
+    <System.Runtime.CompilerServices.Extension>
     Public Function IDNth(db As DBObject, nth As Integer, Optional appname As String = "") As ObjectId
         Dim value As ObjectId = ObjectId.Null
         ' The index counts every entry, the 1001 app name included. Without an appname, all apps'
@@ -77,6 +82,7 @@ Module Xdatas
         End If
         Return value
     End Function
+    <System.Runtime.CompilerServices.Extension>
     Public Function GetXdataIDs(db As DBObject, Optional nth As Integer = 0, Optional appname As String = "") As ObjectIdCollection
         Dim ids As New ObjectIdCollection()
         Dim rb As ResultBuffer = If(Not Object.Equals(appname, Nothing) AndAlso Not Object.Equals(appname, ""), db.GetXDataForApplication(appname), db.XData)
@@ -91,6 +97,7 @@ Module Xdatas
         End If
         Return ids
     End Function
+    <System.Runtime.CompilerServices.Extension>
     Public Function Nth(id As ObjectId, pNth As Integer, appname As String) As Object
         Dim value As Object = Nothing
         Using tr As Transaction = id.Database.TransactionManager.StartTransaction()
@@ -100,6 +107,7 @@ Module Xdatas
         End Using
         Return value
     End Function
+    <System.Runtime.CompilerServices.Extension>
     Public Function Nth(db As DBObject, pNth As Integer, appname As String) As Object
         Dim rb As ResultBuffer = If(String.IsNullOrEmpty(appname), db.XData, db.GetXDataForApplication(appname))
         If rb IsNot Nothing Then

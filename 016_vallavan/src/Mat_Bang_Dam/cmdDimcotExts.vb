@@ -19,7 +19,7 @@ Public Module cmdDimcotExts
         Dim d As Double = pts(0).GetAngleTo(pts(pts.Count - 1))
         ' When the first and last points share X within 0.1, the row is vertical and the dimension
         ' line sits 750 units along +X. Otherwise it sits 800 units off the d + HALFPI direction.
-        Dim p0 As Point3d = If(Eq(pts(0).X, pts.Last.X, 0.1), pts(0).Polar(0, 750), pts(0).PolarDown(d + HALFPI, 800))
+        Dim p0 As Point3d = If(Maths.Eq(pts(0).X, pts.Last.X, 0.1), pts(0).Polar(0, 750), pts(0).PolarDown(d + HALFPI, 800))
         Dim vDir As Vector3d = pts(0).GetVectorTo(p0)
         Dim ln As New Line(pts(0) + 2 * vDir, pts.Last + 2 * vDir)
         Dim bPt As Point3d = pts0.OrderBy(Function(x) MinDist(ln, x, True)).FirstOrDefault

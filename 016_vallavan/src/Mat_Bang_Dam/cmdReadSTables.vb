@@ -74,7 +74,7 @@ Public Module cmdReadSTables
         ' If the target block definition is missing, it is loaded once and searched again. If it
         ' is still missing, Nothing is returned, and callers must handle that.
         If btr = ObjectId.Null Then
-            Khoi_Tao_vallavan()
+            Khoi_Tao_sxcad()
             btr = Tbls.Search(HostApplicationServices.WorkingDatabase, nname, Tbls.TBType.Block)
         End If
 

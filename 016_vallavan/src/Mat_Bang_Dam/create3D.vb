@@ -526,6 +526,7 @@ Module create3D
     ''' <summary>
     ''' sub method of TryGetOutside
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Public Function Center3d(reg As Region) As Point3d
         ' This is the centre of the bounding box, not the area centroid.
         Dim cen As New Point3d(
@@ -570,6 +571,7 @@ Module create3D
     ''' <summary>
     ''' tìm tâm region 3d
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Public Function Centroid(rg As Region) As Point3d
         ' A 1-thick extrusion is used to get the area centroid. Z is forced to 0.
         Dim solid3d As New Solid3d : solid3d.Extrude(rg, 1, 0)
@@ -579,6 +581,7 @@ Module create3D
     ''' <summary>
     ''' <para>tìm tâm của region trong mặt phẳng của nó</para>
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Public Function Centroid3d(reg As Region) As Point3d
         Dim ents = Curves.Explode(reg)
         ' If the region cannot be exploded, or its first piece is not a curve, the origin is

@@ -331,13 +331,13 @@ Module createGM3D
     Function TryGetOutside(traces As List(Of Curve), ByRef pt As Point3d, Hd As Double, H1 As Double, H2 As Double, top As Boolean) As Solid3d
         Try
             Dim rg0 As Region = Nothing
-            Dim rgs = ToList(Of Region)(ToList(Region.CreateFromCurves(ToCollection(traces))), Nothing)
+            Dim rgs = DBObjectCollections.ToList(Of Region)(DBObjectCollections.ToList(Region.CreateFromCurves(DBObjectCollections.ToCollection(traces))), Nothing)
             ' An outline is built only when the curves form more than one region, and the largest
             ' of them is used.
             If rgs.Count > 1 Then
                 rgs = rgs.OrderBy(Function(x) x.Area).ToList
                 rg0 = rgs.LastOrDefault
-                Dim objs = TryCombine(Explode(rg0), False, 0.01)
+                Dim objs = TryCombine(Curves.Explode(rg0), False, 0.01)
                 If objs.Count = 0 Then Return Nothing
                 pt = rg0.Centroid
                 If objs.Count > 0 Then
@@ -362,7 +362,7 @@ Module createGM3D
                         s3d.CreateSweptSolid(rg0, ln, New SweepOptions())
                         ' The sweep does not set where the solid lands, so its highest face is
                         ' found and moved onto the path's start point.
-                        Dim rs = Explode(s3d).OfType(Of Region).OrderBy(Function(x) x.Centroid3d.Z).ToList
+                        Dim rs = Curves.Explode(s3d).OfType(Of Region).OrderBy(Function(x) x.Centroid3d.Z).ToList
                         Dim rg1 = rs.LastOrDefault
                         Dim pt1 As Point3d = rg1.Centroid3d()
                         s3d.TransformBy(Matrix3d.Displacement(pt1.GetVectorTo(ln.StartPoint)))
@@ -393,7 +393,7 @@ Module createGM3D
                     SaveQtoXdata3D.WriteQto_GiangMong(tru1, ln.Length * 0.001, mb.H1 * 0.001, mb.B * 0.001, mb.H2 * 0.001, 0, 0, 0, 1)
                     tru1.ColorIndex = color
                     tru1.ToDatabase(tr, btr)
-                    Dim rs = Explode(tru1).OfType(Of Region).OrderBy(Function(x) Center3d(x).Z).ToList
+                    Dim rs = Curves.Explode(tru1).OfType(Of Region).OrderBy(Function(x) Center3d(x).Z).ToList
                     Dim rg1 = rs.LastOrDefault
                     Dim pt1 As Point3d = rg1.Centroid3d()
                     ' The final position is set here: the highest face's centroid goes to the
@@ -415,6 +415,7 @@ Module createGM3D
     ''' <summary>
     ''' This uses the bounding-box centre, which works for a region in any plane.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Private Function Center3d(reg As Region) As Point3d
         ' Calculate the center of the region
         Dim centerPoint As New Point3d(0.5 * (reg.Bounds.Value.MaxPoint.X + reg.Bounds.Value.MinPoint.X), 0.5 * (reg.Bounds.Value.MaxPoint.Y + reg.Bounds.Value.MinPoint.Y), 0.5 * (reg.Bounds.Value.MaxPoint.Z + reg.Bounds.Value.MinPoint.Z))
@@ -447,7 +448,7 @@ Module createGM3D
         pline.Closed = True
         ' The profile plane is set perpendicular to the path.
         pline.Normal = ln.EndPoint.GetVectorTo(ln.StartPoint).GetNormal
-        Dim tmp = Region.CreateFromCurves(Explode(pline))
+        Dim tmp = Region.CreateFromCurves(Curves.Explode(pline))
         ' Only the largest region is kept. The result is Nothing if no region forms.
         GetSection = tmp.OfType(Of Region).OrderBy(Function(x) -x.Area).FirstOrDefault
     End Function

@@ -107,10 +107,10 @@ Namespace Mat_Bang_Dam
             End Try
 
             ' A palette click runs outside any command, so the document must be locked before
-            ' Khoi_Tao_vallavan and the style and table setup change the database.
+            ' Khoi_Tao_sxcad and the style and table setup change the database.
             Using EDs.DOC().LockDocument()
                 'init
-                Khoi_Tao_vallavan()
+                Khoi_Tao_sxcad()
                 Tbls.InitContents()
                 Create_Dim_Style_SAN(SYS_Draw_Scale_SAN_SAN)
 
@@ -193,7 +193,7 @@ Namespace Mat_Bang_Dam
             CONFIG_Save()
             Using EDs.DOC().LockDocument()
                 'init
-                Khoi_Tao_vallavan()
+                Khoi_Tao_sxcad()
                 Tbls.InitContents()
                 Create_Dim_Style_SAN(SYS_Draw_Scale_SAN_SAN)
                 Update_Dim_Style_Theo_Chieu_Cao_Chu_Co_So()

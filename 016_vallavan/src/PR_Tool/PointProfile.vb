@@ -40,12 +40,13 @@ Public Class PointProfile
         Diameters = t.ExtractNumberPairs()
         Dimensions = Diameters.Select(Function(x) x.DK.ToString()).ToList()
         ' If no pair is found, the diameter falls back to 1, so D0 and Tolerance stay positive.
-        SteelInfor.DK = If(Diameters.IsNN AndAlso Diameters.Count > 0, Diameters.FirstOrDefault.DK, 1)
-        D0 = Math.Round(CDouble(SteelInfor.DK), 2)
-        Position = txt.MiddleCenter()
+        SteelInfor.DK = If(sxBasic.VbLanguageExts.IsNN(Diameters) AndAlso Diameters.Count > 0, Diameters.FirstOrDefault.DK, 1)
+        D0 = Math.Round(CDouble(SteelInfor.DK, 0), 2)
+        Position = Mat_Bang_Dam.GeometryExtensions.MiddleCenter(txt)
         ' Starts one text height below the middle center, across the text direction, then passes
         ' that point to Near with the four bound edge midpoints.
-        Bottom = txt.MiddleCenter.Polar(txt.Rotation - HALFPI, txt.Height).Near(txt.Bounds.Value.TopCenter, txt.Bounds.Value.BottomCenter, txt.Bounds.Value.MiddleLeft, txt.Bounds.Value.MiddleRight)
+        Dim ext = txt.Bounds.Value
+        Bottom = Mat_Bang_Dam.Point3dExtensions.Near(Mat_Bang_Dam.Point3dExtensions.Polar(Position, txt.Rotation - Mat_Bang_Dam.Maths.HALFPI, txt.Height), Mat_Bang_Dam.GeometryExtensions.TopCenter(ext), Mat_Bang_Dam.GeometryExtensions.BottomCenter(ext), Mat_Bang_Dam.GeometryExtensions.MiddleLeft(ext), Mat_Bang_Dam.GeometryExtensions.MiddleRight(ext))
         Text = txt
         Height = txt.Height
         If Height < 0.001 Then Height = txt.Height
@@ -83,10 +84,10 @@ Public Module PointProfileExtensions
     <System.Runtime.CompilerServices.Extension>
     Public Function TrimFirstorLast(_TextString As String, Optional split As String = ",") As String
         Dim TextString As String = _TextString.Trim
-        While Equals(TextString.Left(1), split)
+        While Equals(Mat_Bang_Dam.StringExtensions.Left(TextString, 1), split)
             TextString = TextString.Substring(split.Length).Trim() ' Sử dụng Trim() để loại bỏ dấu phẩy và khoảng trắng
         End While
-        While Equals(TextString.Right(1), split)
+        While Equals(Mat_Bang_Dam.StringExtensions.Right(TextString, 1), split)
             TextString = TextString.Substring(0, TextString.Length - split.Length).Trim() ' Sử dụng Trim() để loại bỏ dấu phẩy và khoảng trắng
         End While
         ' FormKC turns full-width digits into ASCII digits, which Integer.Parse needs.

@@ -13,6 +13,17 @@ Public Class LatSanPaletteSet
     ''' </summary>
     Private Shared wasVisible As Boolean = False
 
+    ''' <summary>
+    ''' The panel of Lat_SXCAD: the LatSanWPF palette, shown again as drawings are switched, created
+    ''' and closed.
+    ''' </summary>
+    Sub New()
+        MyBase.New("Lát sàn")
+        AddVisual("Lát sàn", MyCommands._LatSanWPF)
+        ReactiveUIforModifiedDrawing()
+        VisibleIfAnyDocument()
+    End Sub
+
 
     Private Sub ReactiveUIforModifiedDrawing()
         With acadApp.Application.DocumentManager

@@ -18,14 +18,14 @@ Namespace Panel_in_place
     ''' </summary>
     Public Class MyCommands
 
-        Public Shared _LatSanPaletteSet As vallavan.LatSanPaletteSet
+        Public Shared _LatSanPaletteSet As Panel_in_place.LatSanPaletteSet
         Public Shared _LatSanWPF As vallavan.LatSanWPF
 
         <CommandMethod("Lat_SXCAD")>
         Public Shared Sub Cautao_tuong_cmd() 'Lat san & cau kien 2D
             ' Both palette objects are created once and then reused by later runs of this command.
             If _LatSanWPF Is Nothing Then _LatSanWPF = New vallavan.LatSanWPF
-            If _LatSanPaletteSet Is Nothing Then _LatSanPaletteSet = New vallavan.LatSanPaletteSet
+            If _LatSanPaletteSet Is Nothing Then _LatSanPaletteSet = New Panel_in_place.LatSanPaletteSet
             _LatSanPaletteSet.Visible = True
         End Sub
 

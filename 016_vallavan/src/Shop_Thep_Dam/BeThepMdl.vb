@@ -46,7 +46,7 @@ Module BeThepMdl
             Dim msp = ts.GetObject(db.CurrentSpaceId, OpenMode.ForWrite)
             ' Only the first selected object is used.
             Dim cr As Curve = ts.GetObject(pps.Value.GetObjectIds()(0), OpenMode.ForWrite, False, True)
-            Dim cl As SteelInfor = SteelInfor.ReadFrom(cr)
+            Dim cl As Tao_Thep.SteelInfor = Tao_Thep.SteelInfor.ReadFrom(cr)
             ReadStFromTaoThep(cl)
             Dim lowerleft = InsertSteelBlocks2.GetLowerLeft(line.StartPoint, line.EndPoint)
             Dim upperright = InsertSteelBlocks2.GetUpperRight(line.StartPoint, line.EndPoint)
@@ -103,7 +103,7 @@ Module BeThepMdl
         End Using
     End Sub
 
-    Sub ReadStFromTaoThep(cl As SteelInfor)
+    Sub ReadStFromTaoThep(cl As Tao_Thep.SteelInfor)
         If _TaoThepWPF Is Nothing Then Return
         If String.IsNullOrEmpty(cl.CauKien) Then
             cl.CauKien = _TaoThepWPF.TenCK.Text

@@ -38,9 +38,9 @@ Namespace Tao_Thep
 
                                     If Not lTb.Has(lrs.Name) Then
                                         layIdMap.Add(layId)
-                                        Princ("Layer is copied: " & lrs.Name, "")
+                                        EDs.Princ("Layer is copied: " & lrs.Name, "")
                                     Else
-                                        Princ("Layer is exists: " & lrs.Name, "")
+                                        EDs.Princ("Layer is exists: " & lrs.Name, "")
                                     End If
                                 End Using
                             Next
@@ -65,7 +65,7 @@ Namespace Tao_Thep
 
                                     If Not dimTb.Has(lrs.Name) Then
                                         dimIdMap.Add(DimId)
-                                        Princ("DimStyle is copied: " & lrs.Name, "")
+                                        EDs.Princ("DimStyle is copied: " & lrs.Name, "")
                                     End If
                                 End Using
                             Next
@@ -114,6 +114,7 @@ Namespace Tao_Thep
         ''' the definition name. The dynamic definition record gives the name the user sees. Returns
         ''' "" when br is Nothing.
         ''' </summary>
+        <System.Runtime.CompilerServices.Extension()>
         Public Function RealName(br As BlockReference) As String
             RealName = ""
             If br Is Nothing Then Return ""
@@ -136,6 +137,7 @@ Namespace Tao_Thep
         ''' reference. Returns an empty list when the definition name is not found. br must be open
         ''' for write and already in the database.
         ''' </summary>
+        <System.Runtime.CompilerServices.Extension()>
         Public Function Initial(br As BlockReference, tr As Transaction, Optional _db As Database = Nothing) As List(Of AttributeReference)
             Dim db As Database = If(_db, HostApplicationServices.WorkingDatabase)
             Dim atts As List(Of AttributeReference) = New List(Of AttributeReference)
@@ -161,6 +163,7 @@ Namespace Tao_Thep
             Return atts
         End Function
 
+        <System.Runtime.CompilerServices.Extension()>
         Public Function GetProperty(src As Object, propName As String) As Object
             ' Looks up a public instance property by name, ignoring case. Returns Nothing when
             ' there is no such property.
@@ -174,6 +177,7 @@ Namespace Tao_Thep
         ''' When reading, the last matching attribute wins. When writing, every matching attribute
         ''' is set, and write errors are swallowed.
         ''' </summary>
+        <System.Runtime.CompilerServices.Extension()>
         Function Attribute(Br As BlockReference, tag As String, Optional value As String = Nothing) As String
             Attribute = ""
             Using tr As Transaction = HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction
@@ -203,6 +207,7 @@ Namespace Tao_Thep
         ''' Arguments come in tag, value pairs. Fewer than two arguments does nothing. The loop
         ''' stops one short of the end, so t + 1 is always in range.
         ''' </summary>
+        <System.Runtime.CompilerServices.Extension()>
         Sub SetAttributes(Br As BlockReference, ParamArray tagandvalue() As String)
             If tagandvalue.Length < 2 Then Return
             Using tr As Transaction = HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction
@@ -225,6 +230,7 @@ Namespace Tao_Thep
             End Using
         End Sub
 
+        <System.Runtime.CompilerServices.Extension()>
         Sub SetPros(br As BlockReference, ParamArray objs() As Object)
             If br Is Nothing Then Return
             Dim pName As String = Nothing
@@ -260,7 +266,7 @@ Namespace Tao_Thep
 
                         End If
                     Catch ex As System.Exception
-                        Princ("SetPros Error at: " & pro.PropertyName & " " + value & " " & ex.Message, "")
+                        EDs.Princ("SetPros Error at: " & pro.PropertyName & " " + value & " " & ex.Message, "")
                     End Try
 
                 Next
@@ -273,6 +279,7 @@ Namespace Tao_Thep
         ''' With no default given, the result is 0. If the property is missing or cannot be
         ''' converted, the default is returned.
         ''' </summary>
+        <System.Runtime.CompilerServices.Extension()>
         Public Function DoubleProperty(br As BlockReference, pros As String, Optional value As Double = Nothing) As Double
             DoubleProperty = value
             Try
@@ -283,6 +290,7 @@ Namespace Tao_Thep
 
         End Function
 
+        <System.Runtime.CompilerServices.Extension()>
         Public Function StringProperty(br As BlockReference, pros As String, Optional value As String = "") As String
             StringProperty = value
             Try
@@ -292,6 +300,7 @@ Namespace Tao_Thep
 
         End Function
 
+        <System.Runtime.CompilerServices.Extension()>
         Public Function [Property](id As ObjectId, pros As String, Optional value As Object = Nothing) As Object
             [Property] = Nothing
             Dim db = HostApplicationServices.WorkingDatabase
@@ -302,7 +311,7 @@ Namespace Tao_Thep
                     Dim bkRef As BlockReference = TryCast(tr.GetObject(id, OpenMode.ForWrite), BlockReference)
                     [Property] = [Property](bkRef, pros, value)
                 Catch ex As System.Exception
-                    Princ(ex.Message, "")
+                    EDs.Princ(ex.Message, "")
                 End Try
                 tr.Commit()
             End Using
@@ -313,6 +322,7 @@ Namespace Tao_Thep
         ''' Reads when value is Nothing and returns the first property whose name matches without
         ''' regard to case. When writing, it returns Nothing, and per-property errors are swallowed.
         ''' </summary>
+        <System.Runtime.CompilerServices.Extension()>
         Public Function [Property](br As BlockReference, pros As String, Optional value As Object = Nothing) As Object
             [Property] = Nothing
             Try
@@ -347,7 +357,7 @@ Namespace Tao_Thep
                     Next
                 End If
             Catch ex As System.Exception
-                Princ(ex.Message, "")
+                EDs.Princ(ex.Message, "")
             End Try
 
 

@@ -26,7 +26,7 @@ Public Module CauKienInforExts
             os.Add(Curves.FromExtents(Point3d.Origin, New Point3d(1890, -230, 0)))
         End If
         Dim pt0 = Point3d.Origin
-        Dim kq = vallavan.Jigs.JigTranslationWithoutBasePoint(os, pt0, "", "", vbLf & "Xác định điểm: ")
+        Dim kq = Jigs.JigTranslationWithoutBasePoint(os, pt0, "", "", vbLf & "Xác định điểm: ")
         If kq <> PromptStatus.OK Then
             Exit Sub
         End If

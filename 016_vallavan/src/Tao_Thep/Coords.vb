@@ -83,6 +83,7 @@ Module Coords
         End If
         Return output
     End Function
+    <System.Runtime.CompilerServices.Extension()>
     Public Function Dist2d(pt As Point3d, pt2 As Point3d) As Double
         Return NoZ(pt).DistanceTo(NoZ(pt2))
     End Function
@@ -113,6 +114,7 @@ Module Coords
             Return New Point3dCollection
         End If
     End Function
+    <System.Runtime.CompilerServices.Extension()>
     Public Function Center(ext As Extents3d) As Point3d
         Return MidPointTo(ext.MaxPoint, ext.MinPoint, 0.5)
     End Function
@@ -159,6 +161,7 @@ Module Coords
     Public Function MidPointTo(p1 As Point3d, p2 As Point3d, Optional param As Double = 0.5) As Point3d
         Return Polar(p1, p2, param * p1.DistanceTo(p2))
     End Function
+    <System.Runtime.CompilerServices.Extension()>
     Public Function GetAngleTo(pt1 As Point3d, pt2 As Point3d) As Double
         ' A default Plane is the world XY plane, so the vector's Z is dropped.
         Return pt1.GetVectorTo(pt2).Convert2d(New Plane).Angle
@@ -180,6 +183,7 @@ Module Coords
         End If
         Return out
     End Function
+    <System.Runtime.CompilerServices.Extension()>
     Public Function Move(p3 As Point3d, Optional x As Double = 0, Optional y As Double = 0, Optional z As Double = 0) As Point3d
         Dim p4 As New Point3d(p3.X + x, p3.Y + y, p3.Z + z)
         Return p4

@@ -16,7 +16,7 @@ Public Module Curves
         ' Only the clone is rotated, so the source curve stays unchanged.
         Dim Result As Curve = cv.Clone()
         ' Rotation about Z around the centre of the longest piece's bounds. That centre has Z = 0.
-        Result.TransformBy(Matrix3d.Rotation(MaxLengthCv.StartPoint.GetAngleTo(MaxLengthCv.EndPoint), Vector3d.ZAxis, GeometryExtensions.MiddleCenter(MaxLengthCv.Bounds.Value)))
+        Result.TransformBy(Matrix3d.Rotation(MaxLengthCv.StartPoint.GetAngleTo(MaxLengthCv.EndPoint), Vector3d.ZAxis, MiddleCenter(MaxLengthCv.Bounds.Value)))
         Return Result
     End Function
     <Extension()>

@@ -23,7 +23,7 @@ Public Class Rectangle
         Me.Curve = cv
         If cv Is Nothing Then Exit Sub
         Coordinates = Mat_Bang_Dam.Curves.Coordinates(cv)
-        Dim lstLine = Mat_Bang_Dam.DBObjectCollections.ToList(Of Autodesk.AutoCAD.DatabaseServices.Curve)(Ents.Explode(cv).ToList, Function(x) Curves.Length(x) > 10).OrderBy(Function(x) Curves.Length(x)).ToList
+        Dim lstLine = Mat_Bang_Dam.DBObjectCollections.ToList(Of Autodesk.AutoCAD.DatabaseServices.Curve)(Ents.Explode(cv), Function(x) Curves.Length(x) > 10).OrderBy(Function(x) Curves.Length(x)).ToList
 
         If princ Then
             EDs.Princ(vbCrLf & "new Rectangle: " & lstLine.Count.ToString() &

@@ -96,35 +96,27 @@ Module GeometryExtensions
     Public Function MiddleCenterE(ext As Entity) As Point3d
         Return ext.Bounds.Value.MiddleCenter
     End Function
-    <Runtime.CompilerServices.Extension()>
     Public Function MiddleCenter(ext As Extents3d) As Point3d
         Return New Point3d(0.5 * (ext.MaxPoint.X + ext.MinPoint.X), 0.5 * (ext.MinPoint.Y + ext.MaxPoint.Y), 0)
     End Function
-    <Runtime.CompilerServices.Extension()>
     Public Function MiddleLeft(ext As Extents3d) As Point3d
         Return New Point3d(ext.MinPoint.X, 0.5 * (ext.MinPoint.Y + ext.MaxPoint.Y), 0)
     End Function
-    <Runtime.CompilerServices.Extension()>
     Public Function MiddleRight(ext As Extents3d) As Point3d
         Return New Point3d(ext.MaxPoint.X, 0.5 * (ext.MinPoint.Y + ext.MaxPoint.Y), 0)
     End Function
-    <Runtime.CompilerServices.Extension()>
     Public Function TopLeft(ext As Extents3d) As Point3d
         Return New Point3d(ext.MinPoint.X, ext.MaxPoint.Y, 0)
     End Function
-    <Runtime.CompilerServices.Extension()>
     Public Function TopCenter(ext As Extents3d) As Point3d
         Return New Point3d(0.5 * (ext.MinPoint.X + ext.MaxPoint.X), ext.MaxPoint.Y, 0)
     End Function
-    <Runtime.CompilerServices.Extension()>
     Public Function BottomCenter(ext As Extents3d) As Point3d
         Return New Point3d(0.5 * (ext.MinPoint.X + ext.MaxPoint.X), ext.MinPoint.Y, 0)
     End Function
-    <Runtime.CompilerServices.Extension()>
     Public Function TopRight(ext As Extents3d) As Point3d
         Return ext.MaxPoint
     End Function
-    <Runtime.CompilerServices.Extension()>
     Public Function BottomRight(ext As Extents3d) As Point3d
         Return New Point3d(ext.MaxPoint.X, ext.MinPoint.Y, 0.0)
     End Function

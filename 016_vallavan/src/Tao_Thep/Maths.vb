@@ -21,6 +21,7 @@ Module Maths
     ''' Open interval, so a difference of exactly epxilon is not equal: Eq(100.05, 100) is True,
     ''' Eq(100.1, 100) is False.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Function Eq(a As Double, value As Double, Optional epxilon As Double = 0.1) As Boolean
         Return a > (value - epxilon) AndAlso a < (value + epxilon)
     End Function
@@ -105,6 +106,7 @@ Module Maths
         End Try
         Return value
     End Function
+    <System.Runtime.CompilerServices.Extension()>
     Function ToDouble(ByVal obj As String, Optional def As Double = 0) As Double
         Dim value As Double = def
         Try

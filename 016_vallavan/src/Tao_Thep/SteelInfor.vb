@@ -254,7 +254,7 @@ Public Class SteelInfor
                     End Try
 
                     Dim mcData = d.GetXDataForApplication(XMC), mbData = d.GetXDataForApplication(XMB), mdData = d.GetXDataForApplication(XMD)
-                    If Not IsNN(mdData) AndAlso Not IsNN(mcData) AndAlso (st.Block.Eq("TH.2") OrElse st.Block.Eq("TH.6") OrElse st.Block.Eq("TH.9") OrElse
+                    If Not sxBasic.VbLanguageExts.IsNN(mdData) AndAlso Not sxBasic.VbLanguageExts.IsNN(mcData) AndAlso (st.Block.Eq("TH.2") OrElse st.Block.Eq("TH.6") OrElse st.Block.Eq("TH.9") OrElse
                     st.Block.Eq("TH.14") OrElse st.Block.Eq("TH.21") OrElse st.Block.Eq("TH.25") OrElse
                     st.Block.Eq("TH.100")) Then
                         st.FindMatchSteel(fc, False)
@@ -335,10 +335,10 @@ Public Class SteelInfor
                 If cv.IsNN Then cv.TransformBy(Matrix3d.Rotation(-Math.PI / 2, Vector3d.ZAxis, Point3d.Origin))
                 Return cv
             ElseIf Block.Eq("TH.14") Then
-                Dim cv = FromVertexs(Point3d.Origin, Point3d.Origin.Move(0, CDouble(L2, 0), 0))
+                Dim cv = Curves.FromVertexs(Point3d.Origin, Point3d.Origin.Move(0, CDouble(L2, 0), 0))
                 Return cv
             ElseIf Block.Eq("TH.16") Then
-                Dim cv = FromVertexs(Point3d.Origin, Point3d.Origin.Move(0, CDouble(D, 0), 0))
+                Dim cv = Curves.FromVertexs(Point3d.Origin, Point3d.Origin.Move(0, CDouble(D, 0), 0))
                 Return cv
             End If
         Else
@@ -351,10 +351,10 @@ Public Class SteelInfor
                     Return br
                 End If
             ElseIf Block.Eq("TH.14") Then
-                Dim cv = FromVertexs(Point3d.Origin, Point3d.Origin.Move(CDouble(L1, 0), 0, 0))
+                Dim cv = Curves.FromVertexs(Point3d.Origin, Point3d.Origin.Move(CDouble(L1, 0), 0, 0))
                 Return cv
             ElseIf Block.Eq("TH.16") Then
-                Dim cv = FromVertexs(Point3d.Origin, Point3d.Origin.Move(CDouble(D, 0), 0, 0))
+                Dim cv = Curves.FromVertexs(Point3d.Origin, Point3d.Origin.Move(CDouble(D, 0), 0, 0))
                 Return cv
             End If
         End If
@@ -365,7 +365,7 @@ Public Class SteelInfor
     Public Function DrawCurve() As Curve
         Dim Curve As Curve = Nothing
         If Block.ToUpper = "TH.2" Then
-            Curve = FromVertexs(Point3d.Origin, Point3d.Origin.Move(CDouble(L2, 0), 0, 0))
+            Curve = Curves.FromVertexs(Point3d.Origin, Point3d.Origin.Move(CDouble(L2, 0), 0, 0))
         ElseIf Block.ToUpper = "TH.3" Then
             Dim Pts3 As List(Of Point3d) = BlockTHVector(Block)
             Dim Pts = New List(Of Point3d)
@@ -383,16 +383,16 @@ Public Class SteelInfor
                     Pts.Add(Pt)
                 End If
             Next
-            Curve = FromVertexs(Pts.ToArray)
+            Curve = Curves.FromVertexs(Pts.ToArray)
         ElseIf Block.ToUpper = "TH.9" Then
-            Curve = FromVertexs(Point3d.Origin, Point3d.Origin.Move(0, CDouble(L1, 0), 0),
+            Curve = Curves.FromVertexs(Point3d.Origin, Point3d.Origin.Move(0, CDouble(L1, 0), 0),
                     Point3d.Origin.Move(CDouble(L2, 0), CDouble(L1, 0), 0), Point3d.Origin.Move(CDouble(L2, 0), CDouble(L1, 0) - CDouble(L3, 0), 0))
         ElseIf Block.ToUpper = "TH.6" Then
-            Curve = FromVertexs(Point3d.Origin, Point3d.Origin.Move(0, CDouble(L1, 0), 0), Point3d.Origin.Move(CDouble(L2, 0), CDouble(L1, 0), 0))
+            Curve = Curves.FromVertexs(Point3d.Origin, Point3d.Origin.Move(0, CDouble(L1, 0), 0), Point3d.Origin.Move(CDouble(L2, 0), CDouble(L1, 0), 0))
         ElseIf Block.ToUpper = "TH.14" Then
             Dim nombu = False
             If nombu Then
-                Curve = FromVertexs(Point3d.Origin.Move(CDouble(L2, 0) + CDouble(M, 0), CDouble(L1, 0), 0), Point3d.Origin.Move(0, CDouble(L1, 0), 0), Point3d.Origin, Point3d.Origin.Move(CDouble(L2, 0), 0, 0), Point3d.Origin.Move(CDouble(L2, 0), CDouble(L1, 0) + CDouble(M, 0), 0))
+                Curve = Curves.FromVertexs(Point3d.Origin.Move(CDouble(L2, 0) + CDouble(M, 0), CDouble(L1, 0), 0), Point3d.Origin.Move(0, CDouble(L1, 0), 0), Point3d.Origin, Point3d.Origin.Move(CDouble(L2, 0), 0, 0), Point3d.Origin.Move(CDouble(L2, 0), CDouble(L1, 0) + CDouble(M, 0), 0))
             Else
                 REM Clockwise
                 Dim A = 20
@@ -432,9 +432,9 @@ Public Class SteelInfor
         Else
             ' Other supported shapes use the template vertices as they are, not sized from L
             ' values.
-            If SupportSteelDrawing.Contains(Block) Then Curve = FromVertexs(BlockTHVector(Block).ToArray)
+            If SupportSteelDrawing.Contains(Block) Then Curve = Curves.FromVertexs(BlockTHVector(Block).ToArray)
         End If
-        If IsNN(Curve) Then
+        If sxBasic.VbLanguageExts.IsNN(Curve) Then
             ' Colour 256 is ByLayer.
             Curve.ColorIndex = 256 : Curve.SetLayer(LA_TC())
         End If
@@ -442,8 +442,8 @@ Public Class SteelInfor
     End Function
 
     Friend Sub Hieu_Chinh_Chieu_Dai()
-        Dim d = Hieu_Chinh_Chieu_Daitk(DAI, DK).CDouble(0)
-        If Not d.Eq(DAI.CDouble(0), 1) Then
+        Dim d = CDouble(Hieu_Chinh_Chieu_Daitk(DAI, DK), 0)
+        If Not d.Eq(CDouble(DAI, 0), 1) Then
             DAI = d
             ' Recalculates DT in metres and TL in kg as Convert does, only when the lap adjustment
             ' changed DAI.

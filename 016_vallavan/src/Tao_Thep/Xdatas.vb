@@ -24,6 +24,7 @@ Module Xdatas
     ''' The object must be open for write. This replaces any xdata this application already had on
     ''' it.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub AddXdata(e As DBObject, appname As String, ParamArray objs() As Object)
         e.XData = InitXdata(appname, objs)
     End Sub

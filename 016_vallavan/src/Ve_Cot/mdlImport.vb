@@ -95,7 +95,7 @@ Namespace Ve_Cot
                 ' Records are stored from index 1. Element 0 is never filled; it only supplies the
                 ' record length to Len.
                 Data_Story_Num = 0
-                FileOpen(tFile_No, tFile_Name, OpenMode.Random, OpenAccess.Read, , Len(Data_Story_List(0)))
+                FileOpen(tFile_No, tFile_Name, Microsoft.VisualBasic.OpenMode.Random, OpenAccess.Read, , Len(Data_Story_List(0)))
                 ' The array grows by one slot per record, so the count equals the number of
                 ' records in the file. An empty file leaves it at 0.
                 Do Until EOF(tFile_No)
@@ -115,7 +115,7 @@ Namespace Ve_Cot
             Try
                 tFile_No = FreeFile()
                 Data_Story_Group_Num = 0
-                FileOpen(tFile_No, tFile_Names, OpenMode.Random, OpenAccess.Read, , Len(Data_Story_Group_List(0)))
+                FileOpen(tFile_No, tFile_Names, Microsoft.VisualBasic.OpenMode.Random, OpenAccess.Read, , Len(Data_Story_Group_List(0)))
                 Do Until EOF(tFile_No)
                     Data_Story_Group_Num += 1
                     ReDim Preserve Data_Story_Group_List(Data_Story_Group_Num)
@@ -131,7 +131,7 @@ Namespace Ve_Cot
             Try
                 tFile_No = FreeFile()
                 Data_Column_Num = 0
-                FileOpen(tFile_No, tFile_Name_3, OpenMode.Random, OpenAccess.Read, , Len(Data_Column_List(0)))
+                FileOpen(tFile_No, tFile_Name_3, Microsoft.VisualBasic.OpenMode.Random, OpenAccess.Read, , Len(Data_Column_List(0)))
                 Do Until EOF(tFile_No)
                     Data_Column_Num += 1
                     ReDim Preserve Data_Column_List(Data_Column_Num)
@@ -150,7 +150,7 @@ Namespace Ve_Cot
                 ' This file holds no count of its own. It is read as one record per column per
                 ' story group, column-major, so the column and group counts must be loaded first.
                 ReDim Data_Column_Properties_List(Data_Column_Num, Data_Story_Num)
-                FileOpen(tFile_No, tFile_Name_4, OpenMode.Random, OpenAccess.Read, , Len(Data_Column_Properties_List(0, 0)))
+                FileOpen(tFile_No, tFile_Name_4, Microsoft.VisualBasic.OpenMode.Random, OpenAccess.Read, , Len(Data_Column_Properties_List(0, 0)))
                 Dim Column_Index As Integer
                 Dim Story_Group_Index As Integer
                 For Column_Index = 1 To Data_Column_Num
@@ -174,7 +174,7 @@ Namespace Ve_Cot
                 ReDim Data_Column_Stirrup_X_List(Data_Column_Num, Data_Story_Num, Stirrup_Max_Num)
                 ReDim Data_Column_Stirrup_Y_List(Data_Column_Num, Data_Story_Num, Stirrup_Max_Num)
                 ' The Y records are read with the X record length.
-                FileOpen(tFile_No, tFile_Name_5, OpenMode.Random, OpenAccess.Read, , Len(Data_Column_Stirrup_X_List(0, 0, 0)))
+                FileOpen(tFile_No, tFile_Name_5, Microsoft.VisualBasic.OpenMode.Random, OpenAccess.Read, , Len(Data_Column_Stirrup_X_List(0, 0, 0)))
 
                 Dim Column_Index As Integer
                 Dim Story_Group_Index As Integer

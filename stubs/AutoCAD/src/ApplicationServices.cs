@@ -238,7 +238,8 @@ namespace Autodesk.AutoCAD.ApplicationServices
             ["ORTHOMODE"] = (short)0, ["POLARMODE"] = (short)0, ["AUTOSNAP"] = (short)63, ["PICKBOX"] = (short)3, ["APERTURE"] = (short)10,
             ["CANNOSCALEVALUE"] = 1.0, ["ISAVEPERCENT"] = (short)50, ["SDI"] = (short)0, ["TASKBAR"] = (short)1, ["WHIPTHREAD"] = (short)1,
             ["INSUNITSDEFSOURCE"] = (short)4, ["INSUNITSDEFTARGET"] = (short)4, ["LASTPOINT"] = new Point3d(), ["MENUBAR"] = (short)0,
-            ["TEXTEVAL"] = (short)0, ["TRIMEXTENDMODE"] = (short)1, ["SECURELOAD"] = (short)1, ["LISPSYS"] = (short)1
+            ["TEXTEVAL"] = (short)0, ["TRIMEXTENDMODE"] = (short)1, ["SECURELOAD"] = (short)1, ["LISPSYS"] = (short)1,
+            ["BACKGROUNDPLOT"] = (short)2, ["TARGET"] = new Point3d(0, 0, 0), ["UCSICON"] = (short)3
         };
         private static Database Db => HostApplicationServices.WorkingDatabase;
         public static object Get(string name)
@@ -274,6 +275,7 @@ namespace Autodesk.AutoCAD.ApplicationServices
                 case "DATE": return DateTime.Now.ToOADate() + 2415018.5;
                 case "CDATE": return double.Parse(DateTime.Now.ToString("yyyyMMdd.HHmmss"), System.Globalization.CultureInfo.InvariantCulture);
                 case "MILLISECS": return Environment.TickCount;
+                case "CMDNAMES": return AcStandIn.Host.CurrentCommand ?? "";
             }
             return vals.TryGetValue(name ?? "", out var v) ? v : null;
         }

@@ -10,7 +10,7 @@ namespace Autodesk.AutoCAD.Colors
     public partial struct EntityColor
     {
         public EntityColor(ColorMethod method, short index) { ColorMethod = method; ColorIndex = index; Red = Green = Blue = 0; }
-        public EntityColor(byte r, byte g, byte b) { ColorMethod = ColorMethod.ByColor; ColorIndex = -1; Red = r; Green = g; Blue = b; }
+        public EntityColor(byte r, byte g, byte b) { ColorMethod = ColorMethod.ByColor; ColorIndex = Aci.Nearest(r, g, b); Red = r; Green = g; Blue = b; }
         public ColorMethod ColorMethod { get; }
         public short ColorIndex { get; }
         public byte Red { get; }
@@ -54,7 +54,7 @@ namespace Autodesk.AutoCAD.Colors
             var rgb = Aci.ToRgb(index);
             return new Color(m, index, rgb.R, rgb.G, rgb.B);
         }
-        public static Color FromRgb(byte r, byte g, byte b) => new Color(ColorMethod.ByColor, -1, r, g, b);
+        public static Color FromRgb(byte r, byte g, byte b) => new Color(ColorMethod.ByColor, Aci.Nearest(r, g, b), r, g, b);
         public static Color FromColor(System.Drawing.Color c) => FromRgb(c.R, c.G, c.B);
         public static Color FromNames(string colorName, string bookName) => new Color(ColorMethod.ByColor, -1, 0, 0, 0) { ColorName = colorName, BookName = bookName };
         public static Color FromEntityColor(EntityColor e) => e.ColorMethod == ColorMethod.ByColor ? FromRgb(e.Red, e.Green, e.Blue) : FromColorIndex(e.ColorMethod, e.ColorIndex);
@@ -89,6 +89,17 @@ namespace Autodesk.AutoCAD.Colors
             double hue = ((i - 10) / 10) * 15.0; int shade = (i - 10) % 10;
             double val = 1.0 - (shade / 2) * 0.2; double sat = shade % 2 == 0 ? 1.0 : 0.5;
             return Hsv(hue, sat, val);
+        }
+        /// <summary>The index colour (1-255) nearest to an RGB colour, as a true colour's ColorIndex.</summary>
+        public static short Nearest(byte r, byte g, byte b)
+        {
+            short best = 7; var bestD = int.MaxValue;
+            for (short i = 1; i < 256; i++)
+            {
+                var c = ToRgb(i); var d = (c.R - r) * (c.R - r) + (c.G - g) * (c.G - g) + (c.B - b) * (c.B - b);
+                if (d < bestD) { bestD = d; best = i; }
+            }
+            return best;
         }
         private static System.Drawing.Color Hsv(double h, double s, double v)
         {

@@ -168,7 +168,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         }
         public ObjectId LayerId { get => layerId; set { layerId = value; layerName = (value.obj as LayerTableRecord)?.Name; } }
         public Color Color { get => color; set => color = value ?? Color.FromColorIndex(ColorMethod.ByLayer, 256); }
-        public int ColorIndex { get => color.IsByColor ? 256 : color.ColorIndex; set => color = Color.FromColorIndex(value == 256 ? ColorMethod.ByLayer : value == 0 ? ColorMethod.ByBlock : ColorMethod.ByAci, (short)value); }
+        public int ColorIndex { get => color.ColorIndex; set => color = Color.FromColorIndex(value == 256 ? ColorMethod.ByLayer : value == 0 ? ColorMethod.ByBlock : ColorMethod.ByAci, (short)value); }
         public EntityColor EntityColor => color.EntityColor;
         public string Linetype
         {

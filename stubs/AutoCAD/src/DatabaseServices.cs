@@ -305,7 +305,12 @@ namespace Autodesk.AutoCAD.DatabaseServices
                 foreach (var kv in snaps) if (!outer.snaps.ContainsKey(kv.Key) && !outer.created.Contains(kv.Key)) outer.snaps[kv.Key] = kv.Value;
                 foreach (var c in created) outer.NoteNew(c);
             }
-            foreach (var o in opened) o.RaiseModified();
+            foreach (var o in opened)
+            {
+                // as on closing: a justified text takes its position from its alignment point
+                if (o is DBText t && !t.IsDefaultAlignment && t.HorizontalMode != TextHorizontalMode.TextAlign && t.HorizontalMode != TextHorizontalMode.TextFit && o.db != null) t.AdjustAlignment(o.db);
+                o.RaiseModified();
+            }
         }
         public void Abort()
         {
@@ -550,6 +555,8 @@ namespace Autodesk.AutoCAD.DatabaseServices
         {
             map = map ?? new IdMapping();
             var target = owner.obj;
+            // called on the source database (as AutoCAD code does): the clones go to the owner's database
+            if (target?.db != null && target.db != this) { target.db.WblockCloneObjects(ids, owner, map, cloning, deferTranslation); return; }
             foreach (ObjectId id in ids)
             {
                 var o = id.obj; if (o == null) continue;
@@ -707,6 +714,12 @@ namespace Autodesk.AutoCAD.DatabaseServices
             set => working = value;
         }
         public static HostApplicationServices Current { get; } = new HostApplicationServices();
+        /// <summary>As the install does, the product key holds an Applications subkey for plug-ins' demand-load entries.</summary>
+        private HostApplicationServices()
+        {
+            try { Microsoft.Win32.Registry.CurrentUser.CreateSubKey(MachineRegistryProductRootKey + @"\Applications")?.Close(); }
+            catch (System.Exception) { }
+        }
 
         public string MachineRegistryProductRootKey => @"Software\StandIn\AutoCAD\R24.0\ACAD-0001:409";
         public string UserRegistryProductRootKey => MachineRegistryProductRootKey;
@@ -965,6 +978,8 @@ namespace Autodesk.AutoCAD.DatabaseServices
             if (string.IsNullOrEmpty(r.Name)) throw new Runtime.Exception(ErrorStatus.InvalidInput, "record without a name");
             if (Has(r.Name)) throw new Runtime.Exception(ErrorStatus.DuplicateRecordName, r.Name);
             if (db == null) throw new Runtime.Exception(ErrorStatus.NoDatabase);
+            // a dimension style always has a text style: the drawing's Standard one unless set
+            if (r is DimStyleTableRecord ds && ds.Dimtxsty.IsNull && ((SymbolTable)db.TextStyleTableId.obj).Find("Standard") is SymbolTableRecord st) ds.Dimtxsty = st.ObjectId;
             var id = db.AddObject(r, ObjectId);
             records.Add(id);
             return id;

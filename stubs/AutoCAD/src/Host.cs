@@ -215,7 +215,7 @@ namespace AcStandIn
         /// <summary>Adds one drawing line's entity to the model space (or to the block being defined).
         /// line x,y x,y | pline x,y[:bulge] ... [closed] | circle x,y r | arc x,y r startDeg endDeg |
         /// text x,y height "string" | mtext x,y height "string" | point x,y | layer NAME [color] |
-        /// hatch PATTERN x,y x,y x,y ... | dim x1,y1 x2,y2 x,y ["text"] (aligned) | linetype NAME ["description"] |
+        /// hatch PATTERN x,y x,y x,y ... | dim x1,y1 x2,y2 x,y ["text"] (aligned) | box x,y,z x,y,z (solid) | linetype NAME ["description"] |
         /// style NAME [font=FILE bigfont=FILE height=H width=W] | dimstyle NAME [textstyle=NAME dimtxt=2.5 ...] |
         /// block NAME [x,y] ... endblock | attdef TAG x,y height "default" | insert NAME x,y [TAG=value ...];
         /// options on entity lines: layer=NAME color=N rotation=deg scale=s xdata=APP|code:value|...</summary>
@@ -293,6 +293,10 @@ namespace AcStandIn
                 case "text": e = new DBText { Position = P(args[0]), Height = N(args[1]), TextString = args.Count > 2 ? args[2] : "" }; break;
                 case "mtext": e = new MText { Location = P(args[0]), TextHeight = N(args[1]), Contents = args.Count > 2 ? args[2] : "" }; break;
                 case "point": e = new DBPoint(P(args[0])); break;
+                case "box":
+                    var b0 = P(args[0]); var b1 = P(args[1]); var so = new Solid3d();
+                    so.CreateBox(Math.Abs(b1.X - b0.X), Math.Abs(b1.Y - b0.Y), Math.Abs(b1.Z - b0.Z));
+                    so.TransformBy(Matrix3d.Displacement(Point3d.Origin.GetVectorTo(b0 + (b1 - b0) / 2))); e = so; break;
                 case "hatch":
                     var h = new Hatch(); h.SetHatchPattern(HatchPatternType.PreDefined, args[0]);
                     var loop = new Point2dCollection(); foreach (var a in args.Skip(1)) { var p = P(a); loop.Add(new Point2d(p.X, p.Y)); }
@@ -321,7 +325,8 @@ namespace AcStandIn
             if (opts.TryGetValue("color", out var col)) e.ColorIndex = int.Parse(col);
             if (opts.TryGetValue("xdata", out var xd))
             {
-                var parts = xd.Split('|'); var app = parts[0];
+                // a '|' splits only before the next group code, so values may hold '|'
+                var parts = System.Text.RegularExpressions.Regex.Split(xd, @"\|(?=1\d{3}:)"); var app = parts[0];
                 var ra = (RegAppTable)db.RegAppTableId.obj; if (!ra.Has(app)) ra.Add(new RegAppTableRecord { Name = app });
                 var vals = new List<TypedValue> { new TypedValue(1001, app) };
                 foreach (var p in parts.Skip(1))
@@ -385,14 +390,15 @@ namespace AcStandIn
             var form = WinForms.Application.OpenForms.Cast<WinForms.Form>().LastOrDefault(f => f.Visible && !f.IsDisposed);
             if (form == null || busy.Contains(form) || !IsDialogLine(PeekAnswer())) return;
             busy.Add(form);
-            try
+            var a = answers[0]; answers.RemoveAt(0);
+            Write("\n[dialog " + (form.Name.Length > 0 ? form.Name : form.Text) + "] " + a);
+            // run after the timer's Tick returns, so that a modal dialog the action opens is driven too
+            form.BeginInvoke((Action)(() =>
             {
-                var a = answers[0]; answers.RemoveAt(0);
-                Write("\n[dialog " + (form.Name.Length > 0 ? form.Name : form.Text) + "] " + a);
-                Apply(form, Tokens(a));
-            }
-            catch (System.Exception ex) { Write("\n[dialog error] " + ex.GetType().Name + ": " + ex.Message); }
-            finally { busy.Remove(form); }
+                try { Apply(form, Tokens(a)); }
+                catch (System.Exception ex) { Write("\n[dialog error] " + ex.GetType().Name + ": " + ex.Message); }
+                finally { busy.Remove(form); }
+            }));
         }
         private static void Apply(WinForms.Form form, List<string> t)
         {

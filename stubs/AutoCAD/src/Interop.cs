@@ -7,6 +7,8 @@ namespace Autodesk.AutoCAD.Interop
 {
     public partial class AcadApplication
     {
+        /// <summary>As in an install, the program folder holds a Fonts folder (empty here: no shape fonts).</summary>
+        public AcadApplication() { try { System.IO.Directory.CreateDirectory(System.IO.Path.Combine(Path, "Fonts")); } catch (Exception) { } }
         public string Path => AppDomain.CurrentDomain.BaseDirectory.TrimEnd('\\', '/');
         public string Name => "AutoCAD";
         public string Version => "24.0s (stand-in)";

@@ -112,25 +112,53 @@ Public Class ToolsTests
         Assert.Equal("16Ø8   ", Assert.Single(Ents(Of DBText)()).TextString)
     End Sub
 
-    ' TLL_VALLAVAN's "Chuyển Layer": a checked row renames its layer and gives it the row's colour;
-    ' an unchecked row changes nothing.
+    ' TLL_VALLAVAN's "Chuyển Layer": a checked row moves its layer's objects to the row's target
+    ' layer; an unchecked row changes nothing.
     <Fact>
-    Public Sub TLL_layer_rows_rename_checked_layers_only()
-        Draw("layer OLD1", "layer OLD2", "line 0,0 10,0 layer=OLD1", "line 0,5 10,5 layer=OLD2")
+    Public Sub TLL_layer_rows_move_checked_layers_only()
+        Draw("layer OLD1", "layer OLD2", "layer TARGET", "line 0,0 10,0 layer=OLD1", "line 0,5 10,5 layer=OLD2")
+        ' As in AutoCAD: its install folder holds Fonts, and the Standard dimension style uses the
+        ' Standard text style.
+        Directory.CreateDirectory(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Fonts"))
+        Using tr = Db().TransactionManager.StartTransaction()
+            CType(tr.GetObject(Db().Dimstyle, OpenMode.ForWrite), DimStyleTableRecord).Dimtxsty = Db().Textstyle
+            tr.Commit()
+        End Using
         Using f As New frm_lay_text_dim()
             f.Show()
-            f.cob_lay1.Text = "OLD1" : f.cbx1.Text = "NEW1" : f.CheckBox1.Checked = True
-            f.btnColor1.BackColor = System.Drawing.Color.FromArgb(255, 0, 0)
-            f.cob_lay2.Text = "OLD2" : f.cbx2.Text = "NEW2" : f.CheckBox2.Checked = False
-            Host.AddAnswers({"click OK"})
+            f.cob_lay1.Text = "OLD1" : f.cbx1.Text = "TARGET" : f.CheckBox1.Checked = True
+            f.cob_lay2.Text = "OLD2" : f.cbx2.Text = "TARGET" : f.CheckBox2.Checked = False
             f.btn_Chuyen.PerformClick()
         End Using
-        Dim layers = Ents(Of Line)().Select(Function(l) l.Layer).ToList()
-        Assert.Equal({"NEW1", "OLD2"}, layers)
+        Assert.Equal({"TARGET", "OLD2"}, Ents(Of Line)().Select(Function(l) l.Layer).ToArray())
+    End Sub
+
+    ' SF_VALLAVAN frames the objects a text's field reads (its _ObjId references); a text without a
+    ' field has none.
+    <Fact>
+    Public Sub SF_finds_the_sources_of_a_field()
+        Draw("line 0,0 100,0", "text 0,10 2.5 plain")
+        Dim txt As New DBText With {.Position = New Point3d(0, 20, 0), .Height = 2.5}
+        Add(txt)
         Using tr = Db().TransactionManager.StartTransaction()
-            Dim lt = CType(tr.GetObject(Db().LayerTableId, OpenMode.ForRead), LayerTable)
-            Assert.Equal(1, CType(tr.GetObject(lt("NEW1"), OpenMode.ForRead), LayerTableRecord).Color.ColorIndex)
+            Dim src = Ents(Of Line)().Single().ObjectId.OldId
+            CType(tr.GetObject(txt.ObjectId, OpenMode.ForWrite), DBText).SetField("TEXTSTRING", New Field("%<\AcObjProp Object(%<\_ObjId " & src & ">%).Length>%"))
+            tr.Commit()
         End Using
+        Dim out As New StringWriter()
+        Dim was = Console.Out
+        Console.SetOut(out)
+        Try
+            Host.AddAnswers({"pick 3", ""})
+            Call New Cmd_SF().Execute()
+            Assert.DoesNotContain("Khong tim thay", out.ToString())
+            Assert.Contains("Nhan Enter de thoat", out.ToString())
+            Host.AddAnswers({"pick 2"})
+            Call New Cmd_SF().Execute()
+            Assert.Contains("Khong tim thay", out.ToString())
+        Finally
+            Console.SetOut(was)
+        End Try
     End Sub
 
     ' TTBV's sheet list: a row holds the number, the name and the code of one sheet.

@@ -1,0 +1,56 @@
+Imports System.Runtime.CompilerServices
+
+Namespace Mat_Bang_Dam
+''' <summary>
+''' Text helpers the plan, rebar and shop code calls as Mat_Bang_Dam.StringExtensions or as extensions of
+''' String. Comparisons ignore case.
+''' </summary>
+Public Module StringExtensions
+    ''' <summary>The text contains one of strs, ignoring case.</summary>
+    <Extension()>
+    Public Function Any(str As String, ParamArray strs As Object()) As Boolean
+        Return ThuVienScale.ThuVien_Scale.Any(str, strs)
+    End Function
+
+    ''' <summary>Removes every occurrence of each of strs.</summary>
+    <Extension()>
+    Public Function [Rem](str As String, ParamArray strs As String()) As String
+        If str Is Nothing Then Return Nothing
+        For Each s In strs.Where(Function(x) Not String.IsNullOrEmpty(x))
+            str = str.Replace(s, "")
+        Next
+        Return str
+    End Function
+
+    <Extension()>
+    Public Function Left(str As String, n As Integer) As String
+        Return Strings.Left(If(str, ""), n)
+    End Function
+
+    <Extension()>
+    Public Function Right(str As String, n As Integer) As String
+        Return Strings.Right(If(str, ""), n)
+    End Function
+
+    Public Function Mid(str As String, start As Integer, Optional length As Integer = -1) As String
+        Return If(length < 0, Strings.Mid(If(str, ""), start), Strings.Mid(If(str, ""), start, length))
+    End Function
+
+    ''' <summary>
+    ''' The numbers between the separators (or, with none given, between spaces, commas, semicolons and x):
+    ''' "16a200".SplitToDouble("a") gives 16, 200. A part that is no number gives 0.
+    ''' </summary>
+    <Extension()>
+    Public Function SplitToDouble(str As String, ParamArray separators As String()) As List(Of Double)
+        Dim seps = If(separators Is Nothing OrElse separators.Length = 0, {" ", ",", ";", "x", "X"}, separators)
+        Return If(str, "").Split(seps, StringSplitOptions.RemoveEmptyEntries).Select(Function(x) Val(x.Trim())).ToList()
+    End Function
+
+    ''' <summary>As SplitToDouble, but parts that hold no number are left out.</summary>
+    <Extension()>
+    Public Function SplitToDoubleExtra(str As String, ParamArray separators As String()) As List(Of Double)
+        Dim seps = If(separators Is Nothing OrElse separators.Length = 0, {" ", ",", ";", "x", "X"}, separators)
+        Return If(str, "").Split(seps, StringSplitOptions.RemoveEmptyEntries).Where(Function(x) IsNumeric(x.Trim())).Select(Function(x) CDbl(x.Trim())).ToList()
+    End Function
+End Module
+End Namespace
