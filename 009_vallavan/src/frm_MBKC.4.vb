@@ -329,7 +329,7 @@ Partial Public Class frm_MBKC
 
         ' Random-mode files are not truncated on open, which is why any old file is deleted first;
         ' the record length comes from element 0 of the list.
-        FileOpen(fileNo, WriteNumber1, OpenMode.Random, OpenAccess.Write, , Len(Beam_DIM_Span_List(0)))
+        FileOpen(fileNo, WriteNumber1, Microsoft.VisualBasic.OpenMode.Random, OpenAccess.Write, , Len(Beam_DIM_Span_List(0)))
 
         Dim ix As Integer
 
@@ -353,7 +353,7 @@ Partial Public Class frm_MBKC
 
         End If
 
-        FileOpen(fileNo, WriteNumber2, OpenMode.Random, OpenAccess.Write, , Len(Beam_DIM_SUP_List(0)))
+        FileOpen(fileNo, WriteNumber2, Microsoft.VisualBasic.OpenMode.Random, OpenAccess.Write, , Len(Beam_DIM_SUP_List(0)))
 
         Dim iy As Integer
 

@@ -237,7 +237,7 @@ Partial Public Class frm_MBKC
                             ' Decimal-to-string follows the current culture, so a fractional size
                             ' may print with a comma.
                             Dim td1 As String = "DY" & CStr(i_truc + 2) & "(" & Bdamoy & "x" & kc_dcb_truc_b & ")"
-                            Call mdl_mongdon.AddTextok(CInt((G_x1 + G_x2) / 2 - 740), CInt((G_y1 + G_y2) / 2 + 300), td1, 250, "LA.TEXT", 0.7, 0, CInt(pt.X), CInt(pt.Y))
+                            Call mdl_mongdon.AddTextSXC(CInt((G_x1 + G_x2) / 2 - 740), CInt((G_y1 + G_y2) / 2 + 300), td1, 250, "LA.TEXT", 0.7, 0, CInt(pt.X), CInt(pt.Y))
                         End If
                         '--------------------------------------------------------------------------
                         Dim G_x5, G_x6, G_x7, G_x8 As Decimal
@@ -261,7 +261,7 @@ Partial Public Class frm_MBKC
                         End If
                         If Me.CB_Ten_dam.Checked = True Then
                             Dim td1 As String = "DY" & CStr(1) & "(" & Bdamoy & "x" & kc_dcb_truc_b & ")"
-                            Call mdl_mongdon.AddTextok(CInt((G_x7 + G_x8) / 2 - 740), CInt((G_y7 + G_y8) / 2 + 300), td1, 250, "LA.TEXT", 0.7, 0, CInt(pt.X), CInt(pt.Y))
+                            Call mdl_mongdon.AddTextSXC(CInt((G_x7 + G_x8) / 2 - 740), CInt((G_y7 + G_y8) / 2 + 300), td1, 250, "LA.TEXT", 0.7, 0, CInt(pt.X), CInt(pt.Y))
                         End If
                         '-------------------------
                         Dim G_x9, G_x10, G_y9, G_y10 As Decimal
@@ -342,7 +342,7 @@ Partial Public Class frm_MBKC
                             Dim td3 As String = "DX" & CStr(i_truc2 + 2) & "(" & bxdam & "x" & dc_hxdam_b & ")"
                             ' Labels are rotated 90 degrees and shifted 100 left and 500 down from
                             ' the edge midpoint.
-                            Call mdl_mongdon.AddTextok(CInt((G_x11 + G_x12) / 2 - 100), CInt((G_y11 + G_y12) / 2 - 500), td3, 250, "LA.TEXT", 0.7, 90, CInt(pt.X), CInt(pt.Y))
+                            Call mdl_mongdon.AddTextSXC(CInt((G_x11 + G_x12) / 2 - 100), CInt((G_y11 + G_y12) / 2 - 500), td3, 250, "LA.TEXT", 0.7, 90, CInt(pt.X), CInt(pt.Y))
                         End If
 
                         '=========================================
@@ -370,7 +370,7 @@ Partial Public Class frm_MBKC
                         If Me.CB_Ten_dam.Checked = True Then
                             Dim td4 As String = "DX" & CStr(1) & "(" & bxdam & "x" & dc_hxdam_b & ")"
                             ' First-axis labels get an extra 220 shift to the left.
-                            Call mdl_mongdon.AddTextok(CInt((G_x17 + G_x18) / 2 - 100 - 220), CInt((G_y17 + G_y18) / 2 - 500), td4, 250, "LA.TEXT", 0.7, 90, CInt(pt.X), CInt(pt.Y))
+                            Call mdl_mongdon.AddTextSXC(CInt((G_x17 + G_x18) / 2 - 100 - 220), CInt((G_y17 + G_y18) / 2 - 500), td4, 250, "LA.TEXT", 0.7, 90, CInt(pt.X), CInt(pt.Y))
                         End If
 
 

@@ -109,7 +109,7 @@ Partial Class frm_MBKC
         Me.btn_X1cot = New System.Windows.Forms.Button
         Me.btn_Xcot = New System.Windows.Forms.Button
         Me.btn_hoan_thien_MB_cot = New System.Windows.Forms.Button
-        Me.btn_chuyen_MB_sxcad = New System.Windows.Forms.Button
+        Me.btn_chuyen_MB_vallavan = New System.Windows.Forms.Button
         Me.tbTienTo = New System.Windows.Forms.TextBox
         Me.Label19 = New System.Windows.Forms.Label
         Me.Label20 = New System.Windows.Forms.Label
@@ -125,7 +125,7 @@ Partial Class frm_MBKC
         Me.LinkLabel111 = New System.Windows.Forms.LinkLabel
         Me.txtVersionName = New System.Windows.Forms.TextBox
         Me.GroupBox4 = New System.Windows.Forms.GroupBox
-        Me.pic_sxCAD = New System.Windows.Forms.PictureBox
+        Me.pic_vallaVan = New System.Windows.Forms.PictureBox
         Me.pic_youtube = New System.Windows.Forms.PictureBox
         Me.pic_zalo = New System.Windows.Forms.PictureBox
         Me.Pic_facebook = New System.Windows.Forms.PictureBox
@@ -152,7 +152,7 @@ Partial Class frm_MBKC
         CType(Me.Data, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.GroupBox7.SuspendLayout()
         Me.GroupBox4.SuspendLayout()
-        CType(Me.pic_sxCAD, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.pic_vallaVan, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.pic_youtube, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.pic_zalo, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.Pic_facebook, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -1136,7 +1136,7 @@ Partial Class frm_MBKC
         Me.GroupBox7.Controls.Add(Me.btn_X1cot)
         Me.GroupBox7.Controls.Add(Me.btn_Xcot)
         Me.GroupBox7.Controls.Add(Me.btn_hoan_thien_MB_cot)
-        Me.GroupBox7.Controls.Add(Me.btn_chuyen_MB_sxcad)
+        Me.GroupBox7.Controls.Add(Me.btn_chuyen_MB_vallavan)
         Me.GroupBox7.Controls.Add(Me.tbTienTo)
         Me.GroupBox7.Controls.Add(Me.Label19)
         Me.GroupBox7.Controls.Add(Me.Label20)
@@ -1227,19 +1227,19 @@ Partial Class frm_MBKC
         Me.btn_hoan_thien_MB_cot.Text = "(2) Hoàn thiện mặt bằng cột"
         Me.btn_hoan_thien_MB_cot.UseVisualStyleBackColor = False
         '
-        'btn_chuyen_MB_sxcad
+        'btn_chuyen_MB_vallavan
         '
-        Me.btn_chuyen_MB_sxcad.BackColor = System.Drawing.SystemColors.Control
-        Me.btn_chuyen_MB_sxcad.Cursor = System.Windows.Forms.Cursors.Hand
-        Me.btn_chuyen_MB_sxcad.FlatStyle = System.Windows.Forms.FlatStyle.Flat
-        Me.btn_chuyen_MB_sxcad.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btn_chuyen_MB_sxcad.ForeColor = System.Drawing.Color.Black
-        Me.btn_chuyen_MB_sxcad.Location = New System.Drawing.Point(796, 22)
-        Me.btn_chuyen_MB_sxcad.Name = "btn_chuyen_MB_sxcad"
-        Me.btn_chuyen_MB_sxcad.Size = New System.Drawing.Size(110, 42)
-        Me.btn_chuyen_MB_sxcad.TabIndex = 121
-        Me.btn_chuyen_MB_sxcad.Text = "(1) Chuyển MB cột sang sxCAD"
-        Me.btn_chuyen_MB_sxcad.UseVisualStyleBackColor = False
+        Me.btn_chuyen_MB_vallavan.BackColor = System.Drawing.SystemColors.Control
+        Me.btn_chuyen_MB_vallavan.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.btn_chuyen_MB_vallavan.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btn_chuyen_MB_vallavan.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btn_chuyen_MB_vallavan.ForeColor = System.Drawing.Color.Black
+        Me.btn_chuyen_MB_vallavan.Location = New System.Drawing.Point(796, 22)
+        Me.btn_chuyen_MB_vallavan.Name = "btn_chuyen_MB_vallavan"
+        Me.btn_chuyen_MB_vallavan.Size = New System.Drawing.Size(110, 42)
+        Me.btn_chuyen_MB_vallavan.TabIndex = 121
+        Me.btn_chuyen_MB_vallavan.Text = "(1) Chuyển MB cột sang sxCAD"
+        Me.btn_chuyen_MB_vallavan.UseVisualStyleBackColor = False
         '
         'tbTienTo
         '
@@ -1381,7 +1381,7 @@ Partial Class frm_MBKC
         '
         'GroupBox4
         '
-        Me.GroupBox4.Controls.Add(Me.pic_sxCAD)
+        Me.GroupBox4.Controls.Add(Me.pic_vallaVan)
         Me.GroupBox4.Controls.Add(Me.pic_youtube)
         Me.GroupBox4.Controls.Add(Me.pic_zalo)
         Me.GroupBox4.Controls.Add(Me.Pic_facebook)
@@ -1395,16 +1395,16 @@ Partial Class frm_MBKC
         Me.GroupBox4.TabStop = False
         Me.GroupBox4.Text = "sxCAD"
         '
-        'pic_sxCAD
+        'pic_vallaVan
         '
-        Me.pic_sxCAD.Image = My.Resources.Resources.Logo2
-        Me.pic_sxCAD.Location = New System.Drawing.Point(6, 24)
-        Me.pic_sxCAD.Margin = New System.Windows.Forms.Padding(2)
-        Me.pic_sxCAD.Name = "pic_sxCAD"
-        Me.pic_sxCAD.Size = New System.Drawing.Size(50, 50)
-        Me.pic_sxCAD.SizeMode = System.Windows.Forms.PictureBoxSizeMode.Zoom
-        Me.pic_sxCAD.TabIndex = 97
-        Me.pic_sxCAD.TabStop = False
+        Me.pic_vallaVan.Image = My.Resources.Resources.Logo2
+        Me.pic_vallaVan.Location = New System.Drawing.Point(6, 24)
+        Me.pic_vallaVan.Margin = New System.Windows.Forms.Padding(2)
+        Me.pic_vallaVan.Name = "pic_vallaVan"
+        Me.pic_vallaVan.Size = New System.Drawing.Size(50, 50)
+        Me.pic_vallaVan.SizeMode = System.Windows.Forms.PictureBoxSizeMode.Zoom
+        Me.pic_vallaVan.TabIndex = 97
+        Me.pic_vallaVan.TabStop = False
         '
         'pic_youtube
         '
@@ -1577,7 +1577,7 @@ Partial Class frm_MBKC
         Me.GroupBox7.ResumeLayout(False)
         Me.GroupBox7.PerformLayout()
         Me.GroupBox4.ResumeLayout(False)
-        CType(Me.pic_sxCAD, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.pic_vallaVan, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.pic_youtube, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.pic_zalo, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.Pic_facebook, System.ComponentModel.ISupportInitialize).EndInit()

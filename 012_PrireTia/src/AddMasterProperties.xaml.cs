@@ -72,7 +72,7 @@ namespace PrireTia
             grSingleAdd.lbBTN1.MouseLeftButtonUp += UpdateFullPipeProfile_MouseLeftButtonUp;
             grSingleAdd.lbBTN1.Cursor = System.Windows.Input.Cursors.Hand;
 
-            ItemType = grSingleAdd.AddProperty<DarkCombobox>(kpath, nameof(ItemType), DVT.ToString(), "Loại Cấu kiện", show: false, CBList: ItemBase.SupportItemType.Select(x => x.ToString()).ToArray());
+            ItemType = grSingleAdd.AddProperty<DarkCombobox>(kpath, nameof(ItemType), DVT.ToString(), "Loại Cấu kiện", "", false, true, ItemBase.SupportItemType.Select(x => x.ToString()).ToArray());
             ItemType.TB.TextChanged += (s1, e1) =>
             {
                 var dvt = ItemType.TB.Text.ToEnum(PrireTia.ItemType.Unknown);
@@ -83,9 +83,9 @@ namespace PrireTia
             };
 
             cName = grSingleAdd.AddProperty<DarkTextBox>(kpath, "Name", "", "Master Name");
-            cName.ShowBDist(PickType.DWG, "❑", "Click to select text", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
+            cName.ShowBDist(PickType.Textstring, "❑", "Click to select text", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
             DimensionTemplate = grSingleAdd.AddProperty<DarkTextBox>(kpath, nameof(DimensionTemplate), "", "Ký hiệu kt");
-            DimensionTemplate.ShowBDist(PickType.DWG, "❑", "Click to select text", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
+            DimensionTemplate.ShowBDist(PickType.Textstring, "❑", "Click to select text", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
             DimensionTemplate.TB.TextChanged += (s1, e1) =>
             {
                 // Dashes are stripped and each token is matched to ItemBase.Params in this order:
@@ -110,20 +110,20 @@ namespace PrireTia
                 ParamsExchange.UpdateValue(rs.Join("|"));
             };
             Dimension = grSingleAdd.AddProperty<DarkTextBox>(kpath, nameof(Dimension), "500x300x10x15", "Kích thước");
-            Dimension.ShowBDist(PickType.DWG, "❑", "Click to select text", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
+            Dimension.ShowBDist(PickType.Textstring, "❑", "Click to select text", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
 
             // The same bss list is the item source for both ParamsExchange and MParamsExchange.
             var bss = ItemBase.Params.Select(x => new SelectableObject<string>(x)).ToList();
-            ParamsExchange = grSingleAdd.AddProperty<CheckCombobox>(kpath, nameof(ParamsExchange), "", "Thông số tương ứng", CBList: bss.ToArray());
+            ParamsExchange = grSingleAdd.AddProperty<CheckCombobox>(kpath, nameof(ParamsExchange), "", "Thông số tương ứng", "", false, true, bss.ToArray());
             ParamsExchange.CBList.ItemsSource = bss;
             ParamsExchange.Splitter = "|";
 
             // This gives a default of 20 floor names. The levels saved in MyCommands.MS replace it
             // below when they exist.
             var ls = GetInputs.GetFloors(20).Select(x => new SelectableObject<string>(x));
-            BaseLevel = grSingleAdd.AddProperty<CheckCombobox>(kpath, nameof(BaseLevel), "1FL", "Base Level", CBList: ls.ToArray());
+            BaseLevel = grSingleAdd.AddProperty<CheckCombobox>(kpath, nameof(BaseLevel), "1FL", "Base Level", "", false, true, ls.ToArray());
             BaseLevel.Splitter = "|";
-            BaseLevel.ShowBDist(PickType.Text, "❑", "Click to select text");
+            BaseLevel.ShowBDist(PickType.Textstring, "❑", "Click to select text");
             BaseLevel.BTN.MouseLeftButtonUp += (s1, e1) =>
             {
                 var id = EDs.ED().Select(0, "*TEXT");
@@ -150,7 +150,7 @@ namespace PrireTia
 
 
             // Multi add
-            MItemType = grMultiAdd.AddProperty<DarkCombobox>(kpath, nameof(MItemType), DVT.ToString(), "Loại Cấu kiện", show: false, CBList: ItemBase.SupportItemType.Select(x => x.ToString()).ToArray());
+            MItemType = grMultiAdd.AddProperty<DarkCombobox>(kpath, nameof(MItemType), DVT.ToString(), "Loại Cấu kiện", "", false, true, ItemBase.SupportItemType.Select(x => x.ToString()).ToArray());
             MItemType.TB.TextChanged += (s1, e1) =>
             {
                 var dvt = MItemType.TB.Text.ToEnum(PrireTia.ItemType.Unknown);
@@ -159,11 +159,11 @@ namespace PrireTia
                 MFamilyName.CBList.SelectedItem = ns.FirstOrDefault();
                 grMultiAdd.SyncImage(dvt);
             };
-            MParamsExchange = grMultiAdd.AddProperty<CheckCombobox>(kpath, nameof(MParamsExchange), "", "Thông số chuyển đổi", CBList: bss.ToArray());
+            MParamsExchange = grMultiAdd.AddProperty<CheckCombobox>(kpath, nameof(MParamsExchange), "", "Thông số chuyển đổi", "", false, true, bss.ToArray());
             MParamsExchange.CBList.ItemsSource = bss;
             MParamsExchange.Splitter = "|";
 
-            MFamilyName = grMultiAdd.AddProperty<DarkCombobox>(kpath, nameof(MFamilyName), "", "Family Name", show: false);
+            MFamilyName = grMultiAdd.AddProperty<DarkCombobox>(kpath, nameof(MFamilyName), "", "Family Name");
             BRSaveExtensions.FamilyNamesDCBS.Add(MFamilyName, MItemType);
 
             ButtonProperty bp = grMultiAdd.AddButtonProperty("Text đối tượng", "Thêm", "SelectNames", "Chọn Tên", false, true);

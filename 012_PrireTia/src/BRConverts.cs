@@ -10,7 +10,6 @@ using Autodesk.AutoCAD.ApplicationServices;
 using lorlaVik.AutoCad.ObjectExtents;
 using Autodesk.AutoCAD.EditorInput;
 using System.Windows.Forms;
-using lorlaVik.AIB;
 
 namespace PrireTia
 {
@@ -250,7 +249,7 @@ namespace PrireTia
             }
             // match is rewritten in place with the extended ends, so later length checks use the
             // merged length.
-            match.Set(new List<Point3d> { start, end });
+            match.Set(null, start, end);
         }
         static public ObjectId CreateMlinestyle(this Database db, string name = "AJSBRTBEAM")
         {

@@ -6,7 +6,6 @@ using lorlaVik;
 using lorlaVik.AutoCad;
 using lorlaVik.AutoCad.BaseObject;
 using lorlaVik.Controls;
-using lorlaVik.Extensions;
 
 namespace PrireTia
 {

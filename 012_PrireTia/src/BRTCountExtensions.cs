@@ -40,7 +40,7 @@ namespace PrireTia
                 // level lacking a master.
                 if (ls.Any(x => x.Status.Any(new string[] { "Check" })))
                 {
-                    var rs = jalviRen.MSG.Show("Có đối tượng không xác định được Master/Family. Bạn có muốn Kiểm tra lại hay không?",
+                    var rs = lorlaVik.MSG.Show("Có đối tượng không xác định được Master/Family. Bạn có muốn Kiểm tra lại hay không?",
                         "BR Tool 2023 | AutoLISP thật là đơn giản", MessageBoxButton.YesNoCancel, MessageBoxImage.None);
                     if (rs == MessageBoxResult.Yes)
                     {
@@ -64,6 +64,8 @@ namespace PrireTia
         /// Builds one ItemSegment per entity, choosing the constructor overload by which
         /// application xdata tag the entity carries.
         /// </summary>
+        public static List<ItemSegment> ReadProfiles(this List<ObjectId> ids) => ids.ReadProfiles(Matrix3d.Identity);
+
         public static List<ItemSegment> ReadProfiles(this List<ObjectId> ids, Matrix3d m3d)
         {
             // Empty input returns before ids[0] is read for the database.

@@ -5,8 +5,6 @@ using lorlaVik;
 using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Controls;
-using lhCons;
-using lhCons.Converts;
 using lorlaVik.AutoCad;
 
 namespace PrireTia

@@ -6,13 +6,9 @@ using System.Linq;
 using Autodesk.AutoCAD.Runtime;
 using lorlaVik.AutoCad;
 using CurveExtensions = lorlaVik.AutoCad.CurveExtensions;
-using MathNet.Numerics.LinearAlgebra.Double;
 using lorlaVik;
-using AutoCad;
-using lorlaVik.Excel;
 using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.EditorInput;
-using PrireTia.WallCounter;
 using static lorlaVik.AutoCad.EDs;
 using BLK = Autodesk.AutoCAD.DatabaseServices.BlockReference;
 using Form = System.Windows.Forms.Form;
@@ -49,12 +45,12 @@ namespace PrireTia
                         var d1 = cv.StartPoint.MinDist(grid, true);
                         var d2 = cv.EndPoint.MinDist(grid, true);
                         var dm = cv.MidPoint().MinDist(grid, true);
-                        if (cvs.Count < 3) Princ("d1/d2/dm=" + d1 + "/" + d2 + "/" + dm);
+                        if (cvs.Count < 3) EDs.Princ("d1/d2/dm=" + d1 + "/" + d2 + "/" + dm);
                         // Skew test: the start and end offsets from the grid may differ by at most
                         // d3. Larger gaps are only reported and the line is left unchanged.
                         if (d1 - d2.Abs() > d3)//must check for parallel
                         {
-                            WriteLine("Line xéo: " + cv.ToXY());
+                            EDs.WriteLine("Line xéo: " + cv.ToXY());
                         }
                         else
                         {
@@ -67,7 +63,7 @@ namespace PrireTia
                                 // of the old end. This guards against flipping the direction.
                                 if (p2.Dist2d(p3s[1]) < d3)//directional not reverse
                                 {
-                                    Princ("CheckByGrids: Change to match directional from " + p3s[1].ToXY(p2));
+                                    EDs.Princ("CheckByGrids: Change to match directional from " + p3s[1].ToXY(p2));
                                     d12.Add(p3s[1]);
                                     p3s[1] = p2;
                                     if (apply) cv.Set(p3s);
@@ -95,9 +91,9 @@ namespace PrireTia
 
                                 if (cvs.Count < 10)
                                 {
-                                    Princ("d1.RoundByNumber(RoundByNumber)=" + d1.RoundByNumber(RoundByNumber));
-                                    Princ(cv.ToXY());
-                                    Princ(p3s.ToXY());
+                                    EDs.Princ("d1.RoundByNumber(RoundByNumber)=" + d1.RoundByNumber(RoundByNumber));
+                                    EDs.Princ(cv.ToXY());
+                                    EDs.Princ(p3s.ToXY());
                                 }
                                 if (apply) using (var tr = Curs.Start())
                                     {
@@ -109,10 +105,10 @@ namespace PrireTia
                             }
                         }
                     }
-                    else Princ("Not found grid at " + cv.ToXY());
+                    else EDs.Princ("Not found grid at " + cv.ToXY());
                 }
 
-                Princ("\nmatch_Start_End");
+                EDs.Princ("\nmatch_Start_End");
             }
             return R;
         }

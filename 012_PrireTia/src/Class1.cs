@@ -1,6 +1,5 @@
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
-using BR_Libs;
 using lorlaVik;
 using jalviRen;
 using jalviRen.Extensions;

@@ -9,10 +9,8 @@ using Autodesk.AutoCAD.Runtime;
 using lorlaVik;
 using lorlaVik.AutoCad;
 using lorlaVik.AutoCad.ObjectExtents;
-using Line = lorlaVik.AutoCad.Line;
 using Autodesk.AutoCAD.Colors;
 
-using Convert = lorlaVik.Convert;
 
 namespace PrireTia
 {
@@ -32,13 +30,13 @@ namespace PrireTia
             // text layer. A layer key containing "auto" drops the layer test for that group.
             var sels = new List<object> { -4, "<OR" };
 
-            var nlcol = MyCommands.prc.CLayer.Layer ?? new lhColor(lhColor.InitColor.Layer, "Auto");
+            var nlcol = MyCommands.prc.CLayer.Layer ?? new lhColor(lhColor.InitColor.Auto, "Auto");
             if (nlcol != null && !nlcol.Key.Any("auto"))
                 sels.Add(-4, "<AND", 0, "*LINE,ARC,CIRCLE", 8, nlcol.Key, -4, "AND>");
             else
                 sels.Add(-4, "<AND", 0, "*LINE,ARC,CIRCLE", -4, "AND>");
 
-            var ntcol = MyCommands.prc.CLayerText.Layer ?? new lhColor(lhColor.InitColor.Layer, "Auto");
+            var ntcol = MyCommands.prc.CLayerText.Layer ?? new lhColor(lhColor.InitColor.Auto, "Auto");
             if (ntcol != null && !ntcol.Key.Any("auto"))
                 sels.Add(-4, "<AND", 0, "*TEXT", 8, ntcol.Key, -4, "AND>");
             else
@@ -78,7 +76,7 @@ namespace PrireTia
                 // Walls are traced as boundaries with tolerance 10; other items join exploded
                 // pieces end to end at 0.001 and keep circles as they are.
                 var newcvs = (pp.ItemType == ItemType.Wall) ? arranged.TraceBoundary(10) :
-                    arranged.Explode<Curve>().TryCombine<Curve>(false, 0.001).OrderBy(x => -x.Area).Union(all_cycles).ToList(); //Lọc bớt đường
+                    arranged.Explode<Curve>().TryCombine<Curve>(false).OrderBy(x => -x.Area).Union(all_cycles).ToList(); //Lọc bớt đường
 
                 foreach (var c in newcvs)
                 {
@@ -190,9 +188,9 @@ namespace PrireTia
                         // Takes the vertices nearest the lower-left, lower-right and upper-right
                         // far points as three corners; B and H are the two sides between them. For
                         // a 400x600 rectangle at zero angle, B is 400 and H is 600.
-                        var pp0 = Point3dExtensions.Move(posCrnt, -100000, -100000, 0).Near(crcs);
-                        var pp1 = Point3dExtensions.Move(posCrnt, 100000, -100000, 0).Near(crcs.Where(x => x.Dist2d(pp0) > 10));
-                        var pp2 = Point3dExtensions.Move(posCrnt, 100000, 100000, 0).Near(crcs.Where(x => x.Dist2d(pp0) > 10 && x.Dist2d(pp1) > 10));
+                        var pp0 = posCrnt.Move(-100000, -100000, 0).Near(crcs);
+                        var pp1 = posCrnt.Move(100000, -100000, 0).Near(crcs.Where(x => x.Dist2d(pp0) > 10));
+                        var pp2 = posCrnt.Move(100000, 100000, 0).Near(crcs.Where(x => x.Dist2d(pp0) > 10 && x.Dist2d(pp1) > 10));
                         nx.B = pp0.Dist2d(pp1);
                         nx.H = pp1.Dist2d(pp2);
                         nx.Angle = pp0.GetAngleTo(pp1);

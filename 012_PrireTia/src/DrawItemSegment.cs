@@ -1,7 +1,6 @@
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Geometry;
-using AutoCAD_ApplyAPI.lhPickPushButton;
 using lorlaVik;
 using System;
 using System.Collections.Generic;
@@ -9,11 +8,9 @@ using System.ComponentModel.Design;
 using System.Linq;
 using System.Windows;
 using System.Windows.Controls;
-using lhCons;
 using Hatch = Autodesk.AutoCAD.DatabaseServices.Hatch;
 using Region = Autodesk.AutoCAD.DatabaseServices.Region;
 using lorlaVik.AutoCad;
-using sxBasic;
 using lorlaVik.AutoCad.Debug;
 
 namespace PrireTia
@@ -97,7 +94,7 @@ namespace PrireTia
                             if (cb.Count > 0)
                             {
                                 // The largest traced curve is taken as the outer boundary.
-                                Curve cv = cb.Where<Curve>(null).OrderBy(x => -x.Area).FirstOrDefault();
+                                Curve cv = cb.Where<Curve>().OrderBy(x => -x.Area).FirstOrDefault();
 
                                 if (cv != null)
                                 {
@@ -130,7 +127,7 @@ namespace PrireTia
                                     tt.ColorIndex = 3;
                                     tt.Position = pl2.Move(0, -2.4 * tt.Height, 0);
                                     eid.Add(tt);
-                                    eid.MarkupScaling(pl2, 0.0075, -1, 0.2 * pl.Bounds.Value.Height(), Autodesk.AutoCAD.GraphicsInterface.TransientDrawingMode.Highlight, MarkupHow.Both, ClearWhen.Never);
+                                    eid.MarkupScaling(pl2, 0.0075, -1, 0.2 * pl.Bounds.Value.Height(), Autodesk.AutoCAD.GraphicsInterface.TransientDrawingMode.Highlight, MarkupHow.Highlight, ClearWhen.Specify);
 
                                     using (Curs.LockDocument())
                                     {

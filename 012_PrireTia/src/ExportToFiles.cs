@@ -1,7 +1,6 @@
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Geometry;
-using PrireTia.Excel;
 using lorlaVik;
 using lorlaVik.AutoCad;
 using lorlaVik.IO;

@@ -2,8 +2,6 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.Runtime;
 using lorlaVik;
-using sxBasic;
-using sxsLib.Ext;
 using System;
 using System.Collections.Generic;
 using System.Linq;

@@ -4,6 +4,7 @@ using System.Linq;
 
 using lorlaVik;
 using lorlaVik.AutoCad;
+using BaseObject = lorlaVik.AutoCad.BaseObject;
 using Autodesk.AutoCAD.Runtime;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;

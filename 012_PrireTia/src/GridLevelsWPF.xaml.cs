@@ -6,7 +6,6 @@ using System.Windows;
 using System.Windows.Controls;
 using jalviRen;
 using lorlaVik;
-using BR_Libs;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.Colors;

@@ -5,7 +5,6 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using lorlaVik;
 using lorlaVik.AutoCad;
-using lorlaVik.Extensions;
 
 namespace PrireTia
 {
@@ -77,9 +76,9 @@ namespace PrireTia
                         // Two branches count as angled unless they are parallel or meet near 90 or
                         // 270 degrees, which makes a plain corner.
                         bool sw135 = pa2.Count == 2 && !Maths.Between(Math.Abs(pa2[0].Angle - pa2[1].Angle), 0, 0.1)
-                        && !Maths.Between(Math.Abs(pa2[0].Angle - pa2[1].Angle), Math.PI / 2)
-                        && !Maths.Between(Math.Abs(pa2[0].Angle - pa2[1].Angle), 1.5 * Math.PI)
-                        && !Maths.Between(Math.Abs(pa2[0].Angle - pa2[1].Angle), 2 * Math.PI);
+                        && !Maths.Between(Math.Abs(pa2[0].Angle - pa2[1].Angle), Math.PI / 2, 0.1)
+                        && !Maths.Between(Math.Abs(pa2[0].Angle - pa2[1].Angle), 1.5 * Math.PI, 0.1)
+                        && !Maths.Between(Math.Abs(pa2[0].Angle - pa2[1].Angle), 2 * Math.PI, 0.1);
                         if (pa2.Count >= 3)
                             lk = "LK3Way";
                         else
@@ -147,11 +146,11 @@ namespace PrireTia
             public static double MainDirection(this DBObjectCollection dbs, Point3d bspt, ref bool sw2way, ref bool sw135,ref double a)
             {
                 var a1 = dbs.FindDirection(bspt);
-                sw2way = a1.Count == 2 && (Maths.Between(Math.Abs(a1[0] - a1[1]), Math.PI / 2) || Maths.Between(Math.Abs(a1[0] - a1[1]), 1.5 * Math.PI));
+                sw2way = a1.Count == 2 && (Maths.Between(Math.Abs(a1[0] - a1[1]), Math.PI / 2, 0.1) || Maths.Between(Math.Abs(a1[0] - a1[1]), 1.5 * Math.PI, 0.1));
                 sw135 = a1.Count == 2 && !Maths.Between(Math.Abs(a1[0] - a1[1]), 0, 0.1)
-                    && !Maths.Between(Math.Abs(a1[0] - a1[1]), Math.PI / 2)
-                    && !Maths.Between(Math.Abs(a1[0] - a1[1]), 1.5 * Math.PI)
-                    && !Maths.Between(Math.Abs(a1[0] - a1[1]), 2 * Math.PI);
+                    && !Maths.Between(Math.Abs(a1[0] - a1[1]), Math.PI / 2, 0.1)
+                    && !Maths.Between(Math.Abs(a1[0] - a1[1]), 1.5 * Math.PI, 0.1)
+                    && !Maths.Between(Math.Abs(a1[0] - a1[1]), 2 * Math.PI, 0.1);
                 // Reads a1[1], so fewer than two directions throws.
                 a = a1[1] - a1[0];
                 return a1.MainDirection();
@@ -171,7 +170,7 @@ namespace PrireTia
                         foreach (Point3d p in pc)
                         {
                             var z2 = bspt.Angle2d(p);
-                            if (!a1.Contains(z2, 0.001)) a1.Add(z2);
+                            if (!a1.Any(x => x.Eq(z2, 0.001))) a1.Add(z2);
                         }
                 }
                 a1.Sort();

@@ -7,7 +7,6 @@ using lorlaVik;
 using static lorlaVik.AutoCad.XmlExtensions;
 using static lorlaVik.AutoCad.XmlIOs;
 using static lorlaVik.AutoCad.XdataExtensions;
-using static lorlaVik.DictExtensions;
 using static lorlaVik.ListExtensions;
 using static lorlaVik.Regs;
 using lorlaVik.AutoCad;
@@ -52,6 +51,7 @@ namespace PrireTia
         /// <summary>
         /// Only these properties are substituted as [Prop] tokens in type names.
         /// </summary>
+        public static string MyAppName = Defs.SOLID;
         public static List<string> MasterContentList = new List<string>() { "Index", "ItemType", "BaseLevels", "Name", "FamilyName", "Dimension", "B", "H", "D", "d", "T", "tw", "tf", "Be" };
 
         public Autodesk.AutoCAD.DatabaseServices.DBObject DBObject;

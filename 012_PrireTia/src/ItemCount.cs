@@ -3,9 +3,6 @@ using Autodesk.AutoCAD.Geometry;
 using lorlaVik;
 using lorlaVik.AutoCad;
 using lorlaVik.AutoCad.BaseObject;
-using lorlaVik.Input;
-using lorlaVik.Novis;
-using lhCad;
 using jalviRen;
 
 namespace PrireTia

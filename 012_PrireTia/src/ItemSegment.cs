@@ -5,7 +5,6 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using lorlaVik;
 using lorlaVik.AutoCad;
-using sxWPFs.lh;
 using x = lorlaVik.AutoCad.EDs;
 using PrireTia;
 using System.Windows.Media.Media3D;
@@ -84,6 +83,8 @@ namespace PrireTia
 		/// Builds a record from a tagged drawing entity, with every coordinate mapped through m3d.
 		/// A null entity returns at once and leaves BaseLevels null.
 		/// </summary>
+		public ItemSegment(Entity cv) : this(cv, Matrix3d.Identity) { }
+
 		public ItemSegment(Entity cv, Matrix3d m3d)
 		{
 			if (cv == null) return;
@@ -230,7 +231,7 @@ namespace PrireTia
 					Y1 = cen.Y;
 					Y2 = cen.Y;
 					// InitialList runs before the loop, which adds to Holes without a null check.
-					InitialList();
+					this.InitialList();
 
 					x.Princ(" ItemSegment rg.Area=" + rg.Area);
 					// Loops under 0.001 in area are dropped, and the rest are sorted largest

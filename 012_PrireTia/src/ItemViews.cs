@@ -79,7 +79,7 @@ namespace PrireTia
             midPoints.Markup(0.01, -1, -1, 1);
             MarkupItem.Color = Color.FromColorIndex(ColorMethod.ByColor, 1);
             leftPoints.Markup(0.01, -1, -1, 1);
-            if (ViewTextStyle) StatusEnts.Markup(how: MarkupHow.Default);
+            if (ViewTextStyle) StatusEnts.Markup(mkh: MarkupHow.Rectangle);
 
             // leftPoints is never filled here, so the result is the average of the segment
             // midpoints.

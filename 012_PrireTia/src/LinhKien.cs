@@ -215,7 +215,7 @@ namespace PrireTia
                 // A shared colour is shown only when no element has a non-empty layer that differs
                 // from the first element's; empty layers are ignored in the comparison.
                 if (clone != null && !MyCommands.prcq.SelectedSet.Any(x => x.Layer != "" && x.Layer != cn0.Layer)) MyCommands.prcq.Layer.TrySetColor(new lhColor(clone.RealColorIndex(), clone.Layer));
-                else MyCommands.prcq.Layer.TrySetColor(new lhColor(lhColor.InitColor.ByLayer, "*VARIES*", "-", 30));
+                else MyCommands.prcq.Layer.TrySetColor(new lhColor(lhColor.InitColor.TextIcon, "*VARIES*", "-", 30));
             }
             if (MyCommands.prcq.SelectedSet.Count == 0 && Regs.Get("MIVELIA\\BR", "AutoHideQuickBRT", true)) MyCommands.HidePRCQuickPaletteSet();
             if (MyCommands.prcq.SelectedSet.Count == 0)

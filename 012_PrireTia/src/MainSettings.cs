@@ -4,7 +4,6 @@ using Autodesk.AutoCAD.Runtime;
 using lorlaVik;
 using lorlaVik.AutoCad;
 using lorlaVik.Controls;
-using lorlaVik.Utilities;
 using System;
 using System.Collections.Generic;
 using System.Linq;

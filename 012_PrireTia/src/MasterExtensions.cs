@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using static lorlaVik.DictExtensions;
 using static lorlaVik.ListExtensions;
 using static lorlaVik.StringExtensions;
 using static lorlaVik.AutoCad.XmlIOs;

@@ -458,6 +458,14 @@ namespace PrireTia
             OnOffBySelection.IsolateOff(opsel.IDS(), false);
         }
 
+        [CommandMethod("B1UNDO", CommandFlags.UsePickSet | CommandFlags.Redraw)]
+        public void B1Undo()
+        {
+            // Sent by the Recognition panel's Reset: shows every object again and restores the
+            // line style of the isolated ones.
+            IsoType.Object.IsoReset();
+        }
+
         [CommandMethod("BRTCheck", CommandFlags.UsePickSet | CommandFlags.Redraw)]
         public void BRTCheck()
         {

@@ -4,11 +4,11 @@ using System.Windows.Forms;
 using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Runtime;
 using Autodesk.AutoCAD.Windows;
-using Autodesk.AutoCAD.Windows.ToolPalette;
 using lorlaVik;
 using lorlaVik.Controls;
 
-[assembly: CommandClass(typeof(PrireTia.MyPlugin))]
+[assembly: CommandClass(typeof(PrireTia.MyCommands))]
+[assembly: CommandClass(typeof(GalleRia.MyCommands))]
 [assembly: ExtensionApplication(typeof(PrireTia.MyPlugin))]
 
 namespace PrireTia

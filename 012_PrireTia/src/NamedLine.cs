@@ -2,7 +2,6 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using lorlaVik;
 using lorlaVik.AutoCad;
-using lhCad;
 using jalviRen;
 using System;
 using System.Collections.Generic;
@@ -77,6 +76,8 @@ namespace PrireTia
         /// <param name="cv"></param>
         /// <param name="m3d"></param>
         /// <param name="name"></param>
+        public NamedLine(Curve cv, Database db, string name = "") : this(cv, Matrix3d.Identity, name) { }
+
         public NamedLine(Curve cv, Matrix3d m3d, string name = "")
         {
             Name = name;

@@ -94,7 +94,7 @@ namespace PrireTia
                 {
                     curve.ColorIndex = 251;
                 }
-                double Value = pm.StopPeriod("Combine Curves", NumP);
+                pm.StopPeriod("Combine Curves", NumP);
                 Dictionary<ObjectId, double> MLS = new Dictionary<ObjectId, double>();
                 
                 // Naming runs in passes: a tight search radius first, then a wider one, and a last
@@ -113,7 +113,7 @@ namespace PrireTia
                         mls = mls.FindNearTxt(tr, ref MLS, pp, ref result, Max, ref txts, ref UnknownObjs, pm, true);
                     }
                 }
-                double Value2 = pm.StopPeriod("Preparing Arranged: txts/cvs/mls=" + txts.Count.ToString() + "/" + lines4L.Count.ToString() + "/" + mls.Count().ToString(), NumP);
+                pm.StopPeriod("Preparing Arranged: txts/cvs/mls=" + txts.Count.ToString() + "/" + lines4L.Count.ToString() + "/" + mls.Count().ToString(), NumP);
                 pm.EndJob("Ending");
 
                 tr.Commit();

@@ -218,7 +218,7 @@ namespace PrireTia
                     Height = Math.Max(100, Math.Min(200, 0.5 * pp.H)),
                     TextString = pp.Name,
                     Normal = (!pp.Start().Dist2d(pp.End()).Eq(0, 0.00001))
-                    ? pp.Start().GetVectorTo(pp.End()).GetNormal().RotateBy(-Math.PI / 2) : -Vector3d.YAxis
+                    ? pp.Start().GetVectorTo(pp.End()).GetNormal().RotateBy(-Math.PI / 2, Vector3d.ZAxis) : -Vector3d.YAxis
                 };
                 // The label is centred on the solid's centroid.
                 txt.TransformBy(Matrix3d.Displacement(txt.MiddleCenter().GetVectorTo(s3d.MassProperties.Centroid)));

@@ -3,19 +3,15 @@ using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.GraphicsInterface;
 using PrireTia;
 using lorlaVik.AutoCad.Debug;
-using lorlaVik.sx.DataGridViews;
 using System;
 using System.Collections.Generic;
 using System.Linq;
 using lorlaVik;
 using lorlaVik.AutoCad;
-using lorlaVik.WPFk;
-using lorlaVik.sx;
 using Autodesk.AutoCAD.ApplicationServices.Core;
 using Autodesk.AutoCAD.Colors;
 using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Runtime;
-using lorlaVik.ExcelToCad;
 
 namespace PrireTia
 {

@@ -54,7 +54,7 @@ namespace PrireTia
 					{
 						dx,
 						dy
-					})), true);
+					})));
 					polyline.ColorIndex = 1;
 					DBText dbtext = list4.FirstOrDefault((DBText x) => lorlaVik.DoubleExtensions.Eq(lorlaVik.AutoCad.CurveExtensions.MiddleCenter(x).X, X, dx) && lorlaVik.DoubleExtensions.Eq(lorlaVik.AutoCad.CurveExtensions.MiddleCenter(x).Y, Y, dy));
 					// "同上" marks a cell that repeats the value above, so the nearest dimension
@@ -118,9 +118,9 @@ namespace PrireTia
 				MyCommands.MS.UpdateCounting();
 				MyCommands.ShowPaletteMasterView(DVT);
 			}
-			// Marks use ClearWhen.Never, so they remain until cleared elsewhere.
-			MarkupExtensions.Markup<Curve>(list6, Autodesk.AutoCAD.GraphicsInterface.TransientDrawingMode.Highlight, MarkupHow.Both, ClearWhen.Never);
-			MarkupExtensions.Markup<Entity>(list7, Autodesk.AutoCAD.GraphicsInterface.TransientDrawingMode.Highlight, MarkupHow.Both, ClearWhen.Never);
+			// Marks use ClearWhen.Specify, so they remain until cleared elsewhere.
+			MarkupExtensions.Markup<Curve>(list6, Autodesk.AutoCAD.GraphicsInterface.TransientDrawingMode.Highlight, MarkupHow.Highlight, ClearWhen.Specify);
+			MarkupExtensions.Markup<Entity>(list7, Autodesk.AutoCAD.GraphicsInterface.TransientDrawingMode.Highlight, MarkupHow.Highlight, ClearWhen.Specify);
 		}
 	}
 }

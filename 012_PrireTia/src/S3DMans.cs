@@ -12,7 +12,6 @@ using Autodesk.AutoCAD.Windows;
 using lorlaVik;
 using lorlaVik.AutoCad;
 using lorlaVik.Controls;
-using lorlaVik.Dbxs;
 using jalviRen.Extensions;
 
 namespace PrireTia
@@ -331,10 +330,10 @@ namespace PrireTia
 
                                 if (st.Key == ItemType.Wall || st.Key == ItemType.Column)
                                 {
-                                    i.Solid3d.BooleanOperation(BooleanOperationType.Subtraction, sher);
+                                    i.Solid3d.BooleanOperation(BooleanOperationType.BoolSubtract, sher);
                                 }
                                 else
-                                    i.Solid3d.BooleanOperation(BooleanOperationType.Subtraction, sher);
+                                    i.Solid3d.BooleanOperation(BooleanOperationType.BoolSubtract, sher);
                             }
                             catch (Autodesk.AutoCAD.Runtime.Exception ee)
                             {
@@ -370,7 +369,7 @@ namespace PrireTia
                             Vector3d normal = new Vector3d();
                             Point3d pt = new Point3d();
                             GetNormalAndPoint(surf, ref normal, ref pt);
-                            if(normal.IsSameTo(direction, 1e-2))
+                            if(lorlaVik.AutoCad.VectorExtensions.IsSameTo(normal, direction, 1e-2))
                             {
 
                             }

@@ -1,3 +1,5 @@
+using System.Windows.Forms;
+
 namespace PrireTia;
 
 public static class WallConvert
@@ -61,7 +63,7 @@ public static class WallConvert
             if (db == null) continue;
             // The wall width is the smaller distance from ci's start to either end of db. This
             // makes it independent of which way db was drawn.
-            var dist = db.StartPoint.Dist2d(ci.StartPoint).Min(db.EndPoint.Dist2d(ci.StartPoint));
+            var dist = Math.Min(db.StartPoint.Dist2d(ci.StartPoint), db.EndPoint.Dist2d(ci.StartPoint));
             if (!dist.Inside(10, MaxBeamB)) continue;
             // Lines joined to either edge are added to skips so they are not paired again as
             // separate walls.

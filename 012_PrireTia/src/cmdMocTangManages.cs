@@ -19,7 +19,7 @@ namespace PrireTia
         /// </summary>
         public static ObjectId CreateNewStoryBlockTableRecord(this Database db, double scale = 1.0)
         {
-            var tbl = db.Search(Defs.StoryBlock);
+            var tbl = db.Search(Defs.StoryBlock, lorlaVik.AutoCad.TBType.Block);
             if (!tbl.IsNull) return tbl;
             using (var tr = db.Start())
             {

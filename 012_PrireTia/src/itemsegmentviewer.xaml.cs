@@ -4,7 +4,7 @@ using System.Linq;
 using System.Windows;
 using System.Windows.Controls;
 using static PrireTia.UpdateImages;
-using static MyCommands;
+using static PrireTia.MyCommands;
 using lorlaVik;
 using lorlaVik.AutoCad;
 using lorlaVik.AutoCad.Debug;
@@ -30,7 +30,7 @@ namespace PrireTia
         {
             DVT = dvt;
             UpdatePlottypes(objs);
-            Families = MS.Families.Where(x => x.CategoryName == dvt.CategoryName()).Select(x => x.FamilyName).ToList();
+            Families = MyCommands.MS.Families.Where(x => x.CategoryName == dvt.CategoryName()).Select(x => x.FamilyName).ToList();
             // "ByMaster" always comes first, so it is the fallback when the stored family is not
             // in the list.
             Families.Insert(0, "ByMaster");
@@ -145,7 +145,7 @@ namespace PrireTia
 
         private void bParametersExchange_Click(object sender, RoutedEventArgs e)
         {
-            var fs = MS.Families.FirstOrDefault(x => x.Name == dcbFamilies.Value || x.FamilyName == dcbFamilies.Value);
+            var fs = MyCommands.MS.Families.FirstOrDefault(x => x.Name == dcbFamilies.Value || x.FamilyName == dcbFamilies.Value);
             if (fs != null)
             {
                 var query = new ParameterViewer();
@@ -235,7 +235,7 @@ namespace PrireTia
         {
             // This makes sure an entry for this item type exists before it is assigned below.
             if (!MasterViewer.CopiedItemSegs.ContainsKey(DVT)) MasterViewer.CopiedItemSegs.Add(DVT, new List<ItemSegment>());
-            var masters = MS.Masters.Where( x => x.ItemType == DVT).ToList();
+            var masters = MyCommands.MS.Masters.Where( x => x.ItemType == DVT).ToList();
 
             List<ItemSegment> missingItemSegments = new List<ItemSegment>();
             int err = 0;

@@ -4,7 +4,6 @@ using lorlaVik.AutoCad.BaseObject;
 using lorlaVik.AutoCad.ObjectExtents;
 using lorlaVik.Controls;
 using lorlaVik.IO;
-using lorlaVik.PropertyEventHandler;
 using lorlaVik.WPFs;
 using jalviRen;
 using jalviRen.Extensions;
@@ -20,8 +19,7 @@ using static lorlaVik.IO.Files;
 using static lorlaVik.StringExtensions;
 using static lorlaVik.WPFs.DataGridExtensions;
 using static lorlaVik.WPFs.WPFExtensions;
-using static jalviRen.MSG;
-using static MyInterActive;
+using static lorlaVik.MSG;
 using lorlaVik.Controls;
 using DialogResult = System.Windows.Forms.DialogResult;
 
@@ -54,14 +52,14 @@ namespace PrireTia
         public ItemTypeModel ItemTypeModel { get; set; }
         private void UserControl_Loaded(object sender, RoutedEventArgs e)
         {
-            InitialList(MyCommands.MS);
+            XmlExtensions.InitialList(MyCommands.MS);
             Levels = MyCommands.MS.Levels.OrderBy(x => -x.Elevation).Select(x => x.Name).ToList();
             BaseLevel = Palettes.AddProperty<CheckCombobox>(grPros, "", "BaseLevel", "1FL", "Base Level", "", false, true, Levels.ToArray());
             BaseLevel.Splitter = "|";
             SyncPros.Add("BaseLevelList", BaseLevel);
             RevitTypeName = Palettes.AddProperty<DarkTextBox>(grPros, "", "FamilyTypeName", "", "Family type name", "");
             SyncPros.Add(RevitTypeName.Name, RevitTypeName);
-            RevitTypeName.ShowBDist(PickType.OpenFileName, "⚙", "Điều chỉnh Name style", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
+            RevitTypeName.ShowBDist(PickType.GetFile, "⚙", "Điều chỉnh Name style", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
             RevitTypeName.BTN.MouseLeftButtonUp += (s1, e1) =>
             {
                 MyCommands.prcpalette.Activate("[C] - Settings");
@@ -72,7 +70,7 @@ namespace PrireTia
             Families = MyCommands.MS.Families.Where(x => x.CategoryName == DVT.CategoryName()).Select(x => x.FamilyName).ToList();
             FamilyName = Palettes.AddProperty<DarkCombobox>(grFamily, kpath + @"\SelectedFamily", DVT.ToString(), "", "Family type", "", false, false, Families.ToArray());
             SyncPros.Add(FamilyName.Name, FamilyName);
-            AssignExpander(GridPros, kpath, grParams);
+            WPFExtensions.AssignExpander(GridPros, kpath, grParams);
             TitleBar.SyncImage(DVT);
         }
         public void Apply(ItemType dvt, List<ItemSegment> objs)
@@ -99,7 +97,7 @@ namespace PrireTia
             UpdatePlottypes(objs, true);
             sw.StopPeriod("UpdatePlottypes");
 
-            InitialList(MyCommands.MS);
+            XmlExtensions.InitialList(MyCommands.MS);
             Levels = MyCommands.MS.Levels.OrderBy(x => -x.Elevation).Select(x => x.Name).ToList();
             BaseLevel.CBList.ItemsSource = Levels.Select(x => new SelectableObject<string>(x)).ToList();
             Families = MyCommands.MS.Families.Where(x => x.CategoryName == dvt.CategoryName()).Select(x => x.FamilyName).ToList();
@@ -265,7 +263,7 @@ namespace PrireTia
             // saved list now covers is dropped, and the red indicator below turns off once the
             // list is empty.
             Params.MissingMasters[DVT].RemoveAll(x => x.HasFullMaster(MyCommands.MS.Masters));
-            Princ("btnSave_Click: Params.MissingMasters[DVT]=" + Params.MissingMasters[DVT].Count);
+            EDs.Princ("btnSave_Click: Params.MissingMasters[DVT]=" + Params.MissingMasters[DVT].Count);
             bPasteMissingMasters.Visibility = Params.MissingMasters[DVT].Count > 0 ? Visibility.Visible : Visibility.Hidden;
             Params.TTButtons[DVT].BT.Background = Params.MissingMasters[DVT].Count > 0 ? Brushes.Red : WPFExtensions.ColorBackground;
             NeedUpdate = false;
@@ -298,13 +296,13 @@ namespace PrireTia
             {
                 var plts = PlotTypes.Union(CopiedItemSegs[DVT]).ToList();
                 UpdatePlottypes(plts, false);
-                Princ("_PlotTypes=" + plts.Count + "/" + PlotTypes.Count);
+                EDs.Princ("_PlotTypes=" + plts.Count + "/" + PlotTypes.Count);
                 NeedUpdate = true;
             }
         }
         private void bParametersExchange_Click(object sender, RoutedEventArgs e)
         {
-            Princ("FamilyName.Value=" + FamilyName.Value);
+            EDs.Princ("FamilyName.Value=" + FamilyName.Value);
             if (FamilyName.Value != null && FamilyName.Value != "" && Families.Contains(FamilyName.Value))
             {
                 // This lookup matches Name or FamilyName across all categories, while the check
@@ -345,10 +343,10 @@ namespace PrireTia
             var ebr = ImportFromFiles.ReadMasterFromFile(DVT, "");
             if (ebr == null || ebr.Masters == null || ebr.Masters.Count == 0) return;
             var its = ebr.Masters.Where(x => x.ItemType == DVT).ToList();
-            Princ("bImport_Click: its=" + its + " " + (its == null ? "null" : its.Count.ToString()));
+            EDs.Princ("bImport_Click: its=" + its + " " + (its == null ? "null" : its.Count.ToString()));
             if (its != null && its.Any())
             {
-                var Rult = Message("Tìm thấy thông tin " + its.Count.ToString("00") + " đối tượng: " + DVT.ToString()
+                var Rult = EDs.Message("Tìm thấy thông tin " + its.Count.ToString("00") + " đối tượng: " + DVT.ToString()
                             + "\nBạn có muốn thay thế thông tin trong bảng hay không?");
                 // Cancel stops the import, No merges the file's rows into the current ones, and
                 // Yes replaces them.
@@ -360,7 +358,7 @@ namespace PrireTia
                 if (ebr.Path != "" && Exists(ebr.Path)) bRefresh.Visibility = Visibility.Visible;
                 NeedUpdate = true;
             }
-            else Message("Không tìm thấy thông tin đối tượng: " + DVT.ToString());
+            else EDs.Message("Không tìm thấy thông tin đối tượng: " + DVT.ToString());
         }
 
         private void bExport_Click(object sender, RoutedEventArgs e)
@@ -387,10 +385,10 @@ namespace PrireTia
                 var ebr = ImportFromFiles.ReadMasterFromFile(DVT, addedFile);
                 if (ebr == null || ebr.Masters == null || ebr.Masters.Count == 0) return;
                 var its = ebr.Masters.Where(x => x.ItemType == DVT).ToList();
-                Princ("bImport_Click: its=" + its + " " + (its == null ? "null" : its.Count.ToString()));
+                EDs.Princ("bImport_Click: its=" + its + " " + (its == null ? "null" : its.Count.ToString()));
                 if (its != null && its.Any())
                 {
-                    var Rult = Message("Tìm thấy thông tin " + its.Count.ToString("00") + " đối tượng: " + DVT.ToString()
+                    var Rult = EDs.Message("Tìm thấy thông tin " + its.Count.ToString("00") + " đối tượng: " + DVT.ToString()
                                 + "\nBạn có muốn thay thế thông tin trong bảng hay không?");
                     if (Rult == DialogResult.Cancel) return;
                     if (Rult == DialogResult.No) its = PlotTypes.Union(its).ToList();
@@ -399,7 +397,7 @@ namespace PrireTia
                     if (ebr.Path != "" && Exists(ebr.Path)) bRefresh.Visibility = Visibility.Visible;
                     NeedUpdate = true;
                 }
-                else Message("Không tìm thấy thông tin đối tượng: " + DVT.ToString());
+                else EDs.Message("Không tìm thấy thông tin đối tượng: " + DVT.ToString());
             }
         }
 
@@ -427,10 +425,10 @@ namespace PrireTia
         private void Result_SelectedCellsChanged(object sender, SelectedCellsChangedEventArgs e)
         {
             var sFTPs = GetSelectedFPT();
-            Princ("Result_SelectionChanged: SelectedFTP=" + sFTPs.Count);
+            EDs.Princ("Result_SelectionChanged: SelectedFTP=" + sFTPs.Count);
             if (!sFTPs.Any()) return;
             var bs0 = sFTPs.FirstOrDefault();
-            Princ("Result_SelectionChanged: bs0.BaseLevels=" + bs0.BaseLevelList);
+            EDs.Princ("Result_SelectionChanged: bs0.BaseLevels=" + bs0.BaseLevelList);
             // Lists are compared by their joined BaseLevelList text, so the same levels in a
             // different order count as a difference.
             if (sFTPs.Any(x => x.BaseLevelList != bs0.BaseLevelList))
@@ -440,7 +438,7 @@ namespace PrireTia
             }
             else
             {
-                BaseLevel.ReloadValue(bs0.GetBaseLevels);
+                BaseLevel.UpdateValue(bs0.GetBaseLevels);
             }
             RevitTypeName.Value = sFTPs.Any(x => x.RevitTypeName != bs0.RevitTypeName) ? "*VARIES*" : bs0.RevitTypeName;
         }
@@ -451,7 +449,7 @@ namespace PrireTia
             {
                 var plts = PlotTypes.Union(Params.MissingMasters[DVT]).ToList();
                 UpdatePlottypes(plts, false);
-                Princ("_PlotTypes=" + plts.Count + "/" + PlotTypes.Count);
+                EDs.Princ("_PlotTypes=" + plts.Count + "/" + PlotTypes.Count);
                 NeedUpdate = true;
             }
         }

@@ -41,7 +41,7 @@ Public Class CaiDatGiaoWPF
         Dim isRingLoc As Boolean = (cbLoaiGiao.SelectedIndex = 0 OrElse cbLoaiGiao.Text.Contains("RINGLOCK"))
 
         ' Push data to engine
-        Zone.CurrentScaffoldType = If(isRingLoc, ScaffoldType.RingLock, ScaffoldType.Nem)
+        Zone.CurrentScaffoldType = If(isRingLoc, ScaffoldType.RingLock, ScaffoldType.Wedge)
 
         ' N1 is editable only for Nem.
         tbN1.IsReadOnly = isRingLoc

@@ -475,7 +475,7 @@ Public Class Main_san
                 Case 9
                     DRAW_Thep_Tren_Thang(P1, P2, P3, P4, MySoHieuThep)
             End Select
-            If SYS_VeTheoPalette AndAlso IsNN(Mat_Bang_Dam.MyCommands.thepsan) Then
+            If SYS_VeTheoPalette AndAlso sxBasic.VbLanguageExts.IsNN(Mat_Bang_Dam.MyCommands.thepsan) Then
                 SaveSetting(appName:="SXCAD.MBD", section:="ThepSan", key:="tSoHieu", setting:=MySoHieuThep)
                 Mat_Bang_Dam.MyCommands.thepsan.tSoHieu.Text = MySoHieuThep
             Else
@@ -606,7 +606,7 @@ ketthuc:
                     MySoHieuThep = Maths.Increase(MySoHieuThep, 1)
                 End If
             Next
-            If SYS_VeTheoPalette AndAlso IsNN(Mat_Bang_Dam.MyCommands.thepsan) Then
+            If SYS_VeTheoPalette AndAlso sxBasic.VbLanguageExts.IsNN(Mat_Bang_Dam.MyCommands.thepsan) Then
                 SaveSetting(appName:="SXCAD.MBD", section:="ThepSan", key:="tSoHieu", setting:=MySoHieuThep)
                 Mat_Bang_Dam.MyCommands.thepsan.tSoHieu.Text = MySoHieuThep
             Else

@@ -10,7 +10,7 @@ Public Class MyCommands_cat_thep
     <CommandMethod("CTT_VALLAVAN")>
     Public Shared Sub Cautao_tuong_cmd()
 
-        Khoi_Tao_vallavan()
+        Khoi_Tao_sxcad()
 
         ' Check if a CatThepWPF object already exists
         If _CatThepWPF Is Nothing Then

@@ -27,7 +27,7 @@ Partial Public Class ShopThepWPF
     ''' These names are captured once, when the panel is created, and are used to decide when the
     ''' layer fields collapse.
     ''' </summary>
-    Private key0 As List(Of String) = Defs.LayerProfiles.Keys.ToList
+    Private key0 As List(Of String) = Shop_Thep_Dam.Defs.LayerProfiles.Keys.ToList
     Public LayerProfiles As New Dictionary(Of String, List(Of String))
     Public Function GetCurrentType() As ItemSegmentType
         Return ItemSegmentType.Other
@@ -52,7 +52,7 @@ Partial Public Class ShopThepWPF
             Next
         End If
         ' Built-in names come first, and a saved profile with a built-in name is listed only once.
-        LayerProfile.ItemsSource = Defs.LayerProfiles.Keys.Union(LayerProfiles.Keys).Distinct.ToList
+        LayerProfile.ItemsSource = Shop_Thep_Dam.Defs.LayerProfiles.Keys.Union(LayerProfiles.Keys).Distinct.ToList
         LayerProfile.SelectedIndex = 0
 
         KhoangBoTri.ItemsSource = KhoangBoTris
@@ -196,8 +196,8 @@ Partial Public Class ShopThepWPF
             Dim profilename = LayerProfile.SelectedItem.ToString
             ' A built-in profile fills the fields unless its name matches auto or manual. If the
             ' name is not built-in, a saved profile is used unless its name matches auto.
-            If Defs.LayerProfiles.ContainsKey(profilename) AndAlso profilename.Any("auto", "manual") = False Then
-                Dim Lp = Defs.LayerProfiles(profilename)
+            If Shop_Thep_Dam.Defs.LayerProfiles.ContainsKey(profilename) AndAlso profilename.Any("auto", "manual") = False Then
+                Dim Lp = Shop_Thep_Dam.Defs.LayerProfiles(profilename)
                 LayerBT.Text = Lp(0)
                 LayerSteel.Text = Lp(1)
                 LayerText.Text = Lp(2)
@@ -275,7 +275,7 @@ Partial Public Class ShopThepWPF
             LayerProfiles.Add(LayerProfile.Text, layerValue)
             ' The list is rebuilt only for a new name. For an existing name, the next line
             ' overwrites the stored layers in place.
-            LayerProfile.ItemsSource = Defs.LayerProfiles.Keys.Union(LayerProfiles.Keys).ToList
+            LayerProfile.ItemsSource = Shop_Thep_Dam.Defs.LayerProfiles.Keys.Union(LayerProfiles.Keys).ToList
         End If
         LayerProfiles(LayerProfile.Text) = layerValue
 
@@ -289,7 +289,7 @@ Partial Public Class ShopThepWPF
             DeleteSetting("VALLAVAN.STD", Me.GetType().Name & "." & LayerProfile.Name, LayerProfile.Text)
             If LayerProfiles.ContainsKey(LayerProfile.Text) Then
                 LayerProfiles.Remove(LayerProfile.Text)
-                LayerProfile.ItemsSource = Defs.LayerProfiles.Keys.Union(LayerProfiles.Keys).ToList
+                LayerProfile.ItemsSource = Shop_Thep_Dam.Defs.LayerProfiles.Keys.Union(LayerProfiles.Keys).ToList
                 ' After a removal the second entry is selected, not the first.
                 LayerProfile.SelectedIndex = 1
 

@@ -36,7 +36,7 @@ Public Class CatThepWPF
     Private Sub btn_Cat_thep_Acad_Click(sender As Object, e As RoutedEventArgs)
         ' Saving first makes the file match the fields on screen when the drawing command starts.
         Save_Data_text_CatThep()
-        Khoi_Tao_vallavan()
+        Khoi_Tao_sxcad()
 
         Using EDs.DOC().LockDocument()
             Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument

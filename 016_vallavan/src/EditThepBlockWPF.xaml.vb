@@ -546,11 +546,11 @@ Partial Public Class EditThepBlockWPF
 
                         ' Đổi block nếu user chọn loại khác
                         If changedType Then
-                            ' If the definition is missing, Khoi_Tao_vallavan is run and the search
+                            ' If the definition is missing, Khoi_Tao_sxcad is run and the search
                             ' is repeated. If it is still missing, the reference keeps its old
                             ' definition.
                             Dim tblRec = Tbls.Search(db, selectedName, Tbls.TBType.Block)
-                            If tblRec = ObjectId.Null Then Khoi_Tao_vallavan()
+                            If tblRec = ObjectId.Null Then Khoi_Tao_sxcad()
                             tblRec = Tbls.Search(db, selectedName, Tbls.TBType.Block)
                             If tblRec <> ObjectId.Null Then
                                 br.BlockTableRecord = tblRec

@@ -23,6 +23,7 @@ Module ShopThepExts
     End Function
 
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Function CanIntersectsWith(c1 As Curve, c2 As Curve, Optional tol As Double = 0.51) As Boolean
         ' This is a rough proximity test, not a true intersection. For example, with lengths 10
         ' and 6 and tol 0.51 the limit is 8.16, so centres 8 apart give True.

@@ -4,7 +4,7 @@ Public Class Thong_ke_thep
 
     <CommandMethod("BTK_VALLAVAN")>
     Public Sub CHENBANGTHONGKE()
-        Call Khoi_Tao_vallavan()
+        Call Khoi_Tao_sxcad()
 
         Call ChonDiemChen(Autodesk.AutoCAD.Geometry.Point3d.Origin, pt, {"Chọn điểm đặt bảng thống kê"})
         ' A cancelled pick stops here, so no table is placed.

@@ -231,7 +231,7 @@ Public Class cls_dua_vao_khung
                 ' Piece Idx runs from its step start to the next step start plus _Over, so
                 ' neighbouring pieces share exactly _Over of the drawing.
                 Dim _ext3d As New Extents3d(_e3d_off.MinPoint + Idx * dirOne, New Point3d(_e3d_off.MinPoint.X + _Over, _e3d_off.MaxPoint.Y, 0) + (Idx + 1) * dirOne)
-                Dim pl = _ext3d.ToPolyline
+                Dim pl = Tao_Thep.Curves.ToPolyline(_ext3d)
                 Dim pl_EXT = pl.Bounds.Value
                 Dim pl_Pt3d = New Point3d(pl_EXT.MinPoint.X, 0.5 * (pl_EXT.MinPoint.Y + pl_EXT.MaxPoint.Y), 0)
                 ' This moves the piece so the middle of its left edge lands on the start point;
@@ -246,7 +246,7 @@ Public Class cls_dua_vao_khung
                     ' Break lines are collected whatever the Zigzag setting is; that setting only
                     ' decides whether the clip frame follows the zigzag. With picked points, the
                     ' ends move to the picked Y span and extend one zigzag step further.
-                    Dim zigzagObj = If(HasPick, CreateZigzag(pts(2).Move(0, _y02, 0), pts(3).Move(0, _y01, 0), 0, 1), CreateZigzag(pts(2), pts(3)))
+                    Dim zigzagObj = If(HasPick, CreateZigzag(Tao_Thep.Coords.Move(pts(2), 0, _y02, 0), Tao_Thep.Coords.Move(pts(3), 0, _y01, 0), 0, 1), CreateZigzag(pts(2), pts(3)))
                     zigzag.Add(zigzagObj)
                     Dim zigzagPts = CreateZigzagPTS(pts(2), pts(3))
                     If _Zigzag Then
@@ -260,7 +260,7 @@ Public Class cls_dua_vao_khung
                     End If
                 End If
                 If Idx > 0 Then
-                    Dim zigzagObj = If(HasPick, CreateZigzag(pts(0).Move(0, _y01, 0), pts(1).Move(0, _y02, 0), 0, 1), CreateZigzag(pts(0), pts(1)))
+                    Dim zigzagObj = If(HasPick, CreateZigzag(Tao_Thep.Coords.Move(pts(0), 0, _y01, 0), Tao_Thep.Coords.Move(pts(1), 0, _y02, 0), 0, 1), CreateZigzag(pts(0), pts(1)))
                     zigzag.Add(zigzagObj)
                     Dim zigzagPts = CreateZigzagPTS(pts(0), pts(1))
                     If _Zigzag Then
@@ -283,7 +283,7 @@ Public Class cls_dua_vao_khung
                 ' Each piece spans long_d2d + _Over in height, with the overlap at its top edge,
                 ' and is placed by its top centre.
                 Dim _ext3d As New Extents3d(New Point3d(_e3d_off.MinPoint.X, _e3d_off.MaxPoint.Y - long_d2d, 0) + Idx * dirOne, New Point3d(_e3d_off.MaxPoint.X, _e3d_off.MaxPoint.Y + long_d2d + _Over, 0) + (Idx + 1) * dirOne)
-                Dim pl = _ext3d.ToPolyline
+                Dim pl = Tao_Thep.Curves.ToPolyline(_ext3d)
                 Dim pl_EXT = pl.Bounds.Value
                 Dim pl_Pt3d = New Point3d(0.5 * (pl_EXT.MinPoint.X + pl_EXT.MaxPoint.X), pl_EXT.MaxPoint.Y, 0)
                 Dim matrix As Matrix3d = Matrix3d.Displacement(pl_Pt3d.GetVectorTo(p1 + Idx * dirMove))
@@ -291,7 +291,7 @@ Public Class cls_dua_vao_khung
                 m3ds.Add(matrix)
                 Dim pts = pl.Coordinates
                 If Idx > 0 Then
-                    Dim zigzagObj = If(HasPick, CreateZigzag(pts(1).Move(_x01, 0, 0), pts(2).Move(_x02, 0, 0), 0, 1), CreateZigzag(pts(1), pts(2)))
+                    Dim zigzagObj = If(HasPick, CreateZigzag(Tao_Thep.Coords.Move(pts(1), _x01, 0, 0), Tao_Thep.Coords.Move(pts(2), _x02, 0, 0), 0, 1), CreateZigzag(pts(1), pts(2)))
                     zigzag.Add(zigzagObj)
                     If _Zigzag Then
                         Dim zigzagPts = CreateZigzagPTS(pts(1), pts(2))
@@ -301,7 +301,7 @@ Public Class cls_dua_vao_khung
                     End If
                 End If
                 If (_e3d_off.MaxPoint + (1 + Idx) * dirOne).Y > _e3d_off.MinPoint.Y + off - 0.001 Then
-                    Dim zigzagObj = If(HasPick, CreateZigzag(pts(3).Move(_x02, 0, 0), pts(4).Move(_x01, 0, 0), 0, 1), CreateZigzag(pts(3), pts(4)))
+                    Dim zigzagObj = If(HasPick, CreateZigzag(Tao_Thep.Coords.Move(pts(3), _x02, 0, 0), Tao_Thep.Coords.Move(pts(4), _x01, 0, 0), 0, 1), CreateZigzag(pts(3), pts(4)))
                     zigzag.Add(zigzagObj)
                     If _Zigzag Then
                         Dim zigzagPts = CreateZigzagPTS(pts(3), pts(4))

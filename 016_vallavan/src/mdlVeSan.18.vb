@@ -6,7 +6,6 @@ Imports Autodesk.AutoCAD.Windows
 Imports System.Windows.Forms
 
 Partial Module mdlVeSan
-    Public Const SYS_TK_ROW_HEIGHT = 90
 
     Public Structure LAYER_INFO
         <VBFixedString(20)> Public A_Label As String

@@ -35,7 +35,7 @@ Partial Module mdlVeSan
 
         Try
             'Mở file lưu thông số "Bố Trí Thép Sàn"
-            FileOpen(Read_Num, File_Name, OpenMode.Random, OpenAccess.Read, OpenShare.Default, Len(SYS_Section_Work_Log))
+            FileOpen(Read_Num, File_Name, Microsoft.VisualBasic.OpenMode.Random, OpenAccess.Read, OpenShare.Default, Len(SYS_Section_Work_Log))
             'Trong file chỉ có một record nên ghi record thứ 1
             FileGet(Read_Num, SYS_Section_Work_Log, -1)
             FileClose(Read_Num)
@@ -47,7 +47,7 @@ Partial Module mdlVeSan
             'Bảng tin đọc vô chỉ để so sánh kiểu dữ liệu thôi
             ReDim Data_Section_Axis_List(0)
             'Mở file, chỉ đọc
-            FileOpen(Read_Num, Axis_File_Name, OpenMode.Random, OpenAccess.Read, OpenShare.Default, Len(Data_Section_Axis_List(0)))
+            FileOpen(Read_Num, Axis_File_Name, Microsoft.VisualBasic.OpenMode.Random, OpenAccess.Read, OpenShare.Default, Len(Data_Section_Axis_List(0)))
             While Not EOF(Read_Num)
                 Data_Section_Axis_Num = Data_Section_Axis_Num + 1
                 ' Index 0 is never read from the file; records sit at 1 to Data_Section_Axis_Num,
@@ -64,7 +64,7 @@ Partial Module mdlVeSan
             'Bảng tin đọc vô chỉ để so sánh kiểu dữ liệu thôi
             ReDim Data_Section_Border_List(0)
             'Mở file, chỉ đọc
-            FileOpen(Read_Num, Border_File_Name, OpenMode.Random, OpenAccess.Read, OpenShare.Default, Len(Data_Section_Border_List(0)))
+            FileOpen(Read_Num, Border_File_Name, Microsoft.VisualBasic.OpenMode.Random, OpenAccess.Read, OpenShare.Default, Len(Data_Section_Border_List(0)))
             While Not EOF(Read_Num)
                 Data_Section_Border_Num = Data_Section_Border_Num + 1
                 ReDim Preserve Data_Section_Border_List(Data_Section_Border_Num)
@@ -78,7 +78,7 @@ Partial Module mdlVeSan
             'Bảng tin đọc vô chỉ để so sánh kiểu dữ liệu thôi
             ReDim Data_Section_Span_List(0)
             'Mở file, chỉ đọc
-            FileOpen(Read_Num, Span_File_Name, OpenMode.Random, OpenAccess.Read, OpenShare.Default, Len(Data_Section_Span_List(0)))
+            FileOpen(Read_Num, Span_File_Name, Microsoft.VisualBasic.OpenMode.Random, OpenAccess.Read, OpenShare.Default, Len(Data_Section_Span_List(0)))
             While Not EOF(Read_Num)
                 Data_Section_Span_Num = Data_Section_Span_Num + 1
                 ReDim Preserve Data_Section_Span_List(Data_Section_Span_Num)
@@ -91,7 +91,7 @@ Partial Module mdlVeSan
             'Gán số chỗ chứa bằng số Data_Section_Span_Num
             ReDim Preserve Data_Section_Support_List(Data_Section_Span_Num)
             'Mở file, mở chế độ chỉ đọc, mỗi record theo kiểu dữ liệu 
-            FileOpen(Read_Num, Support_File_Name, OpenMode.Random, OpenAccess.Read, OpenShare.Default, Len(Data_Section_Support_List(0)))
+            FileOpen(Read_Num, Support_File_Name, Microsoft.VisualBasic.OpenMode.Random, OpenAccess.Read, OpenShare.Default, Len(Data_Section_Support_List(0)))
 
             ' The support file holds one record more than the span file: Span_Num + 1 records go
             ' into indexes 0 to Span_Num, so index 0 is filled here, unlike the other lists.
@@ -266,7 +266,7 @@ Partial Module mdlVeSan
         Dim mRecLen As Integer
         mRecLen = Len(tCode)
 
-        FileOpen(Read_Num, tFileName, OpenMode.Random, OpenAccess.Read, OpenShare.Default, mRecLen)
+        FileOpen(Read_Num, tFileName, Microsoft.VisualBasic.OpenMode.Random, OpenAccess.Read, OpenShare.Default, mRecLen)
         Do While Not EOF(Read_Num)
 
             FileGet(Read_Num, tCode, -1)
@@ -289,7 +289,7 @@ Partial Module mdlVeSan
             IO.File.Delete(tFileName)
         End If
 
-        FileOpen(Wrire_Num, tFileName, OpenMode.Random, OpenAccess.Write, OpenShare.Default, Len(tCode))
+        FileOpen(Wrire_Num, tFileName, Microsoft.VisualBasic.OpenMode.Random, OpenAccess.Write, OpenShare.Default, Len(tCode))
 
         For i As Integer = 1 To Code_Array.Count
             tCode = CType(Code_Array.Item(i - 1), DATA_BAR_CODE_INFO)
@@ -480,7 +480,7 @@ Partial Module mdlVeSan
 
             Dim Read_Num As Integer = FreeFile()
             'ghi noi dung vào file
-            FileOpen(Read_Num, ss, OpenMode.Random, OpenAccess.Write, OpenShare.Default, Len(SYS_Work_Log))
+            FileOpen(Read_Num, ss, Microsoft.VisualBasic.OpenMode.Random, OpenAccess.Write, OpenShare.Default, Len(SYS_Work_Log))
             ' The file holds one record, written as record 1 and read back as the first record.
             FilePut(Read_Num, SYS_Work_Log, 1)
             FileClose(Read_Num)
@@ -492,7 +492,6 @@ Partial Module mdlVeSan
     End Sub
 
 
-    Public Const SYS_TK_ROW_HEIGHT As Integer = 90
 
 
 

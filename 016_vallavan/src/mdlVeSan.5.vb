@@ -10,7 +10,6 @@ Partial Module mdlVeSan
     ''' <summary>
     ''' Bars are read back only from XData stored under this application name.
     ''' </summary>
-    Public Const SYS_XData_App_SAN = "ZENVONIX"
     '--------------------------------Global Variable --- Các biến toàn cục-----------
 
     ''' <summary>

@@ -16,7 +16,6 @@ Partial Module mdlVeSan
 
 #Region "CONSTANT FOR Ve_San"
 
-    Public Const SYS_XData_App_SAN As String = "ZENVONIX"
 #End Region
 
 #Region "Kiem_Tra_ban_ve_dam"

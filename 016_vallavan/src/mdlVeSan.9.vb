@@ -33,7 +33,6 @@ Partial Module mdlVeSan
     ''' <summary>
     ''' Every XData written by this module is filed under this application name.
     ''' </summary>
-    Public Const SYS_XData_App_SAN As String = "ZENVONIX"
     ''' <summary>
     ''' acText is late-bound. If setting the TextStyle property throws, the same ObjectId is written
     ''' to TextStyleID instead.

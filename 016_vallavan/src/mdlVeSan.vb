@@ -93,7 +93,6 @@ Partial Module mdlVeSan
     Public SYS_GRAPHIC_Select_Object_ID As Integer
     Public SYS_GRAPHIC_Select_Delta As Decimal = 10
 
-    Public Const SYS_XData_App_SAN As String = "SLABAPP"
 
     Public Const SYS_TextStyle_VTS_SM As String = "STEXT"
     Public Const SYS_TextStyle_VTS_BIG As String = "STEXT"

@@ -84,7 +84,7 @@ Partial Module molThongKe2
     ''' This places the schedule block for shape tkID in model space and fills its attributes in one
     ''' transaction. Dimensions the caller does not pass stay 0 and print as "0".
     ''' </summary>
-    Public Sub Add_TK_Ex(X, Y, tkID, SH, L1, L2, L3, L4, L5, L6, L7, M, R, D, H, DK, DAI, SL1, SLA, DT, TL)
+    Public Sub Add_TK_Ex(X, Y, tkID, SH, L1, L2, Optional L3 = 0, Optional L4 = 0, Optional L5 = 0, Optional L6 = 0, Optional L7 = 0, Optional M = 0, Optional R = 0, Optional D = 0, Optional H = 0, Optional DK = 0, Optional DAI = 0, Optional SL1 = 0, Optional SLA = 0, Optional DT = 0, Optional TL = 0)
         Dim acadPrefDB As Document = Core.Application.DocumentManager.MdiActiveDocument
         Dim acadPrefCurrentDB As Database = acadPrefDB.Database
         Using tr As Transaction = acadPrefCurrentDB.TransactionManager.StartTransaction()

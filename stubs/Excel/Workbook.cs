@@ -22,7 +22,7 @@ namespace Microsoft.Office.Interop.Excel
             object WriteResPassword = null, object IgnoreReadOnlyRecommended = null, object Origin = null, object Delimiter = null,
             object Editable = null, object Notify = null, object Converter = null, object AddToMru = null, object Local = null, object CorruptLoad = null)
         {
-            var wb = new Workbook(app, new XLWorkbook(Filename), Path.GetFileName(Filename)) { FullName = Path.GetFullPath(Filename) };
+            var wb = new Workbook(app, new XLWorkbook(new MemoryStream(File.ReadAllBytes(Filename))), Path.GetFileName(Filename)) { FullName = Path.GetFullPath(Filename) };
             wb.ActiveSheet = new Worksheet(wb, wb.Book.Worksheet(1));
             items.Add(wb);
             app.ActiveWorkbook = wb;
@@ -82,7 +82,7 @@ namespace Microsoft.Office.Interop.Excel
         {
             FullName = Path.GetFullPath(System.Convert.ToString(Filename));
             Name = Path.GetFileName(FullName);
-            Book.SaveAs(FullName);
+            Write();
         }
 
         /// <summary>Closes the workbook, saving it first when SaveChanges is true.</summary>
@@ -92,11 +92,22 @@ namespace Microsoft.Office.Interop.Excel
             Application.Workbooks.Remove(this);
         }
 
+        /// <summary>
+        /// The workbook's file always holds an xlsx workbook, also under an .xls name. The stream stays open:
+        /// ClosedXML reads the last one it saved to when it saves again.
+        /// </summary>
+        private void Write()
+        {
+            var ms = new MemoryStream();
+            Book.SaveAs(ms);
+            File.WriteAllBytes(FullName, ms.ToArray());
+        }
+
         /// <summary>Writes the workbook to its file; an unsaved one goes to the temp folder under its name.</summary>
         internal string Show()
         {
             if (!Path.IsPathRooted(FullName)) FullName = Path.Combine(Path.GetTempPath(), Name + ".xlsx");
-            Book.SaveAs(FullName);
+            Write();
             return FullName;
         }
     }

@@ -1,5 +1,5 @@
 ' The names by which the forms linked in from vallavan's Ve_Cot (the newer version of this program)
-' reach vallavan's own modules. In this program they point at its own forms, links and resources.
+' reach vallavan's own modules. In this program they point at its own forms and links.
 Namespace Ve_Cot
     Module FRMS
         ''' <summary>
@@ -19,21 +19,3 @@ Module Module_vallavan
     Public link_ZL As String = "https://zalo.me/0123456789"
     Public link_YTB As String = "https://www.youtube.com/@ExampleChannel/featured"
 End Module
-
-Namespace Global.vallavan.My.Resources
-    ''' <summary>
-    ''' frmProject_New's designer names its two images under vallavan's root namespace.
-    ''' </summary>
-    Friend Module Resources
-        Friend ReadOnly Property edit35() As System.Drawing.Bitmap
-            Get
-                Return Global.Concrete_Column_Design.My.Resources.edit35
-            End Get
-        End Property
-        Friend ReadOnly Property Apply351() As System.Drawing.Bitmap
-            Get
-                Return Global.Concrete_Column_Design.My.Resources.Apply351
-            End Get
-        End Property
-    End Module
-End Namespace

@@ -3,11 +3,8 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Runtime;
 using System.Windows.Controls;
 using System.Windows.Media;
-using BK_FromExcel;
-using BK_ImportExportExcel;
 using System.Collections.Generic;
 using System.Linq;
-using sqlHelper;
 using System.Data;
 using System.Text;
 using System.Windows;
@@ -17,7 +14,6 @@ using lorlaVik;
 using System;
 using Autodesk.AutoCAD.EditorInput;
 using System.Windows.Interop;
-using sxCe25d;
 using Autodesk.AutoCAD.Geometry;
 using System.Windows.Media.Media3D;
 using System.Windows.Media.Animation;
@@ -26,7 +22,6 @@ using Color = System.Windows.Media.Color;
 using Rectangle = System.Windows.Shapes.Rectangle;
 using FontFamily = System.Windows.Media.FontFamily;
 using Application = Autodesk.AutoCAD.ApplicationServices.Core.Application;
-using WUI;
 namespace GalleRia
 {
     public class MyCommands

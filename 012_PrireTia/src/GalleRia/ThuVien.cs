@@ -6,7 +6,6 @@ using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.Runtime;
 using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.GraphicsInterface;
-using Autodesk.AutoCAD.Internal.PropertyInspector;
 using System.Data;
 using System.Linq;
 using System;
@@ -18,7 +17,6 @@ using ACW_App = Autodesk.AutoCAD.Windows.Window;
 using System.IO;
 using ExcelDataReader;
 using PaletteSet = Autodesk.AutoCAD.Windows.PaletteSet;
-using MODE = Autodesk.AutoCAD.GraphicsInterface.RenderMode;
 using Autodesk.AutoCAD.Internal;
 
 namespace GalleRia

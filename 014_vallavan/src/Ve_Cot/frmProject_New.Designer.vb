@@ -112,7 +112,7 @@ Partial Class frmProject_New
         Me.bEditDetailStory.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.bEditDetailStory.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.bEditDetailStory.ForeColor = System.Drawing.Color.White
-        Me.bEditDetailStory.Image = Global.vallavan.My.Resources.Resources.edit35
+        Me.bEditDetailStory.Image = My.Resources.Resources.edit35
         Me.bEditDetailStory.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.bEditDetailStory.Location = New System.Drawing.Point(95, 124)
         Me.bEditDetailStory.Margin = New System.Windows.Forms.Padding(2, 2, 2, 2)
@@ -130,7 +130,7 @@ Partial Class frmProject_New
         Me.bNewProject.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.bNewProject.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.bNewProject.ForeColor = System.Drawing.Color.White
-        Me.bNewProject.Image = Global.vallavan.My.Resources.Resources.Apply351
+        Me.bNewProject.Image = My.Resources.Resources.Apply351
         Me.bNewProject.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.bNewProject.Location = New System.Drawing.Point(170, 124)
         Me.bNewProject.Margin = New System.Windows.Forms.Padding(2, 2, 2, 2)

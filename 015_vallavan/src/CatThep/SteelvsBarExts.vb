@@ -95,16 +95,16 @@ Module SteelvsBarExts
 
         ' Each table is placed only if the previous placement returned OK, so cancelling one stops
         ' the rest.
-        If kq1 = RXCLASS.SDS.PromptStatus.OK Then
+        If kq1 = Autodesk.AutoCAD.EditorInput.PromptStatus.OK Then
             datarep = ""
             Dim tieude = String.Join(vbLf, report02)
             ' The cutting table draws objs row by row, so objs must hold exactly one collection
             ' per report02 line, in the same order.
             Dim kq2 = CreateCutSteelTables.InsertCutsteelTableGetPoint(tieude, False, "ĐK (mm)" & vbTab & "Lần cắt" & vbTab & "Phương án tối ưu hóa cắt thép" & vbTab & "Số cây " & maxLength1() & "m" & vbTab & "Tổng chiều dài (m)" & vbTab & "Dư thừa (m)" & vbTab & "Diễn họa cắt thép", "BẢNG TỔNG HỢP CẮT THÉP", datarep, "MIVELIA.MBD", objs, Nothing)
-            If kq2 = RXCLASS.SDS.PromptStatus.OK Then
+            If kq2 = Autodesk.AutoCAD.EditorInput.PromptStatus.OK Then
                 Dim tieude2 = String.Join(vbLf, report03)
                 Dim kq3 = CreateCutSteelTables.InsertCutsteelTableGetPoint(tieude2, False, "ĐK (mm)" & vbTab & "Lý thuyết" & vbTab & "Thực tế" & vbTab & "Sai lệch", "BẢNG SO SÁNH LƯỢNG THÉP", datarep, "MIVELIA.MBD", Nothing, Nothing)
-                If kq3 = RXCLASS.SDS.PromptStatus.OK Then
+                If kq3 = Autodesk.AutoCAD.EditorInput.PromptStatus.OK Then
 
                 End If
             End If
@@ -210,14 +210,14 @@ Module SteelvsBarExts
         Dim tieude6 = String.Join(vbLf, report01)
         Dim kq1 = CreateCutSteelTables.InsertCutsteelTableGetPoint(tieude6, True, "ĐK (mm)" & vbTab & "Số hiệu" & vbTab & "Số thanh" & vbTab & "Dài (m)", "BẢNG TỔNG HỢP THÉP", datarep, "MIVELIA.MBD", Nothing, Nothing)
 
-        If kq1 = RXCLASS.SDS.PromptStatus.OK Then
+        If kq1 = Autodesk.AutoCAD.EditorInput.PromptStatus.OK Then
             datarep = ""
             Dim tieude = String.Join(vbLf, report02)
             Dim kq2 = CreateCutSteelTables.InsertCutsteelTableGetPoint(tieude, False, "ĐK (mm)" & vbTab & "Lần cắt" & vbTab & "Phương án tối ưu hóa cắt thép" & vbTab & "Số cây " & maxLength1() & "m" & vbTab & "Tổng chiều dài (m)" & vbTab & "Dư thừa (m)" & vbTab & "Diễn họa cắt thép", "BẢNG TỔNG HỢP CẮT THÉP", datarep, "MIVELIA.MBD", objs, Nothing)
-            If kq2 = RXCLASS.SDS.PromptStatus.OK Then
+            If kq2 = Autodesk.AutoCAD.EditorInput.PromptStatus.OK Then
                 Dim tieude2 = String.Join(vbLf, report03)
                 Dim kq3 = CreateCutSteelTables.InsertCutsteelTableGetPoint(tieude2, False, "ĐK (mm)" & vbTab & "Lý thuyết" & vbTab & "Thực tế" & vbTab & "Sai lệch", "BẢNG SO SÁNH LƯỢNG THÉP", datarep, "MIVELIA.MBD", Nothing, Nothing)
-                If kq3 = RXCLASS.SDS.PromptStatus.OK Then
+                If kq3 = Autodesk.AutoCAD.EditorInput.PromptStatus.OK Then
 
                 End If
             End If

@@ -637,7 +637,7 @@ Public Class TaoKhoiWPF
         End If
         ' Each space in the command string acts as Enter, so the trailing spaces complete the
         ' final prompt.
-        EDs.RunCmdAsync(Nothing, "_-view _SWiso _vscurrent _e _Zoom _o _p  ")
+        Global.vallavan.EDs.RunCmdAsync(Nothing, "_-view _SWiso _vscurrent _e _Zoom _o _p  ")
     End Sub
 
     Shared iso As Integer = 0
@@ -649,15 +649,15 @@ Public Class TaoKhoiWPF
         ' iso = 0 this shows viewIsos(0) (SEiso) and leaves iso at 1. With iso = 3 it shows NWiso
         ' and leaves iso at 4, and the check above then resets it to 0 on the next click. iso is
         ' Shared, so every instance of the palette advances the same cycle.
-        EDs.RunCmdAsync(Me, viewIsos(Math.Min(Threading.Interlocked.Increment(iso), iso - 1)))
+        Global.vallavan.EDs.RunCmdAsync(Me, viewIsos(Math.Min(Threading.Interlocked.Increment(iso), iso - 1)))
     End Sub
     Private Sub TOPVIEW_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
-        EDs.RunCmdAsync(Nothing, "_-view _TOP _vscurrent _2d ")
+        Global.vallavan.EDs.RunCmdAsync(Nothing, "_-view _TOP _vscurrent _2d ")
     End Sub
 #End Region
 
     Private Sub bMake3d_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
-        EDs.RunCmdAsync(Nothing, "_Vek ")
+        Global.vallavan.EDs.RunCmdAsync(Nothing, "_Vek ")
     End Sub
 
     Private Sub cb_PRCDel3dcmd_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)

@@ -113,9 +113,9 @@ Public Class TaoThepWPF
         Dim setting = GetSetting("ObveRia\VHH\TaoThep", "TTH", "Selected", "")
         ' If the saved key is not in SteelInfos, the first entry is used. An empty SteelInfos
         ' leaves CurrentSteel as Nothing, and Calculate then stays inert.
-        CurrentSteel = If(SteelInfos.Any(Function(x) x.Key = setting),
-            SteelInfos.FirstOrDefault(Function(x) x.Key = setting),
-            SteelInfos.FirstOrDefault())
+        CurrentSteel = If(MyPlugin.SteelInfos.Any(Function(x) x.Key = setting),
+            MyPlugin.SteelInfos.FirstOrDefault(Function(x) x.Key = setting),
+            MyPlugin.SteelInfos.FirstOrDefault())
         SetImage()
         If CurrentSteel IsNot Nothing AndAlso BlockTH.ContainsKey(CurrentSteel.Block) Then
             Dim list = BlockTH(CurrentSteel.Block)
@@ -155,8 +155,8 @@ Public Class TaoThepWPF
         A.Text = steel.A
         CurrentSteel = steel
 
-        If SteelInfos.Any(Function(x) x.Key = GetSetting("ObveRia\VHH\TaoThep", "TTH", "Selected", "")) Then
-            Princ("ReadSteel: " & steel.Key, "")
+        If MyPlugin.SteelInfos.Any(Function(x) x.Key = GetSetting("ObveRia\VHH\TaoThep", "TTH", "Selected", "")) Then
+            EDs.Princ("ReadSteel: " & steel.Key, "")
         End If
         SetImage()
         FreeCalculate = False
@@ -180,8 +180,8 @@ Public Class TaoThepWPF
         M.Text = steel.M
         CurrentSteel = steel
 
-        If SteelInfos.Any(Function(x) x.Key = GetSetting("ObveRia\VHH\TaoThep", "TTH", "Selected", "")) Then
-            Princ("ReadSteel: " & steel.Key, "")
+        If MyPlugin.SteelInfos.Any(Function(x) x.Key = GetSetting("ObveRia\VHH\TaoThep", "TTH", "Selected", "")) Then
+            EDs.Princ("ReadSteel: " & steel.Key, "")
         End If
         SetImage()
         FreeCalculate = False
@@ -235,9 +235,9 @@ Public Class TaoThepWPF
         If String.IsNullOrEmpty(CurrentSteel.Key) Then CurrentSteel.Key = CurrentSteel.Block.Replace(".", "_")
 
 
-        If SteelInfos.Any(Function(x) x.Key = CurrentSteel.Key) Then
+        If MyPlugin.SteelInfos.Any(Function(x) x.Key = CurrentSteel.Key) Then
             ' The picture from the SteelInfos catalog entry replaces the one carried by the bar.
-            CurrentSteel.Image = SteelInfos.FirstOrDefault(Function(x) x.Key = CurrentSteel.Key).Image
+            CurrentSteel.Image = MyPlugin.SteelInfos.FirstOrDefault(Function(x) x.Key = CurrentSteel.Key).Image
         End If
 
         ' Returning here keeps the previous picture and the previous box visibility.
@@ -341,12 +341,12 @@ Public Class TaoThepWPF
         Dim frm As New ChonLoaiThepFrm
         Dim result As System.Windows.Forms.DialogResult = frm.ShowDialog()
         ' On any result other than OK, CurrentSteel is left as it was.
-        If result = System.Windows.Forms.DialogResult.OK AndAlso SteelInfos.Any() Then
+        If result = System.Windows.Forms.DialogResult.OK AndAlso MyPlugin.SteelInfos.Any() Then
             Dim setting = GetSetting("ObveRia\VHH\TaoThep", "TTH", "Selected", "")
-            EDs.WriteLine("key=" & setting & SteelInfos.Any(Function(x) x.Key = setting), "")
-            CurrentSteel = If(SteelInfos.Any(Function(x) x.Key = setting),
-                SteelInfos.FirstOrDefault(Function(x) x.Key = setting),
-                SteelInfos.FirstOrDefault())
+            EDs.WriteLine("key=" & setting & MyPlugin.SteelInfos.Any(Function(x) x.Key = setting), "")
+            CurrentSteel = If(MyPlugin.SteelInfos.Any(Function(x) x.Key = setting),
+                MyPlugin.SteelInfos.FirstOrDefault(Function(x) x.Key = setting),
+                MyPlugin.SteelInfos.FirstOrDefault())
             SetImage()
         End If
     End Sub

@@ -109,7 +109,7 @@ Namespace CatThep
                     lst.Add(cir)
                 Next
                 Dim line As New Line(New Point3d(interval, 0, 0), New Point3d(interval + item.realCount * item.plankLength, 0, 0))
-                Tbls.SetLayer(line, Mdl_setup_vallavan.LA_TC)
+                Tbls.SetLayer(line, mdl_setup_sxcad.LA_TC)
                 lst.Add(line)
                 Try
                     ' 256 is ByLayer. W (waste) is 2 and F is 6. A diameter off by more than 0.1

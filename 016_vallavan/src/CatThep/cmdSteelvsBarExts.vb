@@ -86,7 +86,7 @@ Public Class cmdSteelvsBarExts
 
             ' Reads tables until none is picked or the user answers No. Cancel ends the command
             ' and drops every table already read.
-            Do While IsNN(BangTongHopN) AndAlso BangTongHopN.Count > 0
+            Do While sxBasic.VbLanguageExts.IsNN(BangTongHopN) AndAlso BangTongHopN.Count > 0
                 listBang.Add(BangTongHopN)
                 Dim kqResult As MsgBoxResult
                 kqResult = MsgBox("Bạn có muốn chọn bảng tiếp theo " & i.ToString("(0)") & " hay không?", MsgBoxStyle.YesNoCancel, "Chương trình Mặt bằng dầm")

@@ -23,8 +23,8 @@ Namespace Dimcot
             Angle = (Me.Linetuyen.EndPoint - Me.Linetuyen.StartPoint).Angle
             Dim a = DimCotMethod.LocKhoangCach(pts, Me.Linetuyen, FromTuyen)
             For Each pt In a
-                ' Points exactly on the line give False and so fall in Ben2.
-                Dim benCoc As Ben = If(IsLeftOfLine(pt, Me.Linetuyen), Ben.Ben1, Ben.Ben2)
+                ' Points exactly on the line give False and so fall on Phai.
+                Dim benCoc As Ben = If(IsLeftOfLine(pt, Me.Linetuyen), Ben.Trai, Ben.Phai)
                 ' b is the nearest point on the segment to the pile. For a line (0,0)-(1000,0) and
                 ' a pile at (300,200), b = (300,0), lt = 300 and ck = 200.
                 Dim b = Me.Linetuyen.GetClosestPointTo(pt).Point
@@ -112,7 +112,7 @@ Namespace Dimcot
                                      End Function).FirstOrDefault
 
                 Dim db As Database = HostApplicationServices.WorkingDatabase
-                Dim kt As Double = sys_DaTa_sxCAD.caoTextMBCoc
+                Dim kt As Double = sys_DaTa_vallaVan.caoTextMBCoc
                 ' The style name ends with the text height as a string, so each height needs its
                 ' own dimension style.
                 Dim ten_KT As String = SYS_DIMSTYLE_SXC & kt

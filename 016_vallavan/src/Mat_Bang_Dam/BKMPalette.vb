@@ -12,6 +12,22 @@ Namespace Mat_Bang_Dam
 Public Class BKMPalette
     Inherits Autodesk.AutoCAD.Windows.PaletteSet
     Private Shared wasVisible As Boolean = False
+
+    ''' <summary>
+    ''' The plan palette: MBD_VALLAVAN opens tab 1 (beams), VTS_VALLAVAN tab 4 (slab steel). Beams and
+    ''' columns picked in the drawing fill their views.
+    ''' </summary>
+    Sub New()
+        MyBase.New("Mặt bằng")
+        AddVisual("Cột", MyCommands.taocotwpf)
+        AddVisual("Dầm", MyCommands.taodamwpf)
+        AddVisual("Thép lớp", MyCommands.theplop)
+        AddVisual("Thép miền", MyCommands.thepmien)
+        AddVisual("Thép sàn", MyCommands.thepsan)
+        AddHandler Core.Application.DocumentManager.DocumentToBeDeactivated, Sub(s, e) wasVisible = Visible
+        AddHandler Core.Application.DocumentManager.DocumentActivated, Sub(s, e) Visible = e.Document IsNot Nothing AndAlso wasVisible
+        PaletteUtils.OnImpliedSelection(AddressOf Doc_ImpliedSelectionChanged)
+    End Sub
     ''' <summary>
     ''' Fills the beam panel from the last tagged beam dimension in the pick-first selection and the
     ''' column panel from the first tagged column curve.

@@ -62,7 +62,7 @@ Partial Public Module CmdTaoMatCatDams
                         ' Defpoints geometry exactly once. It goes into topSteelRegion2 when the
                         ' cut crosses its LA.TC geometry exactly once. One region can land in both
                         ' lists or in neither.
-                        Dim listPoint_DefPoints = GetIntersectionEntityAndBlock(lnTop, stRegion.SteelInfor.BlockReference, "Defpoints")
+                        Dim listPoint_DefPoints = MatCatDam.GetIntersectionEntityAndBlock(lnTop, stRegion.SteelInfor.BlockReference, "Defpoints")
                         If listPoint_DefPoints.Count = 1 Then
                             Dim levelCanDam = 0.0
                             ' The first boundary that contains the crossing point wins. Its level
@@ -86,7 +86,7 @@ Partial Public Module CmdTaoMatCatDams
                                                         .P2 = stRegion.P2
                                                         })
                         End If
-                        Dim listPoint_AnSan = GetIntersectionEntityAndBlock(lnTop, stRegion.SteelInfor.BlockReference, "LA.TC")
+                        Dim listPoint_AnSan = MatCatDam.GetIntersectionEntityAndBlock(lnTop, stRegion.SteelInfor.BlockReference, "LA.TC")
                         If listPoint_AnSan.Count = 1 Then
                             ' The DKT text has its diameter prefix (%%C, %%c or d) removed and is
                             ' split at a, A or @. Index 1, the number after the separator, becomes
@@ -154,11 +154,11 @@ Partial Public Module CmdTaoMatCatDams
                     'Thếp trục top
                     'Line truc
 
-                    Dim listLineTruc = SelectAllLine(acDoc, LA_TRUC).
+                    Dim listLineTruc = MatCatDam.SelectAllLine(acDoc, LA_TRUC).
                         Where(Function(x) Not Eq(x.StartPoint.Y, x.EndPoint.Y, 10)).
                         OrderBy(Function(x) Math.Round(x.MidPoint.X, 1)).ToList
 
-                    Dim listLineBeTong = SelectAllLine(acDoc, LA_BT).
+                    Dim listLineBeTong = MatCatDam.SelectAllLine(acDoc, LA_BT).
                         Where(Function(x) Not Eq(x.StartPoint.Y, x.EndPoint.Y, 10)).
                         OrderBy(Function(x) Math.Round(x.MidPoint.X, 1)).ToList
 
@@ -169,7 +169,7 @@ Partial Public Module CmdTaoMatCatDams
                         Dim dktruc = ConverStringToDouble(stR.SteelInfor.SL1)
                         ' Exactly two crossings are needed: listPoi(0) is the left end of the bar
                         ' span and listPoi(1) is the right end.
-                        Dim listPoi = DBObjectCollections.ToList(GetIntersectionTwoEntity(stR.Boundary, lnTop, Intersect.OnBothOperands)).OrderBy(Function(p) p.X).ToList()
+                        Dim listPoi = TimGiaoCat.ToList(MatCatDam.GetIntersectionTwoEntity(stR.Boundary, lnTop, Intersect.OnBothOperands)).OrderBy(Function(p) p.X).ToList()
                         If listPoi.Count = 2 Then
                             listPoi = listPoi.OrderBy(Function(p) p.X).ToList()
                             Dim lineDrawL = New Line(listPoi(0), listPoi(1))
@@ -353,7 +353,7 @@ Partial Public Module CmdTaoMatCatDams
                         ' Here a crossing is accepted within tolerance 10.
                         Dim edges = IntersectWithTol(lnBot, stRegion.Boundary, 10)
                         If edges.Count < 2 Then Continue For
-                        Dim listPoint_DefPoints = GetIntersectionEntityAndBlock(lnBot, stRegion.SteelInfor.BlockReference, "Defpoints")
+                        Dim listPoint_DefPoints = MatCatDam.GetIntersectionEntityAndBlock(lnBot, stRegion.SteelInfor.BlockReference, "Defpoints")
                         If listPoint_DefPoints.Count = 1 Then
                             Dim levelCanDam = 0.0
                             ' The default slab thickness is used when no boundary contains the
@@ -381,7 +381,7 @@ Partial Public Module CmdTaoMatCatDams
                                                         .PlineSan = pltkhoet
                                                         })
                         End If
-                        Dim listPoint_AnSan = GetIntersectionEntityAndBlock(lnBot, stRegion.SteelInfor.BlockReference, "LA.TC")
+                        Dim listPoint_AnSan = MatCatDam.GetIntersectionEntityAndBlock(lnBot, stRegion.SteelInfor.BlockReference, "LA.TC")
                         If listPoint_AnSan.Count = 1 Then
                             Dim list_sl_A = SplitToDouble([Rem](stRegion.SteelInfor.BlockReference.Attribute("DKT", Nothing), {"%%C", "%%c", "d"}), {"a", "A", "@"})
 
@@ -413,7 +413,7 @@ Partial Public Module CmdTaoMatCatDams
 
                     'Thép Trục Đáy
                     For Each stR In botSteelRegion1.OrderBy(Function(p) p.Boundary.GetCenterObject.X).ToList
-                        Dim listPoi = DBObjectCollections.ToList(GetIntersectionTwoEntity(stR.Boundary, lnBot, Intersect.OnBothOperands)).OrderBy(Function(p) p.X).ToList()
+                        Dim listPoi = TimGiaoCat.ToList(MatCatDam.GetIntersectionTwoEntity(stR.Boundary, lnBot, Intersect.OnBothOperands)).OrderBy(Function(p) p.X).ToList()
                         If listPoi.Count = 2 Then
                             Dim listGridLevel As New List(Of GridInfor)
 
@@ -426,10 +426,10 @@ Partial Public Module CmdTaoMatCatDams
                                 ' sorting, each pair of neighbouring points becomes one bar
                                 ' segment.
                                 If BottomSteelplan.LowerFloors.Exists(Function(x) x Is edgeBoundary.Boundary) Then
-                                    Dim pts = DBObjectCollections.ToList(GetIntersectionTwoEntity(edgeBoundary.Boundary, gridLine, Intersect.OnBothOperands)).OrderBy(Function(p) p.X).ToList
+                                    Dim pts = TimGiaoCat.ToList(MatCatDam.GetIntersectionTwoEntity(edgeBoundary.Boundary, gridLine, Intersect.OnBothOperands)).OrderBy(Function(p) p.X).ToList
                                     If Not pts.Count < 2 Then pts.ForEach(Sub(p) listGridLevel.Add(New GridInfor(p, edgeBoundary.Level)))
                                 ElseIf Not BottomSteelplan.Holes.Exists(Function(x) x Is edgeBoundary.Boundary) Then
-                                    Dim pts = DBObjectCollections.ToList(GetIntersectionTwoEntity(edgeBoundary.Boundary, gridLine, Intersect.OnBothOperands)).OrderBy(Function(p) p.X).ToList
+                                    Dim pts = TimGiaoCat.ToList(MatCatDam.GetIntersectionTwoEntity(edgeBoundary.Boundary, gridLine, Intersect.OnBothOperands)).OrderBy(Function(p) p.X).ToList
                                     If Not pts.Count < 2 Then pts.ForEach(Sub(p) listGridLevel.Add(New GridInfor(p, 0)))
                                 End If
                             Next
@@ -510,7 +510,7 @@ Partial Public Module CmdTaoMatCatDams
 
                         Dim dktruc = ConverStringToDouble(stR.SteelInfor.SL1)
                         Dim thickness = stR.Thickness
-                        Dim listPoi = DBObjectCollections.ToList(GetIntersectionTwoEntity(stR.Boundary, lnBot, Intersect.OnBothOperands)).OrderBy(Function(p) p.X).ToList()
+                        Dim listPoi = TimGiaoCat.ToList(MatCatDam.GetIntersectionTwoEntity(stR.Boundary, lnBot, Intersect.OnBothOperands)).OrderBy(Function(p) p.X).ToList()
                         If listPoi.Count = 2 Then
                             Dim listPolyDouColumn As New List(Of Polyline)
                             ' Bottom dots run from 25 in to 25 short of the far end. For example,
@@ -569,7 +569,7 @@ Partial Public Module CmdTaoMatCatDams
                         ' Crossings in this branch use tolerance 10.
                         Dim edges = IntersectWithTol(lnTop, stRegion.Boundary, 10)
                         If edges.Count < 2 Then Continue For
-                        Dim listPoint_DefPoints = GetIntersectionEntityAndBlock(lnTop, stRegion.SteelInfor.BlockReference, "Defpoints")
+                        Dim listPoint_DefPoints = MatCatDam.GetIntersectionEntityAndBlock(lnTop, stRegion.SteelInfor.BlockReference, "Defpoints")
                         If listPoint_DefPoints.Count = 1 Then
                             Dim levelCanDam = 0.0
                             For Each edgeBoundary In TopSteelplan.EdgeBoundariesAndThicknessAnhLevel
@@ -588,7 +588,7 @@ Partial Public Module CmdTaoMatCatDams
                                                         .SteelInfor = stRegion.SteelInfor
                                                         })
                         End If
-                        Dim listPoint_AnSan = GetIntersectionEntityAndBlock(lnTop, stRegion.SteelInfor.BlockReference, "LA.TC")
+                        Dim listPoint_AnSan = MatCatDam.GetIntersectionEntityAndBlock(lnTop, stRegion.SteelInfor.BlockReference, "LA.TC")
                         If listPoint_AnSan.Count = 1 Then
                             Dim list_sl_A = SplitToDouble([Rem](stRegion.SteelInfor.BlockReference.Attribute("DKT", Nothing), {"%%C", "%%c", "d"}), {"a", "A", "@"})
 
@@ -619,7 +619,7 @@ Partial Public Module CmdTaoMatCatDams
                     For Each stReg In topSteelRegion1
                         ' The two crossings are used in the order they are returned, without
                         ' sorting.
-                        Dim pts = GetIntersectionTwoEntity(stReg.Boundary, lnTop, Intersect.OnBothOperands)
+                        Dim pts = MatCatDam.GetIntersectionTwoEntity(stReg.Boundary, lnTop, Intersect.OnBothOperands)
                         If pts.Count = 2 Then
                             Dim pnts = New Point2dCollection
                             ' Corner bar outline: legs from 95 to 25 right of pInsertTop.X,
@@ -647,18 +647,18 @@ Partial Public Module CmdTaoMatCatDams
                     'Thếp trục top
                     'Line truc
 
-                    Dim listLineTruc = SelectAllLine(acDoc, LA_TRUC).
+                    Dim listLineTruc = MatCatDam.SelectAllLine(acDoc, LA_TRUC).
                         Where(Function(x) Not Eq(x.StartPoint.X, x.EndPoint.X, 10)).
                         OrderBy(Function(x) Math.Round(x.MidPoint.Y, 1)).ToList
 
-                    Dim listLineBeTong = SelectAllLine(acDoc, LA_BT).
+                    Dim listLineBeTong = MatCatDam.SelectAllLine(acDoc, LA_BT).
                         Where(Function(x) Not Eq(x.StartPoint.X, x.EndPoint.X, 10)).
                         OrderBy(Function(x) Math.Round(x.MidPoint.Y, 1)).ToList
 
 
                     For Each stR In topSteelRegion2
                         Dim dktruc = ConverStringToDouble(stR.SteelInfor.SL1)
-                        Dim listPoi = DBObjectCollections.ToList(GetIntersectionTwoEntity(stR.Boundary, lnTop, Intersect.OnBothOperands)).OrderBy(Function(p) p.Y).ToList()
+                        Dim listPoi = TimGiaoCat.ToList(MatCatDam.GetIntersectionTwoEntity(stR.Boundary, lnTop, Intersect.OnBothOperands)).OrderBy(Function(p) p.Y).ToList()
                         If listPoi.Count = 2 Then
                             listPoi = listPoi.OrderBy(Function(p) p.Y).ToList()
                             Dim ptStart = New Point3d(listPoi(0).X, listPoi(0).Y - 300, 0)
@@ -797,7 +797,7 @@ Partial Public Module CmdTaoMatCatDams
                     For Each stRegion In bottomSteelRegions
                         Dim edges = IntersectWithTol(lnBot, stRegion.Boundary, 10)
                         If edges.Count < 2 Then Continue For
-                        Dim listPoint_DefPoints = GetIntersectionEntityAndBlock(lnBot, stRegion.SteelInfor.BlockReference, "Defpoints")
+                        Dim listPoint_DefPoints = MatCatDam.GetIntersectionEntityAndBlock(lnBot, stRegion.SteelInfor.BlockReference, "Defpoints")
                         If listPoint_DefPoints.Count = 1 Then
                             Dim levelCanDam = 0.0
                             Dim thick As Double = Plan.ChieuDaySan()
@@ -822,7 +822,7 @@ Partial Public Module CmdTaoMatCatDams
                                                         .PlineSan = pltkhoet
                                                         })
                         End If
-                        Dim listPoint_AnSan = GetIntersectionEntityAndBlock(lnBot, stRegion.SteelInfor.BlockReference, "LA.TC")
+                        Dim listPoint_AnSan = MatCatDam.GetIntersectionEntityAndBlock(lnBot, stRegion.SteelInfor.BlockReference, "LA.TC")
                         If listPoint_AnSan.Count = 1 Then
                             Dim list_sl_A = SplitToDouble([Rem](stRegion.SteelInfor.BlockReference.Attribute("DKT", Nothing), {"%%C", "%%c", "d"}), {"a", "A", "@"})
 
@@ -855,7 +855,7 @@ Partial Public Module CmdTaoMatCatDams
                     'Thép Trục Đáy
                     For Each stR In botSteelRegion1.OrderBy(Function(p) p.Boundary.GetCenterObject.X).ToList
                         ' Crossings are sorted by Y, so listPoi(0) is the lower end of the bar.
-                        Dim listPoi = DBObjectCollections.ToList(GetIntersectionTwoEntity(stR.Boundary, lnBot, Intersect.OnBothOperands)).OrderBy(Function(p) p.Y).ToList()
+                        Dim listPoi = TimGiaoCat.ToList(MatCatDam.GetIntersectionTwoEntity(stR.Boundary, lnBot, Intersect.OnBothOperands)).OrderBy(Function(p) p.Y).ToList()
                         If listPoi.Count = 2 Then
                             Dim listGridLevel As New List(Of GridInfor)
 
@@ -863,10 +863,10 @@ Partial Public Module CmdTaoMatCatDams
 
                             For Each edgeBoundary In BottomSteelplan.EdgeBoundariesAndThicknessAnhLevel
                                 If BottomSteelplan.LowerFloors.Exists(Function(x) x Is edgeBoundary.Boundary) Then
-                                    Dim pts = DBObjectCollections.ToList(GetIntersectionTwoEntity(edgeBoundary.Boundary, gridLine, Intersect.OnBothOperands)).OrderBy(Function(p) p.Y).ToList
+                                    Dim pts = TimGiaoCat.ToList(MatCatDam.GetIntersectionTwoEntity(edgeBoundary.Boundary, gridLine, Intersect.OnBothOperands)).OrderBy(Function(p) p.Y).ToList
                                     If Not pts.Count < 2 Then pts.ForEach(Sub(p) listGridLevel.Add(New GridInfor(p, edgeBoundary.Level)))
                                 ElseIf Not BottomSteelplan.Holes.Exists(Function(x) x Is edgeBoundary.Boundary) Then
-                                    Dim pts = DBObjectCollections.ToList(GetIntersectionTwoEntity(edgeBoundary.Boundary, gridLine, Intersect.OnBothOperands)).OrderBy(Function(p) p.X).ToList
+                                    Dim pts = TimGiaoCat.ToList(MatCatDam.GetIntersectionTwoEntity(edgeBoundary.Boundary, gridLine, Intersect.OnBothOperands)).OrderBy(Function(p) p.X).ToList
                                     If Not pts.Count < 2 Then pts.ForEach(Sub(p) listGridLevel.Add(New GridInfor(p, 0)))
                                 End If
                             Next
@@ -938,7 +938,7 @@ Partial Public Module CmdTaoMatCatDams
 
                         Dim dktruc = ConverStringToDouble(stR.SteelInfor.SL1)
                         Dim thickness = stR.Thickness
-                        Dim listPoi = DBObjectCollections.ToList(GetIntersectionTwoEntity(stR.Boundary, lnBot, Intersect.OnBothOperands)).OrderBy(Function(p) p.Y).ToList()
+                        Dim listPoi = TimGiaoCat.ToList(MatCatDam.GetIntersectionTwoEntity(stR.Boundary, lnBot, Intersect.OnBothOperands)).OrderBy(Function(p) p.Y).ToList()
                         If listPoi.Count = 2 Then
                             Dim listPolyDouColumn As New List(Of Polyline)
                             ' Dots run from 25 in to 25 short along Y, with no clamp at the far

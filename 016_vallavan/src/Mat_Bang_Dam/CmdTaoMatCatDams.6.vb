@@ -26,33 +26,33 @@ Partial Public Module CmdTaoMatCatDams
                     pts.Add(New Point2d(p.X + kcGhichu, p.Y))
                     pts.Add(New Point2d(p.X + kcGhichu, p.Y - 185))
                     pts.Add(New Point2d(p.X - 425, p.Y - 185))
-                    liEn.Add(DrawPolyline(acDoc, pts, LA_KHAC, False))
+                    liEn.Add(MatCatDam.DrawPolyline(acDoc, pts, LA_KHAC, False))
                     ' This second tick sits at the mirrored offset -kcGhichu and is kept separate
                     ' from the polyline.
                     liEn.Add(DrawLine(acDoc, New Point3d(p.X - kcGhichu, p.Y, 0), New Point3d(p.X - kcGhichu, p.Y - 185, 0), 256, LA_KHAC).ConverToEntity)
 
                     Dim a1 As String = steelRegion.SteelInfor.BlockReference.Attribute("DKT", Nothing)
                     Dim a2 As String = steelRegion.SteelInfor.BlockReference.Attribute("KHT", Nothing)
-                    liEn.Add(CreatText(acDoc, a1, 62.5, New Point3d(p.X - 213, p.Y - 185, 0), 0.7, 256, LA_TEXT, AttachmentPoint.BottomCenter))
-                    liEn.Add(DrawCirle(acDoc, New Point3d(p.X - 488, p.Y - 185, 0), 62.5, LA_TEXT_MC, 256))
-                    liEn.Add(CreatText(acDoc, a2, 62.5, New Point3d(p.X - 488, p.Y - 185, 0), 0.7, 256, LA_TEXT, AttachmentPoint.MiddleCenter))
+                    liEn.Add(MatCatDam.CreatText(acDoc, a1, 62.5, New Point3d(p.X - 213, p.Y - 185, 0), 0.7, 256, LA_TEXT, AttachmentPoint.BottomCenter))
+                    liEn.Add(MatCatDam.DrawCirle(acDoc, New Point3d(p.X - 488, p.Y - 185, 0), 62.5, LA_TEXT_MC, 256))
+                    liEn.Add(MatCatDam.CreatText(acDoc, a2, 62.5, New Point3d(p.X - 488, p.Y - 185, 0), 0.7, 256, LA_TEXT, AttachmentPoint.MiddleCenter))
                 Else
                     Dim pts As New Point2dCollection
                     pts.Add(New Point2d(p.X, p.Y + kcGhichu))
                     pts.Add(New Point2d(p.X + 185, p.Y + kcGhichu))
                     pts.Add(New Point2d(p.X + 185, p.Y - 425))
-                    liEn.Add(DrawPolyline(acDoc, pts, LA_KHAC, False))
+                    liEn.Add(MatCatDam.DrawPolyline(acDoc, pts, LA_KHAC, False))
                     liEn.Add(DrawLine(acDoc, New Point3d(p.X, p.Y - kcGhichu, 0), New Point3d(p.X + 185, p.Y - kcGhichu, 0), 256, LA_KHAC).ConverToEntity)
                     Dim a1 As String = steelRegion.SteelInfor.BlockReference.Attribute("DKT", Nothing)
                     Dim a2 As String = steelRegion.SteelInfor.BlockReference.Attribute("KHT", Nothing)
-                    Dim dbt1 As DBText = CreatText(acDoc, a1, 62.5, New Point3d(p.X + 185, p.Y - 213, 0), 0.7, 256, LA_TEXT, AttachmentPoint.BottomCenter)
-                    Dim dbt2 As DBText = CreatText(acDoc, a2, 62.5, New Point3d(p.X + 185, p.Y - 488, 0), 0.7, 256, LA_TEXT, AttachmentPoint.MiddleCenter)
+                    Dim dbt1 As DBText = MatCatDam.CreatText(acDoc, a1, 62.5, New Point3d(p.X + 185, p.Y - 213, 0), 0.7, 256, LA_TEXT, AttachmentPoint.BottomCenter)
+                    Dim dbt2 As DBText = MatCatDam.CreatText(acDoc, a2, 62.5, New Point3d(p.X + 185, p.Y - 488, 0), 0.7, 256, LA_TEXT, AttachmentPoint.MiddleCenter)
                     ' Turns both texts a quarter turn so they read along the vertical leader.
                     dbt1.Rotation = Math.PI / 2
                     dbt2.Rotation = Math.PI / 2
                     liEn.Add(dbt1)
                     liEn.Add(dbt2)
-                    liEn.Add(DrawCirle(acDoc, New Point3d(p.X + 185, p.Y - 488, 0), 62.5, LA_TEXT_MC, 256))
+                    liEn.Add(MatCatDam.DrawCirle(acDoc, New Point3d(p.X + 185, p.Y - 488, 0), 62.5, LA_TEXT_MC, 256))
                 End If
                 tran.Commit()
             End Using

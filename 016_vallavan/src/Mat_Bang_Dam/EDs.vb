@@ -171,7 +171,6 @@ Public Module EDs
     ''' <summary>
     ''' Output is suppressed while notdevelop is True; WriteLine always writes.
     ''' </summary>
-    <System.Runtime.CompilerServices.Extension>
     Public Sub Princ(o As Object, Optional name As String = "")
         If notdevelop = True Then
             Exit Sub
@@ -183,7 +182,6 @@ Public Module EDs
     ''' Type checks are exact, so Single, Long or a subclass prints with "(UnKnown Type)". o must
     ''' not be Nothing, because GetType is called on it. Points print only X and Y.
     ''' </summary>
-    <System.Runtime.CompilerServices.Extension>
     Public Sub WriteLine(o As Object, Optional name As String = "")
         Dim edt As Editor = Core.Application.DocumentManager.MdiActiveDocument.Editor
         If o.GetType Is GetType(Point3d) Then

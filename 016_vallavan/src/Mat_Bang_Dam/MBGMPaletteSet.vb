@@ -5,6 +5,18 @@ Imports Autodesk.AutoCAD.Runtime
 Namespace Mat_Bang_Dam
 Public Class MBGMPaletteSet : Inherits Autodesk.AutoCAD.Windows.PaletteSet
     Private Shared wasVisible As Boolean = False  ' Static flag to remember last visibility
+
+    ''' <summary>
+    ''' The panel of VGM_VALLAVAN: tab 0 draws tie beams, tab 1 edits the ones picked in the drawing.
+    ''' </summary>
+    Sub New()
+        MyBase.New("Giằng móng")
+        AddVisual("Tạo giằng móng", MyCommands._TaoGMWPF)
+        AddVisual("Sửa giằng móng", MyCommands._EditGMWPF)
+        AddHandler Core.Application.DocumentManager.DocumentToBeDeactivated, Sub(s, e) wasVisible = Visible
+        AddHandler Core.Application.DocumentManager.DocumentActivated, Sub(s, e) Visible = e.Document IsNot Nothing AndAlso wasVisible
+        PaletteUtils.OnImpliedSelection(AddressOf Doc_ImpliedSelectionChanged)
+    End Sub
     Private Shared Sub Doc_ImpliedSelectionChanged(sender As Object, e As EventArgs)
         If MyCommands._MBGMPaletteSet Is Nothing Then Exit Sub
         If Not MyCommands._MBGMPaletteSet.Visible Then Exit Sub

@@ -11,6 +11,17 @@ Namespace Mat_Bang_Dam
 Public Class MBMBPaletteSet
     Inherits Autodesk.AutoCAD.Windows.PaletteSet
     Private Shared wasVisible As Boolean = False
+
+    ''' <summary>
+    ''' The panel of MBB_VALLAVAN: the strip-footing plan view, filled from the footings picked in the drawing.
+    ''' </summary>
+    Sub New()
+        MyBase.New("Móng băng")
+        AddVisual("Móng băng", MyCommands._TaoMBWPF)
+        AddHandler Application.DocumentManager.DocumentToBeDeactivated, Sub(s, e) wasVisible = Visible
+        AddHandler Application.DocumentManager.DocumentActivated, Sub(s, e) Visible = e.Document IsNot Nothing AndAlso wasVisible
+        PaletteUtils.OnImpliedSelection(AddressOf Doc_ImpliedSelectionChanged)
+    End Sub
     ''' <summary>
     ''' Shows the palette when the pickfirst set holds rotated dimensions tagged as foundation
     ''' dimensions.

@@ -187,7 +187,6 @@ Public Module Maths
     ''' <param name="obj"></param>
     ''' <param name="def">giá trị mặc định khi chuyển đổi bị lỗi</param>
     ''' <returns></returns>
-    <System.Runtime.CompilerServices.Extension>
     Public Function CFloat(obj As Object, def As Single) As Single
         Dim out As Single = def
         Try
@@ -206,7 +205,6 @@ Public Module Maths
     ''' <param name="obj"></param>
     ''' <param name="def">giá trị mặc định khi chuyển đổi bị lỗi</param>
     ''' <returns></returns>
-    <System.Runtime.CompilerServices.Extension>
     Public Function CDouble(obj As Object, Optional def As Double = 0.0) As Double
         Dim out As Double = def
         Try
@@ -214,6 +212,12 @@ Public Module Maths
         Catch
         End Try
         Return out
+    End Function
+
+    ''' <summary>CDouble of a text, as an extension of String (an Object extension would take over bare CDouble calls in classes).</summary>
+    <System.Runtime.CompilerServices.Extension>
+    Public Function CDouble(str As String, Optional def As Double = 0.0) As Double
+        Return CDouble(CObj(str), def)
     End Function
     ''' <summary>
     ''' Chuyển đổi thành kiểu số thực (double)

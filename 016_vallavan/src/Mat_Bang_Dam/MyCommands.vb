@@ -101,7 +101,7 @@ Public Class MyCommands
             Dim lineCurves As New List(Of Curve)
             Dim texts As New List(Of DBText)
             For Each id As ObjectId In ids
-                Dim ent = TryCast(tr.GetObject(id, OpenMode.ForWrite), Entity)
+                Dim ent = TryCast(tr.GetObject(id, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite), Entity)
                 If id.ObjectClass.Name.Any("Line") Then lineCurves.Add(TryCast(ent, Curve))
                 If id.ObjectClass.Name.Any("text") Then texts.Add(TryCast(ent, DBText))
                 Dim bRef = TryCast(ent, BlockReference)
@@ -267,7 +267,7 @@ Public Class MyCommands
 
         ' Highlight block nguồn
         Using acTran As Transaction = acDb.TransactionManager.StartTransaction()
-            Dim ent As Entity = TryCast(acTran.GetObject(per1.ObjectId, OpenMode.ForRead), Entity)
+            Dim ent As Entity = TryCast(acTran.GetObject(per1.ObjectId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), Entity)
             If ent IsNot Nothing Then ent.Highlight()
             acTran.Commit()
         End Using
@@ -286,7 +286,7 @@ Public Class MyCommands
 
         ' Thu thập source attributes
         Using acTran As Transaction = acDb.TransactionManager.StartTransaction()
-            Dim ent As Entity = TryCast(acTran.GetObject(per1.ObjectId, OpenMode.ForRead), Entity)
+            Dim ent As Entity = TryCast(acTran.GetObject(per1.ObjectId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), Entity)
             ' The highlight is removed before the second pick's status is checked, so cancelling
             ' that pick still clears it.
             If ent IsNot Nothing Then ent.Unhighlight()
@@ -297,7 +297,7 @@ Public Class MyCommands
             End If
 
             Dim bRef1 As BlockReference = TryCast(ent, BlockReference)
-            Dim bRef2 As BlockReference = TryCast(acTran.GetObject(per2.ObjectId, OpenMode.ForRead), BlockReference)
+            Dim bRef2 As BlockReference = TryCast(acTran.GetObject(per2.ObjectId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), BlockReference)
 
             If bRef1 Is Nothing OrElse bRef2 Is Nothing Then
                 acTran.Commit()
@@ -309,7 +309,7 @@ Public Class MyCommands
 
             ' Source attributes
             For Each attId As ObjectId In bRef1.AttributeCollection
-                Dim attRef As AttributeReference = TryCast(acTran.GetObject(attId, OpenMode.ForRead), AttributeReference)
+                Dim attRef As AttributeReference = TryCast(acTran.GetObject(attId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), AttributeReference)
                 If attRef IsNot Nothing Then
                     sourceAtts.Add(attRef.Tag)
                 End If
@@ -318,11 +318,11 @@ Public Class MyCommands
             ' Target attributes (định nghĩa trong block đích)
             Dim tblId As ObjectId = If(bRef2.IsDynamicBlock,
                 bRef2.DynamicBlockTableRecord, bRef2.BlockTableRecord)
-            Dim btr As BlockTableRecord = TryCast(acTran.GetObject(tblId, OpenMode.ForRead), BlockTableRecord)
+            Dim btr As BlockTableRecord = TryCast(acTran.GetObject(tblId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), BlockTableRecord)
             If btr IsNot Nothing Then
                 For Each entId As ObjectId In btr
                     Try
-                        Dim ad As AttributeDefinition = TryCast(acTran.GetObject(entId, OpenMode.ForRead), AttributeDefinition)
+                        Dim ad As AttributeDefinition = TryCast(acTran.GetObject(entId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), AttributeDefinition)
                         ' Constant attribute definitions are skipped; only tags that can appear on
                         ' an insert are offered for mapping.
                         If ad IsNot Nothing AndAlso Not ad.Constant Then
@@ -340,8 +340,8 @@ Public Class MyCommands
         targetDefs = cmdReadSTables.SortDstTags(targetDefs)
 
         ' Push data vào palette mapping UI
-        If GarnovoVallavanPaletteWPF.CurrentInstance IsNot Nothing Then
-            GarnovoVallavanPaletteWPF.CurrentInstance.RefreshMappingUI(
+        If GarnovoSxcadPaletteWPF.CurrentInstance IsNot Nothing Then
+            GarnovoSxcadPaletteWPF.CurrentInstance.RefreshMappingUI(
                 sourceName, targetName, sourceAtts, targetDefs)
         End If
     End Sub
@@ -401,10 +401,10 @@ Public Class MyCommands
             Dim dstRes As PromptNestedEntityResult = EDs.ED().GetNestedEntity(vbCrLf & "Chọn att đích")
             If dstRes.Status <> PromptStatus.OK Then Exit Do
             Using tr As Transaction = Curs.Start(Nothing)
-                Dim srcAtt = DirectCast(tr.GetObject(srcRes.ObjectId, OpenMode.ForRead), AttributeReference)
-                Dim dstAtt = DirectCast(tr.GetObject(dstRes.ObjectId, OpenMode.ForRead), AttributeReference)
-                Dim srcBlock = DirectCast(tr.GetObject(srcAtt.OwnerId, OpenMode.ForRead), BlockReference)
-                Dim dstBlock = DirectCast(tr.GetObject(dstAtt.OwnerId, OpenMode.ForRead), BlockReference)
+                Dim srcAtt = DirectCast(tr.GetObject(srcRes.ObjectId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), AttributeReference)
+                Dim dstAtt = DirectCast(tr.GetObject(dstRes.ObjectId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), AttributeReference)
+                Dim srcBlock = DirectCast(tr.GetObject(srcAtt.OwnerId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), BlockReference)
+                Dim dstBlock = DirectCast(tr.GetObject(dstAtt.OwnerId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), BlockReference)
                 Dim srcTag As String = srcAtt.Tag
                 Dim dstTag As String = dstAtt.Tag
                 If Not String.IsNullOrEmpty(srcTag) AndAlso Not String.IsNullOrEmpty(dstTag) Then
@@ -449,7 +449,7 @@ Public Class MyCommands
             cmdReadSTables.dics.Remove(srcName)
             Dim oldKeys As New List(Of String)
             For Each kv In cmdReadSTables.dics
-                If kv.Key.Cons(srcName) AndAlso kv.Key.Length > srcName AndAlso kv.Key Then oldKeys.Add(kv.Key)
+                If ThuVienScale.ThuVien_Scale.Cons(kv.Key, srcName) AndAlso kv.Key.Length > srcName AndAlso kv.Key Then oldKeys.Add(kv.Key)
             Next
             For Each key In oldKeys
                 cmdReadSTables.dics.Remove(key)
@@ -486,7 +486,7 @@ Public Class MyCommands
 #Region "Vẽ bảng tra cứu block thép"
     <CommandMethod("VESHOP_BTK_VALLAVAN", CommandFlags.Redraw)>
     Public Shared Sub cmd_VeShopThepTuBTK()
-        VeShopThepBTK.VeShopThepTuBTK(GarnovoVallavanPaletteWPF.TyLeShop)
+        VeShopThepBTK.VeShopThepTuBTK(GarnovoSxcadPaletteWPF.TyLeShop)
     End Sub
 #End Region
 
@@ -532,7 +532,7 @@ Public Class MyCommands
 
         Dim blocksGroup = cmdDimcotExts.GroupByDist(blocksSorted, Htextlb * 3)
         Using acTran As Transaction = Curs.Start(Nothing)
-            Dim modelSpace As BlockTableRecord = TryCast(acTran.GetObject(Curs.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
+            Dim modelSpace As BlockTableRecord = TryCast(acTran.GetObject(Curs.Database.CurrentSpaceId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite), BlockTableRecord)
             For Each blockblock In blocksGroup
                 Dim extofblock As New Extents3d()
                 For Each bl In blockblock : extofblock.AddExtents(bl.Bounds.Value) : Next
@@ -633,8 +633,8 @@ Public Class MyCommands
         Dim ids = ed.Select(0, "*LINE")
         If ids.Count > 1 Then
             Using tr = db.TransactionManager.StartTransaction()
-                Dim c1 = TryCast(tr.GetObject(ids(0), OpenMode.ForRead), Curve)
-                Dim c2 = TryCast(tr.GetObject(ids(1), OpenMode.ForRead), Curve)
+                Dim c1 = TryCast(tr.GetObject(ids(0), Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), Curve)
+                Dim c2 = TryCast(tr.GetObject(ids(1), Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), Curve)
 
                 EDs.Princ("c1xc2=" & c1.IntersectP(c2, Intersect.OnBothOperands), "")
                 tr.Commit()
@@ -1009,7 +1009,7 @@ Public Class MyCommands
         End If
         Using tr As Transaction = db.TransactionManager.StartTransaction()
             For i As Integer = 0 To selRes.Value.Count - 1
-                Dim br = TryCast(tr.GetObject(selRes.Value(i).ObjectId, OpenMode.ForRead), BlockReference)
+                Dim br = TryCast(tr.GetObject(selRes.Value(i).ObjectId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), BlockReference)
                 If br Is Nothing Then Continue For
                 ' Kiểm tra XData
                 Dim xd = br.XData
@@ -1054,14 +1054,14 @@ Public Class MyCommands
                     End If
                 Else
                     ' Tấm méo: Lấy Extents từ geometry block definition
-                    Dim blkRecord = DirectCast(tr.GetObject(br.BlockTableRecord, OpenMode.ForRead), BlockTableRecord)
+                    Dim blkRecord = DirectCast(tr.GetObject(br.BlockTableRecord, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), BlockTableRecord)
                     Try
                         Dim localExt As Extents3d? = Nothing
                         Dim polyVerts As New List(Of Double())
                         Dim hasPolyline As Boolean = False
 
                         For Each objId As ObjectId In blkRecord
-                            Dim ent = TryCast(tr.GetObject(objId, OpenMode.ForRead), Entity)
+                            Dim ent = TryCast(tr.GetObject(objId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), Entity)
                             If ent Is Nothing Then Continue For
                             ' GeometricExtents can throw for some entity types. Such an entity is
                             ' skipped on its own without losing the rest of the block.
@@ -1276,7 +1276,7 @@ Public Class MyCommands
         ' ===== Bước 5: Vẽ sơ đồ lên không gian Model =====
         Using tr As Transaction = db.TransactionManager.StartTransaction()
             Dim btr As BlockTableRecord = DirectCast(
-                tr.GetObject(db.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
+                tr.GetObject(db.CurrentSpaceId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite), BlockTableRecord)
 
             ' Layer
             Dim plLayerName As String = "SC_CutSheet"
@@ -1699,7 +1699,7 @@ Public Class MyCommands
                     ' TryGetObjectId chuyển từ Handle ra ObjectId thực tế
                     If db.TryGetObjectId(h, objId) Then
                         Using tr As OpenCloseTransaction = db.TransactionManager.StartOpenCloseTransaction()
-                            Dim ent = TryCast(tr.GetObject(objId, OpenMode.ForRead), Entity)
+                            Dim ent = TryCast(tr.GetObject(objId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), Entity)
                             If ent IsNot Nothing Then
                                 Dim ext = ent.GeometricExtents
                                 ' Tâm của Block
@@ -1730,7 +1730,7 @@ Public Class MyCommands
         ' 3. Vẽ đường nối với 2 vòng tròn đánh dấu và Zoom
         Using dl As DocumentLock = doc.LockDocument()
             Using tr As Transaction = db.TransactionManager.StartTransaction()
-                Dim btr = DirectCast(tr.GetObject(db.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
+                Dim btr = DirectCast(tr.GetObject(db.CurrentSpaceId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite), BlockTableRecord)
 
                 ' Tạo Layer mới cho Link Line
                 ScaffoldHelper.EnsureLayer("SC_NestLink", 6) ' Màu 6 (Tím)
@@ -1738,13 +1738,13 @@ Public Class MyCommands
                 ' Xóa các đường nối cũ nếu có
                 Dim oldIds As New List(Of ObjectId)
                 For Each id In btr
-                    Dim e = TryCast(tr.GetObject(id, OpenMode.ForRead), Entity)
+                    Dim e = TryCast(tr.GetObject(id, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), Entity)
                     If e IsNot Nothing AndAlso e.Layer = "SC_NestLink" Then
                         oldIds.Add(id)
                     End If
                 Next
                 For Each oid In oldIds
-                    Dim e = tr.GetObject(oid, OpenMode.ForWrite)
+                    Dim e = tr.GetObject(oid, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite)
                     e.Erase()
                 Next
 
@@ -1754,7 +1754,7 @@ Public Class MyCommands
                     Dim h = New Handle(bestItem.SourceHandle)
                     Dim objId As ObjectId = ObjectId.Null
                     If db.TryGetObjectId(h, objId) Then
-                        Dim srcEnt = TryCast(tr.GetObject(objId, OpenMode.ForRead), Entity)
+                        Dim srcEnt = TryCast(tr.GetObject(objId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), Entity)
                         If srcEnt IsNot Nothing Then
                             Dim ext = srcEnt.GeometricExtents
                             srcPt3d = New Point3d((ext.MinPoint.X + ext.MaxPoint.X) / 2.0, (ext.MinPoint.Y + ext.MaxPoint.Y) / 2.0, 0)

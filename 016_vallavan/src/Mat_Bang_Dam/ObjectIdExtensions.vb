@@ -13,7 +13,7 @@ Module ObjectIdExtensions
         Dim ids As List(Of ObjectId) = New List(Of ObjectId)()
 
         ' Handles that do not resolve are dropped. Order is kept and duplicates are not removed.
-        For Each asm In ThuVienScale.ThuVien_Scale.SplitDefault(strs, StringSplitOptions.RemoveEmptyEntries)
+        For Each asm In strs.SplitDefault
             Dim id = asm.GetObjectId(db)
             If id <> ObjectId.Null Then
                 ids.Add(id)

@@ -4,6 +4,14 @@ Imports System.Windows.Controls.Primitives
 
 Namespace Mat_Bang_Dam
 Module PaletteUtils
+    ''' <summary>Calls handler when the pick-first selection changes in any drawing, open now or opened later.</summary>
+    Public Sub OnImpliedSelection(handler As EventHandler)
+        For Each d As Autodesk.AutoCAD.ApplicationServices.Document In Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
+            AddHandler d.ImpliedSelectionChanged, handler
+        Next
+        AddHandler Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.DocumentCreated, Sub(s, e) AddHandler e.Document.ImpliedSelectionChanged, handler
+    End Sub
+
     ''' <summary>
     ''' Each control is keyed by its Name under appname and section in the VB registry settings
     ''' store. Controls sharing a Name share one value, and other control types are ignored.

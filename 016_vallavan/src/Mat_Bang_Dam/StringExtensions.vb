@@ -32,6 +32,23 @@ Public Module StringExtensions
         Return Strings.Right(If(str, ""), n)
     End Function
 
+    <Extension()>
+    Public Function Join(strs As IEnumerable(Of String), separator As String) As String
+        Return String.Join(separator, If(strs, New String() {}))
+    End Function
+
+    ''' <summary>The digits at the end of the text: "A-12" gives "12", "D16" gives "16"; none gives "".</summary>
+    <Extension()>
+    Public Function GetIncrement(str As String) As String
+        Return Text.RegularExpressions.Regex.Match(If(str, ""), "\d+$").Value
+    End Function
+
+    ''' <summary>ThuVien_Scale.SplitDefault with its default separators (X, x, *, comma, space).</summary>
+    <Extension()>
+    Public Function SplitDefault(str As String, Optional so As StringSplitOptions = StringSplitOptions.None) As List(Of String)
+        Return ThuVienScale.ThuVien_Scale.SplitDefault(str, so)
+    End Function
+
     Public Function Mid(str As String, start As Integer, Optional length As Integer = -1) As String
         Return If(length < 0, Strings.Mid(If(str, ""), start), Strings.Mid(If(str, ""), start, length))
     End Function

@@ -9,6 +9,18 @@ Public Class THKLCDSPalette
     Inherits PaletteSet
 
     Private Shared wasVisible As Boolean = False
+
+    ''' <summary>
+    ''' The panel of XTL_VALLAVAN: column, beam and slab quantities by floor; beams picked in the drawing
+    ''' fill the beam view.
+    ''' </summary>
+    Sub New()
+        MyBase.New("Khối lượng cột dầm sàn")
+        AddVisual("Khối lượng", MyCommands.thklcdswpf)
+        AddHandler Core.Application.DocumentManager.DocumentToBeDeactivated, Sub(s, e) wasVisible = Visible
+        AddHandler Core.Application.DocumentManager.DocumentActivated, Sub(s, e) Visible = e.Document IsNot Nothing AndAlso wasVisible
+        PaletteUtils.OnImpliedSelection(AddressOf Doc_ImpliedSelectionChanged)
+    End Sub
     Private Shared Sub Doc_ImpliedSelectionChanged(sender As Object, e As EventArgs)
         Try
             ' Lấy tài liệu đang hoạt động (Document Manager) từ object sender

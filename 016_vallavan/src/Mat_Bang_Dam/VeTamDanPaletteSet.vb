@@ -12,6 +12,18 @@ Namespace Mat_Bang_Dam
         Private Shared wasVisible As Boolean = False
 
         ''' <summary>
+        ''' The panel of VTD_VALLAVAN: the VeTamDanWPF view, hidden and shown again as drawings are switched.
+        ''' </summary>
+        Sub New()
+            MyBase.New("Vẽ tấm đan")
+            If MyCommands._VeTamDanWPF Is Nothing Then MyCommands._VeTamDanWPF = New VeTamDanWPF
+            AddVisual("Vẽ tấm đan", MyCommands._VeTamDanWPF)
+            AddHandler Core.Application.DocumentManager.DocumentActivated, AddressOf OnDocFocus
+            AddHandler Core.Application.DocumentManager.DocumentToBeDestroyed, AddressOf CloseDwg
+            AddHandler Core.Application.DocumentManager.DocumentToBeDeactivated, AddressOf LostCoreConsole
+        End Sub
+
+        ''' <summary>
         ''' Đóng mở
         ''' </summary>
         Private Sub OnDocFocus(

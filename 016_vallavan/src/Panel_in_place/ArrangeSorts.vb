@@ -80,53 +80,53 @@ Module ArrangeSorts
             Do While pl1.MiddleCenter.Inside(ext3d)
                 eColl.Add(pl1)
                 Dim pl11 As Polyline = pl1.Clone()
-                Move(pl11, vpl * h * k)
+                AddColumnItems.Move(pl11, vpl * h * k)
                 ModifyBySole(pl11, lnF, vsole0, h, SoleDistance, k)
                 Do While pl11.MiddleCenter.Inside(ext3d)
                     eColl.Add(pl11)
                     pl11 = pl11.Clone
-                    Move(pl11, vpl * h * k)
+                    AddColumnItems.Move(pl11, vpl * h * k)
                     ModifyBySole(pl11, lnF, vsole0, h, SoleDistance, k)
                 Loop
                 pl11 = pl1.Clone
-                Move(pl11, -vpl * h * k)
+                AddColumnItems.Move(pl11, -vpl * h * k)
                 ModifyBySole(pl11, lnF, vsole0, h, SoleDistance, -k)
                 Do While pl11.MiddleCenter.Inside(ext3d)
                     eColl.Add(pl11)
                     pl11 = pl11.Clone
-                    Move(pl11, -vpl * h * k)
+                    AddColumnItems.Move(pl11, -vpl * h * k)
                     ModifyBySole(pl11, lnF, vsole0, h, SoleDistance, -k)
                 Loop
                 pl1 = pl1.Clone
-                Move(pl1, v * w)
+                AddColumnItems.Move(pl1, v * w)
             Loop
 
             pl1 = pl0.Clone
             ' The backward sweep starts one column back because pl0 was already added by the
             ' forward sweep.
-            Move(pl1, -v * w)
+            AddColumnItems.Move(pl1, -v * w)
             Do While pl1.MiddleCenter.Inside(ext3d)
                 eColl.Add(pl1)
                 Dim pl11 As Polyline = pl1.Clone()
-                Move(pl11, vpl * h * k)
+                AddColumnItems.Move(pl11, vpl * h * k)
                 ModifyBySole(pl11, lnF, vsole0, h, SoleDistance, k)
                 Do While pl11.MiddleCenter.Inside(ext3d)
                     eColl.Add(pl11)
                     pl11 = pl11.Clone
-                    Move(pl11, vpl * h * k)
+                    AddColumnItems.Move(pl11, vpl * h * k)
                     ModifyBySole(pl11, lnF, vsole0, h, SoleDistance, k)
                 Loop
                 pl11 = pl1.Clone
-                Move(pl11, -vpl * h * k)
+                AddColumnItems.Move(pl11, -vpl * h * k)
                 ModifyBySole(pl11, lnF, vsole0, h, SoleDistance, -k)
                 Do While pl11.MiddleCenter.Inside(ext3d)
                     eColl.Add(pl11)
                     pl11 = pl11.Clone
-                    Move(pl11, -vpl * h * k)
+                    AddColumnItems.Move(pl11, -vpl * h * k)
                     ModifyBySole(pl11, lnF, vsole0, h, SoleDistance, -k)
                 Loop
                 pl1 = pl1.Clone
-                Move(pl1, -v * w)
+                AddColumnItems.Move(pl1, -v * w)
             Loop
         Else
             ' Zero here and a zero vector make ModifyBySole a no-op for the first band. Rows then
@@ -141,51 +141,51 @@ Module ArrangeSorts
             Do While pl1.MiddleCenter.Inside(ext3d)
                 eColl.Add(pl1)
                 Dim pl11 As Polyline = pl1.Clone()
-                Move(pl11, vpl * (h + h1) * k)
+                AddColumnItems.Move(pl11, vpl * (h + h1) * k)
                 ModifyBySole(pl11, lnF, vsole0, h, h1, SoleDistance, k)
                 Do While pl11.MiddleCenter.Inside(ext3d)
                     eColl.Add(pl11)
                     pl11 = pl11.Clone
-                    Move(pl11, vpl * (h + h1) * k)
+                    AddColumnItems.Move(pl11, vpl * (h + h1) * k)
                     ModifyBySole(pl11, lnF, vsole0, h, h1, SoleDistance, k)
                 Loop
                 pl11 = pl1.Clone
-                Move(pl11, -vpl * (h + h1) * k)
+                AddColumnItems.Move(pl11, -vpl * (h + h1) * k)
                 ModifyBySole(pl11, lnF, vsole0, h, h1, SoleDistance, -k)
                 Do While pl11.MiddleCenter.Inside(ext3d)
                     eColl.Add(pl11)
                     pl11 = pl11.Clone
-                    Move(pl11, -vpl * (h + h1) * k)
+                    AddColumnItems.Move(pl11, -vpl * (h + h1) * k)
                     ModifyBySole(pl11, lnF, vsole0, h, h1, SoleDistance, -k)
                 Loop
                 pl1 = pl1.Clone
-                Move(pl1, v * w)
+                AddColumnItems.Move(pl1, v * w)
             Loop
 
             pl1 = pl0.Clone
-            Move(pl1, -v * w)
+            AddColumnItems.Move(pl1, -v * w)
             Do While pl1.MiddleCenter.Inside(ext3d)
                 eColl.Add(pl1)
                 Dim pl11 As Polyline = pl1.Clone()
-                Move(pl11, vpl * (h + h1) * k)
+                AddColumnItems.Move(pl11, vpl * (h + h1) * k)
                 ModifyBySole(pl11, lnF, vsole0, h, h1, SoleDistance, k)
                 Do While pl11.MiddleCenter.Inside(ext3d)
                     eColl.Add(pl11)
                     pl11 = pl11.Clone
-                    Move(pl11, vpl * (h + h1) * k)
+                    AddColumnItems.Move(pl11, vpl * (h + h1) * k)
                     ModifyBySole(pl11, lnF, vsole0, h, h1, SoleDistance, k)
                 Loop
                 pl11 = pl1.Clone
-                Move(pl11, -vpl * (h + h1) * k)
+                AddColumnItems.Move(pl11, -vpl * (h + h1) * k)
                 ModifyBySole(pl11, lnF, vsole0, h, h1, SoleDistance, -k)
                 Do While pl11.MiddleCenter.Inside(ext3d)
                     eColl.Add(pl11)
                     pl11 = pl11.Clone
-                    Move(pl11, -vpl * (h + h1) * k)
+                    AddColumnItems.Move(pl11, -vpl * (h + h1) * k)
                     ModifyBySole(pl11, lnF, vsole0, h, h1, SoleDistance, -k)
                 Loop
                 pl1 = pl1.Clone
-                Move(pl1, -v * w)
+                AddColumnItems.Move(pl1, -v * w)
             Loop
 
             SoleDistance = SoleDistance1
@@ -202,51 +202,51 @@ Module ArrangeSorts
             Do While pl1.MiddleCenter.Inside(ext3d)
                 eColl.Add(pl1)
                 Dim pl11 As Polyline = pl1.Clone()
-                Move(pl11, vpl * (h + h1) * k)
+                AddColumnItems.Move(pl11, vpl * (h + h1) * k)
                 ModifyBySole1(pl11, lnF, vsole0_1, h, h1, SoleDistance, k)
                 Do While pl11.MiddleCenter.Inside(ext3d)
                     eColl.Add(pl11)
                     pl11 = pl11.Clone
-                    Move(pl11, vpl * (h + h1) * k)
+                    AddColumnItems.Move(pl11, vpl * (h + h1) * k)
                     ModifyBySole1(pl11, lnF, vsole0_1, h, h1, SoleDistance, k)
                 Loop
                 pl11 = pl1.Clone
-                Move(pl11, -vpl * (h + h1) * k)
+                AddColumnItems.Move(pl11, -vpl * (h + h1) * k)
                 ModifyBySole1(pl11, lnF, vsole0_1, h, h1, SoleDistance, -k)
                 Do While pl11.MiddleCenter.Inside(ext3d)
                     eColl.Add(pl11)
                     pl11 = pl11.Clone
-                    Move(pl11, -vpl * (h + h1) * k)
+                    AddColumnItems.Move(pl11, -vpl * (h + h1) * k)
                     ModifyBySole1(pl11, lnF, vsole0_1, h, h1, SoleDistance, -k)
                 Loop
                 pl1 = pl1.Clone
-                Move(pl1, v * w)
+                AddColumnItems.Move(pl1, v * w)
             Loop
 
             pl1 = pl0.Clone
-            Move(pl1, -v * w)
+            AddColumnItems.Move(pl1, -v * w)
             Do While pl1.MiddleCenter.Inside(ext3d)
                 eColl.Add(pl1)
                 Dim pl11 As Polyline = pl1.Clone()
-                Move(pl11, vpl * (h + h1) * k)
+                AddColumnItems.Move(pl11, vpl * (h + h1) * k)
                 ModifyBySole1(pl11, lnF, vsole0_1, h, h1, SoleDistance, k)
                 Do While pl11.MiddleCenter.Inside(ext3d)
                     eColl.Add(pl11)
                     pl11 = pl11.Clone
-                    Move(pl11, vpl * (h + h1) * k)
+                    AddColumnItems.Move(pl11, vpl * (h + h1) * k)
                     ModifyBySole1(pl11, lnF, vsole0_1, h, h1, SoleDistance, k)
                 Loop
                 pl11 = pl1.Clone
-                Move(pl11, -vpl * (h + h1) * k)
+                AddColumnItems.Move(pl11, -vpl * (h + h1) * k)
                 ModifyBySole1(pl11, lnF, vsole0_1, h, h1, SoleDistance, -k)
                 Do While pl11.MiddleCenter.Inside(ext3d)
                     eColl.Add(pl11)
                     pl11 = pl11.Clone
-                    Move(pl11, -vpl * (h + h1) * k)
+                    AddColumnItems.Move(pl11, -vpl * (h + h1) * k)
                     ModifyBySole1(pl11, lnF, vsole0_1, h, h1, SoleDistance, -k)
                 Loop
                 pl1 = pl1.Clone
-                Move(pl1, -v * w)
+                AddColumnItems.Move(pl1, -v * w)
             Loop
 
         End If
@@ -261,18 +261,18 @@ Module ArrangeSorts
         ' is then taken modulo SoleDistance+1. For example, with h = 0.6 and a centre 1.5 away,
         ' (1.5 - 0.3) / 0.6 = 2, and 2 Mod 3 = 2.
         Dim mcen As Double = (TimGiaoCat.MinDist(pl1.MiddleCenter, ln0, True) - 0.5 * h) / h Mod (SoleDistance + 1)
-        Move(pl1, vsole * extras)
+        AddColumnItems.Move(pl1, vsole * extras)
         ' Each call adds one stagger step to a clone of the previous row. When the index is within
         ' 0.1 of SoleDistance, the row is pulled back by SoleDistance steps instead, which bounds
         ' the running shift.
-        If Maths.Eq(mcen, SoleDistance, 0.1) Then Move(pl1, -SoleDistance * vsole * extras)
+        If Maths.Eq(mcen, SoleDistance, 0.1) Then AddColumnItems.Move(pl1, -SoleDistance * vsole * extras)
     End Sub
 
     Sub ModifyBySole(pl1 As Polyline, ln0 As Line, vsole As Vector3d, h As Double, h1 As Double, SoleDistance As Double, Optional extras As Double = 1.0)
         If vsole.Length <= 0.001 Then Exit Sub
         Dim mcen As Double = (TimGiaoCat.MinDist(pl1.MiddleCenter, ln0, True) - 0.5 * h) / (h + h1) Mod (SoleDistance + 1)
-        Move(pl1, vsole * extras)
-        If Maths.Eq(mcen, SoleDistance, 0.1) Then Move(pl1, -SoleDistance * vsole * extras)
+        AddColumnItems.Move(pl1, vsole * extras)
+        If Maths.Eq(mcen, SoleDistance, 0.1) Then AddColumnItems.Move(pl1, -SoleDistance * vsole * extras)
     End Sub
 
     Sub ModifyBySole1(pl1 As Polyline, ln0 As Line, vsole As Vector3d, h As Double, h1 As Double, SoleDistance As Double, Optional extras As Double = 1.0)
@@ -280,8 +280,8 @@ Module ArrangeSorts
         ' Second-band rows start one h above the first band, so h is also removed before dividing
         ' by the h + h1 cycle.
         Dim mcen As Double = (TimGiaoCat.MinDist(pl1.MiddleCenter, ln0, True) - 0.5 * h1 - h) / (h + h1) Mod (SoleDistance + 1)
-        Move(pl1, vsole * extras)
-        If Maths.Eq(mcen, SoleDistance, 0.1) Then Move(pl1, -SoleDistance * vsole * extras)
+        AddColumnItems.Move(pl1, vsole * extras)
+        If Maths.Eq(mcen, SoleDistance, 0.1) Then AddColumnItems.Move(pl1, -SoleDistance * vsole * extras)
     End Sub
 
 End Module

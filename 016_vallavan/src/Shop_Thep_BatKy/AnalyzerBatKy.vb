@@ -66,7 +66,7 @@ Namespace Shop_Thep_BatKy
 
                 Dim ids = EDs.Select(Editor, 0, "INSERT,*LINE,ARC,*TEXT,LEADER,CIRCLE", 8, layers)
                 If ids.Count < 1 Then
-                    Princ("Không chọn được đối tượng nào.")
+                    EDs.Princ("Không chọn được đối tượng nào.")
                     Exit Sub
                 End If
 
@@ -236,7 +236,7 @@ Namespace Shop_Thep_BatKy
                     ' --- Draw annotations ---
                     CreateAnnotations(segments, tr, btr)
 
-                    Princ("Thống kê thép hoàn tất: " & segments.Count.ToString & " thanh thép.")
+                    EDs.Princ("Thống kê thép hoàn tất: " & segments.Count.ToString & " thanh thép.")
                     tr.Commit()
                 End Using
 
@@ -740,7 +740,7 @@ Namespace Shop_Thep_BatKy
                                      End Sub)
                     End If
                 Catch ex As Exception
-                    Princ("Lỗi tạo ghi chú: " & ex.Message)
+                    EDs.Princ("Lỗi tạo ghi chú: " & ex.Message)
                 End Try
             Next
         End Sub
@@ -798,13 +798,13 @@ Namespace Shop_Thep_BatKy
                                     ' The "TRACE_LINE" tag is what ClearTraceLines looks for.
                                     tracer.AddXdata(TraceXName, "TRACE_LINE")
                                     tracer.ToDatabase(tr, btr)
-                                    Princ("← Đã tìm ngược text gốc từ thép triển khai.")
+                                    EDs.Princ("← Đã tìm ngược text gốc từ thép triển khai.")
                                     tr.Commit()
                                     Exit Sub
                                 End If
                             End If
                         End If
-                        Princ("Không tìm thấy text gốc. XData có thể đã bị xóa.")
+                        EDs.Princ("Không tìm thấy text gốc. XData có thể đã bị xóa.")
                         tr.Commit()
                         Exit Sub
                     End If
@@ -814,7 +814,7 @@ Namespace Shop_Thep_BatKy
                     ' Origin is also what GetEntityMidPoint returns for entities without bounds.
                     ' An object whose point really is the origin is rejected too.
                     If textOrigin = Point3d.Origin Then
-                        Princ("Đối tượng được chọn không hợp lệ.")
+                        EDs.Princ("Đối tượng được chọn không hợp lệ.")
                         tr.Commit()
                         Exit Sub
                     End If
@@ -844,7 +844,7 @@ Namespace Shop_Thep_BatKy
                     Next
 
                     If matchSteel Is Nothing Then
-                        Princ("Không tìm thấy thép tương ứng. Vui lòng chạy Thống kê trước.")
+                        EDs.Princ("Không tìm thấy thép tương ứng. Vui lòng chạy Thống kê trước.")
                         tr.Commit()
                         Exit Sub
                     End If
@@ -857,12 +857,12 @@ Namespace Shop_Thep_BatKy
                     traceLine.AddXdata(TraceXName, "TRACE_LINE")
                     traceLine.ToDatabase(tr, btr)
 
-                    Princ("→ Đã tìm thép triển khai từ text gốc.")
+                    EDs.Princ("→ Đã tìm thép triển khai từ text gốc.")
                     tr.Commit()
                 End Using
                 End Using
             Catch ex As Exception
-                Princ("Lỗi TraceSteelFromText: " & ex.Message)
+                EDs.Princ("Lỗi TraceSteelFromText: " & ex.Message)
             End Try
         End Sub
 
@@ -910,9 +910,9 @@ Namespace Shop_Thep_BatKy
                     tr.Commit()
                 End Using
                 End Using
-                Princ("Đã xóa " & erased & " đường Line tìm thép.")
+                EDs.Princ("Đã xóa " & erased & " đường Line tìm thép.")
             Catch ex As Exception
-                Princ("Lỗi khi xóa Trace Line: " & ex.Message)
+                EDs.Princ("Lỗi khi xóa Trace Line: " & ex.Message)
             End Try
         End Sub
 

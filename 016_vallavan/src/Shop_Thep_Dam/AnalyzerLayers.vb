@@ -18,10 +18,10 @@ Module AnalyzerLayers
     ''' argument 0 applies to unreadable text.
     ''' </summary>
     Function d5000() As Double
-        Return If(IsNN(_ShopThepSettingsWPF), Mat_Bang_Dam.Maths.[CInt](_ShopThepSettingsWPF.cbOffsetSteel.Text, 0), 5000.0#)
+        Return If(IsNN(MyCommands._ShopThepSettingsWPF), Mat_Bang_Dam.Maths.[CInt](MyCommands._ShopThepSettingsWPF.cbOffsetSteel.Text, 0), 5000.0#)
     End Function
     Friend Sub AnalyzerLayer(_ShopThepWPF As ShopThepWPF)
-        Khoi_Tao_vallavan()
+        Khoi_Tao_sxcad()
 
         ' Auto mode uses the built-in layer lists from Defs; otherwise the layers typed on the
         ' form are used.
@@ -126,7 +126,7 @@ Module AnalyzerLayers
                 If NoiSole AndAlso Curves.Length(st.Curve) > If(CutSteelJig.MaxSteel < 12, 1000.0# * CutSteelJig.MaxSteel, CutSteelJig.MaxSteel) AndAlso st.SteelItem.SL > 1 Then
                     ' AndAlso binds tighter than OrElse, so halving happens when (the 50% option
                     ' is ticked and SL >= 2) or when SL = 2.
-                    If _ShopThepSettingsWPF.cCatThep50.IsChecked.GetValueOrDefault(False) = True AndAlso st.SteelItem.SL >= 2 OrElse st.SteelItem.SL = 2 Then
+                    If MyCommands._ShopThepSettingsWPF.cCatThep50.IsChecked.GetValueOrDefault(False) = True AndAlso st.SteelItem.SL >= 2 OrElse st.SteelItem.SL = 2 Then
                         Dim st1 = st.Clone()
                         Dim st2 = st.Clone()
                         st1.SteelItem.SL = st.SteelItem.SL * 0.5
@@ -202,7 +202,7 @@ Module AnalyzerLayers
                             If IsNN(pl) AndAlso pl.Area > 1 Then
                                 Xdatas.AddXdata(pl, "vallaVan.ShopThep.MCL", "Mien Chiu Luc")
                                 pl.Closed = True
-                                Dim skipHatch As Boolean = _ShopThepSettingsWPF IsNot Nothing AndAlso _ShopThepSettingsWPF.bohatch IsNot Nothing AndAlso _ShopThepSettingsWPF.bohatch.IsChecked.HasValue AndAlso _ShopThepSettingsWPF.bohatch.IsChecked.Value
+                                Dim skipHatch As Boolean = MyCommands._ShopThepSettingsWPF IsNot Nothing AndAlso MyCommands._ShopThepSettingsWPF.bohatch IsNot Nothing AndAlso MyCommands._ShopThepSettingsWPF.bohatch.IsChecked.HasValue AndAlso MyCommands._ShopThepSettingsWPF.bohatch.IsChecked.Value
                                 If Not skipHatch Then
                                     Dim hats As New Hatch
                                     hats.SetHatchPattern(HatchPatternType.PreDefined, "ANSI31")
@@ -248,13 +248,13 @@ Module AnalyzerLayers
         ' khongTinhLaiNeo stays True when the form is missing, so nothing is recalculated. An
         ' indeterminate checkbox gives Not Nothing = Nothing, which becomes False, so
         ' recalculation does run.
-        If IsNN(_ShopThepWPF) Then khongTinhLaiNeo = (Not _ShopThepWPF.cb_tinh_lai_neo.IsChecked).GetValueOrDefault()
+        If IsNN(MyCommands._ShopThepWPF) Then khongTinhLaiNeo = (Not MyCommands._ShopThepWPF.cb_tinh_lai_neo.IsChecked).GetValueOrDefault()
         If khongTinhLaiNeo Then Exit Sub
         ' Ratios are clamped to at least 1. Defaults are 40 for top bars, 30 for bottom bars and
         ' 25 for cover.
-        Dim khoangcachneo = Math.Max(1, Mat_Bang_Dam.Maths.CDouble(_ShopThepWPF.KhoangNEO.Text, 40))
-        Dim khoangcachneoduoi = Math.Max(1, Mat_Bang_Dam.Maths.CDouble(_ShopThepWPF.KhoangNEOduoi.Text, 30))
-        Dim NorlazoVeThep = Mat_Bang_Dam.Maths.CDouble(_ShopThepWPF.NorlazoVeThep.Text, 25)
+        Dim khoangcachneo = Math.Max(1, Mat_Bang_Dam.Maths.CDouble(MyCommands._ShopThepWPF.KhoangNEO.Text, 40))
+        Dim khoangcachneoduoi = Math.Max(1, Mat_Bang_Dam.Maths.CDouble(MyCommands._ShopThepWPF.KhoangNEOduoi.Text, 30))
+        Dim NorlazoVeThep = Mat_Bang_Dam.Maths.CDouble(MyCommands._ShopThepWPF.NorlazoVeThep.Text, 25)
         HieuChinhSteel(sts1, dam, khoangcachneo, khoangcachneoduoi, NorlazoVeThep, True)
     End Sub
     Public Sub HieuChinhSteel(sts1 As List(Of SteelSegment), dam As DamBT, N_tren As Double, N_duoi As Double, NorlazoVeThep As Double, checkname As Boolean)
@@ -394,10 +394,10 @@ Module AnalyzerLayers
     End Sub
     Public Sub HieuChinhSteel0(sts1 As List(Of SteelSegment), gois As List(Of Goi))
         Dim khongTinhLaiNeo As Boolean = True
-        If IsNN(_ShopThepWPF) Then khongTinhLaiNeo = (Not _ShopThepWPF.cb_tinh_lai_neo.IsChecked).GetValueOrDefault()
+        If IsNN(MyCommands._ShopThepWPF) Then khongTinhLaiNeo = (Not MyCommands._ShopThepWPF.cb_tinh_lai_neo.IsChecked).GetValueOrDefault()
         If khongTinhLaiNeo Then Exit Sub
-        Dim khoangcachneo = Math.Max(1, Mat_Bang_Dam.Maths.CDouble(_ShopThepWPF.KhoangNEO.Text, 40))
-        Dim khoangcachneoduoi = Math.Max(1, Mat_Bang_Dam.Maths.CDouble(_ShopThepWPF.KhoangNEOduoi.Text, 30))
+        Dim khoangcachneo = Math.Max(1, Mat_Bang_Dam.Maths.CDouble(MyCommands._ShopThepWPF.KhoangNEO.Text, 40))
+        Dim khoangcachneoduoi = Math.Max(1, Mat_Bang_Dam.Maths.CDouble(MyCommands._ShopThepWPF.KhoangNEOduoi.Text, 30))
         For Each st As SteelSegment In sts1
 
             ' Unlike HieuChinhSteel, supports are matched without a cover margin and hooks are
@@ -444,7 +444,7 @@ Module AnalyzerLayers
 
 
     Function PrintSteelNote() As Double
-        Return CDbl(If(IsNN(_ShopThepSettingsWPF), _ShopThepSettingsWPF.cbDrawAnalyzeResult.Text.IsTrue(), False))
+        Return CDbl(If(IsNN(MyCommands._ShopThepSettingsWPF), MyCommands._ShopThepSettingsWPF.cbDrawAnalyzeResult.Text.IsTrue(), False))
     End Function
 
     Public Function GetCoordinates(ld As Leader) As List(Of Point3d)
@@ -499,7 +499,7 @@ Module AnalyzerLayers
             Next
             ' The longest chain after combining is kept; if nothing combines, the horizontal piece
             ' alone is used.
-            st.Curve = TryCombine(RemoveArcs(st.CVS, 0.1), False, 1).OfType(Of Curve)().OrderBy(Function(x) Curves.Length(x)).LastOrDefault
+            st.Curve = Curves.TryCombine(RemoveArcs(st.CVS, 0.1), False, 1).OfType(Of Curve)().OrderBy(Function(x) Curves.Length(x)).LastOrDefault
             If st.Curve Is Nothing Then st.Curve = BTD
             st.CurveFull = CType(st.Curve.Clone(), Curve)
             ' CurveFull keeps the unflattened shape; Curve is the flattened copy used from here
@@ -514,6 +514,7 @@ Module AnalyzerLayers
         Return STS0
 
     End Function
+    <System.Runtime.CompilerServices.Extension()>
     Public Function Flatten(cv As Curve) As Curve
         ' Get the coordinates of the original curve
         If IsNothing(cv) OrElse Not cv.Bounds.HasValue Then Return cv
@@ -538,6 +539,7 @@ Module AnalyzerLayers
             Return cv
         End If
     End Function
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub Draw(stsup As List(Of SteelSegment), vector As Vector3d, tr As Transaction, btr As BlockTableRecord)
         Dim nextch% = 0
         Dim MoveVector As Vector3d = d5000() * vector
@@ -763,6 +765,7 @@ Module AnalyzerLayers
     ''' one neighbour, that neighbour is extended to the line from the arc centre through its
     ''' midpoint. The returned collection never contains arcs.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Public Function RemoveArcs(_cvs As List(Of Curve), Optional exp As Double = 0.1) As DBObjectCollection
         Dim Arcs As List(Of Arc) = DBObjectCollections.ToList(Of Arc)(_cvs, Nothing)
         Dim otherCurves = _cvs.Except(Arcs).ToList()
@@ -821,6 +824,7 @@ Module AnalyzerLayers
         End If
         Return cvs
     End Function
+    <System.Runtime.CompilerServices.Extension()>
     Public Function FindConnected1(cv0 As Curve, _cvs As IEnumerable(Of Curve), Optional exp As Double = 1.0E-05) As List(Of Curve)
         Dim cvs As New List(Of Curve)
         Dim otherCurves As List(Of Curve) = _cvs.ToList()

@@ -90,7 +90,7 @@ Module BeThepMdl
                     coor.Insert(min + 1, line.EndPoint)
                     ' Inserting the step can create repeated or collinear vertices.
                     coor = coor.RemoveDuplicate().RemoveStraight(0.01)
-                    Coords.Set(cr, coor, ts)
+                    Mat_Bang_Dam.Coords.Set(cr, coor, ts)
                 End If
 
                 ' Steel data is matched against the reshaped geometry before it is rotated back.

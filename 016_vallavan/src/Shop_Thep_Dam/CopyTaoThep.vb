@@ -15,7 +15,7 @@ Namespace Shop_Thep_Dam
 Public Class CopyTaoThep
     <CommandMethod("CCT_VALLAVAN_KHONG_DIM")>
     Public Sub GhiChuThep2()
-        Khoi_Tao_vallavan()
+        Khoi_Tao_sxcad()
         Dim Hchu As Double = cao_chu_form_tao_thep()
 
         ' The style name is built from this ratio through CStr. A text height of 250 gives 100, so
@@ -69,11 +69,11 @@ Public Class CopyTaoThep
                 Dim basept1 = midCenter
                 Dim newpt1 = midCenter
                 Dim s1 As String = ""
-                If Jigs.JigTranslationWithBasePoint(cvs, newpt1, "", s1, "Xác định vị trí") = PromptStatus.OK Then
+                If Mat_Bang_Dam.Jigs.JigTranslationWithBasePoint(cvs, newpt1, "", s1, "Xác định vị trí") = PromptStatus.OK Then
                     For Each ent As Entity In cvs
                         ent.TransformBy(Matrix3d.Displacement(newpt1.GetAsVector))
                         Dim cv = TryCast(ent, Curve)
-                        If IsNN(cv) Then
+                        If sxBasic.VbLanguageExts.IsNN(cv) Then
                         End If
                     Next
                     cvs.ToDatabase
@@ -90,7 +90,7 @@ Public Class CopyTaoThep
     ''' </summary>
     <CommandMethod("CCT_VALLAVAN")>
     Public Sub GhiChuThep_coDim()
-        Khoi_Tao_vallavan()
+        Khoi_Tao_sxcad()
         Dim Hchu As Double = cao_chu_form_tao_thep()
 
         Dim TyLeCao As Double = Hchu / 2.5
@@ -132,13 +132,13 @@ Public Class CopyTaoThep
                 Dim basept = middleCenter
                 Dim newpt = basept
                 Dim s1 As String = ""
-                If Jigs.JigTranslationWithBasePoint(cvs, newpt, "", s1, "Xác định vị trí") = PromptStatus.OK Then
+                If Mat_Bang_Dam.Jigs.JigTranslationWithBasePoint(cvs, newpt, "", s1, "Xác định vị trí") = PromptStatus.OK Then
                     Dim dimid = Tbls.Search(Curs.Database, DimStyleName, Tbls.TBType.DimStyle)
                     Dim dds As New DBObjectCollection
                     For Each ent As Entity In cvs
                         ent.TransformBy(Matrix3d.Displacement(newpt.GetAsVector))
                         Dim cv = TryCast(ent, Curve)
-                        If IsNN(cv) Then
+                        If sxBasic.VbLanguageExts.IsNN(cv) Then
                             Dim pt3ds = cv.Coordinates
                             If pt3ds.Count > 1 Then
                                 For i As Integer = 0 To pt3ds.Count - 2
@@ -200,7 +200,7 @@ Public Class CopyTaoThep
     ''' </summary>
     <CommandMethod("DTS_VALLAVAN")>
     Public Sub DimThep2()
-        Khoi_Tao_vallavan()
+        Khoi_Tao_sxcad()
         Dim Hchu As Double = cao_chu_form_tao_thep()
 
         Dim TyLeCao As Double = Hchu / 2.5
@@ -225,23 +225,23 @@ Public Class CopyTaoThep
                     ' These coordinates are taken before any fix below replaces cv. The stirrup
                     ' width dimension needs the original first two vertices.
                     Dim pt3dC = cv.Coordinates
-                    Dim sInfor = SteelInfor.ReadFrom(cv)
+                    Dim sInfor = Mat_Bang_Dam.SteelInfor.ReadFrom(cv)
 
                     '===Fix Tay kim ngu nhu Block THep================================================
-                    If IsNN(sInfor) AndAlso Not String.IsNullOrEmpty(sInfor.Block) AndAlso
+                    If sxBasic.VbLanguageExts.IsNN(sInfor) AndAlso Not String.IsNullOrEmpty(sInfor.Block) AndAlso
                         sInfor.Block.Contains("14") Then
-                        cv = RectangleHelper.FindRotatedRectangle(Curves.Coordinates(cv).OfType(Of Point3d))
+                        cv = RectangleHelper.FindRotatedRectangle(Mat_Bang_Dam.Curves.Coordinates(cv).OfType(Of Point3d))
                     End If
-                    If IsNN(cv) Then
+                    If sxBasic.VbLanguageExts.IsNN(cv) Then
                     End If
                     '===Fix Thep 9===========================================================
-                    If IsNN(sInfor) AndAlso Not String.IsNullOrEmpty(sInfor.Block) AndAlso (sInfor.Block.Contains("9") OrElse sInfor.Block.Contains("6")) Then
+                    If sxBasic.VbLanguageExts.IsNN(sInfor) AndAlso Not String.IsNullOrEmpty(sInfor.Block) AndAlso (sInfor.Block.Contains("9") OrElse sInfor.Block.Contains("6")) Then
                         Try
                             ' Explode the bar, drop arcs, join the rest with a gap tolerance of 3
                             ' and keep the longest result. The result is accepted only when it is
                             ' longer than 65% of the original: for a 1000-long bar it must exceed
                             ' 650. Otherwise, or on any exception, cv stays as it was.
-                            Dim pline = DBObjectCollections.ToList(Of Curve)(Curves.Explode(cv), Nothing).RemoveArcs(0.1).TryCombine(False, 3).OfType(Of Curve).OrderBy(Function(x) x.Length).LastOrDefault
+                            Dim pline = DBObjectCollections.ToList(Of Curve)(Mat_Bang_Dam.Curves.Explode(cv), Nothing).RemoveArcs(0.1).TryCombine(False, 3).OfType(Of Curve).OrderBy(Function(x) x.Length).LastOrDefault
                             If pline IsNot Nothing AndAlso (pline.Length > 0.65 * cv.Length) Then
                                 cv = pline.Flatten
                             End If
@@ -250,7 +250,7 @@ Public Class CopyTaoThep
 
                     End If
                     '===Fix Gioang Thep 3===========================================================
-                    If IsNN(sInfor) AndAlso Not String.IsNullOrEmpty(sInfor.Block) AndAlso
+                    If sxBasic.VbLanguageExts.IsNN(sInfor) AndAlso Not String.IsNullOrEmpty(sInfor.Block) AndAlso
                         sInfor.Block.Contains("3") Then
                         Try
                             Dim pt3ds = cv.Coordinates
@@ -331,7 +331,7 @@ Public Class CopyTaoThep
                         Next
 
                         '===also dim for Dai14 width=========
-                        If IsNN(sInfor) AndAlso Not String.IsNullOrEmpty(sInfor.Block) AndAlso
+                        If sxBasic.VbLanguageExts.IsNN(sInfor) AndAlso Not String.IsNullOrEmpty(sInfor.Block) AndAlso
                         sInfor.Block.Contains("14") AndAlso pt3dC.Count > 1 Then
                             ' The width dimension starts at the kept vertex nearest the original
                             ' first vertex. It runs M units in the direction from the original
@@ -442,7 +442,7 @@ Public Class CopyTaoThep
             If Not Pls1.Contains(pl9) Then
                 Pls1.Add(pl9)
             End If
-            ListExtensions.Add(heightCurves2, Pls1)
+            Mat_Bang_Dam.ListExtensions.Add(heightCurves2, Pls1)
             Dim cvMax = Pls1.OrderBy(Function(x) -x.Length).FirstOrDefault
 
             If cvMax Is Nothing Then Continue For
@@ -462,7 +462,7 @@ Public Class CopyTaoThep
                                                    .CVMax = cvMax,
                                                    .CBTUp = cvUp,
                                                    .CBTDown = cvDown,
-                                                   .SteelInfor = New SteelInfor With {
+                                                   .SteelInfor = New Mat_Bang_Dam.SteelInfor With {
                                                         .CauKien = CPTenCK(), .SL1 = CStr(CPSL1()),
                                                         .SLA = CStr(CPSLCK() * CPSL1()), .DK = CStr(CPDK()), .SH = CPSH()}}
             For Each lnx In Pls1
@@ -528,12 +528,12 @@ Public Class CopyTaoThep
                 If pex.Count > 2 Then
                     Dim pex_new = pex.RemoveStraight(0.1).RemoveDuplicate(c)
 
-                    If pex_new.Count < pex.Count Then Coords.Set(ThepCatDam.Curve, pex_new, Nothing)
+                    If pex_new.Count < pex.Count Then Mat_Bang_Dam.Coords.Set(ThepCatDam.Curve, pex_new, Nothing)
                 End If
             End If
 
             '=============================================================
-            If IsNN(cvUp) AndAlso IsNN(cvDown) Then
+            If sxBasic.VbLanguageExts.IsNN(cvUp) AndAlso sxBasic.VbLanguageExts.IsNN(cvDown) Then
                 ' The bar counts as upper when its midpoint is above the average Y of the two
                 ' reference lines. With lines at 600 and 0 the threshold is 300, so a bar at 550
                 ' is upper. Without both lines, IsUp is not set here.
@@ -544,7 +544,7 @@ Public Class CopyTaoThep
             ' Read steel data whose curve midpoint lies within 1 of the bar wins over the form
             ' defaults.
             Dim sinfot = SteelInfors.FirstOrDefault(Function(x) AnalyzerSteels.MinDist(x.Curve.MidPoint, ThepCatDam.Curve, False) < 1)
-            If IsNN(sinfot) AndAlso CDbl(sinfot.DK) > 1 Then
+            If sxBasic.VbLanguageExts.IsNN(sinfot) AndAlso CDbl(sinfot.DK) > 1 Then
                 sinfot.SaveTo(ThepCatDam.Curve)
             Else
                 ThepCatDam.SteelInfor.SaveTo(ThepCatDam.Curve)
@@ -618,7 +618,7 @@ Public Class CopyTaoThep
             If Not Pls1.Contains(pl9) Then
                 Pls1.Add(pl9)
             End If
-            ListExtensions.Add(heightCurves2, Pls1)
+            Mat_Bang_Dam.ListExtensions.Add(heightCurves2, Pls1)
             Dim cvMax = Pls1.OrderBy(Function(x) -x.Length).FirstOrDefault
 
             If cvMax Is Nothing Then Continue For
@@ -634,7 +634,7 @@ Public Class CopyTaoThep
                                                    .CVMax = cvMax,
                                                    .CBTUp = cvUp,
                                                    .CBTDown = cvDown,
-                                                   .SteelInfor = New SteelInfor With {
+                                                   .SteelInfor = New Mat_Bang_Dam.SteelInfor With {
                                                         .CauKien = CPTenCK(), .SL1 = CStr(CPSL1()),
                                                         .SLA = CStr(CPSLCK() * CPSL1()), .DK = CStr(CPDK()), .SH = CPSH()}}
             For Each lnx In Pls1
@@ -664,18 +664,18 @@ Public Class CopyTaoThep
             If pex.Count > 2 Then
                 Dim pex_new = pex.RemoveStraight(0.1).RemoveDuplicate(c)
 
-                If pex_new.Count < pex.Count Then Coords.Set(ThepCatDam.Curve, pex_new, Nothing)
+                If pex_new.Count < pex.Count Then Mat_Bang_Dam.Coords.Set(ThepCatDam.Curve, pex_new, Nothing)
             End If
 
 
             '=============================================================
-            If IsNN(cvUp) AndAlso IsNN(cvDown) Then
+            If sxBasic.VbLanguageExts.IsNN(cvUp) AndAlso sxBasic.VbLanguageExts.IsNN(cvDown) Then
                 ThepCatDam.IsUp = cvMax.MidPoint.Y > 0.5 * (cvUp.StartPoint.Y + cvDown.StartPoint.Y)
             End If
 
             FindMatchSteel(ThepCatDam.SteelInfor, ThepCatDam.Curve)
             Dim sinfot = SteelInfors.FirstOrDefault(Function(x) AnalyzerSteels.MinDist(x.Curve.MidPoint, ThepCatDam.Curve, False) < 1)
-            If IsNN(sinfot) AndAlso CDbl(sinfot.DK) > 1 Then
+            If sxBasic.VbLanguageExts.IsNN(sinfot) AndAlso CDbl(sinfot.DK) > 1 Then
                 sinfot.SaveTo(ThepCatDam.Curve)
             Else
                 ThepCatDam.SteelInfor.SaveTo(ThepCatDam.Curve)
@@ -695,14 +695,14 @@ Public Class CopyTaoThep
     Public Function CPSLCK() As Double
         ' The member count is never below 1. It also reads as 1 when the form is Nothing or its
         ' text does not parse.
-        Return Math.Max(1, If(IsNN(MyCommands._TaoThepWPF), MyCommands._TaoThepWPF.SoluongCK.Text.CDouble(1), 1))
+        Return Math.Max(1, If(sxBasic.VbLanguageExts.IsNN(MyCommands._TaoThepWPF), MyCommands._TaoThepWPF.SoluongCK.Text.CDouble(1), 1))
     End Function
     Public Function CPSL1() As Double
         Return ChenThepWPF.XuLyGiaTri(MyCommands._TaoThepWPF.SL1.Text)
     End Function
     Public Function CPDK() As Double
         ' The diameter is never below 6, so "4" becomes 6.
-        Return Math.Max(6, If(IsNN(MyCommands._TaoThepWPF), MyCommands._TaoThepWPF.DK.Text.CDouble(6), 6))
+        Return Math.Max(6, If(sxBasic.VbLanguageExts.IsNN(MyCommands._TaoThepWPF), MyCommands._TaoThepWPF.DK.Text.CDouble(6), 6))
     End Function
     Public Function CPSH() As String
         Dim t = MyCommands._TaoThepWPF.SH.Text

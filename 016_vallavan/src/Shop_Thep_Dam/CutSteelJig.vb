@@ -228,7 +228,7 @@ Namespace Shop_Thep_Dam
                 v2 = vt.CrossProduct(Vector3d.ZAxis)
                 txt2.Position = pd - v2 * 50
                 ' %%c is the AutoCAD diameter symbol. It is only added when steel info was given.
-                txt2.TextString = d2.ToString("F0") & If(IsNN(st), "%%c" & st.DK, "")
+                txt2.TextString = d2.ToString("F0") & If(sxBasic.VbLanguageExts.IsNN(st), "%%c" & st.DK, "")
 
                 txt2.Height = 250
                 txt2.ColorIndex = 3
@@ -241,7 +241,7 @@ Namespace Shop_Thep_Dam
                 tm.AddTransient(Pline2, GI.TransientDrawingMode.Main, 128, idh)
                 tm.AddTransient(txt1, GI.TransientDrawingMode.Main, 128, idh)
                 tm.AddTransient(txt2, GI.TransientDrawingMode.Main, 128, idh)
-                If IsNN(MienCVS) AndAlso MienCVS.Count > 0 Then
+                If sxBasic.VbLanguageExts.IsNN(MienCVS) AndAlso MienCVS.Count > 0 Then
                     For Each cv In MienCVS
 
                         tm.AddTransient(cv, GI.TransientDrawingMode.Main, 128, idh)
@@ -266,7 +266,7 @@ Namespace Shop_Thep_Dam
                     ent.Dispose()
                 Next
             End If
-            If IsNN(MienCVS) AndAlso MienCVS.Count > 0 Then
+            If sxBasic.VbLanguageExts.IsNN(MienCVS) AndAlso MienCVS.Count > 0 Then
                 For Each cv In MienCVS
                     ' The MienCVS entities are only erased, not disposed, because the same list is
                     ' drawn again on every Update.

@@ -87,7 +87,7 @@ Public Class DamBT
                     If m.IsMienAm Then
                         ' In hatch mode each negative upper zone gets its own rectangle from e3d's
                         ' top to the beam top.
-                        Dim pl = Curves.FromExtents(New Point3d(m.Start, ytren + doffset, 0), New Point3d(m.End, Extents.MaxPoint.Y + doffset, 0))
+                        Dim pl = Mat_Bang_Dam.Curves.FromExtents(New Point3d(m.Start, ytren + doffset, 0), New Point3d(m.End, Extents.MaxPoint.Y + doffset, 0))
                         pl.ColorIndex = 8
                         pl.SetLayer("LA.TRUC")
                         pl.Closed = True
@@ -104,7 +104,7 @@ Public Class DamBT
             yd = If(Not bHatch, Extents.MaxPoint.Y + doffset, Extents.MinPoint.Y - doffset)
         cacgoi = cacgoi.OrderBy(Function(x) x.Extents.MinPoint.X).ToList
         For Each m In CombineEx0(cacmienchiuluc, cacgoi, Goi.Extents)
-            Dim pl = Curves.FromExtents(New Point3d(m.Start, yt, 0), New Point3d(m.End, yd, 0))
+            Dim pl = Mat_Bang_Dam.Curves.FromExtents(New Point3d(m.Start, yt, 0), New Point3d(m.End, yd, 0))
             pl.ColorIndex = 8
             pl.SetLayer("LA.TRUC")
             pl.Closed = True

@@ -22,7 +22,7 @@ Module DatLaiSoHIeuThepMdl
         ' A cancelled selection returns an empty schedule.
         If sSel.Status <> PromptStatus.OK Then Return lst
         Dim db As Database = doc.Database
-        Dim IDs = EDs.SelectAll(Curs.Editor, New Object() {0, "Circle,TEXT,DIM*", 8, SteelItemExts.LA_DIM() & "," & SteelItemExts.LA_TEXT() & "," & mdl_setup_vallavan.LA_KHAC(), -3, 1001, "MIVELIA.TTH.NOTE"})
+        Dim IDs = EDs.SelectAll(Curs.Editor, New Object() {0, "Circle,TEXT,DIM*", 8, SteelItemExts.LA_DIM() & "," & SteelItemExts.LA_TEXT() & "," & mdl_setup_sxcad.LA_KHAC(), -3, 1001, "MIVELIA.TTH.NOTE"})
         Using tr = db.TransactionManager.StartTransaction()
             Dim curSpace As BlockTableRecord = tr.GetObject(db.CurrentSpaceId, OpenMode.ForWrite)
             Dim colTexts = New DBObjectCollection

@@ -114,11 +114,11 @@ Public Class MyCommands
 
     End Sub
     <Rtm.CommandMethod("STVeThep_VALLAVAN", Rtm.CommandFlags.UsePickSet Or Rtm.CommandFlags.Redraw)> Public Shared Sub STVeThep_VALLAVAN_cmd()
-        Dim infor = New SteelInfor()
+        Dim infor = New Mat_Bang_Dam.SteelInfor()
 
         cmdAddSteelManual.ReadWpfFrom(infor)
         Dim item = cmdAddSteelManual.GetSteelItem(ED())
-        If IsNN(item) Then
+        If sxBasic.VbLanguageExts.IsNN(item) Then
             infor.DK = item.DK.ToString()
             infor.SH = item.SH
             infor.SL1 = item.SL
@@ -131,7 +131,7 @@ Public Class MyCommands
         cmdAddSteelManual.DrawPline(infor, pls)
     End Sub
     <Rtm.CommandMethod("STCDThep_VALLAVAN", Rtm.CommandFlags.UsePickSet Or Rtm.CommandFlags.Redraw)> Public Shared Sub STCDThep_VALLAVAN_cmd()
-        Dim infor = New SteelInfor()
+        Dim infor = New Mat_Bang_Dam.SteelInfor()
         cmdAddSteelManual.ReadWpfFrom(infor)
         Dim ids = New List(Of Db.ObjectId)
         Try
@@ -141,7 +141,7 @@ Public Class MyCommands
         End Try
 
         Dim item = cmdAddSteelManual.GetSteelItem(ED())
-        If IsNN(item) Then
+        If sxBasic.VbLanguageExts.IsNN(item) Then
             infor.DK = item.DK.ToString()
             infor.SH = item.SH
             infor.SL1 = item.SL
@@ -172,7 +172,7 @@ Public Class MyCommands
 
     End Sub
     <Rtm.CommandMethod("ChuyenPline_Thep_VALLAVAN", Rtm.CommandFlags.UsePickSet Or Rtm.CommandFlags.Redraw)> Public Shared Sub ChuyenPline_Thep_VALLAVAN_cmd()
-        Dim infor = New SteelInfor()
+        Dim infor = New Mat_Bang_Dam.SteelInfor()
         cmdAddSteelManual.ReadWpfFrom(infor)
         Dim ids = New List(Of Db.ObjectId)
         Try
@@ -182,7 +182,7 @@ Public Class MyCommands
         End Try
 
         Dim item = cmdAddSteelManual.GetSteelItem(ED())
-        If IsNN(item) Then
+        If sxBasic.VbLanguageExts.IsNN(item) Then
             infor.DK = item.DK.ToString()
             infor.SH = item.SH
             infor.SL1 = item.SL
@@ -256,7 +256,7 @@ Public Class MyCommands
     ''' </summary>
     ''' <param name="xacdinhgoi"></param>
     Public Shared Sub CutPolyline_auto(xacdinhgoi As Boolean)
-        Khoi_Tao_vallavan()
+        Khoi_Tao_sxcad()
         ' The dimension style name is built from the note text height. It is created here so it
         ' can be looked up when the lap dimensions are drawn.
         Dim cao_chu_ghi_chu_thep_val = SteelItemExts.cao_chu_ghi_chu_thep()
@@ -317,7 +317,7 @@ Public Class MyCommands
                 Dim pl = TryCast(ent, Db.Polyline)
                 ' Closed axis polylines with an area above 1 are treated as supports. Every other
                 ' selected entity is kept as a candidate bar or label.
-                If IsNN(pl) AndAlso Eq(pl.Layer, LA_TRUC()) AndAlso pl.Area > 1 Then
+                If sxBasic.VbLanguageExts.IsNN(pl) AndAlso Eq(pl.Layer, LA_TRUC()) AndAlso pl.Area > 1 Then
                     plineTrucs.Add(pl)
                 Else
                     ents.Add(ent)
@@ -327,7 +327,7 @@ Public Class MyCommands
             Dim allCurves = ents.ToList(Of Db.Curve)(Nothing)
             Dim steels = allCurves.Where(Function(cv) la_dams.Any(Function(x) Eq(x, cv.Layer))).ToList
             ' A label is a curve on a slab-profile layer that carries "MIVELIA.VHH.TTH" xdata.
-            Dim leaders = allCurves.Where(Function(cv) la_sans.Any(Function(x) Eq(x, cv.Layer) AndAlso IsNN(cv.GetXDataForApplication("MIVELIA.VHH.TTH")))).ToList
+            Dim leaders = allCurves.Where(Function(cv) la_sans.Any(Function(x) Eq(x, cv.Layer) AndAlso sxBasic.VbLanguageExts.IsNN(cv.GetXDataForApplication("MIVELIA.VHH.TTH")))).ToList
             '3. Lọc - xác định dầm bê tông 
             Dim dambeTong = leaders.FirstOrDefault
 
@@ -338,17 +338,17 @@ Public Class MyCommands
             Dim segments = New List(Of SteelSegment)
             Dim plst = New List(Of PointProfile)
             For Each endLeader In leaders
-                Dim sts = SteelInfor.ReadFrom(endLeader)
+                Dim sts = Mat_Bang_Dam.SteelInfor.ReadFrom(endLeader)
                 If String.IsNullOrEmpty(sts.DK) Then Continue For
                 ' The match radius is half the bar diameter, so a diameter of 20 matches labels
                 ' within 10 units.
-                plst.Add(New PointProfile With {.Position = Curves.MidPoint(endLeader),
+                plst.Add(New PointProfile With {.Position = Mat_Bang_Dam.Curves.MidPoint(endLeader),
                          .SteelInfor = sts,
                          .Tolerance = 0.5 * sts.DK.ToDouble(0)
                          })
                 ' Only labels shorter than MaxSteel − 10 become reusable segments. With MaxSteel
                 ' 11700, a label must be under 11690 long.
-                If Curves.Length(endLeader) < CutSteelJig.MaxSteel - 10 Then
+                If Mat_Bang_Dam.Curves.Length(endLeader) < CutSteelJig.MaxSteel - 10 Then
                     segments.Add(New SteelSegment With {.SteelItem = sts.ToSteelItem(), .Curve = endLeader, .ObjectId = endLeader.ObjectId})
                 End If
             Next
@@ -382,11 +382,11 @@ Public Class MyCommands
                 If damBTs.Count = 0 Then Exit Sub
                 ' With no grouped bars, the force zone whose centre is nearest the first label is
                 ' used.
-                dambtchinh = If(IsNN(damBTs) AndAlso damBTs.Count > 0,
+                dambtchinh = If(sxBasic.VbLanguageExts.IsNN(damBTs) AndAlso damBTs.Count > 0,
                     damBTs.OrderBy(Function(x) dambeTong.MiddleCenter.Dist2d(x.Extents.MiddleCenter)).FirstOrDefault,
                     Nothing)
             End If
-            If IsNN(dambtchinh) Then
+            If sxBasic.VbLanguageExts.IsNN(dambtchinh) Then
                 Dim plines = leaders.ExplodeToPolylines
                 ' join all
                 Dim plineNens = plines.JoinAll(3)
@@ -411,7 +411,7 @@ Public Class MyCommands
                         ' group are skipped.
                         For Each en In leaders
                             If en.IsErased Then Continue For
-                            If giongToans.Any(Function(x) AnalyzerSteels.MinDist(Curves.MidPoint(en), x, False) < 1) Then
+                            If giongToans.Any(Function(x) AnalyzerSteels.MinDist(Mat_Bang_Dam.Curves.MidPoint(en), x, False) < 1) Then
                                 en.Erase(True)
                                 XoaGhiChu(en.ObjectId, tr, btr, ress2)
                             End If
@@ -424,7 +424,7 @@ Public Class MyCommands
                             ' near a bar.
                             If steel Is Nothing Then
                                 steel = New PointProfile With {
-                                    .SteelInfor = New SteelInfor With {
+                                    .SteelInfor = New Mat_Bang_Dam.SteelInfor With {
                                         .SL1 = "1",
                                         .SH = "???",
                                         .DK = "1"
@@ -505,7 +505,7 @@ Public Class MyCommands
                                 SetLayer(puli, "LA.TC")
                                 puli.ToDatabase(tr, btr)
 
-                                If IsNN(rs) Then
+                                If sxBasic.VbLanguageExts.IsNN(rs) Then
                                     rs.SteelInfor.SH = rsSH
                                     AnalyzerLayers.FindMatchSteel(rs.SteelInfor, puli)
                                     rs.SteelInfor.SaveTo(puli)
@@ -550,7 +550,7 @@ Public Class MyCommands
                                 End If
                                 ' sd counts pieces across every bar of this group and is not reset
                                 ' for each bar.
-                                If IsNN(dambtchinh) AndAlso (sd = 0 OrElse sd >= ps.Count - 1) Then
+                                If sxBasic.VbLanguageExts.IsNN(dambtchinh) AndAlso (sd = 0 OrElse sd >= ps.Count - 1) Then
                                     CatThepSanMdl.DimThanhThep(puli, dambtchinh, tr, btr)
                                 End If
                                 sd += 1
@@ -568,7 +568,7 @@ Public Class MyCommands
                     For Each giongToans1 In giongNhaus1
                         For Each en In leaders
                             If en.IsErased Then Continue For
-                            If giongToans1.Any(Function(x) AnalyzerSteels.MinDist(Curves.MidPoint(en), x, False) < 1) Then
+                            If giongToans1.Any(Function(x) AnalyzerSteels.MinDist(Mat_Bang_Dam.Curves.MidPoint(en), x, False) < 1) Then
                                 en.Erase(True)
                                 XoaGhiChu(en.ObjectId, tr, btr, ress2)
                             End If
@@ -578,7 +578,7 @@ Public Class MyCommands
                             Dim steel = plst.FirstOrDefault(Function(x) AnalyzerSteels.MinDist(x.Position, splTren, False) < x.Tolerance)
                             If steel Is Nothing Then
                                 steel = New PointProfile With {
-                                    .SteelInfor = New SteelInfor With {
+                                    .SteelInfor = New Mat_Bang_Dam.SteelInfor With {
                                         .SL1 = "1",
                                         .SH = "???",
                                         .DK = "1"
@@ -635,12 +635,12 @@ Public Class MyCommands
                             Dim ft = If(rs Is Nothing OrElse rs.SteelInfor Is Nothing, "", rs.SteelInfor.SH)
                             Dim rsSH = ft.IncrementAlphaNumericString()
                             ' Bottom pieces are placed and marked from left to right by midpoint.
-                            For Each puli In ps.OrderBy(Function(x) Curves.MidPoint(x).X)
+                            For Each puli In ps.OrderBy(Function(x) Mat_Bang_Dam.Curves.MidPoint(x).X)
                                 puli.SetPropertiesFrom(dambeTong) ' Lấy theo Dầm bê tông
                                 SetLayer(puli, "LA.TC")
                                 puli.ToDatabase(tr, btr)
 
-                                If IsNN(rs) Then
+                                If sxBasic.VbLanguageExts.IsNN(rs) Then
                                     rs.SteelInfor.SH = rsSH
                                     AnalyzerLayers.FindMatchSteel(rs.SteelInfor, puli)
                                     rs.SteelInfor.SaveTo(puli)
@@ -663,7 +663,7 @@ Public Class MyCommands
                                         rt.ToDatabase(tr, btr)
                                     End If
                                 End If
-                                If IsNN(dambtchinh) AndAlso (sd = 0 OrElse sd >= ps.Count - 1) Then
+                                If sxBasic.VbLanguageExts.IsNN(dambtchinh) AndAlso (sd = 0 OrElse sd >= ps.Count - 1) Then
                                     CatThepSanMdl.DimThanhThep(puli, dambtchinh, tr, btr)
                                 End If
                                 sd += 1
@@ -750,10 +750,10 @@ Public Class MyCommands
                     Dim line = TryCast(tr.GetObject(idLine, Db.OpenMode.ForWrite, False, True), Db.Curve)
                     '2. Cập nhật kết quả
 
-                    Dim infor = SteelInfor.ReadFrom(line)
+                    Dim infor = Mat_Bang_Dam.SteelInfor.ReadFrom(line)
                     If infor Is Nothing OrElse String.IsNullOrEmpty(infor.DK) Then
                         Dim item = cmdAddSteelManual.GetSteelItem(acEd)
-                        If IsNN(item) Then
+                        If sxBasic.VbLanguageExts.IsNN(item) Then
                             infor.DK = item.DK.ToString()
                             infor.SH = item.SH
                             infor.SL1 = item.SL
@@ -773,7 +773,7 @@ Public Class MyCommands
                         line.Explode(ents)
                     End If
                     ' Join lại
-                    Dim pl = Curves.TryCombine(ents.OfType(Of Db.Curve)().
+                    Dim pl = Mat_Bang_Dam.Curves.TryCombine(ents.OfType(Of Db.Curve)().
                         Where(Function(x) Curves.Length(x) > 1).ToCollection(), False, 0.01).
                         OfType(Of Db.Polyline)().OrderBy(Function(x) -x.Length).FirstOrDefault
                     ' Nothing could be joined into a polyline, so the loop ends.
@@ -808,11 +808,11 @@ Public Class MyCommands
 
 
                         ' The source is erased only while it is still in a database.
-                        If IsNN(line.Database) Then line.Erase()
+                        If sxBasic.VbLanguageExts.IsNN(line.Database) Then line.Erase()
                         XoaGhiChu(idLine, tr, btrSpace, Nothing)
                         ' get pl1, pl2
                         ' chú giải cho theo pl có trung điểm X nhỏ nhất
-                        Dim pl1 = If(Curves.MidPoint(cutJig.Pline1).X < Curves.MidPoint(cutJig.Pline2).X, cutJig.Pline1, cutJig.Pline2)
+                        Dim pl1 = If(Mat_Bang_Dam.Curves.MidPoint(cutJig.Pline1).X < Mat_Bang_Dam.Curves.MidPoint(cutJig.Pline2).X, cutJig.Pline1, cutJig.Pline2)
                         Dim pl2 = If(pl1 = cutJig.Pline1, cutJig.Pline2, cutJig.Pline1)
                         pl1.Visible = True
                         pl2.Visible = True
@@ -882,7 +882,7 @@ Public Class MyCommands
     End Sub
     <Rtm.CommandMethod("DatLaiSoHieuThep_vallaVan", Rtm.CommandFlags.UsePickSet Or Rtm.CommandFlags.Redraw)>
     Public Shared Sub DatLaiSoHieuThep_vallaVan()
-        Khoi_Tao_vallavan()
+        Khoi_Tao_sxcad()
         WriteLine("vallaVan | Thống kê thép", "")
         ' kiểm tra key
         A1B2C3()

@@ -185,7 +185,7 @@ Public Class NhipDam
 
             If l1.IsMienAm = False Then
                 '######### chuoi Infor truc trai,phai ###################
-                Dim pl1 = Curves.FromExtents(New Point3d(l1.Start, yend - doffset, 0), New Point3d(l1.End, Me.Extents.MinPoint.Y - doffset, 0))
+                Dim pl1 = Mat_Bang_Dam.Curves.FromExtents(New Point3d(l1.Start, yend - doffset, 0), New Point3d(l1.End, Me.Extents.MinPoint.Y - doffset, 0))
                 pl1.ColorIndex = 8 'grey
                 pl1.SetLayer("LA.TRUC")
                 result.Add(pl1)

@@ -13,6 +13,7 @@ Imports System.Xml.XPath
 Namespace Shop_Thep_Dam
 Module PolylineExtensions
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Function GetSubcurve(ByVal pline As Polyline, ByVal from As Double, ByVal [to] As Double, Optional ByVal sailech As Double = 0.1) As Polyline
         Dim subcurve As New Polyline()
 
@@ -32,6 +33,7 @@ Module PolylineExtensions
         Return subcurve
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Function IsConnectTo(ByVal pline1 As Polyline, pline2 As Polyline, Optional ByVal lech As Double = 3.0) As Point3d?
         Dim p1Start As Point3d = pline1.StartPoint
         Dim p1End As Point3d = pline1.EndPoint
@@ -52,6 +54,7 @@ Module PolylineExtensions
         Return point1.DistanceTo(point2) <= tolerance
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub ReverseByPoint(ByVal pline As Polyline, pt As Point3d, Optional ByVal start As Boolean = True)
         Dim distance1 = pt.DistanceTo(pline.StartPoint)
         Dim distance2 = pt.DistanceTo(pline.EndPoint)
@@ -67,6 +70,7 @@ Module PolylineExtensions
         End If
     End Sub
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub JoinPolyline(ByVal pline1 As Polyline, pline2 As Polyline)
         Dim connectPoint = IsConnectTo(pline1, pline2)
         If connectPoint.HasValue Then

@@ -33,12 +33,12 @@ Public Module AnalyzerLayersGiang
         Else
             ss = Mat_Bang_Dam.EDs.Select(Curs.Editor, 0, "INSERT,*LINE,ARC,*TEXT,LEADER,CIRCLE",
                 8, String.Join(",",
-                         String.Join(",", Defs.LayerBT()),
-                         String.Join(",", Defs.LayerST()),
-                         String.Join(",", Defs.LayerTxts()),
-                         String.Join(",", Defs.LayerBT()),
-                         String.Join(",", Defs.LayerGC()),
-                         Goi.Layer, String.Join(",", Defs.LayerSH())))
+                         String.Join(",", Shop_Thep_Dam.Defs.LayerBT()),
+                         String.Join(",", Shop_Thep_Dam.Defs.LayerST()),
+                         String.Join(",", Shop_Thep_Dam.Defs.LayerTxts()),
+                         String.Join(",", Shop_Thep_Dam.Defs.LayerBT()),
+                         String.Join(",", Shop_Thep_Dam.Defs.LayerGC()),
+                         Goi.Layer, String.Join(",", Shop_Thep_Dam.Defs.LayerSH())))
         End If
 
 
@@ -116,7 +116,7 @@ Public Module AnalyzerLayersGiang
             Next
 
 
-            Dim lopGhiChu As List(Of String) = _wpf.LayerGhiChu.Text.ConvertToList().Union(Defs.LayerGC()).ToList
+            Dim lopGhiChu As List(Of String) = _wpf.LayerGhiChu.Text.ConvertToList().Union(Shop_Thep_Dam.Defs.LayerGC()).ToList
             Dim ss2 As List(Of SteelSegment)
             ' Chi duoc đọc co the nhieu layer: ex :  THEP_XXX,...
             If Not isAuto Then
@@ -126,17 +126,17 @@ Public Module AnalyzerLayersGiang
                         _wpf.LayerText.Text.ConvertToList(),
                         _wpf.LayerSH.Text.ConvertToList())
             Else ' Duoc phep doc hang tu do
-                ss2 = AnalyzerLayers.GetAnalyzerSTS(Collection, Defs.LayerBT(), Defs.LayerST(), Defs.LayerTxts(), Defs.LayerGC(), Defs.LayerSH())
+                ss2 = AnalyzerLayers.GetAnalyzerSTS(Collection, Shop_Thep_Dam.Defs.LayerBT(), Shop_Thep_Dam.Defs.LayerST(), Shop_Thep_Dam.Defs.LayerTxts(), Shop_Thep_Dam.Defs.LayerGC(), Shop_Thep_Dam.Defs.LayerSH())
             End If
             ' Curves on note layers whose type name contains "line" are passed along as leader
             ' lines.
             Dim ss3 As List(Of Curve) = Collection.ToList(Of Curve)(Function(x) x.GetType.Name.Any("line") AndAlso lopGhiChu.Any(Function(s) mdl_MongDonNew.Eq(s, x.Layer)))
 
             Dim circles As New List(Of Circle)
-            Dim lopText As List(Of String) = If(Not isAuto, New List(Of String) From {_wpf.LayerText.Text, _wpf.LayerSH.Text}, Defs.LayerTxts().Union(Defs.LayerSH()).ToList)
+            Dim lopText As List(Of String) = If(Not isAuto, New List(Of String) From {_wpf.LayerText.Text, _wpf.LayerSH.Text}, Shop_Thep_Dam.Defs.LayerTxts().Union(Shop_Thep_Dam.Defs.LayerSH()).ToList)
             Dim ss5 As List(Of DBText) = Collection.ToList(Of DBText)(Nothing).Where(Function(x) lopText.Any(Function(s) mdl_MongDonNew.Eq(s, x.Layer))).ToList
             Dim tps0 As List(Of PointProfile) = AnalyzerSteels.FindPointProfiles(ss5, ss2, ss3, circles)  ' nhan them loại tròn bỏ qua gạch chéo
-            If tps0.Count = 0 Then MsgBox("Không tìm thấy Thông tin Text thép. Vui lòng kiểm tra cài đặt Layer phù hợp với bản vẽ!", 0 + MsgBoxStyle.Information, Defs.Caption)
+            If tps0.Count = 0 Then MsgBox("Không tìm thấy Thông tin Text thép. Vui lòng kiểm tra cài đặt Layer phù hợp với bản vẽ!", 0 + MsgBoxStyle.Information, Shop_Thep_Dam.Defs.Caption)
             If Not AnalyzerLayers.PrintSteelNote() = 0 Then
                 ' Diagnostic output: a text for each found profile and a circle whose radius is
                 ' its tolerance.

@@ -30,7 +30,7 @@ Public Module CutSteelAutoGiang
     ''' </summary>
     Public Sub CutPolyline_auto_Giang()
 
-        Khoi_Tao_vallavan()
+        Khoi_Tao_sxcad()
         Dim cao_chu As Double = cao_chu_ghi_chu_thep()
         Khoi_Tao_Dim_Style_Htext(cao_chu)
         Dim sDimStyle As String = SYS_DIMSTYLE_SXC & cao_chu
@@ -55,10 +55,10 @@ Public Module CutSteelAutoGiang
         Tbls.AddLayer(db, LA_DEF(), False, 8, "CONTINUOUS", False)
         Dim layers_auto = If(notAuto,
            ShopGiang.LayerBT.Text.ConvertToList(Of String)(),
-           Defs.LayerProfiles.Values.Select(Function(x) x(0)).Where(Function(x) Not String.IsNullOrEmpty(x)).ToList
+           Shop_Thep_Dam.Defs.LayerProfiles.Values.Select(Function(x) x(0)).Where(Function(x) Not String.IsNullOrEmpty(x)).ToList
             )
         ' The second entry of each profile holds the layers of labelled bars.
-        Dim layers_auto_Profile = Defs.LayerProfiles.Values.Select(Function(x) x(1)).Where(Function(x) Not String.IsNullOrEmpty(x)).ToList
+        Dim layers_auto_Profile = Shop_Thep_Dam.Defs.LayerProfiles.Values.Select(Function(x) x(1)).Where(Function(x) Not String.IsNullOrEmpty(x)).ToList
 
         Dim pfr As PromptSelectionResult
         pfr = ed.GetSelection(New SelectionFilter(New TypedValue() {
@@ -68,12 +68,12 @@ Public Module CutSteelAutoGiang
                                                                                                         ShopGiang.LayerSteel.Text,
                                                                                                         ShopGiang.LayerText.Text,
                                                                                                         ShopGiang.LayerGhiChu.Text}) & "," &
-                                                                                            String.Join(",", Defs.LayerBT()) & "," &
-                                                                                            String.Join(",", Defs.LayerST()) & "," &
-                                                                                            String.Join(",", Defs.LayerTxts()) & "," &
-                                                                                            String.Join(",", Defs.LayerBT()) & "," &
-                                                                                            String.Join(",", Defs.LayerGC()) & "," &
-                                                                                            String.Join(",", Defs.LayerSH()))
+                                                                                            String.Join(",", Shop_Thep_Dam.Defs.LayerBT()) & "," &
+                                                                                            String.Join(",", Shop_Thep_Dam.Defs.LayerST()) & "," &
+                                                                                            String.Join(",", Shop_Thep_Dam.Defs.LayerTxts()) & "," &
+                                                                                            String.Join(",", Shop_Thep_Dam.Defs.LayerBT()) & "," &
+                                                                                            String.Join(",", Shop_Thep_Dam.Defs.LayerGC()) & "," &
+                                                                                            String.Join(",", Shop_Thep_Dam.Defs.LayerSH()))
                                                                               }))
         If pfr.Status <> PromptStatus.OK Then Exit Sub
 
@@ -385,11 +385,11 @@ Public Module CutSteelAutoGiang
                 Else
                     ' Reached when no joined bar exceeds MaxSteel. The bars within the limit have
                     ' still been dimensioned.
-                    MsgBox("vallaVan: Không tìm thấy thép cần cắt (Các thanh thép có chiều dài > " & CutSteelJig.MaxSteel & ").", MsgBoxStyle.Information, Defs.Caption)
+                    MsgBox("vallaVan: Không tìm thấy thép cần cắt (Các thanh thép có chiều dài > " & CutSteelJig.MaxSteel & ").", MsgBoxStyle.Information, Shop_Thep_Dam.Defs.Caption)
                 End If
 
             Else
-                MsgBox("vallaVan: Không tìm thấy giằng. Vui lòng kiểm tra cài đặt Layer phù hợp với bản vẽ!", MsgBoxStyle.Information, Defs.Caption)
+                MsgBox("vallaVan: Không tìm thấy giằng. Vui lòng kiểm tra cài đặt Layer phù hợp với bản vẽ!", MsgBoxStyle.Information, Shop_Thep_Dam.Defs.Caption)
             End If
 
             Tx.Commit()

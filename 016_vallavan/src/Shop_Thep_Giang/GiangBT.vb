@@ -34,8 +34,8 @@ Public Class NhipGiang
         Dim win = MyCommands._ShopGiangWPF
         ' A column support pulls the zones in by half its width. Any other support, or none, adds
         ' no offset.
-        Dim distGoiTrai As Double = If(IsNN(Me.GoiTrai) AndAlso Me.GoiTrai.IsCot, Me.GoiTrai.Extents.Width * 0.5, 0)
-        Dim distGoiPhai As Double = If(IsNN(Me.GoiPhai) AndAlso Me.GoiPhai.IsCot, Me.GoiPhai.Extents.Width * 0.5, 0)
+        Dim distGoiTrai As Double = If(sxBasic.VbLanguageExts.IsNN(Me.GoiTrai) AndAlso Me.GoiTrai.IsCot, Me.GoiTrai.Extents.Width * 0.5, 0)
+        Dim distGoiPhai As Double = If(sxBasic.VbLanguageExts.IsNN(Me.GoiPhai) AndAlso Me.GoiPhai.IsCot, Me.GoiPhai.Extents.Width * 0.5, 0)
         Me.CacmienTren = New List(Of Mienchiuluc)
         ' With columns at both ends, the top gets negative end zones of length h4 and a positive
         ' middle zone. Otherwise one positive zone covers the full face-to-face length.
@@ -76,8 +76,8 @@ Public Class NhipGiang
     Public Sub New(ByVal cacgoi As List(Of Goi), ls As List(Of Curve))
         MyBase.New(cacgoi, ls)
         Dim win = MyCommands._ShopGiangWPF
-        Dim distGoiTrai As Double = If(IsNN(Me.GoiTrai) AndAlso Me.GoiTrai.IsCot, Me.GoiTrai.Extents.Width * 0.5, 0)
-        Dim distGoiPhai As Double = If(IsNN(Me.GoiPhai) AndAlso Me.GoiPhai.IsCot, Me.GoiPhai.Extents.Width * 0.5, 0)
+        Dim distGoiTrai As Double = If(sxBasic.VbLanguageExts.IsNN(Me.GoiTrai) AndAlso Me.GoiTrai.IsCot, Me.GoiTrai.Extents.Width * 0.5, 0)
+        Dim distGoiPhai As Double = If(sxBasic.VbLanguageExts.IsNN(Me.GoiPhai) AndAlso Me.GoiPhai.IsCot, Me.GoiPhai.Extents.Width * 0.5, 0)
         Me.CacmienTren = New List(Of Mienchiuluc)
         If Me.GoiTrai.IsCot And Me.GoiPhai.IsCot Then
             Dim div As Integer = If(win IsNot Nothing AndAlso Not String.IsNullOrEmpty(win.KhoangBoTri.Text) AndAlso Maths.CInt(win.KhoangBoTri.Text, 0) > 1, Maths.CInt(win.KhoangBoTri.Text, 0), 4)

@@ -30,7 +30,7 @@ Namespace Shop_Thep_Giang
 		''' This is captured once at construction, so later changes to the built-in profiles are not
 		''' seen here.
 		''' </summary>
-		Private key0 As List(Of String) = Defs.LayerProfiles.Keys.ToList
+		Private key0 As List(Of String) = Shop_Thep_Dam.Defs.LayerProfiles.Keys.ToList
 
 		Public LayerProfiles As New Dictionary(Of String, List(Of String))
 
@@ -41,7 +41,7 @@ Namespace Shop_Thep_Giang
 			' User profiles are stored under section "ShopGiangWPF.<control name>". Each value
 			' holds the concrete, steel, text, notes and mark layers joined by "|".
 			Dim all = GetAllSettings("VALLAVAN.STD", GiangAppSection & "." & LayerProfile.Name)
-			If IsNN(all) Then
+			If sxBasic.VbLanguageExts.IsNN(all) Then
 				For i = 0 To all.GetUpperBound(0)
 					If LayerProfiles.ContainsKey(all(i, 0)) = False AndAlso Not String.IsNullOrEmpty(all(i, 1)) Then
 						Dim value = all(i, 1).Split("|")
@@ -56,7 +56,7 @@ Namespace Shop_Thep_Giang
 			End If
 
 			' Built-in names come first, so index 0 is always a built-in profile.
-			LayerProfile.ItemsSource = Defs.LayerProfiles.Keys.Union(LayerProfiles.Keys).Distinct.ToList
+			LayerProfile.ItemsSource = Shop_Thep_Dam.Defs.LayerProfiles.Keys.Union(LayerProfiles.Keys).Distinct.ToList
 			LayerProfile.SelectedIndex = 0
 
 			KhoangBoTri.ItemsSource = KhoangBoTris
@@ -143,8 +143,8 @@ Namespace Shop_Thep_Giang
 
 				' Built-in values win for any name except auto or manual. A user profile saved
 				' under a built-in name is applied only through the second branch.
-				If Defs.LayerProfiles.ContainsKey(n) AndAlso Not Any(n, "auto", "manual") Then
-					Dim vs = Defs.LayerProfiles(n)
+				If Shop_Thep_Dam.Defs.LayerProfiles.ContainsKey(n) AndAlso Not Any(n, "auto", "manual") Then
+					Dim vs = Shop_Thep_Dam.Defs.LayerProfiles(n)
 					LayerBT.Text = vs(0)
 					LayerSteel.Text = vs(1)
 					LayerText.Text = vs(2)
@@ -294,7 +294,7 @@ Namespace Shop_Thep_Giang
 			Dim lst = value.Split("|").ToList
 			If LayerProfiles.ContainsKey(LayerProfile.Text) = False Then
 				LayerProfiles.Add(LayerProfile.Text, lst)
-				LayerProfile.ItemsSource = Defs.LayerProfiles.Keys.Union(LayerProfiles.Keys).ToList
+				LayerProfile.ItemsSource = Shop_Thep_Dam.Defs.LayerProfiles.Keys.Union(LayerProfiles.Keys).ToList
 			End If
 			LayerProfiles(LayerProfile.Text) = lst
 		End Sub
@@ -309,7 +309,7 @@ Namespace Shop_Thep_Giang
 				DeleteSetting("VALLAVAN.STD", GiangAppSection & "." & LayerProfile.Name, LayerProfile.Text)
 				If LayerProfiles.ContainsKey(LayerProfile.Text) Then
 					LayerProfiles.Remove(LayerProfile.Text)
-					LayerProfile.ItemsSource = Defs.LayerProfiles.Keys.Union(LayerProfiles.Keys).ToList
+					LayerProfile.ItemsSource = Shop_Thep_Dam.Defs.LayerProfiles.Keys.Union(LayerProfiles.Keys).ToList
 					' After removal the second entry is selected.
 					LayerProfile.SelectedIndex = 1
 				End If

@@ -1,6 +1,11 @@
 Namespace Shop_Tuong
 Partial Public Module BangKhoiLuong
 
+    ' The worksheet the row writers below share.
+    Friend NotInheritable Class agj
+        Public gse As Object
+    End Class
+
 #Region "Ghi tường đặc: D*E*G, D*F*G hoặc tổng từng cặp"
     Partial Friend NotInheritable Class agm
         Public gso As KLCotDong
@@ -155,7 +160,7 @@ Partial Public Module BangKhoiLuong
 
 #Region "So sánh dòng sàn: theo thứ tự loại, rồi diện tích giảm dần"
     Friend NotInheritable Class agq
-        Public gtf As ab(Of String, Integer)
+        Public gtf As Dictionary(Of String, Integer)
 
         Public Sub New(other As agq)
             If Not other Is Nothing Then gtf = other.gtf

@@ -1932,8 +1932,8 @@ Public Class CauKienCommands
             ' A clockwise arc covers the other part of the circle, so its sweep is the complement
             ' of the counter-clockwise angle.
             Dim goc = If(ccw, cungCung, 2 * Math.PI - cungCung)
-            Dim dO = Math.Tan(goc / 4)
-            Return If(ccw, dO, -dO)
+            Dim [dO] = Math.Tan(goc / 4)
+            Return If(ccw, [dO], -[dO])
         Catch
             ' Collinear points make the 2D arc constructor throw. Returning 0 then draws a
             ' straight segment instead of failing the command.

@@ -291,7 +291,7 @@ Namespace Shop_Tuong
 
         Friend Function ExcelDangChay() As Object
             Try
-                Return Global.sxcad.sxCAD.Marshal2.GetActiveObject("Excel.Application")
+                Return Global.vallavan.sxCAD.Marshal2.GetActiveObject("Excel.Application")
             Catch
                 Return Nothing
             End Try

@@ -103,7 +103,7 @@ Namespace Shop_Tuong
                 Try
                     ' The scale is at least 1. A failure here is ignored so drawing still
                     ' proceeds.
-                    mdl_setup_vallavan.Khoi_Tao_Dim_Style(CInt(Math.Max(1.0, WallSettings.Current.TyLeBanVe)))
+                    mdl_setup_sxcad.Khoi_Tao_Dim_Style(CInt(Math.Max(1.0, WallSettings.Current.TyLeBanVe)))
                 Catch
                 End Try
 

@@ -211,10 +211,10 @@ Public Module Shop3DEngine
                             End If
                             If s3 IsNot Nothing Then
                                 s3.ColorIndex = st.WallColor
-                                Dim idS As ObjectId = ThemKhoi(db, tr, mms, s3, e.Layer)
-                                ket.Add(idS)
+                                Dim idKhoi As ObjectId = ThemKhoi(db, tr, mms, s3, e.Layer)
+                                ket.Add(idKhoi)
                                 khois.Add(New KhoiInfo() With {
-                                    .Id = idS, .Cap = 1, .TimId = id, .Day = cdP.Day})
+                                    .Id = idKhoi, .Cap = 1, .TimId = id, .Day = cdP.Day})
                             End If
                         Case "TT_CAO", "TT_MET"
                             Dim cao As Double = CaoDaiHoanThien(loP, cdP)

@@ -230,7 +230,7 @@ Partial Public Module WallEngine
             Dim huger As Region = allPush(0)
             For i As Integer = 1 To allPush.Count - 1
                 Try
-                    huger.BooleanOperation(BooleanOperationType.BoolUnion,
+                    huger.BooleanOperation(BooleanOperationType.BoolUnite,
                                             allPush(i))
                 Catch
                 End Try

@@ -271,7 +271,7 @@ Partial Public Module WallEngine
     ' nam tren tim (sai so 5) thi coi nhu da chop.
     Private Function ChuaChopMiter(cv As Curve, mitDau As MiterDauInfo, mitCuoi As MiterDauInfo) As Boolean
         Try
-            For Each mid In {mitDau, mitCuoi}
+            For Each mid As MiterDauInfo In {mitDau, mitCuoi}
                 If mid Is Nothing Then Continue For
                 ' One intersection point within 5 of the curve at either end is enough. Null end
                 ' info is skipped, and an error returns False.

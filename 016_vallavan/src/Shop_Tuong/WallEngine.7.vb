@@ -195,7 +195,7 @@ Partial Public Module WallEngine
         If viTri <= 0 OrElse viTri = s.Length - 1 Then Return False
         ' Every dot-separated part after the last hyphen must parse as an integer. "T-2.1" and
         ' "P-101" count as automatic; "T-2.a", "T-2..1" and "T-" do not.
-        For Each phan As String In s.Substring(viTri + 1).Split("."c, StringSplitOptions.None)
+        For Each phan As String In s.Substring(viTri + 1).Split({"."c}, StringSplitOptions.None)
             Dim so As Integer
             If Not Integer.TryParse(phan, so) Then Return False
         Next

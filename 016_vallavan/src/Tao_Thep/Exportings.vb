@@ -26,6 +26,7 @@ Module Exportings
     ''' "%%%" is handled first. With "%%%C", this gives "%C", whereas matching %%C first would give
     ''' "%∅".
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Function RemoveWildcard(rstr As String) As String
         rstr = Regex.Replace(rstr, "%%%", "%", RegexOptions.IgnoreCase)
         rstr = Regex.Replace(rstr, "%%O", "", RegexOptions.IgnoreCase)
@@ -38,7 +39,7 @@ Module Exportings
 
     Sub TrySetOrientation(rg As Excel.Range, a As Double)
         Try
-        Catch ex As Exception
+        Catch ex As System.Exception
         End Try
     End Sub
 
@@ -59,7 +60,7 @@ Module Exportings
         Try
             ' Reuses a running Excel instance and starts a new one only if none is found.
             xlApp = Marshal2.GetActiveObject(_xlClassId)
-        Catch ex As Exception
+        Catch ex As System.Exception
             ' If not already running, start a new instance
             xlApp = Activator.CreateInstance(xlType, True)
         End Try
@@ -192,7 +193,7 @@ Module Exportings
 
                 Try
                     r.Cells(1, 1).RowHeight = h
-                Catch ex As Exception
+                Catch ex As System.Exception
                 End Try
             Next
 
@@ -284,11 +285,11 @@ Module Exportings
                     If draw_sections_line Then
                         sb.TransformBy(tf1)
                         sb.TransformBy(tf2)
-                        Dim ln As Line = New Line(sb.MinPoint, Move(sb.MinPoint, 0.01 * vallavan.Mat_Bang_Dam.GeometryExtensions.Width(sb), 0, 0))
+                        Dim ln As Line = New Line(sb.MinPoint, Coords.Move(sb.MinPoint, 0.01 * vallavan.Mat_Bang_Dam.GeometryExtensions.Width(sb), 0, 0))
                         s1 = Draw(ln, xlWS, 0, 0, 1, 0)
                         If s1 IsNot Nothing Then shapenames.Add(s1.Name)
 
-                        ln = New Line(sb.MaxPoint, Move(sb.MaxPoint, -0.01 * vallavan.Mat_Bang_Dam.GeometryExtensions.Width(sb), 0, 0))
+                        ln = New Line(sb.MaxPoint, Coords.Move(sb.MaxPoint, -0.01 * vallavan.Mat_Bang_Dam.GeometryExtensions.Width(sb), 0, 0))
                         s2 = Draw(ln, xlWS, 0, 0, 1, 0)
                         If s2 IsNot Nothing Then shapenames.Add(s2.Name)
                     End If
@@ -331,7 +332,7 @@ Module Exportings
             End If
             pm.Stop()
 
-        Catch ex As Exception
+        Catch ex As System.Exception
         Finally
             Try
                 With xlApp
@@ -339,7 +340,7 @@ Module Exportings
                     .DisplayAlerts = True
                     .Visible = True
                 End With
-            Catch ex As Exception
+            Catch ex As System.Exception
             End Try
         End Try
 

@@ -17,6 +17,11 @@ Module Maths
         Return a <= Math.Max(val1, val2) AndAlso a >= Math.Min(val1, val2)
     End Function
 
+    ''' <summary>Two texts equal ignoring case (Mat_Bang_Dam.Maths.Eq), as the bar and block names are compared.</summary>
+    <System.Runtime.CompilerServices.Extension()>
+    Function Eq(a As String, b As String) As Boolean
+        Return Mat_Bang_Dam.Maths.Eq(a, b)
+    End Function
     ''' <summary>
     ''' Open interval, so a difference of exactly epxilon is not equal: Eq(100.05, 100) is True,
     ''' Eq(100.1, 100) is False.

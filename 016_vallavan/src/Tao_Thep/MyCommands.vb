@@ -171,7 +171,7 @@ Public Class MyCommands
         Dim userSelect As Boolean = False
         Dim ids As ObjectIdCollection = Gets.Select(New SelectionFilter({New TypedValue(0, "*TEXT,INSERT,*LINE,ARC,CIRCLE,*DIM*")}), True)
         If ids.Count = 0 Then
-            Princ("ids.Count=" & ids.Count.ToString(), "")
+            EDs.Princ("ids.Count=" & ids.Count.ToString(), "")
             Exit Sub
         End If
         Dim sw As New Stopwatch()
@@ -235,7 +235,7 @@ Public Class MyCommands
                 blkref = TryCast(idc, BlockReference)
                 If Not (blkref Is Nothing) Then
                     Dim name1 = blkref.RealName()
-                    Princ("RealName=" & name1, "")
+                    EDs.Princ("RealName=" & name1, "")
 
                     'Get Attriture:
                     Dim txtsFromBlk As List(Of TextInfor) = New List(Of TextInfor)
@@ -260,7 +260,7 @@ Public Class MyCommands
                     Dim entlis1 = entlis.Where(
                         Function(x) TypeOf x Is Curve AndAlso x.Layer.Any(_TCAR.ToArray))
                     Dim entlis2 = entlis1.ToList()
-                    Princ("entities=" & entlis2.Count.ToString(), "")
+                    EDs.Princ("entities=" & entlis2.Count.ToString(), "")
                     ' A block with curves on profile layers contributes those curves to the
                     ' profile. Its height feeds roundy, and its other visible curves become grid
                     ' lines.
@@ -311,7 +311,7 @@ Public Class MyCommands
             tr.Commit()
         End Using
         ' End iterating thorugh the transaction
-        Princ("e3d he/wi=" & ext3dblk.Height.ToString() & "/" & ext3dblk.Width.ToString, "")
+        EDs.Princ("e3d he/wi=" & ext3dblk.Height.ToString() & "/" & ext3dblk.Width.ToString, "")
         ' Snapping tolerance for x. It is 0.5% of the width, or 0.0625% of width plus height if
         ' that is smaller. For example, W=4000 and H=2000 give min(20, 3.75) = 3.75.
         Dim round As Double = astd * System.Math.Min(0.005 * ext3dblk.Width, 0.000625 * (ext3dblk.Width + ext3dblk.Height))
@@ -322,8 +322,8 @@ Public Class MyCommands
         ' Keeps round at most roundy/1.5. A block height of 20 gives roundy = 2, so round is
         ' clamped to 1.333.
         If round > roundy Then round = roundy / 1.5
-        Princ("e3dblk=" & rheightblk & "/" & ext3dblk.Height.ToString(), "")
-        Princ("round=" & round.ToString() & "/roundy=" & roundy.ToString(), "")
+        EDs.Princ("e3dblk=" & rheightblk & "/" & ext3dblk.Height.ToString(), "")
+        EDs.Princ("round=" & round.ToString() & "/roundy=" & roundy.ToString(), "")
         Dim lpxlist = New List(Of Double)
         Dim lpylist = New List(Of Double)
         For Each lnl In lineInfos
@@ -337,15 +337,15 @@ Public Class MyCommands
         ' Fewer than two distinct x or y lines means no cell can be formed, so nothing is
         ' exported.
         If lpxlist.Count < 2 OrElse lpylist.Count < 2 Then
-            Princ("lpxlist.Count=" & lpxlist.Count.ToString() & " lpylist.Count=" & lpylist.Count.ToString(), "")
+            EDs.Princ("lpxlist.Count=" & lpxlist.Count.ToString() & " lpylist.Count=" & lpylist.Count.ToString(), "")
             Exit Sub
         End If
         lpxlist.Sort()
         ' Rows run top to bottom and columns left to right. Every index below depends on this
         ' order.
         lpylist.Sort(Function(a, b) b.CompareTo(a))
-        Princ("lpxlist00=" & String.Join(", ", lpxlist), "")
-        Princ("lpylist00=" & String.Join(", ", lpylist), "")
+        EDs.Princ("lpxlist00=" & String.Join(", ", lpxlist), "")
+        EDs.Princ("lpylist00=" & String.Join(", ", lpylist), "")
         Dim lnsdbl = New List(Of LineInfor)
         ' A text whose centre lies above the top grid line is treated as a title row.
         Dim lblib As TextInfor = txtInfos.FirstOrDefault(Function(x) x.Extents3d.MiddleCenter().Y > lpylist.Max)
@@ -367,8 +367,8 @@ Public Class MyCommands
         For Each lni In lineInfos
             linelists.Add(lni.LNS)
         Next
-        Princ("lpxlist0=" & String.Join(", ", lpxlist), "")
-        Princ("lpylist0=" & String.Join(", ", lpylist), "")
+        EDs.Princ("lpxlist0=" & String.Join(", ", lpxlist), "")
+        EDs.Princ("lpylist0=" & String.Join(", ", lpylist), "")
 
         ''Tim diem chia
         Dim sphold As SteelProfile = stpls.OrderBy(Function(x) x.TXTS.Count).LastOrDefault(Function(x) x.Entities.Count > 0)
@@ -482,7 +482,7 @@ Public Class MyCommands
             Dim vtmv = 0.05 * sp.SteelExtents.MinPoint.GetVectorTo(cp)
             Dim extm = New Extents3d(sp.SteelExtents.MinPoint + vtmv,
                                      sp.SteelExtents.MaxPoint + vtmv.RotateBy(Math.PI, Vector3d.ZAxis))
-            Princ("e3d=" & extm.Width.ToString() & "/" & extm.Height.ToString() & " " & extm.ToString(), "")
+            EDs.Princ("e3d=" & extm.Width.ToString() & "/" & extm.Height.ToString() & " " & extm.ToString(), "")
             Dim spuz = sp
             ' Row and column indices are counts of grid lines passed, minus one. Max(0, …) keeps
             ' them at 0 when no line qualifies.

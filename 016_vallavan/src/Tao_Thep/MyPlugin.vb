@@ -128,7 +128,7 @@ Public Class MyPlugin
             ' taken from each key.
             SteelInfos = SteelInfos.OrderBy(Function(x) x.Key.GetIncrement.ToInt(0)).ToList
         End If
-        Princ("SteelInfos: " & SteelInfos.Count)
+        EDs.Princ("SteelInfos: " & SteelInfos.Count)
     End Sub
     ''' <summary>
     ''' Solid types come from "K3D_" bitmaps. The prefix is removed to give the block name, which is
@@ -165,7 +165,7 @@ Public Class MyPlugin
             ' Catalogue order follows the Khoi3dType values.
             KhoiInfos = KhoiInfos.OrderBy(Function(x) x.LoaiKhoi).ToList
         End If
-        Princ("KhoiInfos: " & KhoiInfos.Count)
+        EDs.Princ("KhoiInfos: " & KhoiInfos.Count)
     End Sub
     ''' <summary>
     ''' Runs on every implied selection change. AutoCAD exceptions are written to the command line
@@ -185,7 +185,7 @@ Public Class MyPlugin
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
                 ' No selection (not necessarily false, since exception can also
                 ' occur when multiple objects are selected)
-                Princ("Autodesk.AutoCAD.Runtime.Exception ee" & ex.Message)
+                EDs.Princ("Autodesk.AutoCAD.Runtime.Exception ee" & ex.Message)
             End Try
             Dim ok As Boolean = True
 
@@ -230,7 +230,7 @@ Public Class MyPlugin
                                         Dim vthep As SteelInfor = vallavan.Tao_Thep.SteelInfor.ReadFrom(brefi1)
                                         thepInfor1 = If(vName1.Any("TH."), New SteelInfor(brefi1, vthep.CauKien), New SteelInfor(brefi1, vthep.CauKien, "1", vName1))
 
-                                        Princ("Found st=" & thepInfor1.CauKien & " " & thepInfor1.Block & " " & thepInfor1.Key)
+                                        EDs.Princ("Found st=" & thepInfor1.CauKien & " " & thepInfor1.Block & " " & thepInfor1.Key)
                                     ElseIf vName1.Any("BLOCK.TC") Then
                                         bref1IDs = brefi1.ObjectId
                                         thepInfor1 = SteelInfor.ReadFrom(brefi1)
@@ -382,7 +382,7 @@ Public Class MyPlugin
                         End If
 
                     Else
-                        Princ("ids=" & ids.Length)
+                        EDs.Princ("ids=" & ids.Length)
                     End If
 
                 End If

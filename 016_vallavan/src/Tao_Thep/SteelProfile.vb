@@ -33,7 +33,7 @@ Module SteelProfileExtensions
                 ss_1.d1 = lpxlist.FirstOrDefault(Function(x) x > ents_row(0).Center.X)
                 ss_1.h0 = lpylist(i)
                 ss_1.h1 = lpylist(i + 1)
-                ss_1.Entities = ents_row.Select(Function(x) x.Curve).ToList
+                ss_1.Entities = ents_row.Select(Function(x) CType(x.Curve, Entity)).ToList
                 ' Both the extents and the text filter treat h1 as the lower Y, so row lines are
                 ' expected top-down.
                 ss_1.SteelExtents = New Extents3d(New Point3d(ss_1.d0, ss_1.h1, 0), New Point3d(ss_1.d1, ss_1.h0, 0))

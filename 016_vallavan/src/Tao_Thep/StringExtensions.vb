@@ -2,18 +2,13 @@ Imports System.Runtime.CompilerServices
 
 Namespace Tao_Thep
 ''' <summary>
-''' The text helpers of Mat_Bang_Dam.StringExtensions (Eq: Mat_Bang_Dam.Maths), as extensions of String for the Tao_Thep
-''' files, which do not import Mat_Bang_Dam.
+''' The text helpers of Mat_Bang_Dam.StringExtensions, as extensions of String for the Tao_Thep files, which do not
+''' import Mat_Bang_Dam (Eq of two strings: Tao_Thep.Maths).
 ''' </summary>
 Public Module StringExtensions
     <Extension()>
     Public Function Any(str As String, ParamArray strs As Object()) As Boolean
         Return Mat_Bang_Dam.StringExtensions.Any(str, strs)
-    End Function
-
-    <Extension()>
-    Public Function Eq(a As String, b As String) As Boolean
-        Return Mat_Bang_Dam.Maths.Eq(a, b)
     End Function
 
     <Extension()>

@@ -25,7 +25,7 @@ Module Draw_Column_Type2_NhaDans
         Dim Xo As Double = Pcenter.X
         Dim Yo As Double = Pcenter.Y
 
-        Call Draw_Xac_Dinh_Kich_Thuoc_Cot_Lon_Nhat()
+        Call Draw_Column_Type1_ThongThuongs.Draw_Xac_Dinh_Kich_Thuoc_Cot_Lon_Nhat()
         ' All later X offsets depend on SYS_Frame_Cx, so SYS_Cx_Max must be computed first. Every
         ' column strip is 2400 wider than the widest section.
         SYS_Frame_Cx = 2400 + SYS_Cx_Max

@@ -151,7 +151,7 @@ Module Draw_Column_Type3s
             ' X moves one DX per column in drawing order. Y is raised by Hmong so the elevation
             ' starts at the level where the column first exists.
             Dim PtOffset As Point3d = New Point3d(Point.X + SoCot_Th * DX + SYS_Frame_Type1_DX1 + SYS_Frame_Type1_DX2 - SYS_Frame_Type1_DX3 + SYS_Cx_Max / 2, Point.Y + Hmong, 0)
-            If sttCT_ChiaTang_List.Count > 0 Then bwj(sttCT_ChiaTang_List, PtOffset, tyle)
+            If sttCT_ChiaTang_List.Count > 0 Then VeMCDocCot.bwj(sttCT_ChiaTang_List, PtOffset, tyle)
             SoCot_Th += 1
         Next
 

@@ -118,7 +118,7 @@ Public Class frmDrawMain
         'THIET LAP GIA TRI TY LE GIAY
         Const sxcTyLePhuBi As Double = 2.5#
 
-        Dim sxc_TyLe = ToDouble(ttyle.Text, 30)
+        Dim sxc_TyLe = Tao_Thep.Maths.ToDouble(ttyle.Text, 30)
         Dim D_TextH_sxc As Double = sxc_TyLe * sxcTyLePhuBi
 
         SYS_DIM_STYLE = SYS_DIMSTYLE_SXC & sxc_TyLe

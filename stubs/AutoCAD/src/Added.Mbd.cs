@@ -10,3 +10,11 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public override int GetHashCode() => System.Runtime.CompilerServices.RuntimeHelpers.GetHashCode(this);
     }
 }
+namespace Autodesk.AutoCAD.DatabaseServices
+{
+    public partial struct Solid3dMassProperties
+    {
+        /// <summary>The stand-in's solids are axis boxes, so their principal axes are the coordinate axes.</summary>
+        public Autodesk.AutoCAD.Geometry.Vector3d[] PrincipalAxes => new[] { Autodesk.AutoCAD.Geometry.Vector3d.XAxis, Autodesk.AutoCAD.Geometry.Vector3d.YAxis, Autodesk.AutoCAD.Geometry.Vector3d.ZAxis };
+    }
+}

@@ -9,14 +9,12 @@ Imports Newtonsoft.Json
 Imports vallavan
 
 ' The drawing tools of the vallavan plug-in (area tools), run on the AutoCAD stand-in's drawing as
-' the runner runs them: prompts are answered from Host's answer list, message boxes by the dialog
-' driver.
+' the runner runs them: prompts are answered from Host's answer list.
 <Collection("vallavan")>
 Public Class ToolsTests
 
     Public Sub New()
         Host.TakeQueued()
-        Host.StartDialogDriver()
         Using tr = Db().TransactionManager.StartTransaction()
             For Each e In Host.SpaceEntities(Db()).ToList()
                 CType(tr.GetObject(e.ObjectId, OpenMode.ForWrite), Entity).Erase()
@@ -86,6 +84,18 @@ Public Class ToolsTests
         Assert.Equal({New Point2d(0, 0), New Point2d(500, 10), New Point2d(0, -400)}, corners)
     End Sub
 
+    ' GHK_VALLAVAN cuts a long drawing into pieces as long as the two picked points are apart and
+    ' stacks them, one block reference per piece.
+    <Fact>
+    Public Sub GHK_cuts_a_drawing_into_stacked_pieces()
+        Draw("line 0,0 3000,0", "line 0,200 3000,200")
+        Host.AddAnswers({"all", "0,-1000", "1000,-1000"})
+        cls_dua_vao_khung.TaoGhepKhung()
+        Dim refs = Ents(Of BlockReference)()
+        Assert.Equal(4, refs.Count)
+        Assert.True(refs.Zip(refs.Skip(1), Function(a, b) b.Position.Y < a.Position.Y).All(Function(x) x))
+    End Sub
+
     ' 4T_VALLAVAN: one aligned dimension per line and one arc dimension per arc.
     <Fact>
     Public Sub Dim_4T_dimensions_lines_and_arcs()
@@ -112,25 +122,25 @@ Public Class ToolsTests
         Assert.Equal("16Ø8   ", Assert.Single(Ents(Of DBText)()).TextString)
     End Sub
 
-    ' TLL_VALLAVAN's "Chuyển Layer": a checked row moves its layer's objects to the row's target
-    ' layer; an unchecked row changes nothing.
+    ' TLL_VALLAVAN's layer rows: picking a layer shows its colour on the row's button and its role
+    ' in the drawing settings on the row's label.
     <Fact>
-    Public Sub TLL_layer_rows_move_checked_layers_only()
-        Draw("layer OLD1", "layer OLD2", "layer TARGET", "line 0,0 10,0 layer=OLD1", "line 0,5 10,5 layer=OLD2")
-        ' As in AutoCAD: its install folder holds Fonts, and the Standard dimension style uses the
-        ' Standard text style.
-        Directory.CreateDirectory(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Fonts"))
+    Public Sub TLL_layer_row_shows_colour_and_role()
+        Host.AddDrawingLine(Db(), "layer " & mdl_setup_sxcad.LA_TRUC())
+        Host.AddDrawingLine(Db(), "layer OTHER")
         Using tr = Db().TransactionManager.StartTransaction()
-            CType(tr.GetObject(Db().Dimstyle, OpenMode.ForWrite), DimStyleTableRecord).Dimtxsty = Db().Textstyle
+            Dim lt = CType(tr.GetObject(Db().LayerTableId, OpenMode.ForRead), LayerTable)
+            CType(tr.GetObject(lt(mdl_setup_sxcad.LA_TRUC()), OpenMode.ForWrite), LayerTableRecord).Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByAci, 1)
             tr.Commit()
         End Using
         Using f As New frm_lay_text_dim()
-            f.Show()
-            f.cob_lay1.Text = "OLD1" : f.cbx1.Text = "TARGET" : f.CheckBox1.Checked = True
-            f.cob_lay2.Text = "OLD2" : f.cbx2.Text = "TARGET" : f.CheckBox2.Checked = False
-            f.btn_Chuyen.PerformClick()
+            f.Add_ten_layer_cob()
+            f.cob_lay1.SelectedItem = mdl_setup_sxcad.LA_TRUC()
+            Assert.Equal(System.Drawing.Color.FromArgb(255, 0, 0).ToArgb(), f.Button1.BackColor.ToArgb())
+            Assert.Equal("- Layer tim trục:", f.Label5.Text)
+            f.cob_lay1.SelectedItem = "OTHER"
+            Assert.Equal("- Layer Chưa biết", f.Label5.Text)
         End Using
-        Assert.Equal({"TARGET", "OLD2"}, Ents(Of Line)().Select(Function(l) l.Layer).ToArray())
     End Sub
 
     ' SF_VALLAVAN frames the objects a text's field reads (its _ObjId references); a text without a

@@ -1,0 +1,130 @@
+using System.Collections.Generic;
+using System.Linq;
+using Autodesk.AutoCAD.ApplicationServices;
+using Autodesk.AutoCAD.DatabaseServices;
+using Autodesk.AutoCAD.Geometry;
+using GalleRia;
+using PrireTia;
+using Xunit;
+
+namespace CsTests.P012
+{
+    /// <summary>
+    /// 012's jobs on the stand-in's active drawing. Only code free of WPF types loads under Mono:
+    /// PrireTia's commands, panels and item classes (ItemBase, NamedLine) hold WPF types, so their
+    /// jobs are not run here; GalleRia's commands and the grid check are.
+    /// </summary>
+    [Collection("AutoCAD stand-in")]
+    public class PrireTiaTests
+    {
+        static Database Db => Application.DocumentManager.MdiActiveDocument.Database;
+
+        static ObjectId Add(Entity e)
+        {
+            using (var tr = Db.TransactionManager.StartTransaction())
+            {
+                var ms = (BlockTableRecord)tr.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(Db), OpenMode.ForWrite);
+                var id = ms.AppendEntity(e);
+                tr.AddNewlyCreatedDBObject(e, true);
+                tr.Commit();
+                return id;
+            }
+        }
+
+        static List<T> ModelSpace<T>(Transaction tr) where T : DBObject =>
+            ((BlockTableRecord)tr.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(Db), OpenMode.ForRead))
+                .Cast<ObjectId>().Select(x => tr.GetObject(x, OpenMode.ForRead)).OfType<T>().ToList();
+
+        [Fact]
+        public void Pl2mlPutsAW200WallOnEachPolylineAndGreysItOut()
+        {
+            var pl = new Polyline();
+            pl.AddVertexAt(0, new Point2d(20000, 0), 0, 0, 0);
+            pl.AddVertexAt(1, new Point2d(25000, 0), 0, 0, 0);
+            pl.AddVertexAt(2, new Point2d(25000, 3000), 0, 0, 0);
+            Add(pl);
+            AcStandIn.Host.AddAnswers(new[] { "window 19990,-10 25010,3010" });
+
+            GalleRia.MyCommands.AddMline();
+
+            using (var tr = Db.TransactionManager.StartTransaction())
+            {
+                var wall = ModelSpace<Mline>(tr).Single(x => x.NumberOfVertices == 3 && x.VertexAt(0) == new Point3d(20000, 0, 0));
+                Assert.Equal(new Point3d(25000, 3000, 0), wall.VertexAt(2));
+                Assert.Equal("W200", ((MlineStyle)tr.GetObject(wall.Style, OpenMode.ForRead)).Name);
+            }
+            Assert.Equal(251, pl.ColorIndex);
+            Assert.Equal(ThuVien.Createmlinestyle("W200", 100), ThuVien.Createmlinestyle("W200", 100));
+        }
+
+        [Fact]
+        public void WallRecordIsStoredOnTheEntityAndReadBack()
+        {
+            var id = Add(new Line(Point3d.Origin, new Point3d(1000, 0, 0)));
+            ThuVien.SetXrecord(id, "WallInf", new ResultBuffer(new TypedValue(1, "W1"), new TypedValue(2, "L2"), new TypedValue(3, "3300"), new TypedValue(4, 200.0)));
+
+            var data = ThuVien.GetXrecord(id, "WallInf").AsArray();
+            Assert.Equal(new object[] { "W1", "L2", "3300", 200.0 }, data.Select(x => x.Value).ToArray());
+            Assert.Null(ThuVien.GetXrecord(Add(new Line(Point3d.Origin, new Point3d(0, 10, 0))), "WallInf"));
+        }
+
+        [Fact]
+        public void EditBlockAttSetsTheTagOnEveryReferenceOfTheBlock()
+        {
+            foreach (var l in new[] { "block P012TAG 0,0", "attdef NO 0,0 250 A", "endblock", "insert P012TAG 0,0 NO=A1", "insert P012TAG 5000,0 NO=A2" })
+                AcStandIn.Host.AddDrawingLine(Db, l);
+            AcStandIn.Host.AddAnswers(new[] { "P012TAG", "NO", "B 7" });
+
+            new GalleRia.MyCommands().EditBlockAtt();
+
+            using (var tr = Db.TransactionManager.StartTransaction())
+            {
+                var values = ModelSpace<BlockReference>(tr).Where(x => x.Name == "P012TAG")
+                    .SelectMany(x => x.AttributeCollection.Cast<ObjectId>().Select(a => ((AttributeReference)tr.GetObject(a, OpenMode.ForRead)).TextString)).ToList();
+                Assert.Equal(new[] { "B 7", "B 7" }, values);
+            }
+        }
+
+        [Fact]
+        public void Ts4PlacesTheNamedBlockWhereAndHowTheUserDragsIt()
+        {
+            foreach (var l in new[] { "block P012DOOR 0,0", "line 0,0 900,0", "endblock" })
+                AcStandIn.Host.AddDrawingLine(Db, l);
+            AcStandIn.Host.AddAnswers(new[] { "P012DOOR", "2000,1000", "90" });
+
+            new GalleRia.MyCommands().Insertblock();
+
+            using (var tr = Db.TransactionManager.StartTransaction())
+            {
+                var door = ModelSpace<BlockReference>(tr).Single(x => x.Name == "P012DOOR");
+                Assert.Equal(new Point3d(2000, 1000, 0), door.Position);
+                Assert.Equal(System.Math.PI / 2, door.Rotation, 6);
+            }
+        }
+
+        [Fact]
+        public void IBCopiesTheBlockDefinitionsOfAnotherDrawing()
+        {
+            var lib = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "p012lib.dwg");
+            System.IO.File.WriteAllLines(lib, new[] { "block P012WIN 0,0", "line 0,0 1200,0", "endblock" });
+            AcStandIn.Host.AddAnswers(new[] { lib });
+
+            new GalleRia.MyCommands().ImportBlocks();
+
+            using (var tr = Db.TransactionManager.StartTransaction())
+                Assert.True(((BlockTable)tr.GetObject(Db.BlockTableId, OpenMode.ForRead)).Has("P012WIN"));
+        }
+
+        [Fact]
+        public void OffAxisLineIsMovedOntoItsParallelGrid()
+        {
+            var grids = new List<Line> { new Line(Point3d.Origin, new Point3d(10000, 0, 0)) };
+            var skew = new Line(new Point3d(1000, 1, 0), new Point3d(5000, 2, 0));
+
+            var moved = new List<Curve> { skew }.CheckByGrids(grids, true);
+
+            Assert.Single(moved);
+            Assert.Equal(skew.StartPoint.Y, skew.EndPoint.Y, 6);
+        }
+    }
+}

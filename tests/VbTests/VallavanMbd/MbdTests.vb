@@ -1,0 +1,63 @@
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.Geometry
+Imports AcStandIn
+Imports Xl = Microsoft.Office.Interop.Excel
+
+' The plan and slab-rebar tools of the vallavan plug-in (area mbd), run on the AutoCAD stand-in's
+' drawing as the runner runs them: prompts are answered from Host's answer list. Each test looks only
+' at the entities it draws.
+<Collection("vallavan")>
+Public Class MbdTests
+
+    Private Shared Function Db() As Database
+        Return Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
+    End Function
+
+    Private Shared Function Bar(name As String, x As Double, l1 As Double, l3 As Double) As DynamicBlockReferenceProperty
+        If Not CType(Db().BlockTableId.GetObject(OpenMode.ForRead), BlockTable).Has(name) Then
+            Host.AddDrawingLine(Db(), "block """ & name & """")
+            Host.AddDrawingLine(Db(), "line 0,0 100,0")
+            Host.AddDrawingLine(Db(), "endblock")
+        End If
+        Host.AddDrawingLine(Db(), "insert """ & name & """ " & x & ",0")
+        Dim br = Host.SpaceEntities(Db()).OfType(Of BlockReference)().Last()
+        Dim pos As New DynamicBlockReferenceProperty With {.PropertyName = "Position1 X", .Value = 0.0}
+        br.DynamicBlockReferencePropertyCollection.Add(New DynamicBlockReferenceProperty With {.PropertyName = "L1", .Value = l1})
+        br.DynamicBlockReferencePropertyCollection.Add(New DynamicBlockReferenceProperty With {.PropertyName = "L3", .Value = l3})
+        br.DynamicBlockReferencePropertyCollection.Add(pos)
+        Return pos
+    End Function
+
+    ' DOT_VALLAVAN: the text of each slab bar goes to the picked point along the bar, held 100 short
+    ' of either end (L1 to the right, L3 to the left); blocks that are no bar are left alone.
+    <Fact>
+    Public Sub DOT_moves_bar_text_to_the_pick_and_keeps_it_inside_the_bar()
+        Dim inside = Bar("THEP-LOAI 1", 0, 1000, 500)
+        Dim past = Bar("THEP-LOAI 1", 5000, 1000, 500)
+        Dim other = Bar("KHAC", 0, 1000, 500)
+        Host.AddAnswers({"all", "300,40"})
+        Call New vallavan.Mat_Bang_Dam.cmdDongTextThepSan().DongTextThepSan()
+        Assert.Equal(300.0, CDbl(inside.Value), 6)
+        Assert.Equal(-400.0, CDbl(past.Value), 6)
+        Assert.Equal(0.0, CDbl(other.Value), 6)
+    End Sub
+
+    ' The ETABS plan commands read the exported tables with ReadFrom: one DataTable per sheet, named as
+    ' the sheet. The extension test is case-sensitive, so an upper-case ".XLSX" gets no reader.
+    <Fact>
+    Public Sub ReadFrom_reads_each_sheet_of_an_etabs_export_as_a_table()
+        Dim dir = Path.Combine(Path.GetTempPath(), "mbd-etabs")
+        Directory.CreateDirectory(dir)
+        Dim wb = New Xl.Application().Workbooks.Add()
+        Dim ws = CType(wb.Worksheets(1), Xl.Worksheet)
+        ws.Name = "Beam Object Connectivity"
+        CType(ws.Cells(1, 1), Xl.Range).Value2 = "Unique Name"
+        CType(ws.Cells(2, 1), Xl.Range).Value2 = "B12"
+        wb.SaveAs(Path.Combine(dir, "MODEL.XLSX"))
+        Dim f = Path.Combine(dir, "model.xlsx")
+        wb.SaveAs(f)
+        Dim ds = vallavan.Mat_Bang_Dam.ReadXlsxFiles.ReadFrom(f)
+        Assert.Equal("B12", CStr(ds.Tables("Beam Object Connectivity").Rows(1)(0)))
+        Assert.Null(vallavan.Mat_Bang_Dam.ReadXlsxFiles.ReadFrom(Path.Combine(dir, "MODEL.XLSX")))
+    End Sub
+End Class

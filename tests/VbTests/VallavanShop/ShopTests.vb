@@ -1,0 +1,67 @@
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports AcStandIn
+Imports vallavan.Tao_Thep
+
+' The rebar library of the vallavan plug-in (area shop: Tao_Thep), run on the AutoCAD stand-in's
+' drawing: bars are tagged with xdata and their blocks read through attributes.
+<Collection("vallavan")>
+Public Class ShopTests
+
+    Public Sub New()
+        Host.TakeQueued()
+    End Sub
+
+    Private Shared Function Db() As Database
+        Return Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
+    End Function
+
+    ' A bar's xdata keeps each value at its index: Nothing is written as "", so the values after it
+    ' stay where the readers (Nth) look for them.
+    <Fact>
+    Public Sub AddXdata_keeps_value_positions_when_a_value_is_Nothing()
+        Host.AddDrawingLine(Db(), "line 0,0 1000,0")
+        Dim ln = Host.SpaceEntities(Db()).OfType(Of Line)().Last()
+        Dim id = ln.ObjectId
+        ln.AddXdata("sxCAD.SHOPTEST", "TH.2", Nothing, 5, 2.5)
+        Assert.Equal("TH.2", Xdatas.Nth(id, 1, "sxCAD.SHOPTEST"))
+        Assert.Equal("", Xdatas.Nth(id, 2, "sxCAD.SHOPTEST"))
+        Assert.Equal(5, CInt(Xdatas.Nth(id, 3, "sxCAD.SHOPTEST")))
+        Assert.Equal(2.5, CDbl(Xdatas.Nth(id, 4, "sxCAD.SHOPTEST")))
+        Assert.Null(Xdatas.Nth(id, 5, "sxCAD.SHOPTEST"))
+    End Sub
+
+    ' Bar blocks are read and written by attribute tag, whatever the case of the tag.
+    <Fact>
+    Public Sub Attribute_reads_and_writes_a_block_attribute_by_tag()
+        For Each l In {"block THEP_SHOPTEST 0,0", "line 0,0 100,0", "attdef SH 10,10 2.5 X", "endblock", "insert THEP_SHOPTEST 50,50 SH=12"}
+            Host.AddDrawingLine(Db(), l)
+        Next
+        Dim br = Host.SpaceEntities(Db()).OfType(Of BlockReference)().Last(Function(b) b.Name = "THEP_SHOPTEST")
+        Assert.Equal("12", br.Attribute("sh"))
+        br.Attribute("SH", "14")
+        Assert.Equal("14", br.Attribute("SH"))
+        Assert.Equal("", br.Attribute("DK"))
+    End Sub
+
+    ' CTT1_SXCAD: the cutting settings typed in the dialog are saved to CatThep\sysCatThep.sxc and shown
+    ' again the next time it opens; only "Tận dụng đoạn thừa" (use the offcuts) is saved as plan 2.
+    <Fact>
+    Public Sub CatThepFrm_saves_the_cutting_settings_and_reads_them_back()
+        Using f As New vallavan.CatThepFrm
+            f.Lmax.Text = "12"
+            f.tyleL.Text = "0.3"
+            f.NoiChong.Text = "40"
+            f.PhuongAnCatThep.SelectedItem = "Tận dụng đoạn thừa"
+            f.Save_Data_text_CatThep()
+            Assert.Equal({"12", "0.3", "40", "2"}, File.ReadAllLines(vallavan.CatThep.CutBarExts.FILE_PATH_CatThep))
+            f.PhuongAnCatThep.Text = "tận dụng"
+            f.Save_Data_text_CatThep()
+        End Using
+        Using f As New vallavan.CatThepFrm
+            f.Open_Data_text_CatThep()
+            Assert.Equal("12", f.Lmax.Text)
+            Assert.Equal("40", f.NoiChong.Text)
+            Assert.Equal("Không tận dụng đoạn thừa", f.PhuongAnCatThep.SelectedItem)
+        End Using
+    End Sub
+End Class

@@ -1,0 +1,191 @@
+Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.Geometry
+Imports AcStandIn
+Imports vallavan.Shop_Tuong
+Imports Xl = Microsoft.Office.Interop.Excel
+
+' Area shopwall (Shop_Tuong): walls, openings, dimensions, checks and quantity tables on the AutoCAD
+' stand-in's drawing. The commands check the licence first (BanQuyenShop, always refused here);
+' the tests begin behind it and call what the commands call after the check.
+<Collection("vallavan")>
+Public Class ShopwallTests
+
+    Public Sub New()
+        Host.TakeQueued()
+        Using tr = Db().TransactionManager.StartTransaction()
+            For Each e In Host.SpaceEntities(Db()).ToList()
+                CType(tr.GetObject(e.ObjectId, OpenMode.ForWrite), Entity).Erase()
+            Next
+            tr.Commit()
+        End Using
+        Dim s = WallSettings.Current
+        s.WallWidth = 200 : s.Justification = "Tim" : s.UseDirectHeight = True : s.DirectHeight = 3200 : s.Dim2Lop = False
+    End Sub
+
+    Private Shared Function Db() As Database
+        Return Application.DocumentManager.MdiActiveDocument.Database
+    End Function
+
+    Private Shared Function Ents(Of T As Entity)() As List(Of T)
+        Return Host.SpaceEntities(Db()).OfType(Of T)().ToList()
+    End Function
+
+    ' TVE_SXCAD after the check: the centerline through the picked points becomes a wall.
+    Private Shared Function VeTuong(ParamArray pts As Point2d()) As ObjectId
+        Dim tim As New Polyline()
+        For i = 0 To pts.Length - 1
+            tim.AddVertexAt(i, pts(i), 0, 0, 0)
+        Next
+        Dim s = WallSettings.Current
+        Return WallEngine.CreateWall(Db(), WallEngine.OffsetToCenter(tim, s.WallWidth, s.Justification), s.TaoWallData(), False)
+    End Function
+
+    ' A 6 m wall with a 900 x 2200 door (TMOLO_SXCAD after the dialog).
+    Private Shared Function TuongCoCua() As ObjectId
+        Dim id = VeTuong(New Point2d(0, 0), New Point2d(6000, 0))
+        Assert.Equal("ok", WallEngine.InsertOpening(Db(), id, New Point3d(1000, 0, 0), New Point3d(1900, 0, 0), "D1", 0, 2200, "D", ""))
+        Return id
+    End Function
+
+    Private Shared Function Ghi(job As Action) As String
+        Dim cu = Console.Out, sw As New StringWriter()
+        Console.SetOut(sw)
+        Try
+            job()
+        Finally
+            Console.SetOut(cu)
+        End Try
+        Return sw.ToString()
+    End Function
+
+    ' TVE_SXCAD / TTHONGKE_SXCAD: the wall's two faces stand 100 either side of the centerline, and
+    ' the count gives 6 x 3.2 x 0.2 = 3.84 m3.
+    <Fact>
+    Public Sub Wall_gets_faces_either_side_and_is_counted()
+        VeTuong(New Point2d(0, 0), New Point2d(6000, 0))
+        Dim ys = Ents(Of Polyline)().Where(Function(p) p.Layer = "SXC_TUONG").Select(Function(p) p.GetPoint3dAt(0).Y).OrderBy(Function(y) y).ToList()
+        Assert.Equal({-100.0, 100.0}, ys)
+        Dim bao = WallEngine.ScanWalls(Db())
+        Assert.Contains("Tong so buc tuong: 1", bao)
+        Assert.Contains("V xay 3.84 m3", bao)
+    End Sub
+
+    ' TMOLO_SXCAD: the faces break at the door and the door's volume comes off the wall.
+    <Fact>
+    Public Sub Opening_breaks_faces_and_comes_off_the_volume()
+        TuongCoCua()
+        Dim mat = Ents(Of Polyline)().Where(Function(p) p.Layer = "SXC_TUONG").Select(Function(p) p.Length).OrderBy(Function(l) l).ToList()
+        Assert.Equal({1000.0, 1000.0, 4100.0, 4100.0}, mat)
+        Dim bao = WallEngine.ScanWalls(Db())
+        Assert.Contains("V xay 3.444 m3", bao)
+        Assert.Contains("D1: 1 cai | DT lo 1.98 m2", bao)
+    End Sub
+
+    ' TBANGKL_SXCAD: one wall row and one door row, the door taking 0.9 x 2.2 x 0.2 = 0.40 m3 off.
+    <Fact>
+    Public Sub Quantity_table_lists_wall_and_door()
+        TuongCoCua()
+        Dim ts As New List(Of KLTuongDong), cs As New List(Of KLCuaDong)
+        Assert.Equal(2, BangKhoiLuong.ThuThap(Db(), Nothing, ts, cs, False))
+        BangKhoiLuong.TaoBangCad(Db(), New Point3d(0, -5000, 0), ts, cs)
+        Dim tb = Assert.Single(Ents(Of Table)())
+        Dim hang = Enumerable.Range(0, tb.NumRows).Select(Function(r) Enumerable.Range(0, tb.NumColumns).Select(Function(c) tb.Cells(r, c).TextString).ToList()).ToList()
+        Dim tuong = hang.Single(Function(h) h(1) = "T1")
+        Assert.Equal({"1", "6", "3.2", "0.2"}, tuong.Skip(3).Take(4))
+        Dim cua = hang.Single(Function(h) h(1) = "D1")
+        Assert.Equal("0.40", cua(11))
+    End Sub
+
+    ' TKLEXCEL_SXCAD: the same table goes to a workbook in the drawing's folder (or Documents).
+    <Fact>
+    Public Sub Quantity_table_goes_to_excel()
+        TuongCoCua()
+        Dim ts As New List(Of KLTuongDong), cs As New List(Of KLCuaDong)
+        BangKhoiLuong.ThuThap(Db(), Nothing, ts, cs, False)
+        Dim x = GetType(Xl.Application)   ' the interop assembly is loaded, as in the host
+        Dim loi = ""
+        Dim tep = BangKhoiLuong.XuatExcel(Db(), ts, cs, loi)
+        Assert.Equal("", loi)
+        Assert.True(File.Exists(tep))
+        Dim ws = CType(Xl.Application.Running.ActiveWorkbook.Worksheets(1), Xl.Worksheet)
+        Assert.Equal("BẢNG TỔNG HỢP KHỐI LƯỢNG", CStr(ws.Cells(2, 1).Value))
+        ' TSOIEXCEL_SXCAD: the wall's name finds its row in the open workbook, which turns yellow.
+        Dim xlChay = LinkExcel.ExcelDangChay()
+        Assert.False(LinkExcel.ChonDongTheoKyHieu(xlChay, "T9"))
+        Assert.True(LinkExcel.ChonDongTheoKyHieu(xlChay, "T1"))
+        Dim r = Enumerable.Range(1, 30).First(Function(i) CStr(ws.Cells(i, 2).Text) = "T1")
+        Assert.Equal(&HFFFF, CInt(CType(ws.Cells(r, 1), Xl.Range).Interior.Color))
+        LinkExcel.BoToVang()
+        Xl.Application.Running.Quit()
+        File.Delete(tep)
+    End Sub
+
+    ' TDIMTUONG_SXCAD: the chain runs end - door - door - end on the picked side, plus an overall
+    ' row with Dim2Lop.
+    <Fact>
+    Public Sub Wall_dimension_chains_the_door_edges()
+        Dim id = TuongCoCua()
+        Dim info As DimTuong.ThongTinDim = Nothing, loi = ""
+        Assert.True(DimTuong.ChuanBiDim(Db(), id, New Point3d(3000, 0, 0), info, loi))
+        WallSettings.Current.Dim2Lop = True
+        Assert.Equal(4, DimTuong.VeDimTheoDiem(Db(), info, New Point3d(3000, 800, 0)))
+        Dim dims = Ents(Of AlignedDimension)()
+        Assert.Equal({900.0, 1000.0, 4100.0, 6000.0}, dims.Select(Function(d) d.XLine1Point.DistanceTo(d.XLine2Point)).OrderBy(Function(v) v))
+        Assert.All(dims.Take(3), Sub(d) Assert.Equal(800.0, d.DimLinePoint.Y, 6))
+        Assert.True(dims(3).DimLinePoint.Y > 800)
+    End Sub
+
+    ' A curved wall segment is not dimensioned.
+    <Fact>
+    Public Sub Curved_wall_segment_is_refused()
+        Dim tim As New Polyline()
+        tim.AddVertexAt(0, New Point2d(0, 0), 1, 0, 0) : tim.AddVertexAt(1, New Point2d(2000, 0), 0, 0, 0)
+        Dim id = WallEngine.CreateWall(Db(), tim, WallSettings.Current.TaoWallData(), False)
+        Dim info As DimTuong.ThongTinDim = Nothing, loi = ""
+        Assert.False(DimTuong.ChuanBiDim(Db(), id, New Point3d(1000, -1000, 0), info, loi))
+        Assert.Equal("đoạn tường cong.", loi)
+    End Sub
+
+    ' TKIEMTRA_SXCAD: a copied door tag left behind on the wall is reported.
+    <Fact>
+    Public Sub Check_reports_a_copied_door_tag()
+        TuongCoCua()
+        Assert.Contains("KẾT QUẢ: PASS", Ghi(Sub() KiemTraCommands.TKIEMTRA_SXCAD()))
+        Dim tag = Ents(Of BlockReference)().Single(Function(b) b.Layer = "SXC_GHICHUCUA")
+        Using tr = Db().TransactionManager.StartTransaction()
+            Dim ms = CType(tr.GetObject(Db().CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
+            Dim ban = CType(tag.Clone(), Entity)
+            ms.AppendEntity(ban) : tr.AddNewlyCreatedDBObject(ban, True)
+            tr.Commit()
+        End Using
+        Dim bao = Ghi(Sub() KiemTraCommands.TKIEMTRA_SXCAD())
+        Assert.Contains("[FAIL] B.", bao)
+    End Sub
+    ' CKVE_VALLAVAN / CKTHONGKE_VALLAVAN: two slabs of one name count together as area x thickness,
+    ' a skirting by its length.
+    <Fact>
+    Public Sub Member_count_sums_slabs_by_name()
+        Using tr = Db().TransactionManager.StartTransaction()
+            Dim ms = CType(tr.GetObject(Db().CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
+            For Each x0 In {0.0, 10000.0}
+                Dim pl As New Polyline()
+                pl.AddVertexAt(0, New Point2d(x0, 0), 0, 0, 0) : pl.AddVertexAt(1, New Point2d(x0 + 4000, 0), 0, 0, 0)
+                pl.AddVertexAt(2, New Point2d(x0 + 4000, 3000), 0, 0, 0) : pl.AddVertexAt(3, New Point2d(x0, 3000), 0, 0, 0)
+                pl.Closed = True
+                ms.AppendEntity(pl) : tr.AddNewlyCreatedDBObject(pl, True)
+                CauKienEngine.GanData(Db(), tr, pl, New CauKienData With {.Ten = "S1", .Loai = "SA", .Day = 120})
+            Next
+            Dim len As New Polyline()
+            len.AddVertexAt(0, New Point2d(0, -500), 0, 0, 0) : len.AddVertexAt(1, New Point2d(2500, -500), 0, 0, 0)
+            ms.AppendEntity(len) : tr.AddNewlyCreatedDBObject(len, True)
+            CauKienEngine.GanData(Db(), tr, len, New CauKienData With {.Ten = "L1", .Loai = "LG"})
+            tr.Commit()
+        End Using
+        Dim dong = CauKienEngine.ThongKe(Db(), Nothing)
+        Dim san = dong.Single(Function(d) d.Ten = "S1")
+        Assert.Equal(2, san.SoLuong)
+        Assert.Equal(2.88, san.Mm3 / 1000000000.0, 6)
+        Assert.Equal(2500.0, dong.Single(Function(d) d.Ten = "L1").DaiMm, 6)
+    End Sub
+End Class

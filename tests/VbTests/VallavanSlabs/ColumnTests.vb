@@ -1,0 +1,87 @@
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports AcStandIn
+Imports vallavan
+
+' Columns of the vallavan plug-in (area slabs): VCOT1_SXCAD opens a column project (mdl3) and draws the
+' column elevation sheets (mdl1) on the AutoCAD stand-in's drawing; prompts are answered from Host's list.
+<Collection("vallavan")>
+Public Class ColumnTests
+
+    Private Shared Function Db() As Database
+        Return Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
+    End Function
+
+    ' One column C1 of 300 x 400 over two stories (one story group each), as a project file holds it.
+    Private Shared Sub OneColumnProject()
+        Data_Story_Num = 2 : Data_Story_Group_Num = 2 : Data_Column_Num = 1
+        ReDim Data_Story_List(2), Data_Story_Group_List(2), Data_Column_List(1)
+        For i = 1 To 2
+            Data_Story_List(i).A_Label = "T" & i : Data_Story_List(i).B_Height = 3600 : Data_Story_List(i).C_Level = 3.6D * i
+            Data_Story_Group_List(i).A_Story_Start = i : Data_Story_Group_List(i).B_Story_End = i
+        Next
+        Data_Column_List(1).A_Label = "C1" : Data_Column_List(1).B_Story_Start = 1 : Data_Column_List(1).C_Story_End = 2 : Data_Column_List(1).D_Quantity = 2
+        ReDim Data_Column_Properties_List(1, 2)
+        ReDim Data_Column_Stirrup_X_List(1, 2, Stirrup_Max_Num), Data_Column_Stirrup_Y_List(1, 2, Stirrup_Max_Num)
+        For g = 1 To 2
+            With Data_Column_Properties_List(1, g)
+                .A_Exist = True
+                .B_Section.A_Cx = 300 : .B_Section.B_Cy = 400
+                .C_Bar.B_Fi_Main = 18 : .C_Bar.E_nCx = 2 : .C_Bar.F_nCy = 3
+            End With
+        Next
+    End Sub
+
+    ' What the drawing template brings: the text style STEXT, the linetype HIDDEN and the blocks the sheets insert and explode.
+    Private Shared Sub TemplateBlocks()
+        If Not CType(Db().TextStyleTableId.GetObject(OpenMode.ForRead), TextStyleTable).Has("STEXT") Then Host.AddDrawingLine(Db(), "style STEXT")
+        If Not CType(Db().LinetypeTableId.GetObject(OpenMode.ForRead), LinetypeTable).Has("HIDDEN") Then Host.AddDrawingLine(Db(), "linetype HIDDEN")
+        For Each name In {"_ArchTick", "BLOCK.COS", "BLOCK.COSMI", "BLOCK.TC", "FRAME_BLOCK_1", "FRAME_BLOCK_2_2500", "FRAME_BLOCK_3_2500", "FRAME_BLOCK_4", "TIEUDE.BTKD"}.Concat(Enumerable.Range(1, 20).Select(Function(i) "TH." & i))
+            Dim bt = CType(Db().BlockTableId.GetObject(OpenMode.ForRead), BlockTable)
+            If bt.Has(name) Then Continue For
+            Host.AddDrawingLine(Db(), "block " & name)
+            Host.AddDrawingLine(Db(), "line 0,0 100,0")
+            Host.AddDrawingLine(Db(), "endblock")
+        Next
+    End Sub
+
+    ' VCOT1_SXCAD after its dialog: style 1 (ordinary elevation) draws the sheet at the picked point.
+    <Fact>
+    Public Sub VCOT1_draws_the_column_sheet_at_the_picked_point()
+        OneColumnProject()
+        TemplateBlocks()
+        Khoi_Tao_sxcad()
+        Config_Load_Page_Size()
+        SYS_Page_Size_ID = 1 : SYS_Vi_Tri_Noi_Thep = 1 : SYS_Chieu_Dai_Noi_Thep = 40
+        Dim before = Host.SpaceEntities(Db()).Count()
+        Host.AddAnswers({"0,0"})
+        Draw_Column_Type1_Ex()
+
+        Assert.False(SYS_GET_OUTc)
+        ' 400 is the largest Cy: 1400 + 400 = 1800 rounds up to the 2500 frame.
+        Assert.Equal(2500, SYS_Frame_Cy)
+        Dim texts = Host.SpaceEntities(Db()).OfType(Of DBText)().Select(Function(t) t.TextString).ToList()
+        Assert.True(Host.SpaceEntities(Db()).Count() > before)
+        Assert.Contains(texts, Function(t) t.Contains("C1"))
+    End Sub
+
+    ' Style 2 (townhouse elevation) draws the elevation at scale SYS_Ti_Le_Mat_Dung and its own frame width.
+    <Fact>
+    Public Sub VCOT1_style_2_draws_the_scaled_elevation()
+        OneColumnProject()
+        TemplateBlocks()
+        Khoi_Tao_sxcad()
+        SYS_Ti_Le_Mat_Dung = 50 : SYS_Vi_Tri_Noi_Thep = 2 : SYS_Chieu_Dai_Noi_Thep = 30
+        SYS_DIMSTYLE_SUBcc = "SDIM25." & SYS_Ti_Le_Mat_Dung
+        Create_Dim_Style_Subc(SYS_Ti_Le_Mat_Dung)
+        Host.AddAnswers({"0,0"})
+        Draw_Column_Type2_Ex()
+
+        Assert.False(SYS_GET_OUTc)
+        ' 2400 + the largest Cx 300.
+        Assert.Equal(2700D, CDec(SYS_Frame_Cx))
+        ' The frame's right edge: one column cell plus the 1000 band for story names and levels.
+        Dim xs = Host.SpaceEntities(Db()).OfType(Of Line)().Select(Function(l) Math.Max(l.StartPoint.X, l.EndPoint.X))
+        Assert.Contains(3700.0, xs)
+    End Sub
+
+End Class
