@@ -244,12 +244,11 @@ Module molFile
         '======================================================================================================
         'Lay thong tin Plan_List
         '======================================================================================================
-        File_Name = Project_Folder + "\cbd.cbd"
         File_Num = FreeFile()
         Try
             ' Plan_List(0) only supplies the record length; plans are stored from index 1.
             FileOpen(File_Num, File_Name, OpenMode.Random, OpenAccess.Read, OpenShare.Default, Len(Plan_List(0)))
-            ' Plan_Num ends up as the number of records in cbd.cbd, one per plan.
+            ' Plan_Num ends up as the number of records in the project file, one per plan.
             Do While Not EOF(File_Num)
                 Plan_Num = Plan_Num + 1
                 FileGet(File_Num, Plan_List(Plan_Num), -1)
@@ -264,11 +263,11 @@ Module molFile
         '======================================================================================================
         'Lay thong tin Plan_Beam_List
         '======================================================================================================
-        File_Name = Project_Folder + "\cbd2.cbd"
+        File_Name = Project_Folder + "\cbd.cbd"
         File_Num = FreeFile()
         Try
             FileOpen(File_Num, File_Name, OpenMode.Random, OpenAccess.Read, OpenShare.Default, Len(Plan_Beam_List(0, 0)))
-            ' cbd2.cbd holds no counts of its own: beam records are read in plan order, D_Beam_Num
+            ' cbd.cbd holds no counts of its own: beam records are read in plan order, D_Beam_Num
             ' records per plan. It must be written in the same order with the same counts, or
             ' beams shift to the wrong plan.
             For I = 1 To Plan_Num

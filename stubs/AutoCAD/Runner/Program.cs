@@ -1,5 +1,7 @@
 // The host runner of the plain stand-in for AutoCAD, written for this project: it does the host's part
 // and no more. Usage: mono acadrun.exe <plugin.dll> <COMMAND> [answers-file]   (answers from stdin without a file)
+// Dialog answer lines: type NAME text | check NAME | uncheck NAME | select NAME item|#i | click NAME-or-caption | close |
+// file PATH (an open or save file dialog: types PATH into its file-name box and presses Open/Save).
 using System;
 using System.Collections.Generic;
 using System.IO;

@@ -367,7 +367,7 @@ namespace AcStandIn
 
         // ---------- dialogs ----------
 
-        private static readonly string[] dialogWords = { "type", "check", "uncheck", "select", "click", "close" };
+        private static readonly string[] dialogWords = { "type", "check", "uncheck", "select", "click", "close", "file" };
         public static bool IsDialogLine(string a)
         {
             if (a == null) return false;
@@ -404,6 +404,7 @@ namespace AcStandIn
         {
             var word = t[0].ToLowerInvariant();
             if (word == "close") { form.Close(); return; }
+            if (word == "file") { ChooseFile(form, string.Join(" ", t.Skip(1))); return; }
             var name = t.Count > 1 ? t[1] : "";
             var rest = string.Join(" ", t.Skip(2));
             var c = Find(form, name);
@@ -438,6 +439,19 @@ namespace AcStandIn
                     else typeof(WinForms.Control).GetMethod("OnClick", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(c, new object[] { EventArgs.Empty });
                     break;
             }
+        }
+        /// <summary>An open or save file dialog: its file-name box (the first combo box that takes typing) gets the path, then Open/Save is clicked.</summary>
+        private static void ChooseFile(WinForms.Form form, string path)
+        {
+            var box = All(form).OfType<WinForms.ComboBox>().FirstOrDefault(x => x.DropDownStyle != WinForms.ComboBoxStyle.DropDownList);
+            if (box == null) { Write(" (no file-name box)"); return; }
+            box.Text = path;
+            var b = Find(form, "Open") ?? Find(form, "Save");
+            if (b is WinForms.Button ok) ok.PerformClick(); else Write(" (no Open/Save button)");
+        }
+        private static IEnumerable<WinForms.Control> All(WinForms.Control root)
+        {
+            foreach (WinForms.Control c in root.Controls) { yield return c; foreach (var d in All(c)) yield return d; }
         }
         private static void SelectIn(WinForms.ListControl lc, string what)
         {
