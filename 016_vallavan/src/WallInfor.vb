@@ -219,11 +219,11 @@ Public Class WallInfor
     End Function
     Public Shared Function ReadColumn(name As String, b0 As String, h0 As String, Optional Dx As String = "") As WallInfor
         Dim infor = New WallInfor()
-        ' CDouble throws if b0 or h0 is not numeric.
-        infor.B = CDouble(b0)
-        infor.H = CDouble(h0)
+        ' A b0 or h0 that is not numeric gives 0.
+        infor.B = CDouble(b0, 0)
+        infor.H = CDouble(h0, 0)
         ' When no Dx is given it defaults to half the width. Example: b0 "220" gives "110".
-        infor.Dx = If(String.IsNullOrEmpty(Dx), (0.5 * CDouble(b0)).ToString("0.##"), Dx)
+        infor.Dx = If(String.IsNullOrEmpty(Dx), (0.5 * CDouble(b0, 0)).ToString("0.##"), Dx)
         infor.Name = name
         Return infor
     End Function

@@ -398,7 +398,7 @@ Public Class Khoi3d
                                     ' before that value is overwritten, so each pair must stay in
                                     ' this order.
                                     If xcv.IsNN Then
-                                        Dim pkcv = xcv.Coordinates1
+                                        Dim pkcv = Tao_Thep.Coords.Coordinates1(xcv)
                                         If pkcv.Count > 3 Then
                                             kd.L2 = pkcv(0).DistanceTo(pkcv(1)).RoundTo(1)
                                             kd.B2 = pkcv(1).DistanceTo(pkcv(2)).RoundTo(1)
@@ -509,7 +509,7 @@ Public Class Khoi3d
     ''' otherwise the view along L1 or B (with V3 and V4) is drawn. ReadFrom measures sizes back
     ''' from this vertex order. KhongXacDinh returns Nothing.
     ''' </summary>
-    Function DrawMBMC(isMD As Boolean) As Entity
+    Function DrawMBMC(Optional isMD As Boolean = True) As Entity
         Dim pl As Polyline = Nothing
         If isMD Then
             If LoaiKhoi = Khoi3dType.HinhHopChuNhat Then
@@ -589,7 +589,7 @@ Public Class Khoi3d
             pl.Closed = True
             ' Colour index 256 is ByLayer.
             pl.ColorIndex = 256
-            pl.SetLayer(mdl_setup_vallavan.LA_BT)
+            pl.SetLayer(mdl_setup_sxcad.LA_BT)
         End If
         Return pl
     End Function
@@ -685,13 +685,13 @@ Public Class Khoi3d
         If pl.IsNN Then
             pl.Closed = True
             pl.ColorIndex = 256
-            pl.SetLayer(mdl_setup_vallavan.LA_BT)
+            pl.SetLayer(mdl_setup_sxcad.LA_BT)
             Call ls.Add(pl)
         End If
         If plBlock.IsNN Then
             plBlock.Closed = True
             plBlock.ColorIndex = 256
-            plBlock.SetLayer(mdl_setup_vallavan.LA_BT)
+            plBlock.SetLayer(mdl_setup_sxcad.LA_BT)
             Call ls.Add(plBlock)
         End If
 
@@ -770,7 +770,7 @@ Public Class Khoi3d
             .TextString = CauKien & "(SL:" & SLA / SL1 & ")"
         }
             td.SetTextStyle("STEXT")
-            td.SetLayer(mdl_setup_vallavan.LA_TEXT)
+            td.SetLayer(mdl_setup_sxcad.LA_TEXT)
             td.VerticalMode = Autodesk.AutoCAD.DatabaseServices.TextVerticalMode.TextVerticalMid
             td.HorizontalMode = Autodesk.AutoCAD.DatabaseServices.TextHorizontalMode.TextCenter
             td.Position = Curve.Bounds.Value.MiddleCenter

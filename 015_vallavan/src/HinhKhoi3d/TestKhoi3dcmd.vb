@@ -61,7 +61,7 @@ Public Class TestKhoi3dcmd
 
 		If ents.Count > 0 Then
 			Dim mBasePoint As String = ""
-			Dim pStatus = JigTranslationWithoutBasePoint(ents, brp, "", mBasePoint, "Chon diem dat: ")
+			Dim pStatus = Tao_Thep.Jigs.JigTranslationWithoutBasePoint(ents, brp, "", mBasePoint, "Chon diem dat: ")
 			' Any other status cancels the command, and nothing is added to the drawing.
 			If pStatus <> 5100 Then Return
 			Dim activeDocument As Document = Core.Application.DocumentManager.MdiActiveDocument
@@ -117,7 +117,7 @@ Public Class TestKhoi3dcmd
 				Dim ents As New DBObjectCollection()
 				ents.Add(mElement)
 				Dim mBasePoint As String = ""
-				Dim pStatus = JigTranslationWithoutBasePoint(ents, brp, "", mBasePoint, "Chon diem dat: ")
+				Dim pStatus = Tao_Thep.Jigs.JigTranslationWithoutBasePoint(ents, brp, "", mBasePoint, "Chon diem dat: ")
 				If pStatus <> 5100 Then Return
 			End If
 			mElement.TransformBy(Matrix3d.Displacement(brp.GetAsVector))
@@ -140,7 +140,7 @@ Public Class TestKhoi3dcmd
 				Dim ents As New DBObjectCollection()
 				ents.Add(mElement)
 				Dim mBasePoint As String = ""
-				Dim pStatus = JigTranslationWithoutBasePoint(ents, brp, "", mBasePoint, "Chon diem dat: ")
+				Dim pStatus = Tao_Thep.Jigs.JigTranslationWithoutBasePoint(ents, brp, "", mBasePoint, "Chon diem dat: ")
 				If pStatus <> 5100 Then Return
 			End If
 			mElement.TransformBy(Matrix3d.Displacement(brp.GetAsVector))
@@ -194,7 +194,7 @@ Public Class TestKhoi3dcmd
 						' Only accepted values are saved, so the next session offers them as
 						' defaults.
 						SaveSetting("SXCAD.MBD", GetType(Khoi3d).Name, prm, str.Value)
-						val = CDouble(str.Value)
+						val = Mat_Bang_Dam.Maths.CDouble(str.Value)
 					End If
 				End If
 				SetProperty(mCurrentsheel, prm, val)

@@ -22,7 +22,7 @@ Namespace Dimcot
             ' is rotated and placed from this value.
             Angle = (Me.Linetuyen.EndPoint - Me.Linetuyen.StartPoint).Angle
             Dim a = DimCotMethod.LocKhoangCach(pts, Me.Linetuyen, FromTuyen)
-            For Each pt In a
+            For Each pt As Point2d In a
                 ' Points exactly on the line give False and so fall on Phai.
                 Dim benCoc As Ben = If(IsLeftOfLine(pt, Me.Linetuyen), Ben.Trai, Ben.Phai)
                 ' b is the nearest point on the segment to the pile. For a line (0,0)-(1000,0) and

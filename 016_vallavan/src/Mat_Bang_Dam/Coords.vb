@@ -260,6 +260,7 @@ Module Coords
         pts = Reverse(pts)
     End Sub
     ' = = = 0
+    <System.Runtime.CompilerServices.Extension>
     Public Function InternalAngle(ByVal pt1 As Point3d, ByVal pcenter As Point3d, ByVal pt2 As Point3d) As Double
         Dim a1 As Double = Angle2d(pcenter, pt1)
         Dim a2 As Double = Angle2d(pcenter, pt2)

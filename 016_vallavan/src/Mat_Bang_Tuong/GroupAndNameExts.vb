@@ -49,27 +49,27 @@ Module GroupAndNameExts
 			' Each list is replaced by its grouped result, sorted by the number in the name, with
 			' 0 passed as the fallback.
 			fls.FBeams = GroupAndNameExts.GroupAndNamed(fls.FBeams, ItemSegmentType.Beam, fls.LTS).OrderBy(Function(ByVal x As FloorInfor)
-			Return Maths.ToInt(x.Name.GetIncrement, 0)
+			Return Mat_Bang_Dam.Maths.ToInt(x.Name.GetIncrement, 0)
 		End Function).ToList
 		End If
 		If (fls.LanhTos.Count > 0) Then
 			fls.LanhTos = GroupAndNameExts.GroupAndNamed(fls.LanhTos, ItemSegmentType.Melronia, fls.LTS).OrderBy(Function(ByVal x As FloorInfor)
-			Return Maths.ToInt(x.Name.GetIncrement, 0)
+			Return Mat_Bang_Dam.Maths.ToInt(x.Name.GetIncrement, 0)
 		End Function).ToList
 		End If
 		If (fls.Sans.Count > 0) Then
 			fls.Sans = GroupAndNameExts.GroupAndNamed(fls.Sans, ItemSegmentType.SanBT, fls.LTS).OrderBy(Function(ByVal x As FloorInfor)
-			Return Maths.ToInt(x.Name.GetIncrement, 0)
+			Return Mat_Bang_Dam.Maths.ToInt(x.Name.GetIncrement, 0)
 		End Function).ToList
 		End If
 		If (fls.Floors.Count > 0) Then
 			fls.Floors = GroupAndNameExts.GroupAndNamed(fls.Floors, ItemSegmentType.Floor, fls.LTS).OrderBy(Function(ByVal x As FloorInfor)
-			Return Maths.ToInt(x.Name.GetIncrement, 0)
+			Return Mat_Bang_Dam.Maths.ToInt(x.Name.GetIncrement, 0)
 		End Function).ToList
 		End If
 		If (fls.Ceilings.Count > 0) Then
 			fls.Ceilings = GroupAndNameExts.GroupAndNamed(fls.Ceilings, ItemSegmentType.Ceiling, fls.LTS).OrderBy(Function(ByVal x As FloorInfor)
-			Return Maths.ToInt(x.Name.GetIncrement, 0)
+			Return Mat_Bang_Dam.Maths.ToInt(x.Name.GetIncrement, 0)
 		End Function).ToList
 		End If
 		' Sorting by type first keeps doors and windows in separate blocks, since grouping may
@@ -78,22 +78,22 @@ Module GroupAndNameExts
 			fls.Doors = GroupAndNameExts.GroupAndNamed(fls.Doors).OrderBy(Function(ByVal x As ItemSegment)
 			Return x.ItemSegmentType
 		End Function).ThenBy(Function(ByVal x As ItemSegment)
-			Return Maths.ToInt(x.Name.GetIncrement, 0)
+			Return Mat_Bang_Dam.Maths.ToInt(x.Name.GetIncrement, 0)
 		End Function).ToList
 		End If
 		If (fls.Layers.Count > 0) Then
 			fls.Layers = GroupAndNameExts.GroupAndNamed(fls.Layers).OrderBy(Function(ByVal x As ItemSegment)
-			Return Maths.ToInt(x.Name.GetIncrement, 0)
+			Return Mat_Bang_Dam.Maths.ToInt(x.Name.GetIncrement, 0)
 		End Function).ToList
 		End If
 		If (fls.OutSides.Count > 0) Then
 			fls.OutSides = GroupAndNameExts.GroupAndNamed(fls.OutSides).OrderBy(Function(ByVal x As ItemSegment)
-			Return Maths.ToInt(x.Name.GetIncrement, 0)
+			Return Mat_Bang_Dam.Maths.ToInt(x.Name.GetIncrement, 0)
 		End Function).ToList
 		End If
 		If (fls.Columns.Count > 0) Then
 			fls.Columns = GroupAndNameExts.GroupAndNamed(fls.Columns).OrderBy(Function(ByVal x As ColumnInfor)
-			Return Maths.ToInt(x.Name.GetIncrement, 0)
+			Return Mat_Bang_Dam.Maths.ToInt(x.Name.GetIncrement, 0)
 		End Function).ToList
 		End If
 	End Sub
@@ -101,6 +101,7 @@ Module GroupAndNameExts
 	''' <summary>
 	''' Any type not listed falls back to "D".
 	''' </summary>
+	<System.Runtime.CompilerServices.Extension>
 	Public Function GetPrefix(ByVal its As ItemSegmentType) As String
 		Dim left As ItemSegmentType = its
 		Dim str As String = "D"
@@ -139,11 +140,12 @@ Module GroupAndNameExts
 	''' This returns one representative per matched group, so the result can be shorter than the
 	''' input. An empty list is returned unchanged.
 	''' </summary>
+	<System.Runtime.CompilerServices.Extension>
 	Public Function GroupAndNamed(ByVal fls As List(Of FloorInfor), ByVal its As ItemSegmentType, Optional ByVal lts As List(Of Rectangle) = Nothing) As List(Of FloorInfor)
 		If (fls.Count <> 0) Then
 			' Existing labels on this type's layer that carry the MIVELIA.CDS.FLO xdata are collected
 			' so they are updated rather than duplicated.
-			Dim fltis As List(Of ObjectId) = EDs.SelectAll(EDs.ED(), New Object() { 0, "*Text", 8, ItemSegment.Layers.Item(its), -3, 1001, "MIVELIA.CDS.FLO" })
+			Dim fltis As List(Of ObjectId) = Mat_Bang_Dam.EDs.SelectAll(EDs.ED(), New Object() { 0, "*Text", 8, ItemSegment.Layers.Item(its), -3, 1001, "MIVELIA.CDS.FLO" })
 			Dim doorText As List(Of DBText) = New List(Of DBText)
 			Dim fls2 As List(Of FloorInfor) = New List(Of FloorInfor)
 			Dim ms As Autodesk.AutoCAD.DatabaseServices.Database = HostApplicationServices.WorkingDatabase
@@ -280,7 +282,7 @@ Module GroupAndNameExts
 	End Function
 
 	Public Function GroupAndNamed(ByVal inputclis As List(Of ItemSegment)) As List(Of ItemSegment)
-		Dim fltis As List(Of ObjectId) = EDs.SelectAll(EDs.ED(), New Object() { 0, "*DIMENSION*" })
+		Dim fltis As List(Of ObjectId) = Mat_Bang_Dam.EDs.SelectAll(EDs.ED(), New Object() { 0, "*DIMENSION*" })
 		Dim fltrds As List(Of RotatedDimension) = New List(Of RotatedDimension)
 		Dim fls2 As List(Of ItemSegment) = New List(Of ItemSegment)
 		Dim ms As Autodesk.AutoCAD.DatabaseServices.Database = HostApplicationServices.WorkingDatabase
@@ -400,7 +402,7 @@ Module GroupAndNameExts
 	''' Columns merge on prefix, name, B, H and Height, each size within 0.1.
 	''' </summary>
 	Public Function GroupAndNamed(ByVal inputclis As List(Of ColumnInfor)) As List(Of ColumnInfor)
-		Dim fltis As List(Of ObjectId) = EDs.SelectAll(EDs.ED(), New Object() { 0, "TEXT", -3, 1001, "MIVELIA.VHH.COL.TXT" })
+		Dim fltis As List(Of ObjectId) = Mat_Bang_Dam.EDs.SelectAll(EDs.ED(), New Object() { 0, "TEXT", -3, 1001, "MIVELIA.VHH.COL.TXT" })
 		Dim fls2 As List(Of ColumnInfor) = New List(Of ColumnInfor)
 		Dim ms As Autodesk.AutoCAD.DatabaseServices.Database = HostApplicationServices.WorkingDatabase
 		Using Curs.Document.LockDocument()

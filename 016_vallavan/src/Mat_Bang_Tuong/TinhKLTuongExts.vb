@@ -149,9 +149,9 @@ Namespace Mat_Bang_Tuong
                                     ' from both wall ends than the crossing is long, which keeps
                                     ' end columns out. For example, a 220-long crossing must sit
                                     ' more than 220 from each end.
-                                    If MidPoint(cl).Dist2d(FLSLine.StartPoint) > cl.Length AndAlso MidPoint(cl).Dist2d(FLSLine.EndPoint) > cl.Length Then
+                                    If Curves.MidPoint(cl).Dist2d(FLSLine.StartPoint) > cl.Length AndAlso Curves.MidPoint(cl).Dist2d(FLSLine.EndPoint) > cl.Length Then
                                         Dim nearwall = itw.Items.Where(Function(x) x.ItemSegmentType = ItemSegmentType.Wall).
-                                                             OrderBy(Function(x) Math.Min(MidPoint(cl).Dist2d(x.P01), MidPoint(cl).Dist2d(x.P02))).FirstOrDefault()
+                                                             OrderBy(Function(x) Math.Min(Curves.MidPoint(cl).Dist2d(x.P01), Curves.MidPoint(cl).Dist2d(x.P02))).FirstOrDefault()
                                         ' The column borrows the thickness of the nearest wall
                                         ' piece; AddColumn falls back to 0.22 m when there is no
                                         ' wall piece.
@@ -291,6 +291,7 @@ Namespace Mat_Bang_Tuong
         ''' The vector runs from start to end point, so its length is the chord, not the curve
         ''' length.
         ''' </summary>
+        <System.Runtime.CompilerServices.Extension>
         Function GetDirectional(curve As Curve) As Vector3d
             Return curve.StartPoint.GetVectorTo(curve.EndPoint)
         End Function

@@ -41,7 +41,7 @@ Module TongHopTuongs
         ' Filters on entity type (DXF 0) and on XData app names (DXF -3 and 1001). all selects
         ' from the whole drawing instead of asking the user.
         Dim dims = If(all, Mat_Bang_Dam.EDs.SelectAll(ed, 0, "*dim*,*line", -3, 1001, String.Join(",", {"sxCAD.MBT.BEA", "sxCAD.MBT.BEA.MIA"})), Mat_Bang_Dam.EDs.Select(ed, 0, "*dim*,*line", -3, 1001, String.Join(",", {"sxCAD.MBT.BEA", "sxCAD.MBT.BEA.MIA"})))
-        If dims.Count = 0 Then Princ("ids=0", "") : Return walls
+        If dims.Count = 0 Then EDs.Princ("ids=0", "") : Return walls
         '
         Using doc.LockDocument()
             Dim db As Database = doc.Database
@@ -98,7 +98,7 @@ Module TongHopTuongs
         Dim ed As Editor = doc.Editor
         Dim wts As New List(Of ItemSegment)
         If ids Is Nothing Then ids = If(all, Mat_Bang_Dam.EDs.SelectAll(ed, 0, "*Insert,*LINE", -3, 1001, String.Join(",", {"sxCAD.ItemSegment"})), Mat_Bang_Dam.EDs.Select(ed, 0, "*Insert,*LINE", -3, 1001, String.Join(",", {"sxCAD.ItemSegment"})))
-        If ids.Count = 0 Then Princ("ids=0", "") : Return wts
+        If ids.Count = 0 Then EDs.Princ("ids=0", "") : Return wts
         '
         Dim db As Database = doc.Database
         Using trans As Transaction = db.TransactionManager.StartTransaction()
@@ -129,7 +129,7 @@ Module TongHopTuongs
                         wt.B = wt.P01.Dist2d(wt.P02)
                         ' The rectangle spans B along X from P01 and rises from E to E + H. With
                         ' P01 (0,0), B 900, E 1000 and H 1200 it spans (0,1000) to (900,2200).
-                        wt.Rectangle = New Rectangle(FromExtents(wt.P01.Move(0, wt.E, 0), wt.P01.Move(wt.B, wt.E + wt.H, 0)))
+                        wt.Rectangle = New Rectangle(Curves.FromExtents(wt.P01.Move(0, wt.E, 0), wt.P01.Move(wt.B, wt.E + wt.H, 0)))
                     End If
                     ' A multi-piece curve becomes one segment per piece, each carrying the source
                     ' ObjectId. The undivided segment is then not added.
@@ -143,7 +143,7 @@ Module TongHopTuongs
                                 wt00.P01 = c.StartPoint.GetUpperLeft(c.EndPoint)
                                 wt00.P02 = c.StartPoint.GetLowerRight(c.EndPoint)
                                 wt00.B = wt00.P01.Dist2d(wt00.P02)
-                                wt00.Rectangle = New Rectangle(FromExtents(wt00.P01.Move(0, wt00.E, 0), wt00.P01.Move(wt00.B, wt00.E + wt00.H, 0)))
+                                wt00.Rectangle = New Rectangle(Curves.FromExtents(wt00.P01.Move(0, wt00.E, 0), wt00.P01.Move(wt00.B, wt00.E + wt00.H, 0)))
                                 wts.Add(wt00)
                             Next
                             Continue For
@@ -164,7 +164,7 @@ Module TongHopTuongs
         ' Dimensions are gathered from the whole drawing, not from ids, so that existing labels
         ' can be reused. They are opened for write because their text is changed later.
         Dim dims As List(Of ObjectId) = Mat_Bang_Dam.EDs.SelectAll(ed, 0, "*DIMENSION*")
-        If ids.Count = 0 Then Princ("ids=0", "") : Return walls
+        If ids.Count = 0 Then EDs.Princ("ids=0", "") : Return walls
         '
         Using doc.LockDocument()
             Dim db As Database = doc.Database
@@ -310,11 +310,11 @@ Module TongHopTuongs
                 Next
                 Dim datas As New List(Of String)
                 walls00 = walls00.OrderBy(Function(x) x.Line.StartPoint.Y).ToList()
-                Princ("CombineX: " & String.Join(vbLf, walls00.Select(Function(x) x.BMS.Count & " " & x.Line.ToXY)), "")
+                EDs.Princ("CombineX: " & String.Join(vbLf, walls00.Select(Function(x) x.BMS.Count & " " & x.Line.ToXY)), "")
                 walls01X = walls01X.OrderBy(Function(x) x.Line.StartPoint.X).ToList()
-                Princ("CombineY: " & String.Join(vbLf, walls01X.Select(Function(x) x.BMS.Count & " " & x.Line.ToXY)), "")
+                EDs.Princ("CombineY: " & String.Join(vbLf, walls01X.Select(Function(x) x.BMS.Count & " " & x.Line.ToXY)), "")
                 walls01 = walls01.OrderBy(Function(x) x.Line.StartPoint.Y).ToList()
-                Princ("Combine: " & String.Join(vbLf, walls01.Select(Function(x) x.BMS.Count & " " & x.Line.ToXY)), "")
+                EDs.Princ("Combine: " & String.Join(vbLf, walls01.Select(Function(x) x.BMS.Count & " " & x.Line.ToXY)), "")
                 walls01 = walls01.OrderBy(Function(x) x.Line.Bounds.Value.MinPoint.X).ThenBy(Function(x) x.Line.Bounds.Value.MinPoint.Y).ToList()
                 For Each prefix In lsPrefix
                     Dim count As Integer = 0
@@ -331,7 +331,7 @@ Module TongHopTuongs
                             Dim bms = If(wallsX.FirstOrDefault()?.BMS, New List(Of WallInfor))
                             ' Groups with no pieces are skipped, so bms(0) below always exists.
                             If bms Is Nothing OrElse bms.Count = 0 Then
-                                Princ("⚠ Bỏ qua nhóm tường rỗng (BMS=0) — kiểm tra đoạn tường xiên/trùng điểm/XData lỗi.", "")
+                                EDs.Princ("⚠ Bỏ qua nhóm tường rỗng (BMS=0) — kiểm tra đoạn tường xiên/trùng điểm/XData lỗi.", "")
                                 Continue For
                             End If
                             Dim gr As New List(Of WallInfor)
@@ -341,7 +341,7 @@ Module TongHopTuongs
                                 x.isCount = True
                                 gr.Add(x.BMS)
                             Next
-                            Princ("matchgr=" & wallsX.Count & " " & bms.Count, "")
+                            EDs.Princ("matchgr=" & wallsX.Count & " " & bms.Count, "")
                             Dim name = bms(0).Name
                             ' Unnamed groups, or groups named just by their prefix, get the prefix
                             ' followed by a counter that restarts for each prefix. The third such

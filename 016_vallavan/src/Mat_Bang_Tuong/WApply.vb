@@ -15,10 +15,11 @@ Module WApply
     ''' Returns the processed dimension ids together with the new edge line ids. find_outside also
     ''' pulls in walls that share an end point with the selected ones.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Function W_apply(ByVal ids As ObjectIdCollection, ByVal find_outside As Boolean) As List(Of ObjectId)
         Dim re As New List(Of ObjectId)
         Dim doc = Application.DocumentManager.MdiActiveDocument, db = doc.Database
-        Princ(vbLf & vbLf & "MCR_apply: ids=" & ids.Count)
+        EDs.Princ(vbLf & vbLf & "MCR_apply: ids=" & ids.Count)
         If ids.Count < 1 Then Return re
         '
         Dim idtexts As New List(Of ObjectId)
@@ -31,7 +32,7 @@ Module WApply
                 If rd Is Nothing OrElse rd.Measurement < 10 Then Continue For
                 idtexts.Add(id)
                 Dim bi As WallInfor = WallInfor.ReadFrom(rd)
-                Princ("MCR_apply: Beam " & bi.Name & " " & bi.B & "x" & bi.H & " " & bi.P01.ToXY(bi.P02))
+                EDs.Princ("MCR_apply: Beam " & bi.Name & " " & bi.B & "x" & bi.H & " " & bi.P01.ToXY(bi.P02))
                 ' With a thickness of 1 or less the dimension is only reported and no edge lines
                 ' are drawn.
                 If bi.B > 1 Then
@@ -61,10 +62,10 @@ Module WApply
                             t.AddNewlyCreatedDBObject(c, True)
                         Next
                     Else
-                        Princ(" cvs = " & cvs.Count)
+                        EDs.Princ(" cvs = " & cvs.Count)
                     End If
                 Else
-                    Princ("MCR_apply: Beam " & bi.Name & " " & bi.B & "x" & bi.H)
+                    EDs.Princ("MCR_apply: Beam " & bi.Name & " " & bi.B & "x" & bi.H)
                 End If
             Next
             ' This must be committed first, because the steps below open their own transactions
@@ -95,21 +96,21 @@ Module WApply
             For Each id In tids
                 Dim rd As RotatedDimension = TryCast(t.GetObject(id, 0), RotatedDimension)
                 If rd Is Nothing OrElse rd.Measurement < 10 Then
-                    Princ(" rd=" & If(rd IsNot Nothing, rd.Measurement.ToString, "Nothing") & " at id=" & id.Handle.ToString)
-                    If rd IsNot Nothing Then Princ(" rdp1/p2=" & rd.XLine1Point.ToXY(rd.XLine2Point) & "/ Bounds=" & rd.Bounds.Value.ToString)
+                    EDs.Princ(" rd=" & If(rd IsNot Nothing, rd.Measurement.ToString, "Nothing") & " at id=" & id.Handle.ToString)
+                    If rd IsNot Nothing Then EDs.Princ(" rdp1/p2=" & rd.XLine1Point.ToXY(rd.XLine2Point) & "/ Bounds=" & rd.Bounds.Value.ToString)
                 Else
                     AllBeams.Add(rd)
                 End If
             Next
             '--------
             Dim fillcvs As List(Of Line) = (From x In lwids Select TryCast(t.GetObject(x, 1), Line)).ToList
-            Princ("FillTheConsole: AllBeams=" & AllBeams.Count & "/ fillcvs=" & fillcvs.Count & "/ ids=" & ids.Count)
+            EDs.Princ("FillTheConsole: AllBeams=" & AllBeams.Count & "/ fillcvs=" & fillcvs.Count & "/ ids=" & ids.Count)
             Dim infors As New List(Of WallInfor)
             For Each idtext In ids
                 Dim rdt As RotatedDimension = TryCast(t.GetObject(idtext, 0), RotatedDimension)
                 If rdt Is Nothing OrElse rdt.Measurement < 10 Then
-                    Princ(" rd=" & If(rdt IsNot Nothing, rdt.Measurement.ToString, "Nothing") & " at id=" & idtext.Handle.ToString)
-                    If rdt IsNot Nothing Then Princ(" rdp1/p2=" & rdt.XLine1Point.ToXY(rdt.XLine2Point) & "/ Bounds=" & rdt.Bounds.Value.ToString)
+                    EDs.Princ(" rd=" & If(rdt IsNot Nothing, rdt.Measurement.ToString, "Nothing") & " at id=" & idtext.Handle.ToString)
+                    If rdt IsNot Nothing Then EDs.Princ(" rdp1/p2=" & rdt.XLine1Point.ToXY(rdt.XLine2Point) & "/ Bounds=" & rdt.Bounds.Value.ToString)
                 Else
                     Dim bi As WallInfor = WallInfor.ReadFrom(rdt)
                     infors.Add(bi)

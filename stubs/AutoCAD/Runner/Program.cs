@@ -39,6 +39,10 @@ namespace AcStandIn
             Host.AddAnswers(answers);
 
             var dir = Path.GetDirectoryName(Path.GetFullPath(args[0]));
+            // a program the plug-in starts by a Windows path (folder\x.exe, mapped by MONO_IOMAP) gets Mono's application
+            // base wrong (the part before the last '/'), so it finds the assemblies beside it through MONO_PATH
+            var mp = Environment.GetEnvironmentVariable("MONO_PATH");
+            Environment.SetEnvironmentVariable("MONO_PATH", string.IsNullOrEmpty(mp) ? dir : mp + Path.PathSeparator + dir);
             AppDomain.CurrentDomain.AssemblyResolve += (s, e) =>
             {
                 var f = Path.Combine(dir, new AssemblyName(e.Name).Name + ".dll");
