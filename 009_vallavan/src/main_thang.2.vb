@@ -81,7 +81,7 @@ Partial Public Class main_thang
 
     ' 11. click video youtube
 
-    Private Sub pic_youtube_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pic_youtube.Click
+    Private Sub pic_youtube_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
     End Sub
 

@@ -12,7 +12,7 @@ Partial Public Class Frm_Linto
     ''' </summary>
     Private Sub Frm_Linto_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         RestoreFormSetting(Me)
-        Khoi_Tao_vallavan()
+        Khoi_Tao_sxcad()
     End Sub
 
     ''' <summary>

@@ -100,7 +100,7 @@ Partial Public Class Frm_Linto
         Dim A4_LT As Double = sys_MelroNia.A4_LT
         Dim Loai_LT As Double = sys_MelroNia.Loai_LT
 
-        Khoi_Tao_vallavan()
+        Khoi_Tao_sxcad()
 
         Dim PTDAU = New Point3d
         Dim PTCUOI = New Point3d

@@ -14,7 +14,7 @@ Imports AcadApp = Autodesk.AutoCAD.ApplicationServices.Core.Application
 Partial Public Class main_thang
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents tsb_link_video As ToolStripLabel
+    ' tsb_link_video is declared in the form's own designer part (016 main_thang.vb).
 
     ''' <summary>
     ''' Fills the form from 11 picked points: L1–L3 from Y steps P1→P4, B1–B3 from X steps P4→P7, H1
@@ -441,7 +441,7 @@ ShowForm:
             ' With no pickfirst set, this selects 3DSOLID and *LINE entities whose extended data
             ' (group -3) carries one of the two listed application names (group 1001). Other
             ' solids and lines are not selected.
-            selectall = EDs.SelectAll(ed, New Object() {0, "3DSOLID,*LINE", -3, 1001, "MIVELIA.MBD.MongDonInfor.3DSOLID,MIVELIA.MBD.MongDonInfor.3DLINE"})
+            selectall = Mat_Bang_Dam.EDs.SelectAll(ed, New Object() {0, "3DSOLID,*LINE", -3, 1001, "MIVELIA.MBD.MongDonInfor.3DSOLID,MIVELIA.MBD.MongDonInfor.3DLINE"})
             If selectall.Any Then
 
                 ' The found objects are made the implied selection so the view command below can

@@ -175,7 +175,7 @@ Public Module VeDamThuHoi
                 ' If the user cancels the pick, the early Return leaves the Using block without
                 ' tr.Commit(), so nothing is added to the drawing.
                 ChonDiemChen(Point3d.Origin, pt, {"Chọn vị trí đặt dầm thu hồi..."})
-                If DeCAD.molSYS_VAR2.SYS_GET_OUT2 Then Return
+                If molSYS_VAR2.SYS_GET_OUT2 Then Return
                 Addline3(x1 - 200, x1A, x3 + 200, x3A, LA_TRUC, "ByLayer", 5, pt.X, pt.Y)
                 Addline3(x1 - 200, x6A, x3 + 200, x6A, LA_TRUC, "ByLayer", 5, pt.X, pt.Y)
                 Addline3(x1, x1A - 700, x1, x6A + 200, LA_TRUC, "ByLayer", 5, pt.X, pt.Y)

@@ -16,7 +16,7 @@ Partial Public Class main_thang
     End Sub
 
     Private Sub btnVe_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnVe.Click
-        Khoi_Tao_vallavan()
+        Khoi_Tao_sxcad()
         Dim active As New Active_main
         ' The staircase is drawn only after this check passes. Otherwise the activation dialog
         ' opens and the click ends with nothing drawn.

@@ -202,8 +202,8 @@ Partial Module mdl_ve
 
             ' ptRet is written only on OK; on any other status it keeps the caller's value. Z is
             ' forced to 0 before conversion.
-            If pPointRes.Status = PromptStatus.OK Then ptRet = New Point3d(pPointRes.Value.X,
-                                                                                pPointRes.Value.Y, 0).ToWCS
+            If pPointRes.Status = PromptStatus.OK Then ptRet = ThuVien_Scale.ToWCS(New Point3d(pPointRes.Value.X,
+                                                                                pPointRes.Value.Y, 0))
             ChonDiemChen = pPointRes.Status
         End If
     End Function

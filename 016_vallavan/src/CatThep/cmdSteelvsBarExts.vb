@@ -121,7 +121,7 @@ Public Class cmdSteelvsBarExts
                             For Each item In cauKien.Steels
                                 ' With one table, only repeated marks get a suffix, using the
                                 ' current value of i.
-                                If listBTH.Any(Function(x) Eq(x.SH, item.SH)) Then item.SH = item.SH & "_" & i
+                                If listBTH.Any(Function(x) Maths.Eq(x.SH, item.SH)) Then item.SH = item.SH & "_" & i
                                 listBTH.Add(item)
                             Next
                         End If

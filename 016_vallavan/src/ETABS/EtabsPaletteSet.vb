@@ -10,6 +10,8 @@ Public Class EtabsPaletteSet
     ''' current or is created.
     ''' </summary>
     Private Shared wasVisible As Boolean = False
+    ''' <summary>The command that shows the palette.</summary>
+    Private Const ETABS_Command As String = "MHE_VALLAVAN"
 
     Sub New()
 
@@ -17,6 +19,8 @@ Public Class EtabsPaletteSet
         MyBase.New("ETABS Output", ETABS_Command, New Guid("{0E64C976-CD0A-4F91-BE9E-A6A98CA26B4E}"))
         Me.MinimumSize = New System.Drawing.Size(400, 600)
         Me.DockEnabled = DockSides.Left Or DockSides.Right
+        AddVisual("Xuất ETABS", EtabsCommands._EtabsExportWPF, True)
+        AddVisual("Tải trọng", EtabsCommands._TaiTrongWPF, True)
 
         Dim docs As DocumentCollection = Application.DocumentManager
         AddHandler docs.DocumentBecameCurrent,

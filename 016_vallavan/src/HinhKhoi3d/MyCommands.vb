@@ -30,11 +30,11 @@ Public Class MyCommands
             ED.WriteMessage(vbLf + "Không có tầng nào trong mô hình. Vui lòng tạo tầng trước khi tạo 3D.")
             Exit Sub
         End If
-        Dim aIdLines As List(Of ObjectId) = EDs.Select(ED, 0, "*LINE")
+        Dim aIdLines As List(Of ObjectId) = Tao_Thep.EDs.Select(ED, 0, "*LINE")
         If aIdLines.Count = 0 Then Exit Sub
         Dim rb As ResultBuffer = Nothing
         Dim ptBase = aIdLines.GetExtents.MiddleCenter
-        Dim idStory As ObjectId = Tao_Thep.StoryManages.FindStoryBlock(Database, ptBase, rb)
+        Dim idStory As ObjectId = StoryManages.FindStoryBlock(Database, ptBase, rb)
         ' Taken before the transaction adds anything, so this is the last entity that existed
         ' before the command. MoveByStories receives it.
         Dim idMin = Autodesk.AutoCAD.Internal.Utils.EntLast()

@@ -207,6 +207,7 @@ Module ExportEtabsModule
         Dim NumberFatalErrors As Integer
         Dim NumberErrors As Integer
         Dim NumberWarnings As Integer
+        Dim NumberInfoMsgs As Integer
         Dim Summary As String
         ' The table version and field keys read here are passed back unchanged, so the new rows
         ' follow the table's field layout.
@@ -255,7 +256,7 @@ Module ExportEtabsModule
         IsEmpty = False
         Summary = ""
         ' The edited table takes effect in the model only after this apply call.
-        mySapModel.DatabaseTables.ApplyEditedTables(IsEmpty, NumberFatalErrors, NumberErrors, NumberWarnings, Summary)
+        mySapModel.DatabaseTables.ApplyEditedTables(IsEmpty, NumberFatalErrors, NumberErrors, NumberWarnings, NumberInfoMsgs, Summary)
     End Sub
     ''' <summary>
     ''' Auto-detect all needed sections from members and slabs,

@@ -35,7 +35,7 @@ Module ExportHelper
     Public Function GetDimStyleName(sc As Double) As String
         ' The style name ends with the rounded text height, so sc = 100 gives the suffix "250".
         ' Scales that round to the same height share one style.
-        Return mdl_setup_vallavan.SYS_DIMSTYLE_SXC & CInt(GetTextH(sc)).ToString()
+        Return mdl_setup_sxcad.SYS_DIMSTYLE_SXC & CInt(GetTextH(sc)).ToString()
     End Function
     Public Sub EnsureDimStyle(sc As Double)
         ' This must run before GetDimStyleId, so the lookup can find the style it names.
@@ -135,7 +135,7 @@ Module ExportHelper
         ' With centre/middle alignment, AlignmentPoint is what places the text.
         txt.AlignmentPoint = New Point3d(cx, ty, 0)
         txt.Position = New Point3d(cx, ty, 0)
-        vallavan.Tbls.SetLayer(txt, mdl_setup_vallavan.LA_TEXT())
+        vallavan.Tbls.SetLayer(txt, mdl_setup_sxcad.LA_TEXT())
         btr.AppendEntity(txt)
         tr.AddNewlyCreatedDBObject(txt, True)
     End Sub

@@ -23,7 +23,7 @@ Module DBObjectCollections
         Dim obj As Object
         Dim _tmpEngVar As T
         For Each obj In dbs
-            _tmpEngVar = obj
+            _tmpEngVar = TryCast(obj, T)
             If _tmpEngVar IsNot Nothing Then
                 result.Add(_tmpEngVar)
             End If

@@ -21,6 +21,20 @@ Namespace Mat_Bang_Tuong
         ' 1. Khai báo biến giữ trạng thái
         Private Shared wasVisible As Boolean = False
 
+        ' 2. The panel of KLT_SXCAD and TUONG_SXCAD: tab 0 walls, 1 other members, 2 wall shop
+        ' drawing (TUONG_SXCAD opens it), 3 members (MoTabCauKien), 4 settings.
+        Sub New()
+            MyBase.New("Tường")
+            AddVisual("Tạo tường", MyCommands._TaoTuongWPF)
+            AddVisual("Cấu kiện khác", MyCommands._TaoCKWPF)
+            AddVisual("Shop tường", MyCommands._ShopTuongWPF)
+            AddVisual("Cấu kiện", MyCommands._CauKienWPF)
+            AddVisual("Cài đặt", MyCommands._CaiDatShopTuongWPF)
+            AddHandler Core.Application.DocumentManager.DocumentToBeDeactivated, Sub(s, e) wasVisible = Visible
+            AddHandler Core.Application.DocumentManager.DocumentActivated, Sub(s, e) Visible = e.Document IsNot Nothing AndAlso wasVisible
+            PaletteUtils.OnImpliedSelection(AddressOf Doc_ImpliedSelectionChanged)
+        End Sub
+
         ' ===========================================================================
         ' 3. Hàm xử lý sự kiện (Code to update selection)
         ' ===========================================================================
@@ -50,7 +64,7 @@ Namespace Mat_Bang_Tuong
                     selRes = doc.Editor.SelectImplied()
 
                 Catch ex As Autodesk.AutoCAD.Runtime.Exception
-                    Princ("Autodesk.AutoCAD.Runtime.Exception ee" & ex.Message, "")
+                    EDs.Princ("Autodesk.AutoCAD.Runtime.Exception ee" & ex.Message, "")
                 End Try
 
                 Try

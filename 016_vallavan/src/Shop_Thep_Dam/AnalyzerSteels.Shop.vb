@@ -138,20 +138,5 @@ Partial Module AnalyzerSteels
         Return foundPps.ToList
 
     End Function
-    Public Function GetDBText(pp As PointProfile) As DBText
-        Dim txt = New DBText With {
-            .TextString = pp.SteelInfor.DK
-            }
-        If pp.Diameters.IsNN AndAlso pp.Diameters.Count > 0 Then
-            txt.TextString = String.Join(",", pp.Diameters.Select(
-                        Function(x As SteelItem) If(Not String.IsNullOrEmpty(x.SH), "(" + x.SH + ")", "") + CStr(x.SL) + "d" + CStr(x.DK)
-                        ))
-        End If
-        ' The text height stays between 100 and 300. For example, DK "16" gives 100, "250" gives
-        ' 250 and "500" gives 300.
-        txt.Height = Maths.Min(300, Maths.Max(100, mdl_MatBangLuoi.ToDouble(pp.SteelInfor.DK, 0)))
-        txt.Position = pp.Position
-        Return txt
-    End Function
 End Module
 End Namespace

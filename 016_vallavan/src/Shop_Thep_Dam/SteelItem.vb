@@ -5,7 +5,7 @@ Imports vallavan.PR_Tool
 
 Namespace Shop_Thep_Dam
 
-Partial Public Class SteelItem
+Public Class SteelItem
     Public Const XName As String = "vallaVan.SteelItem.Curve"
     Public Const XNote As String = "MIVELIA.TTH.NOTE"
     Public Property DK As Integer = 1
@@ -33,6 +33,9 @@ Partial Public Class SteelItem
 
     End Sub
 
+    Sub Update(pp As PR_Tool.PointProfile)
+        Update(pp.SteelInfor, "")
+    End Sub
 
     ''' <summary>
     ''' Missing xdata, or fewer than five values, yields the defaults DK 1, SL 1, A 150. Index 0

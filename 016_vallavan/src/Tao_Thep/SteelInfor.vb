@@ -201,7 +201,7 @@ Public Class SteelInfor
         Dim aligned As Curve = cv.Clone()
         ' Rotates about the midpoint of the longest exploded segment so that segment lies on the X
         ' axis. Width then measures along it.
-        aligned.TransformBy(Matrix3d.Rotation(cv1.StartPoint.GetAngleTo(cv1.EndPoint), Vector3d.ZAxis, Mat_Bang_Dam.GeometryExtensions.MiddleCenter(cv1)))
+        aligned.TransformBy(Matrix3d.Rotation(-cv1.StartPoint.GetAngleTo(cv1.EndPoint), Vector3d.ZAxis, Mat_Bang_Dam.GeometryExtensions.MiddleCenter(cv1)))
         Return aligned
     End Function
     Public Sub SaveTo(d1 As DBObject)

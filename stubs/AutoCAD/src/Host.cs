@@ -222,6 +222,7 @@ namespace AcStandIn
         public static void AddDrawingLine(Database db, string line)
         {
             var t = Tokens(line); if (t.Count == 0) return;
+            if (defining != null && defining.db != db) defining = null; // a block left open in another drawing
             var opts = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
             var args = new List<string>();
             foreach (var s in t.Skip(1))

@@ -9,7 +9,7 @@ Imports System.Text
 Imports vallavan.Mat_Bang_Dam
 Imports System.IO
 
-Namespace vallavan.Tao3D
+Namespace Global.vallavan.Tao3D
 ''' <summary>
 ''' Turns selected 3D solids into an HTML page that replays construction by storey and element type.
 ''' The three tables below are keyed by the same type strings that the export assigns.
@@ -605,7 +605,7 @@ Public Class Bim4DExportManager
             ' Explorer is opened with "/select," so the new file is highlighted; the quotes keep
             ' paths with spaces intact.
             If File.Exists(dialog.FileName) Then
-                mdl_sxcad_chung.OpenShell("explorer.exe", "/select,""" & dialog.FileName & """")
+                mdl_vallavan_chung.OpenShell("explorer.exe", "/select,""" & dialog.FileName & """")
             End If
 
         Catch ex As System.Exception

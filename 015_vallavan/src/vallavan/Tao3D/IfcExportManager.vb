@@ -6,7 +6,7 @@ Imports Autodesk.AutoCAD.Geometry
 Imports GeometryGym.Ifc
 Imports Microsoft.Win32
 
-Namespace vallavan.Tao3D
+Namespace Global.vallavan.Tao3D
 Public Class IfcExportManager
     ''' <summary>
     ''' Returns the highest index whose elevation, less a 100-unit tolerance, is at or below minZ.

@@ -54,11 +54,11 @@ Public Class ModelRebarCmd
                     ' Open the object for read
                     Dim ent As Entity = TryCast(tr.GetObject(objId, OpenMode.ForRead), Entity)
 
-                    Dim lst_Foundation_Root_Model_Sec = Xdata.XdataUtilities.GetXdataObjects(tr, objId, TagGroup_Referent_Model_Sec)
-                    Dim lst_Foundation_Root_Model = Xdata.XdataUtilities.GetXdataObjects(tr, objId, TagGroup_Root_Model)
+                    Dim lst_Foundation_Root_Model_Sec = XdataUtilities.GetXdataObjects(tr, objId, TagGroup_Referent_Model_Sec)
+                    Dim lst_Foundation_Root_Model = XdataUtilities.GetXdataObjects(tr, objId, TagGroup_Root_Model)
                     ' The third xdata item holds a "$"-separated list, and & "" turns a null value
                     ' into an empty string.
-                    Dim ListRebarBot = If(IsNN(lst_Foundation_Root_Model) AndAlso lst_Foundation_Root_Model.Count > 2, lst_Foundation_Root_Model(2).Value & "", "")
+                    Dim ListRebarBot = If(sxBasic.VbLanguageExts.IsNN(lst_Foundation_Root_Model) AndAlso lst_Foundation_Root_Model.Count > 2, lst_Foundation_Root_Model(2).Value & "", "")
                     Dim Is4Rebar As Boolean = False
                     If Not String.IsNullOrEmpty(ListRebarBot) AndAlso ListRebarBot.contains("$") Then
                         Dim xData = ListRebarBot.split("$")
@@ -68,7 +68,7 @@ Public Class ModelRebarCmd
                         End If
                     End If
                     Dim an = Khoi3d.ReadFrom(ent, Nothing, True, True)
-                    If IsNN(an) AndAlso an.LoaiKhoi = Khoi3dType.HinhMongDon Then
+                    If sxBasic.VbLanguageExts.IsNN(an) AndAlso an.LoaiKhoi = Khoi3dType.HinhMongDon Then
                         Dim rangeModel = ent.Bounds.Value
                         Dim minModel = rangeModel.MinPoint
                         Dim maxModel = rangeModel.MaxPoint
@@ -91,7 +91,7 @@ Public Class ModelRebarCmd
                             If Not maxModelRebar.Inside(rangeModel) Then
                                 Continue For
                             End If
-                            Dim lst_Foundation_Root_Rebar As List(Of TypedValue) = Xdata.XdataUtilities.GetXdataObjects(tr, objModelRebar, TagGroup_Referent_Model_VerHor)
+                            Dim lst_Foundation_Root_Rebar As List(Of TypedValue) = XdataUtilities.GetXdataObjects(tr, objModelRebar, TagGroup_Referent_Model_VerHor)
                             If lst_Foundation_Root_Rebar.Count > 0 Then
                                 ' Item 6 of the mark's xdata is parsed as a whole number and
                                 ' halved into the sweep radius, and a non-integer string throws.
@@ -495,7 +495,7 @@ Public Class ModelRebarCmd
         Dim profile As New Circle(polyline.StartPoint, normal, radius)
         cylinder.CreateSweptSolid(profile, polyline, sweepBuider.ToSweepOptions)
         cylinder.ColorIndex = 4
-        Xdata.Xdatas.AddXdata(cylinder, "MIVELIA.MBD.MongDonInfor.3DSOLID", {"MIVELIA.MBD.MongDonInfor.3DSOLID"})
+        Xdatas.AddXdata(cylinder, "MIVELIA.MBD.MongDonInfor.3DSOLID", {"MIVELIA.MBD.MongDonInfor.3DSOLID"})
         Return cylinder
     End Function
     ''' <summary>
@@ -526,7 +526,7 @@ Public Class ModelRebarCmd
         Dim profile As New Circle(cpolyline.EndPoint, normal.GetNormal, radius)
         cylinder.CreateSweptSolid(profile, cpolyline, sweepBuider.ToSweepOptions)
         cylinder.ColorIndex = 4
-        Xdata.Xdatas.AddXdata(cylinder, "MIVELIA.MBD.MongDonInfor.3DSOLID", {"MIVELIA.MBD.MongDonInfor.3DSOLID"})
+        Xdatas.AddXdata(cylinder, "MIVELIA.MBD.MongDonInfor.3DSOLID", {"MIVELIA.MBD.MongDonInfor.3DSOLID"})
         Return cylinder
     End Function
 End Class

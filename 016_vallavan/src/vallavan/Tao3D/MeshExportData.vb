@@ -1,4 +1,4 @@
-Namespace vallavan.Tao3D
+Namespace Global.vallavan.Tao3D
 ''' <summary>
 ''' Plain holder with no validation; every property stays zero or Nothing until set.
 ''' </summary>

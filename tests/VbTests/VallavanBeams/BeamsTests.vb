@@ -65,7 +65,15 @@ Public Class BeamsTests
 
     <Fact>
     Public Sub Beam_of_a_cbd_project_is_drawn()
-        Dim drawn = DrawBeam()
+        ' A drawing of its own, so that the blocks added here stay out of the other tests' drawing.
+        Dim doc = Application.DocumentManager.Add("")
+        Application.DocumentManager.MdiActiveDocument = doc
+        Dim drawn As List(Of Entity)
+        Try
+            drawn = DrawBeam()
+        Finally
+            doc.CloseAndDiscard()
+        End Try
         Dim bars = drawn.OfType(Of Polyline)().Where(Function(p) p.Layer = LA_TC()).ToList()
         ' The bottom and the top main bar run over both spans, the bottom one below the top one.
         Assert.Equal(2, bars.Count)

@@ -1,0 +1,68 @@
+Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports AcStandIn
+Imports vallavan
+
+' Area footings of the vallavan plug-in: VCE_VALLAVAN (Main_coc) draws a precast pile, body and tip,
+' on the AutoCAD stand-in's drawing, at the point picked from Host's answers.
+<Collection("vallavan")>
+Public Class FootingsTests
+
+    Private Shared Function Db() As Database
+        Return Application.DocumentManager.MdiActiveDocument.Database
+    End Function
+
+    ' VCE_VALLAVAN shows Main_coc; its draw button runs VE_COC once the licence check passes, which is
+    ' called here on the shown form with a 6 m body of 300 x 300 and a 5 m tip.
+    <Fact>
+    Public Sub Precast_pile_is_drawn_at_the_picked_point()
+        ' A drawing of its own, so that the template blocks added here stay out of the other tests' drawing.
+        Dim doc = Application.DocumentManager.Add("")
+        Application.DocumentManager.MdiActiveDocument = doc
+        Try
+            DrawPile()
+        Finally
+            doc.CloseAndDiscard()
+        End Try
+    End Sub
+
+    Private Shared Sub DrawPile()
+        ' The schedule's blocks come with the drawing template, which the stand-in's drawing lacks.
+        Using tr = Db().TransactionManager.StartTransaction()
+            Dim bt = CType(tr.GetObject(Db().BlockTableId, OpenMode.ForRead), BlockTable)
+            For Each b In {"CHI_TIET_COC", "TK_BANMA_COC", "TK_BANNOI_COC", "TK_LUOI_COC", "TK_MOCCAU_COC", "TK_THEPMUI_COC", "TK_XOAN_COC"}.Concat(Enumerable.Range(1, 66).Select(Function(i) "TH." & i))
+                If bt.Has(b) Then Continue For
+                For Each l In {"block " & b, "line 0,0 100,0", "endblock"}
+                    Host.AddDrawingLine(Db(), l)
+                Next
+            Next
+        End Using
+        Dim before = Host.SpaceEntities(Db()).Count()
+        Ui.OnShown(Of Main_coc)(
+            Sub(f)
+                For Each t In {f.txt_sl_coc_than, f.txt_sl_coc_mui, f.txt_SL_FA_than, f.txt_SL_FA_mui, f.txt_so_luoi_thep}
+                    t.Text = "4"
+                Next
+                f.txt_Lc_than.Text = "6000" : f.txt_Lc_mui.Text = "5000"
+                f.txt_Hc_than.Text = "300" : f.txt_Hc_mui.Text = "300"
+                f.txt_FA_than.Text = "16" : f.txt_FA_mui.Text = "16" : f.txt_FA_dai_than.Text = "6" : f.txt_FA_dai_mui.Text = "6"
+                f.txt_L1.Text = "500" : f.txt_A1.Text = "50" : f.txt_L2.Text = "1000" : f.txt_A2.Text = "100" : f.txt_L3.Text = "2000" : f.txt_A3.Text = "200"
+                f.txt_cao_ma.Text = "200" : f.txt_rong_ma.Text = "100" : f.txt_day_ma.Text = "10"
+                f.txt_dkm.Text = "20" : f.txt_dai_thep_mui.Text = "100" : f.txt_dai_mui_coc.Text = "300" : f.txt_dkmc.Text = "30"
+                f.cCococThan.Checked = True
+                Host.AddAnswers({"1000,2000"})
+                f.VE_COC()
+                f.Close()
+            End Sub)
+        Call New Main_coc().Ve_coc_ep()
+        Dim drawn = Host.SpaceEntities(Db()).Skip(before).ToList()
+        Dim body = drawn.OfType(Of Line)().Where(Function(l) l.Layer = LA_BT()).
+            Select(Function(l) String.Format("{0},{1}-{2},{3}", l.StartPoint.X, l.StartPoint.Y, l.EndPoint.X, l.EndPoint.Y)).ToList()
+        ' The 6 m body starts at the picked point: its 300 deep section runs 50 below and above the
+        ' 200 high end plates (100 wide), from x = 1100 to 6900.
+        Assert.Contains("1000,2000-1100,2000", body)
+        Assert.Contains("1100,1950-6900,1950", body)
+        Assert.Contains("6900,2250-1100,2250", body)
+        Assert.Contains("7000,2000-7000,2200", body)
+    End Sub
+End Class
