@@ -96,7 +96,7 @@ Partial Public Class frm_MBKC
         ' midPoint is off the origin and later passes use JigTranslationWithoutBasePoint. A pick
         ' exactly at the origin switches back to the first variant. Any status other than OK, such
         ' as Esc, ends placement.
-        Do While If(midPoint.DistanceTo(Point3d.Origin) = 0, JigTranslation(cols, midPoint, "", str1, ""), JigTranslationWithoutBasePoint(cols, midPoint, "", str1, "")) = PromptStatus.OK
+        Do While If(midPoint.DistanceTo(Point3d.Origin) = 0, Tao_Thep.JigTranslation(cols, midPoint, "", str1, ""), Tao_Thep.JigTranslationWithoutBasePoint(cols, midPoint, "", str1, "")) = PromptStatus.OK
             ' Places columns at the picked point. The preview set is then rebuilt, because the old
             ' one served the jig that just finished.
             GenerateColumns(cl, {midPoint})

@@ -58,10 +58,10 @@ Partial Public Class frm_MBKC
                 kc_ydimd2 = Me.Liv_Y.Items(i + 1).SubItems(2).Text
 
                 ' Rotation 90 gives vertical dimensions; the X-table chains use 0.
-                Call mdlMongBang.AddDim_MB(CInt(pt.X - kc_xa_goc_day), CInt(pt.Y + kc_ydimd1), CInt(pt.X - kc_xa_goc_day), CInt(pt.Y + kc_ydimd2), CInt(pt.X - kc_xa_melronia_day), CInt(pt.Y), 90)
-                Call mdlMongBang.AddDim_MB(CInt(pt.X - kc_xa_goc_day), CInt(pt.Y), CInt(pt.X - kc_xa_goc_day), CInt(pt.Y + Length_y), CInt(pt.X - kc_xa_mtbang_day), CInt(pt.Y), 90)
-                Call mdlMongBang.AddDim_MB(CInt(pt.X + kc_xa_goc_day + Length_x), CInt(pt.Y + kc_ydimd1), CInt(pt.X + kc_xa_goc_day + Length_x), CInt(pt.Y + kc_ydimd2), CInt(pt.X + kc_xa_melronia_day + Length_x), CInt(pt.Y), 90)
-                Call mdlMongBang.AddDim_MB(CInt(pt.X + kc_xa_goc_day + Length_x), CInt(pt.Y), CInt(pt.X + kc_xa_goc_day + Length_x), CInt(pt.Y + Length_y), CInt(pt.X + kc_xa_mtbang_day + Length_x), CInt(pt.Y), 90)
+                Call AddDim_MB(CInt(pt.X - kc_xa_goc_day), CInt(pt.Y + kc_ydimd1), CInt(pt.X - kc_xa_goc_day), CInt(pt.Y + kc_ydimd2), CInt(pt.X - kc_xa_melronia_day), CInt(pt.Y), 90)
+                Call AddDim_MB(CInt(pt.X - kc_xa_goc_day), CInt(pt.Y), CInt(pt.X - kc_xa_goc_day), CInt(pt.Y + Length_y), CInt(pt.X - kc_xa_mtbang_day), CInt(pt.Y), 90)
+                Call AddDim_MB(CInt(pt.X + kc_xa_goc_day + Length_x), CInt(pt.Y + kc_ydimd1), CInt(pt.X + kc_xa_goc_day + Length_x), CInt(pt.Y + kc_ydimd2), CInt(pt.X + kc_xa_melronia_day + Length_x), CInt(pt.Y), 90)
+                Call AddDim_MB(CInt(pt.X + kc_xa_goc_day + Length_x), CInt(pt.Y), CInt(pt.X + kc_xa_goc_day + Length_x), CInt(pt.Y + Length_y), CInt(pt.X + kc_xa_mtbang_day + Length_x), CInt(pt.Y), 90)
             End If
             Call mdl_mongdon.NewProject("TX2", "Data\Template.dwg")
             ' The left marker goes at x = -(2600 + 980) = -3580 from pt.X and the right one at
@@ -125,9 +125,9 @@ Partial Public Class frm_MBKC
             End If
             ' The left letter starts at x = -(2600 + 670) = -3270. Both letters sit 120 below
             ' their axis.
-            Call mdlMongBang.Addtext(CInt(pt.X - kc_xa_mtbang_day - 570 - 100), CInt(pt.Y + h_i - 120), 300, X_alp, "LA.TEXT", 0.7)
+            Call mdl_ve.Addtext(CInt(pt.X - kc_xa_mtbang_day - 570 - 100), CInt(pt.Y + h_i - 120), 300, X_alp, "LA.TEXT", 0.7)
             ' The right letter starts at x = Length_x + 2600 + 310.
-            Call mdlMongBang.Addtext(CInt(pt.X + kc_xa_mtbang_day + 410 + Length_x - 100), CInt(pt.Y + h_i - 120), 300, X_alp, "LA.TEXT", 0.7)
+            Call mdl_ve.Addtext(CInt(pt.X + kc_xa_mtbang_day + 410 + Length_x - 100), CInt(pt.Y + h_i - 120), 300, X_alp, "LA.TEXT", 0.7)
         Next
         '----------------------------------------------------------------------------------------------------------------
         Dim k As Integer
@@ -146,11 +146,11 @@ Partial Public Class frm_MBKC
                 kc_xdimd1 = Me.Liv_X.Items(k).SubItems(2).Text
                 kc_xdimd2 = Me.Liv_X.Items(k + 1).SubItems(2).Text
 
-                Call mdlMongBang.AddDim_MB(CInt(pt.X + kc_xdimd1), CInt(pt.Y - kc_ya_goc_day), CInt(pt.X + kc_xdimd2), CInt(pt.Y - kc_ya_goc_day), CInt(pt.X), CInt(pt.Y - kc_ya_melronia_day), 0)
-                Call mdlMongBang.AddDim_MB(CInt(pt.X), CInt(pt.Y - kc_ya_goc_day), CInt(pt.X + Length_x), CInt(pt.Y - kc_ya_goc_day), CInt(pt.X), CInt(pt.Y - kc_ya_mtbang_day), 0)
+                Call AddDim_MB(CInt(pt.X + kc_xdimd1), CInt(pt.Y - kc_ya_goc_day), CInt(pt.X + kc_xdimd2), CInt(pt.Y - kc_ya_goc_day), CInt(pt.X), CInt(pt.Y - kc_ya_melronia_day), 0)
+                Call AddDim_MB(CInt(pt.X), CInt(pt.Y - kc_ya_goc_day), CInt(pt.X + Length_x), CInt(pt.Y - kc_ya_goc_day), CInt(pt.X), CInt(pt.Y - kc_ya_mtbang_day), 0)
 
-                Call mdlMongBang.AddDim_MB(CInt(pt.X + kc_xdimd1), CInt(pt.Y + Length_y + kc_ya_goc_day), CInt(pt.X + kc_xdimd2), CInt(pt.Y + Length_y + kc_ya_goc_day), CInt(pt.X), CInt(pt.Y + Length_y + kc_ya_melronia_day), 0)
-                Call mdlMongBang.AddDim_MB(CInt(pt.X), CInt(pt.Y + Length_y + kc_ya_goc_day), CInt(pt.X + Length_x), CInt(pt.Y + Length_y + kc_ya_goc_day), CInt(pt.X), CInt(pt.Y + Length_y + kc_ya_mtbang_day), 0)
+                Call AddDim_MB(CInt(pt.X + kc_xdimd1), CInt(pt.Y + Length_y + kc_ya_goc_day), CInt(pt.X + kc_xdimd2), CInt(pt.Y + Length_y + kc_ya_goc_day), CInt(pt.X), CInt(pt.Y + Length_y + kc_ya_melronia_day), 0)
+                Call AddDim_MB(CInt(pt.X), CInt(pt.Y + Length_y + kc_ya_goc_day), CInt(pt.X + Length_x), CInt(pt.Y + Length_y + kc_ya_goc_day), CInt(pt.X), CInt(pt.Y + Length_y + kc_ya_mtbang_day), 0)
             End If
             '------------------------
             Call mdl_mongdon.NewProject("TY2", "Data\Template.dwg")
@@ -160,8 +160,8 @@ Partial Public Class frm_MBKC
             'Text Truc truc
             Dim Y_aiph As String = Me.Liv_X.Items(k).SubItems(0).Text
             ' The bottom label is at y = -3210 and the top one at Length_y + 2910.
-            Call mdlMongBang.Addtext(CInt(pt.X + m_k - 110), CInt(pt.Y - kc_ya_mtbang_day - 610), 300, Y_aiph, "LA.TEXT", 0.7)
-            Call mdlMongBang.Addtext(CInt(pt.X + m_k - 110), CInt(pt.Y + 310 + Length_y + kc_ya_mtbang_day), 300, Y_aiph, "LA.TEXT", 0.7)
+            Call mdl_ve.Addtext(CInt(pt.X + m_k - 110), CInt(pt.Y - kc_ya_mtbang_day - 610), 300, Y_aiph, "LA.TEXT", 0.7)
+            Call mdl_ve.Addtext(CInt(pt.X + m_k - 110), CInt(pt.Y + 310 + Length_y + kc_ya_mtbang_day), 300, Y_aiph, "LA.TEXT", 0.7)
         Next
         'Dam doc
         Dim x_max As Decimal = CDbl(Double.Parse(Me.Liv_X.Items(Me.Liv_X.Items.Count - 1).SubItems(2).Text.ToString()))

@@ -26,8 +26,8 @@ Partial Public Class frm_MBKC
         Dim d As Int32 = 700
         For i = 0 To Liv_H.Items.Count - 1
             Dim ds As Int32 = Liv_H.Items.Item(i).SubItems(2).Text
-            AddlineNetDut1(X_min - d, Y_min + ds, X_min + chieudai + d, Y_min + ds, "LA.TRUC", 30)
-            AddlineNetDut1(X_max - d, Y_max + ds, X_max + chieurong + d, Y_max + ds, "LA.TRUC", 30)
+            mdl_ve.AddlineNetDut1(X_min - d, Y_min + ds, X_min + chieudai + d, Y_min + ds, "LA.TRUC", 30)
+            mdl_ve.AddlineNetDut1(X_max - d, Y_max + ds, X_max + chieurong + d, Y_max + ds, "LA.TRUC", 30)
             ' Offsets from the grid edge: 1000 for the dimension extension points, 1800 for the
             ' per-floor chain, and 2600 for the overall dimension and the level markers.
             Dim P1 As Int32 = 1000
@@ -43,19 +43,19 @@ Partial Public Class frm_MBKC
                 AddDim_MB(X_min + P1 + chieudai, Y_min + H1, X_min + P1 + chieudai, Y_min + H2, X_min + P2 + chieudai, Y_min, 90)
                 AddDim_MB(X_min + P1 + chieudai, Y_min, X_min + P1 + chieudai, Y_min + h, X_min + P3 + chieudai, Y_min, 90)
                 KhoiTao("CAODO1")
-                Insert_Blog(New Point3d(P3 + chieudai + X_min, ds + Y_min, 0), "CAODO1")
+                mdl_steel.Insert_Blog(New Point3d(P3 + chieudai + X_min, ds + Y_min, 0), "CAODO1")
                 ' The elevation value goes 450 right of and 250 above its marker.
                 Addtext(P3 + chieudai + 450 + X_min, ds + 250 + Y_min, 250, da1, "LA.TEXT", 0.7)
-                Insert_Blog(New Point3d(P3 + chieudai + X_min, h + Y_min, 0), "CAODO1")
+                mdl_steel.Insert_Blog(New Point3d(P3 + chieudai + X_min, h + Y_min, 0), "CAODO1")
                 Addtext(P3 + chieudai + 450 + X_min, h + 250 + Y_min, 250, h, "LA.TEXT", 0.7)
                 AddDim_MB(X_max - P1, Y_min + H1, X_max - P1, Y_min + H2, X_max - P2, Y_min, 90)
                 AddDim_MB(X_max - P1, Y_min, X_max - P1, Y_min + h, X_max - P3, Y_min, 90)
                 AddDim_MB(X_max + P1 + chieurong, Y_min + H1, X_max + P1 + chieurong, Y_min + H2, X_max + P2 + chieurong, Y_min, 90)
                 AddDim_MB(X_max + P1 + chieurong, Y_min, X_max + P1 + chieurong, Y_min + h, X_max + P3 + chieurong, Y_min, 90)
                 KhoiTao("CAODO1")
-                Insert_Blog(New Point3d(P3 + chieurong + X_max, ds + Y_min, 0), "CAODO1")
+                mdl_steel.Insert_Blog(New Point3d(P3 + chieurong + X_max, ds + Y_min, 0), "CAODO1")
                 Addtext(P3 + chieurong + 450 + X_max, ds + 250 + Y_min, 250, da1, "LA.TEXT", 0.7)
-                Insert_Blog(New Point3d(P3 + chieurong + X_max, h + Y_min, 0), "CAODO1")
+                mdl_steel.Insert_Blog(New Point3d(P3 + chieurong + X_max, h + Y_min, 0), "CAODO1")
                 Addtext(P3 + chieurong + 450 + X_max, h + 250 + Y_min, 250, h, "LA.TEXT", 0.7)
             End If
             Dim TEXT11 As String = "TẦNG " & Liv_H.Items.Item(i - 1).SubItems(0).Text
@@ -65,7 +65,7 @@ Partial Public Class frm_MBKC
         Next
         For i = 0 To Liv_X.Items.Count - 1
             Dim ddg As Int32 = Liv_X.Items.Item(i).SubItems(2).Text
-            AddlineNetDut1(X_min + ddg, Y_min - d, X_min + ddg, Y_min + h + d, "LA.TRUC", 30)
+            mdl_ve.AddlineNetDut1(X_min + ddg, Y_min - d, X_min + ddg, Y_min + h + d, "LA.TRUC", 30)
             Dim P1 As Int32 = 1000
             Dim P2 As Int32 = 800 + P1
             Dim P3 As Int32 = 1600 + P1
@@ -83,7 +83,7 @@ Partial Public Class frm_MBKC
         Next
         For i = 0 To Liv_Y.Items.Count - 1
             Dim dd As Int32 = Liv_Y.Items.Item(i).SubItems(2).Text
-            AddlineNetDut1(X_max + dd, Y_max - d, X_max + dd, Y_max + h + d, "LA.TRUC", 30)
+            mdl_ve.AddlineNetDut1(X_max + dd, Y_max - d, X_max + dd, Y_max + h + d, "LA.TRUC", 30)
             Dim P1 As Int32 = 1000
             Dim P2 As Int32 = 800 + P1
             Dim P3 As Int32 = 1600 + P1

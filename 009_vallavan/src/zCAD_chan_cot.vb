@@ -496,7 +496,7 @@ Public Class zCAD_chan_cot
 
         ' CInt rounds the picked coordinates to whole units, halves to even, before they are
         ' passed on.
-        Call mdlMongBang.hinh_vuong(hv_x1, hv_y1, hv_x3, hv_y3, "LA.BT", 0, CInt(pt.X), CInt(pt.Y))
+        Call mdl_mongdon.hinh_vuong(hv_x1, hv_y1, hv_x3, hv_y3, "LA.BT", 0, CInt(pt.X), CInt(pt.Y))
         Call mdl_mongdon.AddPL12(p1_x, p1_y, p2_x, p2_y, p3_x, p3_y, p4_x, p4_y, p5_x, p5_y, p6_x, p6_y, p7_x, p7_y, p8_x, p8_y, p9_x, p9_y, p10_x, p10_y, p11_x, p11_y, p12_x, p12_y, "LA.BT", 2, True, CInt(pt.X), CInt(pt.Y))
 
     End Sub

@@ -16,7 +16,7 @@ Partial Public Class Main_Steel
         '        On Error Resume Next
         Call KhoiTao("TIEUDETHEPHINH")
         ' The header block goes at the origin itself, the same point as row 0's STEELLINE block.
-        Call Insert_Blog(New Point3d(pt.X, pt.Y, 0), "TIEUDETHEPHINH")
+        Call mdl_steel.Insert_Blog(New Point3d(pt.X, pt.Y, 0), "TIEUDETHEPHINH")
 
         For k As Integer = 0 To ListView1.Items.Count - 1
             ' Same value on every pass; it only needs to be set before the rows are drawn.
@@ -40,7 +40,7 @@ Partial Public Class Main_Steel
 
             ' Copied again from the template for every row, replacing the earlier copy.
             Call KhoiTao("STEELLINE")
-            Call Insert_Blog(New Point3d(pt.X, pt.Y + i, 0), "STEELLINE")
+            Call mdl_steel.Insert_Blog(New Point3d(pt.X, pt.Y + i, 0), "STEELLINE")
 
             'STT
             Addtext(pt.X + 300, pt.Y + y, 40, SoHieuU1, "LA.TEXT", 0.7)
@@ -52,43 +52,43 @@ Partial Public Class Main_Steel
             ' back to Steel1.
             If TrongLuongCKK1 = 1 Then
                 Call KhoiTao("Steel1")
-                Call Insert_Blog(New Point3d(pt.X + 1430, pt.Y + y, 0), "Steel1")
+                Call mdl_steel.Insert_Blog(New Point3d(pt.X + 1430, pt.Y + y, 0), "Steel1")
             ElseIf TrongLuongCKK1 = 2 Then
                 Call KhoiTao("Steel2")
-                Call Insert_Blog(New Point3d(pt.X + 1430, pt.Y + y, 0), "Steel2")
+                Call mdl_steel.Insert_Blog(New Point3d(pt.X + 1430, pt.Y + y, 0), "Steel2")
             ElseIf TrongLuongCKK1 = 3 Then
                 Call KhoiTao("Steel3")
-                Call Insert_Blog(New Point3d(pt.X + 1430, pt.Y + y, 0), "Steel3")
+                Call mdl_steel.Insert_Blog(New Point3d(pt.X + 1430, pt.Y + y, 0), "Steel3")
             ElseIf TrongLuongCKK1 = 4 Then
                 Call KhoiTao("Steel4")
-                Call Insert_Blog(New Point3d(pt.X + 1430, pt.Y + y, 0), "Steel4")
+                Call mdl_steel.Insert_Blog(New Point3d(pt.X + 1430, pt.Y + y, 0), "Steel4")
             ElseIf TrongLuongCKK1 = 5 Then
                 Call KhoiTao("Steel5")
-                Call Insert_Blog(New Point3d(pt.X + 1430, pt.Y + y, 0), "Steel5")
+                Call mdl_steel.Insert_Blog(New Point3d(pt.X + 1430, pt.Y + y, 0), "Steel5")
             ElseIf TrongLuongCKK1 = 6 Then
                 Call KhoiTao("Steel6")
-                Call Insert_Blog(New Point3d(pt.X + 1430, pt.Y + y, 0), "Steel6")
+                Call mdl_steel.Insert_Blog(New Point3d(pt.X + 1430, pt.Y + y, 0), "Steel6")
             ElseIf TrongLuongCKK1 = 7 Then
                 Call KhoiTao("Steel7")
-                Call Insert_Blog(New Point3d(pt.X + 1430, pt.Y + y, 0), "Steel7")
+                Call mdl_steel.Insert_Blog(New Point3d(pt.X + 1430, pt.Y + y, 0), "Steel7")
             ElseIf TrongLuongCKK1 = 8 Then
                 Call KhoiTao("Steel8")
-                Call Insert_Blog(New Point3d(pt.X + 1430, pt.Y + y, 0), "Steel8")
+                Call mdl_steel.Insert_Blog(New Point3d(pt.X + 1430, pt.Y + y, 0), "Steel8")
             ElseIf TrongLuongCKK1 = 9 Then
                 Call KhoiTao("Steel9")
-                Call Insert_Blog(New Point3d(pt.X + 1430, pt.Y + y, 0), "Steel9")
+                Call mdl_steel.Insert_Blog(New Point3d(pt.X + 1430, pt.Y + y, 0), "Steel9")
             ElseIf TrongLuongCKK1 = 10 Then
                 Call KhoiTao("Steel10")
-                Call Insert_Blog(New Point3d(pt.X + 1430, pt.Y + y, 0), "Steel10")
+                Call mdl_steel.Insert_Blog(New Point3d(pt.X + 1430, pt.Y + y, 0), "Steel10")
             ElseIf TrongLuongCKK1 = 11 Then
                 Call KhoiTao("Steel11")
-                Call Insert_Blog(New Point3d(pt.X + 1430, pt.Y + y, 0), "Steel11")
+                Call mdl_steel.Insert_Blog(New Point3d(pt.X + 1430, pt.Y + y, 0), "Steel11")
             ElseIf TrongLuongCKK1 = 12 Then
                 Call KhoiTao("Steel12")
-                Call Insert_Blog(New Point3d(pt.X + 1430, pt.Y + y, 0), "Steel12")
+                Call mdl_steel.Insert_Blog(New Point3d(pt.X + 1430, pt.Y + y, 0), "Steel12")
             Else
                 Call KhoiTao("Steel1")
-                Call Insert_Blog(New Point3d(pt.X + 1430, pt.Y + y, 0), "Steel1")
+                Call mdl_steel.Insert_Blog(New Point3d(pt.X + 1430, pt.Y + y, 0), "Steel1")
             End If
 
             ' Column 8 is only lowercased, not converted to a number.
@@ -107,7 +107,7 @@ Partial Public Class Main_Steel
         'ghi chú: 
         Dim sGhiChu As String = txtTenCauKien.Text
         ' Example: 3 rows give ((2 * -140) + 140) / 2 - 200 = -270.
-        AddTextok(130, ((ListView1.Items.Count - 1) * -140 + 140) / 2 - 200, sGhiChu, 40, "LA.TEXT", 0.7, 90, pt.X, pt.Y)
+        AddTextSXC(130, ((ListView1.Items.Count - 1) * -140 + 140) / 2 - 200, sGhiChu, 40, "LA.TEXT", 0.7, 90, pt.X, pt.Y)
 
 
         ' Runs along the bottom edge of the last row, at pt.Y - count * 140. Example: 3 rows give

@@ -51,6 +51,7 @@ Module AddDims
         Place(dm, If(Maths.Eq(near.DistanceTo(p1), 0, 0.1), DimLocation.Start, DimLocation.End))
     End Sub
 
+    <System.Runtime.CompilerServices.Extension>
     Public Sub Move(ByVal ent As Curve, ByVal pt As Point3d)
         ' For a Line the displacement is perpendicular to it, so the line keeps its direction and
         ' length and passes through pt.

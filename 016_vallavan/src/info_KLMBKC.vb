@@ -65,4 +65,16 @@ Public Class info_KLMBKC
         End If
 
     End Sub
+    ' Outlines with the same slab, beam and column quantities count as one kind in the summary.
+    Public Shared Operator =(a As info_KLMBKC, b As info_KLMBKC) As Boolean
+        Return a.Values().SequenceEqual(b.Values())
+    End Operator
+
+    Public Shared Operator <>(a As info_KLMBKC, b As info_KLMBKC) As Boolean
+        Return Not a = b
+    End Operator
+
+    Private Function Values() As Double()
+        Return {Soluong_san, Lx_san, Ly_san, H_san, sl_dam_y, L_dam_y, B_dam_y, H_dam_y, sl_dam_x, L_dam_x, B_dam_x, H_dam_x, Soluong_cot, H_cot, X_cot, Y_cot}
+    End Function
 End Class

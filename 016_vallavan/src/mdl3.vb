@@ -104,10 +104,10 @@ Module mdl3
         Dim Data_Path As String = Folder_Name & "\"
 
         Dim SCD_Project_Version As Integer = 0
-        Dim DATA_STORY_FILE As String = Data_Path & "tha.ccd"
-        Dim DATA_STORY_GROUP_FILE As String = Data_Path & "hai.ccd"
-        Dim DATA_COLUMN_FILE As String = Data_Path & "vie.ccd"
-        Dim DATA_COLUMN_PROPERTIES_FILE As String = Data_Path & "nhi.ccd"
+        Dim DATA_STORY_FILE As String = Data_Path & "nhi.ccd"
+        Dim DATA_STORY_GROUP_FILE As String = Data_Path & "tha.ccd"
+        Dim DATA_COLUMN_FILE As String = Data_Path & "hai.ccd"
+        Dim DATA_COLUMN_PROPERTIES_FILE As String = Data_Path & "vie.ccd"
         Dim ifileo As Integer
 
         Try

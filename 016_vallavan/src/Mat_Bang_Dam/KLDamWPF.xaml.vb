@@ -4,7 +4,7 @@ Imports Acadapp = Autodesk.AutoCAD.ApplicationServices.Core.Application
 Imports System.Windows.Media
 Imports System.Windows
 Namespace Mat_Bang_Dam
-Class KLDamWPF
+Public Class KLDamWPF
 
     Property Beam As BeamInfor
     Friend FLS As New FloorSumary

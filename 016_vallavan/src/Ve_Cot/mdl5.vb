@@ -124,6 +124,7 @@ Module mdl5
         <VBFixedString(50)> Dim A_Label As String    ' Ten tang
         Dim B_Height As Decimal                      ' Chieu cao tang
         Dim C_Level As Decimal                       ' Cao do
+        Dim D_Beam As Decimal
     End Structure
     Public Structure POSITION_INFO
         Dim A_X As Decimal

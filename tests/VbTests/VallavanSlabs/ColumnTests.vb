@@ -1,6 +1,8 @@
+Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports AcStandIn
 Imports vallavan
+Imports Ccd = Concrete_Column_Design.molSYS_VAR
 
 ' Columns of the vallavan plug-in (area slabs): VCOT1_SXCAD opens a column project (mdl3) and draws the
 ' column elevation sheets (mdl1) on the AutoCAD stand-in's drawing; prompts are answered from Host's list.
@@ -82,6 +84,52 @@ Public Class ColumnTests
         ' The frame's right edge: one column cell plus the 1000 band for story names and levels.
         Dim xs = Host.SpaceEntities(Db()).OfType(Of Line)().Select(Function(l) Math.Max(l.StartPoint.X, l.EndPoint.X))
         Assert.Contains(3700.0, xs)
+    End Sub
+
+    ' VCOT1_SXCAD opens the project that ccd.exe saves: its story, group, column, section and stirrup records.
+    <Fact>
+    Public Sub VCOT1_reads_the_project_ccd_exe_saves()
+        Dim File = IO.Path.Combine(VbTests.Ui.TempFolder(), "ccd.ccd")
+        Ccd.Data_Story_Num = 2 : Ccd.Data_Story_Group_Num = 1 : Ccd.Data_Column_Num = 1
+        ReDim Ccd.Data_Story_List(2), Ccd.Data_Story_Group_List(1), Ccd.Data_Column_List(1)
+        ReDim Ccd.Data_Column_Properties_List(1, 1)
+        ReDim Ccd.Data_Column_Stirrup_X_List(1, 1, 100), Ccd.Data_Column_Stirrup_Y_List(1, 1, 100)
+        For i = 1 To 2
+            Ccd.Data_Story_List(i).A_Label = "T" & i : Ccd.Data_Story_List(i).C_Level = 3.6D * i
+        Next
+        Ccd.Data_Story_Group_List(1).A_Story_Start = 1 : Ccd.Data_Story_Group_List(1).B_Story_End = 2
+        Ccd.Data_Column_List(1).A_Label = "C1" : Ccd.Data_Column_List(1).D_Quantity = 2
+        Ccd.Data_Column_Properties_List(1, 1).B_Section.B_Cy = 400
+        Ccd.Data_Column_Stirrup_Y_List(1, 1, 1).C_Bar_ID_1 = 7
+        Concrete_Column_Design.molFile.Project_Save_Ex(File)
+
+        Dim Done As Boolean
+        mdl3.Project_Openc_Ex(File, Done)
+        Assert.True(Done)
+        Assert.Equal(2, Data_Story_Num)
+        Assert.Equal(7.2D, Data_Story_List(2).C_Level)
+        Assert.Equal(1, Data_Story_Group_Num)
+        Assert.Equal("C1", Data_Column_List(1).A_Label.Trim)
+        Assert.Equal(400D, Data_Column_Properties_List(1, 1).B_Section.B_Cy)
+        Assert.Equal(7, Data_Column_Stirrup_Y_List(1, 1, 1).C_Bar_ID_1)
+    End Sub
+
+    ' MCC_SXCAD draws the sample column's elevation, one part a story, with the story heights dimensioned.
+    <Fact>
+    Public Sub MCC_draws_the_column_elevation_story_by_story()
+        Dim doc = Application.DocumentManager.Add("")
+        Application.DocumentManager.MdiActiveDocument = doc
+        Try
+            Host.AddAnswers({"0,0"})
+            Call New VeMCDocCot().VeNhieuMCDocCot_cmd()
+            Dim dims = Host.SpaceEntities(Db()).OfType(Of Dimension)().Select(Function(d) Math.Round(d.Measurement)).ToList()
+            For Each h In {3900.0, 3500.0, 3300.0, 3000.0}
+                Assert.Contains(h, dims)
+            Next
+            Assert.Contains(Host.SpaceEntities(Db()).OfType(Of DBText)(), Function(t) t.TextString = "%%c8a100")
+        Finally
+            doc.CloseAndDiscard()
+        End Try
     End Sub
 
 End Class
