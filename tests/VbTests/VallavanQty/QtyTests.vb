@@ -9,26 +9,8 @@ Imports Xl = Microsoft.Office.Interop.Excel
 ' as the runner runs them: prompts are answered from Host's answer list.
 <Collection("vallavan")>
 Public Class QtyTests
+    Inherits DrawingTests
 
-    Public Sub New()
-        Host.TakeQueued()
-        Using tr = Db().TransactionManager.StartTransaction()
-            For Each e In Host.SpaceEntities(Db()).ToList()
-                CType(tr.GetObject(e.ObjectId, OpenMode.ForWrite), Entity).Erase()
-            Next
-            tr.Commit()
-        End Using
-    End Sub
-
-    Private Shared Function Db() As Database
-        Return Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
-    End Function
-
-    Private Shared Sub Draw(ParamArray lines As String())
-        For Each l In lines
-            Host.AddDrawingLine(Db(), l)
-        Next
-    End Sub
 
     Private Shared Function Texts() As List(Of String)
         Return Host.SpaceEntities(Db()).OfType(Of DBText)().Select(Function(t) t.TextString).ToList()

@@ -10,22 +10,12 @@ Imports Xl = Microsoft.Office.Interop.Excel
 ' the tests begin behind it and call what the commands call after the check.
 <Collection("vallavan")>
 Public Class ShopwallTests
+    Inherits DrawingTests
 
     Public Sub New()
-        Host.TakeQueued()
-        Using tr = Db().TransactionManager.StartTransaction()
-            For Each e In Host.SpaceEntities(Db()).ToList()
-                CType(tr.GetObject(e.ObjectId, OpenMode.ForWrite), Entity).Erase()
-            Next
-            tr.Commit()
-        End Using
         Dim s = WallSettings.Current
         s.WallWidth = 200 : s.Justification = "Tim" : s.UseDirectHeight = True : s.DirectHeight = 3200 : s.Dim2Lop = False
     End Sub
-
-    Private Shared Function Db() As Database
-        Return Application.DocumentManager.MdiActiveDocument.Database
-    End Function
 
     Private Shared Function Ents(Of T As Entity)() As List(Of T)
         Return Host.SpaceEntities(Db()).OfType(Of T)().ToList()

@@ -1,0 +1,27 @@
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports AcStandIn
+
+' The drawing of the vallavan tests: each test starts from an empty model space of the active
+' document with no answers left queued, as the runner starts a command.
+Public MustInherit Class DrawingTests
+
+    Protected Sub New()
+        Host.TakeQueued()
+        Using tr = Db().TransactionManager.StartTransaction()
+            For Each e In Host.SpaceEntities(Db()).ToList()
+                CType(tr.GetObject(e.ObjectId, OpenMode.ForWrite), Entity).Erase()
+            Next
+            tr.Commit()
+        End Using
+    End Sub
+
+    Protected Shared Function Db() As Database
+        Return Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
+    End Function
+
+    Protected Shared Sub Draw(ParamArray lines As String())
+        For Each l In lines
+            Host.AddDrawingLine(Db(), l)
+        Next
+    End Sub
+End Class
