@@ -26,16 +26,6 @@ Public Class CoreTests
         Return Application.DocumentManager.MdiActiveDocument.Database
     End Function
 
-    Private Shared Function Add(ent As Entity) As ObjectId
-        Using tr = Db().TransactionManager.StartTransaction()
-            Dim ms = CType(tr.GetObject(Db().CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
-            Dim id = ms.AppendEntity(ent)
-            tr.AddNewlyCreatedDBObject(ent, True)
-            tr.Commit()
-            Return id
-        End Using
-    End Function
-
     <Fact>
     Public Sub Initialize_sets_the_plugin_folder()
         Dim app As New MyCAD()
@@ -84,8 +74,8 @@ Public Class CoreTests
             End If
             tr.Commit()
         End Using
-        Dim byLayer = Add(New Line(Point3d.Origin, New Point3d(10, 0, 0)) With {.Layer = "VV_RED"})
-        Dim own = Add(New Line(Point3d.Origin, New Point3d(0, 10, 0)) With {.Layer = "VV_RED", .ColorIndex = 5})
+        Dim byLayer = DrawingTests.Add(New Line(Point3d.Origin, New Point3d(10, 0, 0)) With {.Layer = "VV_RED"})
+        Dim own = DrawingTests.Add(New Line(Point3d.Origin, New Point3d(0, 10, 0)) With {.Layer = "VV_RED", .ColorIndex = 5})
 
         Call New test_Lenh_moi().ConvertAllToLayer0KeepColor()
 
@@ -101,8 +91,8 @@ Public Class CoreTests
 
     <Fact>
     Public Sub FLAT_sets_Z_of_points_only()
-        Dim pt = Add(New DBPoint(New Point3d(1, 2, 30)))
-        Dim ln = Add(New Line(New Point3d(0, 0, 5), New Point3d(1, 1, 5)))
+        Dim pt = DrawingTests.Add(New DBPoint(New Point3d(1, 2, 30)))
+        Dim ln = DrawingTests.Add(New Line(New Point3d(0, 0, 5), New Point3d(1, 1, 5)))
         Host.AddAnswers({"pick " & Host.SpaceEntities(Db()).Count() - 1 & " " & Host.SpaceEntities(Db()).Count()})
         Host.TakeQueued()
 

@@ -19,6 +19,20 @@ Public MustInherit Class DrawingTests
         Return Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
     End Function
 
+    Protected Shared Function Ents(Of T As Entity)() As List(Of T)
+        Return Host.SpaceEntities(Db()).OfType(Of T)().ToList()
+    End Function
+
+    Protected Friend Shared Function Add(ent As Entity) As ObjectId
+        Using tr = Db().TransactionManager.StartTransaction()
+            Dim ms = CType(tr.GetObject(Db().CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
+            Dim id = ms.AppendEntity(ent)
+            tr.AddNewlyCreatedDBObject(ent, True)
+            tr.Commit()
+            Return id
+        End Using
+    End Function
+
     Protected Shared Sub Draw(ParamArray lines As String())
         For Each l In lines
             Host.AddDrawingLine(Db(), l)

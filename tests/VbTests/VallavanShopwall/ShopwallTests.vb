@@ -17,10 +17,6 @@ Public Class ShopwallTests
         s.WallWidth = 200 : s.Justification = "Tim" : s.UseDirectHeight = True : s.DirectHeight = 3200 : s.Dim2Lop = False
     End Sub
 
-    Private Shared Function Ents(Of T As Entity)() As List(Of T)
-        Return Host.SpaceEntities(Db()).OfType(Of T)().ToList()
-    End Function
-
     ' TVE_SXCAD after the check: the centerline through the picked points becomes a wall.
     Private Shared Function VeTuong(ParamArray pts As Point2d()) As ObjectId
         Dim tim As New Polyline()

@@ -15,20 +15,6 @@ Public Class ToolsTests
     Inherits DrawingTests
 
 
-    Private Shared Function Ents(Of T As Entity)() As List(Of T)
-        Return Host.SpaceEntities(Db()).OfType(Of T)().ToList()
-    End Function
-
-    Private Shared Function Add(ent As Entity) As ObjectId
-        Using tr = Db().TransactionManager.StartTransaction()
-            Dim ms = CType(tr.GetObject(Db().CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
-            Dim id = ms.AppendEntity(ent)
-            tr.AddNewlyCreatedDBObject(ent, True)
-            tr.Commit()
-            Return id
-        End Using
-    End Function
-
     ' BRU_VALLAVAN: the block becomes its own lines, and each visible attribute a plain text.
     <Fact>
     Public Sub BRU_explodes_blocks_and_keeps_attribute_values_as_text()
