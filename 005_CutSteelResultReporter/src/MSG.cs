@@ -3,10 +3,17 @@ using System.Windows;
 
 namespace lhMSG
 {
-    internal static class MSG
+    public static class MSG
     {
         public static MessageBoxResult Show(string message, string caption = "", MessageBoxButton button = MessageBoxButton.OK)
             => MessageBox.Show(message, caption, button);
+
+        /// <summary>Asks with up to three answers (vallavan's callers); returns the text of the answer picked, "" when closed.</summary>
+        public static string Show(string message, string caption, string yes, string no, string cancel)
+        {
+            var r = MessageBox.Show(message, caption, cancel == "" ? MessageBoxButton.YesNo : MessageBoxButton.YesNoCancel);
+            return r == MessageBoxResult.Yes ? yes : r == MessageBoxResult.No ? no : r == MessageBoxResult.Cancel ? cancel : "";
+        }
 
         /// <summary>Opens the address in the user's browser.</summary>
         public static void Start(string url) => Process.Start(url);

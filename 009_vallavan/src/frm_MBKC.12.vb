@@ -88,7 +88,7 @@ Partial Public Class frm_MBKC
         Me.Close()
         Dim midPoint As Point3d = Point3d.Origin
         Dim str1 = ""
-        Dim cols = GenerateColumns(cl)
+        Dim cols = GenerateColumns1(cl)
         ' There is nothing to drag, so the jig is skipped.
         If cols.Count = 0 Then Exit Sub
         Dim ids As New ObjectIdCollection
@@ -100,7 +100,7 @@ Partial Public Class frm_MBKC
             ' Places columns at the picked point. The preview set is then rebuilt, because the old
             ' one served the jig that just finished.
             GenerateColumns(cl, {midPoint})
-            cols = GenerateColumns(cl)
+            cols = GenerateColumns1(cl)
             If cols.Count = 0 Then Exit Sub
         Loop
 

@@ -58,12 +58,12 @@ Partial Public Class frm_MBKC
                 kc_ydimd2 = Me.Liv_Y.Items(i + 1).SubItems(2).Text
 
                 ' Rotation 90 gives vertical dimensions; the X-table chains use 0.
-                Call AddDim_MB(CInt(pt.X - kc_xa_goc_day), CInt(pt.Y + kc_ydimd1), CInt(pt.X - kc_xa_goc_day), CInt(pt.Y + kc_ydimd2), CInt(pt.X - kc_xa_melronia_day), CInt(pt.Y), 90)
-                Call AddDim_MB(CInt(pt.X - kc_xa_goc_day), CInt(pt.Y), CInt(pt.X - kc_xa_goc_day), CInt(pt.Y + Length_y), CInt(pt.X - kc_xa_mtbang_day), CInt(pt.Y), 90)
-                Call AddDim_MB(CInt(pt.X + kc_xa_goc_day + Length_x), CInt(pt.Y + kc_ydimd1), CInt(pt.X + kc_xa_goc_day + Length_x), CInt(pt.Y + kc_ydimd2), CInt(pt.X + kc_xa_melronia_day + Length_x), CInt(pt.Y), 90)
-                Call AddDim_MB(CInt(pt.X + kc_xa_goc_day + Length_x), CInt(pt.Y), CInt(pt.X + kc_xa_goc_day + Length_x), CInt(pt.Y + Length_y), CInt(pt.X + kc_xa_mtbang_day + Length_x), CInt(pt.Y), 90)
+                Call AddDim_MBKC(CInt(pt.X - kc_xa_goc_day), CInt(pt.Y + kc_ydimd1), CInt(pt.X - kc_xa_goc_day), CInt(pt.Y + kc_ydimd2), CInt(pt.X - kc_xa_melronia_day), CInt(pt.Y), 90)
+                Call AddDim_MBKC(CInt(pt.X - kc_xa_goc_day), CInt(pt.Y), CInt(pt.X - kc_xa_goc_day), CInt(pt.Y + Length_y), CInt(pt.X - kc_xa_mtbang_day), CInt(pt.Y), 90)
+                Call AddDim_MBKC(CInt(pt.X + kc_xa_goc_day + Length_x), CInt(pt.Y + kc_ydimd1), CInt(pt.X + kc_xa_goc_day + Length_x), CInt(pt.Y + kc_ydimd2), CInt(pt.X + kc_xa_melronia_day + Length_x), CInt(pt.Y), 90)
+                Call AddDim_MBKC(CInt(pt.X + kc_xa_goc_day + Length_x), CInt(pt.Y), CInt(pt.X + kc_xa_goc_day + Length_x), CInt(pt.Y + Length_y), CInt(pt.X + kc_xa_mtbang_day + Length_x), CInt(pt.Y), 90)
             End If
-            Call mdl_mongdon.NewProject("TX2", "Data\Template.dwg")
+            Call Mat_Bang_Dam.NewProject("TX2", "Data\Template.dwg")
             ' The left marker goes at x = -(2600 + 980) = -3580 from pt.X and the right one at
             ' Length_x + 2600. The vertical table uses the same 980 at its top end.
             Call mdl_mongdon.Insert_Block1(-kc_xa_mtbang_day - 980, h_i, "TX2", pt.X, pt.Y)
@@ -146,14 +146,14 @@ Partial Public Class frm_MBKC
                 kc_xdimd1 = Me.Liv_X.Items(k).SubItems(2).Text
                 kc_xdimd2 = Me.Liv_X.Items(k + 1).SubItems(2).Text
 
-                Call AddDim_MB(CInt(pt.X + kc_xdimd1), CInt(pt.Y - kc_ya_goc_day), CInt(pt.X + kc_xdimd2), CInt(pt.Y - kc_ya_goc_day), CInt(pt.X), CInt(pt.Y - kc_ya_melronia_day), 0)
-                Call AddDim_MB(CInt(pt.X), CInt(pt.Y - kc_ya_goc_day), CInt(pt.X + Length_x), CInt(pt.Y - kc_ya_goc_day), CInt(pt.X), CInt(pt.Y - kc_ya_mtbang_day), 0)
+                Call AddDim_MBKC(CInt(pt.X + kc_xdimd1), CInt(pt.Y - kc_ya_goc_day), CInt(pt.X + kc_xdimd2), CInt(pt.Y - kc_ya_goc_day), CInt(pt.X), CInt(pt.Y - kc_ya_melronia_day), 0)
+                Call AddDim_MBKC(CInt(pt.X), CInt(pt.Y - kc_ya_goc_day), CInt(pt.X + Length_x), CInt(pt.Y - kc_ya_goc_day), CInt(pt.X), CInt(pt.Y - kc_ya_mtbang_day), 0)
 
-                Call AddDim_MB(CInt(pt.X + kc_xdimd1), CInt(pt.Y + Length_y + kc_ya_goc_day), CInt(pt.X + kc_xdimd2), CInt(pt.Y + Length_y + kc_ya_goc_day), CInt(pt.X), CInt(pt.Y + Length_y + kc_ya_melronia_day), 0)
-                Call AddDim_MB(CInt(pt.X), CInt(pt.Y + Length_y + kc_ya_goc_day), CInt(pt.X + Length_x), CInt(pt.Y + Length_y + kc_ya_goc_day), CInt(pt.X), CInt(pt.Y + Length_y + kc_ya_mtbang_day), 0)
+                Call AddDim_MBKC(CInt(pt.X + kc_xdimd1), CInt(pt.Y + Length_y + kc_ya_goc_day), CInt(pt.X + kc_xdimd2), CInt(pt.Y + Length_y + kc_ya_goc_day), CInt(pt.X), CInt(pt.Y + Length_y + kc_ya_melronia_day), 0)
+                Call AddDim_MBKC(CInt(pt.X), CInt(pt.Y + Length_y + kc_ya_goc_day), CInt(pt.X + Length_x), CInt(pt.Y + Length_y + kc_ya_goc_day), CInt(pt.X), CInt(pt.Y + Length_y + kc_ya_mtbang_day), 0)
             End If
             '------------------------
-            Call mdl_mongdon.NewProject("TY2", "Data\Template.dwg")
+            Call Mat_Bang_Dam.NewProject("TY2", "Data\Template.dwg")
             Call mdl_mongdon.Insert_Block1(m_k, -kc_ya_mtbang_day, "TY2", pt.X, pt.Y)
             Call mdl_mongdon.Insert_Block1(m_k, 980 + Length_y + kc_ya_mtbang_day, "TY2", pt.X, pt.Y)
             '------------------------------

@@ -38,20 +38,20 @@ Partial Public Class frm_MBKC
                 Dim H1 As Decimal = Liv_H.Items.Item(i).SubItems(2).Text
                 Dim H2 As Decimal = Liv_H.Items.Item(i + 1).SubItems(2).Text
                 Dim da1 As Decimal = Liv_H.Items.Item(i).SubItems(2).Text
-                AddDim_MB(X_min - P1, Y_min + H1, X_min - P1, Y_min + H2, X_min - P2, Y_min, 90)
-                AddDim_MB(X_min - P1, Y_min, X_min - P1, Y_min + h, X_min - P3, Y_min, 90)
-                AddDim_MB(X_min + P1 + chieudai, Y_min + H1, X_min + P1 + chieudai, Y_min + H2, X_min + P2 + chieudai, Y_min, 90)
-                AddDim_MB(X_min + P1 + chieudai, Y_min, X_min + P1 + chieudai, Y_min + h, X_min + P3 + chieudai, Y_min, 90)
+                AddDim_MBKC(X_min - P1, Y_min + H1, X_min - P1, Y_min + H2, X_min - P2, Y_min, 90)
+                AddDim_MBKC(X_min - P1, Y_min, X_min - P1, Y_min + h, X_min - P3, Y_min, 90)
+                AddDim_MBKC(X_min + P1 + chieudai, Y_min + H1, X_min + P1 + chieudai, Y_min + H2, X_min + P2 + chieudai, Y_min, 90)
+                AddDim_MBKC(X_min + P1 + chieudai, Y_min, X_min + P1 + chieudai, Y_min + h, X_min + P3 + chieudai, Y_min, 90)
                 KhoiTao("CAODO1")
                 mdl_steel.Insert_Blog(New Point3d(P3 + chieudai + X_min, ds + Y_min, 0), "CAODO1")
                 ' The elevation value goes 450 right of and 250 above its marker.
                 Addtext(P3 + chieudai + 450 + X_min, ds + 250 + Y_min, 250, da1, "LA.TEXT", 0.7)
                 mdl_steel.Insert_Blog(New Point3d(P3 + chieudai + X_min, h + Y_min, 0), "CAODO1")
                 Addtext(P3 + chieudai + 450 + X_min, h + 250 + Y_min, 250, h, "LA.TEXT", 0.7)
-                AddDim_MB(X_max - P1, Y_min + H1, X_max - P1, Y_min + H2, X_max - P2, Y_min, 90)
-                AddDim_MB(X_max - P1, Y_min, X_max - P1, Y_min + h, X_max - P3, Y_min, 90)
-                AddDim_MB(X_max + P1 + chieurong, Y_min + H1, X_max + P1 + chieurong, Y_min + H2, X_max + P2 + chieurong, Y_min, 90)
-                AddDim_MB(X_max + P1 + chieurong, Y_min, X_max + P1 + chieurong, Y_min + h, X_max + P3 + chieurong, Y_min, 90)
+                AddDim_MBKC(X_max - P1, Y_min + H1, X_max - P1, Y_min + H2, X_max - P2, Y_min, 90)
+                AddDim_MBKC(X_max - P1, Y_min, X_max - P1, Y_min + h, X_max - P3, Y_min, 90)
+                AddDim_MBKC(X_max + P1 + chieurong, Y_min + H1, X_max + P1 + chieurong, Y_min + H2, X_max + P2 + chieurong, Y_min, 90)
+                AddDim_MBKC(X_max + P1 + chieurong, Y_min, X_max + P1 + chieurong, Y_min + h, X_max + P3 + chieurong, Y_min, 90)
                 KhoiTao("CAODO1")
                 mdl_steel.Insert_Blog(New Point3d(P3 + chieurong + X_max, ds + Y_min, 0), "CAODO1")
                 Addtext(P3 + chieurong + 450 + X_max, ds + 250 + Y_min, 250, da1, "LA.TEXT", 0.7)
@@ -72,10 +72,10 @@ Partial Public Class frm_MBKC
             If i < Liv_X.Items.Count - 1 Then
                 Dim G1 As Decimal = Liv_X.Items.Item(i).SubItems(2).Text
                 Dim G2 As Decimal = Liv_X.Items.Item(i + 1).SubItems(2).Text
-                AddDim_MB(X_min + G1, Y_min - P1, X_min + G2, Y_min - P1, X_min, Y_min - P2, 0)
-                AddDim_MB(X_min, Y_min - P1, X_min + chieudai, Y_min - P1, X_min, Y_min - P3, 0)
+                AddDim_MBKC(X_min + G1, Y_min - P1, X_min + G2, Y_min - P1, X_min, Y_min - P2, 0)
+                AddDim_MBKC(X_min, Y_min - P1, X_min + chieudai, Y_min - P1, X_min, Y_min - P3, 0)
             End If
-            NewProject("TY2", "Data\Template.dwg")
+            Mat_Bang_Dam.NewProject("TY2", "Data\Template.dwg")
             Insert_Block1(ddg, -P3, "TY2", X_min, Y_min)
             Dim Text1 As String = Liv_X.Items.Item(i).SubItems(0).Text
             ' The axis name sits 110 left of and 610 below the bubble.
@@ -90,8 +90,8 @@ Partial Public Class frm_MBKC
             If i < Liv_Y.Items.Count - 1 Then
                 Dim G1 As Decimal = Liv_Y.Items.Item(i).SubItems(2).Text
                 Dim G2 As Decimal = Liv_Y.Items.Item(i + 1).SubItems(2).Text
-                AddDim_MB(X_max + G1, Y_max - P1, X_max + G2, Y_max - P1, X_max, Y_max - P2, 0)
-                AddDim_MB(X_max, Y_max - P1, X_max + chieurong, Y_max - P1, X_max, Y_max - P3, 0)
+                AddDim_MBKC(X_max + G1, Y_max - P1, X_max + G2, Y_max - P1, X_max, Y_max - P2, 0)
+                AddDim_MBKC(X_max, Y_max - P1, X_max + chieurong, Y_max - P1, X_max, Y_max - P3, 0)
             End If
             Insert_Block1(dd, -P3, "TY2", X_max, Y_max)
             Dim Text1 As String = Liv_Y.Items.Item(i).SubItems(0).Text

@@ -410,7 +410,7 @@ Public Class zCAD_chan_cot
         End With
 
         Call molDraw_ORG.Khoi_Tao_Moi_Truong_Do_Hoa()
-        Call molDraw_ORG.Create_Dim_Style_Sub()
+        Call mdl_setup_sxcad.Create_Dim_Style_Sub()
     End Sub
 
     Public Sub VE_CHANCOT_ZCAD()
@@ -442,23 +442,23 @@ Public Class zCAD_chan_cot
 
         Dim X_buong, pt4_y, pt4_x, ptb_y, pt2_x, pt1_y, ptm_x, ptb_x As Decimal
 
-        Dim Mem_00 As Decimal = CDec(X_buong = Y_buong_)
+        X_buong = Y_buong_ : Dim Mem_00 As Decimal = X_buong
         ' Plate height along Y. Defaults: 890 + 2*0 = 890.
         Dim Bmb As Decimal = Hcot_ + (2 * Ma_y1_)
         'Tinh toan cac do dai cua ma
         Dim pt0_x As Decimal = Bmb - Mem_00 - X_buong
 
-        Dim mem_canh_bung As Decimal = CDec(pt4_y = Ma_y1_)
-        Dim mem_canh As Decimal = CDec(pt4_x = Day_canh_)
-        Dim mem_tam_tang_cung_y As Decimal = CDec(ptb_y = Y_tang_cung_)
+        pt4_y = Ma_y1_ : Dim mem_canh_bung As Decimal = pt4_y
+        pt4_x = Day_canh_ : Dim mem_canh As Decimal = pt4_x
+        ptb_y = Y_tang_cung_ : Dim mem_tam_tang_cung_y As Decimal = ptb_y
         Dim pt_c4_y As Decimal = Day_tang_cung_
-        Dim mem_ma_goc As Decimal = CDec(pt2_x = Ma_x1_)
+        pt2_x = Ma_x1_ : Dim mem_ma_goc As Decimal = pt2_x
         Dim pt_c3_x As Decimal = Day_kep_
-        Dim mem1_y As Decimal = CDec(pt1_y = ((Bcot_ - Day_kep_) / 2))
+        pt1_y = ((Bcot_ - Day_kep_) / 2) : Dim mem1_y As Decimal = pt1_y
         Dim Bma As Decimal = (2 * mem_ma_goc) + (2 * mem1_y) + pt_c3_x
-        Dim mem_tam_ma_x As Decimal = CDec(ptm_x = X_buong_)
+        ptm_x = X_buong_ : Dim mem_tam_ma_x As Decimal = ptm_x
         Dim pt_c0_x As Decimal = Bma - mem_tam_ma_x - ptm_x
-        Dim mem_tang_cung_x As Decimal = CDec(ptb_x = rong_tang_cung_)
+        ptb_x = rong_tang_cung_ : Dim mem_tang_cung_x As Decimal = ptb_x
 
         Dim hv_x1 As Decimal = 0
         Dim hv_y1 As Decimal = 0

@@ -418,7 +418,7 @@ Partial Public Class Main_Dam_Mat_Cat
             If As6 = 0 Then
 
             Else
-                Call mdl_ve.Add_TK_Type3333_Ex(p1, p2 - 450, 6, R_7, 50, N_dam_7, So_7, SoLuong)
+                Call mdl_ve.Add_TK_Type3_MCD(p1, p2 - 450, 6, R_7, 50, N_dam_7, So_7, SoLuong)
 
             End If
 
@@ -536,7 +536,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 If As6 = 0 Then
 
                 Else
-                    Call mdl_ve.Add_TK_Type3333_Ex(p1, p2 - 450, 6, R_7, 50, N_dam_7, So_7, SoLuong)
+                    Call mdl_ve.Add_TK_Type3_MCD(p1, p2 - 450, 6, R_7, 50, N_dam_7, So_7, SoLuong)
 
                 End If
 
@@ -652,7 +652,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 If As6 = 0 Then
 
                 Else
-                    Call mdl_ve.Add_TK_Type3333_Ex(p1, p2 - 360, 6, R_7, 50, N_dam_7, So_7, SoLuong)
+                    Call mdl_ve.Add_TK_Type3_MCD(p1, p2 - 360, 6, R_7, 50, N_dam_7, So_7, SoLuong)
 
                 End If
             End If
@@ -770,7 +770,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 If As6 = 0 Then
 
                 Else
-                    Call mdl_ve.Add_TK_Type3333_Ex(p1, p2 - 450, 6, R_7, 50, N_dam_7, So_7, SoLuong)
+                    Call mdl_ve.Add_TK_Type3_MCD(p1, p2 - 450, 6, R_7, 50, N_dam_7, So_7, SoLuong)
 
                 End If
 
@@ -887,7 +887,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 If As6 = 0 Then
 
                 Else
-                    Call mdl_ve.Add_TK_Type3333_Ex(p1, p2 - 450, 6, R_7, 50, N_dam_7, So_7, SoLuong)
+                    Call mdl_ve.Add_TK_Type3_MCD(p1, p2 - 450, 6, R_7, 50, N_dam_7, So_7, SoLuong)
 
                 End If
 
@@ -1022,7 +1022,7 @@ Partial Public Class Main_Dam_Mat_Cat
             If As6 = 0 Then
 
             Else
-                Call mdl_ve.Add_TK_Type3333_Ex(p1, p2 - 450, 6, R_7, 50, N_dam_7, So_7, SoLuong)
+                Call mdl_ve.Add_TK_Type3_MCD(p1, p2 - 450, 6, R_7, 50, N_dam_7, So_7, SoLuong)
 
             End If
         Else

@@ -540,7 +540,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 Dim kl7 As Decimal = System.Math.Round(tong_dai7 * r * (d7 ^ 2), 2)
                 If S6 = 0 Then
                 Else
-                    Add_TK_Type3333_Ex(pX1, pY0 - 15 * 30, 6, w111111111, 50, d7, L2, sl_dam)
+                    mdl_ve.Add_TK_Type3_MCD(pX1, pY0 - 15 * 30, 6, w111111111, 50, d7, L2, sl_dam)
                 End If
                 '----TÊN MẶT CẮT DẦM   
                 Mat_Bang_Dam.DrawGrids2.NewProject("TEN_MAT_CAT_DAM_ATT", "Data\Template.dwg")

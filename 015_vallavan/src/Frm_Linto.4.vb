@@ -349,7 +349,7 @@ Partial Class Frm_Linto
                         AddDimSXC(y + B1 + 50, X + H1, y + B1 + 50, X, y + B1 + 150, pt.Y, 90, 0, 0, Ty_le_matcat)
                         AddDimSXC(y, X - 150, y + B1, X - 150, y, X - 250, 0, 0, 0, Ty_le_matcat)
 
-                        Insert_Blog(New Point3d(y + B1 + 150, X + 0, 0), "CAODO_SXC")
+                        mdl_ve.Insert_Blog(New Point3d(y + B1 + 150, X + 0, 0), "CAODO_SXC")
                         ' Level text: CDo = 3300 gives 3.3 and then "+3.300".
                         Addtext(y + B1 + 150 + 150, X + 0 + 65, CaoChu, "+" & CDo / 1000 & "00", LA_TEXT, 0.7)
                         Addtext(y - 170, X - 400, CaoChu, "%%uLANH TÔ LT-" & i & "(SL: " & Soluong & ") L=" & CInt(Llto), LA_TEXT, 0.7)
@@ -496,7 +496,7 @@ Partial Class Frm_Linto
                         AddDimSXC(y + B1 + 50, X + H1, y + B1 + 50, X, y + B1 + 150, pt.Y, 90, 0, 0, Ty_le_matcat)
                         AddDimSXC(y, X - 150, y + B1, X - 150, y, X - 250, 0, 0, 0, Ty_le_matcat)
 
-                        Insert_Blog(New Point3d(y + B1 + 150, X + 0, 0), "CAODO_SXC")
+                        mdl_ve.Insert_Blog(New Point3d(y + B1 + 150, X + 0, 0), "CAODO_SXC")
                         Addtext(y + B1 + 150 + 150, X + 0 + 65, CaoChu, "+" & CDo / 1000 & "00", LA_TEXT, 0.7)
                         Addtext(y - 170, X - 400, CaoChu, "%%uLANH TÔ LT-" & i & "(SL: " & Soluong & ") L=" & CInt(Llto), LA_TEXT, 0.7)
 
@@ -619,7 +619,7 @@ Partial Class Frm_Linto
 
                         ' The canopy level mark sits at the top of the section, where the lintels
                         ' place it at the bottom.
-                        Insert_Blog(New Point3d(y + B1 + B2 + 320, X + H1, 0), "CAODO_SXC")
+                        mdl_ve.Insert_Blog(New Point3d(y + B1 + B2 + 320, X + H1, 0), "CAODO_SXC")
                         Addtext(y + B1 + B2 + 320 + 150, X + H1 + 65, CaoChu, "+" & CDo / 1000 & "00", LA_TEXT, 0.7)
                         Addtext(y + 200, X - 420, CaoChu, "%%uÔ VĂNG LOV-" & i & "(SL: " & Soluong & ") L=" & CInt(Llto), LA_TEXT, 0.7)
 

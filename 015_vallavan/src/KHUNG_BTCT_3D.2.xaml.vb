@@ -26,17 +26,6 @@ Partial Public Class KHUNG_BTCT_3D_WPF
     Private _pilecapListForm As PilecapListForm
     Private _pilecapDetailForm As PilecapDetailForm
 
-    Friend WithEvents btn_ViewElev As Button
-    Friend WithEvents chk_ShowCol As CheckBox
-    Friend WithEvents chk_ShowBeam As CheckBox
-    Friend WithEvents chk_ShowSlab As CheckBox
-    Friend WithEvents chk_ShowGrid As CheckBox
-    Friend WithEvents chk_ShowFoundation As CheckBox
-    Friend WithEvents txt_Scale As TextBox
-    Friend WithEvents lbl_TextHeight As TextBlock
-    Friend WithEvents cbo_ExportStory As ComboBox
-    Friend WithEvents chk_ColToDamBot As CheckBox
-    Friend WithEvents chk_DimCol As CheckBox
 
     ' ════════════════════════════════════════════════════════════════
     '  VIEW MENU
@@ -75,7 +64,7 @@ Partial Public Class KHUNG_BTCT_3D_WPF
                                          If _webReady Then
                                              ' The axis name is passed through EscapeJs because it
                                              ' is placed inside a single-quoted JavaScript string.
-                                             webView3D.ExecuteScriptAsync("showOnlyStory(null);setView('elevX','" & EscapeJs(axCap.Name) & "')")
+                                             webView3D.ExecuteScriptAsync("showOnlyStory(null);setView('elevX','" & vallavan.Tao3D.Bim4DExportManager.EscapeJs(axCap.Name) & "')")
                                          End If
                                      End Sub
                 menu.Items.Add(mi)
@@ -90,7 +79,7 @@ Partial Public Class KHUNG_BTCT_3D_WPF
                 Dim mi As New MenuItem() With {.Header = "📏 Mặt đứng Y" & axCap.Name}
                 AddHandler mi.Click, Sub(s2, e2)
                                          If _webReady Then
-                                             webView3D.ExecuteScriptAsync("showOnlyStory(null);setView('elevY','" & EscapeJs(axCap.Name) & "')")
+                                             webView3D.ExecuteScriptAsync("showOnlyStory(null);setView('elevY','" & vallavan.Tao3D.Bim4DExportManager.EscapeJs(axCap.Name) & "')")
                                          End If
                                      End Sub
                 menu.Items.Add(mi)
@@ -268,6 +257,19 @@ Partial Public Class KHUNG_BTCT_3D_WPF
         lbl_TextHeight.Text = "→ textH = " & h.ToString() & " mm  |  SDIM" & h.ToString()
     End Sub
 
+    ''' <summary>The scale box takes digits only.</summary>
+    Private Sub NumberValidation(sender As Object, e As System.Windows.Input.TextCompositionEventArgs)
+        e.Handled = Not e.Text.All(AddressOf Char.IsDigit)
+    End Sub
+
+    ''' <summary>"⚙ Cài đặt": the beam drawing settings that the beam steel window draws with; replaced only on OK.</summary>
+    Private Sub btnCaiDatMPanol_Click(sender As Object, e As RoutedEventArgs)
+        Dim form As New BeamDrawConfigForm()
+        form.Initialize(_beamDrawConfig)
+        form.Owner = Me
+        If form.ShowDialog() = True Then _beamDrawConfig = form.ResultConfig
+    End Sub
+
     Private Sub btnExportPlan_Click(sender As Object, e As RoutedEventArgs)
         Dim activeMain As New Active_main()
         ' If the check fails, the activeMain dialog is shown modally and nothing is exported.
@@ -305,7 +307,7 @@ Partial Public Class KHUNG_BTCT_3D_WPF
             ' The document must be locked because this window writes to the drawing database from
             ' outside a command.
             Using doc.LockDocument()
-                Khoi_Tao_vallavan()
+                mdl_setup_sxcad.Khoi_Tao_sxcad()
                 ' "ALL" is the combo entry for exporting every story.
                 If selectedStory.Id = "ALL" Then
                     ' Xuất TẤT CẢ tầng — layout ngang theo X lưới, Y giữ nguyên
@@ -370,7 +372,7 @@ Partial Public Class KHUNG_BTCT_3D_WPF
             Dim ptS = ptRes.Value
 
             Using doc.LockDocument()
-                Khoi_Tao_vallavan()
+                mdl_setup_sxcad.Khoi_Tao_sxcad()
                 ' Đọc options từ checkboxes
                 Dim colToDamBot = chk_ColToDamBot.IsChecked.GetValueOrDefault(False)
                 Dim dimColumn = chk_DimCol.IsChecked.GetValueOrDefault(False)

@@ -9,8 +9,6 @@ Imports Autodesk.AutoCAD.Geometry
 Partial Public Class KHUNG_BTCT_3D_WPF
     Inherits Window
 
-    Friend WithEvents lbl_Status As System.Windows.Controls.TextBlock
-    Friend WithEvents lbl_ModelInfo As System.Windows.Controls.TextBlock
 
     Private Sub RefreshStoryCombo()
         Dim allStories As New List(Of KHUNG_BTCT_3D.GridAxis)

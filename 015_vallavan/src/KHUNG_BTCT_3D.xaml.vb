@@ -10,11 +10,6 @@ Partial Public Class KHUNG_BTCT_3D_WPF
     '  THÀNH VIÊN CHÍNH
     ' ============================================================
 
-    Friend WithEvents txt_YBeamB As System.Windows.Controls.TextBox
-    Friend WithEvents txt_YBeamH As System.Windows.Controls.TextBox
-    Friend WithEvents txt_ZColB As System.Windows.Controls.TextBox
-    Friend WithEvents txt_ZColH As System.Windows.Controls.TextBox
-    Friend WithEvents webView3D As Microsoft.Web.WebView2.Wpf.WebView2
 
     ' ============================================================
     '  RESTORE
@@ -270,7 +265,7 @@ Partial Public Class KHUNG_BTCT_3D_WPF
                         ' (3600.4 gives "3600") or to the axis name with every leading "T" removed
                         ' ("T3" gives "3"). With no match, the level label falls back to the raw
                         ' story text.
-                        Dim zAxis = _grid.AxesZ.FirstOrDefault(Function(a) a.Elevation.ToString("0") = story OrElse a.Name.TrimStart("T"c) = story)
+                        Dim zAxis = _grid.AxesZ.FirstOrDefault(Function(a) a.Coordinate.ToString("0") = story OrElse a.Name.TrimStart("T"c) = story)
                         Dim level = If(zAxis IsNot Nothing, zAxis.Name.TrimStart("T"c), story)
 
                         If memberType = "column" Then

@@ -39,17 +39,6 @@ Partial Public Class KHUNG_BTCT_3D_WPF
     '  Khi thêm/xóa/sửa trục → TỰ ĐỘNG sinh lại member.
     ' ====================================================================
 
-    Friend WithEvents txt_Xspacing As System.Windows.Controls.TextBox
-    Friend WithEvents txt_Xname As System.Windows.Controls.TextBox
-    Friend WithEvents dgX As System.Windows.Controls.DataGrid
-    Friend WithEvents txt_XBeamB As System.Windows.Controls.TextBox
-    Friend WithEvents txt_XBeamH As System.Windows.Controls.TextBox
-    Friend WithEvents txt_Yspacing As System.Windows.Controls.TextBox
-    Friend WithEvents txt_Yname As System.Windows.Controls.TextBox
-    Friend WithEvents dgY As System.Windows.Controls.DataGrid
-    Friend WithEvents txt_Zspacing As System.Windows.Controls.TextBox
-    Friend WithEvents txt_Zname As System.Windows.Controls.TextBox
-    Friend WithEvents txt_SlabThick As System.Windows.Controls.TextBox
 
     '' ═══════════════════════════════════════════════════════════════════════
     ''  HELPER: Gom GridSystem + member + sàn + móng thành object cho JSON

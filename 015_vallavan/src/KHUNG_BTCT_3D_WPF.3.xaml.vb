@@ -9,7 +9,6 @@ Imports System.Windows.Controls
 Partial Public Class KHUNG_BTCT_3D_WPF
     Inherits System.Windows.Window
 
-    Friend WithEvents dgZ As System.Windows.Controls.DataGrid
 
 #Region "Tab Z - EDIT (Sửa tầng đang chọn)"
     ''' <summary>

@@ -16,8 +16,6 @@ Partial Public Class KHUNG_BTCT_3D_WPF
     '  BIẾN TRẠNG THÁI
     ' ═══════════════════════════════════════════════════════════════════
 
-    Friend WithEvents btn_ViewPlan As System.Windows.Controls.Button
-    Friend WithEvents btn_ApplyChanges As System.Windows.Controls.Button
 
     ' ═══════════════════════════════════════════════════════════════════
     '  GÁN TÊN CỘT / DẦM / SÀN HÀNG LOẠT THEO TẦNG
@@ -35,12 +33,12 @@ Partial Public Class KHUNG_BTCT_3D_WPF
         Dim colTypeDict As New Dictionary(Of String, Integer)  ' key=B|H|storyH
         Dim aColCounter As Integer = 0
         ' The sort order fixes the numbering: each new B|H key gets the next number in the order
-        ' met. For example, sections 300x300, 300x400, 300x300 give C1-1, C1-2, C1-1. The UID must
+        ' met. For example, sections 300x300, 300x400, 300x300 give C1-1, C1-2, C1-1. The Id must
         ' have at least four "_" parts, with the X axis in part 2 and the Y axis in part 3.
         For Each m As Member In _members.Members _
             .Where(Function(mb) mb.IsActive AndAlso mb.Type = MemberType.Column AndAlso mb.StoryId = storyZ.Id) _
-            .OrderBy(Function(mb) _grid.AxesX.FindIndex(Function(a) a Is Nothing OrElse a.Id = mb.UID.Split("_")(2))) _
-            .ThenBy(Function(mb) _grid.AxesY.FindIndex(Function(a) a Is Nothing OrElse a.Id = mb.UID.Split("_")(3)))
+            .OrderBy(Function(mb) _grid.AxesX.FindIndex(Function(a) a Is Nothing OrElse a.Id = mb.Id.Split("_")(2))) _
+            .ThenBy(Function(mb) _grid.AxesY.FindIndex(Function(a) a Is Nothing OrElse a.Id = mb.Id.Split("_")(3)))
             ' Phân loại theo key
             Dim key As String = $"{m.B}|{m.H}|{storyZ.StoryHeight}"
             ' The storey height is the same for every column here, so in practice columns are
@@ -59,11 +57,11 @@ Partial Public Class KHUNG_BTCT_3D_WPF
         ' numbered in the first pass keeps its number, and new keys continue the count.
         For Each m As Member In _members.Members _
             .Where(Function(mb) mb.IsActive AndAlso mb.Type = MemberType.Beam AndAlso mb.StoryId = storyZ.Id) _
-            .OrderBy(Function(mb) _grid.AxesY.FindIndex(Function(a) a Is Nothing OrElse a.Id = mb.UID.Split("_")(3))) _
-            .ThenBy(Function(mb) _grid.AxesX.FindIndex(Function(a) a Is Nothing OrElse a.Id = mb.UID.Split("_")(2)))
+            .OrderBy(Function(mb) _grid.AxesY.FindIndex(Function(a) a Is Nothing OrElse a.Id = mb.Id.Split("_")(3))) _
+            .ThenBy(Function(mb) _grid.AxesX.FindIndex(Function(a) a Is Nothing OrElse a.Id = mb.Id.Split("_")(2)))
             ' Dầm ngang (theo X): span = X2 - X1
-            Dim ax1 As GridAxis = _grid.AxesX.FirstOrDefault(Function(a) a IsNot Nothing AndAlso a.Id = m.UID.Split("_")(2))
-            Dim ax2 As GridAxis = _grid.AxesX.FirstOrDefault(Function(a) a IsNot Nothing AndAlso a.Id = m.OffsetB1x)
+            Dim ax1 As GridAxis = _grid.AxesX.FirstOrDefault(Function(a) a IsNot Nothing AndAlso a.Id = m.Id.Split("_")(2))
+            Dim ax2 As GridAxis = _grid.AxesX.FirstOrDefault(Function(a) a IsNot Nothing AndAlso a.Id = m.AxisIdEnd)
             ' Spans are rounded to whole units so tiny coordinate differences don't split one type
             ' into two. If either end axis isn't found the span is 0, and those beams group by B|H
             ' alone. For example, axes at 0 and 6000 give span 6000.
@@ -77,11 +75,11 @@ Partial Public Class KHUNG_BTCT_3D_WPF
         Next
         For Each m As Member In _members.Members _
             .Where(Function(mb) mb.IsActive AndAlso mb.Type = MemberType.Beam AndAlso mb.StoryId = storyZ.Id) _
-            .OrderBy(Function(mb) _grid.AxesX.FindIndex(Function(a) a Is Nothing OrElse a.Id = mb.UID.Split("_")(2))) _
-            .ThenBy(Function(mb) _grid.AxesY.FindIndex(Function(a) a Is Nothing OrElse a.Id = mb.UID.Split("_")(3)))
+            .OrderBy(Function(mb) _grid.AxesX.FindIndex(Function(a) a Is Nothing OrElse a.Id = mb.Id.Split("_")(2))) _
+            .ThenBy(Function(mb) _grid.AxesY.FindIndex(Function(a) a Is Nothing OrElse a.Id = mb.Id.Split("_")(3)))
             ' Dầm dọc (theo Y): span = Y2 - Y1
-            Dim ay1 As GridAxis = _grid.AxesY.FirstOrDefault(Function(a) a IsNot Nothing AndAlso a.Id = m.UID.Split("_")(3))
-            Dim ay2 As GridAxis = _grid.AxesY.FirstOrDefault(Function(a) a IsNot Nothing AndAlso a.Id = m.OffsetB1)
+            Dim ay1 As GridAxis = _grid.AxesY.FirstOrDefault(Function(a) a IsNot Nothing AndAlso a.Id = m.Id.Split("_")(3))
+            Dim ay2 As GridAxis = _grid.AxesY.FirstOrDefault(Function(a) a IsNot Nothing AndAlso a.Id = m.AxisIdEnd)
             Dim spanL As Double = If(ay1 IsNot Nothing AndAlso ay2 IsNot Nothing, Math.Round(ay2.Coordinate - ay1.Coordinate), 0)
             Dim bKey As String = $"{m.B}|{m.H}|{spanL}"
             If Not beamTypeDict.ContainsKey(bKey) Then
@@ -101,11 +99,11 @@ Partial Public Class KHUNG_BTCT_3D_WPF
         Dim sCellIdx As String = If(storyLevel = "Mái", "M", _grid.AxesZ.First(Function(a) a.Id = storyLevel).Name.TrimStart("T"c))
         For Each sc As SlabCell In _slabCells.Cells _
             .Where(Function(c) c.IsActive AndAlso c.Role = SlabRole.Regular AndAlso c.StoryId = storyLevel) _
-            .OrderBy(Function(c) _grid.AxesX.FindIndex(Function(a) a IsNot Nothing AndAlso a.Id = c.I1)) _
-            .ThenBy(Function(c) _grid.AxesY.FindIndex(Function(a) a IsNot Nothing AndAlso a.Id = c.J1))
+            .OrderBy(Function(c) _grid.AxesX.FindIndex(Function(a) a IsNot Nothing AndAlso a.Id = c.AxisX1Id)) _
+            .ThenBy(Function(c) _grid.AxesY.FindIndex(Function(a) a IsNot Nothing AndAlso a.Id = c.AxisY1Id))
             ' Lấy span theo cả 2 chiều
-            Dim ix1 As Integer = _grid.AxesX.FindIndex(Function(a) a IsNot Nothing AndAlso a.Id = sc.I1)
-            Dim iy1 As Integer = _grid.AxesY.FindIndex(Function(a) a IsNot Nothing AndAlso a.Id = sc.J1)
+            Dim ix1 As Integer = _grid.AxesX.FindIndex(Function(a) a IsNot Nothing AndAlso a.Id = sc.AxisX1Id)
+            Dim iy1 As Integer = _grid.AxesY.FindIndex(Function(a) a IsNot Nothing AndAlso a.Id = sc.AxisY1Id)
 
             ' A cell on the last axis has no next axis to measure a span from. It is skipped and
             ' keeps its old name.

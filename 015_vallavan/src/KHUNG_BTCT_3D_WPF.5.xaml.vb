@@ -49,7 +49,7 @@ Partial Public Class KHUNG_BTCT_3D_WPF
             ' The database is written from a modeless window, so the document must be locked for
             ' the whole transaction.
             Using doc.LockDocument()
-                Khoi_Tao_vallavan()
+                mdl_setup_sxcad.Khoi_Tao_sxcad()
                 ExportHelper.EnsureDimStyle(sc)
                 Dim dimStyleId = ExportHelper.GetDimStyleId(db, sc)
 
@@ -151,7 +151,7 @@ Partial Public Class KHUNG_BTCT_3D_WPF
             Dim origin = pr.Value
 
             Using doc.LockDocument()
-                Khoi_Tao_vallavan()
+                mdl_setup_sxcad.Khoi_Tao_sxcad()
 
                 ' Ensure DimStyle exists
                 ExportHelper.EnsureDimStyle(sc)

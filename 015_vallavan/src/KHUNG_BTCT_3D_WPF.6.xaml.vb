@@ -5,10 +5,6 @@ Partial Public Class KHUNG_BTCT_3D_WPF
 
     ' Biến cấu trúc chính
 
-    Friend WithEvents ts_New As System.Windows.Controls.Button
-    Friend WithEvents ts_Open As System.Windows.Controls.Button
-    Friend WithEvents ts_Save As System.Windows.Controls.Button
-    Friend WithEvents ts_SaveAs As System.Windows.Controls.Button
 
     ''' <summary>
     ''' Tự động tạo cột, dầm và ô sàn tại các giao điểm của lưới trục cho từng tầng.
@@ -316,12 +312,12 @@ Partial Public Class KHUNG_BTCT_3D_WPF
     ''' Hàm hỗ trợ trích xuất toạ độ viền đa giác của Ô sàn dưới chuẩn global.
     ''' </summary>
     Private Function GetCellPolyCoords(cell As SlabCell, isX As Boolean) As List(Of Double)
-        ' A cell without its own polygon gets the rectangle of the grid bay whose axis matches
-        ' BelowStoryId. Its corners are (x1,y1), (x2,y1), (x2,y2), (x1,y2).
+        ' A cell without its own polygon gets the rectangle of the grid bay that starts at its axes
+        ' AxisX1Id and AxisY1Id. Its corners are (x1,y1), (x2,y1), (x2,y2), (x1,y2).
         If cell.PolyX.Count < 3 Then
             ' Ô sàn chưa có đa giác: lấy toạ độ theo lưới trục
-            Dim axX = _grid.AxesX.FirstOrDefault(Function(a) a.Id = cell.BelowStoryId OrElse a.AboveStoryId = cell.BelowStoryId)
-            Dim axY = _grid.AxesY.FirstOrDefault(Function(a) a.Id = cell.BelowStoryId OrElse a.AboveStoryId = cell.BelowStoryId)
+            Dim axX = _grid.AxesX.FirstOrDefault(Function(a) a.Id = cell.AxisX1Id)
+            Dim axY = _grid.AxesY.FirstOrDefault(Function(a) a.Id = cell.AxisY1Id)
             If axX Is Nothing OrElse axY Is Nothing Then Return Nothing
             Dim indX As Integer = _grid.AxesX.IndexOf(axX), indY As Integer = _grid.AxesY.IndexOf(axY)
             ' The matched axis needs a next axis to close the bay; otherwise the cell gets no

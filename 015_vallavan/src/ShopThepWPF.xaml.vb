@@ -149,7 +149,7 @@ Partial Public Class ShopThepWPF
         ' Interlocked.Increment returns the new value and leaves i raised, so i - 1 is the old
         ' value and Math.Min picks it. For example, i = 3 gives Min(4, 3) = 3, which is NWiso; the
         ' next click sees i = 4 and resets it to 0. The views cycle SE, SW, NE, NW.
-        EDs.RunCmdAsync(Me, viewIsos(Math.Min(Threading.Interlocked.Increment(i), i - 1)))
+        EDs.RunCmdAsync(Me, viewIsos(Math.Min(System.Threading.Interlocked.Increment(i), i - 1)))
     End Sub
     Private Sub TOPVIEW_Click(sender As Object, e As RoutedEventArgs)
         EDs.RunCmdAsync(Me, "_-view _TOP _vscurrent _2d ")

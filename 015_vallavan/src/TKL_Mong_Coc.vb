@@ -101,7 +101,7 @@ Public Class TKL_Mong_Coc
             Dim cpGT As String = Microsoft.VisualBasic.GetSetting(GetType(DinhMuc).GetType.Namespace, "Setting", "cpGT", "10.9")
             Dim cpLN As String = Microsoft.VisualBasic.GetSetting(GetType(DinhMuc).GetType.Namespace, "Setting", "cpLN", "12.0")
             Dim cpVAT As String = Microsoft.VisualBasic.GetSetting(GetType(DinhMuc).GetType.Namespace, "Setting", "cpVAT", "8.0")
-            TinhDonGia.Calculate(DKL, DMS, DGT, CDouble(cpGT), CDouble(cpLN), CDouble(cpVAT))
+            TinhDonGia.Calculate(DKL, DMS, DGT, CDouble(cpGT, 0), CDouble(cpLN, 0), CDouble(cpVAT, 0))
             ' Prices and labels are copied after Calculate, in DKL order, so each list index lines
             ' up with a DKL row.
             Dim LstDonGia As List(Of Double) = DKL.Select(Function(x) x.DonGia).ToList

@@ -558,7 +558,7 @@ Public Class Tao3DWPF
         list = Liv_Z.SelectedItems.OfType(Of TangItem).ToList()
         If list.Count = 0 Then
             Dim msg As String = lhMSG.MSG.Show("Chưa chọn tầng nào để tạo 3D. Bạn có muốn chọn TẤT CẢ các tầng Không?", "Chương trình Mặt bằng dầm", "Tất cả Tầng", "Cancel", "")
-            If Not Eq(msg, "") Then Return list
+            If Not Mat_Bang_Dam.Maths.Eq(msg, "") Then Return list
             list = Liv_Z.ItemsSource.OfType(Of TangItem).ToList()
         End If
         Return list

@@ -30,7 +30,7 @@ Public Class TaoThepFrm
                     nCompare.Minutes & If(nCompare.Minutes > 1, "ms", "m") & nCompare.Seconds & "s")) & " ago (" & nCreated.ToString & ")"
 
         If SteelInfos.Any Then
-            SteelInfos = SteelInfos.OrderBy(Function(x) Tao_Thep.Maths.ToInt(x.Key.GetIncrement(), 0)).ToList()
+            SteelInfos = SteelInfos.OrderBy(Function(x) Tao_Thep.Maths.ToInt(Mat_Bang_Dam.StringExtensions.GetIncrement(x.Key), 0)).ToList()
             ' The key of the last chosen shape, read from the registry. When no steel has it, the
             ' first steel is used.
             Dim cak As String = GetSetting("ByDemands\VHH\TaoThep", "TTH", "Selected", "")
@@ -270,11 +270,11 @@ Public Class TaoThepFrm
         If CauKien.Theps.Any(Function(x) x.SH.Text = th) Then
             ' A mark ending in a digit goes to Maths.Increase; one ending in any other character
             ' goes to NextKeyCode.
-            th = If(Not (th.Right(1) <> "0" AndAlso Tao_Thep.Maths.ToInt(th.Right(1), 0) <= 0), Maths.Increase(th, 1), Tao_Thep.Maths.NextKeyCode(th))
+            th = If(Not (Mat_Bang_Dam.StringExtensions.Right(th, 1) <> "0" AndAlso Tao_Thep.Maths.ToInt(Mat_Bang_Dam.StringExtensions.Right(th, 1), 0) <= 0), Maths.Increase(th, 1), Tao_Thep.Maths.NextKeyCode(th))
         End If
         ' If the mark ending in a digit is still taken, restart from the typed mark with "A"
         ' appended.
-        If CauKien.Theps.Any(Function(x) x.SH.Text = th) AndAlso (th.Right(1) = "0" OrElse Tao_Thep.Maths.ToInt(th.Right(1), 0) > 0) Then th = SH.Text & "A"
+        If CauKien.Theps.Any(Function(x) x.SH.Text = th) AndAlso (Mat_Bang_Dam.StringExtensions.Right(th, 1) = "0" OrElse Tao_Thep.Maths.ToInt(Mat_Bang_Dam.StringExtensions.Right(th, 1), 0) > 0) Then th = SH.Text & "A"
 
         ' Keep stepping with NextKeyCode until no bar of this member has the mark.
         Do While CauKien.Theps.Any(Function(x) x.SH.Text = th)
@@ -331,7 +331,7 @@ Public Class TaoThepFrm
 
                     Dim rName As String = br.RealName()
                     If rName.Any("b.bangdauck") Then
-                        ckList.Add(New CauKienInfor With {.TenCK = br.Attribute("TenCK", Nothing), .SoluongCK = br.Attribute("SoluongCK", Nothing).GetIncrement(), .BlockReference = br, .Steels = New List(Of SteelInfor)})
+                        ckList.Add(New CauKienInfor With {.TenCK = br.Attribute("TenCK", Nothing), .SoluongCK = Mat_Bang_Dam.StringExtensions.GetIncrement(br.Attribute("SoluongCK", Nothing)), .BlockReference = br, .Steels = New List(Of SteelInfor)})
                     ElseIf rName.Any("th.") Then
                         steels1.Add(br)
                     End If
@@ -361,7 +361,7 @@ Public Class TaoThepFrm
                         ckName = input
                         input = ed.GetText(vbLf & "Chọn số lượng Cấu kiện: ", True)
                         If input <> "" Then
-                            sl = input.GetIncrement()
+                            sl = Mat_Bang_Dam.StringExtensions.GetIncrement(input)
                         End If
                     End If
 

@@ -136,7 +136,7 @@ Public Class TaoTuongWPF
         ' text changes nothing.
         If SelectedSet.Count > 0 AndAlso ls.Where(Function(x) x > 1).Count >= 1 Then
             Dim c As WallInfor = New WallInfor() With {.Name = tbTienToKhac.Text, .H = Maths.CDouble(lbChieuCaoKhac.Text, 0), .B = Maths.CDouble(lbSectionKhac.Text, 0), .Dx = Dx.Text}
-            MCRSyncs.MCRSync(c)
+            Mat_Bang_Tuong.WSyncs.MCRSync(c)
         End If
     End Sub
 

@@ -275,7 +275,7 @@ Public Class CotMatCatWPF
     ''' the height is 20, and it is never below 1.0.
     ''' </summary>
     Function cao_chu_form_VeCotMC() As Double
-        Dim caoChu = If(VbLanguageExts.IsNN(MyCommands._CotMatCatWPF), Maths.CDouble(MyCommands._CotMatCatWPF.Tylebanve.Text, 20), 20)
+        Dim caoChu = If(VbLanguageExts.IsNN(Shop_Thep_Dam.MyCommands._CotMatCatWPF), Maths.CDouble(Shop_Thep_Dam.MyCommands._CotMatCatWPF.Tylebanve.Text, 20), 20)
         Return Math.Max(1.0, caoChu)
     End Function
 
@@ -323,8 +323,8 @@ Public Class CotMatCatWPF
                         Dim n As Integer = 1
                         Dim XdataSLXY = DirectCast(ent, DBObject).GetXDataForApplication("sxCAD.SLXY")
                         If VbLanguageExts.IsNN(XdataSLXY) Then
-                            Dim slxang = CInt(Xdatas.Nth(ent, 1, "sxCAD.SLXY"))
-                            Dim slyang = CInt(Xdatas.Nth(ent, 2, "sxCAD.SLXY"))
+                            Dim slxang = CInt(Mat_Bang_Dam.Xdatas.Nth(ent, 1, "sxCAD.SLXY"))
+                            Dim slyang = CInt(Mat_Bang_Dam.Xdatas.Nth(ent, 2, "sxCAD.SLXY"))
                             ' The count along X is used when it is 4 or more, otherwise the count
                             ' along Y. For example, 3 and 5 give 5. With n > 1 the label reads
                             ' like "4%%c20", and AutoCAD shows %%c as the diameter symbol.

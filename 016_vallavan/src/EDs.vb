@@ -65,4 +65,23 @@ Public Module EDs
         acDoc.SendStringToExecute(cmd, False, False, False)
 
     End Sub
+    ' Select, SelectAll and ToXY stand in Mat_Bang_Dam.EDs; callers outside that namespace find this module first.
+    Function [Select](ed As Editor, ParamArray pairs() As Object) As List(Of ObjectId)
+        Return Mat_Bang_Dam.EDs.Select(ed, pairs)
+    End Function
+    Function SelectAll(ed As Editor, ParamArray pairs() As Object) As List(Of ObjectId)
+        Return Mat_Bang_Dam.EDs.SelectAll(ed, pairs)
+    End Function
+    Function ToXY(pt As Point3d, ParamArray pts() As Point3d) As String
+        Return Mat_Bang_Dam.EDs.ToXY(pt, pts)
+    End Function
+    Function ToXY(pts As Point3dCollection) As String
+        Return Mat_Bang_Dam.EDs.ToXY(pts)
+    End Function
+    Function ToXY(pts As IEnumerable(Of Point3d)) As String
+        Return Mat_Bang_Dam.EDs.ToXY(pts)
+    End Function
+    Function ToXY(ent As Entity) As String
+        Return Mat_Bang_Dam.EDs.ToXY(ent)
+    End Function
 End Module

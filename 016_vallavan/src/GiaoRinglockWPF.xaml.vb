@@ -22,7 +22,7 @@ Public Class GiaoRinglockWPF
         ' This runs after every ItemsSource is set, so a restored combo selection has items to
         ' match. Slab thickness, beam height and the section-cut combo are left out of this list.
         ' The runtime type name is passed, so renaming the class changes the argument.
-        Mat_Bang_Dam.PaletteUtils.AssignSaveAndGetSettings(New List(Of UIElement) From {cbBuocGiao, cbBuocGiaoDam, cbPA, tbXaGoKhoSan, cbXaGoLoaiChinhSan, tbKCXGPhuSan, tbDaiXGChinhDam, cbXaGoDam, tbRongDam, tbKCXGPhuDam},
+        Mat_Bang_Dam.PaletteUtils.AssignSaveAndGetSettings(New List(Of System.Windows.UIElement) From {cbBuocGiao, cbBuocGiaoDam, cbPA, tbXaGoKhoSan, cbXaGoLoaiChinhSan, tbKCXGPhuSan, tbDaiXGChinhDam, cbXaGoDam, tbRongDam, tbKCXGPhuDam},
                                        "SXCAD.MBD", MyBase.GetType().Name)
     End Sub
 
@@ -37,12 +37,12 @@ Public Class GiaoRinglockWPF
     End Sub
     Private Sub btnVRD_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles btnVRD.Click
         If (Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument IsNot Nothing) Then
-            Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.SendStringToExecute("VRD1_SXCAD ", True, False, False)
+            Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.SendStringToExecute("VRD1_VALLAVAN ", True, False, False)
         End If
     End Sub
     Private Sub btnVTG_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles btnVTG.Click
         If (Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument IsNot Nothing) Then
-            Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.SendStringToExecute("VTG1_SXCAD ", True, False, False)
+            Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.SendStringToExecute("VTG1_VALLAVAN ", True, False, False)
         End If
     End Sub
     Private Sub btnXG1_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles btnXG1.Click
@@ -100,7 +100,7 @@ Public Class GiaoRinglockWPF
             Exit Sub
         End If
         If Application.DocumentManager.MdiActiveDocument IsNot Nothing Then
-            Application.DocumentManager.MdiActiveDocument.SendStringToExecute("RVS_SXCAD ", True, False, False)
+            Application.DocumentManager.MdiActiveDocument.SendStringToExecute("RVS_VALLAVAN ", True, False, False)
         End If
     End Sub
     Private Sub btnRVDam_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles btnRVDam.Click
@@ -110,7 +110,7 @@ Public Class GiaoRinglockWPF
             Exit Sub
         End If
         If Application.DocumentManager.MdiActiveDocument IsNot Nothing Then
-            Application.DocumentManager.MdiActiveDocument.SendStringToExecute("RVD_SXCAD ", True, False, False)
+            Application.DocumentManager.MdiActiveDocument.SendStringToExecute("RVD_VALLAVAN ", True, False, False)
         End If
     End Sub
 End Class

@@ -14,7 +14,7 @@ Public Class KLDamWPF
 
     Public SelectedSet As New List(Of ObjectId)
     Public YesNo As New List(Of String) From {"Yes", "No"}
-    Private key0 As List(Of String) = Defs.LayerProfiles.Keys.ToList
+    Private key0 As List(Of String) = Shop_Thep_Dam.Defs.LayerProfiles.Keys.ToList
     Public LayerProfiles As New Dictionary(Of String, List(Of String))
 
     Private Sub UserControl_Loaded(sender As Object, e As System.Windows.RoutedEventArgs)

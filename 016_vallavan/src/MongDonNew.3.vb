@@ -175,7 +175,7 @@ Partial Public Class MongDonNew
                 ' SendStringToExecute only queues the command; it runs after this handler returns.
                 ' That is after Close and after the lock is released. The trailing space submits
                 ' the command, and echo is off.
-                doc.SendStringToExecute("XMD_VALLAVAN ", True, False, False)
+                doc.SendStringToExecute("XMD_SXCAD ", True, False, False)
                 Dim edd As Editor = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor
                 edd.WriteMessage(vbLf & "vallaVan chúc bạn làm việc hiệu quả *_*")
                 Me.Close()

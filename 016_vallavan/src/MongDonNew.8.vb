@@ -71,7 +71,7 @@ Partial Public Class MongDonNew
     Private Sub bTKL_cad_Click(sender As Object, e As EventArgs) Handles bTKL_cad.Click
         Me.Close()
         Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
-        doc.SendStringToExecute("TKL_SXCAD ", True, False, False)
+        doc.SendStringToExecute("TKL_VALLAVAN ", True, False, False)
     End Sub
 
     Private Sub LinkLabel1_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked

@@ -30,12 +30,14 @@ Module ShopThepExts
         Return c1.MiddleCenter().DistanceTo(c2.MiddleCenter()) < tol * (c1.Length() + c2.Length())
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Function GetExtents(_cvs As List(Of Curve)) As Extents3d
         Dim exts As New Extents3d
         _cvs.ForEach(Sub(x) exts.AddExtents(x.Bounds.Value))
         Return exts
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Function GetExtents(_cvs As List(Of ObjectId)) As Extents3d
         Dim exts As New Extents3d
         Dim db = HostApplicationServices.WorkingDatabase

@@ -599,7 +599,7 @@ Public Module SlabDrawModule_Be3D
             ThepCoKRai1.L2 = L.ToString
             ThepCoKRai1.L3 = If(d.chonLoaiThep = 2, ymocthep, "")
             ThepCoKRai1.M = ymocthep
-            ThepCoKRai1.DAI = CInt(Hieu_Chinh_Chieu_Dai(L + 2 * Mocthep1, Convert.ToInt32(d.DK_X))).ToString
+            ThepCoKRai1.DAI = CInt(mdl_ve.Hieu_Chinh_Chieu_Dai(L + 2 * Mocthep1, Convert.ToInt32(d.DK_X))).ToString
             ThepCoKRai1.Convert()
 
             XXXXXXXXX1.Steels.Add(ThepCoKRai1)
@@ -620,7 +620,7 @@ Public Module SlabDrawModule_Be3D
             ThepCoKRai1.L2 = L.ToString
             ThepCoKRai1.L3 = If(d.chonLoaiThep = 2, ymocthep, "")
             ThepCoKRai1.M = ymocthep
-            ThepCoKRai1.DAI = CInt(Hieu_Chinh_Chieu_Dai(L + 2 * Mocthep1, Convert.ToInt32(d.DK_Y))).ToString
+            ThepCoKRai1.DAI = CInt(mdl_ve.Hieu_Chinh_Chieu_Dai(L + 2 * Mocthep1, Convert.ToInt32(d.DK_Y))).ToString
             ThepCoKRai1.Convert()
 
             XXXXXXXXX1.Steels.Add(ThepCoKRai1)
@@ -643,7 +643,7 @@ Public Module SlabDrawModule_Be3D
                 ThepCoKRai1.L2 = L.ToString
                 ThepCoKRai1.L3 = If(d.chonLoaiThep = 2, ymocthep, "")
                 ThepCoKRai1.M = ymocthep
-                ThepCoKRai1.DAI = CInt(Hieu_Chinh_Chieu_Dai(L + 2 * Mocthep1, Convert.ToInt32(d.DK_X_TREN))).ToString
+                ThepCoKRai1.DAI = CInt(mdl_ve.Hieu_Chinh_Chieu_Dai(L + 2 * Mocthep1, Convert.ToInt32(d.DK_X_TREN))).ToString
                 ThepCoKRai1.Convert()
 
                 XXXXXXXXX1.Steels.Add(ThepCoKRai1)
@@ -664,7 +664,7 @@ Public Module SlabDrawModule_Be3D
                 ThepCoKRai1.L2 = L.ToString
                 ThepCoKRai1.L3 = If(d.chonLoaiThep = 2, ymocthep, "")
                 ThepCoKRai1.M = ymocthep
-                ThepCoKRai1.DAI = CInt(Hieu_Chinh_Chieu_Dai(L + 2 * Mocthep1, Convert.ToInt32(d.DK_Y_TREN))).ToString
+                ThepCoKRai1.DAI = CInt(mdl_ve.Hieu_Chinh_Chieu_Dai(L + 2 * Mocthep1, Convert.ToInt32(d.DK_Y_TREN))).ToString
                 ThepCoKRai1.Convert()
 
                 XXXXXXXXX1.Steels.Add(ThepCoKRai1)
@@ -688,7 +688,7 @@ Public Module SlabDrawModule_Be3D
             ThepKe.L1 = d.L1_KE.ToString
             ThepKe.L2 = d.L2_KE.ToString
             ThepKe.L3 = d.L3_KE.ToString
-            ThepKe.DAI = CInt(Hieu_Chinh_Chieu_Dai(d.L1_KE + d.L2_KE + d.L3_KE, Convert.ToInt32(d.DK_KE))).ToString
+            ThepKe.DAI = CInt(mdl_ve.Hieu_Chinh_Chieu_Dai(d.L1_KE + d.L2_KE + d.L3_KE, Convert.ToInt32(d.DK_KE))).ToString
             ThepKe.Convert()
 
             XXXXXXXXX1.Steels.Add(ThepKe)
@@ -696,7 +696,7 @@ Public Module SlabDrawModule_Be3D
 
         ' VẼ BẢNG THỐNG KÊ THÉP
         Dim ListCK As New List(Of Tao_Thep.CauKienInfor) From {XXXXXXXXX1}
-        Call ListCK.DrawTable(New Point3d(CDbl(P_max) - 150.0, CDbl(R_max) + 230.0, 0))
+        Call CauKienInforExts.DrawTable(ListCK, New Point3d(CDbl(P_max) - 150.0, CDbl(R_max) + 230.0, 0))
     End Sub
 
     ''' <summary>
@@ -1273,24 +1273,24 @@ Public Module SlabDrawModule_Be3D
         For Each kvp In dic_CTHEP_Y
             ' Hooks are added to the length only when chonLoaiThep is not 0, the same rule the
             ' schedule uses.
-            Dim di_mm As Double = Hieu_Chinh_Chieu_Dai(kvp.Key + 2 * MocthepNum, Convert.ToInt32(d.DK_X))
+            Dim di_mm As Double = mdl_ve.Hieu_Chinh_Chieu_Dai(kvp.Key + 2 * MocthepNum, Convert.ToInt32(d.DK_X))
             ' Weight of a group = length × count / 1000 × d² × 0.006165376. For example, 3000 mm ×
             ' 10 bars with d = 12 gives 30 × 0.8878 ≈ 26.6.
             tl += di_mm * kvp.Value / 1000.0 * Math.Pow(CDbl(d.DK_X), 2) * 0.006165376
         Next
         For Each kvp In dic_CTHEP_X
-            Dim di_mm As Double = Hieu_Chinh_Chieu_Dai(kvp.Key + 2 * MocthepNum, Convert.ToInt32(d.DK_Y))
+            Dim di_mm As Double = mdl_ve.Hieu_Chinh_Chieu_Dai(kvp.Key + 2 * MocthepNum, Convert.ToInt32(d.DK_Y))
             tl += di_mm * kvp.Value / 1000.0 * Math.Pow(CDbl(d.DK_Y), 2) * 0.006165376
         Next
 
         ' CÁC LỚP TRÊN
         If d.cLOP_TREN Then
             For Each kvp In dic_Lbar_Y
-                Dim di_mm As Double = Hieu_Chinh_Chieu_Dai(kvp.Key + 2 * MocthepNum, Convert.ToInt32(d.DK_X_TREN))
+                Dim di_mm As Double = mdl_ve.Hieu_Chinh_Chieu_Dai(kvp.Key + 2 * MocthepNum, Convert.ToInt32(d.DK_X_TREN))
                 tl += di_mm * kvp.Value / 1000.0 * Math.Pow(CDbl(d.DK_X_TREN), 2) * 0.006165376
             Next
             For Each kvp In dic_Lbar_X
-                Dim di_mm As Double = Hieu_Chinh_Chieu_Dai(kvp.Key + 2 * MocthepNum, Convert.ToInt32(d.DK_Y_TREN))
+                Dim di_mm As Double = mdl_ve.Hieu_Chinh_Chieu_Dai(kvp.Key + 2 * MocthepNum, Convert.ToInt32(d.DK_Y_TREN))
                 tl += di_mm * kvp.Value / 1000.0 * Math.Pow(CDbl(d.DK_Y_TREN), 2) * 0.006165376
             Next
         End If
@@ -1300,7 +1300,7 @@ Public Module SlabDrawModule_Be3D
             ' and openings are not deducted. For example, 5900 / 1000 → 6 and 3900 / 1000 → 4, so
             ' 24 chairs.
             Dim sl_ke As Integer = CInt(Math.Floor((extX(nX) - extX(0) - 2.0 * NorlazoVe) / d.a_KE) + 1) * CInt(Math.Floor((extY(nY) - extY(0) - 2.0 * NorlazoVe) / d.a_KE) + 1)
-            Dim di_mm As Double = Hieu_Chinh_Chieu_Dai(d.L1_KE + d.L2_KE + d.L3_KE, Convert.ToInt32(d.DK_KE))
+            Dim di_mm As Double = mdl_ve.Hieu_Chinh_Chieu_Dai(d.L1_KE + d.L2_KE + d.L3_KE, Convert.ToInt32(d.DK_KE))
             tl += di_mm * sl_ke / 1000.0 * Math.Pow(CDbl(d.DK_KE), 2) * 0.006165376
         End If
 

@@ -30,7 +30,7 @@ Partial Module StoryManages
 
                     ' Curves are grouped with a distance of 50, and groups with fewer than three
                     ' curves do not become plans.
-                    Dim gr = GroupByDist(curveList, 50)
+                    Dim gr = GroupObjects.GroupByDist(curveList, 50)
                     For Each grCurves In gr
                         If grCurves.Count < 3 Then
                             Continue For

@@ -55,7 +55,7 @@ Public Class TKL_Dam_San
     ''' </summary>
     Dim DsTang As New List(Of TangInfo)
 
-    Public Sub TKL_Dam_San_SXCAD(dtg_Tong_KL As System.Windows.Controls.DataGrid, txt_tong_gia_tri_cong_trinh As System.Windows.Controls.TextBox, Optional usingFloorConcrete As Boolean = False, Optional overrideThick As Double? = Nothing)
+    Public Sub TKL_Dam_San_VALLAVAN(dtg_Tong_KL As System.Windows.Controls.DataGrid, txt_tong_gia_tri_cong_trinh As System.Windows.Controls.TextBox, Optional usingFloorConcrete As Boolean = False, Optional overrideThick As Double? = Nothing)
         ' The suggested name counts the storeys already stored in this instance. Cancel or a blank
         ' name returns before anything is picked.
         Dim tenTang As String = InputBox("Nhập tên tầng (VD: Tầng 1, Tầng 2, ...):", "Quét Dầm Sàn", "Tầng " & (DsTang.Count + 1).ToString)

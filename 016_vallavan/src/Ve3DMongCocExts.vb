@@ -147,7 +147,7 @@ Module Ve3DMongCocExts
             For Each mongCoc In mongCocs
                 ' A pile belongs to a cap when the centre of the pile's bounding box lies inside
                 ' the cap outline's bounding box. The test uses the box, not the polygon.
-                mongCoc.MBCoc = dayMats.Where(Function(x) x.Bounds.Value.Center.Inside(mongCoc.Curve.Bounds.Value.CoordinatesFull)).ToList
+                mongCoc.MBCoc = dayMats.Where(Function(x) Mat_Bang_Dam.Coords.Inside(x.Bounds.Value.Center, mongCoc.Curve.Bounds.Value.CoordinatesFull)).ToList
             Next
             ' Caps with a depth of 1 or less get no solids at all.
             For Each mcc In mongCocs.Where(Function(x) x.Hdm > 1)

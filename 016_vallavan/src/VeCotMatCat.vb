@@ -392,11 +392,11 @@ Public Module VeCotMatCat
                     }
                     btr.AppendEntity(blkRef)
                     tr.AddNewlyCreatedDBObject(blkRef, True)
-                    Dim dt As SteelInfor
+                    Dim dt As Tao_Thep.SteelInfor
 
                     ' Straight bar record: total length DAI equals L2. SLA is the member count
                     ' times one bar.
-                    dt = New SteelInfor With {
+                    dt = New Tao_Thep.SteelInfor With {
                            .Block = "TH.2",
                            .L2 = L2,
                            .DAI = L2,
@@ -495,11 +495,11 @@ Public Module VeCotMatCat
                     }
                     btr.AppendEntity(blkRef)
                     tr.AddNewlyCreatedDBObject(blkRef, True)
-                    Dim dt As SteelInfor
+                    Dim dt As Tao_Thep.SteelInfor
 
                     ' Record for a bar anchored at both ends: DAI = Moc + L2 + Moc. Moc = 300 with
                     ' L2 = 3000 gives 3600.
-                    dt = New SteelInfor With {
+                    dt = New Tao_Thep.SteelInfor With {
                            .Block = "TH.9",
                            .L1 = Moc,
                            .L2 = L2,
@@ -600,10 +600,10 @@ Public Module VeCotMatCat
                     }
                     btr.AppendEntity(blkRef)
                     tr.AddNewlyCreatedDBObject(blkRef, True)
-                    Dim dt As SteelInfor
+                    Dim dt As Tao_Thep.SteelInfor
 
                     ' Record for a bar anchored at one end: DAI = Moc + L2.
-                    dt = New SteelInfor With {
+                    dt = New Tao_Thep.SteelInfor With {
                            .Block = "TH.6",
                            .L1 = Moc,
                            .L2 = L2,
@@ -802,8 +802,8 @@ Public Module VeCotMatCat
                         btr.AppendEntity(blkRef)
                         tr.AddNewlyCreatedDBObject(blkRef, True)
 
-                        Dim dt As SteelInfor
-                        dt = New SteelInfor With {
+                        Dim dt As Tao_Thep.SteelInfor
+                        dt = New Tao_Thep.SteelInfor With {
                        .Block = "TH.2",
                        .L2 = L2,
                        .DAI = L2,
@@ -899,8 +899,8 @@ Public Module VeCotMatCat
                         btr.AppendEntity(blkRef)
                         tr.AddNewlyCreatedDBObject(blkRef, True)
 
-                        Dim dt As SteelInfor
-                        dt = New SteelInfor With {
+                        Dim dt As Tao_Thep.SteelInfor
+                        dt = New Tao_Thep.SteelInfor With {
                        .Block = "TH.9",
                        .L1 = L1,
                        .L2 = L2sua,
@@ -992,8 +992,8 @@ Public Module VeCotMatCat
                         btr.AppendEntity(blkRef)
                         tr.AddNewlyCreatedDBObject(blkRef, True)
 
-                        Dim dt As SteelInfor
-                        dt = New SteelInfor With {
+                        Dim dt As Tao_Thep.SteelInfor
+                        dt = New Tao_Thep.SteelInfor With {
                        .Block = "TH.6",
                        .L1 = L1,
                        .L2 = L2sua,
@@ -1088,8 +1088,8 @@ Public Module VeCotMatCat
                 ' and with DK = 8 that is 1382 + 120 = 1502.
                 Dim dai As Double = Math.PI * 2 * R
                 dai = Math.Round(dai, 0)
-                Dim dt As SteelInfor
-                dt = New SteelInfor With {
+                Dim dt As Tao_Thep.SteelInfor
+                dt = New Tao_Thep.SteelInfor With {
                     .Block = "TH.16",
                     .D = R * 2,
                     .M = M,

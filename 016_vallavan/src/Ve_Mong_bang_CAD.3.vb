@@ -137,7 +137,7 @@ Partial Public Class Ve_Mong_bang_CAD
                 ' CInt rounds half to even, so this axis line can sit up to half a unit off the
                 ' Double ToaDo used by the dimensions.
                 Dim ToaDoInt As Integer = DanhSachListView(n).ToaDo
-                AddlineNetDut1(pt.X + ToaDoInt, pt.Y + z1, pt.X + ToaDoInt, pt.Y + Z2, LA_TRUC, 30)
+                mdl_ve.AddlineNetDut1(pt.X + ToaDoInt, pt.Y + z1, pt.X + ToaDoInt, pt.Y + Z2, LA_TRUC, 30)
 
                 cmd_Khoi3D.HinhHopChuNhat(pt.X + XX8, pt.Y + YY8, "", LA_BT, RongCCotY, RongCCotx, CaoCCot, "MD", Khoi3dCoCot, 1, SLCK * 1, TenCK, SLCK)
 #End Region

@@ -159,7 +159,7 @@ Partial Public Class Ve_Mong_bang_CAD
         AddDimSXC(X_Tr1, KhoaThep, BeRongMong1 + BeRongMong2 + BeRongMong3, KhoaThep, 0, KhoaThep + 2 * kc2dim, 0, X1, Y1, 0)
         ChenCD_R(X_Tr8 + 4 * kc2dim, Y_Tr8, CDM, X1, Y1)
         ' The axis line at B - B1 runs from the lower dimension baseline to the upper one.
-        AddlineNetDut1(X1 + B - B1, Y1 + Khaodiem, X1 + B - B1, Y1 + KhoaThep, LA_TRUC, 30)
+        mdl_ve.AddlineNetDut1(X1 + B - B1, Y1 + Khaodiem, X1 + B - B1, Y1 + KhoaThep, LA_TRUC, 30)
         Call TrucHelper.ChenTrucX(B - B1, Khaodiem - 3 * kc2dim, "...", caochu_MD, LA_TEXT, X1, Y1)
         'Ve thep 1: DEM + DAY
         Dim NCR1 As Double = X_Tr8 - X_Tr1 - 2 * (bv_thep_mong + LdauDC)

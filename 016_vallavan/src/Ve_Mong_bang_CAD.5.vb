@@ -161,7 +161,7 @@ Partial Public Class Ve_Mong_bang_CAD
         ' absolute levels.
         cls_mongDonNew.Ve_Dat_R(UcXDim + 4 * kc2dim(), YdimHD + Hcc - Math.Abs(CDTN) + Math.Abs(CDCC), CDTN, 0, x0, y0)
         ChenCD_R(UcXDim + 4 * kc2dim(), YchuCDM, CDM, x0, y0)
-        AddlineNetDut1(x0 + B - B1, y0 + YdimDuoi, x0 + B - B1, y0 + YdinhTruc, LA_TRUC(), 30)
+        mdl_ve.AddlineNetDut1(x0 + B - B1, y0 + YdimDuoi, x0 + B - B1, y0 + YdinhTruc, LA_TRUC(), 30)
         ChenTrucX(B - B1, YdimDuoi - 3 * kc2dim(), "...", caochu_MD(), LA_TEXT(), x0, y0)
         AddTextSXC((MongTraiCot + MepphaiCot + HinhchieuCotBD) / 2 - 500, YdimDuoi - 5 * kc2dim(), "%%uCỔ CỘT " & TenCC & "(SL:" & SLCC * SLCK & ")", caochu_MD() + 30, LA_TEXT(), 0.7, 0, x0, y0, False)
         Ve_MD_Thep_CC(x0 + HinhchieuCotBD, y0, Xcc, Ycc, fa1, SLfa1 + SLfa3 * 2, SLfa2 * 2, fadai, Adai, HCotInfo, H1Info + H2Info + HinhchieuCotBT, bv_thep(), TenCC, SLCC * SLCK, False, NoiSoLeCC, HinhchieuCotBD, MongTraiCot)

@@ -12,7 +12,7 @@ Module Ve_TamDan
             Exit Sub
         End If
 
-        Dim pts As List(Of Point3d) = mdl_sxcad.GetRectanglePoints()
+        Dim pts As List(Of Point3d) = mdl_vallavan.GetRectanglePoints()
 
         If pts Is Nothing Then Exit Sub
 

@@ -31,7 +31,7 @@ Module WallDrawModule_Be3D
 
         Dim acDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Using acLckDoc = acDoc.LockDocument
-            Khoi_Tao_vallavan()
+            Khoi_Tao_sxcad()
             Using acTrans As Transaction = acDoc.Database.TransactionManager.StartTransaction()
                 Dim ck As CauKienInfor = DrawWall(d, pt0, norlazoVe, tyLe)
                 Dim cks As New List(Of CauKienInfor) From {ck}
@@ -60,7 +60,7 @@ Module WallDrawModule_Be3D
 
             Dim acDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
             Using acLckDoc = acDoc.LockDocument
-                Khoi_Tao_vallavan()
+                Khoi_Tao_sxcad()
                 Dim offsetX As Double = 0
                 Dim allCks As New List(Of CauKienInfor)
                 Dim lastPt As New Point3d(pt0.X, pt0.Y, 0)
@@ -459,7 +459,7 @@ Module WallDrawModule_Be3D
                     st1.L1 = CInt(L_M).ToString()
                     st1.L2 = L2_Doc.ToString()
                     st1.L3 = CInt(L_M).ToString()
-                    st1.DAI = CInt(Hieu_Chinh_Chieu_Dai(CInt(L_M) + L2_Doc + CInt(L_M), CInt(FA1))).ToString()
+                    st1.DAI = CInt(mdl_ve.Hieu_Chinh_Chieu_Dai(CInt(L_M) + L2_Doc + CInt(L_M), CInt(FA1))).ToString()
                 Else
                     ' Without a lid, mark 1 is a TH.6 of L_M plus CDD − bv, plus a further L_M
                     ' when cThepCho is set. CDD 3000, bv 30 and L_M 480 give 2970, or 3450 with
@@ -468,7 +468,7 @@ Module WallDrawModule_Be3D
                     st1.Block = "TH.6"
                     st1.L1 = CInt(L_M).ToString()
                     st1.L2 = CInt(L2_Cho).ToString()
-                    st1.DAI = CInt(Hieu_Chinh_Chieu_Dai(CInt(L_M) + CInt(L2_Cho), CInt(FA1))).ToString()
+                    st1.DAI = CInt(mdl_ve.Hieu_Chinh_Chieu_Dai(CInt(L_M) + CInt(L2_Cho), CInt(FA1))).ToString()
                 End If
                 st1.Convert()
                 cauKien.Steels.Add(st1)
@@ -499,7 +499,7 @@ Module WallDrawModule_Be3D
                 st2.L1 = CInt(L_M).ToString()
                 st2.L2 = L2_Ngang.ToString()
                 st2.L3 = CInt(L_M).ToString()
-                st2.DAI = CInt(Hieu_Chinh_Chieu_Dai(CInt(L_M) + L2_Ngang + CInt(L_M), CInt(FA2))).ToString()
+                st2.DAI = CInt(mdl_ve.Hieu_Chinh_Chieu_Dai(CInt(L_M) + L2_Ngang + CInt(L_M), CInt(FA2))).ToString()
                 st2.Convert()
                 cauKien.Steels.Add(st2)
                 ' Each opening that cuts horizontal bars adds a left row and a right row, lettered
@@ -531,7 +531,7 @@ Module WallDrawModule_Be3D
                     ' 120 = 360 before Hieu_Chinh_Chieu_Dai.
                     st3.L2 = CInt(B - 2 * bv).ToString()
                     st3.M = "60"
-                    st3.DAI = CInt(Hieu_Chinh_Chieu_Dai(CInt(B - 2 * bv) + 120, CInt(FA3))).ToString()
+                    st3.DAI = CInt(mdl_ve.Hieu_Chinh_Chieu_Dai(CInt(B - 2 * bv) + 120, CInt(FA3))).ToString()
                     st3.Convert()
                     cauKien.Steels.Add(st3)
                 End If
@@ -551,7 +551,7 @@ Module WallDrawModule_Be3D
                     st4.L1 = "400"
                     st4.L2 = CInt(L2_4).ToString()
                     st4.L3 = "400"
-                    st4.DAI = CInt(Hieu_Chinh_Chieu_Dai(400 + CInt(L2_4) + 400, CInt(FA4))).ToString()
+                    st4.DAI = CInt(mdl_ve.Hieu_Chinh_Chieu_Dai(400 + CInt(L2_4) + 400, CInt(FA4))).ToString()
                     st4.Convert()
                     cauKien.Steels.Add(st4)
                     Dim L2_5 As Double = Math.Round(Math.Sqrt(Math.Pow(xG5(3) - xG5(2), 2) + Math.Pow(yG5(3) - yG5(2), 2)), 0)
@@ -564,7 +564,7 @@ Module WallDrawModule_Be3D
                     st5.L1 = "400"
                     st5.L2 = CInt(L2_5).ToString()
                     st5.L3 = "400"
-                    st5.DAI = CInt(Hieu_Chinh_Chieu_Dai(400 + CInt(L2_5) + 400, CInt(FA4))).ToString()
+                    st5.DAI = CInt(mdl_ve.Hieu_Chinh_Chieu_Dai(400 + CInt(L2_5) + 400, CInt(FA4))).ToString()
                     st5.Convert()
                     cauKien.Steels.Add(st5)
                     If coNap Then
@@ -578,7 +578,7 @@ Module WallDrawModule_Be3D
                         st6.L1 = "400"
                         st6.L2 = CInt(L2_6).ToString()
                         st6.L3 = "400"
-                        st6.DAI = CInt(Hieu_Chinh_Chieu_Dai(400 + CInt(L2_6) + 400, CInt(FA4))).ToString()
+                        st6.DAI = CInt(mdl_ve.Hieu_Chinh_Chieu_Dai(400 + CInt(L2_6) + 400, CInt(FA4))).ToString()
                         st6.Convert()
                         cauKien.Steels.Add(st6)
                         Dim L2_7 As Double = Math.Round(Math.Sqrt(Math.Pow(xG7(3) - xG7(2), 2) + Math.Pow(yG7(3) - yG7(2), 2)), 0)
@@ -591,7 +591,7 @@ Module WallDrawModule_Be3D
                         st7.L1 = "400"
                         st7.L2 = CInt(L2_7).ToString()
                         st7.L3 = "400"
-                        st7.DAI = CInt(Hieu_Chinh_Chieu_Dai(400 + CInt(L2_7) + 400, CInt(FA4))).ToString()
+                        st7.DAI = CInt(mdl_ve.Hieu_Chinh_Chieu_Dai(400 + CInt(L2_7) + 400, CInt(FA4))).ToString()
                         st7.Convert()
                         cauKien.Steels.Add(st7)
                     End If
@@ -803,13 +803,13 @@ Module WallDrawModule_Be3D
                     st1.L1 = CInt(L_M).ToString()
                     st1.L2 = L2_Doc.ToString()
                     st1.L3 = CInt(L_M).ToString()
-                    st1.DAI = CInt(Hieu_Chinh_Chieu_Dai(CInt(L_M) + L2_Doc + CInt(L_M), CInt(FA1))).ToString()
+                    st1.DAI = CInt(mdl_ve.Hieu_Chinh_Chieu_Dai(CInt(L_M) + L2_Doc + CInt(L_M), CInt(FA1))).ToString()
                 Else
                     Dim L2_Cho As Double = CDD - bv + If(d.cThepCho, L_M, 0)
                     st1.Block = "TH.6"
                     st1.L1 = CInt(L_M).ToString()
                     st1.L2 = CInt(L2_Cho).ToString()
-                    st1.DAI = CInt(Hieu_Chinh_Chieu_Dai(CInt(L_M) + CInt(L2_Cho), CInt(FA1))).ToString()
+                    st1.DAI = CInt(mdl_ve.Hieu_Chinh_Chieu_Dai(CInt(L_M) + CInt(L2_Cho), CInt(FA1))).ToString()
                 End If
                 st1.Convert()
                 cauKien.Steels.Add(st1)
@@ -837,7 +837,7 @@ Module WallDrawModule_Be3D
                 st2.L1 = CInt(L_M).ToString()
                 st2.L2 = L2_Ngang.ToString()
                 st2.L3 = CInt(L_M).ToString()
-                st2.DAI = CInt(Hieu_Chinh_Chieu_Dai(CInt(L_M) + L2_Ngang + CInt(L_M), CInt(FA2))).ToString()
+                st2.DAI = CInt(mdl_ve.Hieu_Chinh_Chieu_Dai(CInt(L_M) + L2_Ngang + CInt(L_M), CInt(FA2))).ToString()
                 st2.Convert()
                 cauKien.Steels.Add(st2)
                 For iSeg As Integer = 0 To adj.segs2.Count - 1
@@ -864,7 +864,7 @@ Module WallDrawModule_Be3D
                     st3.SLA = CInt(sl3 * SL_V).ToString()
                     st3.L2 = CInt(B - 2 * bv).ToString()
                     st3.M = "60"
-                    st3.DAI = CInt(Hieu_Chinh_Chieu_Dai(CInt(B - 2 * bv) + 120, CInt(FA3))).ToString()
+                    st3.DAI = CInt(mdl_ve.Hieu_Chinh_Chieu_Dai(CInt(B - 2 * bv) + 120, CInt(FA3))).ToString()
                     st3.Convert()
                     cauKien.Steels.Add(st3)
                 End If
@@ -880,7 +880,7 @@ Module WallDrawModule_Be3D
                     st4.L1 = "400"
                     st4.L2 = CInt(L2_4).ToString()
                     st4.L3 = "400"
-                    st4.DAI = CInt(Hieu_Chinh_Chieu_Dai(400 + CInt(L2_4) + 400, CInt(FA4))).ToString()
+                    st4.DAI = CInt(mdl_ve.Hieu_Chinh_Chieu_Dai(400 + CInt(L2_4) + 400, CInt(FA4))).ToString()
                     st4.Convert()
                     cauKien.Steels.Add(st4)
                     If coNap Then
@@ -894,7 +894,7 @@ Module WallDrawModule_Be3D
                         st5.L1 = "400"
                         st5.L2 = CInt(L2_5).ToString()
                         st5.L3 = "400"
-                        st5.DAI = CInt(Hieu_Chinh_Chieu_Dai(400 + CInt(L2_5) + 400, CInt(FA4))).ToString()
+                        st5.DAI = CInt(mdl_ve.Hieu_Chinh_Chieu_Dai(400 + CInt(L2_5) + 400, CInt(FA4))).ToString()
                         st5.Convert()
                         cauKien.Steels.Add(st5)
                     End If
@@ -1117,13 +1117,13 @@ Module WallDrawModule_Be3D
                     st1.L1 = CInt(L_M).ToString()
                     st1.L2 = L2_Doc.ToString()
                     st1.L3 = CInt(L_M).ToString()
-                    st1.DAI = CInt(Hieu_Chinh_Chieu_Dai(CInt(L_M) + L2_Doc + CInt(L_M), CInt(FA1))).ToString()
+                    st1.DAI = CInt(mdl_ve.Hieu_Chinh_Chieu_Dai(CInt(L_M) + L2_Doc + CInt(L_M), CInt(FA1))).ToString()
                 Else
                     Dim L2_Cho As Double = CDD - bv + If(d.cThepCho, L_M, 0)
                     st1.Block = "TH.6"
                     st1.L1 = CInt(L_M).ToString()
                     st1.L2 = CInt(L2_Cho).ToString()
-                    st1.DAI = CInt(Hieu_Chinh_Chieu_Dai(CInt(L_M) + CInt(L2_Cho), CInt(FA1))).ToString()
+                    st1.DAI = CInt(mdl_ve.Hieu_Chinh_Chieu_Dai(CInt(L_M) + CInt(L2_Cho), CInt(FA1))).ToString()
                 End If
                 st1.Convert()
                 cauKien.Steels.Add(st1)
@@ -1151,7 +1151,7 @@ Module WallDrawModule_Be3D
                 st2.L1 = CInt(L_M).ToString()
                 st2.L2 = L2_Ngang.ToString()
                 st2.L3 = CInt(L_M).ToString()
-                st2.DAI = CInt(Hieu_Chinh_Chieu_Dai(CInt(L_M) + L2_Ngang + CInt(L_M), CInt(FA2))).ToString()
+                st2.DAI = CInt(mdl_ve.Hieu_Chinh_Chieu_Dai(CInt(L_M) + L2_Ngang + CInt(L_M), CInt(FA2))).ToString()
                 st2.Convert()
                 cauKien.Steels.Add(st2)
                 For iSeg As Integer = 0 To adj.segs2.Count - 1
@@ -1178,7 +1178,7 @@ Module WallDrawModule_Be3D
                     st3.SLA = CInt(sl3 * SL_V).ToString()
                     st3.L2 = CInt(B - 2 * bv).ToString()
                     st3.M = "60"
-                    st3.DAI = CInt(Hieu_Chinh_Chieu_Dai(CInt(B - 2 * bv) + 120, CInt(FA3))).ToString()
+                    st3.DAI = CInt(mdl_ve.Hieu_Chinh_Chieu_Dai(CInt(B - 2 * bv) + 120, CInt(FA3))).ToString()
                     st3.Convert()
                     cauKien.Steels.Add(st3)
                 End If
@@ -1194,7 +1194,7 @@ Module WallDrawModule_Be3D
                     st4.L1 = "400"
                     st4.L2 = CInt(L2_4).ToString()
                     st4.L3 = "400"
-                    st4.DAI = CInt(Hieu_Chinh_Chieu_Dai(400 + CInt(L2_4) + 400, CInt(FA4))).ToString()
+                    st4.DAI = CInt(mdl_ve.Hieu_Chinh_Chieu_Dai(400 + CInt(L2_4) + 400, CInt(FA4))).ToString()
                     st4.Convert()
                     cauKien.Steels.Add(st4)
                     If coNap Then
@@ -1208,7 +1208,7 @@ Module WallDrawModule_Be3D
                         st5.L1 = "400"
                         st5.L2 = CInt(L2_5).ToString()
                         st5.L3 = "400"
-                        st5.DAI = CInt(Hieu_Chinh_Chieu_Dai(400 + CInt(L2_5) + 400, CInt(FA4))).ToString()
+                        st5.DAI = CInt(mdl_ve.Hieu_Chinh_Chieu_Dai(400 + CInt(L2_5) + 400, CInt(FA4))).ToString()
                         st5.Convert()
                         cauKien.Steels.Add(st5)
                     End If
@@ -1403,7 +1403,7 @@ Module WallDrawModule_Be3D
         Dim acDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim result As MatCatGhepResult = Nothing
         Using acLckDoc_M = acDoc.LockDocument
-            Khoi_Tao_vallavan()
+            Khoi_Tao_sxcad()
             Using acTrans As Transaction = acDoc.Database.TransactionManager.StartTransaction()
                 ' When allCksAccum is given, rows are appended to that same list, so the caller's
                 ' list grows and is also what the result returns.
@@ -1972,7 +1972,7 @@ Module WallDrawModule_Be3D
                 ' The lower piece is an L_M leg plus ZHeight − bv: ZHeight 1200 and bv 30 give
                 ' 1170.
                 Dim haiV_Truc_Dung_mo As Double = wo.ZHeight - Norlazo_Ve_V
-                Dim dai1 As Object = Hieu_Chinh_Chieu_Dai(CInt(L_M) + CInt(haiV_Truc_Dung_mo), CInt(FA1_V))
+                Dim dai1 As Object = mdl_ve.Hieu_Chinh_Chieu_Dai(CInt(L_M) + CInt(haiV_Truc_Dung_mo), CInt(FA1_V))
                 adj.segs1.Add(New WallSteelSeg With {.Count = nAffected1, .Block = "TH.6",
                                                      .L1 = CInt(L_M).ToString, .L2 = CInt(haiV_Truc_Dung_mo).ToString,
                                                      .DAI = CDbl(dai1)})
@@ -1981,7 +1981,7 @@ Module WallDrawModule_Be3D
                 ' with a lid or cThepCho; otherwise it is straight (TH.2 with no L1).
                 Dim DoSauV_Be_Truc_Ngang_mo As Double = H_Be - Norlazo_Ve_V - wo.ZHeight - wo.Height
                 Dim l2tr_Nap_Day As Double = If(coNap, L_M, If(cThepCho, L_M, 0))
-                Dim dai2 As Object = Hieu_Chinh_Chieu_Dai(CInt(DoSauV_Be_Truc_Ngang_mo) + CInt(l2tr_Nap_Day), CInt(FA1_V))
+                Dim dai2 As Object = mdl_ve.Hieu_Chinh_Chieu_Dai(CInt(DoSauV_Be_Truc_Ngang_mo) + CInt(l2tr_Nap_Day), CInt(FA1_V))
 
                 If l2tr_Nap_Day > 0 Then
                     adj.segs1.Add(New WallSteelSeg With {.Count = nAffected1, .Block = "TH.6",
@@ -2001,13 +2001,13 @@ Module WallDrawModule_Be3D
                 ' PosAlongWall − Width, each with an L_M leg. L_V 5000, PosAlongWall 1500, Width
                 ' 1000 and bv 30 give 1470 and 2470.
                 Dim vt_Truc_Ngang_bien_mo As Double = wo.PosAlongWall - Norlazo_Ve_V
-                Dim dai3 As Object = Hieu_Chinh_Chieu_Dai(CInt(L_M) + CInt(vt_Truc_Ngang_bien_mo), CInt(FA2_V))
+                Dim dai3 As Object = mdl_ve.Hieu_Chinh_Chieu_Dai(CInt(L_M) + CInt(vt_Truc_Ngang_bien_mo), CInt(FA2_V))
                 adj.segs2.Add(New WallSteelSeg With {.Count = nAffected2, .Block = "TH.6",
                                                     .L1 = CInt(L_M).ToString, .L2 = CInt(vt_Truc_Ngang_bien_mo).ToString,
                                                     .DAI = CDbl(dai3)})
 
                 Dim Chieu_ngang_bien_mo As Double = L_V - Norlazo_Ve_V - wo.PosAlongWall - wo.Width
-                Dim dai4 As Object = Hieu_Chinh_Chieu_Dai(CInt(Chieu_ngang_bien_mo) + CInt(L_M), CInt(FA2_V))
+                Dim dai4 As Object = mdl_ve.Hieu_Chinh_Chieu_Dai(CInt(Chieu_ngang_bien_mo) + CInt(L_M), CInt(FA2_V))
                 adj.segs2.Add(New WallSteelSeg With {.Count = nAffected2, .Block = "TH.6",
                                                     .L1 = CInt(L_M).ToString, .L2 = CInt(Chieu_ngang_bien_mo).ToString,
                                                     .DAI = CDbl(dai4)})

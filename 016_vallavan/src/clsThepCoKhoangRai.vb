@@ -46,7 +46,7 @@ Public Class clsThepCoKhoangRai
         Using tr = StartTransaction(db)
             Dim ms = TryCast(tr.GetObject(db.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
 
-            Dim br = New BlockReference(MidPoint(cv), bid)
+            Dim br = New BlockReference(Mat_Bang_Dam.Curves.MidPoint(cv), bid)
             Dim vtan = cv.GetFirstDerivative(br.Position.GetClosestPointTo(cv, False))
             br.Rotation = vtan.Angle
 
@@ -152,7 +152,7 @@ Public Class clsThepCoKhoangRai
                         If bref IsNot Nothing AndAlso bref.RealName.Any("thep-loai") Then
                             ' This is the first plan that holds the insertion point. pl stays
                             ' Nothing when the point lies outside all plans.
-                            Dim pl = plans.FirstOrDefault(Function(x) bref.Position.Inside(x.Coordinates50))
+                            Dim pl = plans.FirstOrDefault(Function(x) Mat_Bang_Dam.Coords.Inside(bref.Position, x.Coordinates50))
                             Dim l1 As Line = Nothing, l2 As Line = Nothing
                             Dim sr = GetSteelRegion(bref, pl, l1, l2, ck)
                             Dim si = sr.SteelInfor
@@ -253,7 +253,7 @@ Public Class clsThepCoKhoangRai
                             ' A bar joins an existing group only when that group's Max and Min
                             ' differ by 10 or less. Tapered groups are never merged, because they
                             ' are split by length further down.
-                            If s Is Nothing OrElse Not Eq(s.Max, s.Min, 10) Then
+                            If s Is Nothing OrElse Not Maths.Eq(s.Max, s.Min, 10) Then
                                 sis.Add(si)
                             Else
                                 s.BRS.Add(si.BlockReference)
@@ -407,7 +407,7 @@ Public Class clsThepCoKhoangRai
                         If bref Is Nothing Then Continue For
                         Dim ten = bref.RealName
                         If ten.Any("thep-loai") Then
-                            Dim pl = plans.FirstOrDefault(Function(x) bref.Position.Inside(x.Coordinates50))
+                            Dim pl = plans.FirstOrDefault(Function(x) Mat_Bang_Dam.Coords.Inside(bref.Position, x.Coordinates50))
                             Dim l1 As Line = Nothing, l2 As Line = Nothing
                             Dim sr = GetSteelRegion(bref, pl, l1, l2, ck)
                             Dim si = sr.SteelInfor
@@ -461,7 +461,7 @@ Public Class clsThepCoKhoangRai
                                                       AndAlso x.R.ToDouble.Eq(si.R.ToDouble, 1) _
                                                       AndAlso x.M.ToDouble.Eq(si.M.ToDouble, 1)
                                                       )
-                            If s Is Nothing OrElse Not Eq(s.Max, s.Min, 10) Then
+                            If s Is Nothing OrElse Not Maths.Eq(s.Max, s.Min, 10) Then
                                 sis.Add(si)
                             Else
                                 s.BRS.Add(si.BlockReference)

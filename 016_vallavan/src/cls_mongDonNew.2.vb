@@ -35,7 +35,7 @@ Partial Public Class cls_mongDonNew
 
             Dim ThT As New List(Of Mat_Bang_Dam.CauKienInfor)
 
-            Using acTrans As Transaction = EDs(0).Database.StartTransaction
+            Using acTrans As Transaction = StartTransaction(EDs(0).Database)
                 Dim Curves = MIVELIA_Clone.MIVELIA.Clone(Of Curve)(EDSplit, Nothing)
 
                 Dim ListKhoi3D As New List(Of HinhKhoi3d.Khoi3d)

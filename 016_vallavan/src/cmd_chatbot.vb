@@ -9,6 +9,18 @@ Partial Public Class cmd_chatbot
     Private Shared wasVisible As Boolean = False
 
     ''' <summary>
+    ''' The chat palette of CHAT_VALLAVAN: the chat window and the project-quantity chat that the command
+    ''' made first, one tab each.
+    ''' </summary>
+    Public Sub New()
+        MyBase.New("Chat VALLAVAN")
+        AddVisual("Hỏi đáp", MyCommands_chat._ChatbotWPF)
+        AddVisual("Khối lượng", MyCommands_chat._ChatbotKhoiLuongWPF)
+        Dim docs = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
+        AddHandler docs.DocumentToBeDestroyed, Sub(s, e) DocumentToBeDestroyed(docs)
+    End Sub
+
+    ''' <summary>
     ''' Always returns True. The palette is hidden only when the closing document is the last one
     ''' open.
     ''' </summary>

@@ -1223,7 +1223,7 @@ Public Class KL_du_anWPF
             If File.Exists(CustomPriceFile) Then
                 Dim lines() As String = File.ReadAllLines(CustomPriceFile)
                 For Each line As String In lines
-                    Dim parts() As String = line.Split(vbTab, StringSplitOptions.None)
+                    Dim parts() As String = line.Split({vbTab}, StringSplitOptions.None)
                     ' Lines with fewer than three tab-separated fields are ignored. A later line
                     ' for the same code replaces an earlier one.
                     If parts.Length >= 3 Then

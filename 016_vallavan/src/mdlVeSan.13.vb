@@ -354,7 +354,7 @@ Partial Module mdlVeSan
         ' other Add_TK_Type*_Ex subs.
         M_Weight = DK ^ 2 * 0.006165376 * m_m_Bar
         ' L1 and L3 to L11 are never assigned, so they pass as 0.
-        Call Add_TK_Ex(X, Y, 1, SH, L1, L2, L3, L4, L5, L6, L7, L8, L9, L10, L11, DK, m_Len, SL1, m_SL, m_m_Bar, M_Weight)
+        Call molThongKe2.Add_TK_Ex(X, Y, 1, SH, L1, L2, L3, L4, L5, L6, L7, L8, L9, L10, L11, DK, m_Len, SL1, m_SL, m_m_Bar, M_Weight)
     End Sub
     Public Sub Add_TK_Type2_Ex(ByVal X, ByVal Y, ByVal SH, ByVal L2, ByVal M, ByVal DK, ByVal SL1, ByVal CK_Num)
         Dim m_SL As Integer
@@ -377,7 +377,7 @@ Partial Module mdlVeSan
         Dim M_Weight As Double
         M_Weight = DK ^ 2 * 0.006165376 * m_m_Bar
         ' Types 2, 3 and 4 differ only in the type code. M goes in the slot after L6.
-        Call Add_TK_Ex(X, Y, 2, SH, L1, L2, L3, L4, L5, L6, M, L7, L8, L9, L10, DK, m_Len, SL1, m_SL, m_m_Bar, M_Weight)
+        Call molThongKe2.Add_TK_Ex(X, Y, 2, SH, L1, L2, L3, L4, L5, L6, M, L7, L8, L9, L10, DK, m_Len, SL1, m_SL, m_m_Bar, M_Weight)
     End Sub
     Public Sub Add_TK_Type3_Ex(ByVal X, ByVal Y, ByVal SH, ByVal L2, ByVal M, ByVal DK, ByVal SL1, ByVal CK_Num)
         Dim m_SL As Integer
@@ -398,7 +398,7 @@ Partial Module mdlVeSan
         m_m_Bar = m_Len * m_SL / 1000
         Dim M_Weight As Double
         M_Weight = DK ^ 2 * 0.006165376 * m_m_Bar
-        Call Add_TK_Ex(X, Y, 3, SH, L1, L2, L3, L4, L5, L6, M, L7, L8, L9, L10, DK, m_Len, SL1, m_SL, m_m_Bar, M_Weight)
+        Call molThongKe2.Add_TK_Ex(X, Y, 3, SH, L1, L2, L3, L4, L5, L6, M, L7, L8, L9, L10, DK, m_Len, SL1, m_SL, m_m_Bar, M_Weight)
     End Sub
     Public Sub Add_TK_Type4_Ex(ByVal X, ByVal Y, ByVal SH, ByVal L2, ByVal M, ByVal DK, ByVal SL1, ByVal CK_Num)
         Dim m_SL As Integer
@@ -419,7 +419,7 @@ Partial Module mdlVeSan
         m_m_Bar = m_Len * m_SL / 1000
         Dim M_Weight As Double
         M_Weight = DK ^ 2 * 0.006165376 * m_m_Bar
-        Call Add_TK_Ex(X, Y, 4, SH, L1, L2, L3, L4, L5, L6, M, L7, L8, L9, L10, DK, m_Len, SL1, m_SL, m_m_Bar, M_Weight)
+        Call molThongKe2.Add_TK_Ex(X, Y, 4, SH, L1, L2, L3, L4, L5, L6, M, L7, L8, L9, L10, DK, m_Len, SL1, m_SL, m_m_Bar, M_Weight)
     End Sub
 
 End Module

@@ -35,7 +35,7 @@ Partial Module mdlVeSan
         ' The segment and anchor locals passed here are never assigned, so they all go in as 0 and
         ' only fill positions. Add_TK_Ex reads its arguments by position. The literal 5 must match
         ' this shape.
-        Call Add_TK_Ex(X, Y, 5, SH, L1, L2, L3, Cam_Neo_Trai, Cam_Neo_Phai, Duoi_Neo_Trai, Duoi_Neo_Phai, Neo_Trai, Neo_Phai, So_Thanh_Gia_Cuong_Trai, So_Thanh_Gia_Cuong_Phai, DK, m_Tong_Chieu_Dai, SL1, m_Tong_So_Thanh, Tong_KL, Tong_KL_Gia_Cuong)
+        Call molThongKe2.Add_TK_Ex(X, Y, 5, SH, L1, L2, L3, Cam_Neo_Trai, Cam_Neo_Phai, Duoi_Neo_Trai, Duoi_Neo_Phai, Neo_Trai, Neo_Phai, So_Thanh_Gia_Cuong_Trai, So_Thanh_Gia_Cuong_Phai, DK, m_Tong_Chieu_Dai, SL1, m_Tong_So_Thanh, Tong_KL, Tong_KL_Gia_Cuong)
     End Sub
 
     '***************************************************************
@@ -55,7 +55,7 @@ Partial Module mdlVeSan
 
         ' M goes in the slot where types 5, 8, 9 and 14 pass Neo_Trai, and Neo_Trai (0) moves one
         ' place right. Keep this order when editing.
-        Call Add_TK_Ex(X, Y, 6, SH, L1, L2, L3, Cam_Neo_Trai, Cam_Neo_Phai, Duoi_Neo_Trai, Duoi_Neo_Phai, M, Neo_Trai, So_Thanh_Gia_Cuong_Trai, So_Thanh_Gia_Cuong_Phai, DK, m_Tong_Chieu_Dai, SL1, m_Tong_So_Thanh, Tong_KL, Tong_KL_Gia_Cuong)
+        Call molThongKe2.Add_TK_Ex(X, Y, 6, SH, L1, L2, L3, Cam_Neo_Trai, Cam_Neo_Phai, Duoi_Neo_Trai, Duoi_Neo_Phai, M, Neo_Trai, So_Thanh_Gia_Cuong_Trai, So_Thanh_Gia_Cuong_Phai, DK, m_Tong_Chieu_Dai, SL1, m_Tong_So_Thanh, Tong_KL, Tong_KL_Gia_Cuong)
     End Sub
 
     '***************************************************************
@@ -75,7 +75,7 @@ Partial Module mdlVeSan
         Dim Tong_KL = m_Tong_Chieu_Dai * m_Tong_So_Thanh / 1000
         Dim Tong_KL_Gia_Cuong As Double = ((DK ^ 2 * 0.006165376) * Tong_KL)
 
-        Call Add_TK_Ex(X, Y, 7, SH, L1, L2, L3, Cam_Neo_Trai, Cam_Neo_Phai, Duoi_Neo_Trai, Duoi_Neo_Phai, M, Neo_Trai, So_Thanh_Gia_Cuong_Trai, So_Thanh_Gia_Cuong_Phai, DK, m_Tong_Chieu_Dai, SL1, m_Tong_So_Thanh, Tong_KL, Tong_KL_Gia_Cuong)
+        Call molThongKe2.Add_TK_Ex(X, Y, 7, SH, L1, L2, L3, Cam_Neo_Trai, Cam_Neo_Phai, Duoi_Neo_Trai, Duoi_Neo_Phai, M, Neo_Trai, So_Thanh_Gia_Cuong_Trai, So_Thanh_Gia_Cuong_Phai, DK, m_Tong_Chieu_Dai, SL1, m_Tong_So_Thanh, Tong_KL, Tong_KL_Gia_Cuong)
     End Sub
 
     '***************************************************************
@@ -92,7 +92,7 @@ Partial Module mdlVeSan
         Dim Tong_KL = m_Tong_Chieu_Dai * m_Tong_So_Thanh / 1000
         Dim Tong_KL_Gia_Cuong As Double = ((DK ^ 2 * 0.006165376) * Tong_KL)
 
-        Call Add_TK_Ex(X, Y, 8, SH, L1, L2, L3, Cam_Neo_Trai, Cam_Neo_Phai, Duoi_Neo_Trai, Duoi_Neo_Phai, Neo_Trai, Neo_Phai, So_Thanh_Gia_Cuong_Trai, So_Thanh_Gia_Cuong_Phai, DK, m_Tong_Chieu_Dai, SL1, m_Tong_So_Thanh, Tong_KL, Tong_KL_Gia_Cuong)
+        Call molThongKe2.Add_TK_Ex(X, Y, 8, SH, L1, L2, L3, Cam_Neo_Trai, Cam_Neo_Phai, Duoi_Neo_Trai, Duoi_Neo_Phai, Neo_Trai, Neo_Phai, So_Thanh_Gia_Cuong_Trai, So_Thanh_Gia_Cuong_Phai, DK, m_Tong_Chieu_Dai, SL1, m_Tong_So_Thanh, Tong_KL, Tong_KL_Gia_Cuong)
     End Sub
 
     '***************************************************************
@@ -110,7 +110,7 @@ Partial Module mdlVeSan
         Dim Tong_KL = m_Tong_Chieu_Dai * m_Tong_So_Thanh / 1000
         Dim Tong_KL_Gia_Cuong As Double = ((DK ^ 2 * 0.006165376) * Tong_KL)
 
-        Call Add_TK_Ex(X, Y, 9, SH, L1, L2, L3, Cam_Neo_Trai, Cam_Neo_Phai, Duoi_Neo_Trai, Duoi_Neo_Phai, Neo_Trai, Neo_Phai, So_Thanh_Gia_Cuong_Trai, So_Thanh_Gia_Cuong_Phai, DK, m_Tong_Chieu_Dai, SL1, m_Tong_So_Thanh, Tong_KL, Tong_KL_Gia_Cuong)
+        Call molThongKe2.Add_TK_Ex(X, Y, 9, SH, L1, L2, L3, Cam_Neo_Trai, Cam_Neo_Phai, Duoi_Neo_Trai, Duoi_Neo_Phai, Neo_Trai, Neo_Phai, So_Thanh_Gia_Cuong_Trai, So_Thanh_Gia_Cuong_Phai, DK, m_Tong_Chieu_Dai, SL1, m_Tong_So_Thanh, Tong_KL, Tong_KL_Gia_Cuong)
     End Sub
 
     '***************************************************************
@@ -130,7 +130,7 @@ Partial Module mdlVeSan
 
         ' M takes the slot after Duoi_Neo_Phai and the unset Neo_Phai (0) follows it, matching the
         ' layout of types 6 and 7.
-        Call Add_TK_Ex(X, Y, 10, SH, L1, L2, L3, Cam_Neo_Trai, Cam_Neo_Phai, Duoi_Neo_Trai, Duoi_Neo_Phai, M, Neo_Phai, So_Thanh_Gia_Cuong_Trai, So_Thanh_Gia_Cuong_Phai, DK, m_Tong_Chieu_Dai, SL1, m_Tong_So_Thanh, Tong_KL, Tong_KL_Gia_Cuong)
+        Call molThongKe2.Add_TK_Ex(X, Y, 10, SH, L1, L2, L3, Cam_Neo_Trai, Cam_Neo_Phai, Duoi_Neo_Trai, Duoi_Neo_Phai, M, Neo_Phai, So_Thanh_Gia_Cuong_Trai, So_Thanh_Gia_Cuong_Phai, DK, m_Tong_Chieu_Dai, SL1, m_Tong_So_Thanh, Tong_KL, Tong_KL_Gia_Cuong)
     End Sub
 
     '***************************************************************
@@ -147,7 +147,7 @@ Partial Module mdlVeSan
         Dim Tong_KL = m_Tong_Chieu_Dai * m_Tong_So_Thanh / 1000
         Dim Tong_KL_Gia_Cuong As Double = ((DK ^ 2 * 0.006165376) * Tong_KL)
 
-        Call Add_TK_Ex(X, Y, 11, SH, L1, L2, L3, Cam_Neo_Trai, Cam_Neo_Phai, Duoi_Neo_Trai, Duoi_Neo_Phai, M, Neo_Phai, So_Thanh_Gia_Cuong_Trai, So_Thanh_Gia_Cuong_Phai, DK, m_Tong_Chieu_Dai, SL1, m_Tong_So_Thanh, Tong_KL, Tong_KL_Gia_Cuong)
+        Call molThongKe2.Add_TK_Ex(X, Y, 11, SH, L1, L2, L3, Cam_Neo_Trai, Cam_Neo_Phai, Duoi_Neo_Trai, Duoi_Neo_Phai, M, Neo_Phai, So_Thanh_Gia_Cuong_Trai, So_Thanh_Gia_Cuong_Phai, DK, m_Tong_Chieu_Dai, SL1, m_Tong_So_Thanh, Tong_KL, Tong_KL_Gia_Cuong)
     End Sub
 
     '***************************************************************
@@ -168,7 +168,7 @@ Partial Module mdlVeSan
         Dim Tong_KL = m_Tong_Chieu_Dai * m_Tong_So_Thanh / 1000
         Dim Tong_KL_Gia_Cuong As Double = ((DK ^ 2 * 0.006165376) * Tong_KL)
 
-        Call Add_TK_Ex(X, Y, 12, SH, L1, L2, L3, Cam_Neo_Trai, Cam_Neo_Phai, Duoi_Neo_Trai, Duoi_Neo_Phai, M, Neo_Trai, So_Thanh_Gia_Cuong_Trai, So_Thanh_Gia_Cuong_Phai, DK, m_Tong_Chieu_Dai, SL1, m_Tong_So_Thanh, Tong_KL, Tong_KL_Gia_Cuong)
+        Call molThongKe2.Add_TK_Ex(X, Y, 12, SH, L1, L2, L3, Cam_Neo_Trai, Cam_Neo_Phai, Duoi_Neo_Trai, Duoi_Neo_Phai, M, Neo_Trai, So_Thanh_Gia_Cuong_Trai, So_Thanh_Gia_Cuong_Phai, DK, m_Tong_Chieu_Dai, SL1, m_Tong_So_Thanh, Tong_KL, Tong_KL_Gia_Cuong)
     End Sub
 
     '***************************************************************
@@ -187,7 +187,7 @@ Partial Module mdlVeSan
         Dim Tong_KL = m_Tong_Chieu_Dai * m_Tong_So_Thanh / 1000
         Dim Tong_KL_Gia_Cuong As Double = ((DK ^ 2 * 0.006165376) * Tong_KL)
 
-        Call Add_TK_Ex(X, Y, 13, SH, L1, L2, L3, Cam_Neo_Trai, Cam_Neo_Phai, Duoi_Neo_Trai, Duoi_Neo_Phai, M, Neo_Trai, So_Thanh_Gia_Cuong_Trai, So_Thanh_Gia_Cuong_Phai, DK, m_Tong_Chieu_Dai, SL1, m_Tong_So_Thanh, Tong_KL, Tong_KL_Gia_Cuong)
+        Call molThongKe2.Add_TK_Ex(X, Y, 13, SH, L1, L2, L3, Cam_Neo_Trai, Cam_Neo_Phai, Duoi_Neo_Trai, Duoi_Neo_Phai, M, Neo_Trai, So_Thanh_Gia_Cuong_Trai, So_Thanh_Gia_Cuong_Phai, DK, m_Tong_Chieu_Dai, SL1, m_Tong_So_Thanh, Tong_KL, Tong_KL_Gia_Cuong)
     End Sub
 
     '***************************************************************
@@ -207,7 +207,7 @@ Partial Module mdlVeSan
         Dim Tong_KL = m_Tong_Chieu_Dai * m_Tong_So_Thanh / 1000
         Dim Tong_KL_Gia_Cuong As Double = ((DK ^ 2 * 0.006165376) * Tong_KL)
 
-        Call Add_TK_Ex(X, Y, 14, SH, L1, L2, L3, Cam_Neo_Trai, Cam_Neo_Phai, Duoi_Neo_Trai, Duoi_Neo_Phai, Neo_Trai, Neo_Phai, So_Thanh_Gia_Cuong_Trai, So_Thanh_Gia_Cuong_Phai, DK, m_Tong_Chieu_Dai, SL1, m_Tong_So_Thanh, Tong_KL, Tong_KL_Gia_Cuong)
+        Call molThongKe2.Add_TK_Ex(X, Y, 14, SH, L1, L2, L3, Cam_Neo_Trai, Cam_Neo_Phai, Duoi_Neo_Trai, Duoi_Neo_Phai, Neo_Trai, Neo_Phai, So_Thanh_Gia_Cuong_Trai, So_Thanh_Gia_Cuong_Phai, DK, m_Tong_Chieu_Dai, SL1, m_Tong_So_Thanh, Tong_KL, Tong_KL_Gia_Cuong)
     End Sub
 
     '***************************************************************
@@ -228,7 +228,7 @@ Partial Module mdlVeSan
 
         ' D goes in the slot that types 5 to 14 use for So_Thanh_Gia_Cuong_Trai, with M and
         ' Neo_Phai ahead of it. L1 to L3 are never set and pass 0.
-        Call Add_TK_Ex(X, Y, 15, SH, L1, L2, L3, Cam_Neo_Trai, Cam_Neo_Phai, Duoi_Neo_Trai, Duoi_Neo_Phai, M, Neo_Phai, D, So_Thanh_Gia_Cuong_Phai, DK, m_Tong_Chieu_Dai, SL1, m_Tong_So_Thanh, Tong_KL, Tong_KL_Gia_Cuong)
+        Call molThongKe2.Add_TK_Ex(X, Y, 15, SH, L1, L2, L3, Cam_Neo_Trai, Cam_Neo_Phai, Duoi_Neo_Trai, Duoi_Neo_Phai, M, Neo_Phai, D, So_Thanh_Gia_Cuong_Phai, DK, m_Tong_Chieu_Dai, SL1, m_Tong_So_Thanh, Tong_KL, Tong_KL_Gia_Cuong)
     End Sub
 
     '***************************************************************
@@ -246,7 +246,7 @@ Partial Module mdlVeSan
 
         ' In this layout DK follows Neo_Trai directly, and no reinforcement-count arguments are
         ' passed.
-        Call Add_TK_Ex(X, Y, 16, SH, L1, L2, L3, L4, L5, L6, Cam_Neo_Trai, Cam_Neo_Phai, Duoi_Neo_Trai, Duoi_Neo_Phai, Neo_Trai, DK, m_Tong_Chieu_Dai, SL1, m_Tong_So_Thanh, Tong_KL, Tong_KL_Gia_Cuong)
+        Call molThongKe2.Add_TK_Ex(X, Y, 16, SH, L1, L2, L3, L4, L5, L6, Cam_Neo_Trai, Cam_Neo_Phai, Duoi_Neo_Trai, Duoi_Neo_Phai, Neo_Trai, DK, m_Tong_Chieu_Dai, SL1, m_Tong_So_Thanh, Tong_KL, Tong_KL_Gia_Cuong)
     End Sub
 
     '***************************************************************
@@ -262,7 +262,7 @@ Partial Module mdlVeSan
         Dim Tong_KL = m_Tong_Chieu_Dai * m_Tong_So_Thanh / 1000
         Dim Tong_KL_Gia_Cuong As Double = ((DK ^ 2 * 0.006165376) * Tong_KL)
 
-        Call Add_TK_Ex(X, Y, 17, SH, L1, L2, L3, L4, L5, L6, Cam_Neo_Trai, Cam_Neo_Phai, Duoi_Neo_Trai, Duoi_Neo_Phai, Neo_Trai, DK, m_Tong_Chieu_Dai, SL1, m_Tong_So_Thanh, Tong_KL, Tong_KL_Gia_Cuong)
+        Call molThongKe2.Add_TK_Ex(X, Y, 17, SH, L1, L2, L3, L4, L5, L6, Cam_Neo_Trai, Cam_Neo_Phai, Duoi_Neo_Trai, Duoi_Neo_Phai, Neo_Trai, DK, m_Tong_Chieu_Dai, SL1, m_Tong_So_Thanh, Tong_KL, Tong_KL_Gia_Cuong)
     End Sub
 
     '***************************************************************
@@ -281,7 +281,7 @@ Partial Module mdlVeSan
 
         ' M sits between Cam_Neo_Trai and Cam_Neo_Phai here, unlike types 16 and 17. L3 is unset
         ' and passes 0.
-        Call Add_TK_Ex(X, Y, 18, SH, L1, L2, L3, L4, L5, L6, Cam_Neo_Trai, M, Cam_Neo_Phai, Duoi_Neo_Trai, Duoi_Neo_Phai, DK, m_Tong_Chieu_Dai, SL1, m_Tong_So_Thanh, Tong_KL, Tong_KL_Gia_Cuong)
+        Call molThongKe2.Add_TK_Ex(X, Y, 18, SH, L1, L2, L3, L4, L5, L6, Cam_Neo_Trai, M, Cam_Neo_Phai, Duoi_Neo_Trai, Duoi_Neo_Phai, DK, m_Tong_Chieu_Dai, SL1, m_Tong_So_Thanh, Tong_KL, Tong_KL_Gia_Cuong)
     End Sub
 
 End Module

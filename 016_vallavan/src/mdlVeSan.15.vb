@@ -26,7 +26,7 @@ Partial Module mdlVeSan
         Dim TL1 As Double = DK ^ 2 * 0.006165376 * TL
         ' Unassigned Integer locals go in as 0 and fill the positions this shape has no value for.
         ' Add_TK_Ex takes its values by position, so their order must match the shape's layout.
-        Add_TK_Ex(X, Y, 19, SH, L1, L2, _
+        molThongKe2.Add_TK_Ex(X, Y, 19, SH, L1, L2, _
             D2, G2, KB1, KB2, KH1, M, H1, H2, H3, _
             DK, DL, SL1, KL, TL, TL1)
     End Sub
@@ -37,7 +37,7 @@ Partial Module mdlVeSan
         DL = Hieu_Chinh_Chieu_Dai(DL, DK)
         Dim TL As Double = (DL * KL) / 1000
         Dim TL1 As Double = DK ^ 2 * 0.006165376 * TL
-        Add_TK_Ex(X, Y, 20, SH, L1, L2, L3, _
+        molThongKe2.Add_TK_Ex(X, Y, 20, SH, L1, L2, L3, _
              D2, G2, G3, KB1, KB2, H1, H2, H3, _
                 DK, DL, SL1, KL, TL, TL1)
     End Sub
@@ -48,7 +48,7 @@ Partial Module mdlVeSan
         DL = Hieu_Chinh_Chieu_Dai(DL, DK)
         Dim TL As Double = (DL * KL) / 1000
         Dim TL1 As Double = DK ^ 2 * 0.006165376 * TL
-        Add_TK_Ex(X, Y, 21, SH, L1, L2, L3, L4, L5, _
+        molThongKe2.Add_TK_Ex(X, Y, 21, SH, L1, L2, L3, L4, L5, _
              D2, G2, KB1, H1, H2, H3, _
              DK, DL, SL1, KL, TL, TL1)
     End Sub
@@ -59,7 +59,7 @@ Partial Module mdlVeSan
         DL = Hieu_Chinh_Chieu_Dai(DL, DK)
         Dim TL As Double = (DL * KL) / 1000
         Dim TL1 As Double = DK ^ 2 * 0.006165376 * TL
-        Add_TK_Ex(X, Y, 22, SH, L1, L2, L3, _
+        molThongKe2.Add_TK_Ex(X, Y, 22, SH, L1, L2, L3, _
             D2, G2, G3, KB1, M, H1, H2, H3, _
             DK, DL, SL1, KL, TL, TL1)
     End Sub
@@ -70,7 +70,7 @@ Partial Module mdlVeSan
         DL = Hieu_Chinh_Chieu_Dai(DL, DK)
         Dim TL As Double = (DL * KL) / 1000
         Dim TL1 As Double = DK ^ 2 * 0.006165376 * TL
-        Add_TK_Ex(X, Y, 23, SH, L1, L2, L3, L4, _
+        molThongKe2.Add_TK_Ex(X, Y, 23, SH, L1, L2, L3, L4, _
              D2, G2, G3, KB1, H1, H2, H3, _
                 DK, DL, SL1, KL, TL, TL1)
     End Sub
@@ -81,7 +81,7 @@ Partial Module mdlVeSan
         DL = Hieu_Chinh_Chieu_Dai(DL, DK)
         Dim TL As Double = (DL * KL) / 1000
         Dim TL1 As Double = DK ^ 2 * 0.006165376 * TL
-        Add_TK_Ex(X, Y, 24, SH, L1, L2, L3, L4, _
+        molThongKe2.Add_TK_Ex(X, Y, 24, SH, L1, L2, L3, L4, _
             D2, G2, G3, KB1, H1, H2, H3, _
             DK, DL, SL1, KL, TL, TL1)
     End Sub
@@ -92,7 +92,7 @@ Partial Module mdlVeSan
         DL = Hieu_Chinh_Chieu_Dai(DL, DK)
         Dim TL As Double = (DL * KL) / 1000
         Dim TL1 As Double = DK ^ 2 * 0.006165376 * TL
-        Add_TK_Ex(X, Y, 25, SH, L1, L2, L3, L4, _
+        molThongKe2.Add_TK_Ex(X, Y, 25, SH, L1, L2, L3, L4, _
             D2, G2, G3, M, H1, H2, H3, _
             DK, DL, SL1, KL, TL, TL1)
     End Sub
@@ -103,7 +103,7 @@ Partial Module mdlVeSan
         DL = Hieu_Chinh_Chieu_Dai(DL, DK)
         Dim TL As Double = (DL * KL) / 1000
         Dim TL1 As Double = DK ^ 2 * 0.006165376 * TL
-        Add_TK_Ex(X, Y, 26, SH, L1, L2, L3, _
+        molThongKe2.Add_TK_Ex(X, Y, 26, SH, L1, L2, L3, _
             D2, G2, G3, KB1, M, H1, H2, H3, _
             DK, DL, SL1, KL, TL, TL1)
     End Sub
@@ -114,7 +114,7 @@ Partial Module mdlVeSan
         DL = Hieu_Chinh_Chieu_Dai(DL, DK)
         Dim TL As Double = (DL * KL) / 1000
         Dim TL1 As Double = DK ^ 2 * 0.006165376 * TL
-        Add_TK_Ex(X, Y, 27, SH, L1, L2, L3, _
+        molThongKe2.Add_TK_Ex(X, Y, 27, SH, L1, L2, L3, _
             D2, G2, G3, KB1, KB2, H1, H2, H3, _
             DK, DL, SL1, KL, TL, TL1)
     End Sub
@@ -125,7 +125,7 @@ Partial Module mdlVeSan
         DL = Hieu_Chinh_Chieu_Dai(DL, DK)
         Dim TL As Double = (DL * KL) / 1000
         Dim TL1 As Double = DK ^ 2 * 0.006165376 * TL
-        Add_TK_Ex(X, Y, 28, SH, L1, _
+        molThongKe2.Add_TK_Ex(X, Y, 28, SH, L1, _
             D2, G2, G3, KB1, KB2, KB3, M, H1, H2, H3, _
             DK, DL, SL1, KL, TL, TL1)
     End Sub
@@ -140,7 +140,7 @@ Partial Module mdlVeSan
         DL = Hieu_Chinh_Chieu_Dai(DL, DK)
         Dim TL As Double = (DL * KL) / 1000
         Dim TL1 As Double = DK ^ 2 * 0.006165376 * TL
-        Add_TK_Ex(X, Y, 29, SH, L1, _
+        molThongKe2.Add_TK_Ex(X, Y, 29, SH, L1, _
             D2, G2, G3, KB1, KB2, KB3, _
             M, H1, H2, H, DK, DL, SL1, KL, TL, TL1)
     End Sub
@@ -151,7 +151,7 @@ Partial Module mdlVeSan
         DL = Hieu_Chinh_Chieu_Dai(DL, DK)
         Dim TL As Double = (DL * KL) / 1000
         Dim TL1 As Double = DK ^ 2 * 0.006165376 * TL
-        Add_TK_Ex(X, Y, 30, SH, L1, L2, L3, _
+        molThongKe2.Add_TK_Ex(X, Y, 30, SH, L1, L2, L3, _
             D2, G2, G3, KB1, M, H1, H2, H3, _
             DK, DL, SL1, KL, TL, TL1)
     End Sub
@@ -162,7 +162,7 @@ Partial Module mdlVeSan
         DL = Hieu_Chinh_Chieu_Dai(DL, DK)
         Dim TL As Double = (DL * KL) / 1000
         Dim TL1 As Double = DK ^ 2 * 0.006165376 * TL
-        Add_TK_Ex(X, Y, 31, SH, L1, L2, L3, L4, _
+        molThongKe2.Add_TK_Ex(X, Y, 31, SH, L1, L2, L3, L4, _
             D2, G2, G3, M, H1, H2, H3, _
             DK, DL, SL1, KL, TL, TL1)
     End Sub

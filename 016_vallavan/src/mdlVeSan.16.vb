@@ -41,7 +41,7 @@ Partial Module mdlVeSan
         ' The literal 32 is the shape code. In every shape M goes in the twelfth argument and R in
         ' the thirteenth, with zero T values as padding. Reordering the arguments moves values
         ' into other columns.
-        Call Add_TK_Ex(X, Y, 32, SH, L1, L2, T1, T2, T3, T4, T5, M, R, T6, T7, DK, TP_1, SL1, ThanhTien, TongChieuDai, KL_Tong)
+        Call molThongKe2.Add_TK_Ex(X, Y, 32, SH, L1, L2, T1, T2, T3, T4, T5, M, R, T6, T7, DK, TP_1, SL1, ThanhTien, TongChieuDai, KL_Tong)
     End Sub
     Public Sub Add_TK_Type33_Ex(ByVal X, ByVal Y, ByVal SH, ByVal L1, ByVal L2, ByVal L3, ByVal L4, ByVal DK, ByVal SL1, ByVal CK_Num)
         'Add DK: Duong kinh thep
@@ -61,7 +61,7 @@ Partial Module mdlVeSan
 
 
         KL_Tong = DK ^ 2 * 0.006165376 * TongChieuDai
-        Call Add_TK_Ex(X, Y, 33, SH, L1, L2, L3, L4, T1, T2, T3, T4, T5, T6, T7, DK, TP_1, SL1, ThanhTien, TongChieuDai, KL_Tong)
+        Call molThongKe2.Add_TK_Ex(X, Y, 33, SH, L1, L2, L3, L4, T1, T2, T3, T4, T5, T6, T7, DK, TP_1, SL1, ThanhTien, TongChieuDai, KL_Tong)
 
     End Sub
     Public Sub Add_TK_Type34_Ex(ByVal X, ByVal Y, ByVal SH, ByVal L1, ByVal L2, ByVal L3, ByVal M, ByVal DK, ByVal SL1, ByVal CK_Num)
@@ -82,7 +82,7 @@ Partial Module mdlVeSan
 
 
         KL_Tong = DK ^ 2 * 0.006165376 * TongChieuDai
-        Call Add_TK_Ex(X, Y, 34, SH, L1, L2, L3, T1, T2, T3, T4, M, T5, T6, T7, DK, TP_1, SL1, ThanhTien, TongChieuDai, KL_Tong)
+        Call molThongKe2.Add_TK_Ex(X, Y, 34, SH, L1, L2, L3, T1, T2, T3, T4, M, T5, T6, T7, DK, TP_1, SL1, ThanhTien, TongChieuDai, KL_Tong)
 
     End Sub
     Public Sub Add_TK_Type35_Ex(ByVal X, ByVal Y, ByVal SH, ByVal L1, ByVal L2, ByVal M, ByVal DK, ByVal SL1, ByVal CK_Num)
@@ -103,7 +103,7 @@ Partial Module mdlVeSan
 
 
         KL_Tong = DK ^ 2 * 0.006165376 * TongChieuDai
-        Call Add_TK_Ex(X, Y, 35, SH, L1, L2, T1, T2, T3, T4, T5, M, T6, T7, T8, DK, TP_1, SL1, ThanhTien, TongChieuDai, KL_Tong)
+        Call molThongKe2.Add_TK_Ex(X, Y, 35, SH, L1, L2, T1, T2, T3, T4, T5, M, T6, T7, T8, DK, TP_1, SL1, ThanhTien, TongChieuDai, KL_Tong)
     End Sub
     Public Sub Add_TK_Type36_Ex(ByVal X, ByVal Y, ByVal SH, ByVal L1, ByVal L2, ByVal L3, ByVal L4, ByVal DK, ByVal SL1, ByVal CK_Num)
         'Add DK: Duong kinh thep
@@ -122,7 +122,7 @@ Partial Module mdlVeSan
 
 
         KL_Tong = DK ^ 2 * 0.006165376 * TongChieuDai
-        Call Add_TK_Ex(X, Y, 36, SH, L1, L2, L3, L4, T1, T2, T3, T4, T5, T6, T7, DK, TP_1, SL1, ThanhTien, TongChieuDai, KL_Tong)
+        Call molThongKe2.Add_TK_Ex(X, Y, 36, SH, L1, L2, L3, L4, T1, T2, T3, T4, T5, T6, T7, DK, TP_1, SL1, ThanhTien, TongChieuDai, KL_Tong)
     End Sub
     Public Sub Add_TK_Type37_Ex(ByVal X, ByVal Y, ByVal SH, ByVal L1, ByVal L2, ByVal L3, ByVal DK, ByVal SL1, ByVal CK_Num)
         'Add DK: Duong kinh thep
@@ -141,7 +141,7 @@ Partial Module mdlVeSan
 
 
         KL_Tong = DK ^ 2 * 0.006165376 * TongChieuDai
-        Call Add_TK_Ex(X, Y, 37, SH, L1, L2, L3, T1, T2, T3, T4, T5, T6, T7, T8, DK, TP_1, SL1, ThanhTien, TongChieuDai, KL_Tong)
+        Call molThongKe2.Add_TK_Ex(X, Y, 37, SH, L1, L2, L3, T1, T2, T3, T4, T5, T6, T7, T8, DK, TP_1, SL1, ThanhTien, TongChieuDai, KL_Tong)
     End Sub
     Public Sub Add_TK_Type38_Ex(ByVal X, ByVal Y, ByVal SH, ByVal L1, ByVal L2, ByVal L3, ByVal DK, ByVal SL1, ByVal CK_Num)
         'Add DK: Duong kinh thep
@@ -160,7 +160,7 @@ Partial Module mdlVeSan
 
 
         KL_Tong = DK ^ 2 * 0.006165376 * TongChieuDai
-        Call Add_TK_Ex(X, Y, 38, SH, L1, L2, L3, T1, T2, T3, T4, T5, T6, T7, T8, DK, TP_1, SL1, ThanhTien, TongChieuDai, KL_Tong)
+        Call molThongKe2.Add_TK_Ex(X, Y, 38, SH, L1, L2, L3, T1, T2, T3, T4, T5, T6, T7, T8, DK, TP_1, SL1, ThanhTien, TongChieuDai, KL_Tong)
 
     End Sub
     Public Sub Add_TK_Type39_Ex(ByVal X, ByVal Y, ByVal SH, ByVal L1, ByVal L2, ByVal L3, ByVal DK, ByVal SL1, ByVal CK_Num)
@@ -181,7 +181,7 @@ Partial Module mdlVeSan
 
 
         KL_Tong = DK ^ 2 * 0.006165376 * TongChieuDai
-        Call Add_TK_Ex(X, Y, 39, SH, L1, L2, L3, T1, T2, T3, T4, T5, T6, T7, T8, DK, TP_1, SL1, ThanhTien, TongChieuDai, KL_Tong)
+        Call molThongKe2.Add_TK_Ex(X, Y, 39, SH, L1, L2, L3, T1, T2, T3, T4, T5, T6, T7, T8, DK, TP_1, SL1, ThanhTien, TongChieuDai, KL_Tong)
     End Sub
     Public Sub Add_TK_Type40_Ex(ByVal X, ByVal Y, ByVal SH, ByVal L1, ByVal L2, ByVal R, ByVal DK, ByVal SL1, ByVal CK_Num)
         'Add DK: Duong kinh thep
@@ -202,7 +202,7 @@ Partial Module mdlVeSan
 
 
         KL_Tong = DK ^ 2 * 0.006165376 * TongChieuDai
-        Call Add_TK_Ex(X, Y, 40, SH, L1, L2, T1, T2, T3, T4, T5, T6, R, T7, T8, DK, TP_1, SL1, ThanhTien, TongChieuDai, KL_Tong)
+        Call molThongKe2.Add_TK_Ex(X, Y, 40, SH, L1, L2, T1, T2, T3, T4, T5, T6, R, T7, T8, DK, TP_1, SL1, ThanhTien, TongChieuDai, KL_Tong)
     End Sub
     Public Sub Add_TK_Type41_Ex(ByVal X, ByVal Y, ByVal SH, ByVal L1, ByVal L2, ByVal DK, ByVal SL1, ByVal CK_Num)
         'Add DK: Duong kinh thep
@@ -221,7 +221,7 @@ Partial Module mdlVeSan
 
 
         KL_Tong = DK ^ 2 * 0.006165376 * TongChieuDai
-        Call Add_TK_Ex(X, Y, 41, SH, L1, L2, T1, T2, T3, T4, T5, T6, T7, T8, T9, DK, TP_1, SL1, ThanhTien, TongChieuDai, KL_Tong)
+        Call molThongKe2.Add_TK_Ex(X, Y, 41, SH, L1, L2, T1, T2, T3, T4, T5, T6, T7, T8, T9, DK, TP_1, SL1, ThanhTien, TongChieuDai, KL_Tong)
 
     End Sub
     Public Sub Add_TK_Type42_Ex(ByVal X, ByVal Y, ByVal SH, ByVal L1, ByVal L2, ByVal L3, ByVal DK, ByVal SL1, ByVal CK_Num)
@@ -243,7 +243,7 @@ Partial Module mdlVeSan
 
 
         KL_Tong = DK ^ 2 * 0.006165376 * TongChieuDai
-        Call Add_TK_Ex(X, Y, 42, SH, L1, L2, L3, T1, T2, T3, T4, T5, T6, T7, T8, DK, TP_1, SL1, ThanhTien, TongChieuDai, KL_Tong)
+        Call molThongKe2.Add_TK_Ex(X, Y, 42, SH, L1, L2, L3, T1, T2, T3, T4, T5, T6, T7, T8, DK, TP_1, SL1, ThanhTien, TongChieuDai, KL_Tong)
     End Sub
     Public Sub Add_TK_Type43_Ex(ByVal X, ByVal Y, ByVal SH, ByVal L1, ByVal L2, ByVal L3, ByVal L4, ByVal M, ByVal DK, ByVal SL1, ByVal CK_Num)
         'Add DK: Duong kinh thep
@@ -262,7 +262,7 @@ Partial Module mdlVeSan
 
 
         KL_Tong = DK ^ 2 * 0.006165376 * TongChieuDai
-        Call Add_TK_Ex(X, Y, 43, SH, L1, L2, L3, L4, T1, T2, T3, M, T4, T5, T6, DK, TP_1, SL1, ThanhTien, TongChieuDai, KL_Tong)
+        Call molThongKe2.Add_TK_Ex(X, Y, 43, SH, L1, L2, L3, L4, T1, T2, T3, M, T4, T5, T6, DK, TP_1, SL1, ThanhTien, TongChieuDai, KL_Tong)
     End Sub
     Public Sub Add_TK_Type44_Ex(ByVal X, ByVal Y, ByVal SH, ByVal L1, ByVal L2, ByVal L3, ByVal L4, ByVal L5, ByVal L6, ByVal DK, ByVal SL1, ByVal CK_Num)
         'Add DK: Duong kinh thep
@@ -283,6 +283,6 @@ Partial Module mdlVeSan
 
 
         KL_Tong = DK ^ 2 * 0.006165376 * TongChieuDai
-        Call Add_TK_Ex(X, Y, 44, SH, L1, L2, L3, L4, L5, L6, T1, T2, T3, T4, T5, DK, TP_1, SL1, ThanhTien, TongChieuDai, KL_Tong)
+        Call molThongKe2.Add_TK_Ex(X, Y, 44, SH, L1, L2, L3, L4, L5, L6, T1, T2, T3, T4, T5, DK, TP_1, SL1, ThanhTien, TongChieuDai, KL_Tong)
     End Sub
 End Module

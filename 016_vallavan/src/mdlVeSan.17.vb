@@ -25,7 +25,7 @@ Partial Module mdlVeSan
         Dim Kl_Qd_1_kl As Double = DK ^ 2 * 0.006165376 * Kl_1_kl
         ' SL1 is passed unscaled alongside the all-frames count. The literal shape number must
         ' match this routine.
-        Add_TK_Ex(X, Y, 45, SH, L1, L2, L3, L4, L5, L6, L7, M, M1, M2, M3, DK, L_1_Tam, SL1, Sl_1_Khung, Kl_1_kl, Kl_Qd_1_kl)
+        molThongKe2.Add_TK_Ex(X, Y, 45, SH, L1, L2, L3, L4, L5, L6, L7, M, M1, M2, M3, DK, L_1_Tam, SL1, Sl_1_Khung, Kl_1_kl, Kl_Qd_1_kl)
 
     End Sub
     Sub Add_TK_Type46_Ex(X, Y, SH, L1, L2, L3, DK, SL1, CK_Num)
@@ -38,7 +38,7 @@ Partial Module mdlVeSan
         L_1_Tam = Hieu_Chinh_Chieu_Dai(L_1_Tam, DK)
         Dim Kl_1_kl As Double = (L_1_Tam * Sl_1_Khung) / 1000
         Dim Kl_Qd_1_kl As Double = DK ^ 2 * 0.006165376 * Kl_1_kl
-        Add_TK_Ex(X, Y, 46, SH, L1, L2, L3, L4, L5, L6, L7, M, M1, M2, M3, DK, L_1_Tam, SL1, Sl_1_Khung, Kl_1_kl, Kl_Qd_1_kl)
+        molThongKe2.Add_TK_Ex(X, Y, 46, SH, L1, L2, L3, L4, L5, L6, L7, M, M1, M2, M3, DK, L_1_Tam, SL1, Sl_1_Khung, Kl_1_kl, Kl_Qd_1_kl)
 
     End Sub
     Sub Add_TK_Type47_Ex(X, Y, SH, L1, L2, L3, DK, SL1, CK_Num)
@@ -50,7 +50,7 @@ Partial Module mdlVeSan
         L_1_Tam = Hieu_Chinh_Chieu_Dai(L_1_Tam, DK)
         Dim Kl_1_kl As Double = (L_1_Tam * Sl_1_Khung) / 1000
         Dim Kl_Qd_1_kl As Double = DK ^ 2 * 0.006165376 * Kl_1_kl
-        Add_TK_Ex(X, Y, 47, SH, L1, L2, L3, L4, L5, L6, L7, M, M1, M2, M3, DK, L_1_Tam, SL1, Sl_1_Khung, Kl_1_kl, Kl_Qd_1_kl)
+        molThongKe2.Add_TK_Ex(X, Y, 47, SH, L1, L2, L3, L4, L5, L6, L7, M, M1, M2, M3, DK, L_1_Tam, SL1, Sl_1_Khung, Kl_1_kl, Kl_Qd_1_kl)
 
     End Sub
     Sub Add_TK_Type48_Ex(X, Y, SH, L1, L2, L3, M, DK, SL1, CK_Num)
@@ -63,7 +63,7 @@ Partial Module mdlVeSan
         L_1_Tam = Hieu_Chinh_Chieu_Dai(L_1_Tam, DK)
         Dim Kl_1_kl As Double = (L_1_Tam * Sl_1_Khung) / 1000
         Dim Kl_Qd_1_kl As Double = DK ^ 2 * 0.006165376 * Kl_1_kl
-        Add_TK_Ex(X, Y, 48, SH, L1, L2, L3, L4, L5, L6, L7, M, M1, M2, M3, DK, L_1_Tam, SL1, Sl_1_Khung, Kl_1_kl, Kl_Qd_1_kl)
+        molThongKe2.Add_TK_Ex(X, Y, 48, SH, L1, L2, L3, L4, L5, L6, L7, M, M1, M2, M3, DK, L_1_Tam, SL1, Sl_1_Khung, Kl_1_kl, Kl_Qd_1_kl)
 
     End Sub
     Sub Add_TK_Type49_Ex(X, Y, SH, L1, L2, L3, L4, DK, SL1, CK_Num)
@@ -75,7 +75,7 @@ Partial Module mdlVeSan
         L_1_Tam = Hieu_Chinh_Chieu_Dai(L_1_Tam, DK)
         Dim Kl_1_kl As Double = (L_1_Tam * Sl_1_Khung) / 1000
         Dim Kl_Qd_1_kl As Double = DK ^ 2 * 0.006165376 * Kl_1_kl
-        Add_TK_Ex(X, Y, 49, SH, L1, L2, L3, L4, L5, L6, L7, M, M1, M2, M3, DK, L_1_Tam, SL1, Sl_1_Khung, Kl_1_kl, Kl_Qd_1_kl)
+        molThongKe2.Add_TK_Ex(X, Y, 49, SH, L1, L2, L3, L4, L5, L6, L7, M, M1, M2, M3, DK, L_1_Tam, SL1, Sl_1_Khung, Kl_1_kl, Kl_Qd_1_kl)
 
     End Sub
     Sub Add_TK_Type50_Ex(X, Y, SH, L1, L2, L3, L4, M, DK, SL1, CK_Num)
@@ -88,7 +88,7 @@ Partial Module mdlVeSan
         L_1_Tam = Hieu_Chinh_Chieu_Dai(L_1_Tam, DK)
         Dim Kl_1_kl As Double = (L_1_Tam * Sl_1_Khung) / 1000
         Dim Kl_Qd_1_kl As Double = DK ^ 2 * 0.006165376 * Kl_1_kl
-        Add_TK_Ex(X, Y, 50, SH, L1, L2, L3, L4, L5, L6, L7, M, M1, M2, M3, DK, L_1_Tam, SL1, Sl_1_Khung, Kl_1_kl, Kl_Qd_1_kl)
+        molThongKe2.Add_TK_Ex(X, Y, 50, SH, L1, L2, L3, L4, L5, L6, L7, M, M1, M2, M3, DK, L_1_Tam, SL1, Sl_1_Khung, Kl_1_kl, Kl_Qd_1_kl)
 
     End Sub
     Sub Add_TK_Type51_Ex(X, Y, SH, L1, L2, L3, L4, M, DK, SL1, CK_Num)
@@ -101,7 +101,7 @@ Partial Module mdlVeSan
         L_1_Tam = Hieu_Chinh_Chieu_Dai(L_1_Tam, DK)
         Dim Kl_1_kl As Double = (L_1_Tam * Sl_1_Khung) / 1000
         Dim Kl_Qd_1_kl As Double = DK ^ 2 * 0.006165376 * Kl_1_kl
-        Add_TK_Ex(X, Y, 51, SH, L1, L2, L3, L4, L5, L6, L7, M, M1, M2, M3, DK, L_1_Tam, SL1, Sl_1_Khung, Kl_1_kl, Kl_Qd_1_kl)
+        molThongKe2.Add_TK_Ex(X, Y, 51, SH, L1, L2, L3, L4, L5, L6, L7, M, M1, M2, M3, DK, L_1_Tam, SL1, Sl_1_Khung, Kl_1_kl, Kl_Qd_1_kl)
 
     End Sub
     Sub Add_TK_Type52_Ex(X, Y, SH, L1, L2, L3, DK, SL1, CK_Num)
@@ -113,7 +113,7 @@ Partial Module mdlVeSan
         L_1_Tam = Hieu_Chinh_Chieu_Dai(L_1_Tam, DK)
         Dim Kl_1_kl As Double = (L_1_Tam * Sl_1_Khung) / 1000
         Dim Kl_Qd_1_kl As Double = DK ^ 2 * 0.006165376 * Kl_1_kl
-        Add_TK_Ex(X, Y, 52, SH, L1, L2, L3, L4, L5, L6, L7, M, M1, M2, M3, DK, L_1_Tam, SL1, Sl_1_Khung, Kl_1_kl, Kl_Qd_1_kl)
+        molThongKe2.Add_TK_Ex(X, Y, 52, SH, L1, L2, L3, L4, L5, L6, L7, M, M1, M2, M3, DK, L_1_Tam, SL1, Sl_1_Khung, Kl_1_kl, Kl_Qd_1_kl)
 
     End Sub
     Sub Add_TK_Type53_Ex(X, Y, SH, L1, L2, L3, M, DK, SL1, CK_Num)
@@ -126,7 +126,7 @@ Partial Module mdlVeSan
         L_1_Tam = Hieu_Chinh_Chieu_Dai(L_1_Tam, DK)
         Dim Kl_1_kl As Double = (L_1_Tam * Sl_1_Khung) / 1000
         Dim Kl_Qd_1_kl As Double = DK ^ 2 * 0.006165376 * Kl_1_kl
-        Add_TK_Ex(X, Y, 53, SH, L1, L2, L3, L4, L5, L6, L7, M, M1, M2, M3, DK, L_1_Tam, SL1, Sl_1_Khung, Kl_1_kl, Kl_Qd_1_kl)
+        molThongKe2.Add_TK_Ex(X, Y, 53, SH, L1, L2, L3, L4, L5, L6, L7, M, M1, M2, M3, DK, L_1_Tam, SL1, Sl_1_Khung, Kl_1_kl, Kl_Qd_1_kl)
 
     End Sub
     Sub Add_TK_Type54_Ex(X, Y, SH, L1, L2, L3, DK, SL1, CK_Num)
@@ -138,7 +138,7 @@ Partial Module mdlVeSan
         L_1_Tam = Hieu_Chinh_Chieu_Dai(L_1_Tam, DK)
         Dim Kl_1_kl As Double = (L_1_Tam * Sl_1_Khung) / 1000
         Dim Kl_Qd_1_kl As Double = DK ^ 2 * 0.006165376 * Kl_1_kl
-        Add_TK_Ex(X, Y, 54, SH, L1, L2, L3, L4, L5, L6, L7, M, M1, M2, M3, DK, L_1_Tam, SL1, Sl_1_Khung, Kl_1_kl, Kl_Qd_1_kl)
+        molThongKe2.Add_TK_Ex(X, Y, 54, SH, L1, L2, L3, L4, L5, L6, L7, M, M1, M2, M3, DK, L_1_Tam, SL1, Sl_1_Khung, Kl_1_kl, Kl_Qd_1_kl)
 
     End Sub
     Sub Add_TK_Type55_Ex(X, Y, SH, L1, L2, L3, M, DK, SL1, CK_Num)
@@ -150,7 +150,7 @@ Partial Module mdlVeSan
         L_1_Tam = Hieu_Chinh_Chieu_Dai(L_1_Tam, DK)
         Dim Kl_1_kl As Double = (L_1_Tam * Sl_1_Khung) / 1000
         Dim Kl_Qd_1_kl As Double = DK ^ 2 * 0.006165376 * Kl_1_kl
-        Add_TK_Ex(X, Y, 55, SH, L1, L2, L3, L4, L5, L6, L7, M, M1, M2, M3, DK, L_1_Tam, SL1, Sl_1_Khung, Kl_1_kl, Kl_Qd_1_kl)
+        molThongKe2.Add_TK_Ex(X, Y, 55, SH, L1, L2, L3, L4, L5, L6, L7, M, M1, M2, M3, DK, L_1_Tam, SL1, Sl_1_Khung, Kl_1_kl, Kl_Qd_1_kl)
 
     End Sub
     Sub Add_TK_Type56_Ex(X, Y, SH, L1, L2, L3, M, DK, SL1, CK_Num)
@@ -162,7 +162,7 @@ Partial Module mdlVeSan
         L_1_Tam = Hieu_Chinh_Chieu_Dai(L_1_Tam, DK)
         Dim Kl_1_kl As Double = (L_1_Tam * Sl_1_Khung) / 1000
         Dim Kl_Qd_1_kl As Double = DK ^ 2 * 0.006165376 * Kl_1_kl
-        Add_TK_Ex(X, Y, 56, SH, L1, L2, L3, L4, L5, L6, L7, M, M1, M2, M3, DK, L_1_Tam, SL1, Sl_1_Khung, Kl_1_kl, Kl_Qd_1_kl)
+        molThongKe2.Add_TK_Ex(X, Y, 56, SH, L1, L2, L3, L4, L5, L6, L7, M, M1, M2, M3, DK, L_1_Tam, SL1, Sl_1_Khung, Kl_1_kl, Kl_Qd_1_kl)
 
     End Sub
     Sub Add_TK_Type57_Ex(X, Y, SH, L1, L2, L3, M, DK, SL1, CK_Num)
@@ -175,7 +175,7 @@ Partial Module mdlVeSan
         L_1_Tam = Hieu_Chinh_Chieu_Dai(L_1_Tam, DK)
         Dim Kl_1_kl As Double = (L_1_Tam * Sl_1_Khung) / 1000
         Dim Kl_Qd_1_kl As Double = DK ^ 2 * 0.006165376 * Kl_1_kl
-        Add_TK_Ex(X, Y, 57, SH, L1, L2, L3, L4, L5, L6, L7, M, M1, M2, M3, DK, L_1_Tam, SL1, Sl_1_Khung, Kl_1_kl, Kl_Qd_1_kl)
+        molThongKe2.Add_TK_Ex(X, Y, 57, SH, L1, L2, L3, L4, L5, L6, L7, M, M1, M2, M3, DK, L_1_Tam, SL1, Sl_1_Khung, Kl_1_kl, Kl_Qd_1_kl)
 
     End Sub
 

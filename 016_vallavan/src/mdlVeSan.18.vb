@@ -295,7 +295,7 @@ Partial Module mdlVeSan
                     Add_TK_Type46_Ex(Start_Point + 150, Current_Y, B_Name.Trim, F_L1, G_L2, H_L3, D_Fi, E_SL, SL_CK)
 
                 Case 64
-                    Add_TK_Type64_Ex(Start_Point + 150, Current_Y, B_Name.Trim, F_L1, G_L2, H_L3, I_L4, D_Fi, E_SL, SL_CK)
+                    molThongKe2.Add_TK_Type64_Ex(Start_Point + 150, Current_Y, B_Name.Trim, F_L1, G_L2, H_L3, I_L4, D_Fi, E_SL, SL_CK)
 
                 ' These types, and any type not listed, draw nothing. They still take a row and
                 ' still add to the weight totals.

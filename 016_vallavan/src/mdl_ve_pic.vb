@@ -28,7 +28,7 @@ Module mdl_ve_pic
     ''' <summary>
     ''' Equal values return y.
     ''' </summary>
-    Public Function Max(x As Double, y As Double) As Double
+    Private Function Max(x As Double, y As Double) As Double
         If (x <= y) Then
             Return y
         Else

@@ -1374,4 +1374,133 @@ Module molDraw_ORG
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Copies block definitions from Data\Template.dwg, in the folder of this assembly, into the
+    ''' active drawing, then calls NewProject. If the template is missing, it shows a message, sets
+    ''' SYS_GET_OUT True and returns before copying anything.
+    ''' </summary>
+    Public Sub Khoi_Tao_Moi_Truong_Do_Hoa()
+        Dim acCurDb As Autodesk.AutoCAD.DatabaseServices.Database
+        Dim acDoc As Autodesk.AutoCAD.ApplicationServices.DocumentCollection
+        Dim acCurDb_Temp As Autodesk.AutoCAD.DatabaseServices.Database
+        acDoc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
+        Dim acEd As Autodesk.AutoCAD.EditorInput.Editor = acDoc.MdiActiveDocument.Editor
+        acCurDb = acDoc.MdiActiveDocument.Database
+        ' Database(False, True) creates an empty database with no document attached, the form
+        ' ReadDwgFile needs to fill.
+        acCurDb_Temp = New Autodesk.AutoCAD.DatabaseServices.Database(False, True)
+        Dim DllAssemPath As String = System.Reflection.Assembly.GetExecutingAssembly.Location
+        Dim DllPath As String = System.IO.Directory.GetParent(DllAssemPath).ToString
+        ' Ensures a trailing separator so that "Data\Template.dwg" is appended as a subfolder
+        ' rather than joined onto the folder name.
+        If Right(DllPath, 1) <> "\" Then DllPath += "\"
+        Dim Template_Path As String = DllPath & "Data\Template.dwg"
+        If System.IO.File.Exists(Template_Path) = False Then
+            MsgBox("Không tìm thấy file 'Template.dwg'!" & Template_Path, MsgBoxStyle.Critical, "Lỗi:")
+            SYS_GET_OUT = True
+            Return
+        End If
+        ' The file is opened for shared read. True allows code-page conversion, and the empty
+        ' string is the password argument.
+        acCurDb_Temp.ReadDwgFile(Template_Path, IO.FileShare.Read, True, "")
+        Dim ObjID_Col_In As New Autodesk.AutoCAD.DatabaseServices.ObjectIdCollection
+        Dim acTrans As Autodesk.AutoCAD.DatabaseServices.TransactionManager = acCurDb_Temp.TransactionManager
+        ' This is a read-only pass. The transaction is never committed, and ending it without
+        ' Commit aborts it, which loses nothing here.
+        Using acTrans.StartTransaction()
+            Dim BT_Data As Autodesk.AutoCAD.DatabaseServices.BlockTable = acTrans.GetObject(acCurDb_Temp.BlockTableId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead, False)
+            For Each BT_ID As Autodesk.AutoCAD.DatabaseServices.ObjectId In BT_Data
+                Dim BT_Record As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord
+                BT_Record = acTrans.GetObject(BT_ID, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead, False)
+                ' Name tests are case-sensitive. The blocks copied are "TIEUDE.BTKD", "BLOCK.XDIT"
+                ' and every block whose name starts with "TH.".
+                If BT_Record.Name = "TIEUDE.BTKD" Then ObjID_Col_In.Add(BT_ID)
+                If Left(BT_Record.Name, 3) = "TH." Then ObjID_Col_In.Add(BT_ID)
+                If BT_Record.Name = "BLOCK.XDIT" Then ObjID_Col_In.Add(BT_ID)
+            Next
+        End Using
+        Dim ObjID_Col_IdMapping As New Autodesk.AutoCAD.DatabaseServices.IdMapping
+        ' DuplicateRecordCloning.Replace overwrites same-named block definitions already in the
+        ' drawing, so local edits to them are replaced by the template's versions. Cloning must
+        ' finish before the source database is disposed on the next line.
+        acCurDb_Temp.WblockCloneObjects(ObjID_Col_In, acCurDb.BlockTableId, ObjID_Col_IdMapping, Autodesk.AutoCAD.DatabaseServices.DuplicateRecordCloning.Replace, False)
+        acCurDb_Temp.Dispose()
+        SYS_GET_OUT = False
+        Call Mat_Bang_Dam.NewProject("BLOCK.XDIT", "Data\Template.dwg")
+    End Sub
+    ''' <summary>
+    ''' Creates "S.DIM" &amp; Draw_Scale. Example: Draw_Scale 50 gives "S.DIM50" with text height
+    ''' 125, arrow size, gap, extension and line spacing of 50, and extension overshoot 60. Because
+    ''' the name carries the scale, styles for different scales coexist. An existing style with the
+    ''' same name is left untouched.
+    ''' </summary>
+    Public Sub Create_Dim_Style(ByVal Draw_Scale As Integer)
+        Dim DimStyle_Name As String = "S.DIM" & Draw_Scale
+        Dim acDoc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        Dim acCurDb As Autodesk.AutoCAD.DatabaseServices.Database = acDoc.Database
+        Using acTrans As Autodesk.AutoCAD.DatabaseServices.Transaction = acCurDb.TransactionManager.StartTransaction()
+            With acTrans
+                Dim acBlkTbl As Autodesk.AutoCAD.DatabaseServices.BlockTable = DirectCast(.GetObject(acCurDb.BlockTableId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), Autodesk.AutoCAD.DatabaseServices.BlockTable)
+                Dim acBlkTblRcd As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord = DirectCast(.GetObject(acBlkTbl(Autodesk.AutoCAD.DatabaseServices.BlockTableRecord.ModelSpace), Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), Autodesk.AutoCAD.DatabaseServices.BlockTableRecord)
+                Dim dimStyleTable As Autodesk.AutoCAD.DatabaseServices.DimStyleTable
+                dimStyleTable = .GetObject(acCurDb.DimStyleTableId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
+                If dimStyleTable.Has(DimStyle_Name) = False Then
+                    Dim TextStyleTb As Autodesk.AutoCAD.DatabaseServices.TextStyleTable
+                    TextStyleTb = .GetObject(acCurDb.TextStyleTableId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
+                    ' The table was opened for read. UpgradeOpen is needed before Add, and the
+                    ' check avoids upgrading an object already open for write.
+                    If dimStyleTable.IsWriteEnabled = False Then dimStyleTable.UpgradeOpen()
+                    Dim Dim_Style_Add As New Autodesk.AutoCAD.DatabaseServices.DimStyleTableRecord
+                    Dim_Style_Add.Name = DimStyle_Name
+                    ' Dimtofl keeps the dimension line between the extension lines even when the
+                    ' text sits outside. Dimtix forces the text between them. Dimtad 1 puts the
+                    ' text above the line, and Dimtmove 2 lets text move without a leader. Dimexo
+                    ' 0 starts extension lines right at the picked points. Dimdec and Dimtdec 0
+                    ' show whole numbers.
+                    With Dim_Style_Add
+                        ' Indexing the tables by name requires text style S.STEXT and block
+                        ' _ArchTick to be present in this drawing before the style is built.
+                        .Dimtxsty = TextStyleTb("S.STEXT")
+                        ' Colours are ACI indexes set ByColor, so dimension text, lines and
+                        ' extension lines keep these colours whatever layer the dimension is on.
+                        .Dimclrt = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByColor, 60)
+                        .Dimtxt = Draw_Scale * 2.5
+                        .Dimaltd = 0
+                        .Dimalttd = 0
+                        .Dimalttz = 13
+                        .Dimaltz = 13
+                        .Dimblk = acBlkTbl("_ArchTick")
+                        .Dimblk1 = acBlkTbl("_ArchTick")
+                        .Dimasz = Draw_Scale
+                        .Dimcen = 0
+                        .Dimclrd = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByColor, 251)
+                        .Dimdle = Draw_Scale
+                        .Dimtofl = True
+                        .Dimdli = Draw_Scale
+                        .Dimclre = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByColor, 251)
+                        .Dimexe = Draw_Scale * 1.2
+                        .Dimexo = 0
+                        .Dimtmove = 2
+                        .Dimdec = 0
+                        .Dimtix = True
+                        .Dimtih = False
+                        .Dimgap = Draw_Scale
+                        .Dimtoh = False
+                        .Dimtad = 1
+                        .Dimtdec = 0
+                        .Dimtzin = 13
+                        .Dimzin = 13
+                    End With
+                    ' Add gives the record its ObjectId in the table. AddNewlyCreatedDBObject then
+                    ' hands it to the transaction so the commit keeps it. Both must happen before
+                    ' Commit.
+                    dimStyleTable.Add(Dim_Style_Add)
+                    .AddNewlyCreatedDBObject(Dim_Style_Add, True)
+                End If
+            End With
+            ' The commit also runs when the style already existed; in that case nothing was
+            ' changed.
+            acTrans.Commit()
+        End Using
+    End Sub
 End Module

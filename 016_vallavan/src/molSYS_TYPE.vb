@@ -109,6 +109,8 @@ Partial Module molSYS_TYPE
     Structure CONKE_Info
         Dim A_Label As Integer
         Dim B_Status As Boolean
+        Dim C_Fi As Integer
+        Dim D_A1 As Integer
         Dim E_L1 As Decimal
     End Structure
     ''' <summary>The plug-in's beam settings (molFile's Config_Info record) hold these beside 003's fields.</summary>

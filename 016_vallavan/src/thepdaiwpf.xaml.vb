@@ -1,14 +1,13 @@
 Imports System.Windows
 Imports System.Windows.Controls
 Imports vallavan.Mat_Bang_Dam
-Imports vallavan.Tao_Thep
 Imports vallavan.Shop_Thep_Dam
 Imports vallavan.sxBasic
 
 Public Class ThepDaiWPF
     Public SelectedSet As List(Of Global.Autodesk.AutoCAD.DatabaseServices.ObjectId) = New List(Of Global.Autodesk.AutoCAD.DatabaseServices.ObjectId)
     Public YesNo As List(Of String) = New List(Of String)() From {"Yes", "No"}
-    Dim key0 As List(Of String) = Defs.LayerProfiles.Keys.ToList
+    Dim key0 As List(Of String) = Shop_Thep_Dam.Defs.LayerProfiles.Keys.ToList
     Public LayerProfiles As Dictionary(Of String, List(Of String)) = New Dictionary(Of String, List(Of String))()
 
     Private Sub UserControl_Loaded(sender As Object, e As RoutedEventArgs)
@@ -322,7 +321,7 @@ Public Class ThepDaiWPF
                     Dim listIds = nestedEntRes.GetContainers
                     HighlightEntity(listIds)
 
-                    Dim txt = Ents.Textstring(nestedEntRes.ObjectId, Nothing)
+                    Dim txt = Tao_Thep.Ents.Textstring(nestedEntRes.ObjectId, Nothing)
                     If Not String.IsNullOrEmpty(txt) Then
                         ' Count text is read the same way: the whole string first, then its
                         ' leading digits. Only a positive result is added to the running total.
@@ -381,10 +380,10 @@ Public Class ThepDaiWPF
             .L1 = If(cbLoaiDai.Text.Equals("Đai vuông"), L1.Text.ToDouble(0), "0"),
             .L2 = If(cbLoaiDai.Text.Equals("Đai vuông"), L2.Text.ToDouble(0), L2.Text.ToDouble(0)),
             .M = M.Text,
-            .CauKien = MyCommands._ShopThepWPF.TenCK.Text,
+            .CauKien = Shop_Thep_Dam.MyCommands._ShopThepWPF.TenCK.Text,
             .DK = GetDK(),
             .SL1 = SoluongDai.Text.ToInt(0),
-            .SLA = SoluongDai.Text.ToInt(0) * MyCommands._ShopThepWPF.SoluongCK.Text.ToInt(0)
+            .SLA = SoluongDai.Text.ToInt(0) * Shop_Thep_Dam.MyCommands._ShopThepWPF.SoluongCK.Text.ToInt(0)
             }
         thep.Convert()
         Dim pt = Global.Autodesk.AutoCAD.Geometry.Point3d.Origin
@@ -398,7 +397,7 @@ Public Class ThepDaiWPF
 
                 Dim col = New Global.Autodesk.AutoCAD.DatabaseServices.DBObjectCollection
                 col.Add(cvv)
-                Dim r = Jigs.JigTranslationWithoutBasePoint(col, pt, "", "", "Chon diem dat: ")
+                Dim r = Tao_Thep.Jigs.JigTranslationWithoutBasePoint(col, pt, "", "", "Chon diem dat: ")
                 ' A cancelled or failed placement exits before anything is added to the drawing.
                 If r <> Global.Autodesk.AutoCAD.EditorInput.PromptStatus.OK Then Exit Sub
             End If
@@ -447,7 +446,7 @@ Public Class ThepDaiWPF
         Dim dms = Tbls.Search(Global.Autodesk.AutoCAD.DatabaseServices.HostApplicationServices.WorkingDatabase, "SDIM25", Tbls.TBType.DimStyle)
         ' Text height comes from the settings palette, with a minimum of 1 and 1 used when the
         ' value is unreadable.
-        Dim tsize = Math.Max(MyCommands._ShopThepSettingsWPF.tbChieuCaoText.Text.CDouble(1), 1)
+        Dim tsize = Math.Max(Shop_Thep_Dam.MyCommands._ShopThepSettingsWPF.tbChieuCaoText.Text.CDouble(1), 1)
 
         Dim _tick = "_ArchTick"
         Dim ti = Tbls.Search(Global.Autodesk.AutoCAD.DatabaseServices.HostApplicationServices.WorkingDatabase, _tick, Tbls.TBType.Block)

@@ -54,7 +54,7 @@ Public Class ucChiTietThep
         End If
         ' The total is count per member times member count, e.g. 4 × 3 = 12. Setting SLA also
         ' stores it through _SLA_TextChanged.
-        SLA.Text = (SL1.Text.ToInt(0) * CauKien.SoluongCK.Text.ToInt(0)).ToString
+        SLA.Text = (Tao_Thep.Maths.ToInt(SL1.Text, 0) * Tao_Thep.Maths.ToInt(CauKien.SoluongCK.Text, 0)).ToString
     End Sub
 
     Private Sub _SLA_TextChanged(sender As Object, e As EventArgs) Handles SLA.TextChanged

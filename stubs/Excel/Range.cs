@@ -237,18 +237,23 @@ namespace Microsoft.Office.Interop.Excel
             set
             {
                 lineStyle = value;
-                var style = (XlLineStyle)Convert.ToInt32(value) == XlLineStyle.xlLineStyleNone ? XLBorderStyleValues.None : XLBorderStyleValues.Thin;
-                var s = range.Sheet;
-                int r1 = range.Row1, c1 = range.Col1, r2 = range.Row2, c2 = range.Col2;
-                switch (index)
-                {
-                    case XlBordersIndex.xlEdgeTop: s.Range(r1, c1, r1, c2).Style.Border.TopBorder = style; break;
-                    case XlBordersIndex.xlEdgeBottom: s.Range(r2, c1, r2, c2).Style.Border.BottomBorder = style; break;
-                    case XlBordersIndex.xlEdgeLeft: s.Range(r1, c1, r2, c1).Style.Border.LeftBorder = style; break;
-                    case XlBordersIndex.xlEdgeRight: s.Range(r1, c2, r2, c2).Style.Border.RightBorder = style; break;
-                    case XlBordersIndex.xlInsideHorizontal: if (r2 > r1) s.Range(r1, c1, r2 - 1, c2).Style.Border.BottomBorder = style; break;
-                    case XlBordersIndex.xlInsideVertical: if (c2 > c1) s.Range(r1, c1, r2, c2 - 1).Style.Border.RightBorder = style; break;
-                }
+                Apply((XlLineStyle)Convert.ToInt32(value) == XlLineStyle.xlLineStyleNone ? XLBorderStyleValues.None : XLBorderStyleValues.Thin);
+            }
+        }
+
+        /// <summary>Sets the style of the edge or the inner lines of the range.</summary>
+        internal void Apply(XLBorderStyleValues style)
+        {
+            var s = range.Sheet;
+            int r1 = range.Row1, c1 = range.Col1, r2 = range.Row2, c2 = range.Col2;
+            switch (index)
+            {
+                case XlBordersIndex.xlEdgeTop: s.Range(r1, c1, r1, c2).Style.Border.TopBorder = style; break;
+                case XlBordersIndex.xlEdgeBottom: s.Range(r2, c1, r2, c2).Style.Border.BottomBorder = style; break;
+                case XlBordersIndex.xlEdgeLeft: s.Range(r1, c1, r2, c1).Style.Border.LeftBorder = style; break;
+                case XlBordersIndex.xlEdgeRight: s.Range(r1, c2, r2, c2).Style.Border.RightBorder = style; break;
+                case XlBordersIndex.xlInsideHorizontal: if (r2 > r1) s.Range(r1, c1, r2 - 1, c2).Style.Border.BottomBorder = style; break;
+                case XlBordersIndex.xlInsideVertical: if (c2 > c1) s.Range(r1, c1, r2, c2 - 1).Style.Border.RightBorder = style; break;
             }
         }
     }

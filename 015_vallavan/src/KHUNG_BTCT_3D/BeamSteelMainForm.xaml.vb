@@ -193,7 +193,7 @@ Namespace KHUNG_BTCT_3D
         If grps.Count = 0 Then Continue For
         Dim visibleGrps = grps.Where(Function(g) Not IsBeamExcluded(g.BeamKey)).ToList()
         If visibleGrps.Count = 0 Then Continue For
-        Dim desCnt As Integer = visibleGrps.Count(Function(g) _steelBeams.ContainsKey(g.BeamKey) AndAlso _steelBeams(g.BeamKey).HasDesign)
+        Dim desCnt As Integer = visibleGrps.Where(Function(g) _steelBeams.ContainsKey(g.BeamKey) AndAlso _steelBeams(g.BeamKey).HasDesign).Count()
         ' Coordinate is in mm. For example, 3600 is shown as "3.6m".
         Dim elTxt = (ax.Coordinate / 1000.0).ToString("F1") & "m"
         _storyRows.Add(New StoryBeamRowVM With {
@@ -213,7 +213,7 @@ Namespace KHUNG_BTCT_3D
         existingStoryIds.Add(sid)
         Dim grps = _allGroups.Where(Function(g) g.StoryId = sid).ToList()
         If grps.Count = 0 Then Continue For
-        Dim desCnt As Integer = grps.Count(Function(g) _steelBeams.ContainsKey(g.BeamKey) AndAlso _steelBeams(g.BeamKey).HasDesign)
+        Dim desCnt As Integer = grps.Where(Function(g) _steelBeams.ContainsKey(g.BeamKey) AndAlso _steelBeams(g.BeamKey).HasDesign).Count()
         Dim tenTang As String = ""
         ' "Mái" has no Z axis id of its own here, so it shows the elevation of the last axis in
         ' list order.
@@ -268,7 +268,7 @@ Namespace KHUNG_BTCT_3D
       For Each sr In _storyRows
         Dim storyId = sr.StoryId
         Dim grps = _allGroups.Where(Function(g) g.StoryId = storyId).ToList()
-        Dim desCnt As Integer = grps.Count(Function(g) _steelBeams.ContainsKey(g.BeamKey) AndAlso _steelBeams(g.BeamKey).HasDesign)
+        Dim desCnt As Integer = grps.Where(Function(g) _steelBeams.ContainsKey(g.BeamKey) AndAlso _steelBeams(g.BeamKey).HasDesign).Count()
         sr.TrangThai = $"{desCnt}/{grps.Count}" : sr.DesignedCount = desCnt
       Next
       ' Items.Refresh redraws the rows so the changed TrangThai values appear.

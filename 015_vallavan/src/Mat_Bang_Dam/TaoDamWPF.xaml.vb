@@ -94,15 +94,15 @@ Public Class TaoDamWPF
                         vt11 = vt11.Move(-0.25 * (lc2.X - lc1.X), 0.25 * (lc2.Y - lc1.Y), 0)
 
                         Using doc.LockDocument
-                            Dim pl = {lc1, vt11, lc2}.FromVertexs
+                            Dim pl = Curves.FromVertexs(lc1, vt11, lc2)
 
-                            pl.SetLayer(Mat_Bang_Tuong.mdl_setup_sxcad.LA_MC)
+                            pl.SetLayer(mdl_setup_sxcad.LA_MC)
                             ' Colour 256 is ByLayer, so the mark line takes the colour of LA_MC.
                             pl.ColorIndex = 256
                             pl.ToDatabase(Nothing, Nothing, -1)
 
 
-                            curve.SetLayer(Mat_Bang_Tuong.mdl_setup_sxcad.LA_BT)
+                            curve.SetLayer(mdl_setup_sxcad.LA_BT)
                             curve.Linetype = "ByLayer"
                             ' This xdata tag marks the traced boundary as an opening.
                             curve.AddXdata("MIVELIA.MBD.LT", "MIVELIA.MBD.LT")
@@ -212,7 +212,7 @@ Public Class TaoDamWPF
                 Dim curve = TryCast(collection(0), Curve)
                 If collection.Count > 0 AndAlso curve IsNot Nothing Then
                     Using doc.LockDocument
-                        curve.SetLayer(Mat_Bang_Tuong.mdl_setup_sxcad.LA_BT)
+                        curve.SetLayer(mdl_setup_sxcad.LA_BT)
                         curve.Linetype = "ByLayer"
                         curve.ColorIndex = 13
                         ' Non-numeric level or thickness text throws and is caught below, which
@@ -257,7 +257,7 @@ Public Class TaoDamWPF
 
             Dim ed = Curs.Editor
             Dim LinesofTruc = MIVELIA.Clone(Of Curve)(ed.SelectAll(0, "*LINE", 8, mdl_setup_sxcad.LA_TRUC), Nothing).BreakInSets(0.001)
-            Dim truc As Curve = If(rec, CType(ed.GetRectangle(vbLf & "Specify first corner", vbLf & "Second corner").ToPolyline, Curve), ed.GetLine)
+            Dim truc As Curve = If(rec, CType(Mat_Bang_Tuong.InsertColumns.GetRectangle(ed, vbLf & "Specify first corner", vbLf & "Second corner").ToPolyline, Curve), ed.GetLine)
             ' A picked line or rectangle under 10 units is ignored.
             If truc Is Nothing OrElse truc.Length < 10 OrElse (truc.Width < 10 AndAlso truc.Height < 10) Then Exit Sub
 
@@ -297,7 +297,7 @@ Public Class TaoDamWPF
                                                                ' from it, that is, roughly parallel.
                                                                Return x.Length > hh AndAlso x.StartPoint.MinDist(truc, False) < Math.Max(10, hh) AndAlso x.EndPoint.MinDist(truc, False).Eq(x.StartPoint.MinDist(truc, False), 0.5 * Math.Max(10, hh))
                                                            End Function)
-                    If IsNN(line1) Then
+                    If sxBasic.VbLanguageExts.IsNN(line1) Then
 
                         Dim d = 1.0
                         Dim fa = BeamInforExtensions.GetUpperLeft(truc.StartPoint, truc.EndPoint)
@@ -352,7 +352,7 @@ Public Class TaoDamWPF
                         Dim CanvasY = huy > 5.497787143782138 OrElse huy < 0.7853981633974483 OrElse Maths.Inside(huy, 2.356194490192345, 3.9269908169872414)
 
                         Dim dimx3 = New RotatedDimension(huy, BS, BE, BS.MidPointTo(BE, 0.5), steel.GetTXT(CanvasY), Dims)
-                        dimx3.SetLayer(Mat_Bang_Tuong.mdl_setup_sxcad.LA_DIM)
+                        dimx3.SetLayer(mdl_setup_sxcad.LA_DIM)
                         If CanvasY Then steel.CLX.SaveTo(dimx3) Else steel.CLY.SaveTo(dimx3)
                         If hh > 0.001 Then
                             dimx3.Dimtxt = hh
@@ -409,7 +409,7 @@ Public Class TaoDamWPF
         ' Interlocked.Increment runs before i - 1 is read, so the index is always the old i: i = 0
         ' gives index 0 (SEiso) and leaves i = 1; after four clicks i = 4 and the check above
         ' wraps it back to 0.
-        Call RunCmdAsync(Me, viewIsos(Math.Min(Threading.Interlocked.Increment(i), i - 1)))
+        Call RunCmdAsync(Me, viewIsos(Math.Min(System.Threading.Interlocked.Increment(i), i - 1)))
     End Sub
 
     Private Sub TOPVIEW_Click(sender As Object, e As RoutedEventArgs)
@@ -426,7 +426,7 @@ Public Class TaoDamWPF
 
 
     Private Sub Convert_truc_mat_bang_OnClick(sender As Object, e As RoutedEventArgs)
-        Call Mat_Bang_Tuong.DrawOffsets.ConvertTimTruc(Curs.Editor)
+        Call DrawOffsets.ConvertTimTruc(Curs.Editor)
     End Sub
 
 End Class

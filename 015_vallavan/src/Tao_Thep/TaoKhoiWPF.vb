@@ -85,7 +85,7 @@ Public Class TaoKhoiWPF
         CurrentSteel =
         If(MyPlugin.KhoiInfos.Any(Function(x) GetRealName(x.LoaiKhoi) = dts),
         MyPlugin.KhoiInfos.FirstOrDefault(Function(x) GetRealName(x.LoaiKhoi) = dts),
-       MyPlugin.KhoiInfos.FirstOrDefault().CloneObj()
+       CloneObjects.CloneObj(MyPlugin.KhoiInfos.FirstOrDefault())
        )
         ' This covers the case where neither branch above produced an object.
         If CurrentSteel Is Nothing Then
@@ -221,7 +221,7 @@ Public Class TaoKhoiWPF
 
         If CurrentSteel.Image.IsNN() Then
             Dim img = New System.Windows.Controls.Image
-            img.Source = CurrentSteel.Image.ToImageSource
+            img.Source = Tao_Thep.Extras.ToImageSource(CurrentSteel.Image)
             img.Stretch = Media.Stretch.Fill
             bChonThep.Content = img
         End If
@@ -649,7 +649,7 @@ Public Class TaoKhoiWPF
         ' iso = 0 this shows viewIsos(0) (SEiso) and leaves iso at 1. With iso = 3 it shows NWiso
         ' and leaves iso at 4, and the check above then resets it to 0 on the next click. iso is
         ' Shared, so every instance of the palette advances the same cycle.
-        Global.vallavan.EDs.RunCmdAsync(Me, viewIsos(Math.Min(Threading.Interlocked.Increment(iso), iso - 1)))
+        Global.vallavan.EDs.RunCmdAsync(Me, viewIsos(Math.Min(System.Threading.Interlocked.Increment(iso), iso - 1)))
     End Sub
     Private Sub TOPVIEW_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
         Global.vallavan.EDs.RunCmdAsync(Nothing, "_-view _TOP _vscurrent _2d ")
@@ -661,7 +661,7 @@ Public Class TaoKhoiWPF
     End Sub
 
     Private Sub cb_PRCDel3dcmd_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
-        MyCommands.Del3d_Mong_don_Solid()
+        Mat_Bang_Dam.MyCommands.Del3d_Mong_don_Solid()
     End Sub
 
 End Class

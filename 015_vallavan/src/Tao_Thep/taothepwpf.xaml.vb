@@ -409,7 +409,7 @@ Public Class TaoThepWPF
                             ' Finds the member table whose extents contain the selected row. The Y
                             ' range is lowered by 1, so a row sitting exactly on the table's top
                             ' edge still falls inside.
-                            Dim ck = cknay.FirstOrDefault(Function(x) Inside(pointbr.X, x.Extents3d.MinPoint.X, x.Extents3d.MaxPoint.X) AndAlso Inside(pointbr.Y, x.Extents3d.MinPoint.Y - 1, x.Extents3d.MaxPoint.Y - 1))
+                            Dim ck = cknay.FirstOrDefault(Function(x) Tao_Thep.Maths.Inside(pointbr.X, x.Extents3d.MinPoint.X, x.Extents3d.MaxPoint.X) AndAlso Tao_Thep.Maths.Inside(pointbr.Y, x.Extents3d.MinPoint.Y - 1, x.Extents3d.MaxPoint.Y - 1))
                             Dim matxa = Matrix3d.Displacement(New Vector3d(0, -delta, 0))
                             If ck IsNot Nothing Then
                                 Dim line = ck.Lines.FirstOrDefault(Function(x) Eq(x.StartPoint.Y, br.Position.Y, 0.1))

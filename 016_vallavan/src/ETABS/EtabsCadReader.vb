@@ -256,7 +256,7 @@ Public Module EtabsCadReader
 
                 Try
                     ' If the layer lookup throws, the literal "LA.BT" is used instead.
-                    layer = mdl_setup_vallavan.LA_BT()
+                    layer = mdl_setup_sxcad.LA_BT()
                 Catch
                 End Try
 
@@ -537,15 +537,15 @@ Public Module EtabsCadReader
     ''' Quét và tổng hợp lưới trục
     ''' </summary>
     ''' <returns>List của GridInfor</returns>
-    Public Function TongHopLuoiTruc() As List(Of GridInfor)
+    Public Function TongHopLuoiTruc() As List(Of Mat_Bang_Dam.GridInfor)
         Try
             ' Any failure while reading grids gives an empty list instead of an exception.
-            Dim grids = GridInfor.GetGrids()
+            Dim grids = Mat_Bang_Dam.GridInfor.GetGrids()
             EDs.Princ($"ETABS: Đã quét {grids.Count} lưới trục", "")
             Return grids
         Catch ex As System.Exception
             EDs.Princ("ETABS TongHopLuoiTruc error: " & ex.Message, "")
-            Return New List(Of GridInfor)()
+            Return New List(Of Mat_Bang_Dam.GridInfor)()
         End Try
     End Function
 

@@ -105,8 +105,8 @@ Public Module BeamSteelBridge
         Dim dict As New Dictionary(Of String, BeamGroupInfo)
 
         For Each m In members.Members
-            ' Only active members of type DAM are grouped; everything else is ignored.
-            If m.Type <> MemberType.DAM OrElse Not m.IsActive Then Continue For
+            ' Only active beam members are grouped; everything else is ignored.
+            If m.Type <> MemberType.Beam OrElse Not m.IsActive Then Continue For
 
             Dim key As String = GetBeamKey(m)
 

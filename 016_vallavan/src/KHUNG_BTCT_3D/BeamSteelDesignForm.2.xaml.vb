@@ -93,7 +93,7 @@ Partial Public Class BeamSteelDesignForm
         ' The shared state must be filled before Form_Load_Default, which copies Span_Num into the
         ' span count box. The Return_ routines come after it because they set SelectedIndex on
         ' combos that need their lists in place.
-        PopulateGlobalsFromData()
+        BeamSteelBridge.PopulateGlobals(_data, New BeamDrawConfig())
         Form_Load_Default()
         Return_Span_Info()
         Return_Support_Info()

@@ -8,10 +8,6 @@ Namespace KHUNG_BTCT_3D
     Partial Public Class BeamSteelDesignForm
         Inherits Window
 
-#Region "Public properties"
-        Public Property ResultData As BeamDesignData
-#End Region
-
 #Region "Private properties"
         Private _beamKey As String
         Private _displayName As String

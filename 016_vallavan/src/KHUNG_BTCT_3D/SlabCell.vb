@@ -9,6 +9,8 @@ Public Class SlabCell
     Public Property Thickness As Double
     Public Property SlabOffset As Double
     Public Property IsActive As Boolean = True
+    ''' <summary>What the cell is; the frame window names only Regular cells.</summary>
+    Public Property Role As SlabRole = SlabRole.Regular
 
     Public Property Name As String = ""
 
@@ -19,4 +21,8 @@ Public Class SlabCell
     ''' </summary>
     Public Property PolyY As New List(Of Double)
 End Class
+
+Public Enum SlabRole
+    Regular
+End Enum
 End Namespace

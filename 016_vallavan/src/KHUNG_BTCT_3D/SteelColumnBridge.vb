@@ -141,12 +141,12 @@ Namespace KHUNG_BTCT_3D
             Dim storyCount As Integer = sids.Count
             If storyCount = 0 Then Exit Sub
 
-            molSYS_VAR.Data_Story_Num = storyCount
-            molSYS_VAR.Data_Story_Group_Num = storyCount
+            Ve_Cot.molSYS_VAR.Data_Story_Num = storyCount
+            Ve_Cot.molSYS_VAR.Data_Story_Group_Num = storyCount
             ' ReDim without Preserve clears earlier data. Entries run from 1 to storyCount, and
             ' index 0 is not used.
-            ReDim molSYS_VAR.Data_Story_List(storyCount)
-            ReDim molSYS_VAR.Data_Story_Group_List(storyCount)
+            ReDim Ve_Cot.molSYS_VAR.Data_Story_List(storyCount)
+            ReDim Ve_Cot.molSYS_VAR.Data_Story_Group_List(storyCount)
 
             Dim elevation As Decimal = 0
             For i As Integer = 1 To storyCount
@@ -165,28 +165,28 @@ Namespace KHUNG_BTCT_3D
                     Where(Function(m) m.StoryId = nextSid AndAlso m.Type = MemberType.Beam AndAlso m.IsActive).
                     Select(Function(m) m.H).DefaultIfEmpty(0.0).Max())
 
-                molSYS_VAR.Data_Story_List(i).A_Label = If(axZ IsNot Nothing, axZ.Name, sid)
-                molSYS_VAR.Data_Story_List(i).B_Height = heightMm
-                molSYS_VAR.Data_Story_List(i).C_Level = elevation
-                molSYS_VAR.Data_Story_List(i).D_Beam = beam
+                Ve_Cot.molSYS_VAR.Data_Story_List(i).A_Label = If(axZ IsNot Nothing, axZ.Name, sid)
+                Ve_Cot.molSYS_VAR.Data_Story_List(i).B_Height = heightMm
+                Ve_Cot.molSYS_VAR.Data_Story_List(i).C_Level = elevation
+                Ve_Cot.molSYS_VAR.Data_Story_List(i).D_Beam = beam
 
                 ' Heights are in mm and levels are in m, starting at 0 regardless of the axis
                 ' coordinates. For example, heights 3300 and 3000 give levels 0, 3.3 and 6.3.
                 elevation += heightMm / 1000D
 
                 ' Each story forms its own group.
-                molSYS_VAR.Data_Story_Group_List(i).A_Story_Start = i
-                molSYS_VAR.Data_Story_Group_List(i).B_Story_End = i
+                Ve_Cot.molSYS_VAR.Data_Story_Group_List(i).A_Story_Start = i
+                Ve_Cot.molSYS_VAR.Data_Story_Group_List(i).B_Story_End = i
             Next
 
             ' --- 2. DANH MỤC COT (Column Catalog) ---
             Dim colCount As Integer = colKeys.Count
-            molSYS_VAR.Data_Column_Num = colCount
-            ReDim molSYS_VAR.Data_Column_List(colCount)
+            Ve_Cot.molSYS_VAR.Data_Column_Num = colCount
+            ReDim Ve_Cot.molSYS_VAR.Data_Column_List(colCount)
             ' Both arrays are sized by column count and story count, with indexes starting at 1.
-            ReDim molSYS_VAR.Data_Column_Properties_List(colCount, storyCount)
-            ReDim molSYS_VAR.Data_Column_Stirrup_X_List(colCount, storyCount, molSYS_VAR.Stirrup_Max_Num)
-            ReDim molSYS_VAR.Data_Column_Stirrup_Y_List(colCount, storyCount, molSYS_VAR.Stirrup_Max_Num)
+            ReDim Ve_Cot.molSYS_VAR.Data_Column_Properties_List(colCount, storyCount)
+            ReDim Ve_Cot.molSYS_VAR.Data_Column_Stirrup_X_List(colCount, storyCount, Ve_Cot.molSYS_VAR.Stirrup_Max_Num)
+            ReDim Ve_Cot.molSYS_VAR.Data_Column_Stirrup_Y_List(colCount, storyCount, Ve_Cot.molSYS_VAR.Stirrup_Max_Num)
 
             For colIdx As Integer = 1 To colCount
                 Dim colKey = colKeys(colIdx - 1)
@@ -201,14 +201,14 @@ Namespace KHUNG_BTCT_3D
             Next
 
             ' --- 3. FINALIZE ---
-            molSYS_VAR.SYS_Current_Column_ID = 1
+            Ve_Cot.molSYS_VAR.SYS_Current_Column_ID = 1
             ' Page sizes are loaded only if they have not been loaded yet.
-            If mdl6.SYS_Config_Page_Size Is Nothing OrElse mdl6.SYS_Config_Page_Size.Length = 0 Then
+            If Ve_Cot.mdl6.SYS_Config_Page_Size Is Nothing OrElse Ve_Cot.mdl6.SYS_Config_Page_Size.Length = 0 Then
                 mdlPaperSizes.Config_Load_Page_Size()
             End If
             ' The column steel schedule count is reset, so it is rebuilt for the new data.
             Thong_ke_thep_cot.TK_Numc = 0
-            mdl6.SYS_Kieu_The_Hien_Mat_Dung = TheHienMatDung.CombineBoth
+            Ve_Cot.mdl6.SYS_Kieu_The_Hien_Mat_Dung = TheHienMatDung.CombineBoth
 
         End Sub
 
@@ -226,10 +226,10 @@ Namespace KHUNG_BTCT_3D
             If storyCount = 0 Then Exit Sub
             Dim sids = storyCols.Select(Function(m) m.StoryId).ToList()
 
-            molSYS_VAR.Data_Story_Num = storyCount
-            molSYS_VAR.Data_Story_Group_Num = storyCount
-            ReDim molSYS_VAR.Data_Story_List(storyCount)
-            ReDim molSYS_VAR.Data_Story_Group_List(storyCount)
+            Ve_Cot.molSYS_VAR.Data_Story_Num = storyCount
+            Ve_Cot.molSYS_VAR.Data_Story_Group_Num = storyCount
+            ReDim Ve_Cot.molSYS_VAR.Data_Story_List(storyCount)
+            ReDim Ve_Cot.molSYS_VAR.Data_Story_Group_List(storyCount)
 
             Dim elevation As Decimal = 0
             For i As Integer = 1 To storyCount
@@ -242,32 +242,32 @@ Namespace KHUNG_BTCT_3D
                     Where(Function(m) m.StoryId = nextSid AndAlso m.Type = MemberType.Beam AndAlso m.IsActive).
                     Select(Function(m) m.H).DefaultIfEmpty(0.0).Max())
 
-                molSYS_VAR.Data_Story_List(i).A_Label = If(axZ IsNot Nothing, axZ.Name, col.StoryId)
-                molSYS_VAR.Data_Story_List(i).B_Height = heightMm
-                molSYS_VAR.Data_Story_List(i).C_Level = elevation
-                molSYS_VAR.Data_Story_List(i).D_Beam = beam
+                Ve_Cot.molSYS_VAR.Data_Story_List(i).A_Label = If(axZ IsNot Nothing, axZ.Name, col.StoryId)
+                Ve_Cot.molSYS_VAR.Data_Story_List(i).B_Height = heightMm
+                Ve_Cot.molSYS_VAR.Data_Story_List(i).C_Level = elevation
+                Ve_Cot.molSYS_VAR.Data_Story_List(i).D_Beam = beam
 
                 elevation += heightMm / 1000D
 
-                molSYS_VAR.Data_Story_Group_List(i).A_Story_Start = i
-                molSYS_VAR.Data_Story_Group_List(i).B_Story_End = i
+                Ve_Cot.molSYS_VAR.Data_Story_Group_List(i).A_Story_Start = i
+                Ve_Cot.molSYS_VAR.Data_Story_Group_List(i).B_Story_End = i
             Next
 
-            molSYS_VAR.Data_Column_Num = 1
-            ReDim molSYS_VAR.Data_Column_List(1)
-            ReDim molSYS_VAR.Data_Column_Properties_List(1, storyCount)
-            ReDim molSYS_VAR.Data_Column_Stirrup_X_List(1, storyCount, molSYS_VAR.Stirrup_Max_Num)
-            ReDim molSYS_VAR.Data_Column_Stirrup_Y_List(1, storyCount, molSYS_VAR.Stirrup_Max_Num)
+            Ve_Cot.molSYS_VAR.Data_Column_Num = 1
+            ReDim Ve_Cot.molSYS_VAR.Data_Column_List(1)
+            ReDim Ve_Cot.molSYS_VAR.Data_Column_Properties_List(1, storyCount)
+            ReDim Ve_Cot.molSYS_VAR.Data_Column_Stirrup_X_List(1, storyCount, Ve_Cot.molSYS_VAR.Stirrup_Max_Num)
+            ReDim Ve_Cot.molSYS_VAR.Data_Column_Stirrup_Y_List(1, storyCount, Ve_Cot.molSYS_VAR.Stirrup_Max_Num)
 
             ' The single column always has quantity 1.
             PopulateOneColumn(1, colKey, grid, members, steelByStory, sids, 1)
 
-            molSYS_VAR.SYS_Current_Column_ID = 1
-            If mdl6.SYS_Config_Page_Size Is Nothing OrElse mdl6.SYS_Config_Page_Size.Length = 0 Then
+            Ve_Cot.molSYS_VAR.SYS_Current_Column_ID = 1
+            If Ve_Cot.mdl6.SYS_Config_Page_Size Is Nothing OrElse Ve_Cot.mdl6.SYS_Config_Page_Size.Length = 0 Then
                 mdlPaperSizes.Config_Load_Page_Size()
             End If
             Thong_ke_thep_cot.TK_Numc = 0
-            mdl6.SYS_Kieu_The_Hien_Mat_Dung = TheHienMatDung.CombineBoth
+            Ve_Cot.mdl6.SYS_Kieu_The_Hien_Mat_Dung = TheHienMatDung.CombineBoth
         End Sub
 
         Public Sub PopulateOneColumn(colIdx As Integer, colKey As String,
@@ -290,13 +290,13 @@ Namespace KHUNG_BTCT_3D
             ' Oblique columns are labelled by their position in the selection, C-01, C-02 and so
             ' on. This can differ from the label GetAllColKeys gave when only some columns are
             ' selected.
-            molSYS_VAR.Data_Column_List(colIdx).A_Label = If(colKey.StartsWith("OBL:"), "C-" & colIdx.ToString("00"), colKey.Replace("-", ""))
-            molSYS_VAR.Data_Column_List(colIdx).B_Story_Start = startIdx
-            molSYS_VAR.Data_Column_List(colIdx).C_Story_End = endIdx
+            Ve_Cot.molSYS_VAR.Data_Column_List(colIdx).A_Label = If(colKey.StartsWith("OBL:"), "C-" & colIdx.ToString("00"), colKey.Replace("-", ""))
+            Ve_Cot.molSYS_VAR.Data_Column_List(colIdx).B_Story_Start = startIdx
+            Ve_Cot.molSYS_VAR.Data_Column_List(colIdx).C_Story_End = endIdx
             ' A quantity below 1 is stored as 1.
-            molSYS_VAR.Data_Column_List(colIdx).D_Quantity = If(quantity < 1, 1, quantity)
+            Ve_Cot.molSYS_VAR.Data_Column_List(colIdx).D_Quantity = If(quantity < 1, 1, quantity)
             ' Every column is drawn as rectangular.
-            molSYS_VAR.Data_Column_List(colIdx).F_Rectangle = True
+            Ve_Cot.molSYS_VAR.Data_Column_List(colIdx).F_Rectangle = True
 
             For k As Integer = 0 To storyCols.Count - 1
                 Dim m = storyCols(k)
@@ -307,7 +307,7 @@ Namespace KHUNG_BTCT_3D
                 Dim steelData As SteelColumnStoryData = Nothing
                 If steelByStory IsNot Nothing Then steelByStory.TryGetValue(m.StoryId, steelData)
 
-                Dim prop As New DATA_COLUMN_PROPERTIES_INFO()
+                Dim prop As New Ve_Cot.molSYS_TYPE.DATA_COLUMN_PROPERTIES_INFO()
                 prop.A_Exist = True
                 prop.B_Section.A_Cx = CDec(m.B)
                 prop.B_Section.B_Cy = CDec(m.H)
@@ -335,19 +335,19 @@ Namespace KHUNG_BTCT_3D
                             Dim st = steelData.StirrupsX(kk)
                             ' Stirrup slots are 1-based, so a story holds at most Stirrup_Max_Num
                             ' stirrups per direction.
-                            molSYS_VAR.Data_Column_Stirrup_X_List(colIdx, idx, kk + 1).A_Label = st.Label
-                            molSYS_VAR.Data_Column_Stirrup_X_List(colIdx, idx, kk + 1).B_Type = st.TypeId
-                            molSYS_VAR.Data_Column_Stirrup_X_List(colIdx, idx, kk + 1).C_Bar_ID_1 = st.BarId1
-                            molSYS_VAR.Data_Column_Stirrup_X_List(colIdx, idx, kk + 1).D_Bar_ID_2 = st.BarId2
+                            Ve_Cot.molSYS_VAR.Data_Column_Stirrup_X_List(colIdx, idx, kk + 1).A_Label = st.Label
+                            Ve_Cot.molSYS_VAR.Data_Column_Stirrup_X_List(colIdx, idx, kk + 1).B_Type = st.TypeId
+                            Ve_Cot.molSYS_VAR.Data_Column_Stirrup_X_List(colIdx, idx, kk + 1).C_Bar_ID_1 = st.BarId1
+                            Ve_Cot.molSYS_VAR.Data_Column_Stirrup_X_List(colIdx, idx, kk + 1).D_Bar_ID_2 = st.BarId2
                         Next
                     End If
                     If steelData.StirrupsY IsNot Nothing Then
                         For kk As Integer = 0 To steelData.StirrupsY.Count - 1
                             Dim st = steelData.StirrupsY(kk)
-                            molSYS_VAR.Data_Column_Stirrup_Y_List(colIdx, idx, kk + 1).A_Label = st.Label
-                            molSYS_VAR.Data_Column_Stirrup_Y_List(colIdx, idx, kk + 1).B_Type = st.TypeId
-                            molSYS_VAR.Data_Column_Stirrup_Y_List(colIdx, idx, kk + 1).C_Bar_ID_1 = st.BarId1
-                            molSYS_VAR.Data_Column_Stirrup_Y_List(colIdx, idx, kk + 1).D_Bar_ID_2 = st.BarId2
+                            Ve_Cot.molSYS_VAR.Data_Column_Stirrup_Y_List(colIdx, idx, kk + 1).A_Label = st.Label
+                            Ve_Cot.molSYS_VAR.Data_Column_Stirrup_Y_List(colIdx, idx, kk + 1).B_Type = st.TypeId
+                            Ve_Cot.molSYS_VAR.Data_Column_Stirrup_Y_List(colIdx, idx, kk + 1).C_Bar_ID_1 = st.BarId1
+                            Ve_Cot.molSYS_VAR.Data_Column_Stirrup_Y_List(colIdx, idx, kk + 1).D_Bar_ID_2 = st.BarId2
                         Next
                     End If
                 Else
@@ -366,7 +366,7 @@ Namespace KHUNG_BTCT_3D
 
                 ' This must come before the automatic stirrup step below, which uses the same
                 ' entry.
-                molSYS_VAR.Data_Column_Properties_List(colIdx, idx) = prop
+                Ve_Cot.molSYS_VAR.Data_Column_Properties_List(colIdx, idx) = prop
 
                 ' Automatic stirrups run when there is no design for this story, or a design with
                 ' no stirrups in either direction. When a design exists, its stirrup lists are
@@ -381,9 +381,9 @@ Namespace KHUNG_BTCT_3D
                     ' after the automatic routine, so they win over whatever that routine leaves
                     ' in this entry.
                     If steelData IsNot Nothing AndAlso steelData.HasDesign Then
-                        molSYS_VAR.Data_Column_Properties_List(colIdx, idx).D_Stirrup.A_Fi_Main = steelData.Stirrup.FiMain
-                        molSYS_VAR.Data_Column_Properties_List(colIdx, idx).D_Stirrup.E_Sub_Fi = steelData.Stirrup.SubFi
-                        molSYS_VAR.Data_Column_Properties_List(colIdx, idx).D_Stirrup.F_Sub_A = steelData.Stirrup.SubA
+                        Ve_Cot.molSYS_VAR.Data_Column_Properties_List(colIdx, idx).D_Stirrup.A_Fi_Main = steelData.Stirrup.FiMain
+                        Ve_Cot.molSYS_VAR.Data_Column_Properties_List(colIdx, idx).D_Stirrup.E_Sub_Fi = steelData.Stirrup.SubFi
+                        Ve_Cot.molSYS_VAR.Data_Column_Properties_List(colIdx, idx).D_Stirrup.F_Sub_A = steelData.Stirrup.SubA
                     End If
                 End If
             Next

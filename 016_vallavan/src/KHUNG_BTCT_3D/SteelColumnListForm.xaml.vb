@@ -658,7 +658,7 @@ Partial Public Class SteelColumnListForm
                         ' Labels are matched by position. Data_Column_List is read from index 1,
                         ' so the column at colKeys(i - 1) gets entry i. This only holds if
                         ' PopulateForDraw filled the list in colKeys order.
-                        molSYS_VAR.Data_Column_List(i).A_Label = dn
+                        Ve_Cot.molSYS_VAR.Data_Column_List(i).A_Label = dn
                     End If
                 Next
             End If
@@ -668,19 +668,19 @@ Partial Public Class SteelColumnListForm
             ' Text height follows the drawing scale. For example, scale 25 gives 62.5 for small,
             ' big and mid text.
             txtH = scale * 2.5
-            mdl6.SYS_D_TextH_SMc = CDec(txtH) : mdl6.SYS_D_TextH_BIGc = CDec(txtH) : mdl6.SYS_D_TextH_MIDc = CDec(txtH)
-            mdl6.SYS_Ti_Le_Mat_Dung = CDec(scale)
+            Ve_Cot.mdl6.SYS_D_TextH_SMc = CDec(txtH) : Ve_Cot.mdl6.SYS_D_TextH_BIGc = CDec(txtH) : Ve_Cot.mdl6.SYS_D_TextH_MIDc = CDec(txtH)
+            Ve_Cot.mdl6.SYS_Ti_Le_Mat_Dung = CDec(scale)
             mdl_setup_sxcad.sxc_TyLe1 = scale
 
             ' SYS_DESIGN_Stirrup_A_Sub (đai bổ sung) từ steel data
             Dim firstSd = steelDict.Values.SelectMany(Function(d) d.Values).FirstOrDefault(Function(sd) sd.HasDesign)
-            If firstSd IsNot Nothing Then molSYS_VAR.SYS_DESIGN_Stirrup_A_Sub = firstSd.Stirrup.SubA
+            If firstSd IsNot Nothing Then Ve_Cot.molSYS_VAR.SYS_DESIGN_Stirrup_A_Sub = firstSd.Stirrup.SubA
 
             ' DimStyle names
-            mdl6.SYS_DIM_STYLE = mdl_setup_sxcad.SYS_DIMSTYLE_SXC & CInt(scale).ToString()
+            Ve_Cot.mdl6.SYS_DIM_STYLE = mdl_setup_sxcad.SYS_DIMSTYLE_SXC & CInt(scale).ToString()
             ' With scale 25 the main style is the base name followed by "25", and this sub style
             ' appends ".25". CInt rounds half to even, so 12.5 gives 12.
-            mdl6.SYS_DIMSTYLE_SUBcc = mdl6.SYS_DIM_STYLE & "." & CInt(scale).ToString()
+            Ve_Cot.mdl6.SYS_DIMSTYLE_SUBcc = Ve_Cot.mdl6.SYS_DIM_STYLE & "." & CInt(scale).ToString()
 
             ' Drawing is started from a modeless WPF window, so the AutoCAD document must be
             ' locked while its database is changed.
@@ -712,30 +712,30 @@ Partial Public Class SteelColumnListForm
         Dim path = "ByDemands\NT\TKC"
         ' IsChecked is a nullable Boolean, so "True" or "False" is stored. The other radio button
         ' in each group is not stored; its state follows from this one.
-        Regs.Set(path, "radVTNT_Chan_Cot", rdoNoiChan.IsChecked.ToString(), Nothing)
-        Regs.Set(path, "cbNoiThepSole", chkSole.IsChecked.ToString(), Nothing)
-        Regs.Set(path, "rCotBien", rdoCotBien.IsChecked.ToString(), Nothing)
+        Ve_Cot.Regs.Set(path, "radVTNT_Chan_Cot", rdoNoiChan.IsChecked.ToString(), Nothing)
+        Ve_Cot.Regs.Set(path, "cbNoiThepSole", chkSole.IsChecked.ToString(), Nothing)
+        Ve_Cot.Regs.Set(path, "rCotBien", rdoCotBien.IsChecked.ToString(), Nothing)
 
         Dim dNoi As Integer = 30
         ' TryParse writes 0 on failure, so a non-numeric entry stores 0 rather than 30.
         Integer.TryParse(txtDNoi.Text.Trim(), dNoi)
-        Regs.Set(path, "txtKhoangNoiThep", dNoi.ToString(), Nothing)
+        Ve_Cot.Regs.Set(path, "txtKhoangNoiThep", dNoi.ToString(), Nothing)
 
         Dim l2Moi As Integer = 0
         ' The fallback here is 0 even though the text box starts at 25.
         Integer.TryParse(txtL2MoiNoi.Text.Trim(), l2Moi)
-        Regs.Set(path, "L2MoiNoi", l2Moi.ToString(), Nothing)
+        Ve_Cot.Regs.Set(path, "L2MoiNoi", l2Moi.ToString(), Nothing)
 
         ' Khoảng cách đai lấy từ tầng đã bố trí đầu tiên
         Dim firstSd = steelDict.Values.SelectMany(Function(d) d.Values).FirstOrDefault(Function(sd) sd.HasDesign)
-        Regs.Set(path, "aDauCot", If(firstSd IsNot Nothing, firstSd.Stirrup.A1, 100).ToString(), Nothing)
+        Ve_Cot.Regs.Set(path, "aDauCot", If(firstSd IsNot Nothing, firstSd.Stirrup.A1, 100).ToString(), Nothing)
         Dim aChan As Integer = If(firstSd IsNot Nothing, firstSd.Stirrup.A3, 0)
         ' An A3 of 0 means the foot spacing falls back to A1, or to 100 when no storey is
         ' designed.
         If aChan = 0 Then aChan = If(firstSd IsNot Nothing, firstSd.Stirrup.A1, 100)
-        Regs.Set(path, "aChanCot", aChan.ToString(), Nothing)
-        Regs.Set(path, "aGiuaCot", If(firstSd IsNot Nothing, firstSd.Stirrup.A2, 200).ToString(), Nothing)
-        Regs.Set(path, "aBoSung", If(firstSd IsNot Nothing, firstSd.Stirrup.SubA, 400).ToString(), Nothing)
+        Ve_Cot.Regs.Set(path, "aChanCot", aChan.ToString(), Nothing)
+        Ve_Cot.Regs.Set(path, "aGiuaCot", If(firstSd IsNot Nothing, firstSd.Stirrup.A2, 200).ToString(), Nothing)
+        Ve_Cot.Regs.Set(path, "aBoSung", If(firstSd IsNot Nothing, firstSd.Stirrup.SubA, 400).ToString(), Nothing)
     End Sub
 
     Private Sub btnDong_Click(sender As Object, e As RoutedEventArgs)

@@ -26,8 +26,8 @@ Partial Public Module CmdTaoMatCatDams
                 Dim lst As New List(Of Region)
                 ' Every source is converted before any is erased further down, because erased
                 ' entities can no longer be read.
-                floors.ForEach(Sub(x) lst.Add(ConverToRegion(x)))
-                beams.ForEach(Sub(x) lst.Add(ConverToRegion(x)))
+                floors.ForEach(Sub(x) lst.Add(Make3dMongThang.ToRegion(x)))
+                beams.ForEach(Sub(x) lst.Add(Make3dMongThang.ToRegion(x)))
                 If lst.Count > 0 Then
                     ' The union is built into the first region. The other regions are still kept
                     ' in lst, so they get relayered below.

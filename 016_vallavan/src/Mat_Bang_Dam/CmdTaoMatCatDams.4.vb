@@ -155,17 +155,17 @@ Partial Public Module CmdTaoMatCatDams
                     'Line truc
 
                     Dim listLineTruc = MatCatDam.SelectAllLine(acDoc, LA_TRUC).
-                        Where(Function(x) Not Eq(x.StartPoint.Y, x.EndPoint.Y, 10)).
+                        Where(Function(x) Not Maths.Eq(x.StartPoint.Y, x.EndPoint.Y, 10)).
                         OrderBy(Function(x) Math.Round(x.MidPoint.X, 1)).ToList
 
                     Dim listLineBeTong = MatCatDam.SelectAllLine(acDoc, LA_BT).
-                        Where(Function(x) Not Eq(x.StartPoint.Y, x.EndPoint.Y, 10)).
+                        Where(Function(x) Not Maths.Eq(x.StartPoint.Y, x.EndPoint.Y, 10)).
                         OrderBy(Function(x) Math.Round(x.MidPoint.X, 1)).ToList
 
 
                     ' Regions are processed from the one nearest the start of the cut line
                     ' outward.
-                    For Each stR In topSteelRegion2.OrderBy(Function(p) p.Boundary.GetCenterObject.DistanceTo(lnTop.StartPoint))
+                    For Each stR As SteelRegion In topSteelRegion2.OrderBy(Function(p) p.Boundary.GetCenterObject.DistanceTo(lnTop.StartPoint))
                         Dim dktruc = ConverStringToDouble(stR.SteelInfor.SL1)
                         ' Exactly two crossings are needed: listPoi(0) is the left end of the bar
                         ' span and listPoi(1) is the right end.
@@ -186,14 +186,14 @@ Partial Public Module CmdTaoMatCatDams
                             ' the bar span once. lineAn1 is a further axis line that crosses the
                             ' widened span, and it goes to the front of the list. Whenever lineAn1
                             ' exists, drawing switches to the split at the concrete faces.
-                            Dim lineTang = listLineTruc.FirstOrDefault(Function(x) Intersects(lineDrawL, x, Intersect.OnBothOperands).Count = 1)
+                            Dim lineTang = listLineTruc.FirstOrDefault(Function(x) Curves.Intersects(lineDrawL, x, Intersect.OnBothOperands).Count = 1)
                             If lineTang IsNot Nothing Then listLine_LADoc_AN.Add(lineTang)
 
-                            Dim lineTang1 = listLineTruc.FirstOrDefault(Function(x) x IsNot lineTang AndAlso Intersects(lineDrawL, x, Intersect.OnBothOperands).Count = 1)
+                            Dim lineTang1 = listLineTruc.FirstOrDefault(Function(x) x IsNot lineTang AndAlso Curves.Intersects(lineDrawL, x, Intersect.OnBothOperands).Count = 1)
                             If lineTang1 IsNot Nothing Then listLine_LADoc_AN.Add(lineTang1)
 
 
-                            Dim lineAn1 = listLineTruc.FirstOrDefault(Function(x) x IsNot lineTang AndAlso x IsNot lineTang1 AndAlso Intersects(New Line(ptStart, ptEnd), x, Intersect.OnBothOperands).Count = 1)
+                            Dim lineAn1 = listLineTruc.FirstOrDefault(Function(x) x IsNot lineTang AndAlso x IsNot lineTang1 AndAlso Curves.Intersects(New Line(ptStart, ptEnd), x, Intersect.OnBothOperands).Count = 1)
                             If lineAn1 IsNot Nothing Then listLine_LADoc_AN.Insert(0, lineAn1)
 
 
@@ -269,7 +269,7 @@ Partial Public Module CmdTaoMatCatDams
                                             ' otherwise this axis line draws nothing and the loop
                                             ' tries the next one.
                                             Dim cungPoi = Curves.Intersects(New Line(listPoi(0), listPoi(1)), cung, Intersect.OnBothOperands)
-                                            If cungPoi.Count = 1 Then listPointCot.AddRange(DBObjectCollections.ToList(cungPoi))
+                                            If cungPoi.Count = 1 Then listPointCot.AddRange(TimGiaoCat.ToList(cungPoi))
                                         Next
                                         listPointCot = listPointCot.OrderBy(Function(p) p.X).ToList
                                         If listPointCot.Count = 2 Then
@@ -412,7 +412,7 @@ Partial Public Module CmdTaoMatCatDams
                     Next
 
                     'Thép Trục Đáy
-                    For Each stR In botSteelRegion1.OrderBy(Function(p) p.Boundary.GetCenterObject.X).ToList
+                    For Each stR As SteelRegion In botSteelRegion1.OrderBy(Function(p) p.Boundary.GetCenterObject.X).ToList
                         Dim listPoi = TimGiaoCat.ToList(MatCatDam.GetIntersectionTwoEntity(stR.Boundary, lnBot, Intersect.OnBothOperands)).OrderBy(Function(p) p.X).ToList()
                         If listPoi.Count = 2 Then
                             Dim listGridLevel As New List(Of GridInfor)
@@ -506,7 +506,7 @@ Partial Public Module CmdTaoMatCatDams
                     Next
 
                     'ghi chú thép dưới
-                    For Each stR In botSteelRegion2
+                    For Each stR As SteelRegion In botSteelRegion2
 
                         Dim dktruc = ConverStringToDouble(stR.SteelInfor.SL1)
                         Dim thickness = stR.Thickness
@@ -648,15 +648,15 @@ Partial Public Module CmdTaoMatCatDams
                     'Line truc
 
                     Dim listLineTruc = MatCatDam.SelectAllLine(acDoc, LA_TRUC).
-                        Where(Function(x) Not Eq(x.StartPoint.X, x.EndPoint.X, 10)).
+                        Where(Function(x) Not Maths.Eq(x.StartPoint.X, x.EndPoint.X, 10)).
                         OrderBy(Function(x) Math.Round(x.MidPoint.Y, 1)).ToList
 
                     Dim listLineBeTong = MatCatDam.SelectAllLine(acDoc, LA_BT).
-                        Where(Function(x) Not Eq(x.StartPoint.X, x.EndPoint.X, 10)).
+                        Where(Function(x) Not Maths.Eq(x.StartPoint.X, x.EndPoint.X, 10)).
                         OrderBy(Function(x) Math.Round(x.MidPoint.Y, 1)).ToList
 
 
-                    For Each stR In topSteelRegion2
+                    For Each stR As SteelRegion In topSteelRegion2
                         Dim dktruc = ConverStringToDouble(stR.SteelInfor.SL1)
                         Dim listPoi = TimGiaoCat.ToList(MatCatDam.GetIntersectionTwoEntity(stR.Boundary, lnTop, Intersect.OnBothOperands)).OrderBy(Function(p) p.Y).ToList()
                         If listPoi.Count = 2 Then
@@ -671,14 +671,14 @@ Partial Public Module CmdTaoMatCatDams
                             Dim lineDrawL = New Line(ptStart, ptEnd)
                             Dim listLine_LADoc_AN As New List(Of Line)
 
-                            Dim lineTang = listLineTruc.FirstOrDefault(Function(x) Intersects(lineDrawL, x, Intersect.OnBothOperands).Count = 1)
+                            Dim lineTang = listLineTruc.FirstOrDefault(Function(x) Curves.Intersects(lineDrawL, x, Intersect.OnBothOperands).Count = 1)
                             If lineTang IsNot Nothing Then listLine_LADoc_AN.Add(lineTang)
 
-                            Dim lineTang1 = listLineTruc.FirstOrDefault(Function(x) x IsNot lineTang AndAlso Intersects(lineDrawL, x, Intersect.OnBothOperands).Count = 1)
+                            Dim lineTang1 = listLineTruc.FirstOrDefault(Function(x) x IsNot lineTang AndAlso Curves.Intersects(lineDrawL, x, Intersect.OnBothOperands).Count = 1)
                             If lineTang1 IsNot Nothing Then listLine_LADoc_AN.Add(lineTang1)
 
 
-                            Dim lineAn1 = listLineTruc.FirstOrDefault(Function(x) x IsNot lineTang AndAlso x IsNot lineTang1 AndAlso Intersects(New Line(ptStart, ptEnd), x, Intersect.OnBothOperands).Count = 1)
+                            Dim lineAn1 = listLineTruc.FirstOrDefault(Function(x) x IsNot lineTang AndAlso x IsNot lineTang1 AndAlso Curves.Intersects(New Line(ptStart, ptEnd), x, Intersect.OnBothOperands).Count = 1)
                             If lineAn1 IsNot Nothing Then listLine_LADoc_AN.Insert(0, lineAn1)
 
 
@@ -735,7 +735,7 @@ Partial Public Module CmdTaoMatCatDams
                                         Dim listPointCot As New List(Of Point3d)
                                         For Each cung In listLineBeTong
                                             Dim cungPoi = Curves.Intersects(New Line(listPoi(0), listPoi(1)), cung, Intersect.OnBothOperands)
-                                            If cungPoi.Count = 1 Then listPointCot.AddRange(DBObjectCollections.ToList(cungPoi))
+                                            If cungPoi.Count = 1 Then listPointCot.AddRange(TimGiaoCat.ToList(cungPoi))
                                         Next
                                         listPointCot = listPointCot.OrderBy(Function(p) p.Y).ToList
                                         If listPointCot.Count = 2 Then
@@ -853,7 +853,7 @@ Partial Public Module CmdTaoMatCatDams
                     Next
 
                     'Thép Trục Đáy
-                    For Each stR In botSteelRegion1.OrderBy(Function(p) p.Boundary.GetCenterObject.X).ToList
+                    For Each stR As SteelRegion In botSteelRegion1.OrderBy(Function(p) p.Boundary.GetCenterObject.X).ToList
                         ' Crossings are sorted by Y, so listPoi(0) is the lower end of the bar.
                         Dim listPoi = TimGiaoCat.ToList(MatCatDam.GetIntersectionTwoEntity(stR.Boundary, lnBot, Intersect.OnBothOperands)).OrderBy(Function(p) p.Y).ToList()
                         If listPoi.Count = 2 Then
@@ -934,7 +934,7 @@ Partial Public Module CmdTaoMatCatDams
 
 
                     'Thếp trục ĐÁY
-                    For Each stR In botSteelRegion2
+                    For Each stR As SteelRegion In botSteelRegion2
 
                         Dim dktruc = ConverStringToDouble(stR.SteelInfor.SL1)
                         Dim thickness = stR.Thickness

@@ -33,7 +33,7 @@ Partial Public Module CmdTaoMatCatDams
                 If phuongX = True Then
                     ' The dashed centre line is inset 600 at each end so it starts where the thick
                     ' end segments stop and does not overlap them.
-                    entities.Add(DrawLine(acDoc, New Point3d(ln.StartPoint.X + 600, ln.StartPoint.Y, 0), New Point3d(ln.EndPoint.X - 600, ln.EndPoint.Y, 0),
+                    entities.Add(MatCatDam.DrawLine(acDoc, New Point3d(ln.StartPoint.X + 600, ln.StartPoint.Y, 0), New Point3d(ln.EndPoint.X - 600, ln.EndPoint.Y, 0),
                                 8, LA_KHAC, 10, eLineType.HIDDEN).ConverToEntity())
 
                     entities.Add(DrawPolyline(acDoc, New Point3d(ln.StartPoint.X, ln.StartPoint.Y, 0), New Point3d(ln.StartPoint.X + 600, ln.StartPoint.Y, 0),
@@ -52,7 +52,7 @@ Partial Public Module CmdTaoMatCatDams
                     CreatGroup(entities.ConverToObjectIdCollection(), "MC")
 
                 Else
-                    entities.Add(DrawLine(acDoc, New Point3d(ln.StartPoint.X, ln.StartPoint.Y + 600, 0), New Point3d(ln.EndPoint.X, ln.EndPoint.Y - 600, 0),
+                    entities.Add(MatCatDam.DrawLine(acDoc, New Point3d(ln.StartPoint.X, ln.StartPoint.Y + 600, 0), New Point3d(ln.EndPoint.X, ln.EndPoint.Y - 600, 0),
                                 8, LA_KHAC, 10, eLineType.HIDDEN).ConverToEntity())
 
                     entities.Add(DrawPolyline(acDoc, New Point3d(ln.StartPoint.X, ln.StartPoint.Y, 0), New Point3d(ln.StartPoint.X, ln.StartPoint.Y + 600, 0),
@@ -108,7 +108,7 @@ Partial Public Module CmdTaoMatCatDams
 
                     ' The tick is a 26 by 26 diagonal centred on p. It is mirrored together with
                     ' the leader.
-                    entities.Add(DrawLine(acDoc, New Point3d(p.X - 13, p.y - 13, 0), New Point3d(p.x + 13, p.y + 13, 0),
+                    entities.Add(MatCatDam.DrawLine(acDoc, New Point3d(p.X - 13, p.y - 13, 0), New Point3d(p.x + 13, p.y + 13, 0),
                                           256, LA_KHAC).ConverToEntity())
 
                     Dim text1 As String = steelRegion.SteelInfor.BlockReference.Attribute("DKT", Nothing)
@@ -133,7 +133,7 @@ Partial Public Module CmdTaoMatCatDams
 
                     entities.Add(DrawPolyline(acDoc, pts, LA_KHAC, False))
 
-                    entities.Add(DrawLine(acDoc, New Point3d(p.X - 13, p.y - 13, 0), New Point3d(p.x + 13, p.y + 13, 0),
+                    entities.Add(MatCatDam.DrawLine(acDoc, New Point3d(p.X - 13, p.y - 13, 0), New Point3d(p.x + 13, p.y + 13, 0),
                                           256, LA_KHAC).ConverToEntity())
 
                     Dim text1 As String = steelRegion.SteelInfor.BlockReference.Attribute("DKT", Nothing)
@@ -216,7 +216,7 @@ Partial Public Module CmdTaoMatCatDams
 
                     ' The second leg stops at the height of the horizontal leg (135) and does not
                     ' join the polyline.
-                    entities.Add(DrawLine(acDoc, New Point3d(p.x - kc, p.y, 0), New Point3d(p.x - kc, p.y + 135, 0),
+                    entities.Add(MatCatDam.DrawLine(acDoc, New Point3d(p.x - kc, p.y, 0), New Point3d(p.x - kc, p.y + 135, 0),
                                           256, LA_KHAC).ConverToEntity())
 
                     Dim text1 As String = steelRegion.SteelInfor.BlockReference.Attribute("DKT", Nothing)
@@ -236,7 +236,7 @@ Partial Public Module CmdTaoMatCatDams
 
                     entities.Add(DrawPolyline(acDoc, pts, LA_KHAC, False))
 
-                    entities.Add(DrawLine(acDoc, New Point3d(p.x, p.y - kc, 0), New Point3d(p.x - 135, p.y - kc, 0),
+                    entities.Add(MatCatDam.DrawLine(acDoc, New Point3d(p.x, p.y - kc, 0), New Point3d(p.x - 135, p.y - kc, 0),
                                           256, LA_KHAC).ConverToEntity())
 
                     Dim text1 As String = steelRegion.SteelInfor.BlockReference.Attribute("DKT", Nothing)
@@ -294,7 +294,7 @@ Partial Public Module CmdTaoMatCatDams
 
                     entities.Add(DrawPolyline(acDoc, pts, LA_KHAC, False))
 
-                    entities.Add(DrawLine(acDoc, New Point3d(p.X - 13, p.y - 13, 0), New Point3d(p.x + 13, p.y + 13, 0),
+                    entities.Add(MatCatDam.DrawLine(acDoc, New Point3d(p.X - 13, p.y - 13, 0), New Point3d(p.x + 13, p.y + 13, 0),
                                           256, LA_KHAC).ConverToEntity())
 
                     Dim text1 As String = steelRegion.SteelInfor.BlockReference.Attribute("DKT", Nothing)
@@ -319,7 +319,7 @@ Partial Public Module CmdTaoMatCatDams
 
                     entities.Add(DrawPolyline(acDoc, pts, LA_KHAC, False))
 
-                    entities.Add(DrawLine(acDoc, New Point3d(p.X - 13, p.y - 13, 0), New Point3d(p.x + 13, p.y + 13, 0),
+                    entities.Add(MatCatDam.DrawLine(acDoc, New Point3d(p.X - 13, p.y - 13, 0), New Point3d(p.x + 13, p.y + 13, 0),
                                           256, LA_KHAC).ConverToEntity())
 
                     Dim text1 As String = steelRegion.SteelInfor.BlockReference.Attribute("DKT", Nothing)

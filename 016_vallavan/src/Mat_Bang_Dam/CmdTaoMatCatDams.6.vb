@@ -29,7 +29,7 @@ Partial Public Module CmdTaoMatCatDams
                     liEn.Add(MatCatDam.DrawPolyline(acDoc, pts, LA_KHAC, False))
                     ' This second tick sits at the mirrored offset -kcGhichu and is kept separate
                     ' from the polyline.
-                    liEn.Add(DrawLine(acDoc, New Point3d(p.X - kcGhichu, p.Y, 0), New Point3d(p.X - kcGhichu, p.Y - 185, 0), 256, LA_KHAC).ConverToEntity)
+                    liEn.Add(MatCatDam.DrawLine(acDoc, New Point3d(p.X - kcGhichu, p.Y, 0), New Point3d(p.X - kcGhichu, p.Y - 185, 0), 256, LA_KHAC).ConverToEntity)
 
                     Dim a1 As String = steelRegion.SteelInfor.BlockReference.Attribute("DKT", Nothing)
                     Dim a2 As String = steelRegion.SteelInfor.BlockReference.Attribute("KHT", Nothing)
@@ -42,7 +42,7 @@ Partial Public Module CmdTaoMatCatDams
                     pts.Add(New Point2d(p.X + 185, p.Y + kcGhichu))
                     pts.Add(New Point2d(p.X + 185, p.Y - 425))
                     liEn.Add(MatCatDam.DrawPolyline(acDoc, pts, LA_KHAC, False))
-                    liEn.Add(DrawLine(acDoc, New Point3d(p.X, p.Y - kcGhichu, 0), New Point3d(p.X + 185, p.Y - kcGhichu, 0), 256, LA_KHAC).ConverToEntity)
+                    liEn.Add(MatCatDam.DrawLine(acDoc, New Point3d(p.X, p.Y - kcGhichu, 0), New Point3d(p.X + 185, p.Y - kcGhichu, 0), 256, LA_KHAC).ConverToEntity)
                     Dim a1 As String = steelRegion.SteelInfor.BlockReference.Attribute("DKT", Nothing)
                     Dim a2 As String = steelRegion.SteelInfor.BlockReference.Attribute("KHT", Nothing)
                     Dim dbt1 As DBText = MatCatDam.CreatText(acDoc, a1, 62.5, New Point3d(p.X + 185, p.Y - 213, 0), 0.7, 256, LA_TEXT, AttachmentPoint.BottomCenter)

@@ -26,7 +26,7 @@ Module ColumnSync
             Dim pts = CLS.Select(Function(x) x.Position).ToArray
             ' New columns are generated at the old positions before the transaction below opens.
             ' Key is the position and Value is the new column's ObjectId.
-            Dim newCols = GenerateColumns(cl, pts)
+            Dim newCols = ColumnInforExtensions.GenerateColumns(cl, pts)
             EDs.Princ("clss/pts=" & newCols.Count & "/" & pts.Count, "")
             Debug.Print("clss/pts=" & newCols.Count & "/" & pts.Count)
 

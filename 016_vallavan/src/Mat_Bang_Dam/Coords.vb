@@ -136,6 +136,7 @@ Module Coords
     ''' This is an even-odd ray-crossing test toward -X, and each crossed edge flips the result. An
     ''' empty polygon returns False. Points lying exactly on an edge may land on either side.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Public Function Inside(ByVal testPoint As Point3d, polygon As Point3dCollection) As Boolean
         Dim result As Boolean = False
         ' j starts at the last vertex, so the first edge tested is the closing edge.

@@ -56,7 +56,7 @@ Module CopyMatBangCocs
                 ' The clones are moved by Pw as it stands after the jig.
                 Dim mat = Matrix3d.Displacement(Pw.GetAsVector)
                 Dim NewEntities As New DBObjectCollection
-                For Each obj In Entities
+                For Each obj As Entity In Entities
                     ' Clones erased during the jig are not added.
                     If obj.IsErased Then Continue For
                     pnew = TryCast(obj, Curve)

@@ -14,7 +14,7 @@ Module CopyMatBangTheps
     Sub Copy()
         Dim doc = Application.DocumentManager.MdiActiveDocument
             Dim editor = doc.Editor
-            Dim ss = ED.Select(editor)
+            Dim ss = EDs.Select(editor)
             If ss.Count = 0 Then Return
 
             Dim DbRegion As Region = Nothing
@@ -57,7 +57,7 @@ Module CopyMatBangTheps
 
                                     objExtr.Add(TryCast(Crv.Clone, Curve))
                                 Else
-                                    For Each ce As Curve In CV.Explode(Crv)
+                                    For Each ce As Curve In Curves.Explode(Crv)
                                             objExtr.Add(ce)
                                         Next
                                     End If
@@ -65,12 +65,12 @@ Module CopyMatBangTheps
                         Next
                         ' An end point with no partner within 1e-6 marks an open or overlapping
                         ' boundary, so no regions are built.
-                        Dim lst = CV.LonelyPoints(objExtr, 0.000001)
+                        Dim lst = Curves.LonelyPoints(objExtr, 0.000001)
                         If lst.Count > 0 Then
                             MessageBox.Show("Đường norlazo có đối tượng không kín hoặc có đối tượng chồng nhau. Vui lòng kiểm tra lại!")
-                            ED.WriteLine("Các điểm cần kiểm tra: ", "")
+                            EDs.WriteLine("Các điểm cần kiểm tra: ", "")
                             For Each pt As Point3d In lst
-                                ED.Princ("Point: " & ED.ToXY(pt), "")
+                                EDs.Princ("Point: " & EDs.ToXY(pt), "")
                                 ' A red circle of radius 200 marks each open point. The
                                 ' transaction is committed so the markers stay in the drawing.
                                 Dim c As New Circle(pt, Vector3d.ZAxis, 200)
@@ -93,7 +93,7 @@ Module CopyMatBangTheps
                                 End If
                                 For Each reg In lstRegs
                                     If reg = DbRegion Then Continue For
-                                    Dim ls = CV.TryCombine(CV.Explode(reg), False, 0.01)
+                                    Dim ls = Curves.TryCombine(Curves.Explode(reg), False, 0.01)
                                     CrvMB = TryCast(ls(0), Curve)
                                     If ls.Count > 0 AndAlso CrvMB IsNot Nothing Then
                                         CrvMB.ColorIndex = 1
@@ -101,11 +101,11 @@ Module CopyMatBangTheps
                                     End If
                                 Next
                             Catch ex As System.Exception
-                                ED.Princ(ex.Message, "")
+                                EDs.Princ(ex.Message, "")
                                 ' If building regions from all curves together fails, the curves
                                 ' are joined into polylines instead. A region is built from each
                                 ' polyline alone, and any that fail are skipped.
-                                Dim lstCrvs = CV.TryCombine(objExtr, False, 0.01).ToList.ToList(Of Polyline)(Nothing)
+                                Dim lstCrvs = Curves.TryCombine(objExtr, False, 0.01).ToList.ToList(Of Polyline)(Nothing)
                                 Dim lstRegs As New List(Of Region)
                                 For Each pline In lstCrvs
                                     Dim dbCrvs As New DBObjectCollection
@@ -122,7 +122,7 @@ Module CopyMatBangTheps
                                 End If
                                 For Each reg In lstRegs
                                     If reg = DbRegion Then Continue For
-                                    Dim ls = CV.TryCombine(CV.Explode(reg), False, 0.01)
+                                    Dim ls = Curves.TryCombine(Curves.Explode(reg), False, 0.01)
                                     CrvMB = TryCast(ls(0), Curve)
                                     If ls.Count > 0 AndAlso CrvMB IsNot Nothing Then
                                         CrvMB.ColorIndex = 1
@@ -135,12 +135,12 @@ Module CopyMatBangTheps
                     End Using
                 End Using
                 If DbRegion Is Nothing Then Return
-                Dim cols = CV.TryCombine(CV.Explode(DbRegion), False, 0.01)
+                Dim cols = Curves.TryCombine(Curves.Explode(DbRegion), False, 0.01)
                 If cols.Count = 0 Then Return
                 Dim crMB = TryCast(cols(0), Curve)
                 If crMB Is Nothing Then Return
                 Dim crCopy = DirectCast(crMB.Clone, Curve)
-                Dim pts = CV.Coordinates(crMB).ToList()
+                Dim pts = Curves.Coordinates(crMB).ToList()
                 ' The base point is the leftmost outline vertex, and the topmost one when several
                 ' share that X; the jig and the final moves both use it.
                 Dim ptBase = pts.OrderBy(Function(x) x.X).ThenBy(Function(x) -x.Y).FirstOrDefault
@@ -185,11 +185,11 @@ Module CopyMatBangTheps
                     For Each cr In xCurves
                         cr.TransformBy(mt1)
                         obs.Add(cr)
-                        DBObjectCollections.Add(lsxc1, CV.Explode(cr))
+                        DBObjectCollections.Add(lsxc1, Curves.Explode(cr))
                         Dim cr1 = TryCast(cr.Clone, Curve)
                         cr1.TransformBy(mt)
                         obs.Add(cr1)
-                        DBObjectCollections.Add(lsxc2, CV.Explode(cr1))
+                        DBObjectCollections.Add(lsxc2, Curves.Explode(cr1))
                     Next
 
                     Dim obs2 As New DBObjectCollection

@@ -46,6 +46,12 @@ Module DBObjectCollections
             dbs.Add(db0)
         Next
     End Sub
+    ''' <summary>
+    ''' Appends the curves of dbs0 to lst (other objects are skipped).
+    ''' </summary>
+    Public Sub Add(lst As List(Of Curve), dbs0 As DBObjectCollection)
+        lst.AddRange(dbs0.OfType(Of Curve))
+    End Sub
     <System.Runtime.CompilerServices.Extension>
     Public Sub Add(dbs As DBObjectCollection, ParamArray dbs0 As DBObject())
         For Each db0 As DBObject In dbs0
@@ -173,6 +179,21 @@ Module DBObjectCollections
         Next
 
         Return result
+    End Function
+    ''' <summary>Opens each id with tr in mode om and keeps the objects of type T that pass predicate (all when Nothing).</summary>
+    <Runtime.CompilerServices.Extension()>
+    Public Function ToList(Of T As DBObject)(ByVal ids As IEnumerable(Of ObjectId), tr As Transaction, om As OpenMode, Optional ByVal predicate As Func(Of T, Boolean) = Nothing) As List(Of T)
+        Dim result As New List(Of T)
+        For Each id As ObjectId In ids
+            Dim obj As T = TryCast(tr.GetObject(id, om), T)
+            If obj IsNot Nothing AndAlso (predicate Is Nothing OrElse predicate(obj)) Then result.Add(obj)
+        Next
+        Return result
+    End Function
+    ''' <summary>Copies of the objects (not in any database), in the same order.</summary>
+    <Runtime.CompilerServices.Extension()>
+    Public Function Clone(Of T As DBObject)(ByVal dbs As List(Of T)) As List(Of T)
+        Return dbs.Select(Function(x) CType(x.Clone(), T)).ToList()
     End Function
 End Module
 End Namespace

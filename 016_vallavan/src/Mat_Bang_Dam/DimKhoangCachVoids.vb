@@ -43,7 +43,7 @@ Class DimKhoangCachVoids
                                           Autodesk.AutoCAD.Geometry.Point3d.Origin.Move(bref.DoubleProperty("L3") / blScale, 0).TransformBy(bref.BlockTransform))
                         ' Bars of 100 units or less get no dimension.
                         If (line.Length > 100) Then
-                            Dim gpts = line.IntersectWith(edgesCurve)
+                            Dim gpts = line.IntersectWith(edgesCurve, Intersect.OnBothOperands)
                             ' With two or more crossings, each bar end is dimensioned to its
                             ' nearest crossing. That can add two dimensions per bar.
                             If gpts.Count > 1 Then

@@ -66,7 +66,7 @@ Module DrawMBGMOffsets
                     If Curves.Length(cv) < 10 Then Continue For
                     Dim ang = cv.StartPoint.GetAngleTo(cv.EndPoint)
                     ' The angle is within 45 degrees of 0 or of pi.
-                    Dim IsRightDim = ang > Math.PI * 1.75 OrElse ang < Math.PI * 0.25 OrElse Coords.Inside(ang, Math.PI * 0.75, Math.PI * 1.25)
+                    Dim IsRightDim = ang > Math.PI * 1.75 OrElse ang < Math.PI * 0.25 OrElse Maths.Inside(ang, Math.PI * 0.75, Math.PI * 1.25)
                     Dim upl = BeamInforExtensions.GetUpperLeft(cv.StartPoint, cv.EndPoint)
                     Dim lor = BeamInforExtensions.GetLowerRight(cv.StartPoint, cv.EndPoint)
 

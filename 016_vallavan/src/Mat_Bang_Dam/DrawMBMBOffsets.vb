@@ -60,7 +60,7 @@ Module DrawMBMBOffsets
                     Dim angl = pli.StartPoint.GetAngleTo(pli.EndPoint)
                     ' True when the line runs within 45 degrees of horizontal, either direction;
                     ' those beams take the BHx width, all others BHy.
-                    Dim as1 As Boolean = (angl > (315 * Math.PI / 180)) OrElse (angl < 0.25 * Math.PI) OrElse Coords.Inside(angl, 0.75 * Math.PI, 1.25 * Math.PI)
+                    Dim as1 As Boolean = (angl > (315 * Math.PI / 180)) OrElse (angl < 0.25 * Math.PI) OrElse Maths.Inside(angl, 0.75 * Math.PI, 1.25 * Math.PI)
                     Dim p1 = GetUpperLeft(pli.StartPoint, pli.EndPoint)
                     Dim p2 = GetLowerRight(pli.StartPoint, pli.EndPoint)
                     Dim [dim] As New RotatedDimension(angl, p1, p2, p1.MidPointTo(p2, 0.5), cl.GetTXT(), dim1)

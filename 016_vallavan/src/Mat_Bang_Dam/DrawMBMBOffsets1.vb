@@ -38,7 +38,7 @@ Module DrawMBMBOffsets1
                     Dim ga As Double = brw.StartPoint.GetAngleTo(brw.EndPoint)
                     ' Directions within 45° of 0 or π count as horizontal and take the BHx height;
                     ' all others take BHy.
-                    Dim isx As Boolean = ga > Math.PI * 1.75 OrElse ga < Math.PI * 0.25 OrElse Coords.Inside(ga, Math.PI * 3 / 4, Math.PI * 5 / 4)
+                    Dim isx As Boolean = ga > Math.PI * 1.75 OrElse ga < Math.PI * 0.25 OrElse Maths.Inside(ga, Math.PI * 3 / 4, Math.PI * 5 / 4)
                     Dim ul As Point3d = brw.StartPoint.GetUpperLeft(brw.EndPoint)
                     Dim lr As Point3d = brw.StartPoint.GetLowerRight(brw.EndPoint)
                     Dim mbd As New RotatedDimension(ga, ul, lr, ul.MidPointTo(lr, 0.5), cl.GetTXT, oID)
@@ -97,8 +97,8 @@ Module DrawMBMBOffsets1
         For Each ffo As Curve In dbs
             ' A curve is kept only when more than one curve touches each of its ends within 0.1.
             ' The curve itself is one of them, so both ends must join another curve.
-            If dbs.Where(Function(x) Eq(x.StartPoint.Dist2d(ffo.StartPoint), 0, 0.1) OrElse Eq(x.EndPoint.Dist2d(ffo.StartPoint), 0, 0.1)).Count > 1 AndAlso
-                dbs.Where(Function(x) Eq(x.StartPoint.Dist2d(ffo.EndPoint), 0, 0.1) OrElse Eq(x.EndPoint.Dist2d(ffo.EndPoint), 0, 0.1)).Count > 1 Then
+            If dbs.Where(Function(x) Maths.Eq(x.StartPoint.Dist2d(ffo.StartPoint), 0, 0.1) OrElse Maths.Eq(x.EndPoint.Dist2d(ffo.StartPoint), 0, 0.1)).Count > 1 AndAlso
+                dbs.Where(Function(x) Maths.Eq(x.StartPoint.Dist2d(ffo.EndPoint), 0, 0.1) OrElse Maths.Eq(x.EndPoint.Dist2d(ffo.EndPoint), 0, 0.1)).Count > 1 Then
                 ffo.ColorIndex = 30
                 Res.Add(ffo)
 

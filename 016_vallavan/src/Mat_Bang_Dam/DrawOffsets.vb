@@ -60,7 +60,7 @@ Namespace Mat_Bang_Dam
                             ' example 0.2π (36°) is horizontal and 0.5π is not.
                             Dim kt_ngang As Boolean = (ang > 1.75 * Math.PI) OrElse
                                 (ang < 0.25 * Math.PI) OrElse
-                                Coords.Inside(ang, 0.75 * Math.PI, 1.25 * Math.PI)
+                                Maths.Inside(ang, 0.75 * Math.PI, 1.25 * Math.PI)
                             Dim pu = cv.StartPoint.GetUpperLeft(cv.EndPoint)
                             Dim pr = cv.StartPoint.GetLowerRight(cv.EndPoint)
                             ' Both extension points come from the curve's own corners, and the
@@ -128,12 +128,12 @@ Namespace Mat_Bang_Dam
                     ' Curves whose Width is under 5% of Length are lettered from left to right by
                     ' StartPoint.X.
                     Dim lsx = lg.
-                        Where(Function(x) x.Width < 0.05 * x.Length).
+                        Where(Function(x) Tao_Thep.DBObjectCollectionExtensions.Width(x) < 0.05 * x.Length).
                         OrderBy(Function(x) x.StartPoint.X).ToList
                     ' Curves whose Height is under 5% of Length are numbered from 1, top to
                     ' bottom, by StartPoint.Y.
                     Dim lsy = lg.
-                        Where(Function(x) x.Height < 0.05 * x.Length).
+                        Where(Function(x) Tao_Thep.DBObjectCollectionExtensions.Height(x) < 0.05 * x.Length).
                         OrderBy(Function(x) -x.StartPoint.Y).ToList
                     Dim lsz = lg.Except(lsx).Except(lsy).ToList
 
@@ -215,10 +215,10 @@ Namespace Mat_Bang_Dam
                 ' The segment itself matches its own ends, so Count > 1 means at least one other
                 ' segment meets it within 0.1 at the start and also at the end. Segments that are
                 ' free at either end are dropped.
-                If dbs.Where(Function(x) Eq(Dist2d(x.StartPoint, cv.StartPoint), 0, 0.1) OrElse
-                                Eq(Dist2d(x.EndPoint, cv.StartPoint), 0, 0.1)).Count > 1 AndAlso
-                    dbs.Where(Function(x) Eq(Dist2d(x.StartPoint, cv.EndPoint), 0, 0.1) OrElse
-                                Eq(Dist2d(x.EndPoint, cv.EndPoint), 0, 0.1)).Count > 1 Then
+                If dbs.Where(Function(x) Maths.Eq(Coords.Dist2d(x.StartPoint, cv.StartPoint), 0, 0.1) OrElse
+                                Maths.Eq(Coords.Dist2d(x.EndPoint, cv.StartPoint), 0, 0.1)).Count > 1 AndAlso
+                    dbs.Where(Function(x) Maths.Eq(Coords.Dist2d(x.StartPoint, cv.EndPoint), 0, 0.1) OrElse
+                                Maths.Eq(Coords.Dist2d(x.EndPoint, cv.EndPoint), 0, 0.1)).Count > 1 Then
                     cv.ColorIndex = 30
                     lcg.Add(cv)
                 End If

@@ -11,7 +11,7 @@ Partial Module ExportKLMB
                ByVal intersections_bot As List(Of Solid3d),
                ByVal thepsan As CauKienInfor, ByVal slc As Integer)
         ' StartExcel returning Nothing ends the export with no message and no sheet changes.
-        Dim app As Excel.Application = StartExcel(True)
+        Dim app As Excel.Application = Excels.StartExcel(True)
         If (app Is Nothing) Then Return
         app.DisplayAlerts = False
         app.ScreenUpdating = False

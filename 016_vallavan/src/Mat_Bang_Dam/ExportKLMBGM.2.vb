@@ -16,7 +16,7 @@ Partial Module ExportKLMBGM
     ''' </summary>
     Public Sub Export(wpfs As List(Of GiangMong), intersections_top As List(Of Solid3d), intersections_bot As List(Of Solid3d), thepsan As CauKienInfor, slc As Integer)
         ' When Excel cannot be started nothing is written and the method returns quietly.
-        Dim xls As Excel.Application = StartExcel(True)
+        Dim xls As Excel.Application = Excels.StartExcel(True)
         If xls Is Nothing Then Return
         ' Alerts and screen updating stay off for the whole export and are switched back on only
         ' at the very end.
@@ -32,7 +32,7 @@ Partial Module ExportKLMBGM
         Dim r1n As String = tlRg.Address
         Dim cells_range = "A1:G1"
         Dim tille As String = "BẢNG KHỐI LƯỢNG DỰ TOÁN GIẰNG MÓNG"
-        Dim headers As String() = ("STT" & vbTab & "Mã hiệu" & vbTab & "Nội dung công việc" & vbTab & "Đơn vị" & vbTab & "Khối lượng" & vbTab & "Đơn giá" & vbTab & "Thành tiền").Split(vbTab, StringSplitOptions.None)
+        Dim headers As String() = ("STT" & vbTab & "Mã hiệu" & vbTab & "Nội dung công việc" & vbTab & "Đơn vị" & vbTab & "Khối lượng" & vbTab & "Đơn giá" & vbTab & "Thành tiền").Split({vbTab}, StringSplitOptions.None)
 
         Dim widths As List(Of Double) = New List(Of Double) From {5, 10, 60, 10, 12, 12, 12}
         ' Heights apply to rows 1 to 4. Row 3 gets height 0, so it is hidden between the title and
@@ -44,7 +44,7 @@ Partial Module ExportKLMBGM
         For j As Integer = 0 To heights.Count - 1
             oSheet.Rows(j + 1).RowHeight = heights.Item(j)
         Next
-        Dim rowNames As String() = (vbTab & vbTab & vbTab & vbTab & "Cấu kiện" & vbTab & "Số lượng" & vbTab & "Dài" & vbTab & "Rộng" & vbTab & "Cao" & vbTab & "Cộng" & vbTab & "Tổng" & vbTab & vbTab).Split(vbTab, StringSplitOptions.None)
+        Dim rowNames As String() = (vbTab & vbTab & vbTab & vbTab & "Cấu kiện" & vbTab & "Số lượng" & vbTab & "Dài" & vbTab & "Rộng" & vbTab & "Cao" & vbTab & "Cộng" & vbTab & "Tổng" & vbTab & vbTab).Split({vbTab}, StringSplitOptions.None)
 
         Dim fm01 As String = "0.00#"
         Dim fm02 As String = "0.###"

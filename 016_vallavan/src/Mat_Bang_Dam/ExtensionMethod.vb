@@ -10,6 +10,7 @@ Imports Newtonsoft.Json
 
 Namespace Mat_Bang_Dam
 Public Module ExtensionMethod
+    <System.Runtime.CompilerServices.Extension>
     Public Function GetMainLine(ByVal cv As Curve, ByRef offset As Double, Optional ByVal ln As Line = Nothing) As Line
         Dim result As Line = Nothing
         If cv IsNot Nothing Then

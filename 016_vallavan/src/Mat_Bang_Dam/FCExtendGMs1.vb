@@ -15,6 +15,26 @@ Namespace Mat_Bang_Dam
 
         '''<summary> extend GMs phan them</summary>
         Public Sub FCIDSGM1(ids As ObjectIdCollection, Optional find_outside As Boolean = True)
+            FCIDSBy(ids, find_outside, GiangMong.XName, GiangMong.XMIA1, Function(o)
+                                                                                         Dim gm = GiangMong.ReadFrom(o)
+                                                                                         Return Tuple.Create(gm.Curve, gm.W)
+                                                                                     End Function)
+        End Sub
+        ''' <summary>
+        ''' The tie beams' upper outlines (MIA), extended like FCIDSGM1 extends the lower ones.
+        ''' </summary>
+        <Extension>
+        Public Sub FCIDSGM(ids As ObjectIdCollection, Optional find_outside As Boolean = True)
+            FCIDSBy(ids, find_outside, GiangMong.XName, GiangMong.XMIA, Function(o)
+                                                                                         Dim gm = GiangMong.ReadFrom(o)
+                                                                                         Return Tuple.Create(gm.Curve, gm.B)
+                                                                                     End Function)
+        End Sub
+        ''' <summary>
+        ''' Extends the outline curves tagged miaApp of the strips (dimensions tagged dimApp) so
+        ''' that they meet; readStrip gives a strip's centre curve and its width.
+        ''' </summary>
+        Public Sub FCIDSBy(ids As ObjectIdCollection, find_outside As Boolean, dimApp As String, miaApp As String, readStrip As Func(Of DBObject, Tuple(Of Curve, Double)))
             EDs.Princ("FCIDS: ids=" & ids.Count, "")
             If ids.Count < 1 Then Exit Sub
             Dim doc = Application.DocumentManager.MdiActiveDocument
@@ -22,8 +42,8 @@ Namespace Mat_Bang_Dam
             Dim db = doc.Database()
             ' Without find_outside, strips come only from the selection, and only lines in the
             ' selection count when testing ends.
-            Dim ids_dim As List(Of ObjectId) = If(find_outside, EDs.SelectAll(ed, New Object() {0, "*Dimension", -3, 1001, "MIVELIA.MBD.GM"}), ObjectIdExtensions.ToList(ids))
-            Dim ids_mias As List(Of ObjectId) = If(find_outside, EDs.SelectAll(ed, New Object() {0, "*LINE,ARC", -3, 1001, "MIVELIA.MBD.GM.MIA1"}), New List(Of ObjectId))
+            Dim ids_dim As List(Of ObjectId) = If(find_outside, EDs.SelectAll(ed, New Object() {0, "*Dimension", -3, 1001, dimApp}), ObjectIdExtensions.ToList(ids))
+            Dim ids_mias As List(Of ObjectId) = If(find_outside, EDs.SelectAll(ed, New Object() {0, "*LINE,ARC", -3, 1001, miaApp}), New List(Of ObjectId))
             Dim dbs_extend As New List(Of Curve) 'List of mias to be extended
             Using dbi = db.TransactionManager.StartTransaction()
                 Dim allmias = DBObjectCollections.ToList(Of Curve)(ids_mias, dbi, OpenMode.ForWrite, Nothing)
@@ -34,8 +54,8 @@ Namespace Mat_Bang_Dam
                     If ent Is Nothing Then Continue For
                     Dim dim1 = TryCast(ent, RotatedDimension)
                     Dim dbc = TryCast(ent, Curve)
-                    If ent.GetXDataForApplication("MIVELIA.MBD.GM") IsNot Nothing AndAlso dim1 IsNot Nothing Then
-                    ElseIf ent.GetXDataForApplication("MIVELIA.MBD.GM.MIA1") IsNot Nothing AndAlso dbc IsNot Nothing Then
+                    If ent.GetXDataForApplication(dimApp) IsNot Nothing AndAlso dim1 IsNot Nothing Then
+                    ElseIf ent.GetXDataForApplication(miaApp) IsNot Nothing AndAlso dbc IsNot Nothing Then
                         ' Opened for write here because the same transaction extends it later.
                         ent.UpgradeOpen()
                         dbs_extend.Add(dbc)
@@ -44,20 +64,20 @@ Namespace Mat_Bang_Dam
                         If Not ids_mias.Contains(id) Then allmias.Add(dbc)
                     End If
                 Next
-                Dim dbs = ids_dim.Select(Function(x) GiangMong.ReadFrom(dbi.GetObject(x, OpenMode.ForRead)))
-                Dim ctlall As List(Of GiangMong) = dbs.Where(Function(x) x.Curve IsNot Nothing).ToList
-                IntersectInSetMiasGM1(dbs_extend, allmias, ctlall)
+                Dim dbs = ids_dim.Select(Function(x) readStrip(dbi.GetObject(x, OpenMode.ForRead)))
+                Dim ctlall As List(Of Tuple(Of Curve, Double)) = dbs.Where(Function(x) x.Item1 IsNot Nothing).ToList
+                IntersectInSetMiasGM1(dbs_extend, allmias, ctlall, miaApp)
                 dbi.Commit()
             End Using
         End Sub
         ''' <summary> kéo mở rộng các mia.</summary>
-        Private Sub IntersectInSetMiasGM1(dbs As List(Of Curve), allmias As List(Of Curve), ctlall As List(Of GiangMong))
+        Private Sub IntersectInSetMiasGM1(dbs As List(Of Curve), allmias As List(Of Curve), ctlall As List(Of Tuple(Of Curve, Double)), miaApp As String)
             Dim intersectInforms As New List(Of IntersectInform)
             EDs.Princ("\nIntersectInSetMias: dbs=" & dbs.Count, "")
             ' At least two lines are needed to form a pair.
             If dbs.Count < 2 Then Exit Sub
             'Stp 1:'Kéo để trùng với lộc
-            Dim dExtend = 1.5 * ctlall.Max(Function(x) x.W + 20)
+            Dim dExtend = 1.5 * ctlall.Max(Function(x) x.Item2 + 20)
             For i = 0 To dbs.Count - 1 - 1
                 For j = i + 1 To dbs.Count - 1
                     Dim dbi = dbs(i)
@@ -100,7 +120,7 @@ Namespace Mat_Bang_Dam
                     ' The partner must carry a different IDNth value and have a free near end too.
                     ' The closest such line is taken.
                     Dim dbj = dbs.Where(Function(x) x <> dba AndAlso
-                                            Xdatas.IDNth(x, 1, "MIVELIA.MBD.GM.MIA1") <> Xdatas.IDNth(dba, 1, "MIVELIA.MBD.GM.MIA1") AndAlso
+                                            Xdatas.IDNth(x, 1, miaApp) <> Xdatas.IDNth(dba, 1, miaApp) AndAlso
                                             allmias.Where(Function(s) TimGiaoCat.MinDist(s, Coords.Near(p1, x.StartPoint, x.EndPoint), False) < 3).Count = 1) _
                                  .OrderBy(Function(x) TimGiaoCat.MinDist(x, p1, False)).FirstOrDefault
                     If dbj IsNot Nothing AndAlso TimGiaoCat.MinDist(p1, dbj, False) < dExtend Then
@@ -108,7 +128,7 @@ Namespace Mat_Bang_Dam
                         If TimGiaoCat.ToList(cets1).Any(Function(x) TimGiaoCat.MinDist(x, dba, False) < dExtend AndAlso TimGiaoCat.MinDist(x, dbj, False) < dExtend) Then
                             ' An empty strip list is passed, so this pass never checks strip
                             ' crossings.
-                            ExtendNotCrossing(dba, dbj, Point3dExtensions.Near(p1, cets1), New List(Of GiangMong))
+                            ExtendNotCrossing(dba, dbj, Point3dExtensions.Near(p1, cets1), New List(Of Tuple(Of Curve, Double)))
                         Else
                             ' With no crossing near both lines, dba is stretched only to dbj's
                             ' near end. That happens only when both gaps measure alike within 0.1
@@ -129,13 +149,13 @@ Namespace Mat_Bang_Dam
                 If allmias.Where(Function(x) TimGiaoCat.MinDist(x, p2, False) < 3).Count = 1 Then
                     EDs.Princ("IntersectInSetMias: Check at end: " & EDs.ToXY(p2) & "/dbs=" & dbs.Count, "")
                     Dim dbj = dbs.Where(Function(x) x <> dba AndAlso
-                                            Xdatas.IDNth(x, 1, "MIVELIA.MBD.GM.MIA1") <> Xdatas.IDNth(dba, 1, "MIVELIA.MBD.GM.MIA1") AndAlso
+                                            Xdatas.IDNth(x, 1, miaApp) <> Xdatas.IDNth(dba, 1, miaApp) AndAlso
                                             allmias.Where(Function(s) TimGiaoCat.MinDist(s, Coords.Near(p2, x.StartPoint, x.EndPoint), False) < 3).Count = 1) _
                                  .OrderBy(Function(x) TimGiaoCat.MinDist(x, p2, False)).FirstOrDefault
                     If dbj IsNot Nothing AndAlso TimGiaoCat.MinDist(p2, dbj, False) < dExtend Then
                         Dim cets1 = Curves.Intersects(dba, dbj, Intersect.ExtendBoth)
                         If TimGiaoCat.ToList(cets1).Any(Function(x) TimGiaoCat.MinDist(x, dba, False) < dExtend AndAlso TimGiaoCat.MinDist(x, dbj, False) < dExtend) Then
-                            ExtendNotCrossing(dba, dbj, Point3dExtensions.Near(p2, cets1), New List(Of GiangMong))
+                            ExtendNotCrossing(dba, dbj, Point3dExtensions.Near(p2, cets1), New List(Of Tuple(Of Curve, Double)))
                         Else
                             Dim ptj = Coords.Near(p2, dbj.StartPoint, dbj.EndPoint)
                             If Maths.Eq(TimGiaoCat.MinDist(ptj, dba, False), TimGiaoCat.MinDist(p2, dbj, False), 0.1) AndAlso
@@ -152,14 +172,14 @@ Namespace Mat_Bang_Dam
         ''' The trial extension runs on clones. The real lines change only when neither clone
         ''' crosses a footing strip, so a rejected pair stays as drawn.
         ''' </summary>
-        Private Sub ExtendNotCrossing(_c1 As Curve, _c2 As Curve, p As Point3d, ctlall As List(Of GiangMong))
+        Private Sub ExtendNotCrossing(_c1 As Curve, _c2 As Curve, p As Point3d, ctlall As List(Of Tuple(Of Curve, Double)))
             Dim c1 = TryCast(_c1.Clone, Curve)
             Dim c2 = TryCast(_c2.Clone, Curve)
             MCRTryExtendMB(c1, p)
             MCRTryExtendMB(c2, p)
             ' Strips lying along c1 or c2 are left out, so a line drawn on a strip does not block
             ' its own extension.
-            Dim ok = Not ctlall.Where(Function(x) Not MatchCurveMB(c1, x.Curve, 0.1, 0.001) AndAlso Not MatchCurveMB(c2, x.Curve, 0.1, 0.001)).Any(Function(x) (Curves.IntersectP(x.Curve, c1, Intersect.OnBothOperands)) OrElse (Curves.IntersectP(x.Curve, c2, Intersect.OnBothOperands)))
+            Dim ok = Not ctlall.Where(Function(x) Not MatchCurveMB(c1, x.Item1, 0.1, 0.001) AndAlso Not MatchCurveMB(c2, x.Item1, 0.1, 0.001)).Any(Function(x) (Curves.IntersectP(x.Item1, c1, Intersect.OnBothOperands)) OrElse (Curves.IntersectP(x.Item1, c2, Intersect.OnBothOperands)))
             If ok Then
                 EDs.Princ("    => OK: to " & EDs.ToXY(p) & vbLf &
                       "c1.len=" & Curves.Length(c1) & "/" & Curves.Length(_c1) & " " & EDs.ToXY(c1.StartPoint) & " " & EDs.ToXY(c1.EndPoint) & vbLf &

@@ -13,7 +13,7 @@ Namespace Mat_Bang_Dam
         ''' nothing.
         ''' </summary>
         Public Sub MCRSync(beam As GiangMong)
-            Dim IDS = _EditGMWPF.SelectedSet
+            Dim IDS = MyCommands._EditGMWPF.SelectedSet
             Princ(vbLf & "MCRSync: Preparing to Sync: ids=" & IDS.Count, "")
 
             If (IDS.Count > 0) Then
@@ -162,8 +162,8 @@ Namespace Mat_Bang_Dam
                         Dim offset As Double = beam.B - beam.Dx + 0.5 * RD.Dimtsz * RD.Dimscale
                         RD.DimLinePoint = RD.XLine1Point.MidPointTo(RD.XLine2Point, 0.5).Polar(RD.XLine1Point.GetAngleTo((RD.XLine2Point)) + Math.PI / 2, offset)
                         ' A non-empty prefix box replaces the beam name.
-                        If _EditGMWPF.tbTienToKhac.Text <> "" Then
-                            beamd.Name = _EditGMWPF.tbTienToKhac.Text
+                        If MyCommands._EditGMWPF.tbTienToKhac.Text <> "" Then
+                            beamd.Name = MyCommands._EditGMWPF.tbTienToKhac.Text
                         End If
                         If beamd.B > 0 OrElse isHi Then
                             RD.DimensionText = beamd.GetTXT

@@ -297,6 +297,43 @@ Module GeometryExtensions
 
 #End Region
 
+    ''' <summary>Width and height of an entity's bounds (0 without bounds), as Tao_Thep's DBObject helpers give them.</summary>
+    <Extension()>
+    Public Function Width(d As DBObject) As Double
+        Return Tao_Thep.DBObjectCollectionExtensions.Width(d)
+    End Function
+
+    <Extension()>
+    Public Function Height(d As DBObject) As Double
+        Return Tao_Thep.DBObjectCollectionExtensions.Height(d)
+    End Function
+
+    ''' <summary>The region both closed curves cover, or Nothing when their bounds or areas do not overlap.</summary>
+    <Extension()>
+    Public Function Intersection(cv As Curve, other As Curve) As Region
+        If cv Is Nothing OrElse other Is Nothing OrElse Not cv.Bounds.HasValue OrElse Not other.Bounds.HasValue Then Return Nothing
+        Dim e1 = cv.Bounds.Value, e2 = other.Bounds.Value
+        If e1.MinPoint.X >= e2.MaxPoint.X OrElse e2.MinPoint.X >= e1.MaxPoint.X OrElse e1.MinPoint.Y >= e2.MaxPoint.Y OrElse e2.MinPoint.Y >= e1.MaxPoint.Y Then Return Nothing
+        Try
+            Dim r1 = TryCast(Region.CreateFromCurves(New DBObjectCollection From {cv.Clone()})(0), Region)
+            Dim r2 = TryCast(Region.CreateFromCurves(New DBObjectCollection From {other.Clone()})(0), Region)
+            r1.BooleanOperation(BooleanOperationType.BoolIntersect, r2)
+            Return If(r1.Area > 0.000001, r1, Nothing)
+        Catch
+            Return Nothing
+        End Try
+    End Function
+
+    ''' <summary>Same curve type, length, bounds and (closed) area within tol: the same boundary drawn twice.</summary>
+    <Extension()>
+    Public Function IsEqual(cv As Curve, other As Curve, Optional tol As Double = 0.001) As Boolean
+        If cv Is Nothing OrElse other Is Nothing Then Return cv Is other
+        If cv.GetType() IsNot other.GetType() OrElse Not cv.Bounds.HasValue OrElse Not other.Bounds.HasValue Then Return False
+        Dim t As New Tolerance(tol, tol)
+        If Not cv.Bounds.Value.MinPoint.IsEqualTo(other.Bounds.Value.MinPoint, t) OrElse Not cv.Bounds.Value.MaxPoint.IsEqualTo(other.Bounds.Value.MaxPoint, t) Then Return False
+        If Math.Abs(cv.GetDistanceAtParameter(cv.EndParam) - other.GetDistanceAtParameter(other.EndParam)) > tol Then Return False
+        Return Not cv.Closed OrElse Math.Abs(cv.Area - other.Area) <= tol * Math.Max(1, cv.GetDistanceAtParameter(cv.EndParam))
+    End Function
 End Module
 
 End Namespace

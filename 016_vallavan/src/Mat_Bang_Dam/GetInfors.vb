@@ -99,7 +99,7 @@ Friend Module GetInfors
         ' Any failure while exploding or combining leaves Curve unset rather than aborting the
         ' bar.
         Try
-            rs.SteelInfor.Curve = Curves.Explode(br).ToList(Of Curve)(Nothing).Where(Function(x) x.Layer.Eq(LA_BT())).ToCollection().TryCombine(False, 0.01).OfType(Of DatabaseServices.Curve).FirstOrDefault
+            rs.SteelInfor.Curve = Curves.Explode(br).ToList(Of Curve)(Nothing).Where(Function(x) x.Layer.Eq(LA_BT())).ToCollection().TryCombine(False, 0.01).OfType(Of Curve).FirstOrDefault
         Catch ex As Exception
 
         End Try

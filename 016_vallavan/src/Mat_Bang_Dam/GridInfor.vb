@@ -48,7 +48,7 @@ Public Class GridInfor
                 Dim mt = TryCast(tr.GetObject(id, OpenMode.ForRead), MText)
                 If mt IsNot Nothing Then texts.Add(Tuple.Create(mt.Location, mt.Contents))
             Next
-            Dim pol = If(boundary Is Nothing, Nothing, Curves.GetPoints(boundary))
+            Dim pol = If(boundary Is Nothing, Nothing, Curves.Coordinates(boundary))
             For Each id In lnids
                 Dim ln = TryCast(tr.GetObject(id, OpenMode.ForRead), Curve)
                 If ln Is Nothing Then Continue For

@@ -286,7 +286,7 @@ Public Module InsertSteelBlocks
                 r = TryCast(l.Clone, Curve)
                 r.TransformBy(Matrix3d.Displacement(near.GetClosestPointTo(r, True).GetVectorTo(near)))
 
-                Dim hits = shiftedCv.IntersectWithTol(plan.Boundary50)
+                Dim hits = shiftedCv.IntersectWithTol(plan.Boundary50, 10)
                 If hits.Count = 1 Then _
                         shiftedCv.MCRTryExtend(hits(0))
                 ' Both boundary hits are used only when they are more than 10 apart.

@@ -42,7 +42,7 @@ Public Module InsertSteelBlocks2
         ' the first block's id is returned.
         If SYS_BAR_TYPE = 7 Or SYS_BAR_TYPE = 8 Then
             Dim pt2 = GetUpperLeft1(cv.StartPoint, cv.EndPoint)
-            Move(ln1, Coords.MidPoint(cv))
+            AddColumnItems.Move(ln1, Coords.MidPoint(cv))
 
             InsertSteel2(ln1, Xname, "6" & SYS_A_Symbol & SYS_Config_SAN.E_Khoang_cach_thep_cau_tao,
                          Curves.Length(cv).ToString("0.##"),

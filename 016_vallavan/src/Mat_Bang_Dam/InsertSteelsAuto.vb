@@ -32,7 +32,7 @@ Module InsertSteelsAuto
                     Dim pl As Curve = TryCast(tr.GetObject(plan.BoundId, OpenMode.ForWrite), Curve)
                     ' The plan outline is tagged before any lowered-zone check, even if no steel
                     ' is placed later.
-                    Xdatas.AddXdata(pl, "MIVELIA.MBD.MB", {Xname, Xdatas.IDNth(pl), "MIVELIA.MBD.MB"})
+                    Xdatas.AddXdata(pl, "MIVELIA.MBD.MB", {Xname, Xdatas.IDNth(pl, 2, "MIVELIA.MBD.MB"), "MIVELIA.MBD.MB"})
 
                     Dim xlist As New List(Of Double)
                     Dim ylist As New List(Of Double)

@@ -120,7 +120,7 @@ Public Class ItemSegment
 
         End Try
         ' A name equal to the type's default label is cleared.
-        If ReadFrom.Name.Eq(MyCommands._TaoCKWPF.OtherObjects(MyCommands._TaoCKWPF.ItemTypes.IndexOf(ReadFrom.ItemSegmentType))) Then
+        If ReadFrom.Name.Eq(Mat_Bang_Tuong.MyCommands._TaoCKWPF.OtherObjects(Mat_Bang_Tuong.MyCommands._TaoCKWPF.ItemTypes.IndexOf(ReadFrom.ItemSegmentType))) Then
             ReadFrom.Name = ""
         End If
         ReadFrom.BlockReference = TryCast(d, BlockReference)

@@ -66,7 +66,7 @@ Module JigTables
 
         Dim chieucao As Double = 200
         ' The default of 200 is kept unless the box value is above 0.001.
-        If taodamwpf.tbChieuCao.Text.ToDouble(0) > 0.001 Then chieucao = taodamwpf.tbChieuCao.Text.ToDouble(0)
+        If MyCommands.taodamwpf.tbChieuCao.Text.ToDouble(0) > 0.001 Then chieucao = MyCommands.taodamwpf.tbChieuCao.Text.ToDouble(0)
         Dim texth As Double = chieucao
 
         Dim contents_splits = (If(title <> "", title & vbLf, "") & If(header <> "", header & vbLf, "") & contents).Split(vbLf)
@@ -131,7 +131,7 @@ Module JigTables
 
         Dim chieucao As Double = 200
         ' Any box value below 0.1, including zero, gives a text height of 0.1.
-        chieucao = System.Math.Max(0.1, taodamwpf.tbChieuCao.Text.ToDouble(0))
+        chieucao = System.Math.Max(0.1, MyCommands.taodamwpf.tbChieuCao.Text.ToDouble(0))
         Dim stextid = Tbls.Search(dtb, "S.STEXT", Tbls.TBType.TextStyle)
         Dim dbos As New DBObjectCollection
 

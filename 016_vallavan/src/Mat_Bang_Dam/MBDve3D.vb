@@ -386,7 +386,7 @@ Module MBDve3D
             If sld IsNot Nothing Then
                 Tbls.SetLayer(sld, mdl_setup_sxcad.LA_BT())
                 sld.AddXdata("MIVELIA.MBD.BeamInfor.3DSOLID", mb.ObjectId, ln.StartPoint, ln.EndPoint)
-                sld.WriteQto_Beam(mb, ln.Length)
+                SaveQtoXdata3D.WriteQto_Beam(sld, mb, ln.Length)
                 sld.ColorIndex = color
                 sld.ToDatabase(tr, btr)
                 ' This final shift puts the top face's centroid on ln's midpoint, so the beam

@@ -22,7 +22,7 @@ Module MCRApply
         Using tr As Transaction = doc.TransactionManager.StartTransaction
             Dim cs = TryCast(tr.GetObject(db.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
             For Each ctl As ObjectId In ids
-                Dim rd = TryCast(tr.GetObject(ctl, OpenMode.ForWrite, , True), RotatedDimension)
+                Dim rd = TryCast(tr.GetObject(ctl, OpenMode.ForWrite, False, True), RotatedDimension)
                 If rd Is Nothing Then Continue For
                 If rd.Bounds Is Nothing Then Continue For
                 If rd.Measurement < 10 Then Continue For
@@ -130,10 +130,10 @@ Module MCRApply
                 GetMIAAndCTLbyCTL.Add(ctl)
 
                 For Each rd As RotatedDimension In ctlrds.Where(
-                    Function(x) Maths.Min({Dist2d(x.XLine1Point, ctlrd.XLine1Point),
-                    Dist2d(x.XLine1Point, ctlrd.XLine2Point),
-                    Dist2d(x.XLine2Point, ctlrd.XLine1Point),
-                    Dist2d(x.XLine2Point, ctlrd.XLine2Point)}) < 3
+                    Function(x) Maths.Min({Coords.Dist2d(x.XLine1Point, ctlrd.XLine1Point),
+                    Coords.Dist2d(x.XLine1Point, ctlrd.XLine2Point),
+                    Coords.Dist2d(x.XLine2Point, ctlrd.XLine1Point),
+                    Coords.Dist2d(x.XLine2Point, ctlrd.XLine2Point)}) < 3
                 )
 
                     GetMIAAndCTLbyCTL.AddIf(rd.ObjectId)
@@ -176,7 +176,7 @@ End Module
 
 Module MCRSyncs
     Public Sub MCRSync(beam As BeamInfor)
-        Dim idscb As List(Of ObjectId) = taodamwpf.SelectedSet
+        Dim idscb As List(Of ObjectId) = MyCommands.taodamwpf.SelectedSet
         Princ(vbLf & "MCRSync: Preparing to Sync: ids=" & idscb.Count)
         If idscb.Count <= 0 Then Exit Sub
         Dim curDoc As Document = EDs.DOC()

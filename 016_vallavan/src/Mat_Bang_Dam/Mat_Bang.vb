@@ -173,7 +173,7 @@ Public Class FloorSumary
 
     Public ReadOnly Property Thickm As Double
         Get
-            If IsNN(Beams) AndAlso Beams.Count > 0 Then
+            If sxBasic.VbLanguageExts.IsNN(Beams) AndAlso Beams.Count > 0 Then
                 ' Only the first beam counts, scaled by 0.001, e.g. 220 gives 0.22.
                 Return Beams.FirstOrDefault().Thick * 0.001
             Else

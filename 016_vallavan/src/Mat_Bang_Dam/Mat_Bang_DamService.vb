@@ -30,6 +30,10 @@ Public Enum ItemSegmentType
     ''' Other is 13; inserting a member above it changes its value.
     ''' </summary>
     Other = 13
+    ''' <summary>
+    ''' Panels (Panel_in_place's cmdPIC groups its panel outlines under it).
+    ''' </summary>
+    Pan = 14
 End Enum
 
 Public Enum RMC_TYPE

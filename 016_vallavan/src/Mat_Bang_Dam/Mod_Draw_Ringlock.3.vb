@@ -332,7 +332,7 @@ Partial Public Module Mod_Draw_Ringlock
                 ' --- XÁC ĐỊNH TẦNG ---
                 Dim hLevels As New List(Of Double)
                 Dim vLevels As New List(Of Double)
-                For Each data In scaffoldsData
+                For Each data As Object() In scaffoldsData
                     ' Horizontal frames add their Y to vLevels and vertical frames add their X to
                     ' hLevels. Both lists are the grid lines the frames sit on.
                     If CBool(data(4)) Then
@@ -352,7 +352,7 @@ Partial Public Module Mod_Draw_Ringlock
                 Dim btr As BlockTableRecord = CType(tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite), BlockTableRecord)
 
                 ' --- SINH GIẰNG CHÉO ---
-                For Each data In scaffoldsData
+                For Each data As Object() In scaffoldsData
                     Dim sx As Double = CDbl(data(0))
                     Dim sy As Double = CDbl(data(1))
                     Dim sAng As Double = CDbl(data(2))

@@ -22,5 +22,10 @@ Partial Public Module Mod_Draw_Ringlock
         THXG_Ring_Core(True)
     End Sub
 
+    ''' <summary>Rải xà gồ sàn trên giáo Ringlock: cùng cách rải với giáo nêm, thông số từ palette GIÁO RINGLOCK.</summary>
+    Private Sub THXG_Ring_Core(ByVal isPhu As Boolean)
+        Mod_Draw_Wedge.RaiXaGoS_Nem_Core(isPhu, True)
+    End Sub
+
 End Module
 End Namespace

@@ -374,7 +374,7 @@ Partial Public Module Mod_Draw_Wedge
             ' Projections within 50 of an existing row join that row, and the first value seen is
             ' kept. The row set therefore depends on selection order, and rows can end up less
             ' than 100 apart.
-            For Each val In spacingDirs
+            For Each val As Double In spacingDirs
                 Dim exists As Boolean = False
                 For Each gp In gridPositions
                     If Math.Abs(gp - val) < threshold Then

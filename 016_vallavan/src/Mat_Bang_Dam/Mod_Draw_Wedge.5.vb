@@ -7,7 +7,8 @@ Imports vallavan.Mat_Bang_Dam
 
 Namespace Mat_Bang_Dam
 Partial Public Module Mod_Draw_Wedge
-    Private Sub RaiXaGoS_Nem_Core(ByVal isPhu As Boolean)
+    ''' <summary>ring: giáo Ringlock (palette GIÁO RINGLOCK, chân CHONGRING) thay cho giáo nêm.</summary>
+    Friend Sub RaiXaGoS_Nem_Core(ByVal isPhu As Boolean, Optional ByVal ring As Boolean = False)
         Dim asd As Document = Core.Application.DocumentManager.MdiActiveDocument
         mdl_Chung.SetupDrawingScale()
         Dim vn As Editor = asd.Editor
@@ -36,7 +37,16 @@ Partial Public Module Mod_Draw_Wedge
                 dataBB = ScaffoldHelper.PromptSlabDirection(vn)
             End If
             ' With no scaffold window open, the defaults above stand.
-            If MyCommands._GiaoNemWPF IsNot Nothing Then
+            If ring AndAlso MyCommands._GiaoRinglockWPF IsNot Nothing Then
+                Dim pr = MyCommands._GiaoRinglockWPF
+                If isPhu Then
+                    Double.TryParse(pr.tbKCXGPhuSan.Text, giuCachGiat)
+                    If giuCachGiat <= 0 Then giuCachGiat = 350
+                Else
+                    loaiXaGo = If(pr.cbXaGoLoaiChinhSan.SelectedIndex > -1, pr.cbXaGoLoaiChinhSan.SelectedIndex + 1, 1)
+                End If
+                doanKhoangSan = pr.tbXaGoKhoSan.Text
+            ElseIf Not ring AndAlso MyCommands._GiaoNemWPF IsNot Nothing Then
                 If isPhu Then
                     ' On a parse failure TryParse writes 0 into giuCachGiat, so the next line
                     ' restores 350. It does the same for zero or negative input.
@@ -81,7 +91,7 @@ Partial Public Module Mod_Draw_Wedge
                         ' Polylines tagged with hole XData are openings and are never laid as slab
                         ' areas. Every other Polyline or Line is treated as a slab outline.
                         If TypeOf ent Is Polyline AndAlso ZoneData.HasHoleXData(ent) Then
-                            colPolyHole.Add(ent)
+                            colPolyHole.Add(CType(ent, Polyline))
                         Else
                             colLines.Add(selRes.Value(i).ObjectId)
                         End If
@@ -94,7 +104,7 @@ Partial Public Module Mod_Draw_Wedge
                             Dim btr As BlockTableRecord = tr.GetObject(br.DynamicBlockTableRecord, OpenMode.ForRead)
                             effectiveName = btr.Name.ToUpper()
                         End If
-                        If effectiveName.Contains("CHONGNEM") OrElse effectiveName.Contains("CHONG_DA") Then
+                        If effectiveName.Contains(If(ring, "CHONGRING", "CHONGNEM")) OrElse effectiveName.Contains("CHONG_DA") Then
                             colNems.Add(br.Position)
                         End If
                     End If
@@ -115,7 +125,7 @@ Partial Public Module Mod_Draw_Wedge
                             Dim ent As Entity = tr.GetObject(crtRes.Value(i).ObjectId, OpenMode.ForRead)
                             Dim br As BlockReference = TryCast(ent, BlockReference)
                             If br IsNot Nothing Then
-                                If br.Name.ToUpper().Contains("CHONGNEM") OrElse br.Name.ToUpper().Contains("CHONG_DA") Then colNems.Add(br.Position)
+                                If br.Name.ToUpper().Contains(If(ring, "CHONGRING", "CHONGNEM")) OrElse br.Name.ToUpper().Contains("CHONG_DA") Then colNems.Add(br.Position)
                             End If
                         Next
                         tr.Commit()

@@ -152,10 +152,10 @@ Public Class MongBang
             .Name = name
         }
 
-        vMongBang.Hd = CDouble(GetSetting(appName:="VALLAVAN.MBD", section:="TaoMBWPF", key:="tbHd", defaultValue:="750"), 750)
-        vMongBang.H1 = CDouble(GetSetting(appName:="VALLAVAN.MBD", section:="TaoMBWPF", key:="tbH1", defaultValue:="250"), 250)
-        vMongBang.H2 = CDouble(GetSetting(appName:="VALLAVAN.MBD", section:="TaoMBWPF", key:="tbH2", defaultValue:="250"), 250)
-        vMongBang.Hdm = CDouble(GetSetting(appName:="VALLAVAN.MBD", section:="TaoMBWPF", key:="tbHdm", defaultValue:="1000"), 1000)
+        vMongBang.Hd = CDouble(GetSetting("SXCAD.MBD", "TaoMBWPF", "tbHd", "750"), 750)
+        vMongBang.H1 = CDouble(GetSetting("SXCAD.MBD", "TaoMBWPF", "tbH1", "250"), 250)
+        vMongBang.H2 = CDouble(GetSetting("SXCAD.MBD", "TaoMBWPF", "tbH2", "250"), 250)
+        vMongBang.Hdm = CDouble(GetSetting("SXCAD.MBD", "TaoMBWPF", "tbHdm", "1000"), 1000)
 
         Return vMongBang
     End Function

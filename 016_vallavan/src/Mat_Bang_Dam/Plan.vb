@@ -44,6 +44,18 @@ Public Class Plan
     Public BoundId As ObjectId = ObjectId.Null
     Public OriginId As ObjectId = ObjectId.Null
     ''' <summary>
+    ''' A wall (vách) plan and the plan's level, which CmdTaoMatCatDams orders the plans by; nothing
+    ''' sets them yet, so every plan reads False and 0.
+    ''' </summary>
+    Public Property IsVT As Boolean
+    Public Property Level As Double
+    ''' <summary>
+    ''' True when pt lies inside the plan's boundary.
+    ''' </summary>
+    Function Contains(pt As Point3d) As Boolean
+        Return Coordinates IsNot Nothing AndAlso Coords.Inside(pt, Coordinates)
+    End Function
+    ''' <summary>
     ''' Reads the input window on every call, so later edits affect regions built afterwards.
     ''' </summary>
     Shared Function ChieuDaySan() As Double

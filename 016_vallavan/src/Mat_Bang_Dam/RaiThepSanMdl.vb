@@ -27,17 +27,17 @@ Module RaiThepSanMdl
         Dim soluongCK = 1
         Dim kichthuocTen = SYS_Draw_Scale_SAN_SAN * 2.5
 
-        If IsNN(taodamwpf) Then
+        If IsNN(MyCommands.taodamwpf) Then
             ' Member quantity is at least 1 and defaults to 1 when the text does not parse.
-            soluongCK = Math.Max(1, Maths.CInt(taodamwpf.SoluongCK.Text, 1))
-            tenCK = taodamwpf.TenCK.Text
+            soluongCK = Math.Max(1, Maths.CInt(MyCommands.taodamwpf.SoluongCK.Text, 1))
+            tenCK = MyCommands.taodamwpf.TenCK.Text
             If String.IsNullOrEmpty(tenCK) Then
                 tenCK = "S1"
             End If
         End If
 
-        If IsNN(thepsan) Then
-            kichthuocTen = CDouble(thepsan.tTyLeBanVe.Text, kichthuocTen) * 2.5
+        If IsNN(MyCommands.thepsan) Then
+            kichthuocTen = CDouble(MyCommands.thepsan.tTyLeBanVe.Text, kichthuocTen) * 2.5
         End If
 
         Dim countSteels = 0
@@ -84,8 +84,8 @@ Module RaiThepSanMdl
                 ' Scan segments that duplicate them within 1 unit are skipped later.
                 Dim steellines = plan.Boundaries50.OfType(Of Line).Where(Function(x) x.Length > 10 AndAlso
                             If(isX,
-                                Eq(x.Bounds.Value.Height, 0, 10),
-                                Eq(x.Bounds.Value.Width, 0, 10))).ToList
+                                Maths.Eq(x.Bounds.Value.Height, 0, 10),
+                                Maths.Eq(x.Bounds.Value.Width, 0, 10))).ToList
 
                 Dim dmm = CDouble(steel1.A, 0)
 

@@ -69,5 +69,22 @@ Public Module StringExtensions
         Dim seps = If(separators Is Nothing OrElse separators.Length = 0, {" ", ",", ";", "x", "X"}, separators)
         Return If(str, "").Split(seps, StringSplitOptions.RemoveEmptyEntries).Where(Function(x) IsNumeric(x.Trim())).Select(Function(x) CDbl(x.Trim())).ToList()
     End Function
+    ''' <summary>"Yes", "True" or a number other than 0 (ignoring case and spaces): the Yes/No boxes and the 0/1 xdata flags.</summary>
+    <Extension()>
+    Public Function IsTrue(str As String) As Boolean
+        Dim s As String = If(str, "").Trim()
+        If s.Equals("Yes", StringComparison.OrdinalIgnoreCase) OrElse s.Equals("True", StringComparison.OrdinalIgnoreCase) Then Return True
+        Return IsNumeric(s) AndAlso Val(s) <> 0
+    End Function
+
+    ''' <summary>String.Split by a whole separator text, as str.Split(vbTab, StringSplitOptions.None) is called.</summary>
+    <Extension()>
+    Public Function Split(str As String, separator As String, options As StringSplitOptions) As String()
+        Return If(str, "").Split({separator}, options)
+    End Function
+    <Extension()>
+    Public Function NotNullOrEmptyString(str As String) As Boolean
+        Return Not String.IsNullOrEmpty(str)
+    End Function
 End Module
 End Namespace

@@ -79,7 +79,7 @@ Partial Public Class THKLCDSWPF
     End Sub
 
     Private Sub bCountingCDS_Click(sender As Object, e As RoutedEventArgs)
-        Dim f As New vallavan.Excavation_Foundation.Main_khoi_luong_cot_dam_san
+        Dim f As New vallavan.Main_khoi_luong_cot_dam_san
         ' Loads the quantity input before the dialog is shown modally.
         Call f.btn_IP_Khoi_luong_Click(Nothing, Nothing)
         Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(f)

@@ -87,7 +87,7 @@ Public Class THKLSanEtabsWPF
         End If
         Dim dd = GetChecked()
         If dd.Any = 0 Then Exit Sub
-        Dim arr = DrawColumnsFromEtabs.DrawColumns(dd)
+        DrawColumnsFromEtabs.DrawColumns(dd)
     End Sub
 
     Private Sub bExport_Click(sender As Object, e As Windows.RoutedEventArgs)

@@ -38,6 +38,7 @@ Module TimGiaoCat
         If pts Is Nothing OrElse Not pts.Any() Then Return New Point3dCollection()
         Return New Point3dCollection(pts.ToArray())
     End Function
+    <System.Runtime.CompilerServices.Extension>
     Public Function IntersectWith(e As Entity, other As Entity, its As Intersect) As Point3dCollection
         Dim pts As New Point3dCollection()
         e.IntersectWith(other, its, New Plane(), pts, IntPtr.Zero, IntPtr.Zero)

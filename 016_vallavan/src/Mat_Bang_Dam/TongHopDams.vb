@@ -326,7 +326,7 @@ Module TongHopDams
                                 Dim bounds = plans.FirstOrDefault
                                 MarkupExtensions.Markup(ConvertToList(Of Curve)(bounds.Boundary), Autodesk.AutoCAD.GraphicsInterface.TransientDrawingMode.Main, MarkupHow.Highlight, ClearWhen.AnyCommand)
 
-                                For Each pt In ents
+                                For Each pt As Curve In ents
                                     ' A line counts as lying on an edge when both ends are equally
                                     ' far from it within 0.1 and its midpoint is closer than 1.
                                     If (Maths.Eq(TimGiaoCat.MinDist(pt.StartPoint, bounds.Boundary, False), TimGiaoCat.MinDist(pt.EndPoint, bounds.Boundary, False), 0.1) AndAlso

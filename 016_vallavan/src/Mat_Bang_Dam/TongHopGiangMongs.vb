@@ -92,7 +92,7 @@ Module TongHopGiangMongs
                 Dim mpys = New List(Of GiangMong)
                 Dim mgs = New List(Of GiangMong)
                 ' Rounded min X, then min Y, makes the scan run column by column from the left.
-                gms = gms.OrderBy(Function(x) Maths.Round(x.Curve.Bounds.Value.MinPoint.X)).ThenBy(Function(x) x.Curve.Bounds.Value.MinPoint.Y).ToList
+                gms = gms.OrderBy(Function(x) Math.Round(x.Curve.Bounds.Value.MinPoint.X)).ThenBy(Function(x) x.Curve.Bounds.Value.MinPoint.Y).ToList
                 Dim just_found As New List(Of Point3d)
                 For Each gm In gms
                     ' Extension points closer than 2·B to one already found count as the same

@@ -31,10 +31,10 @@ Module TongHopMongs
 
         For Each MBR In allbeams
 
-            For Each MB In countbs.Where(Function(x) (Dist2d(x.P01, MBR.P01) < tolerance _
-                                    OrElse Dist2d(x.P01, MBR.P02) < tolerance _
-                                       OrElse Dist2d(x.P02, MBR.P01) < tolerance _
-                                          OrElse Dist2d(x.P02, MBR.P02) < tolerance) _
+            For Each MB In countbs.Where(Function(x) (Coords.Dist2d(x.P01, MBR.P01) < tolerance _
+                                    OrElse Coords.Dist2d(x.P01, MBR.P02) < tolerance _
+                                       OrElse Coords.Dist2d(x.P02, MBR.P01) < tolerance _
+                                          OrElse Coords.Dist2d(x.P02, MBR.P02) < tolerance) _
                                              AndAlso Not x.P01.GetVectorTo(x.P01).IsParallelTo(MBR.P01.GetVectorTo(MBR.P02), New Tolerance(0.1, 0.1))).ToList
 
                 Dim p02 = Coords.Near(MB.P01.MidPointTo(MB.P02), MBR.P01, MBR.P02)

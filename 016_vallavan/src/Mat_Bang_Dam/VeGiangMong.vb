@@ -273,8 +273,8 @@ Module VeGiangMong
 
         ' The beam body is drawn first; everything else is placed relative to pWx, pWy, its
         ' lower-left corner.
-        HinhHopChuNhat(pWx, pWy, context_1, LA_BT, B0, Length, H, "MC", Khoi3D:=Khoi3dGiang,
-                       tile:=1, sl:=sokygiang, ten_khoi:=ghi_chu, Dem:=sokygiang)
+        HinhHopChuNhat(pWx, pWy, context_1, LA_BT, B0, Length, H, "MC", KH:=Khoi3dGiang,
+                       SL:=1, SLA:=sokygiang, TenCauKien:=ghi_chu, SLCauKien:=sokygiang)
 
         Dim vitrithep As Double = 15
         ' Spacing across the width between n bars is (B0 - 2·bv) / (n - 1). B0 = 300, bv = 25, n =
@@ -291,9 +291,9 @@ Module VeGiangMong
         ' across the width, marked 2.
         If ThanhSo7 = 0 Then
             AddTH2MC_Ar(pWx + vitrithep + bv, pWy + bv + vitrithep, Length - 2 * bv, B0 - 2 * (bv + vitrithep),
-                        S1, ghi_chu, sokygiang, "1", ThanhSo1D, 1, sCauKien:="MIVELIA.MBD.TCT.MC")
+                        S1, ghi_chu, sokygiang, "1", ThanhSo1D, 1, xmb:="MIVELIA.MBD.TCT.MC")
             AddTH3M(pWx, pWy, B0, bv + vitrithep, 0, bv + vitrithep, B0 - 2 * bv, bv, "B", ghi_chu,
-                    sokygiang, 2, ThanhSo2D, Math.Round(Length / ThanhSo2A, 0) + 1, sCauKien:="MIVELIA.MBD.TCT.MB")
+                    sokygiang, 2, ThanhSo2D, Math.Round(Length / ThanhSo2A, 0) + 1, xmb:="MIVELIA.MBD.TCT.MB")
             Addline1(B0 - (bv + vitrithep), bv + vitrithep, B0 - (bv + vitrithep), 50 * 3, LA_KHAC, pWx, pWy, Nothing)
             Addline1(bv + vitrithep, bv + vitrithep, bv + vitrithep, 50 * 3, LA_KHAC, pWx, pWy, Nothing)
             Addline1(B0 - (bv + vitrithep), 50 * 3, -50 * 5, 50 * 3, LA_KHAC, pWx, pWy, Nothing)
@@ -310,11 +310,11 @@ Module VeGiangMong
             ' single vertical leg, marked 3.
             If ThanhSo1 = 1 AndAlso ThanhSo7 = 1 Then
                 AddTH9MC(pWx + B0 / 2, pWy + H - bv - vitrithep, H - 2 * bv, Length - 2 * bv, H - 2 * bv, ghi_chu,
-                         sokygiang, "1", ThanhSo1D, 1, sCauKien:="MIVELIA.MBD.TCT.MC")
+                         sokygiang, "1", ThanhSo1D, 1, xmb:="MIVELIA.MBD.TCT.MC")
                 AddTH2MC(pWx + B0 / 2, pWy + bv + vitrithep, Length - 2 * bv, ghi_chu, sokygiang, "2", ThanhSo7D,
-                         1, sCauKien:="MIVELIA.MBD.TCT.MC")
+                         1, xmb:="MIVELIA.MBD.TCT.MC")
                 AddTH3M(pWx, pWy, B0 / 2, 0, B0 / 2, H, H - 2 * bv, bv, "R", ghi_chu, sokygiang,
-                        "3", ThanhSo2D, soluongthepngang, sCauKien:="MIVELIA.MBD.TCT.MB")
+                        "3", ThanhSo2D, soluongthepngang, xmb:="MIVELIA.MBD.TCT.MB")
                 Addline1(B0 / 2, H - bv - vitrithep, -50 * 5, H - bv - vitrithep, LA_KHAC, pWx, pWy, Nothing)
                 AddCircle(pWx - 50 * 5 - 50 * 1, pWy + H - bv - vitrithep, 50, LA_KHAC)
                 Addtext(pWx - 50 * 5 + 50 * 0.6, pWy + H - bv - vitrithep + 50 * 0.3, caochu_MD(), ThanhSo1 & "%%C" & ThanhSo1D, LA_TEXT, 0.7)
@@ -335,11 +335,11 @@ Module VeGiangMong
                 ' closed stirrup (TH14) carrying mark soThanh.
                 AddTH9MC_Ar(pWx + vitrithep + bv, pWy + H - bv - vitrithep, H - 2 * bv, Length - 2 * bv, H - 2 * bv,
                             B0 - 2 * (bv + vitrithep), S1, ghi_chu, sokygiang, "1", ThanhSo1D, 1,
-                            sCauKien:="MIVELIA.MBD.TCT.MC")
+                            xmb:="MIVELIA.MBD.TCT.MC")
                 AddTH2MC_Ar(pWx + vitrithep + bv, pWy + bv + vitrithep, Length - 2 * bv, B0 - 2 * (bv + vitrithep),
-                            S2, ghi_chu, sokygiang, "2", ThanhSo7D, 1, sCauKien:="MIVELIA.MBD.TCT.MC")
+                            S2, ghi_chu, sokygiang, "2", ThanhSo7D, 1, xmb:="MIVELIA.MBD.TCT.MC")
                 AddTH14(pWx, pWy, 0, 0, B0, H, bv, ghi_chu, sokygiang, soThanh, ThanhSo2D, soluongthepngang,
-                        sCauKien:="MIVELIA.MBD.TCT.MB")
+                        xmb:="MIVELIA.MBD.TCT.MB")
                 ' The literal 15 equals vitrithep, so the leaders start on the outer bars.
                 Addline1(bv + 15, H - bv - 15, bv + 15, H + 50 * 2, LA_KHAC, pWx, pWy, Nothing)
                 Addline1(B0 - bv - 15, H - bv - 15, B0 - bv - 15, H + 50 * 2, LA_KHAC, pWx, pWy, Nothing)
@@ -363,7 +363,7 @@ Module VeGiangMong
                     ' Second layers sit 40 inside the first layer.
                     AddTH9MC_Ar(pWx + vitrithep + bv, pWy + H - bv - vitrithep - 40, H - 2 * bv, Length - 2 * bv,
                                 H - 2 * bv, B0 - 2 * (bv + vitrithep), S3, ghi_chu, sokygiang, ThanhSo8,
-                                ThanhSo5D, 1, sCauKien:="MIVELIA.MBD.TCT.MC")
+                                ThanhSo5D, 1, xmb:="MIVELIA.MBD.TCT.MC")
                     Addline1(bv + 15, H - bv - 55, bv + 15, H - bv - 55 - 50, LA_KHAC, pWx, pWy, Nothing)
                     Addline1(B0 - bv - 15, H - bv - 55, B0 - bv - 15, H - bv - 55 - 50, LA_KHAC, pWx, pWy, Nothing)
 
@@ -374,7 +374,7 @@ Module VeGiangMong
                 End If
                 If ThanhSo6 > 0 Then
                     AddTH2MC_Ar(pWx + vitrithep + bv, pWy + bv + vitrithep + 40, Length - 2 * bv, B0 - 2 * (bv + vitrithep),
-                                S4, ghi_chu, sokygiang, ThanhSo9, ThanhSo6D, 1, sCauKien:="MIVELIA.MBD.TCT.MC")
+                                S4, ghi_chu, sokygiang, ThanhSo9, ThanhSo6D, 1, xmb:="MIVELIA.MBD.TCT.MC")
                     Addline1(bv + 15, bv + 55, bv + 15, bv + 55 + 50, LA_KHAC, pWx, pWy, Nothing)
                     Addline1(B0 - bv - 15, bv + 55, B0 - bv - 15, bv + 55 + 50, LA_KHAC, pWx, pWy, Nothing)
 
@@ -386,9 +386,9 @@ Module VeGiangMong
 
                 If gm.ThepTangCuong Then
                     AddTH2MC_Ar(pWx + vitrithep + bv, pWy + H / 2, Length - 2 * bv, B0 - 2 * (bv + vitrithep), S5,
-                                ghi_chu, sokygiang, ThanhSo10, ThanhSo3D, 1, sCauKien:="MIVELIA.MBD.TCT.MC")
+                                ghi_chu, sokygiang, ThanhSo10, ThanhSo3D, 1, xmb:="MIVELIA.MBD.TCT.MC")
                     AddTH3M(pWx, pWy, B0, H / 2, 0, H / 2, B0 - 2 * bv, bv, "B", ghi_chu, sokygiang,
-                            ThanhSo11, ThanhSo4D, Math.Round(Length / ThanhSo4A, 0) + 1, sCauKien:="MIVELIA.MBD.TCT.MB")
+                            ThanhSo11, ThanhSo4D, Math.Round(Length / ThanhSo4A, 0) + 1, xmb:="MIVELIA.MBD.TCT.MB")
 
                     Addline1(bv + 15, H / 2, bv + 15, H / 2 + 50, LA_KHAC, pWx, pWy, Nothing)
                     Addline1(B0 - bv - 15, H / 2, B0 - bv - 15, H / 2 + 50, LA_KHAC, pWx, pWy, Nothing)
@@ -401,7 +401,7 @@ Module VeGiangMong
         End If
 
         'Vẽ cao độ
-        Insert_Blog(New Point3d(pWx + B0 + B2 + 320, pWy + H, 0), "CAODO_SXC")
+        mdl_ve.Insert_Blog(New Point3d(pWx + B0 + B2 + 320, pWy + H, 0), "CAODO_SXC")
 
         ' db1 is the depth below the beam bottom taken by the layers drawn there; dimensions and
         ' titles are pushed down by it.
@@ -421,15 +421,15 @@ Module VeGiangMong
         ' concrete projecting another 100 on each side; db1 = H1 + 100.
         If gm.LoaiMong = TaoGMWPF.CacLoaiMong(0) Then
             db1 = H1 + 50 * 2
-            HacthHCN(-B1, 0, B0 + B2, -H1, LA_BT, LA_KHAC, hatch:="GRAVEL", OldHatch:=True, scale:=3 * 100,
+            HacthHCN(-B1, 0, B0 + B2, -H1, LA_BT, LA_KHAC, TenVatLieuHacth:="GRAVEL", XoaPoly:=True, scale_hacth:=3 * 100,
                      x0:=pWx, y0:=pWy)
-            HinhHopChuNhat(pWx - B1, pWy - H1, context_1, LA_BT, B1 + B2 + B0, Length, H1, "MC", Khoi3D:=Khoi3dDa, tile:=1,
-                           sl:=sokygiang, ten_khoi:=ghi_chu, Dem:=sokygiang)
-            HacthHCN(-B1 - 50 * 2, -H1, B0 + B2 + 50 * 2, -H1 - 50 * 2, LA_BT, LA_KHAC, hatch:="AR-CONC",
-                     OldHatch:=True, scale:=10, x0:=pWx, y0:=pWy)
+            HinhHopChuNhat(pWx - B1, pWy - H1, context_1, LA_BT, B1 + B2 + B0, Length, H1, "MC", KH:=Khoi3dDa, SL:=1,
+                           SLA:=sokygiang, TenCauKien:=ghi_chu, SLCauKien:=sokygiang)
+            HacthHCN(-B1 - 50 * 2, -H1, B0 + B2 + 50 * 2, -H1 - 50 * 2, LA_BT, LA_KHAC, TenVatLieuHacth:="AR-CONC",
+                     XoaPoly:=True, scale_hacth:=10, x0:=pWx, y0:=pWy)
             HinhHopChuNhat(pWx - B1 - 50 * 2, pWy - H1 - 50 * 2, context_1, LA_BT, B1 + B2 + B0 + 50 * 4, Length, 50 * 2,
-                           "MC", Khoi3D:=Khoi3dBeTongLot, tile:=1, sl:=sokygiang, ten_khoi:=ghi_chu, Dem:=sokygiang)
-            Insert_Blog(New Point3d(pWx + B0 + B2 + 320, pWy - H1, 0), "CAODO_SXC")
+                           "MC", KH:=Khoi3dBeTongLot, SL:=1, SLA:=sokygiang, TenCauKien:=ghi_chu, SLCauKien:=sokygiang)
+            mdl_ve.Insert_Blog(New Point3d(pWx + B0 + B2 + 320, pWy - H1, 0), "CAODO_SXC")
 
             ' For these types CTCaoDo is the bottom of the whole stack (CaoDo - H1 - H2), so its
             ' mark goes under the layer, not under the beam.
@@ -440,17 +440,17 @@ Module VeGiangMong
 
             If gm.LoaiMong = TaoGMWPF.CacLoaiMong(1) Then
                 db1 = H1 + 50 * 2
-                HacthHCN(-B1, 0, B0 + B2, -H1, LA_BT, LA_KHAC, hatch:="ANSI31", OldHatch:=True, scale:=3 * 100,
+                HacthHCN(-B1, 0, B0 + B2, -H1, LA_BT, LA_KHAC, TenVatLieuHacth:="ANSI31", XoaPoly:=True, scale_hacth:=3 * 100,
                          x0:=pWx, y0:=pWy)
-                HinhHopChuNhat(pWx - B1, pWy - H1, context_1, LA_BT, B1 + B2 + B0, Length, H1, "MC", Khoi3D:=Khoi3dGach,
-                               tile:=1, sl:=sokygiang, ten_khoi:=ghi_chu, Dem:=sokygiang)
-                HacthHCN(-B1 - 50 * 2, -H1, B0 + B2 + 50 * 2, -H1 - 50 * 2, LA_BT, LA_KHAC, hatch:="AR-CONC",
-                         OldHatch:=True, scale:=10, x0:=pWx, y0:=pWy)
+                HinhHopChuNhat(pWx - B1, pWy - H1, context_1, LA_BT, B1 + B2 + B0, Length, H1, "MC", KH:=Khoi3dGach,
+                               SL:=1, SLA:=sokygiang, TenCauKien:=ghi_chu, SLCauKien:=sokygiang)
+                HacthHCN(-B1 - 50 * 2, -H1, B0 + B2 + 50 * 2, -H1 - 50 * 2, LA_BT, LA_KHAC, TenVatLieuHacth:="AR-CONC",
+                         XoaPoly:=True, scale_hacth:=10, x0:=pWx, y0:=pWy)
                 HinhHopChuNhat(pWx - B1 - 50 * 2, pWy - H1 - 50 * 2, context_1, LA_BT, B1 + B2 + B0 + 50 * 4, Length,
-                               50 * 2, "MC", Khoi3D:=Khoi3dBeTongLot, tile:=1, sl:=sokygiang, ten_khoi:=ghi_chu,
-                               Dem:=sokygiang)
+                               50 * 2, "MC", KH:=Khoi3dBeTongLot, SL:=1, SLA:=sokygiang, TenCauKien:=ghi_chu,
+                               SLCauKien:=sokygiang)
 
-                Insert_Blog(New Point3d(pWx + B0 + B2 + 320, pWy - H1, 0), "CAODO_SXC")
+                mdl_ve.Insert_Blog(New Point3d(pWx + B0 + B2 + 320, pWy - H1, 0), "CAODO_SXC")
 
                 Addtext(pWx + B0 + B2 + 320 + 150, pWy - H1 + 50 * 1.3, caochu_MD(), CTCaoDo, LA_TEXT, 0.7)
                 AddDimSXCB_D(pWx + B0 + B2 + 270, pWy, pWx + B0 + B2 + 270, pWy - H1,
@@ -462,11 +462,11 @@ Module VeGiangMong
                 ' Other types have only 100 of lean concrete. CTCaoDo is then the beam bottom, so
                 ' its mark sits at pWy.
                 db1 = 50 * 2
-                HacthHCN(-B1, 0, B0 + B2, -db1, LA_BT, LA_KHAC, hatch:="AR-CONC", OldHatch:=True, scale:=hatch_bt_MD,
+                HacthHCN(-B1, 0, B0 + B2, -db1, LA_BT, LA_KHAC, TenVatLieuHacth:="AR-CONC", XoaPoly:=True, scale_hacth:=hatch_bt_MD,
                          x0:=pWx, y0:=pWy)
                 HinhHopChuNhat(pWx - B1, pWy - db1, context_1, LA_BT, B1 + B2 + B0, Length, db1, "MC",
-                               Khoi3D:=Khoi3dBeTongLot, tile:=1, sl:=sokygiang, ten_khoi:=ghi_chu, Dem:=sokygiang)
-                Insert_Blog(New Point3d(pWx + B0 + B2 + 320, pWy, 0), "CAODO_SXC")
+                               KH:=Khoi3dBeTongLot, SL:=1, SLA:=sokygiang, TenCauKien:=ghi_chu, SLCauKien:=sokygiang)
+                mdl_ve.Insert_Blog(New Point3d(pWx + B0 + B2 + 320, pWy, 0), "CAODO_SXC")
 
                 Addtext(pWx + B0 + B2 + 320 + 150, pWy + 50 * 1.3, caochu_MD(), CTCaoDo, LA_TEXT, 0.7)
                 AddDimSXCB_D(pWx + B0 + B2 + 270, pWy, pWx + B0 + B2 + 270, pWy - 50 * 2,
@@ -477,29 +477,29 @@ Module VeGiangMong
         ' B2 goes 150 further down. A negative B1 or B2 matches no branch, so no width dimension
         ' is drawn.
         If B1 = 0 And B2 > 0 Then
-            AddDimSXC(0, -db1 - 50 * 2, B0, -db1 - 50 * 2, 0, -db1 - 50 * 2 - 50 * 2, offset:=0, pWx, pWy, 0)
-            AddDimSXC(B0, -db1 - 50 * 2, B0 + B2, -db1 - 50 * 2, 0, -db1 - 50 * 2 - 50 * 2, offset:=0, pWx, pWy, 0)
+            AddDimSXC(0, -db1 - 50 * 2, B0, -db1 - 50 * 2, 0, -db1 - 50 * 2 - 50 * 2, Goc:=0, pWx, pWy, 0)
+            AddDimSXC(B0, -db1 - 50 * 2, B0 + B2, -db1 - 50 * 2, 0, -db1 - 50 * 2 - 50 * 2, Goc:=0, pWx, pWy, 0)
             AddDimSXC(-B1, -db1 - 50 * 2, B0 + B2, -db1 - 50 * 2, 0,
-                      -db1 - 50 * 2 - 50 * 2 - 50 * 3, offset:=0, pWx, pWy, 0)
+                      -db1 - 50 * 2 - 50 * 2 - 50 * 3, Goc:=0, pWx, pWy, 0)
         Else
             If B2 = 0 And B1 > 0 Then
-                AddDimSXC(-B1, -db1 - 50 * 2, 0, -db1 - 50 * 2, 0, -db1 - 50 * 2 - 50 * 2, offset:=0, pWx, pWy, 0)
-                AddDimSXC(0, -db1 - 50 * 2, B0, -db1 - 50 * 2, 0, -db1 - 50 * 2 - 50 * 2, offset:=0, pWx, pWy, 0)
+                AddDimSXC(-B1, -db1 - 50 * 2, 0, -db1 - 50 * 2, 0, -db1 - 50 * 2 - 50 * 2, Goc:=0, pWx, pWy, 0)
+                AddDimSXC(0, -db1 - 50 * 2, B0, -db1 - 50 * 2, 0, -db1 - 50 * 2 - 50 * 2, Goc:=0, pWx, pWy, 0)
                 AddDimSXC(-B1, -db1 - 50 * 2, B0 + B2, -db1 - 50 * 2, 0,
-                          -db1 - 50 * 2 - 50 * 2 - 50 * 3, offset:=0, pWx, pWy, 0)
+                          -db1 - 50 * 2 - 50 * 2 - 50 * 3, Goc:=0, pWx, pWy, 0)
             Else
                 If B1 = 0 And B2 = 0 Then
-                    AddDimSXC(0, -db1 - 50 * 2, B0, -db1 - 50 * 2, 0, -db1 - 50 * 2 - 50 * 2, offset:=0, pWx, pWy, 0)
-                    AddDimSXC(-B1, -db1 - 50 * 2, B0 + B2, -db1 - 50 * 2, 0, -db1 - 50 * 2 - 50 * 2 - 50 * 3, offset:=0,
+                    AddDimSXC(0, -db1 - 50 * 2, B0, -db1 - 50 * 2, 0, -db1 - 50 * 2 - 50 * 2, Goc:=0, pWx, pWy, 0)
+                    AddDimSXC(-B1, -db1 - 50 * 2, B0 + B2, -db1 - 50 * 2, 0, -db1 - 50 * 2 - 50 * 2 - 50 * 3, Goc:=0,
                               pWx, pWy, 0)
                 Else
                     If B1 > 0 And B2 > 0 Then
-                        AddDimSXC(-B1, -db1 - 50 * 2, 0, -db1 - 50 * 2, 0, -db1 - 50 * 2 - 50 * 2, offset:=0, pWx, pWy, 0)
-                        AddDimSXC(0, -db1 - 50 * 2, B0, -db1 - 50 * 2, 0, -db1 - 50 * 2 - 50 * 2, offset:=0, pWx, pWy, 0)
-                        AddDimSXC(B0, -db1 - 50 * 2, B0 + B2, -db1 - 50 * 2, 0, -db1 - 50 * 2 - 50 * 2, offset:=0, pWx,
+                        AddDimSXC(-B1, -db1 - 50 * 2, 0, -db1 - 50 * 2, 0, -db1 - 50 * 2 - 50 * 2, Goc:=0, pWx, pWy, 0)
+                        AddDimSXC(0, -db1 - 50 * 2, B0, -db1 - 50 * 2, 0, -db1 - 50 * 2 - 50 * 2, Goc:=0, pWx, pWy, 0)
+                        AddDimSXC(B0, -db1 - 50 * 2, B0 + B2, -db1 - 50 * 2, 0, -db1 - 50 * 2 - 50 * 2, Goc:=0, pWx,
                                   pWy, 0)
                         AddDimSXC(-B1, -db1 - 50 * 2, B0 + B2, -db1 - 50 * 2, 0,
-                                  -db1 - 50 * 2 - 50 * 2 - 50 * 3, offset:=0, pWx, pWy, 0)
+                                  -db1 - 50 * 2 - 50 * 2 - 50 * 3, Goc:=0, pWx, pWy, 0)
                     End If
                 End If
             End If

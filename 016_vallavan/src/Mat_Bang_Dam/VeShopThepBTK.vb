@@ -15,7 +15,7 @@ Module VeShopThepBTK
     '  CLASSES NOI BO
     ' ─────────────────────────────────────────────────────────────────
     Private Class ThepPosInfo
-        Public Property Si As SteelInfor
+        Public Property Si As Tao_Thep.SteelInfor
         Public Property Pos As Point3d
     End Class
 
@@ -26,7 +26,7 @@ Module VeShopThepBTK
 
     Friend Class CKGroup
         Public Property TenCK As String
-        Public Property Steels As New List(Of SteelInfor)
+        Public Property Steels As New List(Of Tao_Thep.SteelInfor)
     End Class
 
     ' ─────────────────────────────────────────────────────────────────
@@ -61,7 +61,7 @@ Module VeShopThepBTK
                     If br Is Nothing Then Continue For
                     Dim blkName As String = br.RealName()
                     If blkName.StartsWith("TH.", StringComparison.InvariantCultureIgnoreCase) Then
-                        Dim si As SteelInfor = DocThepTuBlock(br, tr)
+                        Dim si As Tao_Thep.SteelInfor = DocThepTuBlock(br, tr)
                         If si IsNot Nothing Then allSteels.Add(New ThepPosInfo With {.Si = si, .Pos = br.Position})
                     ElseIf blkName.Equals("B.BangDauCK", StringComparison.InvariantCultureIgnoreCase) Then
                         Dim tenCK As String = DocAttributeTag(br, tr, "TENCK")
@@ -147,8 +147,8 @@ Module VeShopThepBTK
         Return ""
     End Function
 
-    Private Function DocThepTuBlock(br As BlockReference, tr As Transaction) As SteelInfor
-        Dim ctw As New SteelInfor()
+    Private Function DocThepTuBlock(br As BlockReference, tr As Transaction) As Tao_Thep.SteelInfor
+        Dim ctw As New Tao_Thep.SteelInfor()
         ctw.Block = br.RealName()
 
         For Each attId As ObjectId In br.AttributeCollection
@@ -231,7 +231,7 @@ Module VeShopThepBTK
 
         For Each kv In dict.Values
             kv.Steels = kv.Steels.OrderByDescending(
-                Function(s As SteelInfor) As Double
+                Function(s As Tao_Thep.SteelInfor) As Double
                     ' This matches by reference, so it finds the bar's own position even when two
                     ' bars carry equal data.
                     Dim tp As ThepPosInfo = thepList.FirstOrDefault(Function(t) t.Si Is s)
@@ -248,7 +248,7 @@ Module VeShopThepBTK
     ' ─────────────────────────────────────────────────────────────────
     '  VE NHOM: ten CK + shop thep tu tren xuong duoi theo truc Y
     ' ─────────────────────────────────────────────────────────────────
-    Friend Function VeNhomShopThepBTK(steels As List(Of SteelInfor), tenCK As String,
+    Friend Function VeNhomShopThepBTK(steels As List(Of Tao_Thep.SteelInfor), tenCK As String,
                                        pt0 As Point3d, caoChu As Double,
                                        dst As ObjectId, tr As Transaction,
                                        btr As BlockTableRecord) As Double
@@ -264,7 +264,7 @@ Module VeShopThepBTK
         Dim curY As Double = pt0.Y
         Dim maxLenX As Double = 0
 
-        For Each ctw As SteelInfor In steels
+        For Each ctw As Tao_Thep.SteelInfor In steels
             Dim cv As Curve = Nothing
             Try : cv = ctw.DrawCurve() : Catch : End Try
             If cv Is Nothing Then
@@ -300,8 +300,8 @@ Module VeShopThepBTK
 
             ' Ghi chu shop thep
             Try
-                Dim ctwR As SteelInfor = SteelInfor.ReadFrom(cv)
-                TaoGhiChu_DUOI(ctwR,
+                Dim ctwR As Mat_Bang_Dam.SteelInfor = Mat_Bang_Dam.SteelInfor.ReadFrom(cv)
+                SteelItemExts.TaoGhiChu_DUOI(ctwR,
                                New List(Of Curve) From {cv},
                                tr, btr, True, Nothing, False, caoChu)
             Catch : End Try

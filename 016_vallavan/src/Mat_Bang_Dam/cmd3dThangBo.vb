@@ -299,7 +299,7 @@ Module cmd3dThangBo
                     If lst3Get.Count > 1 Then
 
                         Dim ent = lst3Get(0)
-                        For Each solid In lst3Get.Skip(1)
+                        For Each solid As Solid3d In lst3Get.Skip(1)
 
                             ent.BooleanOperation(BooleanOperationType.BoolUnite, solid)
 

@@ -312,7 +312,7 @@ Public Module cmdReadSTables
         dics = New Dictionary(Of String, String)(StringComparer.InvariantCultureIgnoreCase)
 
         'nạp dữ liệu Embed
-        LoadPairsIntoDics(My.Resources.btk.Split(vbCrLf, StringSplitOptions.None))
+        LoadPairsIntoDics(My.Resources.btk.Split({vbCrLf}, StringSplitOptions.None))
         If File.Exists(assemblypath) Then
             'nạp dữ liệu ngoài
             LoadPairsIntoDics(File.ReadAllLines(assemblypath))

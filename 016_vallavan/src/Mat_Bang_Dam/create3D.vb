@@ -37,10 +37,10 @@ Module create3D
         Dim eLast = Autodesk.AutoCAD.Internal.Utils.EntLast
         Using tr As Transaction = db.TransactionManager.StartTransaction
             Dim btr As BlockTableRecord = tr.GetObject(db.CurrentSpaceId, OpenMode.ForWrite)
-            Dim Hd As Double = CDouble(_TaoMBWPF.tbHd.Text, 0)
-            Dim H1 As Double = CDouble(_TaoMBWPF.tbH1.Text, 0)
-            Dim H2 As Double = CDouble(_TaoMBWPF.tbH2.Text, 0)
-            Dim Hdm As Double = CDouble(_TaoMBWPF.tbHdm.Text, 0)
+            Dim Hd As Double = CDouble(MyCommands._TaoMBWPF.tbHd.Text, 0)
+            Dim H1 As Double = CDouble(MyCommands._TaoMBWPF.tbH1.Text, 0)
+            Dim H2 As Double = CDouble(MyCommands._TaoMBWPF.tbH2.Text, 0)
+            Dim Hdm As Double = CDouble(MyCommands._TaoMBWPF.tbHdm.Text, 0)
             '_________________
             Dim dm_traces As New List(Of Curve)
             Dim dm_traces1 As New List(Of Curve)

@@ -85,7 +85,7 @@ Public Class ThepMien
         pPtRes = ed.GetPoint(pPtOpts)
         If pPtRes.Status <> PromptStatus.OK Then Return
         Dim pt = pPtRes.Value.ToWCS
-        CutSteelsxCAD_NET10.InsertSteelsAuto.AutoInsertDrawSteels(pt, "XMBMD", True)
+        InsertSteelsAuto.AutoInsertDrawSteels(pt, "XMBMD", True)
     End Sub
 
     Private Sub bVeThepMienX_Click(sender As Object, e As Windows.RoutedEventArgs)
@@ -96,7 +96,7 @@ Public Class ThepMien
         pPtRes = ed.GetPoint(pPtOpts)
         If pPtRes.Status <> PromptStatus.OK Then Return
         Dim pt = pPtRes.Value.ToWCS
-        CutSteelsxCAD_NET10.InsertSteelsAuto.AutoInsertDrawSteels(pt, "XMBMT", True)
+        InsertSteelsAuto.AutoInsertDrawSteels(pt, "XMBMT", True)
     End Sub
 
     Private Sub bVeThepMienY_Click(sender As Object, e As Windows.RoutedEventArgs)
@@ -108,7 +108,7 @@ Public Class ThepMien
         If pPtRes.Status <> PromptStatus.OK Then Return
         Dim pt = pPtRes.Value.ToWCS
         ' Same as the X handler, except the last argument is False.
-        CutSteelsxCAD_NET10.InsertSteelsAuto.AutoInsertDrawSteels(pt, "XMBMT", False)
+        InsertSteelsAuto.AutoInsertDrawSteels(pt, "XMBMT", False)
     End Sub
 
     Private Sub bDimAutoM_Click(sender As Object, e As Windows.RoutedEventArgs)

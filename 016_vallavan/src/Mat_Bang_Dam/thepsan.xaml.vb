@@ -212,9 +212,9 @@ Namespace Mat_Bang_Dam
             Dim TargetButton As Button = TryCast(sender, Button)
             ' Only a Button whose content is an Image with a source changes the selection. Any
             ' other sender leaves D_BarType unchanged.
-            If IsNN(TargetButton) Then
+            If sxBasic.VbLanguageExts.IsNN(TargetButton) Then
                 Dim selectedImage As Image = TryCast(TargetButton.Content, Image)
-                If IsNN(selectedImage) AndAlso IsNN(selectedImage.Source) Then
+                If sxBasic.VbLanguageExts.IsNN(selectedImage) AndAlso sxBasic.VbLanguageExts.IsNN(selectedImage.Source) Then
                     ptSelected.Source = selectedImage.Source
                     Dim bname As String = TargetButton.Name
                     ' The checks are independent, so if more than one matched, the last assignment

@@ -318,7 +318,7 @@ Friend Module DimKhoangCachVoids
         ' The line sits 1200 to the left of the run. It flips to the right when that spot falls
         ' inside the boundary polygon.
         Dim dimLocation As Point3d = pts(0).MidPointTo(pts.Last, 0.5).Polar(ang + Math.PI / 2, offset)
-        If ptssmooth.Count > 2 AndAlso dimLocation.Inside(ptssmooth) Then
+        If ptssmooth.Count > 2 AndAlso Mat_Bang_Dam.Coords.Inside(dimLocation, ptssmooth) Then
             dimLocation = pts(0).MidPointTo(pts.Last, 0.5).Polar(ang - Math.PI / 2, offset)
         End If
         ' A single boundary point means the user picked a side, and the side nearer to it is used.

@@ -36,7 +36,7 @@ Module DrawMBWOffsets
                 Dim pl = Curves.FromExtents(ext.MinPoint, ext.MaxPoint)
                 If IsNN(pl) Then
                     cl.B = Math.Min(ext.Width, ext.Height)
-                    Dim l = pl.GetMainLine(cl.B, Nothing)
+                    Dim l = ExtensionMethod.GetMainLine(pl, cl.B, Nothing)
                     If IsNN(l) Then
                         pts = New List(Of Point3d) From {l.StartPoint, l.EndPoint}
                     End If
@@ -55,7 +55,7 @@ Module DrawMBWOffsets
 
         Dim offset = 100.0
         ' A negative value in the box keeps the default of 100; zero is accepted.
-        If ToDouble(_TaoCKWPF.tbOffsetLT.Text, 0) >= 0 Then offset = ToDouble(_TaoCKWPF.tbOffsetLT.Text, 0)
+        If ToDouble(MyCommands._TaoCKWPF.tbOffsetLT.Text, 0) >= 0 Then offset = ToDouble(MyCommands._TaoCKWPF.tbOffsetLT.Text, 0)
 
         Using Doc.LockDocument()
             Dim db = Curs.Database
@@ -97,7 +97,7 @@ Module DrawMBWOffsets
         If cl.ItemSegmentType = ItemSegmentType.Melronia AndAlso Not update Then
             Dim ids2 = Mat_Bang_Dam.EDs.SelectAll(ed, 0, "*Line", 8, ITEM.Layers.Item(ItemSegmentType.Door) & "," & ITEM.Layers.Item(ItemSegmentType.Window))
             Dim offset = 100.0
-            If ToDouble(_TaoCKWPF.tbOffsetLT.Text, 0) >= 0 Then offset = ToDouble(_TaoCKWPF.tbOffsetLT.Text, 0)
+            If ToDouble(MyCommands._TaoCKWPF.tbOffsetLT.Text, 0) >= 0 Then offset = ToDouble(MyCommands._TaoCKWPF.tbOffsetLT.Text, 0)
             Using Doc.LockDocument()
                 Dim db = Curs.Database
                 Using trans = Curs.Start(Nothing)
@@ -363,7 +363,7 @@ Module DrawMBWOffsets
         ' Falls back to 100 unless the box holds more than 0.001. The height is then divided by
         ' Dimscale so the scaled text comes out at this height: 250 with Dimscale 50 gives Dimtxt
         ' 5.
-        If ToDouble(_TaoTuongWPF.tbChieuCaoText.Text, 0) > 0.001 Then textH = ToDouble(_TaoTuongWPF.tbChieuCaoText.Text, 0)
+        If ToDouble(MyCommands._TaoTuongWPF.tbChieuCaoText.Text, 0) > 0.001 Then textH = ToDouble(MyCommands._TaoTuongWPF.tbChieuCaoText.Text, 0)
         If textH > 0.001 Then
             dimPre.Dimtxt = textH
             If dimPre.Dimscale > 0.001 Then

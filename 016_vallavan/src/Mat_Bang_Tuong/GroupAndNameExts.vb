@@ -227,7 +227,7 @@ Module GroupAndNameExts
 								' An existing label is reused when its middle centre lies inside
 								' the item's outline. Otherwise a new centred text is added.
 								Dim text As DBText = doorText.FirstOrDefault(Function(ByVal x As DBText)
-									Return x.MiddleCenter.Inside(flt2.Coordinates)
+									Return Mat_Bang_Dam.Coords.Inside(x.MiddleCenter, flt2.Coordinates)
 								End Function)
 								fltt.ObjectIdCollection.Add(flt2.ObjectId)
 								If (isAutoName) Then

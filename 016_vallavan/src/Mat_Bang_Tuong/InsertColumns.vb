@@ -17,7 +17,7 @@ Module InsertColumns
       ' Overrides the height that ToColumnInfor read from the text box.
       c.Height = height
       Using Curs.Document.LockDocument
-        c.GenerateColumns({c.Position})
+        ColumnInforExtensions.GenerateColumns(c, {c.Position})
       End Using
     End If
     Return id
@@ -36,7 +36,7 @@ Module InsertColumns
             c.Name = seg.Name
             c.Prefix = seg.Prefix
             ' A clone is passed because the source polyline is erased right after.
-            c.GenerateColumns(TryCast(ent.Clone(), Curve), {c.Position})
+            ColumnInforExtensions.GenerateColumns(c, TryCast(ent.Clone(), Curve), {c.Position})
             ent.Erase(True)
           End If
         Next
@@ -94,6 +94,14 @@ Module InsertColumns
     rect.AddPoint(p1)
     rect.AddPoint(p2)
     Return rect
+  End Function
+  Public Function GetPointWCS(ByVal ed As Editor, ByVal mes As String, Optional ByVal allowNone As Boolean = True) As Point3d
+    Dim op = New PromptPointOptions(mes)
+    op.AllowNone = allowNone
+    Dim res = ed.GetPoint(op)
+    GetResult = res.Status
+    If res.Status <> PromptStatus.OK Then Return Point3d.Origin
+    Return res.Value.ToWCS()
   End Function
 End Module
 End Namespace

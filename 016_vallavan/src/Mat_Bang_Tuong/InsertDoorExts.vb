@@ -16,6 +16,7 @@ Module InsertDoorExts
 ''' Places doors or windows one after another until the first-point drag ends or the direction pick
 ''' fails. Center, Left and Right stay mutually exclusive.
 ''' </summary>
+<System.Runtime.CompilerServices.Extension()>
 Public Function ChenCuaMatBang(seg0 As Mat_Bang_Dam.ItemSegment, Optional Mid As Boolean = False,
                                Optional Left As Boolean = True, Optional Right As Boolean = False) As PromptStatus
 

@@ -289,7 +289,7 @@ Public Class MyCommands
                     If dbsec1.Count = 0 Then
                         dbsec1.Add(ext)
                     End If
-                    DBObjectCollections.Add(dbsecs0, dbsec1)
+                    DBObjectCollections.Add(dbsecs0, dbsec1.ToArray())
                 End If
             End If
         Next

@@ -137,7 +137,7 @@ Module TongHopTuongs
                         Dim cs = wt.Curve.Explode()
                         If cs.Count > 1 Then
                             For Each c As Curve In cs
-                                Dim wt00 = wt.CloneObj
+                                Dim wt00 = CloneObjects.CloneObj(wt)
                                 wt00.ObjectId = _id
                                 wt00.Curve = c
                                 wt00.P01 = c.StartPoint.GetUpperLeft(c.EndPoint)
@@ -414,7 +414,7 @@ Module TongHopTuongs
                 Dim dataF = String.Join(vbLf, datas)
                 ' Labels are written whether or not placing is set. The table is only inserted
                 ' when it is set, and the commit below is what keeps the labels.
-                If placing Then dataF.InsertTableGetPoint("STT" &
+                If placing Then Mat_Bang_Dam.JigTables.InsertTableGetPoint(dataF, "STT" &
                                     vbTab & "Tên cấu kiện" &
                                     vbTab & "Số lượng" &
                                     vbTab & "L (mm)" &

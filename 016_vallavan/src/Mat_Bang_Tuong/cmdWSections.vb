@@ -15,8 +15,8 @@ Public Module cmdWSections
             For Each thatw As ItemSegment In w.Items.Where(Function(x) x.ItemSegmentType = ItemSegmentType.Wall)
                 ' The edge is picked by the midpoint of ln, not by the trimmed p1 and p2.
                 Dim cv As Curve = NearCurve(Curves.MidPoint(ln), thatw)
-                Dim p01 As Point3d = p1.Project(cv.StartPoint, cv.EndPoint)
-                Dim p02 As Point3d = p2.Project(cv.StartPoint, cv.EndPoint)
+                Dim p01 As Point3d = p1.Project(cv.StartPoint, cv.EndPoint, True)
+                Dim p02 As Point3d = p2.Project(cv.StartPoint, cv.EndPoint, True)
                 ' Both ends project inside this wall edge, so the segment collapses to p1 and the
                 ' check at 32 ends the search.
                 If p01.Inside(cv.StartPoint, cv.EndPoint) AndAlso p02.Inside(cv.StartPoint, cv.EndPoint) Then
@@ -25,9 +25,9 @@ Public Module cmdWSections
                 ElseIf p01.Inside(cv.StartPoint, cv.EndPoint) Then
                     ' Only p1 lies along the edge, so p1 moves to the edge end nearer p02, kept on
                     ' the current p1-p2 line.
-                    p1 = Coords.Near(p02, cv.StartPoint, cv.EndPoint).Project(p1, p2)
+                    p1 = Coords.Near(p02, cv.StartPoint, cv.EndPoint).Project(p1, p2, True)
                 ElseIf p02.Inside(cv.StartPoint, cv.EndPoint) Then
-                    p2 = Coords.Near(p01, cv.StartPoint, cv.EndPoint).Project(p1, p2)
+                    p2 = Coords.Near(p01, cv.StartPoint, cv.EndPoint).Project(p1, p2, True)
                 End If
             Next
             ' Stop once the trimmed segment is shorter than 10 units.
@@ -70,6 +70,7 @@ Public Module cmdWSections
     Public Function IsOverrideBoth(cv As Curve, thatcv As Curve, Optional tol As Double = 0.001, Optional delta As Double = 0.01) As Boolean
         Return CheckOverrides.IsOverrideTo(cv, thatcv, tol, delta) OrElse CheckOverrides.IsOverrideTo(thatcv, cv, tol, delta)
     End Function
+    <System.Runtime.CompilerServices.Extension()>
     Public Function GetAsVector(cv As Curve) As Vector3d
         If cv IsNot Nothing AndAlso cv.Length > 0 Then
             Return cv.StartPoint.GetVectorTo(cv.EndPoint).GetNormal

@@ -290,7 +290,7 @@ Module createW3D
                             If ls249.Count > 0 Then
                                 ' A hole is cut from the slab region before extrusion when its
                                 ' curve crosses the slab outline or its centre lies inside it.
-                                For Each s In ls249.Where(Function(h) h.Curve.IntersectP(seg.Curve, Intersect.OnBothOperands) OrElse h.Curve.MiddleCenter.Inside(seg.Curve.Coordinates))
+                                For Each s In ls249.Where(Function(h) h.Curve.IntersectP(seg.Curve, Intersect.OnBothOperands) OrElse Mat_Bang_Dam.Coords.Inside(h.Curve.MiddleCenter, seg.Curve.Coordinates))
                                     Dim r = s.Curve.ToRegion
                                     If r.IsNN Then
                                         reg1.BooleanOperation(BooleanOperationType.BoolSubtract, r)
@@ -417,11 +417,11 @@ Module createW3D
                     ' If any trace's start, end or midpoint lies more than 1 from the outline and
                     ' outside it, the outline is rejected.
                     If traces.Any(Function(x) (x.StartPoint.MinDist(crv, False) > 1 AndAlso
-                                  Not x.StartPoint.Inside(cds)) OrElse
+                                  Not Mat_Bang_Dam.Coords.Inside(x.StartPoint, cds)) OrElse
                                   (x.EndPoint.MinDist(crv, False) > 1 AndAlso
-                                  Not x.EndPoint.Inside(cds)) OrElse
+                                  Not Mat_Bang_Dam.Coords.Inside(x.EndPoint, cds)) OrElse
                                   (x.MidPoint.MinDist(crv, False) > 1 AndAlso
-                                  Not x.MidPoint.Inside(cds))) Then
+                                  Not Mat_Bang_Dam.Coords.Inside(x.MidPoint, cds))) Then
                         Return Nothing
                     End If
                     ' A top sweep runs down Hd - H1 - H2 from pt. Otherwise the sweep covers the
@@ -456,7 +456,7 @@ Module createW3D
                     s3.SetLayer(LA_BT)
                     s3.AddXdata("MIVELIA.PRC.3DSOLID", mb.ObjectId, ln.StartPoint, ln.EndPoint)
                     ' The quantities are scaled by 0.001, so a length of 3000 is written as 3.
-                    s3.WriteQto_Wall(ln.Length * 0.001, mb.H * 0.001, mb.B * 0.001, 0)
+                    SaveQtoXdata3D.WriteQto_Wall(s3, ln.Length * 0.001, mb.H * 0.001, mb.B * 0.001, 0)
                     s3.ColorIndex = color
                     s3.ToDatabase(tr, btr)
                     ' The lowest face centroid is moved to the line midpoint. The wall therefore

@@ -48,7 +48,7 @@ Module ArrangeSorts
         Dim vpl As Vector3d = v.RotateBy(PI / 2, Vector3d.ZAxis)
         Dim pm As Point3d = p2 + vpl
         ' The perpendicular is flipped so that rows grow into the outline. k changes sign with it.
-        If Not pm.Inside(pC) Then
+        If Not Mat_Bang_Dam.Coords.Inside(pm, pC) Then
             vpl = vpl.RotateBy(PI, Vector3d.ZAxis)
             k *= -1
         End If

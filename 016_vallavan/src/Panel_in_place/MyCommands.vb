@@ -93,8 +93,8 @@ Namespace Panel_in_place
                             If Not String.IsNullOrEmpty(strNum) Then
                                 ' A repeated number joins the existing group, so each key appears
                                 ' in assLst only once.
-                                If assLst.Any(Function(x) Eq(x.Key, strNum)) Then
-                                    assLst.FirstOrDefault(Function(x) Eq(x.Key, strNum)).Value.Add(item)
+                                If assLst.Any(Function(x) Mat_Bang_Dam.Maths.Eq(x.Key, strNum)) Then
+                                    assLst.FirstOrDefault(Function(x) Mat_Bang_Dam.Maths.Eq(x.Key, strNum)).Value.Add(item)
                                 Else
                                     assLst.Add(New KeyValuePair(Of String, List(Of Region))(strNum, New List(Of Region) From {item}))
                                 End If
@@ -111,9 +111,9 @@ Namespace Panel_in_place
                         Dim Am = item.Key
                         ' Each layer is counted separately with its own tag: FULL with H as "V",
                         ' FULL1 with H1 as "v", FULL2 with H as "s".
-                        lst_CutOuts.Add(cmdPIC.PICCountSimple(lst.Where(Function(s) Eq(s.Layer, "sxCAD.PIP.PAN.FULL")).ToList, detail, I, W, H, Am, lst_XdataConnect, lst_CutOutBoundary, "V"))
+                        lst_CutOuts.Add(cmdPIC.PICCountSimple(lst.Where(Function(s) Mat_Bang_Dam.Maths.Eq(s.Layer, "sxCAD.PIP.PAN.FULL")).ToList, detail, I, W, H, Am, lst_XdataConnect, lst_CutOutBoundary, "V"))
                         If lst.Any(Function(s) Equals(s.Layer, "sxCAD.PIP.PAN.FULL1")) Then
-                            lst_CutOuts.Add(cmdPIC.PICCountSimple(lst.Where(Function(s) Eq(s.Layer, "sxCAD.PIP.PAN.FULL1")).ToList, detail, I, W, cach, Am, lst_XdataConnect, lst_CutOutBoundary, "v"))
+                            lst_CutOuts.Add(cmdPIC.PICCountSimple(lst.Where(Function(s) Mat_Bang_Dam.Maths.Eq(s.Layer, "sxCAD.PIP.PAN.FULL1")).ToList, detail, I, W, cach, Am, lst_XdataConnect, lst_CutOutBoundary, "v"))
                         End If
                         If lst.Any(Function(s) Equals(s.Layer, "sxCAD.PIP.PAN.FULL2")) Then
                             lst_CutOuts.Add(cmdPIC.PICCountSimple(lst.Where(Function(s) s.Layer.Any("sxCAD.PIP.PAN.FULL2")).ToList, detail, I, W, H, Am, lst_XdataConnect, lst_CutOutBoundary, "s"))
@@ -124,9 +124,9 @@ Namespace Panel_in_place
                     ' What is left in olds is counted under the fixed name "Viên lẻ". SPIPManual
                     ' stores the same name on panels drawn by hand.
                     If olds.Count > 0 Then
-                        lst_CutOuts.Add(cmdPIC.PICCountSimple(olds.Where(Function(s) Eq(s.Layer, "sxCAD.PIP.PAN.FULL")).ToList, detail, I, W, H, "Viên lẻ", lst_XdataConnect, lst_CutOutBoundary, "V"))
+                        lst_CutOuts.Add(cmdPIC.PICCountSimple(olds.Where(Function(s) Mat_Bang_Dam.Maths.Eq(s.Layer, "sxCAD.PIP.PAN.FULL")).ToList, detail, I, W, H, "Viên lẻ", lst_XdataConnect, lst_CutOutBoundary, "V"))
                         If olds.Any(Function(s) Equals(s.Layer, "sxCAD.PIP.PAN.FULL1")) Then
-                            lst_CutOuts.Add(cmdPIC.PICCountSimple(olds.Where(Function(s) Eq(s.Layer, "sxCAD.PIP.PAN.FULL1")).ToList, detail, I, W, cach, "Viên lẻ", lst_XdataConnect, lst_CutOutBoundary, "v"))
+                            lst_CutOuts.Add(cmdPIC.PICCountSimple(olds.Where(Function(s) Mat_Bang_Dam.Maths.Eq(s.Layer, "sxCAD.PIP.PAN.FULL1")).ToList, detail, I, W, cach, "Viên lẻ", lst_XdataConnect, lst_CutOutBoundary, "v"))
                         End If
                         If olds.Any(Function(s) Equals(s.Layer, "sxCAD.PIP.PAN.FULL2")) Then
                             lst_CutOuts.Add(cmdPIC.PICCountSimple(olds.Where(Function(s) s.Layer.Any("sxCAD.PIP.PAN.FULL2")).ToList, detail, I, W, H, "Viên lẻ", lst_XdataConnect, lst_CutOutBoundary, "s"))
@@ -204,7 +204,7 @@ Namespace Panel_in_place
             Dim pts = JigPolyline.GetPolylinePTS(ed, True, False)
             ' Fewer than three points cannot enclose an area.
             If pts.Count < 3 Then Exit Sub
-            Dim pNew = pts.ToArray.FromVertexs
+            Dim pNew = Mat_Bang_Dam.Curves.FromVertexs(pts.ToArray)
             pNew.Closed = True
             ' Outlines of 1.0 square drawing unit or less are ignored.
             If pNew.IsNN AndAlso pNew.Area > 1.0 Then
@@ -514,13 +514,13 @@ boundary_done:
                                 ' 600 panels that is 750 to 1350, shifted by 300.
                                 Dim ArrowW = CreateArrow(middlePoint + direction * (W + 0.25 * Math.Min(H, W)), middlePoint + direction * (W + 1.25 * Math.Min(H, W)), 45, 35, 10, False)
                                 ArrowW.ColorIndex = 4
-                                ArrowW.Move(direction1 * 0.5 * Math.Min(H, W))
+                                AddColumnItems.Move(ArrowW, direction1 * 0.5 * Math.Min(H, W))
                                 Tbls.SetLayer(ArrowW, "sxCAD.PIP.PAN.PLINE")
                                 ArrowW.ToDatabase(tr, btr)
                                 Dim ArrowH = CreateArrow(middlePoint + direction1 * (H + 0.25 * Math.Min(H, W)), middlePoint + direction1 * (H + 1.25 * Math.Min(H, W)), 45, 35, 10, False)
                                 ArrowH.ColorIndex = 4
                                 Tbls.SetLayer(ArrowH, "sxCAD.PIP.PAN.PLINE")
-                                ArrowH.Move(direction * 0.5 * Math.Min(H, W))
+                                AddColumnItems.Move(ArrowH, direction * 0.5 * Math.Min(H, W))
                                 ArrowH.ToDatabase(tr, btr)
                             End If
                         End If

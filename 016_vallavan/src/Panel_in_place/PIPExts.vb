@@ -218,7 +218,7 @@ Module PIPExts
         For Each pt In lp
             ' Points come in pairs per edge, so odd indices start the corner arc to the next edge;
             ' the sign follows the winding so every corner turns the same way.
-            rou.AddVertexAt(rou.NumberOfVertices, pt.To2d, If(lp.IndexOf(pt) Mod 2 = 1, If(lp.IsClockwise, -b, b), 0), 0, 0)
+            rou.AddVertexAt(rou.NumberOfVertices, pt.To2d, If(lp.IndexOf(pt) Mod 2 = 1, If(Mat_Bang_Dam.Coords.IsClockwise(lp), -b, b), 0), 0, 0)
         Next
         rou.Closed = True
         Return rou

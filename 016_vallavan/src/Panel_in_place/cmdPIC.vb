@@ -20,7 +20,7 @@ Module cmdPIC
                             Optional vname As String = "V") As List(Of String)
         Dim db As Database = HostApplicationServices.WorkingDatabase
         Dim ss = New List(Of String)
-        Dim doc As Document = Application.DocumentManager.MdiActiveDocument
+        Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument
         Dim ed As Editor = doc.Editor
         Using doc.LockDocument
             Using tr As Transaction = db.TransactionManager.StartTransaction()
@@ -73,7 +73,7 @@ Module cmdPIC
                             End If
                             ' The group name and label are kept in xdata, where PICCount reads the
                             ' name back.
-                            If x.Region.IsNN Then AddXdata(x.Region, xName, name, V)
+                            If x.Region.IsNN Then AddXdata(x.Region, PIPExts.XName, name, V)
                         Next
                         Dim sx As New List(Of String)
                         If x1.HasValue Then
@@ -139,7 +139,7 @@ Module cmdPIC
             Else
                 ' Tiles are laid out 10 per row, 1.5 tile widths apart, with rows going downward.
                 Dim pan As New PanelInPlace(New Point3d(p0.X + x0 * 1.5 * w, p0.Y - y0 * 1.5 * Max(w, h), 0), w, h)
-                pan.Name = If(r.Nth(2, xName), "")
+                pan.Name = If(r.Nth(2, PIPExts.XName), "")
                 pan.Append(r, True, pan.Name)
                 pans.Add(pan)
                 x0 += 1
@@ -155,7 +155,7 @@ Module cmdPIC
             If r.ColorIndex = 30 OrElse r.ColorIndex = 4 Then
                 Continue For
             Else
-                Dim name = If(r.Nth(2, xName), "")
+                Dim name = If(r.Nth(2, PIPExts.XName), "")
                 Dim added = False
                 If pans.Count > 0 Then
                     Dim i = 0

@@ -91,7 +91,7 @@ Namespace Shop_Thep_BatKy
                         ' Exploding it gives straight pieces.
                         Dim ld1 = TryCast(ent.Clone, Leader)
                         If ld1 IsNot Nothing Then
-                            Dim pts = ld1.GetCoordinates
+                            Dim pts = AnalyzerLayers.GetCoordinates(ld1)
                             If pts.Count > 1 Then
                                 ' Create a single Polyline from all vertices
                                 Dim pl = New Polyline
@@ -133,7 +133,7 @@ Namespace Shop_Thep_BatKy
                         ' For blocks, only DBText pieces are kept. Curves inside a block never
                         ' become steel or leaders.
                         If br1 IsNot Nothing Then
-                            For Each obj1 In br1.BurstDBS
+                            For Each obj1 In ShopThepExts.BurstDBS(br1)
                                 Dim t1 = TryCast(obj1, DBText)
                                 If t1 IsNot Nothing AndAlso Not String.IsNullOrEmpty(t1.TextString) Then
                                     allTexts.Add(t1)
@@ -166,7 +166,7 @@ Namespace Shop_Thep_BatKy
                     ' --- Split curves: steels on the steel layers, longest first ---
                     ' noiLine=True: nối các đường thép liên tục
                     ' noiLine=False: đếm số lượng thanh (mỗi thanh riêng biệt)
-                    Dim steelForThongKe = (From x In steelCurves Where layerSteels0.Any(Function(s) Eq(s, x.Layer))).
+                    Dim steelForThongKe = (From x In steelCurves Where layerSteels0.Any(Function(s) Mat_Bang_Dam.Maths.Eq(s, x.Layer))).
                         OrderBy(Function(x) -x.Length).ToList
                     ' Curves off the steel layers are not counted. They can still act as leaders
                     ' when they lie on the note layer.
@@ -197,7 +197,7 @@ Namespace Shop_Thep_BatKy
                     ' Curves on the note layer are added as leader candidates only when at least
                     ' one non-empty note layer name was given.
                     If layerMongDon.Any(Function(s) Not String.IsNullOrEmpty(s)) Then
-                        leaders.AddRange(steelUncommon.Where(Function(x) layerMongDon.Any(Function(s) Eq(s, x.Layer))))
+                        leaders.AddRange(steelUncommon.Where(Function(x) layerMongDon.Any(Function(s) Mat_Bang_Dam.Maths.Eq(s, x.Layer))))
                     End If
                     Editor.WriteMessage($"{vbCrLf}[DEBUG] Segments tìm được: {segments.Count} | Curves tổng: {steelForThongKe.Count} | Texts tổng: {allTexts.Count}")
                     Editor.WriteMessage($"{vbCrLf}[DEBUG] LayerSteel={wpf.LayerSteel.Text} | LayerText={wpf.LayerText.Text} | Radius={searchRadius}")
@@ -300,7 +300,7 @@ Namespace Shop_Thep_BatKy
                 .CVMax = cv,
                 .CVS = connected.ToList,
                 .IsUp = True,
-                .Elevation = MidPoint(cv).Y,
+                .Elevation = Mat_Bang_Dam.Curves.MidPoint(cv).Y,
                 .SteelInfor = New SteelInfor()
             }
                 If curveToId.ContainsKey(cv) Then seg.ObjectId = curveToId(cv)
@@ -399,13 +399,13 @@ Namespace Shop_Thep_BatKy
     layerSH As List(Of String))
 
             ' Filter texts to only those containing diameter symbols
-            Dim textPatterns = allTexts.Where(Function(x) layerText.Any(Function(s) Eq(s, x.Layer)) AndAlso
+            Dim textPatterns = allTexts.Where(Function(x) layerText.Any(Function(s) Mat_Bang_Dam.Maths.Eq(s, x.Layer)) AndAlso
                                                           x.TextString.Any(AnalyzerSteels.DiaSymbols.ToArray)).ToList
 
             ' SH texts: for modes without SH in the steel text, collect them separately
             Dim hasSH = (mode = "Tự động" OrElse mode = "SLφDK" OrElse mode = "SLφDK-L")
             Dim shTexts = If(hasSH,
-                 allTexts.Where(Function(x) layerSH.Any(Function(s) Eq(s, x.Layer)) AndAlso
+                 allTexts.Where(Function(x) layerSH.Any(Function(s) Mat_Bang_Dam.Maths.Eq(s, x.Layer)) AndAlso
                                 Not Regex.IsMatch(x.TextString, "\d+" & DiaPattern & "\d+", RegexOptions.IgnoreCase)).ToList,
                  New List(Of DBText))
             Editor.WriteMessage($"{vbCrLf}[DEBUG] txtsDK={textPatterns.Count} | segments={segments.Count} | leaders={leaderCurves.Count}")
@@ -655,7 +655,7 @@ Namespace Shop_Thep_BatKy
             Dim cntc As Integer = 0
             For Each seg In segments
                 If seg.Curve Is Nothing Then Continue For
-                Dim c = MidPoint(seg.Curve)
+                Dim c = Mat_Bang_Dam.Curves.MidPoint(seg.Curve)
                 sumX += c.X : sumY += c.Y : sumZ += c.Z
                 cntc += 1
             Next
@@ -697,7 +697,7 @@ Namespace Shop_Thep_BatKy
                 ' Data is saved before the move. MiddleCenter is recomputed at 649 after the move,
                 ' and the callouts use that value.
                 seg.SteelInfor.SaveTo(seg.Curve)
-                seg.MiddleCenter = MidPoint(seg.Curve)
+                seg.MiddleCenter = Mat_Bang_Dam.Curves.MidPoint(seg.Curve)
 
                 ' Move to final placement
                 seg.Curve.TransformBy(Matrix3d.Displacement(moveVec))
@@ -711,7 +711,7 @@ Namespace Shop_Thep_BatKy
                     seg.Curve.AddXdata(TraceXName, TraceMap(seg).SourceTextId.Handle.ToString(), TraceMap(seg).SourceTextPosition)
                 End If
 
-                seg.MiddleCenter = MidPoint(seg.Curve)
+                seg.MiddleCenter = Mat_Bang_Dam.Curves.MidPoint(seg.Curve)
             Next
         End Sub
         ' =============================================================================

@@ -64,8 +64,8 @@ Module DocThongTinDamExts
         'lấy extend và các đường
         Dim ds_curves = Mat_Bang_Dam.DBObjectCollections.ToList(Of Adb.Curve)(ls, Nothing)
         Dim lines = ds_curves _
-          .Where(Function(x) lyprofiles.Any(Function(a) Eq(a, x.Layer))).ToList
-        Dim exts = ls.GetExtents
+          .Where(Function(x) lyprofiles.Any(Function(a) Mat_Bang_Dam.Maths.Eq(a, x.Layer))).ToList
+        Dim exts = Tao_Thep.DBObjectCollectionExtensions.GetExtents(ls)
         'tìm dầm chính
         Dim len = CutSteelJig.MaxGoi * 0.5
         Dim dambt As DamBT = Nothing
@@ -77,8 +77,8 @@ Module DocThongTinDamExts
           If xacdinhgoi Then
             daucots = New List(Of Goi)
             Dim rect = Mat_Bang_Tuong.InsertColumns.GetRectangle(ed, vbLf & "Specify first corner", vbLf & "Second corner")
-            While rect.Width > 1 'kiểm tra xem có đang chọn được hay không?
-              daucots.Add(New Goi With {.Extents = rect, .Length = rect.Width})
+            While Mat_Bang_Dam.GeometryExtensions.Width(rect) > 1 'kiểm tra xem có đang chọn được hay không?
+              daucots.Add(New Goi With {.Extents = rect, .Length = Mat_Bang_Dam.GeometryExtensions.Width(rect)})
               rect = Mat_Bang_Tuong.InsertColumns.GetRectangle(ed, vbLf & "Specify first corner", vbLf & "Second corner")
             End While
           End If
@@ -89,7 +89,7 @@ Module DocThongTinDamExts
           Dim mcl = dambts.Count = 0
           If mcl Then Return Nothing
           ' When several zones exist, the one whose centre is nearest the selection's centre wins.
-          dambt = If(dambts.IsNN AndAlso dambts.Count > 0, dambts.OrderBy(Function(x) exts.MiddleCenter.Dist2d(x.Extents.MiddleCenter)).FirstOrDefault, Nothing)
+          dambt = If(dambts.IsNN AndAlso dambts.Count > 0, dambts.OrderBy(Function(x) Mat_Bang_Dam.Coords.Dist2d(Mat_Bang_Dam.GeometryExtensions.MiddleCenter(exts), Mat_Bang_Dam.GeometryExtensions.MiddleCenter(x.Extents))).FirstOrDefault, Nothing)
         End If
         Return dambt
       End Using

@@ -16,7 +16,7 @@ Module BeThepMdl
 
     Sub CutPolyline_auto()
         Dim ed = Curs.Editor
-        Dim line = GetLine(ed)
+        Dim line = Voids.GetLine(ed)
         If line Is Nothing Then Return
         If line.Length < 1 Then Return
 
@@ -35,7 +35,7 @@ Module BeThepMdl
                 .MessageForAdding = "Select a single object: "
             }
             pps = ed.GetSelection(opt, ss)
-            ed.ClearMarkup()
+            MarkupExtensions1.ClearMarkup(ed)
             If pps.Status <> PromptStatus.OK Then Return
         End If
 
@@ -50,7 +50,7 @@ Module BeThepMdl
             ReadStFromTaoThep(cl)
             Dim lowerleft = InsertSteelBlocks2.GetLowerLeft(line.StartPoint, line.EndPoint)
             Dim upperright = InsertSteelBlocks2.GetUpperRight(line.StartPoint, line.EndPoint)
-            Dim mt = Matrix3d.Rotation(lowerleft.GetAngleTo(upperright), Vector3d.ZAxis, line.MidPoint)
+            Dim mt = Matrix3d.Rotation(Mat_Bang_Dam.Point3dExtensions.GetAngleTo(lowerleft, upperright), Vector3d.ZAxis, line.MidPoint)
             If cr.IsNN Then
                 Dim l As Line = TryCast(cr, Line)
                 ' A plain Line is replaced by a polyline with the same properties so that step
@@ -66,7 +66,7 @@ Module BeThepMdl
                 ' common frame; the inverse is applied after saving.
                 line.TransformBy(mt)
                 cr.TransformBy(mt)
-                Dim xh = Regs.Get(kpath, "BeThepD", 0, Nothing)
+                Dim xh = Panel_in_place.Regs.Get(kpath, "BeThepD", 0, Nothing)
                 Dim vtrack = Vector3d.YAxis * xh
                 If xh <> 0 Then
                     ' The step runs from the cut's start point to this raised end, which becomes

@@ -49,7 +49,7 @@ Module CatThepSanMdl
             If _Plans.Count > 0 Then
                 ' The plan is found from the first region's centre only. Every selected bar gets
                 ' that plan's top/bottom side.
-                Dim foundPlan As Plan = _Plans.FirstOrDefault(Function(x) SteelRegions(0).Center.MiddleCenter.Inside(x.Coordinates50))
+                Dim foundPlan As Plan = _Plans.FirstOrDefault(Function(x) Mat_Bang_Dam.Coords.Inside(SteelRegions(0).Center.MiddleCenter, x.Coordinates50))
                 If foundPlan.IsNN Then
                     Call foundPlan.GenerateEdgeBoundaries()
                     IsUp = foundPlan.IsUp
@@ -271,7 +271,7 @@ Module CatThepSanMdl
             Dim btr = CType(tr.GetObject(_db.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
             ' Capture the last entity before anything is drawn. The handle comparison at the end
             ' of the transaction uses it to find what this call added.
-            Dim id01 = Utils.EntLast()
+            Dim id01 = Autodesk.AutoCAD.Internal.Utils.EntLast()
             Dim steels = New List(Of PointProfile)
             For Each junk As Curve In curvethep
                 If IsNN(st01.SteelInfor.BlockReference) Then
@@ -396,7 +396,7 @@ Module CatThepSanMdl
                                 Dim objs = TaoGhiChu_Shop_Dam(ps01.SteelInfor, lr1, tr, btr, Nothing, True)
                                 ' The size label is the first note text containing %%c, the
                                 ' AutoCAD diameter code.
-                                Dim kich_thuoc As DBText = CType(objs.FirstOrDefault(Function(x) TypeOf x Is DBText And x.Textstring(Nothing).Contains("%%c")), DBText)
+                                Dim kich_thuoc As DBText = CType(objs.FirstOrDefault(Function(x) TypeOf x Is DBText And Tao_Thep.Ents.Textstring(x, Nothing).Contains("%%c")), DBText)
                                 ' DAI is refreshed from the drawn piece after the note is created.
                                 ' The label is then rewritten as count%%cdiameter a spacing
                                 ' -L=length, with the length passed through SteelInfor.Round with
@@ -511,7 +511,7 @@ Module CatThepSanMdl
                                 End If
                                 ps01.SteelInfor.SaveTo(lr1)
                                 Dim objs = TaoGhiChu_Shop_Dam(ps01.SteelInfor, lr1, tr, btr, Nothing, True)
-                                Dim kich_thuoc As DBText = CType(objs.FirstOrDefault(Function(x) TypeOf x Is DBText And x.Textstring(Nothing).Contains("%%c")), DBText)
+                                Dim kich_thuoc As DBText = CType(objs.FirstOrDefault(Function(x) TypeOf x Is DBText And Tao_Thep.Ents.Textstring(x, Nothing).Contains("%%c")), DBText)
                                 ps01.SteelInfor.DAI = CStr(Math.Round(lr1.Length))
                                 If kich_thuoc.IsNN Then kich_thuoc.TextString = $"{ps01.SteelInfor.SL1}%%c{ps01.SteelInfor.DK}a{ps01.SteelInfor.A}" &
                                                                     "-L=" & SteelInfor.Round(Mat_Bang_Dam.Maths.CDouble(ps01.SteelInfor.DAI, 0), 10).ToString("0")

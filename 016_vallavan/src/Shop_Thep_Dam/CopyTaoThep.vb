@@ -61,8 +61,8 @@ Public Class CopyTaoThep
                 ' Shifting the curves so their extents' middle sits at the origin makes the later
                 ' displacement by the picked point land that middle exactly on it. For example, a
                 ' middle at (1000,500) and a pick at (3000,200) leave the middle at (3000,200).
-                Dim cvsExt = cvs.GetExtents
-                Dim midCenter = cvsExt.MiddleCenter
+                Dim cvsExt = DBObjectCollections.GetExtents(cvs)
+                Dim midCenter = Mat_Bang_Dam.GeometryExtensions.MiddleCenter(cvsExt)
                 For Each ent As Entity In cvs
                     ent.TransformBy(Matrix3d.Displacement(-midCenter.GetAsVector))
                 Next
@@ -124,8 +124,8 @@ Public Class CopyTaoThep
 
                 'Di chuyển về gốc tọa độ 0,0
                 Dim cvs = ThepCatDams.Select(Function(x) x.Curve).ToCollection
-                Dim cvsExt = cvs.GetExtents
-                Dim middleCenter = cvsExt.MiddleCenter
+                Dim cvsExt = DBObjectCollections.GetExtents(cvs)
+                Dim middleCenter = Mat_Bang_Dam.GeometryExtensions.MiddleCenter(cvsExt)
                 For Each ent As Entity In cvs
                     ent.TransformBy(Matrix3d.Displacement(-middleCenter.GetAsVector))
                 Next
@@ -167,8 +167,8 @@ Public Class CopyTaoThep
                                     ' shows as 1235.
                                     Dim lamtron1 As Integer = 0
                                     Try
-                                        If MyCommands._TaoThepWPF IsNot Nothing AndAlso MyCommands._TaoThepWPF.LamtronL IsNot Nothing AndAlso MyCommands._TaoThepWPF.LamtronL.SelectedValue IsNot Nothing Then
-                                            Integer.TryParse(MyCommands._TaoThepWPF.LamtronL.SelectedValue.ToString, lamtron1)
+                                        If Tao_Thep.MyCommands._TaoThepWPF IsNot Nothing AndAlso Tao_Thep.MyCommands._TaoThepWPF.LamtronL IsNot Nothing AndAlso Tao_Thep.MyCommands._TaoThepWPF.LamtronL.SelectedValue IsNot Nothing Then
+                                            Integer.TryParse(Tao_Thep.MyCommands._TaoThepWPF.LamtronL.SelectedValue.ToString, lamtron1)
                                         End If
                                     Catch ex As Autodesk.AutoCAD.Runtime.Exception
                                         lamtron1 = 0
@@ -241,8 +241,8 @@ Public Class CopyTaoThep
                             ' and keep the longest result. The result is accepted only when it is
                             ' longer than 65% of the original: for a 1000-long bar it must exceed
                             ' 650. Otherwise, or on any exception, cv stays as it was.
-                            Dim pline = DBObjectCollections.ToList(Of Curve)(Mat_Bang_Dam.Curves.Explode(cv), Nothing).RemoveArcs(0.1).TryCombine(False, 3).OfType(Of Curve).OrderBy(Function(x) x.Length).LastOrDefault
-                            If pline IsNot Nothing AndAlso (pline.Length > 0.65 * cv.Length) Then
+                            Dim pline = DBObjectCollections.ToList(Of Curve)(Mat_Bang_Dam.Curves.Explode(cv), Nothing).RemoveArcs(0.1).TryCombine(False, 3).OfType(Of Curve).OrderBy(Function(x) Mat_Bang_Dam.Curves.Length(x)).LastOrDefault
+                            If pline IsNot Nothing AndAlso (Mat_Bang_Dam.Curves.Length(pline) > 0.65 * Mat_Bang_Dam.Curves.Length(cv)) Then
                                 cv = pline.Flatten
                             End If
                         Catch
@@ -298,7 +298,7 @@ Public Class CopyTaoThep
 
                             ' Legs shorter than 50 drawing units in plan get no dimension. A
                             ' 40-long leg is skipped.
-                            If sp.Dist2d(ep) < 50 Then
+                            If Mat_Bang_Dam.Coords.Dist2d(sp, ep) < 50 Then
                                 Continue For
                             End If
 
@@ -315,8 +315,8 @@ Public Class CopyTaoThep
 
                             Dim lamtron1 As Integer = 0
                             Try
-                                If MyCommands._TaoThepWPF IsNot Nothing AndAlso MyCommands._TaoThepWPF.LamtronL IsNot Nothing AndAlso MyCommands._TaoThepWPF.LamtronL.SelectedValue IsNot Nothing Then
-                                    Integer.TryParse(MyCommands._TaoThepWPF.LamtronL.SelectedValue.ToString, lamtron1)
+                                If Tao_Thep.MyCommands._TaoThepWPF IsNot Nothing AndAlso Tao_Thep.MyCommands._TaoThepWPF.LamtronL IsNot Nothing AndAlso Tao_Thep.MyCommands._TaoThepWPF.LamtronL.SelectedValue IsNot Nothing Then
+                                    Integer.TryParse(Tao_Thep.MyCommands._TaoThepWPF.LamtronL.SelectedValue.ToString, lamtron1)
                                 End If
                             Catch ex As Autodesk.AutoCAD.Runtime.Exception
                                 lamtron1 = 0
@@ -352,8 +352,8 @@ Public Class CopyTaoThep
 
                             Dim lamtron1 As Integer = 0
                             Try
-                                If MyCommands._TaoThepWPF IsNot Nothing AndAlso MyCommands._TaoThepWPF.LamtronL IsNot Nothing AndAlso MyCommands._TaoThepWPF.LamtronL.SelectedValue IsNot Nothing Then
-                                    Integer.TryParse(MyCommands._TaoThepWPF.LamtronL.SelectedValue.ToString, lamtron1)
+                                If Tao_Thep.MyCommands._TaoThepWPF IsNot Nothing AndAlso Tao_Thep.MyCommands._TaoThepWPF.LamtronL IsNot Nothing AndAlso Tao_Thep.MyCommands._TaoThepWPF.LamtronL.SelectedValue IsNot Nothing Then
+                                    Integer.TryParse(Tao_Thep.MyCommands._TaoThepWPF.LamtronL.SelectedValue.ToString, lamtron1)
                                 End If
                             Catch ex As Autodesk.AutoCAD.Runtime.Exception
                                 lamtron1 = 0
@@ -384,16 +384,16 @@ Public Class CopyTaoThep
         Dim c As Double = 1
         ' A curve counts as horizontal when its start and end Y differ by no more than 1. Only
         ' horizontal curves longer than 1 on a layer from Defs.LayerBT serve as reference lines.
-        Dim cvListY = cvList.Where(Function(x) x.StartPoint.Y.Eq(x.EndPoint.Y, c)).ToList
+        Dim cvListY = cvList.Where(Function(x) Mat_Bang_Dam.Maths.Eq(x.StartPoint.Y, x.EndPoint.Y, c)).ToList
 
-        Dim cvListCungLayer = cvListY.Where(Function(x) Defs.LayerBT().Any(Function(s) s.Eq(x.Layer)) AndAlso x.Length > 1).ToList
+        Dim cvListCungLayer = cvListY.Where(Function(x) Defs.LayerBT().Any(Function(s) Mat_Bang_Dam.Maths.Eq(s, x.Layer)) AndAlso Mat_Bang_Dam.Curves.Length(x) > 1).ToList
 
         Dim cvListNew As List(Of Curve) = cvListCungLayer.OrderBy(Function(x) x.StartPoint.Y).ToList
 
         '{second Step: Prepare}=========================================================
 
         '===Group steelinfor===========================================================================
-        Dim SteelInfors = ents.Select(Function(x) SteelInfor.ReadFrom(x)).Where(Function(x) x.DK.CDouble(0) > 1).ToList
+        Dim SteelInfors = ents.Select(Function(x) Mat_Bang_Dam.SteelInfor.ReadFrom(x)).Where(Function(x) x.DK.CDouble(0) > 1).ToList
         Dim allcuvestemp = DBObjectCollections.ToList(Of Curve)(CmdTaoMatCatDams.Explode(ents.ToCollection), Nothing)
 
         'Them ta y/ trung lap
@@ -443,16 +443,16 @@ Public Class CopyTaoThep
                 Pls1.Add(pl9)
             End If
             Mat_Bang_Dam.ListExtensions.Add(heightCurves2, Pls1)
-            Dim cvMax = Pls1.OrderBy(Function(x) -x.Length).FirstOrDefault
+            Dim cvMax = Pls1.OrderBy(Function(x) -Mat_Bang_Dam.Curves.Length(x)).FirstOrDefault
 
             If cvMax Is Nothing Then Continue For
             ' Either reference line may be Nothing when none lies above or below. Ties in distance
             ' keep the lower-Y line first because the sort is stable.
-            Dim cvUp = cvListNew.Where(Function(x) x.MidPoint.Y > cvMax.MidPoint.Y).
-                                OrderBy(Function(x) x.MidPoint.Dist2d(cvMax.MidPoint)).
+            Dim cvUp = cvListNew.Where(Function(x) Mat_Bang_Dam.Curves.MidPoint(x).Y > Mat_Bang_Dam.Curves.MidPoint(cvMax).Y).
+                                OrderBy(Function(x) Mat_Bang_Dam.Coords.Dist2d(Mat_Bang_Dam.Curves.MidPoint(x), Mat_Bang_Dam.Curves.MidPoint(cvMax))).
                                 FirstOrDefault
-            Dim cvDown = cvListNew.Where(Function(x) x.MidPoint.Y < cvMax.MidPoint.Y).
-                                OrderBy(Function(x) x.MidPoint.Dist2d(cvMax.MidPoint)).
+            Dim cvDown = cvListNew.Where(Function(x) Mat_Bang_Dam.Curves.MidPoint(x).Y < Mat_Bang_Dam.Curves.MidPoint(cvMax).Y).
+                                OrderBy(Function(x) Mat_Bang_Dam.Coords.Dist2d(Mat_Bang_Dam.Curves.MidPoint(x), Mat_Bang_Dam.Curves.MidPoint(cvMax))).
                                 FirstOrDefault
 
             ' Defaults come from the form. SLA is the per-member count times the member count, so
@@ -480,7 +480,7 @@ Public Class CopyTaoThep
 
             Dim isdai14 As Boolean = False
             If cstemp IsNot Nothing AndAlso Not String.IsNullOrEmpty(cstemp.Block) Then
-                isdai14 = cstemp.Block.Eq("TH.14")
+                isdai14 = Mat_Bang_Dam.Maths.Eq(cstemp.Block, "TH.14")
             Else
                 isdai14 = _cnt >= 4
             End If
@@ -505,7 +505,7 @@ Public Class CopyTaoThep
                     ' For other bars, arcs are dropped and the pieces are joined with a gap
                     ' tolerance of 10. The longest joined curve becomes the bar.
                     ThepCatDam.Curve = TryCast(ThepCatDam.CVS.RemoveArcs(0.1).TryCombine(False, Tolerance).OfType(Of Curve).
-                        OrderBy(Function(x) x.Length).LastOrDefault, Curve)
+                        OrderBy(Function(x) Mat_Bang_Dam.Curves.Length(x)).LastOrDefault, Curve)
                 End If
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
 
@@ -566,16 +566,16 @@ Public Class CopyTaoThep
         Dim cvList = DBObjectCollections.ToList(Of Curve)(ents, Nothing)
 
         Dim c As Double = 1
-        Dim cvListY = cvList.Where(Function(x) x.StartPoint.Y.Eq(x.EndPoint.Y, c)).ToList
+        Dim cvListY = cvList.Where(Function(x) Mat_Bang_Dam.Maths.Eq(x.StartPoint.Y, x.EndPoint.Y, c)).ToList
 
-        Dim cvListCungLayer = cvListY.Where(Function(x) Defs.LayerBT().Any(Function(s) s.Eq(x.Layer)) AndAlso x.Length > 1).ToList
+        Dim cvListCungLayer = cvListY.Where(Function(x) Defs.LayerBT().Any(Function(s) Mat_Bang_Dam.Maths.Eq(s, x.Layer)) AndAlso Mat_Bang_Dam.Curves.Length(x) > 1).ToList
 
         Dim cvListNew As List(Of Curve) = cvListCungLayer.OrderBy(Function(x) x.StartPoint.Y).ToList
 
         '{second Step: Prepare}=========================================================
 
         '===Group steelinfor===========================================================================
-        Dim SteelInfors = ents.Select(Function(x) SteelInfor.ReadFrom(x)).Where(Function(x) x.DK.CDouble(0) > 1).ToList
+        Dim SteelInfors = ents.Select(Function(x) Mat_Bang_Dam.SteelInfor.ReadFrom(x)).Where(Function(x) x.DK.CDouble(0) > 1).ToList
         Dim allcuvestemp = DBObjectCollections.ToList(Of Curve)(CmdTaoMatCatDams.Explode(ents.ToCollection), Nothing)
 
         'Them ta y/ trung lap
@@ -619,14 +619,14 @@ Public Class CopyTaoThep
                 Pls1.Add(pl9)
             End If
             Mat_Bang_Dam.ListExtensions.Add(heightCurves2, Pls1)
-            Dim cvMax = Pls1.OrderBy(Function(x) -x.Length).FirstOrDefault
+            Dim cvMax = Pls1.OrderBy(Function(x) -Mat_Bang_Dam.Curves.Length(x)).FirstOrDefault
 
             If cvMax Is Nothing Then Continue For
-            Dim cvUp = cvListNew.Where(Function(x) x.MidPoint.Y > cvMax.MidPoint.Y).
-                                OrderBy(Function(x) x.MidPoint.Dist2d(cvMax.MidPoint)).
+            Dim cvUp = cvListNew.Where(Function(x) Mat_Bang_Dam.Curves.MidPoint(x).Y > Mat_Bang_Dam.Curves.MidPoint(cvMax).Y).
+                                OrderBy(Function(x) Mat_Bang_Dam.Coords.Dist2d(Mat_Bang_Dam.Curves.MidPoint(x), Mat_Bang_Dam.Curves.MidPoint(cvMax))).
                                 FirstOrDefault
-            Dim cvDown = cvListNew.Where(Function(x) x.MidPoint.Y < cvMax.MidPoint.Y).
-                                OrderBy(Function(x) x.MidPoint.Dist2d(cvMax.MidPoint)).
+            Dim cvDown = cvListNew.Where(Function(x) Mat_Bang_Dam.Curves.MidPoint(x).Y < Mat_Bang_Dam.Curves.MidPoint(cvMax).Y).
+                                OrderBy(Function(x) Mat_Bang_Dam.Coords.Dist2d(Mat_Bang_Dam.Curves.MidPoint(x), Mat_Bang_Dam.Curves.MidPoint(cvMax))).
                                 FirstOrDefault
 
             Dim ThepCatDam As New SteelSegment With {.Elevation = cvMax.MidPoint.Y,
@@ -646,7 +646,7 @@ Public Class CopyTaoThep
             Try
 
                 ThepCatDam.Curve = TryCast(ThepCatDam.CVS.RemoveArcs(0.1).TryCombine(False, Tolerance).OfType(Of Curve).
-                    OrderBy(Function(x) x.Length).LastOrDefault, Curve)
+                    OrderBy(Function(x) Mat_Bang_Dam.Curves.Length(x)).LastOrDefault, Curve)
 
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
 
@@ -688,24 +688,24 @@ Public Class CopyTaoThep
         Return ThepCatDams
     End Function
     Public Function CPTenCK() As String
-        Dim t = MyCommands._TaoThepWPF.TenCK.Text
+        Dim t = Tao_Thep.MyCommands._TaoThepWPF.TenCK.Text
         ' A blank member name falls back to "CK1".
         Return If(String.IsNullOrWhiteSpace(t), "CK1", t)
     End Function
     Public Function CPSLCK() As Double
         ' The member count is never below 1. It also reads as 1 when the form is Nothing or its
         ' text does not parse.
-        Return Math.Max(1, If(sxBasic.VbLanguageExts.IsNN(MyCommands._TaoThepWPF), MyCommands._TaoThepWPF.SoluongCK.Text.CDouble(1), 1))
+        Return Math.Max(1, If(sxBasic.VbLanguageExts.IsNN(Tao_Thep.MyCommands._TaoThepWPF), Tao_Thep.MyCommands._TaoThepWPF.SoluongCK.Text.CDouble(1), 1))
     End Function
     Public Function CPSL1() As Double
-        Return ChenThepWPF.XuLyGiaTri(MyCommands._TaoThepWPF.SL1.Text)
+        Return ChenThepWPF.XuLyGiaTri(Tao_Thep.MyCommands._TaoThepWPF.SL1.Text)
     End Function
     Public Function CPDK() As Double
         ' The diameter is never below 6, so "4" becomes 6.
-        Return Math.Max(6, If(sxBasic.VbLanguageExts.IsNN(MyCommands._TaoThepWPF), MyCommands._TaoThepWPF.DK.Text.CDouble(6), 6))
+        Return Math.Max(6, If(sxBasic.VbLanguageExts.IsNN(Tao_Thep.MyCommands._TaoThepWPF), Tao_Thep.MyCommands._TaoThepWPF.DK.Text.CDouble(6), 6))
     End Function
     Public Function CPSH() As String
-        Dim t = MyCommands._TaoThepWPF.SH.Text
+        Dim t = Tao_Thep.MyCommands._TaoThepWPF.SH.Text
         ' A blank shape code falls back to "1".
         Return If(String.IsNullOrWhiteSpace(t), "1", t)
     End Function

@@ -35,7 +35,7 @@ Namespace Shop_Thep_Dam
                     bearings = New DBObjectCollection From {c.Clone()}
                     result = JigTranslationWithoutBasePoint(bearings, basePoint, "Fence", keyword, "Xac dinh vi tri")
                 Else
-                    If Eq(keyword, "Fence") Then
+                    If Mat_Bang_Dam.Maths.Eq(keyword, "Fence") Then
                         Dim lineGoi = Voids.GetLine(ED())
                         ' Fences of 100 drawing units or shorter are ignored, and the command
                         ' ends.
@@ -47,7 +47,7 @@ Namespace Shop_Thep_Dam
                                         Dim crv As Curve = TryCast(id.GetObject(OpenMode.ForRead), Curve)
                                         If crv.IsNN Then
                                             ' Curves on the axis layer never get markers.
-                                            If Not Eq(crv.Layer, LA_TRUC()) Then
+                                            If Not Mat_Bang_Dam.Maths.Eq(crv.Layer, LA_TRUC()) Then
                                                 Dim ptso = TimGiaoCat.IntersectWith(crv, lineGoi, Intersect.OnBothOperands)
                                                 If ptso.Count > 0 Then
                                                     For Each p In ptso

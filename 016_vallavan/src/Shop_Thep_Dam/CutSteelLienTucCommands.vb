@@ -25,7 +25,7 @@ Namespace Shop_Thep_Dam
             ' continuous mode cannot leak into later commands.
             LienTucMode = True
             Try
-                CutPolyline_auto(False)
+                CatThepSanMdl.CutPolyline_auto(False)
             Finally
                 LienTucMode = False
             End Try

@@ -115,8 +115,8 @@ Module CutSteelLienTucMdl
         InitContents()
         AddLayer(db, LA_DEF, False, 8, "CONTINUOUS", False)
         Dim layers = Defs.LayerProfiles.Values.Select(Function(x) x(1)).Where(Function(x) Not String.IsNullOrEmpty(x)).ToList
-        If MyCommands._ShopThepWPF.IsNN Then layers.AddRange(MyCommands._ShopThepWPF.LayerSteel.Text.ConvertToList(Of String))
-        If MyCommands._ShopGiangWPF.IsNN Then layers.AddRange(MyCommands._ShopGiangWPF.LayerSteel.Text.ConvertToList(Of String))
+        If MyCommands._ShopThepWPF.IsNN Then layers.AddRange(Mat_Bang_Dam.ListExtensions.ConvertToList(Of String)(MyCommands._ShopThepWPF.LayerSteel.Text))
+        If MyCommands._ShopGiangWPF.IsNN Then layers.AddRange(Mat_Bang_Dam.ListExtensions.ConvertToList(Of String)(MyCommands._ShopGiangWPF.LayerSteel.Text))
         layers = layers.Where(Function(x) Not String.IsNullOrEmpty(x)).Distinct.ToList
         Dim ftypes = New List(Of TypedValue) From {New TypedValue(DxfCode.Start, "LINE,LWPOLYLINE,ARC")}
         If layers.Count > 0 Then ftypes.Add(New TypedValue(DxfCode.LayerName, String.Join(",", layers)))

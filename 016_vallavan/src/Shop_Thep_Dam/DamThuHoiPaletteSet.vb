@@ -1,4 +1,4 @@
-Imports Autodesk.AutoCAD.ApplicationServices
+﻿Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.Windows
 
 Namespace Shop_Thep_Dam
@@ -42,8 +42,12 @@ Namespace Shop_Thep_Dam
                     If docs.Count = 1 Then Me.Visible = False
                 End Sub
 
-            Dim _dam As New Ctr_SxDamThuHoi
-            AddVisual("Dầm thu hồi", _dam, True)
+            ' DTH_VALLAVAN, VCD_VALLAVAN and VDC_VALLAVAN open tabs 0, 1 and 3; the views are the hub's shared ones.
+            MyCommands._DamThuHoiWPF = New DamThuHoiWPF : AddVisual("Dầm thu hồi", MyCommands._DamThuHoiWPF, True)
+            MyCommands._DamMatCatWPF = New DamMatCatWPF : AddVisual("Mặt cắt dầm", MyCommands._DamMatCatWPF, True)
+            MyCommands._DamNhieuToaDoWPF = New DamNhieuToaDoWPF : AddVisual("Dầm nhiều tọa độ", MyCommands._DamNhieuToaDoWPF, True)
+            MyCommands._DamCongWPF = New DamCongWPF : AddVisual("Dầm cong", MyCommands._DamCongWPF, True)
+            MyCommands._CotMatCatWPF = New CotMatCatWPF : AddVisual("Mặt cắt cột", MyCommands._CotMatCatWPF, True)
         End Sub
     End Class
 End Namespace

@@ -8,7 +8,7 @@ Imports vallavan.Tao_Thep
 Namespace Shop_Thep_Dam
 Module DatLaiSoHIeuThepMdl
     Public Function Xuat_Thong_ke_thep_da_gan() As List(Of CauKienInfor)
-        Dim doc As Document = Application.DocumentManager.MdiActiveDocument
+        Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim ed As Editor = doc.Editor
         Dim sSel = ed.GetSelection(New SelectionFilter({
                                            New TypedValue(0, "*LINE"),
@@ -17,7 +17,7 @@ Module DatLaiSoHIeuThepMdl
                                            }))
         Dim MadoCao As Double = -1
         ' Any height of 1 or less keeps -1.
-        If IsNN(_ShopThepSettingsWPF) AndAlso _ShopThepSettingsWPF.tbChieuCaoText.Text.CDouble > 1 Then MadoCao = _ShopThepSettingsWPF.tbChieuCaoText.Text.CDouble(100)
+        If sxBasic.VbLanguageExts.IsNN(MyCommands._ShopThepSettingsWPF) AndAlso Tao_Thep.Maths.CDouble(MyCommands._ShopThepSettingsWPF.tbChieuCaoText.Text) > 1 Then MadoCao = Tao_Thep.Maths.CDouble(MyCommands._ShopThepSettingsWPF.tbChieuCaoText.Text, 100)
         Dim lst As New List(Of CauKienInfor)
         ' A cancelled selection returns an empty schedule.
         If sSel.Status <> PromptStatus.OK Then Return lst
@@ -55,7 +55,7 @@ Module DatLaiSoHIeuThepMdl
                 If ct Is Nothing Then
                     ' Member count is taken from the first bar of that member only, e.g. SLA 12
                     ' and SL1 4 give "3".
-                    ct = New CauKienInfor With {.TenCK = _st.CauKien, .SoluongCK = If(_st.SL1.ToInt = 0, "1", (_st.SLA.ToInt / _st.SL1.ToInt).ToString), .Steels = New List(Of SteelInfor)}
+                    ct = New CauKienInfor With {.TenCK = _st.CauKien, .SoluongCK = If(Tao_Thep.Maths.ToInt(_st.SL1) = 0, "1", (Tao_Thep.Maths.ToInt(_st.SLA) / Tao_Thep.Maths.ToInt(_st.SL1)).ToString), .Steels = New List(Of SteelInfor)}
                     lst.Add(ct)
                 End If
                 ' Bars merge only when every dimension matches within 0.1, and DAI within 0.01.
@@ -78,8 +78,8 @@ Module DatLaiSoHIeuThepMdl
                     ' reuses the number of the bar it merged into.
                     sh = Maths.Increase(sh, 1)
                 Else ''Gôp số thép
-                    _thep.SL1 = (_thep.SL1.ToInt(1) + _st.SL1.ToInt(1)).ToString
-                    _thep.SLA = (_thep.SLA.ToInt(1) + _st.SLA.ToInt(1)).ToString
+                    _thep.SL1 = (Tao_Thep.Maths.ToInt(_thep.SL1, 1) + Tao_Thep.Maths.ToInt(_st.SL1, 1)).ToString
+                    _thep.SLA = (Tao_Thep.Maths.ToInt(_thep.SLA, 1) + Tao_Thep.Maths.ToInt(_st.SLA, 1)).ToString
                     _st.SH = _thep.SH
                 End If
                 Dim c = TryCast(_st.Entity, Curve)
@@ -100,18 +100,18 @@ Module DatLaiSoHIeuThepMdl
                 Debug.Print(str)
             Next
         Next
-        Dim ed1 As Editor = Application.DocumentManager.MdiActiveDocument.Editor
+        Dim ed1 As Editor = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor
         ed1.WriteMessage(vbLf & "vallaVan chúc bạn làm việc hiệu quả *_*")
         Return lst
     End Function
     Public Function GetInteger(str As String, Optional ind As Integer = 0) As String
         ' Without a dot the index is ignored and the whole value is padded each time, so "5" gives
         ' "005" for every part; an empty or null value is returned unchanged.
-        If String.IsNullOrEmpty(str) OrElse Not str.Contains(".") Then Return If(Maths.IsInteger(str), str.CInt.ToString("000"), str)
+        If String.IsNullOrEmpty(str) OrElse Not str.Contains(".") Then Return If(Maths.IsInteger(str), Tao_Thep.Maths.CInt(str).ToString("000"), str)
         Dim a = str.Split(".")
         ' A missing part becomes "000", so "2" style keys and "2.0" style keys stay the same
         ' length.
-        Return If(a.Count > ind, If(Maths.IsInteger(a(ind)), a(ind).CInt.ToString("000"), a(ind)), "000")
+        Return If(a.Count > ind, If(Maths.IsInteger(a(ind)), Tao_Thep.Maths.CInt(a(ind)).ToString("000"), a(ind)), "000")
     End Function
 End Module
 

@@ -31,7 +31,7 @@ Public Class Goi
   Sub New(ls As List(Of Adb.Polyline))
     Dim ext = ls.GetExtentsAll
     Extents = ext
-    Length = ext.Width
+    Length = Mat_Bang_Dam.GeometryExtensions.Width(ext)
     Xvalue = Extents3dExt.GetCenter(ext).X
   End Sub
 

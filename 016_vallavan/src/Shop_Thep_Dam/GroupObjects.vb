@@ -86,7 +86,7 @@ Partial Public Module GroupObjects
 
             Dim currGroup = cvs.Except(done).Where(Function(x) x.MiddleCenter.MinDist(linedir, False).Eq(distDir, mindist)).ToList()
             currGroup.Add(item)
-            Dim pt = linedir.StartPoint.GetLowerLeft(linedir.EndPoint)
+            Dim pt = InsertSteelBlocks2.GetLowerLeft(linedir.StartPoint, linedir.EndPoint)
             currGroup = currGroup.OrderBy(Function(x) x.MiddleCenter.Dist2d(pt)).ToList
             ' Groups of three or fewer curves, item included, are dropped. Their other curves stay
             ' free for later items.

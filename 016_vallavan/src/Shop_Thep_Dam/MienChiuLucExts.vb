@@ -175,7 +175,7 @@ Module MienChiuLucExts
             Dim bt As List(Of Curve) = bts.Clone()
             Dim lx As List(Of Curve) = bt.OrderBy(Function(x) x.MiddleCenter.X).ToList
             Dim ls As List(Of Curve) = bts.OrderBy(Function(x) x.MiddleCenter.X).ToList
-            Dim ext As Extents3d = ls.GetExtents
+            Dim ext As Extents3d = Tao_Thep.DBObjectCollectionExtensions.GetExtents(ls)
             ' Groups with fewer than 4 supports are skipped, because the end handling below reads
             ' the second, third and two second-to-last lines.
             If ls.Count < 4 Then
@@ -206,7 +206,7 @@ Module MienChiuLucExts
                         lx.Add(lx.Last.Clone)
                         ' Each bridge joins the tops of the two support lines, and its copy is
                         ' lifted to the group's top plus cao.
-                        lx.Last.Move(New Vector3d(0, ext.MaxPoint.Y + cao - lx.Last.Bounds.Value.MaxPoint.Y, 0))
+                        AddColumnItems.Move(lx.Last, New Vector3d(0, ext.MaxPoint.Y + cao - lx.Last.Bounds.Value.MaxPoint.Y, 0))
                     End If
                 Next
             End If
@@ -215,7 +215,7 @@ Module MienChiuLucExts
                     If (k - n0) Mod 2 = 1 Then
                         lx.Add(New Line(ls(k).Bounds.Value.MaxPoint, ls(k + 1).Bounds.Value.MaxPoint))
                         lx.Add(lx.Last.Clone)
-                        lx.Last.Move(New Vector3d(0, ext.MaxPoint.Y + cao - lx.Last.Bounds.Value.MaxPoint.Y, 0))
+                        AddColumnItems.Move(lx.Last, New Vector3d(0, ext.MaxPoint.Y + cao - lx.Last.Bounds.Value.MaxPoint.Y, 0))
                     End If
                 Next
             End If

@@ -99,7 +99,7 @@ Public Class MyCommands
         Dim a As New Active_main
         ' If the licence check fails, the activation dialog is shown and the command stops.
         If a.Kiem_Tra_Ban_Quyen99() = False Then
-            Cad.ShowModalDialog(a)
+            Acad.ShowModalDialog(a)
             Exit Sub
         End If
 
@@ -162,7 +162,7 @@ Public Class MyCommands
                 If pr2.Status <> Edt.PromptStatus.OK Then Exit Sub
                 ids = pr2.ObjectId.ConvertToList()
             Else
-                ids = ED().Select({0, "*line,arc"})
+                ids = Mat_Bang_Dam.EDs.Select(ED(), 0, "*line,arc")
             End If
 
         End If
@@ -202,7 +202,7 @@ Public Class MyCommands
                 If pr2.Status <> Edt.PromptStatus.OK Then Exit Sub
                 ids = pr2.ObjectId.ConvertToList()
             Else
-                ids = ED().Select({0, "*line,arc"})
+                ids = Mat_Bang_Dam.EDs.Select(ED(), 0, "*line,arc")
             End If
 
         End If
@@ -216,19 +216,19 @@ Public Class MyCommands
         'kiểm tra key
         Dim a As New Active_main
         If a.Kiem_Tra_Ban_Quyen99() = False Then
-            Cad.ShowModalDialog(a)
+            Acad.ShowModalDialog(a)
             Exit Sub
         End If
         If _ShopThepWPF Is Nothing Then Return
         InitContents()
-        cmdBocTachThep.AnalyzerLayer(_ShopThepWPF)
+        AnalyzerBatKy.Execute(_TkThepBatKyWPF)
     End Sub
     <Rtm.CommandMethod("DrawBearing_VALLAVAN", Rtm.CommandFlags.UsePickSet Or Rtm.CommandFlags.Redraw)>
     Public Shared Sub cmd_DrawBearing_VALLAVAN()
         'kiểm tra key
         Dim a As New Active_main
         If a.Kiem_Tra_Ban_Quyen99() = False Then
-            Cad.ShowModalDialog(a)
+            Acad.ShowModalDialog(a)
             Exit Sub
         End If
         If _ShopThepWPF Is Nothing Then Return
@@ -245,7 +245,7 @@ Public Class MyCommands
         'kiểm tra key
         Dim a As New Active_main
         If a.Kiem_Tra_Ban_Quyen99() = False Then
-            Cad.ShowModalDialog(a)
+            Acad.ShowModalDialog(a)
             Exit Sub
         End If
         CutPolyline_auto(False)
@@ -270,13 +270,13 @@ Public Class MyCommands
         ' it also ends as 11700.
         If CutSteelJig.MaxSteel < 12 Then CutSteelJig.MaxSteel = CutSteelJig.MaxSteel * 1000
 
-        Dim doc = Cad.DocumentManager.MdiActiveDocument
+        Dim doc = Acad.DocumentManager.MdiActiveDocument
         Dim acDb = doc.Database
         Dim acEd = doc.Editor
 
         ' When LayerProfile's text passes the "Auto" check, beam layers come from the first entry
         ' of every layer profile. Otherwise they come from the LayerBT list.
-        Dim dontRunByLayerSelection = _ShopThepWPF.LayerProfile.Text.Any("Auto")
+        Dim dontRunByLayerSelection = Mat_Bang_Dam.StringExtensions.Any(_ShopThepWPF.LayerProfile.Text, "Auto")
 
         '0. Đảm bảo Layer Định - Change to Black Color
         Dim ignoreLayerProfile = Not dontRunByLayerSelection
@@ -303,7 +303,7 @@ Public Class MyCommands
 
         ' Existing notes are collected up front so XoaGhiChu can find and remove the ones tied to
         ' erased labels. DXF −3/1001 keeps only entities that carry "MIVELIA.TTH.NOTE" xdata.
-        Dim ress2 = Curs.Editor.SelectAll({0, "Circle,TEXT,DIM*", 8, LA_DIM() & "," & LA_TEXT() & "," & LA_KHAC(), -3, 1001, "MIVELIA.TTH.NOTE"})
+        Dim ress2 = Mat_Bang_Dam.EDs.SelectAll(Curs.Editor, {0, "Circle,TEXT,DIM*", 8, LA_DIM() & "," & LA_TEXT() & "," & LA_KHAC(), -3, 1001, "MIVELIA.TTH.NOTE"})
         Using tr = Curs.Start(Nothing)
             Dim btr As Db.BlockTableRecord = tr.GetObject(acDb.CurrentSpaceId, Db.OpenMode.ForWrite)
             Dim ents = New List(Of Db.Entity)
@@ -317,7 +317,7 @@ Public Class MyCommands
                 Dim pl = TryCast(ent, Db.Polyline)
                 ' Closed axis polylines with an area above 1 are treated as supports. Every other
                 ' selected entity is kept as a candidate bar or label.
-                If sxBasic.VbLanguageExts.IsNN(pl) AndAlso Eq(pl.Layer, LA_TRUC()) AndAlso pl.Area > 1 Then
+                If sxBasic.VbLanguageExts.IsNN(pl) AndAlso Mat_Bang_Dam.Maths.Eq(pl.Layer, LA_TRUC()) AndAlso pl.Area > 1 Then
                     plineTrucs.Add(pl)
                 Else
                     ents.Add(ent)
@@ -325,9 +325,9 @@ Public Class MyCommands
             Next
             plineTrucs = plineTrucs.OrderBy(Function(x) x.MiddleCenter.X).ToList
             Dim allCurves = ents.ToList(Of Db.Curve)(Nothing)
-            Dim steels = allCurves.Where(Function(cv) la_dams.Any(Function(x) Eq(x, cv.Layer))).ToList
+            Dim steels = allCurves.Where(Function(cv) la_dams.Any(Function(x) Mat_Bang_Dam.Maths.Eq(x, cv.Layer))).ToList
             ' A label is a curve on a slab-profile layer that carries "MIVELIA.VHH.TTH" xdata.
-            Dim leaders = allCurves.Where(Function(cv) la_sans.Any(Function(x) Eq(x, cv.Layer) AndAlso sxBasic.VbLanguageExts.IsNN(cv.GetXDataForApplication("MIVELIA.VHH.TTH")))).ToList
+            Dim leaders = allCurves.Where(Function(cv) la_sans.Any(Function(x) Mat_Bang_Dam.Maths.Eq(x, cv.Layer) AndAlso sxBasic.VbLanguageExts.IsNN(cv.GetXDataForApplication("MIVELIA.VHH.TTH")))).ToList
             '3. Lọc - xác định dầm bê tông 
             Dim dambeTong = leaders.FirstOrDefault
 
@@ -344,7 +344,7 @@ Public Class MyCommands
                 ' within 10 units.
                 plst.Add(New PointProfile With {.Position = Mat_Bang_Dam.Curves.MidPoint(endLeader),
                          .SteelInfor = sts,
-                         .Tolerance = 0.5 * sts.DK.ToDouble(0)
+                         .Tolerance = 0.5 * Mat_Bang_Dam.Maths.ToDouble(sts.DK, 0)
                          })
                 ' Only labels shorter than MaxSteel − 10 become reusable segments. With MaxSteel
                 ' 11700, a label must be under 11690 long.
@@ -383,7 +383,7 @@ Public Class MyCommands
                 ' With no grouped bars, the force zone whose centre is nearest the first label is
                 ' used.
                 dambtchinh = If(sxBasic.VbLanguageExts.IsNN(damBTs) AndAlso damBTs.Count > 0,
-                    damBTs.OrderBy(Function(x) dambeTong.MiddleCenter.Dist2d(x.Extents.MiddleCenter)).FirstOrDefault,
+                    damBTs.OrderBy(Function(x) Mat_Bang_Dam.Coords.Dist2d(Mat_Bang_Dam.GeometryExtensions.MiddleCenter(dambeTong), Mat_Bang_Dam.GeometryExtensions.MiddleCenter(x.Extents))).FirstOrDefault,
                     Nothing)
             End If
             If sxBasic.VbLanguageExts.IsNN(dambtchinh) Then
@@ -436,7 +436,7 @@ Public Class MyCommands
                         Dim mienTrens = dambtchinh.CacMienlucTren
                         ' Axis polylines above the beam's centre line define the top supports.
                         ' Those below define the bottom supports at 517.
-                        Dim plineTrens = plineTrucs.Where(Function(x) x.MiddleCenter.Y > dambtchinh.Extents.MiddleCenter.Y).ToList
+                        Dim plineTrens = plineTrucs.Where(Function(x) Mat_Bang_Dam.GeometryExtensions.MiddleCenter(x).Y > Mat_Bang_Dam.GeometryExtensions.MiddleCenter(dambtchinh.Extents).Y).ToList
                         ' This is False when the settings palette has not been created.
                         Dim hatchVungCatThep = If(_ShopThepSettingsWPF?.HatchVungCatThep?.IsChecked, False)
                         If plineTrens.Count > 0 Then
@@ -526,9 +526,9 @@ Public Class MyCommands
                                     Else
                                         Dim rt = New Db.RotatedDimension(
                                         0R,
-                                        preCenter.Move(-(If(steelItems.Any, steelItems.FirstOrDefault.DK, 50)) * CutSteelJig.OverLapSteel, 0, 0),
+                                        Mat_Bang_Dam.Point3dExtensions.Move(preCenter, -(If(steelItems.Any, steelItems.FirstOrDefault.DK, 50)) * CutSteelJig.OverLapSteel, 0, 0),
                                         preCenter,
-                                        preCenter.Move(0, 100, 0),
+                                        Mat_Bang_Dam.Point3dExtensions.Move(preCenter, 0, 100, 0),
                                         "",
                                         Search(acDb, styleName, TBType.DimStyle))
                                         ' The text height is kept at 1 or more. It is then divided
@@ -588,7 +588,7 @@ Public Class MyCommands
                             steelItems.Add(steel.SteelInfor.ToSteelItem())
                         Next
                         Dim mienDuois = dambtchinh.CacMienlucDuoi
-                        Dim plineNhoSds = plineTrucs.Where(Function(x) x.MiddleCenter.Y < dambtchinh.Extents.MiddleCenter.Y).ToList
+                        Dim plineNhoSds = plineTrucs.Where(Function(x) Mat_Bang_Dam.GeometryExtensions.MiddleCenter(x).Y < Mat_Bang_Dam.GeometryExtensions.MiddleCenter(dambtchinh.Extents).Y).ToList
                         Dim hatchVungCatThep = If(_ShopThepSettingsWPF?.HatchVungCatThep?.IsChecked, False)
                         If plineNhoSds.Count > 0 Then
                             If hatchVungCatThep Then
@@ -654,9 +654,9 @@ Public Class MyCommands
                                     Else
                                         Dim rt = New Db.RotatedDimension(
                                         0R,
-                                        preCenter.Move(-(If(steelItems.Any, steelItems.FirstOrDefault.DK, 50)) * CutSteelJig.OverLapSteel, 0, 0),
+                                        Mat_Bang_Dam.Point3dExtensions.Move(preCenter, -(If(steelItems.Any, steelItems.FirstOrDefault.DK, 50)) * CutSteelJig.OverLapSteel, 0, 0),
                                         preCenter,
-                                        preCenter.Move(0, 100, 0),
+                                        Mat_Bang_Dam.Point3dExtensions.Move(preCenter, 0, 100, 0),
                                         "",
                                         Search(acDb, styleName, TBType.DimStyle))
                                         SetLayer(rt, "LA.DIM")
@@ -714,7 +714,7 @@ Public Class MyCommands
     <Rtm.CommandMethod("CutSteelManual_vallaVan")>
     Public Shared Sub CutPolyline()
 
-        Dim doc = Cad.DocumentManager.MdiActiveDocument
+        Dim doc = Acad.DocumentManager.MdiActiveDocument
         Dim acDb = doc.Database
         Dim acEd = doc.Editor
 
@@ -774,7 +774,7 @@ Public Class MyCommands
                     End If
                     ' Join lại
                     Dim pl = Mat_Bang_Dam.Curves.TryCombine(ents.OfType(Of Db.Curve)().
-                        Where(Function(x) Curves.Length(x) > 1).ToCollection(), False, 0.01).
+                        Where(Function(x) Mat_Bang_Dam.Curves.Length(x) > 1).ToCollection(), False, 0.01).
                         OfType(Of Db.Polyline)().OrderBy(Function(x) -x.Length).FirstOrDefault
                     ' Nothing could be joined into a polyline, so the loop ends.
                     If pl Is Nothing Then
@@ -864,7 +864,7 @@ Public Class MyCommands
         'kiểm tra key
         Dim a As New Active_main
         If a.Kiem_Tra_Ban_Quyen99() = False Then
-            Cad.ShowModalDialog(a)
+            Acad.ShowModalDialog(a)
             Exit Sub
         End If
         BeThepMdl.CutPolyline_auto()
@@ -875,7 +875,7 @@ Public Class MyCommands
         'kiểm tra key
         Dim a As New Active_main
         If a.Kiem_Tra_Ban_Quyen99() = False Then
-            Cad.ShowModalDialog(a)
+            Acad.ShowModalDialog(a)
             Exit Sub
         End If
         CatThepSanMdl.CutPolyline_auto(False)

@@ -226,7 +226,7 @@ Public Module SteelItemExts
 
             ' And binds tighter than Or. The points swap when the first is right of the second, or
             ' at the same X within 0.1 and above it, so text reads left to right or bottom to top.
-            If cvsp.X > methep.X Or Eq(cvsp.X, methep.X, 0.1) And cvsp.Y > methep.Y Then
+            If cvsp.X > methep.X Or Maths.Eq(cvsp.X, methep.X, 0.1) And cvsp.Y > methep.Y Then
                 '----Doi cho ---
                 cvsp = methep
                 methep = p1
@@ -307,11 +307,11 @@ Public Module SteelItemExts
             ' long. Arrows, dimension lines and extension lines are suppressed so only the value
             ' shows.
             If dimleg AndAlso Mat_Bang_Dam.StringExtensions.Any(st.Block, "th.6", "th.9") Then
-                For Each cvi As Curve In Explode(cv)
+                For Each cvi As Curve In Mat_Bang_Dam.Curves.Explode(cv)
                     If Length(cvi) < 5 Then
                         Continue For
                     End If
-                    If Eq(cvi.StartPoint.X, cvi.EndPoint.X, 0.1) Then
+                    If Maths.Eq(cvi.StartPoint.X, cvi.EndPoint.X, 0.1) Then
                         Dim dim1 = New RotatedDimension(GetAngleTo(cvi.StartPoint, cvi.EndPoint),
                                                         cvi.StartPoint, cvi.EndPoint, cvi.StartPoint, "", ktu)
                         dim1.Dimdec = 0
@@ -391,7 +391,7 @@ Public Module SteelItemExts
             Dim cvsp = cvp
             Dim methep = cv.GetPointAtDist(fa)
 
-            If cvsp.X > methep.X Or Eq(cvsp.X, methep.X, 0.1) And cvsp.Y > methep.Y Then
+            If cvsp.X > methep.X Or Maths.Eq(cvsp.X, methep.X, 0.1) And cvsp.Y > methep.Y Then
                 '----Doi cho ---
                 cvsp = methep
                 methep = cvp
@@ -436,11 +436,11 @@ Public Module SteelItemExts
             es.Add(dbtk)
 
             If dimleg AndAlso Mat_Bang_Dam.StringExtensions.Any(st.Block, "th.6", "th.9") Then
-                For Each cvi As Curve In Explode(cv)
+                For Each cvi As Curve In Mat_Bang_Dam.Curves.Explode(cv)
                     If Length(cvi) < 5 Then
                         Continue For
                     End If
-                    If Eq(cvi.StartPoint.X, cvi.EndPoint.X, 0.1) Then
+                    If Maths.Eq(cvi.StartPoint.X, cvi.EndPoint.X, 0.1) Then
                         Dim dim1 = New RotatedDimension(GetAngleTo(cvi.StartPoint, cvi.EndPoint),
                                                         cvi.StartPoint, cvi.EndPoint, cvi.StartPoint, "", ktu)
                         Dim nho_vua_scale = h1
@@ -500,7 +500,7 @@ Public Module SteelItemExts
                 methep = cvp.Move(10, 0, 0)
             End If
 
-            If cvsp.X > methep.X Or Eq(cvsp.X, methep.X, 0.1) And cvsp.Y > methep.Y Then
+            If cvsp.X > methep.X Or Maths.Eq(cvsp.X, methep.X, 0.1) And cvsp.Y > methep.Y Then
                 '----Doi cho ---
                 cvsp = methep
                 methep = cvp
@@ -604,11 +604,11 @@ Public Module SteelItemExts
 
 
             If dimleg AndAlso Mat_Bang_Dam.StringExtensions.Any(st.Block, "th.6", "th.9") Then
-                For Each cvi As Curve In Explode(cv)
+                For Each cvi As Curve In Mat_Bang_Dam.Curves.Explode(cv)
                     If Length(cvi) < 5 Then
                         Continue For
                     End If
-                    If Eq(cvi.StartPoint.X, cvi.EndPoint.X, 0.1) Then
+                    If Maths.Eq(cvi.StartPoint.X, cvi.EndPoint.X, 0.1) Then
                         Dim dim1 = New RotatedDimension(GetAngleTo(cvi.StartPoint, cvi.EndPoint),
                                                         cvi.StartPoint, cvi.EndPoint, cvi.StartPoint, "", ktu)
                         ' Leg dimension text here follows the slab window scale times 2.5, not h1.
@@ -664,7 +664,7 @@ Public Module SteelItemExts
             Dim cvsp = segP1
             Dim methep = segP2
 
-            If cvsp.X > methep.X Or Eq(cvsp.X, methep.X, 0.1) And cvsp.Y > methep.Y Then
+            If cvsp.X > methep.X Or Maths.Eq(cvsp.X, methep.X, 0.1) And cvsp.Y > methep.Y Then
                 '----Doi cho ---
                 cvsp = methep
                 methep = segP1
@@ -748,11 +748,11 @@ Public Module SteelItemExts
 
 
             If dimleg AndAlso Mat_Bang_Dam.StringExtensions.Any(st.Block, "th.6", "th.9") Then
-                For Each cvi As Curve In Explode(cv)
+                For Each cvi As Curve In Mat_Bang_Dam.Curves.Explode(cv)
                     If Length(cvi) < 5 Then
                         Continue For
                     End If
-                    If Eq(cvi.StartPoint.X, cvi.EndPoint.X, 0.1) Then
+                    If Maths.Eq(cvi.StartPoint.X, cvi.EndPoint.X, 0.1) Then
                         Dim dim1 = New RotatedDimension(GetAngleTo(cvi.StartPoint, cvi.EndPoint),
                                                         cvi.StartPoint, cvi.EndPoint, cvi.StartPoint, "", ktu)
                         Dim nho_vua_scale = cao_chu_ghi_chu_thep_Form_ve_san()

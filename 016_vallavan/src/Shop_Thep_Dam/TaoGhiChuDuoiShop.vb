@@ -188,7 +188,7 @@ Public Module TaoGhiChuDuoiShop
 
         If Not String.IsNullOrEmpty(st.Block) AndAlso (st.Block.Contains("9") OrElse st.Block.Contains("6")) Then
             Try
-                Dim cc = Explode(cc0).ToList().RemoveArcs.TryCombine(up_down:=False, maxDistance:=2.0).
+                Dim cc = DBObjectCollections.ToList(Of Curve)(Mat_Bang_Dam.Curves.Explode(cc0)).RemoveArcs.TryCombine(False, 2.0).
                     OfType(Of Curve).OrderBy(Function(x) Length(x)).LastOrDefault
                 If cc IsNot Nothing Then
                     cc0 = cc.Flatten
@@ -203,7 +203,7 @@ Public Module TaoGhiChuDuoiShop
                 Dim cd = Coordinates(cc0)
                 If cd.Count > 1 Then
                     Dim xmin As Double = cd(0).X, xmax As Double = cd(0).X, ymin As Double = cd(0).Y, ymax As Double = cd(0).Y
-                    For Each pi In cd
+                    For Each pi As Point3d In cd
                         If pi.X < xmin Then xmin = pi.X
                         If pi.X > xmax Then xmax = pi.X
                         If pi.Y < ymin Then ymin = pi.Y
@@ -224,13 +224,13 @@ Public Module TaoGhiChuDuoiShop
         If cds.Count > 1 Then
             For i = 0 To cds.Count - 2
                 ' Segments shorter than 50 get no dimension.
-                If Dist2d(cds(i), cds(i + 1)) < 50 Then Continue For
+                If Mat_Bang_Dam.Point3dExtensions.Dist2d(cds(i), cds(i + 1)) < 50 Then Continue For
                 ThemDim1Doan_Shop(cds(i), cds(i + 1), dimstyleid, lamTronDonVi, cv.ObjectId, ents)
             Next
 
             ' Thêm dim cho đoạn cắt
             If Not String.IsNullOrEmpty(st.Block) AndAlso st.Block.Contains("14") AndAlso ccs.Count > 1 Then
-                Dim p As Point3d = Near(ccs(0), cds)
+                Dim p As Point3d = Mat_Bang_Dam.Point3dExtensions.Near(ccs(0), cds)
                 ' The cut leg runs st.M from the vertex nearest the original start, pointing
                 ' outward from the second original vertex toward the first.
                 ThemDim1Doan_Shop(p, p + ccs(1).GetVectorTo(ccs(0)).GetNormal() * st.M, dimstyleid, lamTronDonVi, cv.ObjectId, ents)
@@ -241,7 +241,7 @@ Public Module TaoGhiChuDuoiShop
 
     Private Sub ThemDim1Doan_Shop(p1 As Point3d, p2 As Point3d, dimstyleid As ObjectId,
             lamTronDonVi As Integer, cvId As ObjectId, ents As List(Of Entity))
-        If Dist2d(p1, p2) < 1.0 Then Return
+        If Mat_Bang_Dam.Point3dExtensions.Dist2d(p1, p2) < 1.0 Then Return
 
         Dim dimm As New RotatedDimension(GetAngleTo(p1, p2), p1, p2, MidPointTo(p1, p2), "", dimstyleid)
         ' No arrows, dimension lines or extension lines, so only the measured value shows.

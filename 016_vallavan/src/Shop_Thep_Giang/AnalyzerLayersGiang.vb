@@ -61,7 +61,7 @@ Public Module AnalyzerLayersGiang
                         If tat.Count > 1 Then
                             ' The leader vertices become one polyline, which is then exploded into
                             ' straight pieces. Pieces of length 1 or less are dropped.
-                            Dim lin = tat.ToArray.FromVertexs
+                            Dim lin = Mat_Bang_Dam.Curves.FromVertexs(tat.ToArray)
                             For Each curv1 As Curve In lin.Explode
                                 If curv1.Length > 1 Then
                                     ' New pieces would not keep the leader layer, and the later
@@ -152,7 +152,7 @@ Public Module AnalyzerLayersGiang
             Next
 
             ' thêm số lượng câu thép tầng trong mục Text
-            Dim SLCK As Integer = Math.Max(1, Mat_Bang_Dam.Maths.CInt(MyCommands._ShopGiangWPF.SoluongCK.Text, 1))
+            Dim SLCK As Integer = Math.Max(1, Mat_Bang_Dam.Maths.CInt(Shop_Thep_Dam.MyCommands._ShopGiangWPF.SoluongCK.Text, 1))
 
             For Each s4 In ss2
 
@@ -169,7 +169,7 @@ Public Module AnalyzerLayersGiang
                     ' And binds tighter than OrElse. A two-way split happens when the 50% cut
                     ' option is checked and SL is at least 2, or when SL is exactly 2. Otherwise
                     ' an SL above 2 is split three ways.
-                    If MyCommands._ShopThepSettingsWPF.cCatThep50.IsChecked.GetValueOrDefault(False) AndAlso s4.SteelItem.SL >= 2 _
+                    If Shop_Thep_Dam.MyCommands._ShopThepSettingsWPF.cCatThep50.IsChecked.GetValueOrDefault(False) AndAlso s4.SteelItem.SL >= 2 _
                         OrElse s4.SteelItem.SL = 2 Then
                         Dim _s1 = s4.Clone
                         Dim _s2 = s4.Clone
@@ -261,7 +261,7 @@ Public Module AnalyzerLayersGiang
                                 pl.Closed = True
                                 ' If the settings window does not exist, the result is False, so
                                 ' the hatch is still drawn.
-                                If Not (MyCommands._ShopThepSettingsWPF?.bohatch?.IsChecked).GetValueOrDefault(False) Then
+                                If Not (Shop_Thep_Dam.MyCommands._ShopThepSettingsWPF?.bohatch?.IsChecked).GetValueOrDefault(False) Then
 
                                     Dim htc As New Hatch()
                                     htc.SetHatchPattern(HatchPatternType.PreDefined, "ANSI31")
@@ -311,7 +311,7 @@ Public Module AnalyzerLayersGiang
         ' enabled.
         If dam Is Nothing Then Return
         If (dam.Gois.IsNN AndAlso dam.Danhsachnhip.IsNN) Then
-            Dim wpf As ShopGiangWPF = MyCommands._ShopGiangWPF
+            Dim wpf As ShopGiangWPF = Shop_Thep_Dam.MyCommands._ShopGiangWPF
             Dim BatTinhNeo As Boolean
             If wpf IsNot Nothing Then
                 ' An indeterminate checkbox counts as enabled, while a missing window disables the

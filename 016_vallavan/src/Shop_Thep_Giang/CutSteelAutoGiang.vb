@@ -44,7 +44,7 @@ Public Module CutSteelAutoGiang
         Dim db = doc.Database
         Dim ed = doc.Editor
 
-        Dim ShopGiang = MyCommands._ShopGiangWPF
+        Dim ShopGiang = Shop_Thep_Dam.MyCommands._ShopGiangWPF
         If ShopGiang Is Nothing Then Exit Sub
 
         ' In Auto mode the bar layers come from the first entry of every layer profile. Otherwise
@@ -54,7 +54,7 @@ Public Module CutSteelAutoGiang
         Tbls.InitContents()
         Tbls.AddLayer(db, LA_DEF(), False, 8, "CONTINUOUS", False)
         Dim layers_auto = If(notAuto,
-           ShopGiang.LayerBT.Text.ConvertToList(Of String)(),
+           Mat_Bang_Dam.ListExtensions.ConvertToList(Of String)(ShopGiang.LayerBT.Text),
            Shop_Thep_Dam.Defs.LayerProfiles.Values.Select(Function(x) x(0)).Where(Function(x) Not String.IsNullOrEmpty(x)).ToList
             )
         ' The second entry of each profile holds the layers of labelled bars.
@@ -202,7 +202,7 @@ Public Module CutSteelAutoGiang
                         ' control the bottom bars.
                         Dim ListMotaLines = mdb.Where(Function(x) x.MiddleCenter.Y > giangbt.Extents.MiddleCenter.Y).ToList
 
-                        Dim is_hatch_mcl As Boolean = If(MyCommands._ShopThepSettingsWPF?.HatchVungCatThep?.IsChecked, False)
+                        Dim is_hatch_mcl As Boolean = If(Shop_Thep_Dam.MyCommands._ShopThepSettingsWPF?.HatchVungCatThep?.IsChecked, False)
 
                         If ListMotaLines.Count > 0 Then
                             ' In hatch mode each region itself becomes a zone.
@@ -317,7 +317,7 @@ Public Module CutSteelAutoGiang
 
                         Dim Mienluc_Duoi = giangbt.CacMienlucDuoi
                         Dim ListMotaLines = mdb.Where(Function(x) x.MiddleCenter.Y < giangbt.Extents.MiddleCenter.Y).ToList
-                        Dim is_hatch_mcl As Boolean = If(MyCommands._ShopThepSettingsWPF?.HatchVungCatThep?.IsChecked, False)
+                        Dim is_hatch_mcl As Boolean = If(Shop_Thep_Dam.MyCommands._ShopThepSettingsWPF?.HatchVungCatThep?.IsChecked, False)
                         If ListMotaLines.Count > 0 Then
                             If is_hatch_mcl Then
                                 Dim mlcshs = ListMotaLines.Select(Function(x) New Mienchiuluc With {.Start = x.Bounds.Value.MinPoint.X, .End = x.Bounds.Value.MaxPoint.X, .IsMienAm = True}).ToList

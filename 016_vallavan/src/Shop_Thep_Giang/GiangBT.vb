@@ -31,7 +31,7 @@ Public Class NhipGiang
         RecalcInvertedMien()
     End Sub
     Private Sub RecalcInvertedMien()
-        Dim win = MyCommands._ShopGiangWPF
+        Dim win = Shop_Thep_Dam.MyCommands._ShopGiangWPF
         ' A column support pulls the zones in by half its width. Any other support, or none, adds
         ' no offset.
         Dim distGoiTrai As Double = If(sxBasic.VbLanguageExts.IsNN(Me.GoiTrai) AndAlso Me.GoiTrai.IsCot, Me.GoiTrai.Extents.Width * 0.5, 0)
@@ -75,7 +75,7 @@ Public Class NhipGiang
     ''' </summary>
     Public Sub New(ByVal cacgoi As List(Of Goi), ls As List(Of Curve))
         MyBase.New(cacgoi, ls)
-        Dim win = MyCommands._ShopGiangWPF
+        Dim win = Shop_Thep_Dam.MyCommands._ShopGiangWPF
         Dim distGoiTrai As Double = If(sxBasic.VbLanguageExts.IsNN(Me.GoiTrai) AndAlso Me.GoiTrai.IsCot, Me.GoiTrai.Extents.Width * 0.5, 0)
         Dim distGoiPhai As Double = If(sxBasic.VbLanguageExts.IsNN(Me.GoiPhai) AndAlso Me.GoiPhai.IsCot, Me.GoiPhai.Extents.Width * 0.5, 0)
         Me.CacmienTren = New List(Of Mienchiuluc)
@@ -109,7 +109,7 @@ Public Class GiangBT
     Public Function DrawMienChiulucLines(ByVal e3d As Extents3d, Optional doffset As Double = 0) As List(Of Entity)
         ' If the settings window or its checkbox is missing, or the checkbox is unchecked, the
         ' setting counts as off.
-        Dim soluongquatquang As Boolean = If(MyCommands._ShopThepSettingsWPF Is Nothing OrElse MyCommands._ShopThepSettingsWPF.HatchVungCatThep Is Nothing OrElse MyCommands._ShopThepSettingsWPF.HatchVungCatThep.IsChecked Is Nothing, False, MyCommands._ShopThepSettingsWPF.HatchVungCatThep.IsChecked.Value)
+        Dim soluongquatquang As Boolean = If(Shop_Thep_Dam.MyCommands._ShopThepSettingsWPF Is Nothing OrElse Shop_Thep_Dam.MyCommands._ShopThepSettingsWPF.HatchVungCatThep Is Nothing OrElse Shop_Thep_Dam.MyCommands._ShopThepSettingsWPF.HatchVungCatThep.IsChecked Is Nothing, False, Shop_Thep_Dam.MyCommands._ShopThepSettingsWPF.HatchVungCatThep.IsChecked.Value)
         Dim vungcatthep = soluongquatquang
         Dim ent1 = New List(Of Entity)
         Dim ymaxarea As Double = e3d.MaxPoint.Y

@@ -103,7 +103,7 @@ Namespace Shop_Thep_Giang
 		Private Sub bAnalyzerLayers_Click(sender As Object, e As RoutedEventArgs)
 
 			Try
-				Dim settingsWPF = MyCommands._ShopThepSettingsWPF
+				Dim settingsWPF = Shop_Thep_Dam.MyCommands._ShopThepSettingsWPF
 				If settingsWPF IsNot Nothing AndAlso settingsWPF.cbMaxGoi IsNot Nothing Then
 					' The maximum is floored at 100. When the settings panel or its field is
 					' missing, or parsing throws, it is 500.
@@ -143,7 +143,7 @@ Namespace Shop_Thep_Giang
 
 				' Built-in values win for any name except auto or manual. A user profile saved
 				' under a built-in name is applied only through the second branch.
-				If Shop_Thep_Dam.Defs.LayerProfiles.ContainsKey(n) AndAlso Not Any(n, "auto", "manual") Then
+				If Shop_Thep_Dam.Defs.LayerProfiles.ContainsKey(n) AndAlso Not Mat_Bang_Dam.StringExtensions.Any(n, "auto", "manual") Then
 					Dim vs = Shop_Thep_Dam.Defs.LayerProfiles(n)
 					LayerBT.Text = vs(0)
 					LayerSteel.Text = vs(1)
@@ -153,7 +153,7 @@ Namespace Shop_Thep_Giang
 						LayerSH.Text = vs(4)
 					End If
 
-				ElseIf LayerProfiles.ContainsKey(n) AndAlso Not Any(n, "auto") Then
+				ElseIf LayerProfiles.ContainsKey(n) AndAlso Not Mat_Bang_Dam.StringExtensions.Any(n, "auto") Then
 
 					Dim vs = LayerProfiles(n)
 					LayerBT.Text = vs(0)
@@ -171,7 +171,7 @@ Namespace Shop_Thep_Giang
 
 		Private Sub bCutSteelAuto_Click(sender As Object, e As RoutedEventArgs)
 			Try
-				Dim settingsWPF = MyCommands._ShopThepSettingsWPF
+				Dim settingsWPF = Shop_Thep_Dam.MyCommands._ShopThepSettingsWPF
 				' If reading the settings panel throws, the catch sets the lap length again and
 				' uses the default lengths.
 				CutSteelJig.OverLapSteel = Math.Max(0, mdl_MatBangLuoi.ToDouble(KhoangNoiChong.Text, 0))
@@ -219,7 +219,7 @@ Namespace Shop_Thep_Giang
 		Private Sub bCutSteelManual_Click(sender As Object, e As RoutedEventArgs)
 
 			Try
-				Dim settingsWPF = MyCommands._ShopThepSettingsWPF
+				Dim settingsWPF = Shop_Thep_Dam.MyCommands._ShopThepSettingsWPF
 				' The manual cut floors the lap length at 1, while the auto and continuous cuts
 				' floor it at 0.
 				CutSteelJig.OverLapSteel = Math.Max(1, mdl_MatBangLuoi.ToDouble(KhoangNoiChong.Text, 0))
@@ -361,9 +361,9 @@ Namespace Shop_Thep_Giang
 #Region "Commands"
 		Private Sub bTuyChonCatThep_Click(sender As Object, e As RoutedEventArgs)
 
-			If MyCommands._ShopThepPaletteSet IsNot Nothing Then
+			If Shop_Thep_Dam.MyCommands._ShopThepPaletteSet IsNot Nothing Then
 				' This activates the last palette in the set.
-				MyCommands._ShopThepPaletteSet.Activate(MyCommands._ShopThepPaletteSet.Count - 1)
+				Shop_Thep_Dam.MyCommands._ShopThepPaletteSet.Activate(Shop_Thep_Dam.MyCommands._ShopThepPaletteSet.Count - 1)
 			End If
 
 
@@ -412,7 +412,7 @@ Namespace Shop_Thep_Giang
 		Private Sub CatNoiThepGiangLienTuc_OnClick(sender As Object, e As RoutedEventArgs)
 
 			Try
-				Dim settingsWPF = MyCommands._ShopThepSettingsWPF
+				Dim settingsWPF = Shop_Thep_Dam.MyCommands._ShopThepSettingsWPF
 				CutSteelJig.OverLapSteel = Math.Max(0, mdl_MatBangLuoi.ToDouble(KhoangNoiChong.Text, 0))
 
 

@@ -13,6 +13,7 @@ Public Class CauKienInfor
 End Class
 Public Module CauKienInforExts
     <System.Diagnostics.CodeAnalysis.SuppressMessage("Microsoft.Performance", "CA1811:AvoidUncalledPrivateCode")> _
+   <System.Runtime.CompilerServices.Extension>
    Public Sub DrawTable(ByVal CauKiens As List(Of CauKienInfor))
         Dim db = HostApplicationServices.WorkingDatabase
         Dim os As New DBObjectCollection

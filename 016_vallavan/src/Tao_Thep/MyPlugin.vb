@@ -126,7 +126,7 @@ Public Class MyPlugin
             End While
             ' Resource enumeration order is unspecified, so the list is sorted by the increment
             ' taken from each key.
-            SteelInfos = SteelInfos.OrderBy(Function(x) x.Key.GetIncrement.ToInt(0)).ToList
+            SteelInfos = SteelInfos.OrderBy(Function(x) Maths.ToInt(Mat_Bang_Dam.StringExtensions.GetIncrement(x.Key), 0)).ToList
         End If
         EDs.Princ("SteelInfos: " & SteelInfos.Count)
     End Sub
@@ -220,7 +220,7 @@ Public Class MyPlugin
                                 Dim bref1 As Entity = TryCast(tr.GetObject(bref1IDs, OpenMode.ForWrite, False, True), Entity)
                                 Dim brefi1 = TryCast(bref1, BlockReference)
                                 Dim cOrg = TryCast(bref1, Curve)
-                                Dim cIns = idsKhoi3d.Clone(Of Curve)(tr, Nothing)
+                                Dim cIns = MIVELIA_Clone.MIVELIA.Clone(Of Curve)(idsKhoi3d, tr)
 
                                 '=======Đọc thông tin thép của Block 1
                                 Dim vName1 As String = brefi1.RealName
@@ -304,7 +304,7 @@ Public Class MyPlugin
                             Using doc.LockDocument
 
                                 Using tr = Curs.Start(Nothing)
-                                    Dim cs0 = idsKhoi3d.Clone(Of Curve)(tr, Nothing)
+                                    Dim cs0 = MIVELIA_Clone.MIVELIA.Clone(Of Curve)(idsKhoi3d, tr)
                                     For Each _Id As ObjectId In ids.Skip(1)
                                         Dim bref1 As Entity = TryCast(tr.GetObject(_Id, OpenMode.ForWrite, False, True), Entity)
                                         Dim cOrg = TryCast(bref1, Curve)

@@ -395,7 +395,7 @@ Namespace Tao_Thep
                         ' Curves of length 5 or less are skipped, as are curves holding none of
                         ' SH, DK, SL1 or DAI.
                         If cv.Length > 5 Then
-                            Dim st As SteelInfor = SteelInfor.ReadFrom(cv)
+                            Dim st As Mat_Bang_Dam.SteelInfor = Mat_Bang_Dam.SteelInfor.ReadFrom(cv)
                             If st.SH = "" AndAlso st.DK = "" AndAlso st.SL1 = "" AndAlso st.DAI = "" Then
                             Else
                                 SteelItemExts.XoaGhiChu(cv.ObjectId, tr, btr, objIds)
@@ -427,7 +427,7 @@ Namespace Tao_Thep
                     cvs = cvs.OrderBy(Function(x) x.Bounds.Value.Center.Y).ToList
                     For Each cv In cvs
                         If cv.Length > 5 Then
-                            Dim st As SteelInfor = SteelInfor.ReadFrom(cv)
+                            Dim st As Mat_Bang_Dam.SteelInfor = Mat_Bang_Dam.SteelInfor.ReadFrom(cv)
                             If st.SH = "" AndAlso st.DK = "" AndAlso st.SL1 = "" AndAlso st.DAI = "" Then
                             Else
                                 SteelItemExts.XoaGhiChu(cv.ObjectId, tr, btr, objIds)
@@ -446,7 +446,7 @@ Namespace Tao_Thep
             ' A vertical line through the bounds centre, reaching 1e10 each way, crosses the whole
             ' curve at that X.
             Dim ln = New Line(pm.Move(0, 10000000000.0, 0), pm.Move(0, -10000000000.0, 0))
-            Dim pts = ln.IntersectWith(cv, Intersect.OnBothOperands).ToList
+            Dim pts = TimGiaoCat.IntersectWith(ln, cv, Intersect.OnBothOperands).ToList
             If pts.Count > 0 Then
                 ' Ordering by -Y and taking the last item returns the lowest crossing.
                 Return pts.OrderBy(Function(x) -x.Y).LastOrDefault

@@ -150,7 +150,7 @@ namespace AcStandIn
             {
                 object target = null;
                 if (!m.IsStatic && !instances.TryGetValue(m.DeclaringType, out target)) instances[m.DeclaringType] = target = Activator.CreateInstance(m.DeclaringType, true);
-                m.Invoke(target, m.GetParameters().Length == 0 ? null : new object[m.GetParameters().Length]);
+                Host.RunCommand(() => m.Invoke(target, m.GetParameters().Length == 0 ? null : new object[m.GetParameters().Length]));
                 doc.RaiseCommandEnded(Host.CurrentCommand);
             }
             catch (System.Exception ex) { Report(name, ex); doc.RaiseCommandCancelled(Host.CurrentCommand); ok = false; }

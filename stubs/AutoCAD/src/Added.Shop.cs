@@ -2,6 +2,15 @@
 // that the rest lacks.
 using System.Drawing;
 
+namespace Autodesk.AutoCAD.GraphicsInterface
+{
+    public abstract partial class Drawable
+    {
+        /// <summary>The extents of an entity (Panel_in_place's labels read them through Drawable); null for other objects.</summary>
+        public Autodesk.AutoCAD.DatabaseServices.Extents3d? Bounds => (this as Autodesk.AutoCAD.DatabaseServices.Entity)?.Bounds;
+    }
+}
+
 namespace Autodesk.AutoCAD.Windows
 {
     public partial class PaletteSet

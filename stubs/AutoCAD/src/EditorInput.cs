@@ -300,7 +300,7 @@ namespace Autodesk.AutoCAD.EditorInput
         internal bool Matches(Entity e) => FilterMatch.Eval(values, 0, values.Length, e);
     }
 
-    /// <summary>Evaluates selection filter lists: DXF codes 0, 2, 8, 6, 7, 62, 1, 1001 and the -4 operators.</summary>
+    /// <summary>Evaluates selection filter lists: DXF codes 0, 2, 8, 6, 7, 62, 1, -3, 1001 and the -4 operators.</summary>
     internal static partial class FilterMatch
     {
         public static bool Eval(TypedValue[] v, int from, int to, Entity e)
@@ -369,6 +369,8 @@ namespace Autodesk.AutoCAD.EditorInput
         }
         private static bool Code(TypedValue tv, Entity e)
         {
+            // -3 opens the xdata part of a filter: the entity carries xdata (the 1001 items after it name the apps)
+            if (tv.TypeCode == -3) return e.XData != null;
             if (tv.TypeCode == 1001) return e.GetXDataForApplication(Convert.ToString(tv.Value)) != null || Wild.Match(Convert.ToString(tv.Value), "*") && e.XData != null && Wild.Match("*", Convert.ToString(tv.Value));
             var val = Value(tv.TypeCode, e);
             if (val == null) return tv.TypeCode == 67 || tv.TypeCode == 410 || tv.TypeCode == 100;

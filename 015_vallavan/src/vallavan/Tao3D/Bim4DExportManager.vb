@@ -616,7 +616,7 @@ Public Class Bim4DExportManager
     ''' <summary>
     ''' Escape chuỗi dành cho JSON/JS an toàn.
     ''' </summary>
-    Private Shared Function EscapeJs(s As String) As String
+    Friend Shared Function EscapeJs(s As String) As String
         If String.IsNullOrEmpty(s) Then Return ""
         ' Backslashes are escaped first so the ones added before quotes are not doubled again,
         ' e.g. C:\a"b becomes C:\\a\"b. Line breaks are dropped rather than escaped.

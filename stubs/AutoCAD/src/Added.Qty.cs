@@ -1,0 +1,10 @@
+// A plain stand-in for AutoCAD's .NET API, written for this project: members the vallavan area qty calls that the rest lacks.
+namespace Autodesk.AutoCAD.Runtime
+{
+    public partial class DisposableWrapper
+    {
+        /// <summary>Wrappers compare by reference, as AutoCAD's do (e.g. `ResultBuffer &lt;&gt; Nothing`).</summary>
+        public static bool operator ==(DisposableWrapper a, DisposableWrapper b) => ReferenceEquals(a, b);
+        public static bool operator !=(DisposableWrapper a, DisposableWrapper b) => !ReferenceEquals(a, b);
+    }
+}
