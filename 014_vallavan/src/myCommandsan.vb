@@ -33,7 +33,7 @@ Public Class myCommandsan
         Dim ed As Editor
         'khhoi tao cac tham so ban dau
         SYS_GET_OUT_SAN = False
-        Khoi_Tao_sxcad()
+        molDraw_ORG.Khoi_Tao_Moi_Truong_Do_Hoa()
         'yeu cau chon cac doi tuong
         If SYS_GET_OUT_SAN Then GoTo DONG_LENH
         ed = Application.DocumentManager.MdiActiveDocument.Editor

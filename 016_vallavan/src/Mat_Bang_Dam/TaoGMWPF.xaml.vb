@@ -3,8 +3,9 @@ Imports System.Windows.Controls
 
 Namespace Mat_Bang_Dam
 ''' <summary>
-''' Tab 0 of the VGM_VALLAVAN palette: draws tie beams (GiangMong) on the picked lines. The
-''' heights H1/H2 are the edit tab's (EditGMWPF), as the 3D drawing reads them there.
+''' Tab 0 of the VGM_VALLAVAN palette: draws tie beams (GiangMong) on the picked lines, lists them
+''' and draws their sections. Heights and reinforcement are the edit tab's (EditGMWPF), where the 3D
+''' drawing reads them too.
 ''' </summary>
 Partial Public Class TaoGMWPF
     ''' <summary>
@@ -28,15 +29,36 @@ Partial Public Class TaoGMWPF
     Function ReadGiangMong() As GiangMong
         Dim gm As New GiangMong With {.Name = tbTienTo.Text, .B = Maths.CDouble(tbRongGiang.Text, 0),
             .BHx = BHx.Text, .BHy = BHy.Text, .LoaiMong = CStr(cbLoaiMong.SelectedItem) & ""}
-        If MyCommands._EditGMWPF IsNot Nothing Then
-            gm.H1 = Maths.CDouble(MyCommands._EditGMWPF.tbH1.Text, 0)
-            gm.H2 = Maths.CDouble(MyCommands._EditGMWPF.tbH2.Text, 0)
-            gm.Hd = gm.H1 + gm.H2
-        End If
+        If MyCommands._EditGMWPF IsNot Nothing Then MyCommands._EditGMWPF.ReadCauTao(gm)
         Return gm
     End Function
     Private Sub bApplyBeam_Click(sender As Object, e As RoutedEventArgs)
         DrawMBGMOffsets.VeMatbangDam(ReadGiangMong())
+    End Sub
+    ''' <summary>
+    ''' The schedule of the picked tie beams, as a table placed in the drawing.
+    ''' </summary>
+    Private Sub bThongKe_Click(sender As Object, e As RoutedEventArgs)
+        Dim Dlg As New Active_main
+        If Not Dlg.Kiem_Tra_Ban_Quyen99 Then
+            Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(Dlg)
+        Else
+            TongHopGiangMongs.TongHopMong(True)
+        End If
+    End Sub
+    ''' <summary>
+    ''' The section and steel table of each of the picked tie beams.
+    ''' </summary>
+    Private Sub bVeChiTiet_Click(sender As Object, e As RoutedEventArgs)
+        Dim Dlg As New Active_main
+        If Not Dlg.Kiem_Tra_Ban_Quyen99 Then
+            Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(Dlg)
+            Return
+        End If
+        Dim gms = TongHopGiangMongs.TongHopMong(False)
+        If Not gms.Any Then Return
+        VeGiangMong.Extent_Giang_mong(gms)
+        VeGiangMong.Draw_Giang_mong(gms)
     End Sub
 End Class
 End Namespace

@@ -94,6 +94,14 @@ Public Class ShopThepPaletteSet
 
     Sub New()
         MyBase.New("Shop Thép Dầm")
+        ' ShopThep_VALLAVAN makes the views first, in this order; the cutting-options buttons open the settings (tab 3).
+        AddVisual("Khối lượng dầm", MyCommands._KLDamWPF)
+        AddVisual("Shop thép sàn", MyCommands._ShopThepSanWPF)
+        AddVisual("Thép đai", MyCommands._ThepDaiWPF)
+        AddVisual("Cài đặt", MyCommands._ShopThepSettingsWPF)
+        AddVisual("Shop thép dầm", MyCommands._ShopThepWPF)
+        AddVisual("Shop thép giằng", MyCommands._ShopGiangWPF)
+        AddVisual("Thống kê thép bất kỳ", MyCommands._TkThepBatKyWPF)
         Dim dm As DocumentCollection = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
         Dim dc As DocumentCollection = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
         ' Restores the remembered visibility for the newly active document. Handlers run in the

@@ -1,15 +1,26 @@
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 Imports AcStandIn
+Imports vallavan
 Imports vallavan.HinhKhoi3d
 
 ' The solids and the ETABS link of the vallavan plug-in (area frame3d), run on the AutoCAD stand-in's
 ' drawing as the runner runs them: prompts are answered from Host's answer list.
 <Collection("vallavan")>
 Public Class Frame3dTests
+    Inherits DrawingTests
 
-    Private Shared Function Db() As Database
-        Return Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
+    ' What a command writes on the command line while it runs.
+    Private Shared Function Output(command As Action) As String
+        Dim old = Console.Out
+        Dim sw As New StringWriter()
+        Console.SetOut(sw)
+        Try
+            Host.RunCommand(command)
+        Finally
+            Console.SetOut(old)
+        End Try
+        Return sw.ToString()
     End Function
 
     Private Shared Function DrawBox() As List(Of Polyline)
@@ -73,5 +84,63 @@ Public Class Frame3dTests
         Dim model = vallavan.ETABS.EtabsConnectionService.GetSapModel()
         Assert.Same(running.SapModel, model)
         Assert.Equal(ETABSv1.eUnits.N_mm_C, model.PresentUnits)
+    End Sub
+
+    ' Khoi3dGet: the views are found by the shape data they carry and read as drawn now: the section
+    ' (500 wide, 300 high, 1000 deep as stored) gives 0.15 m3.
+    <Fact>
+    Public Sub Khoi3dGet_finds_the_tagged_views_and_reads_them()
+        DrawBox()
+        Add(New Line(Point3d.Origin, New Point3d(100, 0, 0)))
+        Host.AddAnswers({"all"})
+        Dim said = Output(AddressOf TestKhoi3dcmd.Cmd_Chen_khoi3d_md_LayThongTin)
+        Assert.Equal(3, said.Split({"Volumn="}, StringSplitOptions.None).Length - 1)
+        Assert.Contains("Volumn=0.15", said)
+    End Sub
+
+    ' DOCKHOI_SXCAD: equal footings count as one shape, redrawn once with their counts summed.
+    <Fact>
+    Public Sub DOCKHOI_merges_equal_footings_and_sums_their_count()
+        Draw("layer LA.TC")
+        For Each p In {"500,500", "3000,500"}
+            Host.AddAnswers({p})
+            Call New vallavan.cmd_Khoi3D().ve_khoi3d_test()
+        Next
+        Dim before = Ents(Of Entity)().Count
+        Host.AddAnswers({"all", "0,-5000"})
+        Dim said = Output(Sub() Call New vallavan.cmd_Khoi3D().doc_khoi3d_test())
+        Assert.Equal(1, said.Split({"SL1="}, StringSplitOptions.None).Length - 1)
+        Dim drawn = Ents(Of Entity)().Skip(before).ToList()
+        Assert.NotEmpty(drawn)
+        Assert.All(drawn, Sub(e) Assert.True(e.GeometricExtents.MinPoint.Y < 0))
+        Dim k = Khoi3d.ReadFrom(drawn.OfType(Of Polyline)().First(Function(pl) pl.GetXDataForApplication("MIVELIA.HK3.TTH") IsNot Nothing), Nothing, False)
+        Assert.Equal(2.0, k.SL1)
+    End Sub
+
+    ' MHE_VALLAVAN: the scanned columns go to ETABS once per story, from the story's base to its
+    ' level, measured from the picked origin, after the stories are set.
+    <Fact>
+    Public Sub Etabs_export_puts_each_column_on_every_story()
+        vallavan.ETABS.EtabsConnectionService.Dispose()
+        Dim running As New ETABSv1.ETABSObject()
+        running.ApplicationStart()
+        Dim col As New ColumnInfor With {.Name = "C1", .B = 300, .H = 400, .Left = 150, .Bottom = 200}
+        Dim cv = ColumnInforExtensions.GenerateColumn(col)
+        cv.TransformBy(Matrix3d.Displacement(New Vector3d(5000, 2000, 0)))
+        Add(cv)
+        Host.AddAnswers({"all"})
+        Dim buffer As New vallavan.ETABS.EtabsBuffer With {
+            .Stories = New List(Of TangItem) From {New TangItem With {.STT = "1", .HTang = "3600", .CaoDo = "3600"},
+                                                   New TangItem With {.STT = "2", .HTang = "3300", .CaoDo = "6900"}}}
+        buffer.ColumnBatches.Add(New vallavan.ETABS.EtabsBatch(Of ColumnInfor) With {
+            .Origin = New Point3d(1000, 1000, 0), .Items = vallavan.ETABS.EtabsCadReader.TongHopDSCot()})
+        Dim report = vallavan.ETABS.EtabsExportService.ExportAll(buffer)
+        Assert.Contains("Cột: 1 × 2", report)
+        Assert.Equal({"Tầng 1", "Tầng 2"}, running.SapModel.Story.Stories.Select(Function(st) st.Name))
+        Dim frames = running.SapModel.FrameObj.Frames
+        Assert.Equal(2, frames.Count)
+        Assert.All(frames, Sub(f) Assert.Equal({4000.0, 1000.0, 4000.0, 1000.0}, {f.Xi, f.Yi, f.Xj, f.Yj}))
+        Assert.Equal({0.0, 3600.0, 3600.0, 6900.0}, {frames(0).Zi, frames(0).Zj, frames(1).Zi, frames(1).Zj})
+        Assert.True(running.SapModel.PropFrame.Sections.ContainsKey(frames(0).Section))
     End Sub
 End Class

@@ -11,6 +11,12 @@ Imports vallavan.Mat_Bang_Dam
 Public Class ScaffoldTests
     Inherits DrawingTests
 
+    ' A block defined once for the whole test process (the tests share one drawing).
+    Private Shared Sub Def(name As String, ParamArray lines As String())
+        If CType(Db().BlockTableId.GetObject(OpenMode.ForRead), BlockTable).Has(name) Then Return
+        Draw({"block " & name}.Concat(lines).Concat({"endblock"}).ToArray())
+    End Sub
+
     Private Shared Function Cell(t As Table, r As Integer, c As Integer) As String
         Return t.Cells(r, c).TextString
     End Function
@@ -20,8 +26,9 @@ Public Class ScaffoldTests
     ' _SXCAD_BOM_LIGHT_, and BOM_TATDEN erases them.
     <Fact>
     Public Sub QTO_table_rows_light_their_blocks_until_BOM_TATDEN()
-        Draw("block ChongRingMB", "circle 0,0 30", "endblock", "insert ChongRingMB 0,0", "insert ChongRingMB 1200,0",
-             "block RingGN1200MB", "line 0,0 1200,0", "endblock", "insert RingGN1200MB 0,0")
+        Def("ChongRingMB", "circle 0,0 30")
+        Def("RingGN1200MB", "line 0,0 1200,0")
+        Draw("insert ChongRingMB 0,0", "insert ChongRingMB 1200,0", "insert RingGN1200MB 0,0")
         Dim brs = Ents(Of BlockReference)()
         Mod_Draw_Ringlock.BOMWindowData.TableBOMMap.Clear()
         Mod_Draw_Ringlock.BOMWindowData.CurrentParams = New List(Of vallavan.BOMItem) From {
@@ -123,7 +130,7 @@ Public Class ScaffoldTests
         Assert.Equal("VKW_GIAO_THANH", ln.Layer)
         Assert.Equal(1200.0, ln.Length, 6)
 
-        Draw("block MBGiaoNemGN900", "line -450,0 450,0", "endblock")
+        Def("MBGiaoNemGN900", "line -450,0 450,0")
         ScaffoldHelper.InsertWedgeBarBlock(900, New Point3d(0, 100, 0), New Point3d(0, 1000, 0), Math.PI / 2, ZoneData.SanNemXDataRegAppName, "zone")
         Dim br = Ents(Of BlockReference)().Single()
         Assert.Equal(New Point3d(0, 550, 0), br.Position)
@@ -136,5 +143,56 @@ Public Class ScaffoldTests
     Public Sub Wedge_grid_steps_cover_the_length()
         Assert.Equal({1600.0, 1200.0, 1200.0}, ScaffoldHelper.GetGridStepsWedge("1600-1200", 4000).ToArray())
         Assert.Equal({1500.0, 1500.0, 1000.0}, ScaffoldHelper.GetGridStepsWedge("1000x1500", 3950).ToArray())
+    End Sub
+
+    ' THXG/THXG1 lay purlins along each axis of props with ScaffoldHelper.DrawPurlinRun: a run that
+    ' crosses a slab hole is cut at it, and no purlin piece enters the hole (here 5000..6500).
+    <Fact>
+    Public Sub Purlin_run_is_cut_at_a_slab_hole()
+        Dim defs = New List(Of ScaffoldHelper.PurlinDef) From {New ScaffoldHelper.PurlinDef(4000, 6), New ScaffoldHelper.PurlinDef(3000, 4),
+                                                                New ScaffoldHelper.PurlinDef(2000, 3), New ScaffoldHelper.PurlinDef(1000, 2)}
+        For Each d In defs
+            Def("XGC-50x100X" & d.Length, "line 0,0 " & d.Length & ",0")
+        Next
+        Dim hole As New Polyline()
+        For Each p In {New Point2d(5000, -500), New Point2d(6500, -500), New Point2d(6500, 500), New Point2d(5000, 500)}
+            hole.AddVertexAt(hole.NumberOfVertices, p, 0, 0, 0)
+        Next
+        hole.Closed = True
+        Dim posts = Enumerable.Range(0, 9).Select(Function(i) i * 1200.0).ToList()
+        ScaffoldHelper.DrawPurlinRun(0, 9600, posts, True, 0, "XGC-50x100", defs, New List(Of Polyline) From {hole})
+
+        Dim pieces = Ents(Of BlockReference)().Select(Function(b) Tuple.Create(b.Position.X, b.Position.X + CDbl(b.Name.Substring(11)))).OrderBy(Function(t) t.Item1).ToList()
+        Assert.NotEmpty(pieces)
+        Assert.All(pieces, Sub(t) Assert.True(t.Item2 <= 5000 OrElse t.Item1 >= 6500, t.ToString()))
+        Assert.Equal(0.0, pieces.First().Item1)
+        Assert.Equal(5000.0, pieces.Where(Function(t) t.Item2 <= 5000).Max(Function(t) t.Item2))
+        Assert.Equal(6500.0, pieces.Where(Function(t) t.Item1 >= 6500).Min(Function(t) t.Item1))
+    End Sub
+
+    ' VRS1_SXCAD lays the Ringlock slab grid: steps from the grid text over the slab less both edge
+    ' distances (6000 - 800 -> 1200,1200,1200,900,600; 3600 - 800 -> 1200,900,600), centred on the
+    ' slab; a ChongRingMB post at each node, a ledger between neighbouring nodes (the RingGN block of
+    ' its length, or a line on VK_GIAO_<step> when the drawing lacks it); all carry the zone XData.
+    <Fact>
+    Public Sub VRS1_lays_the_ringlock_grid_centred_in_the_slab()
+        For Each b In {"ChongRingMB", "MCXGP-50x50", "MCXGC-50x100"}
+            Def(b, "circle 0,0 20")
+        Next
+        Def("RingGN1200MB", "line 0,0 1200,0")
+        Draw("pline 0,0 6000,0 6000,3600 0,3600 closed")
+        Mod_Draw_Ringlock.DrawRinglockSlabGrid({Ents(Of Polyline)().Single().ObjectId}, "1200x900x600", 400, "zone")
+
+        Assert.Equal("zone", ZoneData.ReadParamXData(Ents(Of Polyline)().Single(), ZoneData.SanRinglockXDataRegAppName))
+        Dim posts = Ents(Of BlockReference)().Where(Function(b) b.Name = "ChongRingMB").ToList()
+        Assert.Equal(24, posts.Count)
+        Assert.Equal({450.0, 1650, 2850, 4050, 4950, 5550}, posts.Select(Function(b) b.Position.X).Distinct().OrderBy(Function(x) x).ToArray())
+        Assert.Equal({450.0, 1650, 2550, 3150}, posts.Select(Function(b) b.Position.Y).Distinct().OrderBy(Function(x) x).ToArray())
+        Dim gn1200 = Ents(Of BlockReference)().Where(Function(b) b.Name = "RingGN1200MB").ToList()
+        Assert.Equal(4 * 3 + 6, gn1200.Count)
+        Assert.All(posts.Concat(gn1200), Sub(b) Assert.Equal("zone", ZoneData.ReadParamXData(b, ZoneData.SanRinglockXDataRegAppName)))
+        Dim ledgers = Ents(Of Line)()
+        Assert.Equal({10, 10}, {"VK_GIAO_900", "VK_GIAO_600"}.Select(Function(n) ledgers.Where(Function(l) l.Layer = n AndAlso Math.Abs(l.Length - CDbl(n.Substring(8))) < 0.001).Count()).ToArray())
+        Assert.Equal(20, ledgers.Count)
     End Sub
 End Class

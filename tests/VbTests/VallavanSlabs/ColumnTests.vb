@@ -86,6 +86,39 @@ Public Class ColumnTests
         Assert.Contains(3700.0, xs)
     End Sub
 
+    ' TKCNEW (VCOT_VALLAVAN, CCD_VALLAVAN): a two-story project and one column entered in the Ve_Cot program's windows, then
+    ' (behind the licence check of "Vẽ") the ordinary elevation that rcc_draw_Columns draws after its page dialog.
+    <Fact>
+    Public Sub TKCNEW_draws_the_column_entered_in_its_windows()
+        TemplateBlocks()
+        Khoi_Tao_sxcad()
+        Ve_Cot.molSYS_VAR.Data_Story_Num = 0
+        VbTests.Ui.OnShown(Of Ve_Cot.frmProject_New)(Sub(f)
+                                                         f.txtStory_num.Text = "2"
+                                                         f.bNewProject.PerformClick()
+                                                     End Sub)
+        Ve_Cot.molFile.Project_New()
+        Assert.Equal(2, Ve_Cot.molSYS_VAR.Data_Story_Num)
+        VbTests.Ui.OnShown(Of Ve_Cot.frmColumn_Add)(Sub(f)
+                                                        f.txtColumn_Name.Text = "C7"
+                                                        f.bOK.PerformClick()
+                                                    End Sub)
+        Using main As New Ve_Cot.frmMain
+            main.bAddColumn_Click(Nothing, EventArgs.Empty)
+        End Using
+        Assert.Equal(1, Ve_Cot.molSYS_VAR.Data_Column_Num)
+
+        Ve_Cot.mdlPaperSizes.Config_Load_Page_Size()
+        Ve_Cot.mdl6.SYS_DIMSTYLE_SUBcc = Ve_Cot.mdl6.SYS_DIM_STYLE & "." & Ve_Cot.mdl6.SYS_Ti_Le_Mat_Dung
+        Ve_Cot.mdl2.Create_Dim_Style_Subc(Ve_Cot.mdl6.SYS_Ti_Le_Mat_Dung)
+        Host.AddAnswers({"0,0"})
+        Ve_Cot.Draw_Column_Type1_ThongThuongs.Draw_Column_Type1_Ex()
+
+        Assert.False(Ve_Cot.mdl6.SYS_GET_OUTc)
+        Dim texts = Host.SpaceEntities(Db()).OfType(Of DBText)().Select(Function(t) t.TextString).ToList()
+        Assert.Contains(texts, Function(t) t.Contains("C7"))
+    End Sub
+
     ' VCOT1_SXCAD opens the project that ccd.exe saves: its story, group, column, section and stirrup records.
     <Fact>
     Public Sub VCOT1_reads_the_project_ccd_exe_saves()

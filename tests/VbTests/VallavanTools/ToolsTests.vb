@@ -194,4 +194,51 @@ Public Class ToolsTests
         Assert.Contains("""step"":2", json)
         Assert.Equal(2, JsonConvert.DeserializeObject(Of CommandsData)(json).Commands(0).Usage.Steps(0).StepNumber)
     End Sub
+
+    ' DICHE: each picked text is sent to the translation hook of the WebhookBaseUrl setting (this
+    ' machine) and replaced by its answer; while the hook can't be reached, the text stays.
+    <Fact>
+    Public Sub DICHE_replaces_texts_by_the_translation_and_keeps_them_when_offline()
+        Draw("text 0,0 250 ""Dầm chính""")
+        Dim proxy = WebRequest.DefaultWebProxy
+        WebRequest.DefaultWebProxy = Nothing
+        Try
+            Host.AddAnswers({"all"})
+            Host.RunCommand(AddressOf New cls_chatbot().TranslateTextWithAI_E)
+            Assert.Equal("Dầm chính", Ents(Of DBText)().Single().TextString)
+            Using listener As New HttpListener()
+                listener.Prefixes.Add(vallavan.My.MySettings.Default.WebhookBaseUrl)
+                listener.Start()
+                Dim served = listener.GetContextAsync().ContinueWith(
+                    Sub(t)
+                        Dim asked = Linq.JObject.Parse(New StreamReader(t.Result.Request.InputStream).ReadToEnd())("name").ToString()
+                        Dim reply = Text.Encoding.UTF8.GetBytes(New Linq.JObject From {{"answer", If(asked.EndsWith("Dầm chính"), "Main beam", "?")}}.ToString())
+                        t.Result.Response.OutputStream.Write(reply, 0, reply.Length)
+                        t.Result.Response.Close()
+                    End Sub)
+                Host.AddAnswers({"all"})
+                Host.RunCommand(AddressOf New cls_chatbot().TranslateTextWithAI_E)
+                Assert.True(served.Wait(10000))
+            End Using
+        Finally
+            WebRequest.DefaultWebProxy = proxy
+        End Try
+        Assert.Equal("Main beam", Ents(Of DBText)().Single().TextString)
+    End Sub
+
+    ' PLL: the 3000 x 500 outline goes on LA.TC at the pick, carrying a column bar (TH.2, 18 mm, 10 bars).
+    <Fact>
+    Public Sub PLL_draws_a_tagged_outline_at_the_pick()
+        Draw("layer LA.TC")
+        Host.AddAnswers({"500,500"})
+        Using frm As New frm_test_PL()
+            GetType(frm_test_PL).GetMethod("btn_ve_PLL_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
+        End Using
+        Dim pl = Ents(Of Polyline)().Single()
+        Assert.Equal("LA.TC", pl.Layer)
+        Assert.Equal({New Point3d(500, 500, 0), New Point3d(500, 1000, 0), New Point3d(3500, 1000, 0), New Point3d(3500, 500, 0)},
+                     Enumerable.Range(0, 4).Select(Function(i) pl.GetPoint3dAt(i)))
+        Dim bar = Tao_Thep.SteelInfor.ReadFrom(pl)
+        Assert.Equal({"TH.2", "COT", "18", "10"}, {bar.Block, bar.CauKien, bar.DK, bar.SL1})
+    End Sub
 End Class

@@ -126,4 +126,51 @@ Public Class ShopThepDamTests
         item = cmdAddSteelManual.GetSteelItem(Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor)
         Assert.Equal({"5", "2", "16"}, {item.SH, CStr(item.SL), CStr(item.DK)})
     End Sub
+
+    ' XTK_SXCAD / DatLaiSoHieuThep_vallaVan: the schedule puts one row block per bar of a member under its header, each
+    ' row as high as its shape's label (90 for TH.2), with the bar's values in the row and the member's in the header.
+    <Fact>
+    Public Sub Schedule_lists_a_members_bars_under_its_header()
+        Draw("block TH.2", "line 0,0 1740,0", "attdef STT 10,10 50 X", "attdef DuongKinh 100,10 50 X", "attdef ToanBo 200,10 50 X", "endblock",
+             "block B.BangDauCK", "line 0,0 150,0", "attdef TenCK 10,10 50 X", "attdef SoluongCK 10,60 50 X", "endblock")
+        Dim ck As New vallavan.Tao_Thep.CauKienInfor With {.TenCK = "D1", .SoluongCK = "3", .Steels = New List(Of vallavan.Tao_Thep.SteelInfor) From {
+            New vallavan.Tao_Thep.SteelInfor With {.Block = "TH.2", .SH = "1", .DK = "16", .DAI = "3000", .SL1 = "2", .SLA = "6"},
+            New vallavan.Tao_Thep.SteelInfor With {.Block = "TH.2", .SH = "2", .DK = "20", .DAI = "5000", .SL1 = "1", .SLA = "3"}}}
+        vallavan.Tao_Thep.CauKienInforExts.DrawTable(New List(Of vallavan.Tao_Thep.CauKienInfor) From {ck}, New Point3d(0, 0, 0))
+        Dim att = Function(b As BlockReference, tag As String) vallavan.Tao_Thep.BlockReferenceExtensions.Attribute(b, tag)
+        Dim rows = Ents(Of BlockReference)().Where(Function(b) b.Name = "TH.2").ToList()
+        Assert.Equal({New Point3d(150, -320, 0), New Point3d(150, -410, 0)}, rows.Select(Function(b) b.Position))
+        Assert.Equal({"1", "16", "6"}, {att(rows(0), "STT"), att(rows(0), "DuongKinh"), att(rows(0), "ToanBo")})
+        Assert.Equal("2", att(rows(1), "STT"))
+        Dim head = Ents(Of BlockReference)().Single(Function(b) b.Name = "B.BangDauCK")
+        Assert.Equal({"D1", "SL: 3"}, {att(head, "TenCK"), att(head, "SoluongCK")})
+    End Sub
+
+    ' CutSteelLienTuc_VALLAVAN: a bar longer than the stock length is cut into stock pieces that lap by the factor times
+    ' its diameter (30 x 20 = 600): 30000 gives 0-11700, 11100-22800 and 22200-30000, every other piece drawn 50 higher.
+    <Fact>
+    Public Sub Continuous_bar_is_cut_into_lapping_stock_pieces()
+        Dim stock = CutSteelJig.MaxSteel
+        Try
+            CutSteelJig.MaxSteel = 11700
+            Dim bar = Pline(New Point2d(0, 0), New Point2d(30000, 0))
+            Dim pieces = CutSteelLienTucMdl.CatThanhThepLienTuc(New List(Of Polyline) From {bar}, New List(Of SteelItem) From {New SteelItem With {.DK = 20, .SL = 2}})(0)
+            Assert.Equal({"0,11700,50", "11100,22800,0", "22200,30000,50"},
+                         pieces.Select(Function(p) $"{Math.Round(p.StartPoint.X)},{Math.Round(p.EndPoint.X)},{Math.Round(p.StartPoint.Y)}"))
+        Finally
+            CutSteelJig.MaxSteel = stock
+        End Try
+    End Sub
+
+    ' Bars of one shape (diameter, length, block, legs) share a mark; a new shape takes the next one.
+    <Fact>
+    Public Sub Continuous_bars_of_one_shape_share_a_mark()
+        CutSteelLienTucMdl.ResetSHLienTuc()
+        Dim st As New vallavan.Mat_Bang_Dam.SteelInfor With {.DK = "20", .Block = "TH.1"}
+        Dim name = "5"
+        Assert.Equal("5", CutSteelLienTucMdl.LaySHLienTuc(st, Pline(New Point2d(0, 0), New Point2d(6000, 0)), name))
+        Assert.Equal("5", CutSteelLienTucMdl.LaySHLienTuc(st, Pline(New Point2d(0, 500), New Point2d(6000, 500)), name))
+        Assert.Equal("6", CutSteelLienTucMdl.LaySHLienTuc(st, Pline(New Point2d(0, 0), New Point2d(7000, 0)), name))
+        Assert.Equal("7", name)
+    End Sub
 End Class
