@@ -94,7 +94,7 @@ Partial Class Frm_Linto
                     ' Each name at position i is paired with the action at the same position in
                     ' the list below. Reordering either list shifts every field.
                     Dim appNames As String() = {XData_LT01, XData_LT02, "MELRONIA_1", "MELRONIA_2", "MELRONIA_3", "MELRONIA_4", "MELRONIA_5", "MELRONIA_6", "MELRONIA_7", "MELRONIA_8", "MELRONIA_9", "MELRONIA_10", "MELRONIA_11", "MELRONIA_12", "MELRONIA_13", "MELRONIA_14"}
-                    ' Every value in an application's buffer is passed to its action, so the last
+                    ' Every value after the application name is passed to its action, so the last
                     ' value in the buffer is the one kept. An application with no XData leaves its
                     ' field at 0.
                     Dim actions As Action(Of TypedValue)() = {
@@ -120,6 +120,8 @@ Partial Class Frm_Linto
                         resBuf = templatedw.GetXDataForApplication(appNames(i))
                         If (Not resBuf Is Nothing) Then
                             For Each resPoint As TypedValue In resBuf
+                                ' The leading application-name record (1001) holds no value.
+                                If resPoint.TypeCode = DxfCode.ExtendedDataRegAppName Then Continue For
                                 actions(i).Invoke(resPoint)
                             Next
                         End If

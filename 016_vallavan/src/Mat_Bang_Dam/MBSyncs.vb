@@ -3,7 +3,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Namespace Mat_Bang_Dam
 Module MBSyncs
     ''' <summary>
-    ''' "Cập nhật" of the strip-footing panel (TaoMBWPF): writes the edited footing into every
+    ''' "Cập nhật" of the strip-footing panel (TaoMBWPF): writes the edited sizes into every
     ''' selected footing dimension, removes their outlines (the lower ones through
     ''' MBSyncs1.RMC_Update1, which re-extends the neighbours) and draws them again.
     ''' </summary>
@@ -15,8 +15,20 @@ Module MBSyncs
                 For Each id In IDS
                     Dim rd = TryCast(tr.GetObject(id, OpenMode.ForWrite, True, True), RotatedDimension)
                     If rd Is Nothing OrElse rd.IsErased Then Continue For
-                    mong.SaveTo(rd)
-                    rd.DimensionText = mong.GetTXT
+                    ' As GMSyncs does: a size of 1 or less is "not given" and the footing keeps its
+                    ' own; the offsets Dx and DWx are always taken.
+                    Dim mb = MongBang.ReadFrom(rd)
+                    If mong.Name <> "" Then mb.Name = mong.Name
+                    If mong.B > 1 Then mb.B = mong.B
+                    If mong.W > 1 Then mb.W = mong.W
+                    If mong.Hd > 1 Then mb.Hd = mong.Hd
+                    If mong.H1 > 1 Then mb.H1 = mong.H1
+                    If mong.H2 > 1 Then mb.H2 = mong.H2
+                    If mong.Hdm > 1 Then mb.Hdm = mong.Hdm
+                    mb.Dx = mong.Dx
+                    mb.DWx = mong.DWx
+                    mb.SaveTo(rd)
+                    rd.DimensionText = mb.GetTXT
                 Next
                 tr.Commit()
             End Using

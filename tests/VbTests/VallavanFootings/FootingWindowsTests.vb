@@ -18,6 +18,21 @@ Public Class FootingWindowsTests
         Next
     End Sub
 
+    ' The schedule blocks TH.n come with the drawing template, which the stand-in's drawing lacks.
+    Private Shared Sub ScheduleBlocks()
+        Using tr = Db().TransactionManager.StartTransaction()
+            Dim bt = CType(tr.GetObject(Db().BlockTableId, OpenMode.ForRead), BlockTable)
+            For Each b In Enumerable.Range(1, 70).Select(Function(i) "TH." & i).Where(Function(n) Not bt.Has(n)).ToList()
+                Draw("block " & b, "line 0,0 100,0", "endblock")
+            Next
+        End Using
+    End Sub
+
+    Private Shared Function Box(e As Entity) As String
+        Dim x = e.GeometricExtents
+        Return String.Format("{0},{1}-{2},{3}", x.MinPoint.X, x.MinPoint.Y, x.MaxPoint.X, x.MaxPoint.Y)
+    End Function
+
     Private Shared Sub FillFooting(f As Windows.Forms.Form, cx As String)
         Fill(f, "txtName_md", "MD7", "txt_Xmong", "2000", "txt_Ymong", "1800", "txt_Xcot", "400", "txt_Ycot", "300",
              "txt_SL_Thep_Cx", cx, "txt_SL_Thep_Cy", "2")
@@ -59,5 +74,72 @@ Public Class FootingWindowsTests
 
         Assert.Equal({"Số lượng thép Cx phải là số chẵn !"}, said)
         Assert.Empty(Ents(Of Entity)())
+    End Sub
+    ' CKN_SXCAD: the bored pile window draws the pile's elevation, its sections and the cage's bars once
+    ' the licence check passes (its draw button runs Ve_coc_kn then, called here on the shown window).
+    <Fact>
+    Public Sub CKN_draws_the_bored_pile_with_its_levels_and_bars()
+        Ui.OnShown(Of main_coc_khoan_nhoi)(
+            Sub(f)
+                Fill(f, "txt_ten", "CKN1", "txt_sl", "2", "txt_dk_coc", "1000", "txt_ctn", "900", "txt_cdd", "-2000", "txt_cdc", "-30000",
+                     "txt_ngam_coc_dai", "700", "txt_noi_thep_coc", "1000", "txt_bv", "75", "txt_a_con_ke", "2000", "txt_dk_dai_xoan", "10",
+                     "txt_a_dai_xoan", "200", "txt_a_xoan_noi", "100", "txt_dk_dai_tron", "16", "txt_a_dai_tron", "2000", "txt_sl_thep_11", "20",
+                     "txt_sl_thep_22", "10", "txt_sl_thep_33", "10", "txt_dk_thep_11", "25", "txt_dk_thep_22", "20", "txt_dk_thep_33", "16",
+                     "txt_D_sieu_am", "60", "txt_day_sieu_am", "3", "txt_D_lay_loi", "114", "txt_day_lay_loi", "5")
+                Host.AddAnswers({"0,0", "esc"})
+                f.Ve_coc_kn()
+                f.Close()
+            End Sub)
+        Call New main_coc_khoan_nhoi().Ve_CKN()
+
+        ' The 1000 pile in its sections, the cap bottom and toe levels in metres, the three bar groups.
+        Assert.Equal(4, Ents(Of Circle)().Where(Function(c) c.Layer = LA_BT() AndAlso c.Radius = 500).Count())
+        Dim texts = Ents(Of DBText)().Select(Function(t) t.TextString).ToList()
+        Assert.Contains("-2", texts)
+        Assert.Contains("-30", texts)
+        Assert.Contains("20%%c25", texts)
+        Assert.Contains("10%%c20", texts)
+        Assert.Contains("10%%c16", texts)
+    End Sub
+    ' MOD_SXCAD: the double footing window draws the footing's plan (outline and its two columns,
+    ' placed by the X and Y spans) at the picked point, and its section A-A, once the licence check
+    ' passes (its button runs VE_MONGDOI then).
+    <Fact>
+    Public Sub MOD_draws_the_double_footing_from_its_spans()
+        ScheduleBlocks()
+        Ui.OnShown(Of Main_mong_doi)(
+            Sub(f)
+                Fill(f, "txt_X1", "500", "txt_X2", "400", "txt_X3", "1000", "txt_X4", "400", "txt_X5", "500",
+                     "txt_Y1", "700", "txt_Y2", "400", "txt_Y3", "700")
+                Host.AddAnswers({"1000,2000"})
+                f.VE_MONGDOI()
+                f.Close()
+            End Sub)
+        Call New Main_mong_doi().Ve_mong_doi()
+
+        Dim plan = Ents(Of Polyline)().Where(Function(p) p.Layer = LA_BT()).Select(Function(p) Box(p)).ToList()
+        Assert.Contains("1000,2000-3800,3800", plan)
+        Assert.Contains("1500,2700-1900,3100", plan)
+        Assert.Contains("2900,2700-3300,3100", plan)
+        Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString = "%%UMẶT CẮT A-A")
+    End Sub
+
+    ' VMC_SXCAD: the pile cap window (frmMainPFD, with its default cap: the temporary project file
+    ' of an earlier run removed) draws the cap's plan, its column and its piles at the picked point.
+    <Fact>
+    Public Sub VMC_draws_the_pile_cap_plan_at_the_picked_point()
+        File.Delete(Path.Combine(Path.GetDirectoryName(GetType(frmMainPFD).Assembly.Location), "Data", "pfd.arx"))
+        Ui.OnShown(Of frmMainPFD)(
+            Sub(f)
+                Host.AddAnswers({"5000,5000"})
+                CType(Ctl(f, "btn_vemong"), Windows.Forms.Button).PerformClick()
+                f.Close()
+            End Sub)
+        Call New myCommand2().Ve_Mong_Coc()
+
+        Dim plan = Ents(Of Polyline)().Where(Function(p) p.Layer = LA_BT()).Select(Function(p) Box(p)).ToList()
+        Assert.Equal({"4400,4400-5600,5600", "4890,4890-5110,5110"}, plan.OrderBy(Function(b) b))
+        Assert.Equal(4, Ents(Of BlockReference)().Count())
+        Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString = "ĐC-1")
     End Sub
 End Class

@@ -98,7 +98,8 @@ Public Class Frame3dTests
         Assert.Contains("Volumn=0.15", said)
     End Sub
 
-    ' DOCKHOI_SXCAD: equal footings count as one shape, redrawn once with their counts summed.
+    ' DOCKHOI_SXCAD: equal footings count as one shape, redrawn once with their counts summed (and its
+    ' note shown in a message box).
     <Fact>
     Public Sub DOCKHOI_merges_equal_footings_and_sums_their_count()
         Draw("layer LA.TC")
@@ -108,6 +109,7 @@ Public Class Frame3dTests
         Next
         Dim before = Ents(Of Entity)().Count
         Host.AddAnswers({"all", "0,-5000"})
+        Ui.Answer("OK")
         Dim said = Output(Sub() Call New vallavan.cmd_Khoi3D().doc_khoi3d_test())
         Assert.Equal(1, said.Split({"SL1="}, StringSplitOptions.None).Length - 1)
         Dim drawn = Ents(Of Entity)().Skip(before).ToList()

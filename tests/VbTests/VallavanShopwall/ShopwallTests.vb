@@ -174,4 +174,24 @@ Public Class ShopwallTests
         Assert.Equal(2.88, san.Mm3 / 1000000000.0, 6)
         Assert.Equal(2500.0, dong.Single(Function(d) d.Ten = "L1").DaiMm, 6)
     End Sub
+
+    ' TMATCAT_VALLAVAN after the check: a cut across the 6 m wall, looked at along +X, draws only
+    ' the cut piece (200 x 3200) at the placing point, with its level boxes and title.
+    <Fact>
+    Public Sub Section_draws_only_the_cut_piece_of_the_wall()
+        VeTuong(New Point2d(0, 0), New Point2d(6000, 0))
+        Dim boxes As New List(Of Double())
+        Dim n As Integer
+        Using tr = Db().TransactionManager.StartTransaction()
+            n = MatCatEngine.VeMatCat(Db(), tr, New Point3d(3000, -1000, 0), New Point3d(3000, 1000, 0), New Point3d(10000, 0, 0), "A", boxes, Vector3d.XAxis)
+            tr.Commit()
+        End Using
+        Assert.Equal(1, n)
+        Dim cut = Ents(Of Polyline)().Single(Function(p) p.Layer = "SXC_TUONG" AndAlso p.StartPoint.X > 9000)
+        Dim ext = cut.GeometricExtents
+        Assert.Equal(New Point3d(10900, 0, 0), ext.MinPoint)
+        Assert.Equal(New Point3d(11100, 3200, 0), ext.MaxPoint)
+        Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString.Contains("MẶT CẮT A-A"))
+        Assert.Contains(boxes, Function(b) b(1) = 3200)
+    End Sub
 End Class

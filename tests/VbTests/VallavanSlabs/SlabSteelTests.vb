@@ -49,19 +49,54 @@ Public Class SlabSteelTests
         Assert.Contains(Ents(Of BlockReference)(), Function(b) b.Name = "TIEUDE.BTKD" AndAlso b.Position = New Point3d(0, -3000, 0))
     End Sub
 
-    ' vethepsan_sxcad, bar type 1 (bottom bar with hooks): a bar across P1-P2 and its spread P3-P4, with the work log's
-    ' diameter and spacing. The command itself holds the palette's WPF hub, which does not load under Mono.
+    ' MCS_SXCAD: two 4000 spans taken as picked axes and beam edges in the section window, drawn at the picked point with
+    ' their span dimensions and the bars it lays out by itself.
     <Fact>
-    Public Sub Vethepsan_draws_a_bottom_bar_with_its_spread()
+    Public Sub MCS_draws_the_slab_section_of_the_picked_spans()
         SetUpDrawing()
-        SYS_Work_Log.B_FI = 10 : SYS_Work_Log.C_A = 200 : SYS_Work_Log.G_PHUONG = 1
-        SYS_Draw_Scale_SAN_SAN = 50
-        Dim id = DRAW_Thep_Duoi_Moc(New Point3d(0, 0, 0), New Point3d(4000, 0, 0), New Point3d(2000, -1000, 0), New Point3d(2000, 1000, 0), "S1")
+        Draw("layer LA.TRUC 7", "layer LA.DIM 7", "layer LA.TD 7")
+        If Not CType(Db().BlockTableId.GetObject(OpenMode.ForRead), BlockTable).Has("_ArchTick") Then Draw("block _ArchTick", "line -0.5,-0.5 0.5,0.5", "endblock")
+        Config_Load_Layer_list()
+        CONFIG_Load()
+        Project_Section_New()
+        Using frm As New frmDrawSection
+            frm.radDIR_X.Checked = True
+            For Each picks As String() In {New String() {"0,0", "4000,0", "8000,0", "enter"}, New String() {"-110,0", "110,0", "3890,0", "4110,0", "7890,0", "8110,0", "enter"}}
+                VbTests.Ui.OnShown(Of frmDrawSection_OPER)(Sub(f) f.btnOK.PerformClick())
+                Host.AddAnswers(picks)
+                VbTests.Ui.Click(If(picks.Length = 4, frm.Button8, frm.Button10))
+            Next
+            Host.AddAnswers({"0,-5000"})
+            VbTests.Ui.Click(frm.Button4)
+        End Using
 
-        Assert.False(id.IsNull)
-        For Each e In Host.SpaceEntities(Db())
-            Console.WriteLine(e.GetType().Name & " " & e.Layer & " " & If(TypeOf e Is DBText, CType(e, DBText).TextString, ""))
-        Next
+        Dim spans = Ents(Of Dimension)().Select(Function(d) Math.Round(d.Measurement)).ToList()
+        Assert.Equal(2, spans.Where(Function(m) m = 4000).Count())
+        Assert.Contains(8000.0, spans)
+        ' The beam widths at the three axes, and bars laid out on the bar layer.
+        Assert.Equal(3, spans.Where(Function(m) m = 220).Count())
+        Assert.Contains(Ents(Of BlockReference)(), Function(b) b.Layer = "LA.TC")
+    End Sub
+
+    ' STS_SXCAD: the picked bar's diameter, spacing and count open in the bar editor; OK rewrites the bar with the new spacing
+    ' and labels it.
+    <Fact>
+    Public Sub STS_rewrites_the_picked_bar_with_the_edited_spacing()
+        SetUpDrawing()
+        Draw("pline 0,0 3000,0 layer=LA.TC xdata=ZENVONIX|1000:B1!10@200#16$3000|1070:2")
+        Dim shown As String = Nothing
+        VbTests.Ui.OnShown(Of frmBarModify)(Sub(f)
+                                               shown = f.cboBar_Fi.Text & "/" & f.txtBar_A.Text & "/" & f.txtQuantity.Text
+                                               f.txtBar_A.Text = "150"
+                                               f.btnOK.PerformClick()
+                                           End Sub)
+        Host.AddAnswers({"all"})
+        Call New myCommandsan().VTS_Hieu_Chinh_Thep_San()
+
+        Assert.Equal("10/200/16", shown)
+        Dim bar = Ents(Of Polyline)().Single()
+        Assert.EndsWith("!10@150#16$3000", CStr(bar.XData.AsArray()(1).Value))
+        Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString = "%%C10a150")
     End Sub
 
 End Class

@@ -6,7 +6,7 @@ Imports vallavan.Mat_Bang_Dam
 ' the slab outline through the point, is broken around the slab's holes, and pieces of 700 or less
 ' are dropped.
 <Collection("vallavan")>
-Public Class SlabSteelTests
+Public Class SlabBarTests
 
     Private Shared Function Rect(x1 As Double, y1 As Double, x2 As Double, y2 As Double) As Polyline
         Dim pl As New Polyline()

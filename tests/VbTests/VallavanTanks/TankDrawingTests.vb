@@ -1,0 +1,84 @@
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.Geometry
+Imports AcStandIn
+Imports vallavan
+Imports vallavan.BE_NUOC_3D
+
+' Area tanks: the tank wall section (VVB_SXCAD), the 3D tank's wall drawing and the lintels
+' (VELANHTO_VALLAVAN, THONGKELANHTO_SXCAD), drawn on the stand-in's drawing after the setup that
+' their commands run first.
+<Collection("vallavan")>
+Public Class TankDrawingTests
+    Inherits DrawingTests
+
+    ' The template blocks the drawings insert (water stop, title, level mark, bar shapes).
+    Public Sub New()
+        Khoi_Tao_sxcad()
+        Dim bt = CType(Db().BlockTableId.GetObject(OpenMode.ForRead), BlockTable)
+        For Each b In {"NGAN.NUOC", "TIEUDE.BTKD", "CAODO_SXC"}.Concat(Enumerable.Range(1, 40).Select(Function(i) "TH." & i))
+            If Not bt.Has(b) Then Draw("block " & b, "line 0,0 100,0", "endblock")
+        Next
+    End Sub
+
+    Private Shared Function LinesOn(layer As String) As List(Of Line)
+        Return Ents(Of Line)().Where(Function(l) l.Layer = layer).ToList()
+    End Function
+
+    ' VVB_SXCAD, "Vẽ" on the dialog's defaults (middle wall 300 thick, base 350, height 3500,
+    ' lid 200, figure scale 5): the slab edges run 2 x 700 + 300 = 1700 (x5) wide at the picked
+    ' point, and the lid's top edge stands (350 + 3500 + 200) x 5 above it.
+    <Fact>
+    Public Sub VVB_draws_the_middle_wall_section_at_the_picked_point()
+        Host.AddAnswers({"1000,0"})
+        Using f As New main_Vach_Be
+            f.VE_VACH_BE()
+        End Using
+        Dim bt = LinesOn("LA.BT")
+        Assert.Contains(bt, Function(l) l.StartPoint = New Point3d(1000, 0, 0) AndAlso l.EndPoint = New Point3d(9500, 0, 0))
+        Assert.Contains(bt, Function(l) l.StartPoint = New Point3d(9500, 20250, 0) AndAlso l.EndPoint = New Point3d(1000, 20250, 0))
+        Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString.StartsWith("VÁCH VB1"))
+    End Sub
+
+    ' The 3D tank window's "Vẽ vách" (VeVachBe_3D after its licence check): a middle wall of 200
+    ' gets its two faces 200 apart in the middle of 2 x 700 of slab, and its bar list.
+    <Fact>
+    Public Sub Tank_3D_wall_section_puts_the_faces_a_wall_apart()
+        Dim d As New WallDesignData With {.Ten_V = "V1", .LOAI_VACH = "Vách giữa", .L_V = 4000, .TY_LE_HINH = 1}
+        Dim ck As Tao_Thep.CauKienInfor
+        Using tr = Db().TransactionManager.StartTransaction()
+            ck = WallDrawModule_Be3D.DrawWall(d, Point3d.Origin, 35, 50)
+            tr.Commit()
+        End Using
+        Assert.Equal("V1", ck.TenCK)
+        Assert.NotEmpty(ck.Steels)
+        Dim faces = Ents(Of Polyline)().Where(Function(p) p.Layer = "LA.BT").Select(Function(p) p.GetPoint2dAt(3).X).OrderBy(Function(x) x).ToList()
+        Assert.Equal({700.0, 900.0}, faces)
+        Assert.Contains(LinesOn("LA.BT"), Function(l) l.StartPoint = Point3d.Origin AndAlso l.EndPoint = New Point3d(1600, 0, 0))
+    End Sub
+
+    ' VELANHTO_VALLAVAN draws a lintel between two picked points (extended by its bearing into the
+    ' walls); THONGKELANHTO_SXCAD then draws its section and schedule and labels it LT-1 on the
+    ' plan, 100 left of and above its middle. Running the schedule again replaces that label.
+    <Fact>
+    Public Sub Lintel_schedule_labels_the_plan_once()
+        With sys_MelroNia
+            .NgamTuong_LT = 200 : .B1_LT = 220 : .H1_LT = 200 : .CDo_LT = 3300 : .SL1_LT = 4 : .Loai_LT = 1
+            .Fi1_LT = 12 : .Fi2_LT = 6 : .A2_LT = 200 : .Fi3_LT = 6 : .A3_LT = 200 : .Fi4_LT = 6 : .A4_LT = 200
+            .TyLeMatCat = 20 : .TyLeMatBang = 100
+        End With
+        Host.AddAnswers({"0,0", "3000,0", "all", "0,-5000", "all", "0,-9000"})
+        Using f As New Frm_Linto
+            f.VE_GHI_Xdata()
+            Dim lintel = Ents(Of Polyline)().First()
+            Assert.Equal(New Point3d(-200, 0, 0), lintel.StartPoint)
+            Assert.Equal(New Point3d(3200, 0, 0), lintel.EndPoint)
+
+            f.XuatMongThongKe1()
+            Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString.Contains("LANH TÔ LT-1") AndAlso t.TextString.Contains("L=3400"))
+            f.XuatMongThongKe1()
+        End Using
+        Dim labels = Ents(Of DBText)().Where(Function(t) t.TextString = "LT-1").ToList()
+        Assert.Single(labels)
+        Assert.Equal(New Point3d(1400, 100, 0), labels(0).Position)
+    End Sub
+End Class
