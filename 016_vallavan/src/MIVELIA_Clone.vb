@@ -3,23 +3,21 @@ Imports Autodesk.AutoCAD.DatabaseServices
 
 Namespace MIVELIA_Clone
     ''' <summary>
-    ''' Copies of the selected entities, kept out of the drawing, so their geometry can be read and
-    ''' worked on without touching the originals. Entities that are not a T are skipped.
+    ''' The rest of MIVELIA (MIVELIA_Clone/MIVELIA.vb): the clone of each id read through the caller's
+    ''' transaction. Copies are kept out of the drawing, so their geometry can be worked on without
+    ''' touching the originals. Objects that are not a T, or that predicate refuses, are skipped.
     ''' </summary>
-    Public Module MIVELIA
+    Partial Module MIVELIA
         <Extension()>
-        Public Function Clone(Of T As Entity)(ids As List(Of ObjectId), Optional tr As Transaction = Nothing) As List(Of T)
+        Public Function Clone(Of T As DBObject)(ids As IEnumerable(Of ObjectId), tr As Transaction, predicate As Func(Of T, Boolean)) As List(Of T)
+            If tr Is Nothing Then Return Clone(Of T)(ids, predicate)
             Dim result As New List(Of T)
-            If ids Is Nothing OrElse ids.Count = 0 Then Return result
-            Dim own As Transaction = If(tr Is Nothing, ids(0).Database.TransactionManager.StartTransaction(), Nothing)
-            Try
-                For Each id As ObjectId In ids
-                    Dim ent As T = TryCast((If(tr, own)).GetObject(id, OpenMode.ForRead), T)
-                    If ent IsNot Nothing Then result.Add(CType(ent.Clone(), T))
-                Next
-            Finally
-                If own IsNot Nothing Then own.Dispose()
-            End Try
+            For Each id As ObjectId In ids
+                Dim obj As T = TryCast(tr.GetObject(id, OpenMode.ForRead), T)
+                If obj Is Nothing Then Continue For
+                Dim copy As T = TryCast(obj.Clone(), T)
+                If copy IsNot Nothing AndAlso (predicate Is Nothing OrElse predicate(copy)) Then result.Add(copy)
+            Next
             Return result
         End Function
     End Module

@@ -26,6 +26,7 @@ Partial Module MIVELIA
     ''' </summary>
     ''' <param name="ids">An enumarable of object Ids to clone.</param>
     ''' <param name="predicate">An optional filter.</param>
+    <System.Runtime.CompilerServices.Extension()>
     Public Function Clone(Of T As DBObject)(ByVal ids As IEnumerable(Of ObjectId), Optional predicate As Func(Of T, Boolean) = Nothing) As List(Of T)
         ' An empty input returns early, before FirstOrDefault would be dereferenced.
         If ids.Count = 0 Then Return New List(Of T)

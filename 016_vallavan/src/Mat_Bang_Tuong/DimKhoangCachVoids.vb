@@ -62,11 +62,11 @@ Friend Module DimKhoangCachVoids
                         If line IsNot Nothing Then
                             ' A curve can carry both XData apps, so the same curve may land in the
                             ' grid lines and in the walls.
-                            If ent.GetXDataForApplication("sxCAD.MBT.BEA.MIA") IsNot Nothing Then
+                            If ent.GetXDataForApplication("vallaVan.MBT.BEA.MIA") IsNot Nothing Then
                                 mias.Add(line)
                             End If
 
-                            If line.GetXDataForApplication("sxCAD.MBT.BEA") IsNot Nothing Then
+                            If line.GetXDataForApplication("vallaVan.MBT.BEA") IsNot Nothing Then
                                 Dim infor As WallInfor = WallInfor.ReadFrom(line)
                                 If infor.B < 0.001 OrElse infor.H < 0.001 Then Continue For
                                 ' Each exploded piece gets its own copy of the wall data with its

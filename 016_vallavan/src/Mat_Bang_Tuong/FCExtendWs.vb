@@ -17,10 +17,10 @@ Module FCExtendWs
         Dim ed As Editor = doc.Editor
         Dim db = doc.Database
         'Get all items
-        Dim ents As List(Of ObjectId) = If(find_outside, Mat_Bang_Dam.EDs.SelectAll(ed, 0, "*Dimension", -3, 1001, "sxCAD.MBT.BEA"), ids.ToList())
+        Dim ents As List(Of ObjectId) = If(find_outside, Mat_Bang_Dam.EDs.SelectAll(ed, 0, "*Dimension", -3, 1001, "vallaVan.MBT.BEA"), ids.ToList())
         ' Without find_outside, this list starts empty, so only the picked curves count when ends
         ' are tested.
-        Dim miaids As List(Of ObjectId) = If(find_outside, Mat_Bang_Dam.EDs.SelectAll(ed, 0, "*LINE,ARC", -3, 1001, "sxCAD.MBT.BEA.MIA"), New List(Of ObjectId))
+        Dim miaids As List(Of ObjectId) = If(find_outside, Mat_Bang_Dam.EDs.SelectAll(ed, 0, "*LINE,ARC", -3, 1001, "vallaVan.MBT.BEA.MIA"), New List(Of ObjectId))
         Dim miasinsert As New List(Of Curve)
         Using tr = db.TransactionManager.StartTransaction()
             Dim MiaLst As List(Of Curve) = DBObjectCollections.ToList(Of Curve)(miaids, tr, OpenMode.ForWrite, Nothing)
@@ -31,12 +31,12 @@ Module FCExtendWs
                 End If
                 Dim ro As RotatedDimension = TryCast(ent, RotatedDimension)
                 Dim cv As Curve = TryCast(ent, Curve)
-                If ent.GetXDataForApplication("sxCAD.MBT.BEA") IsNot Nothing Then
+                If ent.GetXDataForApplication("vallaVan.MBT.BEA") IsNot Nothing Then
                     If ro IsNot Nothing Then
                         Continue For
                     End If
                 End If
-                If ent.GetXDataForApplication("sxCAD.MBT.BEA.MIA") IsNot Nothing Then
+                If ent.GetXDataForApplication("vallaVan.MBT.BEA.MIA") IsNot Nothing Then
                     If cv IsNot Nothing Then
                         ' Opened for write because these curves are extended later in this
                         ' transaction.
@@ -80,8 +80,8 @@ Module FCExtendWs
                 If pts.Count > 0 Then
                     Dim p As Point3d = pts.OrderBy(Function(x) TimGiaoCat.MinDist(c1, x, False)).ToArray()(0)
                 Else
-                    Dim cb1 As WallInfor = ctlall.FirstOrDefault(Function(x) x.ObjectId = Mat_Bang_Dam.Xdatas.IDNth(c1, 1, "sxCAD.MBT.BEA.MIA"))
-                    Dim cb2 As WallInfor = ctlall.FirstOrDefault(Function(x) x.ObjectId = Mat_Bang_Dam.Xdatas.IDNth(c2, 1, "sxCAD.MBT.BEA.MIA"))
+                    Dim cb1 As WallInfor = ctlall.FirstOrDefault(Function(x) x.ObjectId = Mat_Bang_Dam.Xdatas.IDNth(c1, 1, "vallaVan.MBT.BEA.MIA"))
+                    Dim cb2 As WallInfor = ctlall.FirstOrDefault(Function(x) x.ObjectId = Mat_Bang_Dam.Xdatas.IDNth(c2, 1, "vallaVan.MBT.BEA.MIA"))
                     ' The search reach is 4 times the larger B of the two walls, taking 500 for a
                     ' wall that is not found. For example, B values of 200 and 300 give 1200,
                     ' searched at 1203.
@@ -106,7 +106,7 @@ Module FCExtendWs
                 ' The partner must come from a different wall and have a free nearer end, and the
                 ' closest such curve is taken.
                 Dim cnear = dbs.Where(Function(s) s <> dbc AndAlso
-                                          Mat_Bang_Dam.Xdatas.IDNth(s, 1, "sxCAD.MBT.BEA.MIA") <> Mat_Bang_Dam.Xdatas.IDNth(dbc, 1, "sxCAD.MBT.BEA.MIA") AndAlso
+                                          Mat_Bang_Dam.Xdatas.IDNth(s, 1, "vallaVan.MBT.BEA.MIA") <> Mat_Bang_Dam.Xdatas.IDNth(dbc, 1, "vallaVan.MBT.BEA.MIA") AndAlso
                                           allmias.Where(Function(x) TimGiaoCat.MinDist(x, Coords.Near(dbcStart, s.StartPoint, s.EndPoint), False) < 3.0).Count = 1).
                                 OrderBy(Function(s) TimGiaoCat.MinDist(s, dbcStart, False)).FirstOrDefault()
                 ' Partners more than 1000 away are ignored.
@@ -136,7 +136,7 @@ Module FCExtendWs
             If allmias.Where(Function(x) TimGiaoCat.MinDist(x, dbcEnd, False) < 3.0).Count = 1 Then
                 EDs.Princ("IntersectInSetMias: Check at end: " & Mat_Bang_Dam.EDs.ToXY(dbcEnd) & "/dbs=" & dbs.Count, "")
                 Dim cnear = dbs.Where(Function(s) s <> dbc AndAlso
-                                          Mat_Bang_Dam.Xdatas.IDNth(s, 1, "sxCAD.MBT.BEA.MIA") <> Mat_Bang_Dam.Xdatas.IDNth(dbc, 1, "sxCAD.MBT.BEA.MIA") AndAlso
+                                          Mat_Bang_Dam.Xdatas.IDNth(s, 1, "vallaVan.MBT.BEA.MIA") <> Mat_Bang_Dam.Xdatas.IDNth(dbc, 1, "vallaVan.MBT.BEA.MIA") AndAlso
                                           allmias.Where(Function(x) TimGiaoCat.MinDist(x, Coords.Near(dbcEnd, s.StartPoint, s.EndPoint), False) < 3.0).Count = 1).
                                 OrderBy(Function(s) TimGiaoCat.MinDist(s, dbcEnd, False)).FirstOrDefault()
                 If cnear IsNot Nothing AndAlso TimGiaoCat.MinDist(dbcEnd, cnear, False) < 1000.0 Then

@@ -40,7 +40,7 @@ Module TongHopTuongs
         Dim walls As New List(Of WallInfor)
         ' Filters on entity type (DXF 0) and on XData app names (DXF -3 and 1001). all selects
         ' from the whole drawing instead of asking the user.
-        Dim dims = If(all, Mat_Bang_Dam.EDs.SelectAll(ed, 0, "*dim*,*line", -3, 1001, String.Join(",", {"sxCAD.MBT.BEA", "sxCAD.MBT.BEA.MIA"})), Mat_Bang_Dam.EDs.Select(ed, 0, "*dim*,*line", -3, 1001, String.Join(",", {"sxCAD.MBT.BEA", "sxCAD.MBT.BEA.MIA"})))
+        Dim dims = If(all, Mat_Bang_Dam.EDs.SelectAll(ed, 0, "*dim*,*line", -3, 1001, String.Join(",", {"vallaVan.MBT.BEA", "vallaVan.MBT.BEA.MIA"})), Mat_Bang_Dam.EDs.Select(ed, 0, "*dim*,*line", -3, 1001, String.Join(",", {"vallaVan.MBT.BEA", "vallaVan.MBT.BEA.MIA"})))
         If dims.Count = 0 Then EDs.Princ("ids=0", "") : Return walls
         '
         Using doc.LockDocument()
@@ -195,7 +195,7 @@ Module TongHopTuongs
                             Continue For
                         End If
                         Dim ln = TryCast(en, Curve)
-                        If ln Is Nothing OrElse ln.GetXDataForApplication("sxCAD.MBT.BEA") Is Nothing Then Continue For
+                        If ln Is Nothing OrElse ln.GetXDataForApplication("vallaVan.MBT.BEA") Is Nothing Then Continue For
                         Dim wallLN = WallInfor.ReadFrom(ln)
                         If wallLN.B < 0.001 OrElse wallLN.H < 0.001 Then Continue For
 

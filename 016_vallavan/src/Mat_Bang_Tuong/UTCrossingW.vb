@@ -29,7 +29,7 @@ Module UTCrossingW
 
                 Dim RD As RotatedDimension = TryCast(obj, RotatedDimension)
                 If RD IsNot Nothing Then
-                    If RD.GetXDataForApplication("sxCAD.MBT.BEA") IsNot Nothing Then ' ktra ID xem phải ID của đối tượng cần tìm k
+                    If RD.GetXDataForApplication("vallaVan.MBT.BEA") IsNot Nothing Then ' ktra ID xem phải ID của đối tượng cần tìm k
                         skDims.Add(RD)
                         results.AddIfs(id)
                     End If
@@ -38,7 +38,7 @@ Module UTCrossingW
                     ' A curve counts as a break line only when it is on the LA_BT layer and
                     ' carries the sxCAD.MBT.BEA.MIA data.
                     If BREAK_LINE IsNot Nothing AndAlso BREAK_LINE.Layer = LA_BT() Then
-                        If BREAK_LINE.GetXDataForApplication("sxCAD.MBT.BEA.MIA") IsNot Nothing Then
+                        If BREAK_LINE.GetXDataForApplication("vallaVan.MBT.BEA.MIA") IsNot Nothing Then
                             skLines.Add(BREAK_LINE)
                         End If
                     End If

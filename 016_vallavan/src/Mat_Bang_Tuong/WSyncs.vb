@@ -36,8 +36,8 @@ Module WSyncs
 
         Dim ed As Editor = Curs.Editor
 
-        Dim LINE_IDS As List(Of ObjectId) = Mat_Bang_Dam.EDs.SelectAll(ed, 0, "*LINE,ARC", -3, 1001, "sxCAD.MBT.BEA.MIA")
-        Dim RD_IDS As List(Of ObjectId) = Mat_Bang_Dam.EDs.SelectAll(ed, 0, "*DIMENSION", -3, 1001, "sxCAD.MBT.BEA")
+        Dim LINE_IDS As List(Of ObjectId) = Mat_Bang_Dam.EDs.SelectAll(ed, 0, "*LINE,ARC", -3, 1001, "vallaVan.MBT.BEA.MIA")
+        Dim RD_IDS As List(Of ObjectId) = Mat_Bang_Dam.EDs.SelectAll(ed, 0, "*DIMENSION", -3, 1001, "vallaVan.MBT.BEA")
         '***************************************************
 
         Dim RDS As New List(Of ObjectId)
@@ -113,7 +113,7 @@ Module WSyncs
 
         Dim ed As Editor = Curs.Editor
 
-        Dim LINE_IDS As List(Of ObjectId) = Mat_Bang_Dam.EDs.SelectAll(ed, 0, "*LINE,ARC", -3, 1001, "sxCAD.MBT.BEA.MIA")
+        Dim LINE_IDS As List(Of ObjectId) = Mat_Bang_Dam.EDs.SelectAll(ed, 0, "*LINE,ARC", -3, 1001, "vallaVan.MBT.BEA.MIA")
 
         '***************************************************
 

@@ -168,7 +168,7 @@ Namespace Mat_Bang_Tuong
 
                                 ' With this xdata, a rotated dimension counts as a wall, and any
                                 ' other entity becomes a component item. Both need H above 1.
-                                Dim rb As ResultBuffer = ent.GetXDataForApplication("sxCAD.MBT.BEA")
+                                Dim rb As ResultBuffer = ent.GetXDataForApplication("vallaVan.MBT.BEA")
                                 If rb IsNot Nothing Then
                                     If dims IsNot Nothing Then
                                         If infow.H > 1 Then

@@ -99,11 +99,11 @@ Module createW3D
                         If dcc Is Nothing Then Continue For
                         ' A curve with this xdata is kept as an outline trace. It is also read as
                         ' a wall if it carries the wall xdata too.
-                        If e.GetXDataForApplication("sxCAD.MBT.BEA.MIA") IsNot Nothing Then
+                        If e.GetXDataForApplication("vallaVan.MBT.BEA.MIA") IsNot Nothing Then
                             winfs.Add(dcc)
                             ent6sd.AddExtents(dcc.Bounds.Value)
                         End If
-                        If dcc.GetXDataForApplication("sxCAD.MBT.BEA") IsNot Nothing Then
+                        If dcc.GetXDataForApplication("vallaVan.MBT.BEA") IsNot Nothing Then
                             Dim mb = WallInfor.ReadFrom(dcc)
                             If mb.B < 0.001 OrElse mb.H < 0.001 Then Continue For
                             ' Each exploded piece of at least length 3 becomes its own wall, with

@@ -220,7 +220,7 @@ Public Class MyPlugin
                                 Dim bref1 As Entity = TryCast(tr.GetObject(bref1IDs, OpenMode.ForWrite, False, True), Entity)
                                 Dim brefi1 = TryCast(bref1, BlockReference)
                                 Dim cOrg = TryCast(bref1, Curve)
-                                Dim cIns = MIVELIA_Clone.MIVELIA.Clone(Of Curve)(idsKhoi3d, tr)
+                                Dim cIns = MIVELIA_Clone.MIVELIA.Clone(Of Curve)(idsKhoi3d, tr, Nothing)
 
                                 '=======Đọc thông tin thép của Block 1
                                 Dim vName1 As String = brefi1.RealName
@@ -304,7 +304,7 @@ Public Class MyPlugin
                             Using doc.LockDocument
 
                                 Using tr = Curs.Start(Nothing)
-                                    Dim cs0 = MIVELIA_Clone.MIVELIA.Clone(Of Curve)(idsKhoi3d, tr)
+                                    Dim cs0 = MIVELIA_Clone.MIVELIA.Clone(Of Curve)(idsKhoi3d, tr, Nothing)
                                     For Each _Id As ObjectId In ids.Skip(1)
                                         Dim bref1 As Entity = TryCast(tr.GetObject(_Id, OpenMode.ForWrite, False, True), Entity)
                                         Dim cOrg = TryCast(bref1, Curve)

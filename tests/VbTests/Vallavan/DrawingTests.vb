@@ -1,18 +1,15 @@
+Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports AcStandIn
 
-' The drawing of the vallavan tests: each test starts from an empty model space of the active
-' document with no answers left queued, as the runner starts a command.
+' The drawing of the vallavan tests: each test starts on a new active document (no blocks, layers
+' or entities of an earlier test) with no answers left queued, as the runner starts a command.
 Public MustInherit Class DrawingTests
 
     Protected Sub New()
         Host.TakeQueued()
-        Using tr = Db().TransactionManager.StartTransaction()
-            For Each e In Host.SpaceEntities(Db()).ToList()
-                CType(tr.GetObject(e.ObjectId, OpenMode.ForWrite), Entity).Erase()
-            Next
-            tr.Commit()
-        End Using
+        Dim docs = Application.DocumentManager
+        docs.MdiActiveDocument = docs.Add("")
     End Sub
 
     Protected Shared Function Db() As Database

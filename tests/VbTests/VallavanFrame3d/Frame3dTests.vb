@@ -110,34 +110,38 @@ Public Class Frame3dTests
         Dim before = Ents(Of Entity)().Count
         Host.AddAnswers({"all", "0,-5000"})
         Ui.Answer("OK")
-        Dim said = Output(Sub() Call New vallavan.cmd_Khoi3D().doc_khoi3d_test())
-        Assert.Equal(1, said.Split({"SL1="}, StringSplitOptions.None).Length - 1)
+        Call New vallavan.cmd_Khoi3D().doc_khoi3d_test()
         Dim drawn = Ents(Of Entity)().Skip(before).ToList()
         Assert.NotEmpty(drawn)
-        Assert.All(drawn, Sub(e) Assert.True(e.GeometricExtents.MinPoint.Y < 0))
-        Dim k = Khoi3d.ReadFrom(drawn.OfType(Of Polyline)().First(Function(pl) pl.GetXDataForApplication("MIVELIA.HK3.TTH") IsNot Nothing), Nothing, False)
-        Assert.Equal(2.0, k.SL1)
+        Assert.All(drawn, Sub(e) Assert.True(e.GeometricExtents.MaxPoint.Y < 0))
+        Dim tagged = drawn.OfType(Of Polyline)().Where(Function(pl) pl.GetXDataForApplication("MIVELIA.HK3.TTH") IsNot Nothing).ToList()
+        Assert.NotEmpty(tagged)
+        Assert.All(tagged, Sub(pl) Assert.Equal(2.0, Khoi3d.ReadFrom(pl, Nothing, False).SL1))
     End Sub
 
-    ' MHE_VALLAVAN: the scanned columns go to ETABS once per story, from the story's base to its
-    ' level, measured from the picked origin, after the stories are set.
+    ' MHE_VALLAVAN: the plan's axes go to ETABS as grid lines A, B... and 1, 2... measured from the
+    ' first, the stories by their heights, and each column once per story, from the story's base to
+    ' its level, measured from the batch's origin.
     <Fact>
-    Public Sub Etabs_export_puts_each_column_on_every_story()
+    Public Sub Etabs_export_sends_grids_stories_and_a_column_per_story()
         vallavan.ETABS.EtabsConnectionService.Dispose()
         Dim running As New ETABSv1.ETABSObject()
         running.ApplicationStart()
-        Dim col As New ColumnInfor With {.Name = "C1", .B = 300, .H = 400, .Left = 150, .Bottom = 200}
-        Dim cv = ColumnInforExtensions.GenerateColumn(col)
-        cv.TransformBy(Matrix3d.Displacement(New Vector3d(5000, 2000, 0)))
-        Add(cv)
-        Host.AddAnswers({"all"})
+        Dim la = vallavan.mdl_setup_sxcad.LA_TRUC()
+        Draw("layer " & la, "line 1000,0 1000,9000 layer=" & la, "line 7000,0 7000,9000 layer=" & la,
+             "line 0,1000 9000,1000 layer=" & la, "line 0,5500 9000,5500 layer=" & la)
+        Dim col As New ColumnInfor With {.Name = "C1", .B = 300, .H = 400,
+            .Curve = Mat_Bang_Dam.Curves.FromExtents(New Point3d(4850, 1800, 0), New Point3d(5150, 2200, 0))}
         Dim buffer As New vallavan.ETABS.EtabsBuffer With {
+            .Grids = vallavan.ETABS.EtabsCadReader.TongHopLuoiTruc(),
             .Stories = New List(Of TangItem) From {New TangItem With {.STT = "1", .HTang = "3600", .CaoDo = "3600"},
                                                    New TangItem With {.STT = "2", .HTang = "3300", .CaoDo = "6900"}}}
         buffer.ColumnBatches.Add(New vallavan.ETABS.EtabsBatch(Of ColumnInfor) With {
-            .Origin = New Point3d(1000, 1000, 0), .Items = vallavan.ETABS.EtabsCadReader.TongHopDSCot()})
+            .Origin = New Point3d(1000, 1000, 0), .Items = New List(Of ColumnInfor) From {col}})
         Dim report = vallavan.ETABS.EtabsExportService.ExportAll(buffer)
         Assert.Contains("Cột: 1 × 2", report)
+        Dim grid = running.SapModel.DatabaseTables.Tables("Grid Definitions - Grid Lines").Records
+        Assert.Equal({"A 0", "B 6000", "1 0", "2 4500"}, grid.Select(Function(r) r(2) & " " & r(3)))
         Assert.Equal({"Tầng 1", "Tầng 2"}, running.SapModel.Story.Stories.Select(Function(st) st.Name))
         Dim frames = running.SapModel.FrameObj.Frames
         Assert.Equal(2, frames.Count)

@@ -25,6 +25,8 @@ Public Class SteelSummaryTests
     Public Sub THT_sums_the_marks_weights_by_diameter()
         Marks("insert TH.2 0,0 DK=16 TL=10.5", "insert TH.5 1000,0 DK=16 TL=4.5", "insert TH.2 2000,0 DK=10 TL=3",
               "insert TH.2 2003,1 DK=10 TL=3")
+        Dim said As New List(Of String)
+        Ui.Answer("OK", said)
         Host.AddAnswers({"all", "0,-5000"})
         Call New clsThongKe().TongHopThep()
 
@@ -32,6 +34,7 @@ Public Class SteelSummaryTests
         Dim dia = texts.Where(Function(t) t.TextString.StartsWith("%%c")).OrderBy(Function(t) t.Position.X).ToList()
         Assert.Equal({"%%c10", "%%c16"}, dia.Select(Function(t) t.TextString))
         Dim weights = dia.Select(Function(d) texts.Single(Function(t) t.Position.X = d.Position.X AndAlso t.Position.Y = d.Position.Y - 100).TextString)
-        Assert.Equal({"3", "15"}, weights)
+        Assert.Equal({"3", "15.0"}, weights)
+        Assert.Equal({"Có 1 Block thống kê bị trùng và đã được loại ra khỏi kết quả!"}, said)
     End Sub
 End Class

@@ -59,4 +59,23 @@ Public Class GridPlanTests
         End Using
     End Sub
 
+    ' "Chèn cột": the 400 x 600 column, referenced 200 / 300 from its lower left corner, dragged as a preview and placed at
+    ' each picked point with its solid fill (the steps after ReadColumn, which reads the WPF palette's column height).
+    <Fact>
+    Public Sub MBKC_places_the_column_at_each_picked_point()
+        SetUpDrawing()
+        Draw("layer LA.KHAC 7")
+        Dim cl As New ColumnInfor With {.B = 400, .H = 600, .Left = 200, .Bottom = 300, .Name = "C"}
+        Dim preview = ColumnInforExtensions.GenerateColumns1(cl)
+        Assert.Equal(1, preview.OfType(Of Polyline)().Count())
+        Assert.Equal({"B400.00", "H600.00"}, preview.OfType(Of DBText)().Select(Function(t) t.TextString).ToArray())
+
+        ColumnInforExtensions.GenerateColumns(cl, {New Point3d(1000, 1000, 0), New Point3d(5000, 1000, 0)})
+
+        Dim cols = Ents(Of Polyline)().Where(Function(p) p.Layer = "LA.BT").ToList()
+        Assert.Equal(2, cols.Count)
+        Assert.Contains(cols, Function(p) p.GeometricExtents.MinPoint = New Point3d(800, 700, 0) AndAlso p.GeometricExtents.MaxPoint = New Point3d(1200, 1300, 0))
+        Assert.Equal(2, Ents(Of Hatch)().Where(Function(h) h.Layer = "LA.KHAC").Count())
+    End Sub
+
 End Class

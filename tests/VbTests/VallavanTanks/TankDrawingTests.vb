@@ -81,4 +81,46 @@ Public Class TankDrawingTests
         Assert.Single(labels)
         Assert.Equal(New Point3d(1400, 100, 0), labels(0).Position)
     End Sub
+
+    ' SXCAD_WREC with the palette's wall type (T1, 200 x 3000): the picked rectangle becomes the
+    ' wall's axis, joining the middles of its short sides, and its short side the thickness,
+    ' stored on the axis for the wall counts to read.
+    <Fact>
+    Public Sub Wall_rectangle_becomes_its_axis_with_the_wall_data()
+        Host.AddAnswers({"0,0", "3000,250"})
+        Dim cot = WallInfor.ReadColumn("T1", "200", "3000", "")
+        cot.Prefix = "T"
+        Mat_Bang_Tuong.DrawMBWOffsets.DrawWallPlineRectangle(cot)
+        Dim axis = Ents(Of Polyline)().Single()
+        Assert.Equal("SXC.TUONG", axis.Layer)
+        Assert.Equal(125.0, axis.StartPoint.Y)
+        Assert.Equal(3000.0, axis.Length)
+        Dim w = WallInfor.ReadFrom(axis)
+        Assert.Equal({"T1", "T"}, {w.Name, w.Prefix})
+        Assert.Equal({250.0, 3000.0}, {w.B, w.H})
+    End Sub
+
+    ' The wall quantity dialog (frm_Tuong_Khoi_Luong, opened with the plan's wall summary): a wall
+    ' T1 of 5 x 3 m, 0.2 thick, bills 5 x 3 x 0.2 = 3 m3 of masonry and both faces' plaster.
+    <Fact>
+    Public Sub Wall_quantities_bill_masonry_and_plaster()
+        Dim pl As New Polyline()
+        pl.AddVertexAt(0, New Point2d(0, 0), 0, 0, 0) : pl.AddVertexAt(1, New Point2d(5000, 0), 0, 0, 0)
+        pl.AddVertexAt(2, New Point2d(5000, 3000), 0, 0, 0) : pl.AddVertexAt(3, New Point2d(0, 3000), 0, 0, 0)
+        pl.Closed = True
+        Dim w As New Mat_Bang_Dam.ItemSegment With {.Name = "T1", .ItemSegmentType = Mat_Bang_Dam.ItemSegmentType.Wall, .T = 0.2}
+        w.Rectangle = New Mat_Bang_Dam.Rectangle(pl)
+        Dim wall As New Mat_Bang_Dam.ItemSegment With {.Name = "T1", .B = 200, .L = 5000}
+        wall.Items.Add(w)
+        Dim fl As New Mat_Bang_Dam.FloorSumary
+        fl.Walls.Add(wall)
+        Using f As New frm_Tuong_Khoi_Luong
+            f.Lay_khoi_luong_MB(fl)
+            Dim rows = f.Data123.Rows.Cast(Of System.Windows.Forms.DataGridViewRow)().Select(Function(r) Convert.ToString(r.Cells(2).Value)).ToList()
+            Assert.Contains("T1: 5*3*0.2 = 3", rows)
+            Assert.Contains("T1: 2.0*5*3 = 30", rows)
+            Assert.Equal(3.0, f.DKL(80).KhoiLuong, 6)
+            Assert.StartsWith("Tổng giá trị phần tường", f.txt_tong_gia_tri_cong_trinh.Text)
+        End Using
+    End Sub
 End Class

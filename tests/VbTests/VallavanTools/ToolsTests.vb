@@ -238,7 +238,7 @@ Public Class ToolsTests
         Assert.Equal("LA.TC", pl.Layer)
         Assert.Equal({New Point3d(500, 500, 0), New Point3d(500, 1000, 0), New Point3d(3500, 1000, 0), New Point3d(3500, 500, 0)},
                      Enumerable.Range(0, 4).Select(Function(i) pl.GetPoint3dAt(i)))
-        Dim bar = Tao_Thep.SteelInfor.ReadFrom(pl)
-        Assert.Equal({"TH.2", "COT", "18", "10"}, {bar.Block, bar.CauKien, bar.DK, bar.SL1})
+        Dim bar = pl.GetXDataForApplication(Tao_Thep.SteelInfor.XName).AsArray()
+        Assert.Equal({"COT", "TH.2", "18", "10"}, {1, 4, 6, 7}.Select(Function(i) CStr(bar(i).Value)))
     End Sub
 End Class
