@@ -195,7 +195,7 @@ Partial Class Frm_Linto
         View_AutoCAD()
     End Sub
 
-    Private Sub bTKL_cad_Click(sender As Object, e As EventArgs) Handles bTKL_cad.Click
+    Private Sub bTKL_cad_Click(sender As Object, e As EventArgs) Handles bTKL_cad.Click, Button3.Click
         ' Closing first raises FormClosing, so settings are saved before the take-off command is
         ' queued. The trailing space in the command string acts as Enter.
         Me.Close()

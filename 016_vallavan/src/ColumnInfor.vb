@@ -178,7 +178,7 @@ Module ColumnInforExtensions
         EDs.WriteLine("GenerateColumns: try to generate at " & Mat_Bang_Dam.EDs.ToXY(pts), "")
         Using tr As Transaction = db.TransactionManager.StartTransaction
             Dim ms As BlockTableRecord = TryCast(tr.GetObject(db.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
-            For Each pt In pts
+            For Each pt As Point3d In pts
                 cl.Position = pt
                 Dim o As Curve = GenerateColumn(cl, cv)
                 Tbls.SetLayer(o, mdl_setup_sxcad.LA_BT())

@@ -845,7 +845,7 @@ Public Class main_detail
                     Call Addline0(xdem, ydem, xdem + 11700, ydem, LA_BT)
                     ' The second piece starts 600 back from the end of the first piece and 100
                     ' above it, so the two pieces overlap by 600.
-                    Call Addline0(xdem + 11700 - 600, ydem + 100, lengthline - 11700 + 600, ydem + 100, LA_BT)
+                    Call Addline0(xdem + 11700 - 600, ydem + 100, xdem + lengthline, ydem + 100, LA_BT)
                     ' Only the first 11700 piece is dimensioned when a line is split. Shorter
                     ' lines keep their geometry and get a dimension 100 below.
                     AddDimDetail_Fa(xdem, ydem, xdem + 11700, ydem, 0, -100, 0)

@@ -158,6 +158,7 @@ Module mdl_webhook_chatbot
     End Function
 
     ''' <summary>
+    ''' The project data that the quantity chat's save button writes (ReadAndExport3DBlocks).
     ''' Returns Nothing when the file is missing or blank, so callers must handle that case. Read or
     ''' parse errors are rethrown as a new Exception carrying only the message. Return_App_Path must
     ''' end with a path separator, because the folder name is appended to it directly.
@@ -165,7 +166,7 @@ Module mdl_webhook_chatbot
     Public Function Doc_Json() As JToken
         Try
             ' 1. Đường dẫn file JSON
-            Dim filePath As String = Return_App_Path() & "Data\SXCAD_Project.json"
+            Dim filePath As String = Return_App_Path() & "Data\VALLAVAN_Project.json"
 
             ' 2. Kiểm tra file tồn tại
             If Not IO.File.Exists(filePath) Then

@@ -174,7 +174,11 @@ namespace Autodesk.AutoCAD.ApplicationServices
         public static System.Windows.Forms.DialogResult ShowModalDialog(System.Windows.Forms.IWin32Window owner, System.Windows.Forms.Form form, bool persist)
         {
             Host.Write("\n[dialog " + form.Name + " \"" + form.Text + "\"]");
+            // As in AutoCAD, a modal form that hides itself ends its dialog (Mono's ShowDialog would keep waiting).
+            EventHandler hidden = (s, e) => { if (!form.Visible && form.Modal && form.DialogResult == System.Windows.Forms.DialogResult.None) form.DialogResult = System.Windows.Forms.DialogResult.Cancel; };
+            form.VisibleChanged += hidden;
             var r = form.ShowDialog();
+            form.VisibleChanged -= hidden;
             Host.Write("\n[dialog " + form.Name + " closed: " + r + "]");
             return r;
         }

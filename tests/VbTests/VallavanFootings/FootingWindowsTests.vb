@@ -142,4 +142,74 @@ Public Class FootingWindowsTests
         Assert.Equal(4, Ents(Of BlockReference)().Count())
         Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString = "ĐC-1")
     End Sub
+    ' XMD_SXCAD (the footing window's section button queues it): the footings picked in the plan,
+    ' known by their data, get their sections A-A and B-B and their plan, drawn at the picked point.
+    <Fact>
+    Public Sub XMD_draws_the_sections_of_the_picked_footing()
+        ScheduleBlocks()
+        Ui.OnShown(Of MongDonNew)(
+            Sub(f)
+                FillFooting(f, "4")
+                Host.AddAnswers({"0,0"})
+                CType(Ctl(f, "btn_vemong"), Windows.Forms.Button).PerformClick()
+            End Sub)
+        Call New MongDonNew().Ve_Mong_Don()
+        Dim before = Host.SpaceEntities(Db()).Count()
+        Host.AddAnswers({"all", "0,-20000"})
+        cls_mongDonNew.doc_khoi3d_test()
+
+        Dim drawn = Host.SpaceEntities(Db()).Skip(before).ToList()
+        Dim titles = drawn.OfType(Of DBText)().Select(Function(t) t.TextString).Where(Function(t) t.StartsWith("%%u")).ToList()
+        Assert.Equal({"%%uMẶT BẰNG MÓNG MD7(SL:1)", "%%uMẶT CẮT A-A", "%%uMẶT CẮT B-B"}, titles.OrderBy(Function(t) t))
+        ' Section A-A cuts the footing along its 2000 side.
+        Assert.Contains("0,-20000-2000,-18200", drawn.OfType(Of Polyline)().Where(Function(p) p.Layer = LA_BT()).Select(Function(p) Box(p)))
+        Assert.Equal(0, Host.AnswersLeft)
+    End Sub
+    ' VMB_VALLAVAN: the strip footing window (its axes of an earlier run cleared) takes its axes from
+    ' points picked in the drawing; its draw
+    ' button keeps the footing and queues VEMONGBANG_VALLAVAN past the licence check, which draws the
+    ' footing's long section: the spans between the axes plus the two overhangs.
+    <Fact>
+    Public Sub VMB_draws_the_strip_footing_over_the_picked_axes()
+        ScheduleBlocks()
+        Ui.OnShown(Of Mong_bang_new)(
+            Sub(f)
+                CType(Ctl(f, "btn_del_all"), Windows.Forms.Button).PerformClick()
+                Host.AddAnswers({"0,0", "4000,0", "9000,0", ""})
+                CType(Ctl(f, "btn_Get_dataX"), Windows.Forms.Button).PerformClick()
+                Fill(f, "txtTenCauKien", "MB2", "txt_Trai", "500", "txt_Phai", "800")
+                Ui.OnShown(Of Active_main)(Sub(a) a.Close())
+                CType(Ctl(f, "btnVe"), Windows.Forms.Button).PerformClick()
+                If f.Visible Then f.Close()
+            End Sub)
+        Call New Mong_bang_new().Ve_Mong_Bang1()
+        Host.AddAnswers({"0,0"})
+        Call New Ve_Mong_bang_CAD().Ve_Mot_MongBang()
+
+        Dim footing = Ents(Of Polyline)().First(Function(p) p.Layer = LA_BT()).GeometricExtents
+        Assert.Equal({-500.0, 9800.0}, {footing.MinPoint.X, footing.MaxPoint.X})
+        Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString = "%%uMẶT CẮT DỌC MÓNG MB2 (SL: 1)L= 9 m")
+    End Sub
+    ' VEMONGDON_ALL_SXCAD (queued by the footing window's full drawing button past the licence check)
+    ' draws the footing the window last kept: its plan at the picked point, and beside it its
+    ' sections A-A (along X, 2000) and B-B (along Y, 1800) and its detailed plan.
+    <Fact>
+    Public Sub VEMONGDON_ALL_draws_plan_and_both_sections_of_the_kept_footing()
+        ScheduleBlocks()
+        Ui.OnShown(Of MongDonNew)(
+            Sub(f)
+                FillFooting(f, "4")
+                Host.AddAnswers({"0,0"})
+                CType(Ctl(f, "btn_vemong"), Windows.Forms.Button).PerformClick()
+            End Sub)
+        Call New MongDonNew().Ve_Mong_Don()
+        Dim before = Host.SpaceEntities(Db()).Count()
+        Host.AddAnswers({"0,-20000"})
+        cls_mongDonNew.VeMongDonAllNew()
+
+        Dim boxes = Host.SpaceEntities(Db()).Skip(before).OfType(Of Polyline)().Where(Function(p) p.Layer = LA_BT()).Select(Function(p) Box(p)).ToList()
+        Assert.Contains("-1000,-20900-1000,-19100", boxes)
+        Assert.Contains("4000,-20000-6000,-18200", boxes)
+        Assert.Contains("8000,-20000-9800,-18200", boxes)
+    End Sub
 End Class

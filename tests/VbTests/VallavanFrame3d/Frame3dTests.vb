@@ -149,4 +149,99 @@ Public Class Frame3dTests
         Assert.Equal({0.0, 3600.0, 3600.0, 6900.0}, {frames(0).Zi, frames(0).Zj, frames(1).Zi, frames(1).Zj})
         Assert.True(running.SapModel.PropFrame.Sections.ContainsKey(frames(0).Section))
     End Sub
+
+    ' KHUNG3D_SXCAD, column plan of a story (after the drawing's setup, as the window does): the grid's
+    ' X axes run up the drawing and its Y axes across, so the column on X2 (6000) / Y2 (4500) lands
+    ' 4500 right and 6000 up from the origin, H wide and B high, tagged as a plan column.
+    <Fact>
+    Public Sub Frame_column_plan_puts_each_column_on_its_axes()
+        Dim grid As New KHUNG_BTCT_3D.GridSystem()
+        grid.AxesX.AddRange({New KHUNG_BTCT_3D.GridAxis With {.Id = "X1", .Name = "1"}, New KHUNG_BTCT_3D.GridAxis With {.Id = "X2", .Name = "2", .Spacing = 6000}})
+        grid.AxesY.AddRange({New KHUNG_BTCT_3D.GridAxis With {.Id = "Y1", .Name = "A"}, New KHUNG_BTCT_3D.GridAxis With {.Id = "Y2", .Name = "B", .Spacing = 4500}})
+        grid.AxesZ.Add(New KHUNG_BTCT_3D.GridAxis With {.Id = "Z1", .Name = "T1", .StoryHeight = 3600})
+        grid.RecalcCoordinates(grid.AxesX)
+        grid.RecalcCoordinates(grid.AxesY)
+        Dim members As New KHUNG_BTCT_3D.MemberCollection()
+        members.Members.Add(New KHUNG_BTCT_3D.Member With {.Id = "C_Z1_X2_Y2", .Name = "C1", .Type = KHUNG_BTCT_3D.MemberType.Column,
+            .B = 300, .H = 400, .OffsetB1 = 150, .OffsetB1y = 200, .StoryId = "Z1", .AxisIdStart = "X2", .AxisIdEnd = "Y2"})
+        mdl_setup_sxcad.Khoi_Tao_sxcad()
+        KHUNG_BTCT_3D.ExportHelper.ExportColumnsOnly(grid, members, grid.AxesZ(0), New Point3d(10000, 20000, 0), 100, Db(), drawDim:=False)
+        Dim col = Ents(Of Polyline)().Single(Function(pl) pl.GetXDataForApplication(ColumnInfor.XName) IsNot Nothing)
+        Assert.Equal(New Point3d(14300, 25850, 0), col.GeometricExtents.MinPoint)
+        Assert.Equal(New Point3d(14700, 26150, 0), col.GeometricExtents.MaxPoint)
+        Assert.Equal("C1", CStr(col.GetXDataForApplication(ColumnInfor.XName).AsArray()(1).Value))
+        Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString.EndsWith("CỘT TẦNG T1"))
+    End Sub
+
+    ' The frame's pile caps go to the pile-cap program as its project file: what File_Open_Ex reads
+    ' back is the cap, its piles and its column, field by field.
+    <Fact>
+    Public Sub Pile_cap_lines_open_in_the_pile_cap_program()
+        Dim fd As New KHUNG_BTCT_3D.PilecapDesignData With {.Lx = 2400, .Ly = 1200, .H = 900, .HCoCot = 1300, .TCaoDoTN = -450D, .Sht4 = 12}
+        fd.Piles.AddRange({New KHUNG_BTCT_3D.PilePosition(-600, 0), New KHUNG_BTCT_3D.PilePosition(600, 0)})
+        fd.Columns.Add(New KHUNG_BTCT_3D.ColumnData With {.Cx = 400, .Cy = 500, .F1 = 25})
+        Dim file = Path.GetTempFileName()
+        IO.File.WriteAllLines(file, KHUNG_BTCT_3D.ExportFoundationsModule.SerializeToLines(fd, "M1"))
+        Call New myCommand2().Data_Format()
+        Dim ok As Boolean
+        molFile2.File_Open_Ex(file, ok)
+        IO.File.Delete(file)
+        Assert.True(ok)
+        Dim cap = molSYS_VAR2.Data_Pilecap_Table.Rows.Cast(Of DataRow)().Single()
+        Assert.Equal({"M1", "2400", "1200", "900", "1300", "-450"}, {"label", "lx", "ly", "h", "h_cocot", "tCaoDoTN"}.Select(Function(c) CStr(cap(c))))
+        Assert.Equal({"-600", "600"}, molSYS_VAR2.Data_Pile_Table.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("x"))))
+        Assert.Equal("12", CStr(molSYS_VAR2.Data_Rebar_Table.Rows(0)("sht4")))
+        Assert.Equal({"400", "500", "25"}, {"cx", "cy", "f1"}.Select(Function(c) CStr(molSYS_VAR2.Data_Column_Table.Rows(0)(c))))
+    End Sub
+
+    ' The frame's foundation plan: each cap's outline is read by the plan tools as a pile cap of its
+    ' sizes, carrying its project lines.
+    <Fact>
+    Public Sub Pile_cap_plan_outline_reads_back_as_a_pile_cap()
+        Dim fd As New KHUNG_BTCT_3D.PilecapDesignData With {.Lx = 2400, .Ly = 1200, .H = 900}
+        fd.Piles.Add(New KHUNG_BTCT_3D.PilePosition(-600, 0))
+        Using tr = Db().TransactionManager.StartTransaction()
+            Dim ms = CType(tr.GetObject(Db().CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
+            KHUNG_BTCT_3D.ExportFoundationsModule.DrawOnePilecapWithXData("M1", fd, New Point3d(5000, 5000, 0), 100, ObjectId.Null, tr, ms)
+            tr.Commit()
+        End Using
+        Dim outline = Ents(Of Polyline)().Single(Function(pl) pl.GetXDataForApplication(Mat_Bang_Dam.MongCocInfor.XName1) IsNot Nothing)
+        Dim cap = Mat_Bang_Dam.MongCocInfor.ReadFrom(outline)
+        Assert.Equal({2400D, 1200D}, {cap.Lx, cap.Ly})
+        Assert.Equal(900.0, cap.Hdm)
+        Assert.Equal("TABLE*pilecap", cap.Datas(0))
+        Assert.Equal(New Point3d(3800, 4400, 0), outline.GeometricExtents.MinPoint)
+        Assert.Equal(New Point3d(4400, 5000, 0), Ents(Of Circle)().Single().Center)
+    End Sub
+
+    ' Revit 2D export: the chosen stories become levels and the plan's axes grid lines, each once
+    ' however often the export runs; "Làm lại" empties the model.
+    <Fact>
+    Public Sub Revit_2D_gathers_levels_and_axes_once()
+        Dim la = vallavan.mdl_setup_sxcad.LA_TRUC()
+        Draw("layer " & la, "line 0,0 0,6000 layer=" & la, "text 0,-800 250 ""A""")
+        vallavan.Tao3D.DirectRevitManager.ResetData()
+        Dim stories As New List(Of Object) From {New TangItem With {.STT = "1", .CaoDo = "0"}, New TangItem With {.STT = "2", .CaoDo = "3600"}}
+        vallavan.Tao3D.DirectRevitManager.Export2D_ToJSON(-1, stories)
+        vallavan.Tao3D.DirectRevitManager.Export2D_ToJSON(-1, stories)
+        Dim data = vallavan.Tao3D.DirectRevitManager.Data
+        Assert.Equal({"Tầng 1:0", "Tầng 2:3600"}, data("Levels").Select(Function(l) CStr(l("Name")) & ":" & CStr(l("Z"))))
+        Dim g = Assert.Single(data("Grids"))
+        Assert.Equal({"A", "0", "6000"}, {CStr(g("Name")), CStr(g("X2")), CStr(g("Y2"))})
+        vallavan.Tao3D.DirectRevitManager.ResetData()
+        Assert.Empty(vallavan.Tao3D.DirectRevitManager.Data("Levels"))
+    End Sub
+
+    ' Revit export of 3D solids: each solid's box, volume and side formwork, on the highest story
+    ' at or below its base.
+    <Fact>
+    Public Sub Revit_export_reads_solids_with_their_story()
+        TangZManager.SaveTangZ({New TangItem With {.STT = "1", .HTang = "3600", .CaoDo = "0"}, New TangItem With {.STT = "2", .HTang = "3300", .CaoDo = "3600"}})
+        Draw("box 0,0,3600 1000,500,3900")
+        Dim m = vallavan.Tao3D.RevitExportManager.ReadMeshes(Ents(Of Solid3d)().Select(Function(e) e.ObjectId)).Single()
+        Assert.Equal({"Tầng 2", "3600"}, {m.LevelName, CStr(m.LevelElevation)})
+        Assert.Equal({500.0, 250.0, 3750.0, 1000.0, 500.0, 300.0}, {m.CenterX, m.CenterY, m.CenterZ, m.WidthX, m.WidthY, m.HeightZ})
+        Assert.Equal(150000000.0, m.Volume, 3)
+        Assert.Equal(900000.0, m.FormworkArea, 3)
+    End Sub
 End Class

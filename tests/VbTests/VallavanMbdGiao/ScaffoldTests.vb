@@ -11,7 +11,7 @@ Imports vallavan.Mat_Bang_Dam
 Public Class ScaffoldTests
     Inherits DrawingTests
 
-    ' A block defined once for the whole test process (the tests share one drawing).
+    ' Defines a block in the test's drawing (once).
     Private Shared Sub Def(name As String, ParamArray lines As String())
         If CType(Db().BlockTableId.GetObject(OpenMode.ForRead), BlockTable).Has(name) Then Return
         Draw({"block " & name}.Concat(lines).Concat({"endblock"}).ToArray())

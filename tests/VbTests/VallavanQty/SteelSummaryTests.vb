@@ -1,9 +1,11 @@
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports AcStandIn
 Imports vallavan
+Imports Xl = Microsoft.Office.Interop.Excel
 
-' Area qty of the vallavan plug-in: the steel summary of bar-mark blocks (THT_SXCAD), run on the
-' AutoCAD stand-in's drawing with the prompts answered from Host's answer list.
+' Area qty of the vallavan plug-in: the summaries of bar-mark blocks (THT_SXCAD in the drawing,
+' A2E_VALLAVAN to Excel), run on the AutoCAD stand-in's drawing with the prompts answered from Host's
+' answer list.
 <Collection("vallavan")>
 Public Class SteelSummaryTests
     Inherits DrawingTests
@@ -37,4 +39,58 @@ Public Class SteelSummaryTests
         Assert.Equal({"3", "15.0"}, weights)
         Assert.Equal({"Có 1 Block thống kê bị trùng và đã được loại ra khỏi kết quả!"}, said)
     End Sub
+    ' A2E_VALLAVAN: the picked schedule rows (blocks whose attributes hold a bar's values) fill the
+    ' window's grid from the top row down, and its Excel button writes the grid to a new workbook.
+    <Fact>
+    Public Sub A2E_exports_the_picked_schedule_rows_top_down()
+        Using tr = Db().TransactionManager.StartTransaction()
+            If Not CType(tr.GetObject(Db().BlockTableId, OpenMode.ForRead), BlockTable).Has("ROW.BTK") Then
+                Draw("block ROW.BTK", "attdef SH 0,0 25 0", "attdef DK 100,0 25 0", "attdef DAI 200,0 25 0", "attdef SL1 300,0 25 0",
+                     "attdef SLA 400,0 25 0", "attdef DT 500,0 25 0", "attdef TL 600,0 25 0", "endblock")
+            End If
+        End Using
+        Draw("insert ROW.BTK 0,0 SH=2 DK=10 DAI=1500 SL1=4 SLA=8 DT=12 TL=7.4",
+             "insert ROW.BTK 0,90 SH=1 DK=16 DAI=3000 SL1=2 SLA=4 DT=12 TL=18.96")
+        Ui.OnShown(Of Xuat_bang_thong_ke_excel)(
+            Sub(f)
+                Host.AddAnswers({"all"})
+                CType(Ctl(f, "btn_chon_BTK"), Windows.Forms.Button).PerformClick()
+                CType(Ctl(f, "btn_xuat_excel"), Windows.Forms.Button).PerformClick()
+                f.Close()
+            End Sub)
+        Call New Xuat_bang_thong_ke_excel().Xuat_bang_thong_ke_ra_excel()
+
+        Dim ws = CType(Xl.Application.Running.ActiveWorkbook.Worksheets(1), Xl.Worksheet)
+        Assert.Equal({"1", "16", "3000", "2", "4", "12", "18.96"}, Enumerable.Range(1, 7).Select(Function(c) CStr(ws.Cells(1, c).Value)))
+        Assert.Equal({"2", "10", "1500", "4", "8", "12", "7.4"}, Enumerable.Range(1, 7).Select(Function(c) CStr(ws.Cells(2, c).Value)))
+    End Sub
+
+    ' EDD_SXCAD on one mark: its edit window shows the mark's values; on OK the mark's cut length
+    ' (type 6: L1 + L2), total count (per member x members), total length and weight are written back.
+    <Fact>
+    Public Sub EDD_recomputes_the_edited_marks_length_count_and_weight()
+        Using tr = Db().TransactionManager.StartTransaction()
+            If Not CType(tr.GetObject(Db().BlockTableId, OpenMode.ForRead), BlockTable).Has("TH.6") Then
+                Draw({"block TH.6"}.Concat({"SH", "DK", "L1", "L2", "SL1", "SLA", "DAI", "DT", "TL"}.Select(Function(t, i) "attdef " & t & " " & (i * 100) & ",0 25 0")).Concat({"endblock"}).ToArray())
+            End If
+        End Using
+        Draw("insert TH.6 0,0 SH=1 DK=12 L1=300 L2=2000 SL1=4 SLA=8 DAI=2300 DT=18.4 TL=16.34")
+        Ui.OnShown(Of frm_edit_tk)(
+            Sub(f)
+                Assert.Equal("2000", Ctl(f, "txtL2").Text)
+                Ctl(f, "txtL2").Text = "2700"
+                Ctl(f, "txtSLCK").Text = "3"
+                CType(Ctl(f, "btn_DongY"), Windows.Forms.Button).PerformClick()
+            End Sub)
+        Host.AddAnswers({"all"})
+        Call New clsThongKe().Hieu_Chinh_Thong_Ke()
+
+        Dim mark = Ents(Of BlockReference)().Single()
+        Dim att = mark.AttributeCollection.Cast(Of ObjectId)().Select(Function(i) CType(i.GetObject(OpenMode.ForRead), AttributeReference)).ToDictionary(Function(a) a.Tag, Function(a) a.TextString)
+        Assert.Equal({"2700", "3000", "12", "36", "31.96"}, {"L2", "DAI", "SLA", "DT", "TL"}.Select(Function(t) att(t)))
+    End Sub
+
+    Private Shared Function Ctl(f As Windows.Forms.Form, name As String) As Windows.Forms.Control
+        Return f.Controls.Find(name, True).Single()
+    End Function
 End Class

@@ -99,4 +99,55 @@ Public Class SlabSteelTests
         Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString = "%%C10a150")
     End Sub
 
+    ' CDS_SXCAD: the settings window saves the slab settings (Data\csd1.arx beside the plug-in), which CONFIG_Load gives the
+    ' slab commands; a text height of 0 is refused with a message and saves nothing. The file and settings are put back.
+    <Fact>
+    Public Sub CDS_saves_the_slab_settings_and_refuses_a_zero_text_height()
+        Dim file = Path.Combine(Path.GetDirectoryName(GetType(myCommandsan).Assembly.Location), "Data", "csd1.arx")
+        Dim before = If(IO.File.Exists(file), IO.File.ReadAllBytes(file), Nothing)
+        Try
+            Using frm As New frmConfig
+                frm.txtTextHeight.Text = "3" : frm.txtASymbol.Text = "a" : frm.txtChieuDaiNoi.Text = "40"
+                frm.txtAo.Text = "20" : frm.txtKhoang_Cach_Thep_Cau_Tao.Text = "250"
+                VbTests.Ui.Click(frm.butOK)
+            End Using
+            SYS_Config_SAN = Nothing
+            CONFIG_Load()
+            Assert.Equal(3.0, SYS_Config_SAN.A_TextHeight)
+            Assert.Equal(250, SYS_Config_SAN.E_Khoang_cach_thep_cau_tao)
+            Assert.Equal(20, SYS_Config_SAN.D_Lop_norlazo_ve)
+
+            Dim said As New List(Of String)
+            Using frm As New frmConfig
+                frm.txtTextHeight.Text = "0" : frm.txtKhoang_Cach_Thep_Cau_Tao.Text = "100"
+                VbTests.Ui.Answer("OK", said)
+                VbTests.Ui.Click(frm.butOK)
+            End Using
+            Assert.Single(said)
+            CONFIG_Load()
+            Assert.Equal(250, SYS_Config_SAN.E_Khoang_cach_thep_cau_tao)
+        Finally
+            If before Is Nothing Then IO.File.Delete(file) Else IO.File.WriteAllBytes(file, before)
+            CONFIG_Load()
+        End Try
+    End Sub
+
+    ' vethepsan_sxcad, bar type 1 (bottom bar with hooks), after set-up: the bar across P1-P2 spread over P3-P4 is marked at its
+    ' middle with the work log's diameter and spacing and the palette's mark. (The command method itself holds the
+    ' palette's WPF hub, which does not load under Mono; this is the drawing it calls.)
+    <Fact>
+    Public Sub Vethepsan_marks_the_bottom_bar_at_its_middle()
+        Khoi_Tao_sxcad()
+        SYS_Work_Log.B_FI = 10 : SYS_Work_Log.C_A = 200 : SYS_Work_Log.G_PHUONG = 1 : SYS_Work_Log.A_Draw_Scale_SAN = 50
+        SYS_Draw_Scale_SAN_SAN = 50 : SYS_A_Symbol = "a"
+        Dim id = DRAW_Thep_Duoi_Moc(New Point3d(0, 0, 0), New Point3d(4000, 0, 0), New Point3d(2000, -1000, 0), New Point3d(2000, 1000, 0), "S1")
+
+        Dim bar = Ents(Of BlockReference)().Single(Function(b) b.ObjectId = id)
+        Assert.Equal("THEP-LOAI 1", bar.Name)
+        Assert.True(bar.Position.DistanceTo(New Point3d(2000, 0, 0)) < 0.001)
+        Dim v = Values(bar)
+        Assert.Equal("%%C10a200", v("DKT"))
+        Assert.Equal("S1", v("KHT"))
+    End Sub
+
 End Class

@@ -123,4 +123,19 @@ Public Class TankDrawingTests
             Assert.StartsWith("Tổng giá trị phần tường", f.txt_tong_gia_tri_cong_trinh.Text)
         End Using
     End Sub
+
+    ' WSEC_SXCAD's elevation of the walls behind the cut: a far wall seen from 1000 to 6000 along
+    ' the cut is trimmed where a nearer wall (its face from 4000 to 8000) hides it, so 1000-4000 shows.
+    <Fact>
+    Public Sub Section_trims_a_far_wall_where_a_nearer_wall_hides_it()
+        Dim face As New Mat_Bang_Dam.ItemSegment With {.ItemSegmentType = Mat_Bang_Dam.ItemSegmentType.Wall,
+            .RCLeft = New Line(New Point3d(4000, 500, 0), New Point3d(8000, 500, 0)),
+            .RCRight = New Line(New Point3d(4000, 700, 0), New Point3d(8000, 700, 0))}
+        Dim near As New Mat_Bang_Dam.ItemSegment
+        near.Items.Add(face)
+        Dim p1 As New Point3d(1000, 0, 0), p2 As New Point3d(6000, 0, 0)
+        Mat_Bang_Tuong.cmdWSections.EditByNearWalls(New Line(Point3d.Origin, New Point3d(10000, 0, 0)), {near}.ToList(), p1, p2)
+        Assert.Equal(New Point3d(1000, 0, 0), p1)
+        Assert.Equal(New Point3d(4000, 0, 0), p2)
+    End Sub
 End Class

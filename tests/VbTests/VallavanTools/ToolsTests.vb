@@ -195,35 +195,72 @@ Public Class ToolsTests
         Assert.Equal(2, JsonConvert.DeserializeObject(Of CommandsData)(json).Commands(0).Usage.Steps(0).StepNumber)
     End Sub
 
-    ' DICHE: each picked text is sent to the translation hook of the WebhookBaseUrl setting (this
-    ' machine) and replaced by its answer; while the hook can't be reached, the text stays.
-    <Fact>
-    Public Sub DICHE_replaces_texts_by_the_translation_and_keeps_them_when_offline()
-        Draw("text 0,0 250 ""Dầm chính""")
+    ' Answers one post to the webhook address of the WebhookBaseUrl setting (this machine) with
+    ' {"answer": answer}; the task gives the hook's path and the posted JSON.
+    Private Shared Function ServeOnce(answer As String, run As Action) As Tuple(Of String, Linq.JObject)
         Dim proxy = WebRequest.DefaultWebProxy
         WebRequest.DefaultWebProxy = Nothing
         Try
-            Host.AddAnswers({"all"})
-            Host.RunCommand(AddressOf New cls_chatbot().TranslateTextWithAI_E)
-            Assert.Equal("Dầm chính", Ents(Of DBText)().Single().TextString)
             Using listener As New HttpListener()
                 listener.Prefixes.Add(vallavan.My.MySettings.Default.WebhookBaseUrl)
                 listener.Start()
                 Dim served = listener.GetContextAsync().ContinueWith(
-                    Sub(t)
-                        Dim asked = Linq.JObject.Parse(New StreamReader(t.Result.Request.InputStream).ReadToEnd())("name").ToString()
-                        Dim reply = Text.Encoding.UTF8.GetBytes(New Linq.JObject From {{"answer", If(asked.EndsWith("Dầm chính"), "Main beam", "?")}}.ToString())
+                    Function(t)
+                        Dim asked = Linq.JObject.Parse(New StreamReader(t.Result.Request.InputStream).ReadToEnd())
+                        Dim reply = Text.Encoding.UTF8.GetBytes(New Linq.JObject From {{"answer", answer}}.ToString())
                         t.Result.Response.OutputStream.Write(reply, 0, reply.Length)
                         t.Result.Response.Close()
-                    End Sub)
-                Host.AddAnswers({"all"})
-                Host.RunCommand(AddressOf New cls_chatbot().TranslateTextWithAI_E)
+                        Return Tuple.Create(t.Result.Request.Url.AbsolutePath, asked)
+                    End Function)
+                run()
                 Assert.True(served.Wait(10000))
+                Return served.Result
             End Using
         Finally
             WebRequest.DefaultWebProxy = proxy
         End Try
+    End Function
+
+    ' DICHE: each picked text is sent to the translation hook and replaced by its answer; while the
+    ' hook can't be reached, the text stays.
+    <Fact>
+    Public Sub DICHE_replaces_texts_by_the_translation_and_keeps_them_when_offline()
+        Draw("text 0,0 250 ""Dầm chính""")
+        Host.AddAnswers({"all"})
+        Host.RunCommand(AddressOf New cls_chatbot().TranslateTextWithAI_E)
+        Assert.Equal("Dầm chính", Ents(Of DBText)().Single().TextString)
+        Host.AddAnswers({"all"})
+        Dim got = ServeOnce("Main beam", Sub() Host.RunCommand(AddressOf New cls_chatbot().TranslateTextWithAI_E))
+        Assert.EndsWith(": Dầm chính", CStr(got.Item2("name")))
         Assert.Equal("Main beam", Ents(Of DBText)().Single().TextString)
+    End Sub
+
+    ' The chat window's question goes to the hook of the chosen topic (standards before norms); the
+    ' answer's lines come back with Windows line ends.
+    <Fact>
+    Public Sub Chat_question_goes_to_the_topic_hook()
+        Dim said As String = Nothing
+        Dim got = ServeOnce("Bê tông B25" & vbLf & "Thép CB400", Sub() said = mdl_webhook_chatbot.CallN8N("Mác bê tông?", True, True))
+        Assert.EndsWith("/YOUR_STANDARDS_WEBHOOK_ID", got.Item1)
+        Assert.Equal("Mác bê tông?", CStr(got.Item2("name")))
+        Assert.Equal("Bê tông B25" & vbCrLf & "Thép CB400", said)
+    End Sub
+
+    ' The quantity chat: its save button totals the drawing's tagged elements by kind and size into
+    ' the project file, which each question then carries to the project hook.
+    <Fact>
+    Public Sub Quantity_chat_sends_the_saved_project_totals()
+        Draw("layer LA.TC")
+        For Each p In {"500,500", "3000,500"}
+            Host.AddAnswers({p})
+            Call New cmd_Khoi3D().ve_khoi3d_test()
+        Next
+        Host.AddAnswers({"all"})
+        mdl_webhook_chatbot.ReadAndExport3DBlocks(molFunc.Return_App_Path() & "Data\VALLAVAN_Project.json")
+        Dim got = ServeOnce("2 móng", Sub() mdl_webhook_chatbot.CallN8N_FromFile("Bao nhiêu móng?", "Nhà A"))
+        Assert.Equal({"Bao nhiêu móng?", "Nhà A"}, {CStr(got.Item2("user_question")), CStr(got.Item2("DuAn"))})
+        Dim group = CType(got.Item2("data"), Linq.JObject).Properties().Single().Value.Single()
+        Assert.Equal(2, CInt(group("TongSoLuong")))
     End Sub
 
     ' PLL: the 3000 x 500 outline goes on LA.TC at the pick, carrying a column bar (TH.2, 18 mm, 10 bars).
