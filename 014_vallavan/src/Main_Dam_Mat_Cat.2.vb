@@ -387,10 +387,10 @@ Partial Public Class Main_Dam_Mat_Cat
     End Sub
 
     ''' <summary>
-    ''' Registers the AutoCAD command VCD_VALLAVAN. Each run builds a new form, so every field starts
+    ''' Registers the AutoCAD command VCD_SXCAD1. Each run builds a new form, so every field starts
     ''' from its designer value. ShowModalDialog blocks until that dialog closes.
     ''' </summary>
-    <CommandMethod("VCD_VALLAVAN")> _
+    <CommandMethod("VCD_SXCAD1")> _
     Public Sub VeThang()
         Dim giaodien As Main_Dam_Mat_Cat
         giaodien = New Main_Dam_Mat_Cat

@@ -267,7 +267,7 @@ Public Class Main_khoi_luong_cot_dam_san
         ' When true, slab volume is the outline area minus the openings, and beam concrete leaves
         ' out the slab thickness so the shared part is counted once. When false, slab volume comes
         ' from the Floors list and beams use their full height.
-        Dim UsingFloorConcrete = Mat_Bang_Dam.StringExtensions.IsTrue(GetSetting("MBD", "XTL_SXCAD", "UsingFloorConcrete", "Yes"))
+        Dim UsingFloorConcrete = Mat_Bang_Dam.StringExtensions.IsTrue(GetSetting("MBD", "XTL_VALLAVAN", "UsingFloorConcrete", "Yes"))
         For Each WPF In wpfs
             Dim h As Double = WPF.FLS.Thickm
 

@@ -33,7 +33,7 @@ Public Class TaoThepFrm
             SteelInfos = SteelInfos.OrderBy(Function(x) Tao_Thep.Maths.ToInt(Mat_Bang_Dam.StringExtensions.GetIncrement(x.Key), 0)).ToList()
             ' The key of the last chosen shape, read from the registry. When no steel has it, the
             ' first steel is used.
-            Dim cak As String = GetSetting("ByDemands\VHH\TaoThep", "TTH", "Selected", "")
+            Dim cak As String = GetSetting("ByDemands\IXSATOR\TaoThep", "TTH", "Selected", "")
 
             CurrentSteel = If(SteelInfos.Any(Function(x) x.Key = cak), SteelInfos.FirstOrDefault(Function(x) x.Key = cak), SteelInfos.FirstOrDefault())
             ' SteelInfos is non-empty here, so CurrentSteel is set.
@@ -55,8 +55,8 @@ Public Class TaoThepFrm
         Dim res As DialogResult = frm.ShowDialog(Me)
         If res = Windows.Forms.DialogResult.OK Then
             If SteelInfos.Any Then
-                CurrentSteel = If(SteelInfos.Any(Function(x) x.Key = GetSetting("ByDemands\VHH\TaoThep", "TTH", "Selected", "")),
-                                                  SteelInfos.FirstOrDefault(Function(x) x.Key = GetSetting("ByDemands\VHH\TaoThep", "TTH", "Selected", "")),
+                CurrentSteel = If(SteelInfos.Any(Function(x) x.Key = GetSetting("ByDemands\IXSATOR\TaoThep", "TTH", "Selected", "")),
+                                                  SteelInfos.FirstOrDefault(Function(x) x.Key = GetSetting("ByDemands\IXSATOR\TaoThep", "TTH", "Selected", "")),
                                                   SteelInfos.FirstOrDefault())
                 bChonThep.BackgroundImage = CurrentSteel.Image
                 If CurrentSteel IsNot Nothing AndAlso Tao_Thep.Defs.BlockTH.ContainsKey(CurrentSteel.Block) Then

@@ -205,8 +205,8 @@ Partial Public Class frmMainPFD
                     For i = 1 To TK_Num2 Step 1
                         If TK_List2(i).A_Symbol = 1 Then total_weight_rebar += Tinh_Tong_Khoi_Luong_Thep_Dai_Mong(i)
                     Next
-                    ' This set is tagged MONGCOC_SXCAD. The set built below uses MONGCOC_SXCAD.TH.
-                    curve_large.XData = Xdatas.InitXdata("MONGCOC_SXCAD",
+                    ' This set is tagged MONGCOC_VALLAVAN. The set built below uses MONGCOC_VALLAVAN.TH.
+                    curve_large.XData = Xdatas.InitXdata("MONGCOC_VALLAVAN",
                             ten_cau_kien, lx, ly,
                                                   h_medes,
                                                   lx1_v16, ly1_v16, cx_v16, cy_v16,
@@ -215,7 +215,7 @@ Partial Public Class frmMainPFD
                                                   socanh,
                                                   String.Join(";", list_cx), (String.Join(";", list_cy)))
 
-                    Dim xdata = Xdatas.InitXdata("MONGCOC_SXCAD.TH", CInt(h),
+                    Dim xdata = Xdatas.InitXdata("MONGCOC_VALLAVAN.TH", CInt(h),
                                                  CInt(socanh), CInt(phuong_ve), CDec(lx), CDec(ly),
                                                  String.Join(";", list_cx), (String.Join(";", list_cy)),
                                                  total_weight_rebar,
@@ -225,7 +225,7 @@ Partial Public Class frmMainPFD
                         xdata.Add(New Autodesk.AutoCAD.DatabaseServices.TypedValue(1000, value))
                     Next
                     ' AutoCAD replaces XData per application name, so this assignment leaves the
-                    ' MONGCOC_SXCAD set in place.
+                    ' MONGCOC_VALLAVAN set in place.
                     curve_large.XData = xdata
                     ' Commit is reached only on this path, after the outline is appended to model
                     ' space.

@@ -484,7 +484,7 @@ Partial Public Class TaoCKWPF
         Dim ed = EDs.ED()
         ' Group code -3 with 1001 selects entities carrying xdata from any of the listed apps.
         ' They become the preselection so Copy starts on them.
-        Dim ids = vallavan.Mat_Bang_Dam.EDs.Select(ed, 0, "*", -3, 1001, String.Join(",", "sxCAD.MBT.BEA", "sxCAD.MBT.BEA.MIA", "sxCAD.ItemSegment", "MIVELIA.VHH.COL"))
+        Dim ids = vallavan.Mat_Bang_Dam.EDs.Select(ed, 0, "*", -3, 1001, String.Join(",", "vallaVan.MBT.BEA", "vallaVan.MBT.BEA.MIA", "sxCAD.ItemSegment", "MIVELIA.VHH.COL"))
         If ids.Count = 0 Then Return
         ids.SetImpiled()
 
@@ -530,7 +530,7 @@ Partial Public Class TaoCKWPF
                     ' texts, mtexts and dimensions are kept, as annotations that can be copied
                     ' next to openings.
                     If pl IsNot Nothing AndAlso pl.Length >= 10 Then
-                        If pl.GetXDataForApplication("sxCAD.MBT.BEA") IsNot Nothing Then
+                        If pl.GetXDataForApplication("vallaVan.MBT.BEA") IsNot Nothing Then
                             lstTuongs.Add(Tuple.Create(pl, WallInfor.ReadFrom(pl)))
                         ElseIf pl.GetXDataForApplication("MIVELIA.VHH.COL") IsNot Nothing Then
                             listColumns.Add(pl)

@@ -295,7 +295,7 @@ Public Class CocKhoanNhoiInfor
     Public Sub New(cv As Autodesk.AutoCAD.DatabaseServices.Curve)
 
         Curve = cv
-        Dim rb = cv.GetXDataForApplication("KL_CKN_SXCAD")
+        Dim rb = cv.GetXDataForApplication(APP_XDATA_KL_CKN_VALLAVAN)
         If rb IsNot Nothing Then
             Dim tvs = rb.AsArray()
             ' The first XData value is the registered application name, so the data sits at

@@ -792,9 +792,9 @@ Partial Public Class main_coc_khoan_nhoi
 
             ' The total weight is the sum of the five per-bar weights above.
             Dim tt = Decimal.Add(Decimal.Add(Decimal.Add(Decimal.Add(tt11, tt22), tt33), tt4), tt5)
-            ' The values are stored under the application name KL_CKN_SXCAD in this fixed order. A
+            ' The values are stored under the application name KL_CKN_VALLAVAN in this fixed order. A
             ' reader picking them by position depends on this order.
-            Xdatas.AddXdata(pl, "KL_CKN_SXCAD", DK_COC_KHOAN_NHOI, cot_thep_ngam_Coc_KN, cao_do_dau_coc_khoan_nhoi, cao_do_chan_Coc_KN, norlazo_ve_cot_thep_Coc_KN, do_vuon_con_ke_khoan_nhoi, d_sieu_am, day_sieu_am, d_lay_loi, day_lay_loi, tt, so_luong_CAU_KIEN)
+            Xdatas.AddXdata(pl, APP_XDATA_KL_CKN_VALLAVAN, DK_COC_KHOAN_NHOI, cot_thep_ngam_Coc_KN, cao_do_dau_coc_khoan_nhoi, cao_do_chan_Coc_KN, norlazo_ve_cot_thep_Coc_KN, do_vuon_con_ke_khoan_nhoi, d_sieu_am, day_sieu_am, d_lay_loi, day_lay_loi, tt, so_luong_CAU_KIEN)
 
             tr.Commit()
         End Using

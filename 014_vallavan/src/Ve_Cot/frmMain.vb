@@ -430,8 +430,8 @@ Public Class frmMain
             .txtColumn_Name.Text = Regs.Get("ObveRia\NT\TKC", .txtColumn_Name.Name, "C1", Nothing)
             .Rectangle.Checked = True
 
-            .txtCx.Text = Regs.Get("ObveRia\NT\TKC", .txtCx.Name, "300", Nothing)
-            .txtCy.Text = Regs.Get("ObveRia\NT\TKC", .txtCy.Name, "300", Nothing)
+            .txtCx.Text = Regs.Get("ByDemands\NT\TKC", .txtCx.Name, "300", Nothing)
+            .txtCy.Text = Regs.Get("ByDemands\NT\TKC", .txtCy.Name, "300", Nothing)
 
             With .cboStory_Start
                 .Items.Clear()

@@ -557,7 +557,7 @@ Public Module DamEngine
         Try
             Dim e As Entity = TryCast(tr.GetObject(id, OpenMode.ForRead), Entity)
             If e Is Nothing Then Return ""
-            Dim rb As ResultBuffer = e.GetXDataForApplication("VALLAVAN.SHOPCK")
+            Dim rb As ResultBuffer = e.GetXDataForApplication(APP_CK)
             If rb Is Nothing Then Return ""
             For Each tv As TypedValue In rb.AsArray()
                 If tv.TypeCode = 1000 Then
@@ -636,7 +636,7 @@ Public Module DamEngine
         ' before the assignment.
         EnsureRegAppCK(db, tr)
         ent.XData = New ResultBuffer(
-            New TypedValue(1001, "VALLAVAN.SHOPCK"),
+            New TypedValue(1001, APP_CK),
             New TypedValue(1000, "CKMEP|" & hTim))
     End Sub
 

@@ -110,7 +110,7 @@ Public Class TaoThepWPF
           End Sub
         '== end==
 
-        Dim setting = GetSetting("ObveRia\VHH\TaoThep", "TTH", "Selected", "")
+        Dim setting = GetSetting("ByDemands\IXSATOR\TaoThep", "TTH", "Selected", "")
         ' If the saved key is not in SteelInfos, the first entry is used. An empty SteelInfos
         ' leaves CurrentSteel as Nothing, and Calculate then stays inert.
         CurrentSteel = If(MyPlugin.SteelInfos.Any(Function(x) x.Key = setting),
@@ -155,7 +155,7 @@ Public Class TaoThepWPF
         A.Text = steel.A
         CurrentSteel = steel
 
-        If MyPlugin.SteelInfos.Any(Function(x) x.Key = GetSetting("ObveRia\VHH\TaoThep", "TTH", "Selected", "")) Then
+        If MyPlugin.SteelInfos.Any(Function(x) x.Key = GetSetting("ByDemands\IXSATOR\TaoThep", "TTH", "Selected", "")) Then
             EDs.Princ("ReadSteel: " & steel.Key, "")
         End If
         SetImage()
@@ -180,7 +180,7 @@ Public Class TaoThepWPF
         M.Text = steel.M
         CurrentSteel = steel
 
-        If MyPlugin.SteelInfos.Any(Function(x) x.Key = GetSetting("ObveRia\VHH\TaoThep", "TTH", "Selected", "")) Then
+        If MyPlugin.SteelInfos.Any(Function(x) x.Key = GetSetting("ByDemands\IXSATOR\TaoThep", "TTH", "Selected", "")) Then
             EDs.Princ("ReadSteel: " & steel.Key, "")
         End If
         SetImage()
@@ -342,7 +342,7 @@ Public Class TaoThepWPF
         Dim result As System.Windows.Forms.DialogResult = frm.ShowDialog()
         ' On any result other than OK, CurrentSteel is left as it was.
         If result = System.Windows.Forms.DialogResult.OK AndAlso MyPlugin.SteelInfos.Any() Then
-            Dim setting = GetSetting("ObveRia\VHH\TaoThep", "TTH", "Selected", "")
+            Dim setting = GetSetting("ByDemands\IXSATOR\TaoThep", "TTH", "Selected", "")
             EDs.WriteLine("key=" & setting & MyPlugin.SteelInfos.Any(Function(x) x.Key = setting), "")
             CurrentSteel = If(MyPlugin.SteelInfos.Any(Function(x) x.Key = setting),
                 MyPlugin.SteelInfos.FirstOrDefault(Function(x) x.Key = setting),

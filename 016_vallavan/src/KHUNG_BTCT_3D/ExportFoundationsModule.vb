@@ -36,7 +36,7 @@ Namespace KHUNG_BTCT_3D
 
         ''' <summary>
         ''' One cap in plan, centred on pos: its Lx x Ly outline on LA_BT carrying the pile-cap program's
-        ''' MONGCOC_SXCAD / MONGCOC_SXCAD.TH data (with the project lines), its piles and columns, the
+        ''' MONGCOC_VALLAVAN / MONGCOC_VALLAVAN.TH data (with the project lines), its piles and columns, the
         ''' two overall dimensions and the name under it. Sizes are in drawing units (mm).
         ''' </summary>
         Public Sub DrawOnePilecapWithXData(displayName As String, d As PilecapDesignData, pos As Point3d, sc As Double,
@@ -50,9 +50,9 @@ Namespace KHUNG_BTCT_3D
             Dim cxs = String.Join(";", d.Columns.Select(Function(c) c.Cx))
             Dim cys = String.Join(";", d.Columns.Select(Function(c) c.Cy))
             Dim col = If(d.Columns.FirstOrDefault(), New ColumnData())
-            outline.XData = InitXdata("MONGCOC_SXCAD", displayName, CDbl(d.Lx), CDbl(d.Ly), CDbl(d.H), CDbl(d.Lx1), CDbl(d.Ly1),
+            outline.XData = InitXdata("MONGCOC_VALLAVAN", displayName, CDbl(d.Lx), CDbl(d.Ly), CDbl(d.H), CDbl(d.Lx1), CDbl(d.Ly1),
                                       CDbl(col.Cx), CDbl(col.Cy), d.HCoCot, 0.0, "", cxs, cys)
-            Dim th = InitXdata("MONGCOC_SXCAD.TH", d.H, "", d.PhuongVe, CDbl(d.Lx), CDbl(d.Ly), cxs, cys, 0.0, CDbl(d.Lx1), CDbl(d.Ly1))
+            Dim th = InitXdata("MONGCOC_VALLAVAN.TH", d.H, "", d.PhuongVe, CDbl(d.Lx), CDbl(d.Ly), cxs, cys, 0.0, CDbl(d.Lx1), CDbl(d.Ly1))
             For Each line In SerializeToLines(d, displayName)
                 th.Add(New TypedValue(1000, line))
             Next

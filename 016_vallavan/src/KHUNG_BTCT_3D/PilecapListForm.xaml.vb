@@ -360,7 +360,7 @@ Namespace KHUNG_BTCT_3D
                 Dim listMongCoc = Ve3DMongCocExts.TongHopMongCoc()
                 If listMongCoc.Count = 0 Then
                     MessageBox.Show("Không tìm thấy móng nào trên bản vẽ." & vbLf &
-                                    "(Cần có polyline viền đài với XData MONGCOC_SXCAD.TH)",
+                                    "(Cần có polyline viền đài với XData MONGCOC_VALLAVAN.TH)",
                                     "Thông báo", MessageBoxButton.OK, MessageBoxImage.Information)
                     Return
                 End If

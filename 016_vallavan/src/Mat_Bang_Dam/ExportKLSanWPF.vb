@@ -94,7 +94,7 @@ Module ExportKLSanWPF
         ' slab concrete is one line per floor: the whole area less the LTS items, times the
         ' thickness. Beam concrete depth also leaves out the slab thickness. When false, slab
         ' concrete is listed per Floors piece.
-        Dim emo As Boolean = IsTrue(GetSetting("MBD", "XTL_SXCAD", "UsingFloorConcrete", "Yes"))
+        Dim emo As Boolean = IsTrue(GetSetting("MBD", "XTL_VALLAVAN", "UsingFloorConcrete", "Yes"))
         Princ("UsingFullFloorConcrete=" & emo, "")
 
         Dim saveNumFmt As Boolean = app.UseSystemSeparators

@@ -397,11 +397,11 @@ Module ExportKLTuong
 
         ' The application name must be registered in the drawing before xdata that names it can be
         ' attached.
-        Xdatas.AddRegApp("sxCAD.MBT.Connect")
+        Xdatas.AddRegApp("vallaVan.MBT.Connect")
         ' There is one buffer per table row, in row order. Rows with no linked objects get
         ' Nothing, so the indices stay aligned with the rows.
         Dim resultBuffers = geo.Select(Function(x)
-                                           Return If(x.IsNN AndAlso x.Value.IsNN AndAlso x.Value.Count > 0, Xdatas.InitXdata("sxCAD.MBT.Connect", x.Key.ToString, x.Value), Nothing)
+                                           Return If(x.IsNN AndAlso x.Value.IsNN AndAlso x.Value.Count > 0, Xdatas.InitXdata("vallaVan.MBT.Connect", x.Key.ToString, x.Value), Nothing)
                                        End Function).ToList
 
         ' Cells are tab-separated and rows are line-feed-separated. The column header row in

@@ -3,9 +3,9 @@ Imports Autodesk.AutoCAD.EditorInput
 
 Namespace Mat_Bang_Dam
     Friend Class MongCocInfor
-        Public Const XName As String = "MONGCOC_SXCAD"
-        Public Const XName1 As String = "MONGCOC_SXCAD.TH"
-        Public Const XNameText As String = "MONGCOC_SXCAD.TEXT"
+        Public Const XName As String = "MONGCOC_VALLAVAN"
+        Public Const XName1 As String = "MONGCOC_VALLAVAN.TH"
+        Public Const XNameText As String = "MONGCOC_VALLAVAN.TEXT"
         Public Datas As New List(Of String)
         Public Const SOLID As String = "MIVELIA.MBD.MongCocInfor.3DSOLID" 'Đối tượng mặt bên
         Public Const Line3d As String = "MIVELIA.MBD.MongCocInfor.3DLINE" 'Đối tượng mặt bên
@@ -25,8 +25,8 @@ Namespace Mat_Bang_Dam
 
         Public MBCoc As New List(Of Curve)
         ''' <summary>
-        ''' The MONGCOC_SXCAD.TH record is required and must hold at least 11 entries, or the result
-        ''' is Nothing even if a MONGCOC_SXCAD record exists. The second record only adds Hm and
+        ''' The MONGCOC_VALLAVAN.TH record is required and must hold at least 11 entries, or the result
+        ''' is Nothing even if a MONGCOC_VALLAVAN record exists. The second record only adds Hm and
         ''' Hcot.
         ''' </summary>
         Public Shared Function ReadFrom(ByVal c As Curve) As MongCocInfor

@@ -1,7 +1,7 @@
 Namespace Mat_Bang_Dam
 
     Friend Class MongDonInfor
-        Public Const XName As String = "MONGDON_SXCAD_MB"
+        Public Const XName As String = "MONGDON_VALLAVAN_MB"
         Public Const SOLID As String = "MIVELIA.MBD.MongDonInfor.3DSOLID" 'Đối tượng mặt bên
         Public Const Line3d As String = "MIVELIA.MBD.MongDonInfor.3DLINE" 'Đối tượng mặt bên
 
@@ -20,7 +20,7 @@ Namespace Mat_Bang_Dam
         Public Property Curve As Autodesk.AutoCAD.DatabaseServices.Curve
         Public Property MBCoc As Autodesk.AutoCAD.DatabaseServices.Curve
         ''' <summary>
-        ''' Rebuilds a single footing from MONGDON_SXCAD_MB extended data. Returns Nothing when the
+        ''' Rebuilds a single footing from MONGDON_VALLAVAN_MB extended data. Returns Nothing when the
         ''' record is missing or has fewer than 9 entries.
         ''' </summary>
         Public Shared Function ReadFrom(ByVal c As Autodesk.AutoCAD.DatabaseServices.Curve) As MongDonInfor

@@ -100,7 +100,7 @@ Public Module cmd3DGiao
                         Dim br As BlockReference = TryCast(ent, BlockReference)
                         If br Is Nothing Then Continue For
                         ' Nhận diện ván khuôn
-                        Dim hasVanKhuon = br.XData IsNot Nothing AndAlso br.XData.AsArray().Any(Function(tv) tv.TypeCode = 1001 AndAlso tv.Value.ToString() = "SXCAD_VANKHUON")
+                        Dim hasVanKhuon = br.XData IsNot Nothing AndAlso br.XData.AsArray().Any(Function(tv) tv.TypeCode = 1001 AndAlso tv.Value.ToString() = "VALLAVAN_VANKHUON")
                         If hasVanKhuon Then
                             _vanKhuons.Add(br)
                         End If
@@ -273,10 +273,10 @@ Public Module cmd3DGiao
                 Dim reg3dGiao As RegAppTable = CType(tr.GetObject(db.RegAppTableId, OpenMode.ForRead), RegAppTable)
                 ' The application name must be registered before MarkXDataForDynamo attaches XData
                 ' under it.
-                If Not reg3dGiao.Has("SXCAD_3D_GIAO") Then
+                If Not reg3dGiao.Has("VALLAVAN_3D_GIAO") Then
                     reg3dGiao.UpgradeOpen()
                     Dim regapp As New RegAppTableRecord()
-                    regapp.Name = "SXCAD_3D_GIAO"
+                    regapp.Name = "VALLAVAN_3D_GIAO"
                     reg3dGiao.Add(regapp)
                     tr.AddNewlyCreatedDBObject(regapp, True)
                 End If
@@ -284,7 +284,7 @@ Public Module cmd3DGiao
                 ' Gắn XData đánh dấu để export Dynamo
                 Dim MarkXDataForDynamo As Action(Of Entity) = Sub(ent)
                                                                   Dim rb_dyn As New ResultBuffer(
-                                                                      New TypedValue(1001, "SXCAD_3D_GIAO"),
+                                                                      New TypedValue(1001, "VALLAVAN_3D_GIAO"),
                                                                       New TypedValue(1000, "SXCAD")
                                                                   )
                                                                   ' This replaces any XData already on the entity.

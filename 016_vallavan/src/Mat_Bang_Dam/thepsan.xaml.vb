@@ -40,14 +40,14 @@ Namespace Mat_Bang_Dam
                     RaiThepPlineXeo, cVeThepX, cVeThepY}
 
             'GetSettings
-            tSoHieu.Text = GetSetting("VALLAVAN.MBD", GetType(Main_san).Name, "SoHieuThep", tSoHieu.Text)
+            tSoHieu.Text = GetSetting("SXCAD.MBD", GetType(Main_san).Name, "SoHieuThep", tSoHieu.Text)
             ' SaveSetting stores IsChecked as "True" or "False", which CBool reads back. Without a
             ' stored value the box starts checked.
-            cVeThepX.IsChecked = CBool(GetSetting("VALLAVAN.MBD", GetType(Main_san).Name, cVeThepX.Name, True))
-            cVeThepY.IsChecked = CBool(GetSetting("VALLAVAN.MBD", GetType(Main_san).Name, cVeThepY.Name, True))
-            RaiThepPlineXeo.IsChecked = CBool(GetSetting("VALLAVAN.MBD", GetType(Main_san).Name, RaiThepPlineXeo.Name, True))
+            cVeThepX.IsChecked = CBool(GetSetting("SXCAD.MBD", GetType(Main_san).Name, cVeThepX.Name, True))
+            cVeThepY.IsChecked = CBool(GetSetting("SXCAD.MBD", GetType(Main_san).Name, cVeThepY.Name, True))
+            RaiThepPlineXeo.IsChecked = CBool(GetSetting("SXCAD.MBD", GetType(Main_san).Name, RaiThepPlineXeo.Name, True))
 
-            PaletteUtils.AssignSaveAndGetSettings(lcontrols, "VALLAVAN.MBD", Me.GetType().Name)
+            PaletteUtils.AssignSaveAndGetSettings(lcontrols, "SXCAD.MBD", Me.GetType().Name)
 
             tBar_Fi.ItemsSource = DKTheps
             tBar_Fi.SelectedIndex = 2
@@ -62,10 +62,10 @@ Namespace Mat_Bang_Dam
         End Sub
 
         Private Sub BVeThepSan_OnClick(sender As Object, e As RoutedEventArgs)
-            SaveSetting("VALLAVAN.MBD", Me.GetType().Name, tSoHieu.Name, tSoHieu.Text)
-            SaveSetting("VALLAVAN.MBD", GetType(Main_san).Name, cVeThepX.Name, cVeThepX.IsChecked)
-            SaveSetting("VALLAVAN.MBD", GetType(Main_san).Name, cVeThepY.Name, cVeThepY.IsChecked)
-            SaveSetting("VALLAVAN.MBD", GetType(Main_san).Name, RaiThepPlineXeo.Name, RaiThepPlineXeo.IsChecked)
+            SaveSetting("SXCAD.MBD", Me.GetType().Name, tSoHieu.Name, tSoHieu.Text)
+            SaveSetting("SXCAD.MBD", GetType(Main_san).Name, cVeThepX.Name, cVeThepX.IsChecked)
+            SaveSetting("SXCAD.MBD", GetType(Main_san).Name, cVeThepY.Name, cVeThepY.IsChecked)
+            SaveSetting("SXCAD.MBD", GetType(Main_san).Name, RaiThepPlineXeo.Name, RaiThepPlineXeo.IsChecked)
 
             ' Each field falls back to its own second argument of Maths.CDouble. The scale falls
             ' back to 1 here and to 50 in BChonVungKin_OnClick.
@@ -154,10 +154,10 @@ Namespace Mat_Bang_Dam
         ''' dimension style, then runs vethepsans_vallavan for a closed outline with holes.
         ''' </summary>
         Private Sub BChonVungKin_OnClick(sender As Object, e As RoutedEventArgs)
-            SaveSetting("VALLAVAN.MBD", Me.GetType().Name, tSoHieu.Name, tSoHieu.Text)
-            SaveSetting("VALLAVAN.MBD", GetType(Main_san).Name, cVeThepX.Name, cVeThepX.IsChecked)
-            SaveSetting("VALLAVAN.MBD", GetType(Main_san).Name, cVeThepY.Name, cVeThepY.IsChecked)
-            SaveSetting("VALLAVAN.MBD", GetType(Main_san).Name, RaiThepPlineXeo.Name, RaiThepPlineXeo.IsChecked)
+            SaveSetting("SXCAD.MBD", Me.GetType().Name, tSoHieu.Name, tSoHieu.Text)
+            SaveSetting("SXCAD.MBD", GetType(Main_san).Name, cVeThepX.Name, cVeThepX.IsChecked)
+            SaveSetting("SXCAD.MBD", GetType(Main_san).Name, cVeThepY.Name, cVeThepY.IsChecked)
+            SaveSetting("SXCAD.MBD", GetType(Main_san).Name, RaiThepPlineXeo.Name, RaiThepPlineXeo.IsChecked)
 
             SYS_Work_Log.A_Draw_Scale_SAN = Maths.CDouble(tTyLeBanVe.Text, 50)
             SYS_Work_Log.B_FI = Maths.CDouble(tBar_Fi.Text, 10)

@@ -109,7 +109,7 @@ Module DrawMBWOffsets
                         Dim cv = CType(trans.GetObject(id, OpenMode.ForWrite, False, True), Curve)
                         ' ReadFrom needs the item data, so curves without it, and curves shorter
                         ' than 10, are skipped.
-                        If cv.Length < 10 OrElse cv.GetXDataForApplication("vallaVan.ItemSegment") Is Nothing Then Continue For
+                        If cv.Length < 10 OrElse cv.GetXDataForApplication("sxCAD.ItemSegment") Is Nothing Then Continue For
                         Dim cl2 = ITEM.ReadFrom(cv)
                         If cl2.ItemSegmentType = ItemSegmentType.Door OrElse cl2.ItemSegmentType = ItemSegmentType.Window Then
                             ' Only the first text whose middle-centre falls inside the curve's

@@ -36,7 +36,7 @@ Module UTCrossingW
                 Else
                     Dim BREAK_LINE As Curve = TryCast(obj, Curve)
                     ' A curve counts as a break line only when it is on the LA_BT layer and
-                    ' carries the sxCAD.MBT.BEA.MIA data.
+                    ' carries the vallaVan.MBT.BEA.MIA data.
                     If BREAK_LINE IsNot Nothing AndAlso BREAK_LINE.Layer = LA_BT() Then
                         If BREAK_LINE.GetXDataForApplication("vallaVan.MBT.BEA.MIA") IsNot Nothing Then
                             skLines.Add(BREAK_LINE)

@@ -64,8 +64,8 @@ Namespace Panel_in_place
             pPtOpts.AllowNone = True
 
 
-            Dim H As Double = Regs.Get("sxCAD\\PIP", "Height", 0.6, Nothing)
-            Dim W As Double = Regs.Get("sxCAD\\PIP", "Width", 0.6, Nothing)
+            Dim H As Double = Regs.Get("vallaVan\\PIP", "Height", 0.6, Nothing)
+            Dim W As Double = Regs.Get("vallaVan\\PIP", "Width", 0.6, Nothing)
             Dim I = 0
             If simple Then
 
@@ -104,16 +104,16 @@ Namespace Panel_in_place
                     ' Groups are ordered by the numeric part of their key. A key that gives no
                     ' number falls back to 0.
                     assLst = assLst.OrderBy(Function(x) x.Key.GetIncrement.ToInt(0)).ToList
-                    ' H1 replaces H as the panel height for regions on layer sxCAD.PIP.PAN.FULL1.
-                    Dim cach As Double = Regs.Get("sxCAD\\PIP", "H1", 0.6, Nothing)
+                    ' H1 replaces H as the panel height for regions on layer vallaVan.PIP.PAN.FULL1.
+                    Dim cach As Double = Regs.Get("vallaVan\\PIP", "H1", 0.6, Nothing)
                     For Each item In assLst
                         Dim lst = item.Value
                         Dim Am = item.Key
                         ' Each layer is counted separately with its own tag: FULL with H as "V",
                         ' FULL1 with H1 as "v", FULL2 with H as "s".
-                        lst_CutOuts.Add(cmdPIC.PICCountSimple(lst.Where(Function(s) Mat_Bang_Dam.Maths.Eq(s.Layer, "sxCAD.PIP.PAN.FULL")).ToList, detail, I, W, H, Am, lst_XdataConnect, lst_CutOutBoundary, "V"))
-                        If lst.Any(Function(s) Equals(s.Layer, "sxCAD.PIP.PAN.FULL1")) Then
-                            lst_CutOuts.Add(cmdPIC.PICCountSimple(lst.Where(Function(s) Mat_Bang_Dam.Maths.Eq(s.Layer, "sxCAD.PIP.PAN.FULL1")).ToList, detail, I, W, cach, Am, lst_XdataConnect, lst_CutOutBoundary, "v"))
+                        lst_CutOuts.Add(cmdPIC.PICCountSimple(lst.Where(Function(s) Mat_Bang_Dam.Maths.Eq(s.Layer, "vallaVan.PIP.PAN.FULL")).ToList, detail, I, W, H, Am, lst_XdataConnect, lst_CutOutBoundary, "V"))
+                        If lst.Any(Function(s) Equals(s.Layer, "vallaVan.PIP.PAN.FULL1")) Then
+                            lst_CutOuts.Add(cmdPIC.PICCountSimple(lst.Where(Function(s) Mat_Bang_Dam.Maths.Eq(s.Layer, "vallaVan.PIP.PAN.FULL1")).ToList, detail, I, W, cach, Am, lst_XdataConnect, lst_CutOutBoundary, "v"))
                         End If
                         If lst.Any(Function(s) Equals(s.Layer, "sxCAD.PIP.PAN.FULL2")) Then
                             lst_CutOuts.Add(cmdPIC.PICCountSimple(lst.Where(Function(s) s.Layer.Any("sxCAD.PIP.PAN.FULL2")).ToList, detail, I, W, H, Am, lst_XdataConnect, lst_CutOutBoundary, "s"))
@@ -124,9 +124,9 @@ Namespace Panel_in_place
                     ' What is left in olds is counted under the fixed name "Viên lẻ". SPIPManual
                     ' stores the same name on panels drawn by hand.
                     If olds.Count > 0 Then
-                        lst_CutOuts.Add(cmdPIC.PICCountSimple(olds.Where(Function(s) Mat_Bang_Dam.Maths.Eq(s.Layer, "sxCAD.PIP.PAN.FULL")).ToList, detail, I, W, H, "Viên lẻ", lst_XdataConnect, lst_CutOutBoundary, "V"))
-                        If olds.Any(Function(s) Equals(s.Layer, "sxCAD.PIP.PAN.FULL1")) Then
-                            lst_CutOuts.Add(cmdPIC.PICCountSimple(olds.Where(Function(s) Mat_Bang_Dam.Maths.Eq(s.Layer, "sxCAD.PIP.PAN.FULL1")).ToList, detail, I, W, cach, "Viên lẻ", lst_XdataConnect, lst_CutOutBoundary, "v"))
+                        lst_CutOuts.Add(cmdPIC.PICCountSimple(olds.Where(Function(s) Mat_Bang_Dam.Maths.Eq(s.Layer, "vallaVan.PIP.PAN.FULL")).ToList, detail, I, W, H, "Viên lẻ", lst_XdataConnect, lst_CutOutBoundary, "V"))
+                        If olds.Any(Function(s) Equals(s.Layer, "vallaVan.PIP.PAN.FULL1")) Then
+                            lst_CutOuts.Add(cmdPIC.PICCountSimple(olds.Where(Function(s) Mat_Bang_Dam.Maths.Eq(s.Layer, "vallaVan.PIP.PAN.FULL1")).ToList, detail, I, W, cach, "Viên lẻ", lst_XdataConnect, lst_CutOutBoundary, "v"))
                         End If
                         If olds.Any(Function(s) Equals(s.Layer, "sxCAD.PIP.PAN.FULL2")) Then
                             lst_CutOuts.Add(cmdPIC.PICCountSimple(olds.Where(Function(s) s.Layer.Any("sxCAD.PIP.PAN.FULL2")).ToList, detail, I, W, H, "Viên lẻ", lst_XdataConnect, lst_CutOutBoundary, "s"))
@@ -141,11 +141,11 @@ Namespace Panel_in_place
                     JigTables.tbChieuCao = ToDouble(_LatSanWPF.tbChieuCaoText.Text, 0)
                     ' The application name has to be registered in the drawing before xdata under
                     ' it can be attached.
-                    Xdatas.AddRegApp("sxCAD.MBT.Connect")
+                    Xdatas.AddRegApp("vallaVan.MBT.Connect")
                     ' Select keeps one entry per connect pair, with Nothing for empty ones, so
                     ' positions still line up with lst_XdataConnect. Only the first 30 ids of each
                     ' pair are stored.
-                    Dim lst_XdataBlockAdd = lst_XdataConnect.Select(Function(x) If(x.IsNN AndAlso x.Value.IsNN AndAlso x.Value.Count > 0, Mat_Bang_Dam.Xdatas.InitXdata("sxCAD.MBT.Connect", x.Key.ToString, x.Value.Take(30).ToList), Nothing)).ToList
+                    Dim lst_XdataBlockAdd = lst_XdataConnect.Select(Function(x) If(x.IsNN AndAlso x.Value.IsNN AndAlso x.Value.Count > 0, Mat_Bang_Dam.Xdatas.InitXdata("vallaVan.MBT.Connect", x.Key.ToString, x.Value.Take(30).ToList), Nothing)).ToList
 
                     JigTables.detail = detail
                     ' Rows are joined by line feeds and columns are separated by tabs. The caption
@@ -178,12 +178,12 @@ Namespace Panel_in_place
                 Dim ptDestination = pPtRes.Value.ToWCS
                 ' When any FULL1 panels exist, the other panels are counted first with H and then
                 ' the FULL1 panels with H1, both at the same destination point.
-                If lstCls0.Any(Function(x) Equals(x.Layer, "sxCAD.PIP.PAN.FULL1")) Then
-                    Dim cach As Double = Regs.Get("sxCAD\\PIP", "H1", 0.6, Nothing)
-                    Dim usablesRaw = lstCls0.Where(Function(x) Not x.Layer.Any("sxCAD.PIP.PAN.FULL1")).ToList
+                If lstCls0.Any(Function(x) Equals(x.Layer, "vallaVan.PIP.PAN.FULL1")) Then
+                    Dim cach As Double = Regs.Get("vallaVan\\PIP", "H1", 0.6, Nothing)
+                    Dim usablesRaw = lstCls0.Where(Function(x) Not x.Layer.Any("vallaVan.PIP.PAN.FULL1")).ToList
                     cmdPIC.PICCount(usablesRaw, I, W, H, ptDestination)
 
-                    Dim usablesRaw2 = lstCls0.Where(Function(x) x.Layer.Any("sxCAD.PIP.PAN.FULL1")).ToList
+                    Dim usablesRaw2 = lstCls0.Where(Function(x) x.Layer.Any("vallaVan.PIP.PAN.FULL1")).ToList
                     cmdPIC.PICCount(usablesRaw2, I, W, cach, ptDestination)
                 Else
                     cmdPIC.PICCount(lstCls0, I, W, H, ptDestination)
@@ -229,7 +229,7 @@ Namespace Panel_in_place
 
             ' The stored Method setting decides which prompt comes first. "Select" goes straight
             ' to picking an object.
-            Dim method = Regs.Get("sxCAD\\PIP", "Method", "Select", Nothing)
+            Dim method = Regs.Get("vallaVan\\PIP", "Method", "Select", Nothing)
             If Equals(method, "Select") Then GoTo pick_select
             Dim outline As Curve = Nothing
             Dim listCutout As New List(Of Curve)
@@ -256,7 +256,7 @@ pickAaa:
                 If Not KwordVoid(pPtRes.StringResult) Then
                     Exit Sub
                 Else
-                    If Regs.Get("sxCAD\\PIP", "Method", "Select", Nothing).Any("select") Then
+                    If Regs.Get("vallaVan\\PIP", "Method", "Select", Nothing).Any("select") Then
                         GoTo pick_select
                     Else
                         pPtRes = ed.GetPoint(pPtOpts)
@@ -309,7 +309,7 @@ pick_select:
                 If Not KwordVoid(res.StringResult) Then
                     Exit Sub
                 Else
-                    If Regs.Get("sxCAD\\PIP", "Method", "picK", Nothing).Any("pick") Then
+                    If Regs.Get("vallaVan\\PIP", "Method", "picK", Nothing).Any("pick") Then
                         GoTo pickAaa
                     Else
                         res = ed.GetEntity(options)
@@ -380,8 +380,8 @@ boundary_done:
                 stPoint = outline.MiddleCenter
             End If
 
-            Dim H As Double = Regs.Get("sxCAD\\PIP", "Height", 0.6, Nothing)
-            Dim W As Double = Regs.Get("sxCAD\\PIP", "Width", 0.6, Nothing)
+            Dim H As Double = Regs.Get("vallaVan\\PIP", "Height", 0.6, Nothing)
+            Dim W As Double = Regs.Get("vallaVan\\PIP", "Width", 0.6, Nothing)
             ' A coloured copy of the outline is drawn as a guide while the first panel and
             ' direction are picked. It is deleted after the layout is committed, or when a large
             ' count is declined.
@@ -428,8 +428,8 @@ boundary_done:
             If startPT.DistanceTo(endPT) < 0.00000001 Then Exit Sub
             ' Width and height are read again here, so the estimate and the layout use the values
             ' stored at this point.
-            H = Regs.Get("sxCAD\\PIP", "Height", 0.6, Nothing)
-            W = Regs.Get("sxCAD\\PIP", "Width", 0.6, Nothing)
+            H = Regs.Get("vallaVan\\PIP", "Height", 0.6, Nothing)
+            W = Regs.Get("vallaVan\\PIP", "Width", 0.6, Nothing)
             ' This estimates the number of panels as area divided by panel area. For example,
             ' 4,000,000,000 mm² / (600 × 600) gives about 11,111, which is over the limit and asks
             ' for confirmation.
@@ -442,7 +442,7 @@ boundary_done:
             Dim middlePoint As Point3d = startPT.ToWCS
 
             Dim ePt = endPT.ToWCS
-            Dim arrStyle = Regs.Get("sxCAD\\PIP", "ArrangeStyle", ArrangeStyle.Single.ToString, Nothing).ToEnum(ArrangeStyle.Single)
+            Dim arrStyle = Regs.Get("vallaVan\\PIP", "ArrangeStyle", ArrangeStyle.Single.ToString, Nothing).ToEnum(ArrangeStyle.Single)
             Dim entityCollection = ArrangeSorts.ArrangeByStyle(outline, middlePoint, ePt, arrStyle)
             If entityCollection.Count = 0 Then
                 Exit Sub
@@ -456,7 +456,7 @@ boundary_done:
 
                 ' Labels are shown unless the stored value is "False", in any letter case. Any
                 ' other text, including an empty value, shows them.
-                Dim DienTich As Boolean = Not String.Equals(Regs.Get("sxCAD\\PIP", "HienThiDienTich", "True", Nothing), "False", StringComparison.OrdinalIgnoreCase)
+                Dim DienTich As Boolean = Not String.Equals(Regs.Get("vallaVan\\PIP", "HienThiDienTich", "True", Nothing), "False", StringComparison.OrdinalIgnoreCase)
                 Using tr = db.TransactionManager.StartTransaction
 
                     Dim btr = TryCast(tr.GetObject(db.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
@@ -540,7 +540,7 @@ boundary_done:
 
                             ' The height defaults to 100 with a floor of 0.01. The first line is
                             ' drawn at half this height.
-                            mtxt.Height = Math.Max(0.01, Regs.Get("sxCAD\\PIP", "TextHeight", 100.0, Nothing).ToDouble(0))
+                            mtxt.Height = Math.Max(0.01, Regs.Get("vallaVan\\PIP", "TextHeight", 100.0, Nothing).ToDouble(0))
                             mtxt.ColorIndex = 4
 
                             ' A width plus height above 10 is taken as millimetres. For example,

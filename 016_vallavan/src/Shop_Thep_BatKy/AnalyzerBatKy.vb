@@ -730,7 +730,7 @@ Namespace Shop_Thep_BatKy
                     If ents IsNot Nothing Then
                         ents.ForEach(Sub(x)
                                          ' Save xdata with object data
-                                         x.AddXdata("sxCAD.MBT.Connect", "", seg.MiddleCenter)
+                                         x.AddXdata("vallaVan.MBT.Connect", "", seg.MiddleCenter)
                                          ' Save trace xdata with original text position
                                          If TraceMap.ContainsKey(seg) AndAlso Not TraceMap(seg).SourceTextId.IsNull Then
                                              ' Callouts carry the same trace xdata as the bar.

@@ -312,7 +312,7 @@ Public Module CatThanhthep
                     If Not Maths.Eq(cutLength, CutSteelJig.MaxSteel, 0.1) Then
                         dbtext.TextString = temptext
                         If dia.ObjectIds.Count > 0 OrElse dia.Point3ds.Count > 0 Then
-                            Xdatas.AddXdata(dbtext, "sxCAD.MBT.Connect", "", dia.ObjectIds, dia.Point3ds)
+                            Xdatas.AddXdata(dbtext, "vallaVan.MBT.Connect", "", dia.ObjectIds, dia.Point3ds)
                         End If
                     End If
                     GoTo TiepTuc

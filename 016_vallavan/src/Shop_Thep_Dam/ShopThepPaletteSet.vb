@@ -59,7 +59,7 @@ Public Class ShopThepPaletteSet
                             End If
 
                         End If
-                        If (ent.GetXDataForApplication("vallaVan.ItemSegment") IsNot Nothing) Then
+                        If (ent.GetXDataForApplication("sxCAD.ItemSegment") IsNot Nothing) Then
                             Dim seg As Mat_Bang_Dam.ItemSegment = Mat_Bang_Dam.ItemSegment.ReadFrom(ent)
                             ' Kept if any one of B, H or T exceeds 1.
                             If (seg.B > 1 OrElse seg.H > 1) OrElse seg.T > 1 Then

@@ -294,7 +294,7 @@ Public Module AnalyzerLayersGiang
                         AnalyzerLayers.FindMatchSteel(.SteelInfor, .Curve)
                         Dim ens As List(Of Entity) = SteelItemExts.TaoGhiChu_fom_Shop_Dam(.SteelInfor, .Curve.ConvertToList(), tr, btr, True, Nothing, True)
                         ' The xdata ties each note to the middle point of its bar.
-                        ens.ForEach(Sub(x) x.AddXdata("sxCAD.MBT.Connect", "", s1.MiddleCenter))
+                        ens.ForEach(Sub(x) x.AddXdata("vallaVan.MBT.Connect", "", s1.MiddleCenter))
                     End If
                 End With
 

@@ -48,7 +48,7 @@ Partial Public Class MyCommands
             GetType(DBText), GetType(MText),
             GetType(AttributeDefinition), GetType(AttributeReference)}
         Dim tmpLayer = ""
-        Dim _TCAR = New List(Of String) From {LA_TC(), LA_DIM(), "sxCAD.Steel", "sxCAD.PIP.PAN.FULL", "sxCAD.PIP.PAN.FULL1", "sxCAD.PIP.PAN.FULL2"}
+        Dim _TCAR = New List(Of String) From {LA_TC(), LA_DIM(), "sxCAD.Steel", "vallaVan.PIP.PAN.FULL", "vallaVan.PIP.PAN.FULL1", "sxCAD.PIP.PAN.FULL2"}
         Dim astd = 1.0 '1 m, 1000mm
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction
             ' First pass: takes the layer of the first non-text entity on one of the _TCAR layers

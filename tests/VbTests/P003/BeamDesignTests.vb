@@ -6,6 +6,12 @@ Namespace Global.Reinforced_Concrete_Beam.Tests
     ''' </summary>
     <Collection("Design")>
     Public Class BeamDesignTests
+        Implements IDisposable
+
+        ' The main window is My.Forms' default instance: each test ends by disposing it with the dialogs it owns.
+        Public Sub Dispose() Implements IDisposable.Dispose
+            My.Forms.frmMain = Nothing
+        End Sub
 
         ' A new project file in a temp folder, through New (Button3) and its save dialog. The main window
         ' is not shown: its Load would open the test runner's command line as a project file.

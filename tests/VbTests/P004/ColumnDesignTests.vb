@@ -6,6 +6,12 @@ Namespace Global.Concrete_Column_Design.Tests
     ''' </summary>
     <Collection("Design")>
     Public Class ColumnDesignTests
+        Implements IDisposable
+
+        ' The main window is My.Forms' default instance: each test ends by disposing it with the dialogs it owns.
+        Public Sub Dispose() Implements IDisposable.Dispose
+            My.Forms.frmMain = Nothing
+        End Sub
 
         ' A new project of Stories stories of Height mm, typed into frmProject_New.
         Private Shared Function NewProject(Stories As String, Height As String) As frmMain

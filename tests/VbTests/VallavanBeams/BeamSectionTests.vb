@@ -1,9 +1,8 @@
-Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports AcStandIn
 Imports vallavan
 
-' Area beams of the vallavan plug-in: the beam section window (VCD_VALLAVAN, Main_Dam_Mat_Cat) draws a
+' Area beams of the vallavan plug-in: the beam section window (VCD_SXCAD1, Main_Dam_Mat_Cat) draws a
 ' beam's section and its bar schedule on the AutoCAD stand-in's drawing, the prompts answered from
 ' Host's answer list.
 <Collection("vallavan")>
@@ -12,13 +11,10 @@ Public Class BeamSectionTests
 
     ' The schedule rows are the template's blocks TH.n, whose attributes hold the row's values.
     Private Shared Sub ScheduleBlocks()
-        Using tr = Db().TransactionManager.StartTransaction()
-            Dim bt = CType(tr.GetObject(Db().BlockTableId, OpenMode.ForRead), BlockTable)
-            For Each b In Enumerable.Range(1, 70).Select(Function(i) "TH." & i).Where(Function(n) Not bt.Has(n)).ToList()
-                Draw("block " & b, "attdef SH 0,0 25 0", "attdef L2 100,0 25 0", "attdef M 200,0 25 0", "attdef DK 300,0 25 0",
-                     "attdef DAI 400,0 25 0", "attdef SL1 500,0 25 0", "attdef SLA 600,0 25 0", "endblock")
-            Next
-        End Using
+        For Each b In Enumerable.Range(1, 70).Select(Function(i) "TH." & i)
+            Draw("block " & b, "attdef SH 0,0 25 0", "attdef L2 100,0 25 0", "attdef M 200,0 25 0", "attdef DK 300,0 25 0",
+                 "attdef DAI 400,0 25 0", "attdef SL1 500,0 25 0", "attdef SLA 600,0 25 0", "endblock")
+        Next
     End Sub
 
     Private Shared Function Att(br As BlockReference, tag As String) As String
@@ -26,22 +22,11 @@ Public Class BeamSectionTests
             Single(Function(a) a.Tag = tag).TextString
     End Function
 
-    ' VCD_VALLAVAN, once the licence check passes (its draw button runs Ve_dam_mat_cat then): the
+    ' VCD_SXCAD1, once the licence check passes (its draw button runs Ve_dam_mat_cat then): the
     ' window's beam D2-1 (5 beams 220 x 400, 3900 long, cover 25) gets its section and its schedule,
     ' whose row 6 is the side bars' tie: 220 - 2 x 25 with two 50 hooks, one every 400 of the length.
     <Fact>
     Public Sub VCD_draws_the_section_and_the_tie_row_of_its_schedule()
-        ' A drawing of its own, so that its schedule blocks (with attributes) are the ones used.
-        Dim doc = Application.DocumentManager.Add("")
-        Application.DocumentManager.MdiActiveDocument = doc
-        Try
-            DrawSection()
-        Finally
-            doc.CloseAndDiscard()
-        End Try
-    End Sub
-
-    Private Shared Sub DrawSection()
         ScheduleBlocks()
         Ui.OnShown(Of Main_Dam_Mat_Cat)(
             Sub(f)

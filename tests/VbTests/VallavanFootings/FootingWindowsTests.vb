@@ -20,12 +20,9 @@ Public Class FootingWindowsTests
 
     ' The schedule blocks TH.n come with the drawing template, which the stand-in's drawing lacks.
     Private Shared Sub ScheduleBlocks()
-        Using tr = Db().TransactionManager.StartTransaction()
-            Dim bt = CType(tr.GetObject(Db().BlockTableId, OpenMode.ForRead), BlockTable)
-            For Each b In Enumerable.Range(1, 70).Select(Function(i) "TH." & i).Where(Function(n) Not bt.Has(n)).ToList()
-                Draw("block " & b, "line 0,0 100,0", "endblock")
-            Next
-        End Using
+        For Each b In Enumerable.Range(1, 70).Select(Function(i) "TH." & i)
+            Draw("block " & b, "line 0,0 100,0", "endblock")
+        Next
     End Sub
 
     Private Shared Function Box(e As Entity) As String
@@ -63,18 +60,43 @@ Public Class FootingWindowsTests
     <Fact>
     Public Sub VMD_refuses_an_odd_column_bar_count()
         Dim said As New List(Of String)
+        Dim window As MongDonNew = Nothing
         Ui.OnShown(Of MongDonNew)(
             Sub(f)
+                window = f
                 FillFooting(f, "5")
                 Ui.Answer("OK", said)
                 CType(Ctl(f, "btn_vemong"), Windows.Forms.Button).PerformClick()
                 f.Close()
             End Sub)
         Call New MongDonNew().Ve_Mong_Don()
+        ' Disposed here with the message box it owns: left to the finalizer, Mono lays the owner out
+        ' again after its images are gone, and fails.
+        window.Dispose()
 
         Assert.Equal({"Số lượng thép Cx phải là số chẵn !"}, said)
         Assert.Empty(Ents(Of Entity)())
     End Sub
+    ' An edge footing (offset in X and Y) stands on the picked point by its corner, its column in that
+    ' corner, and its lean concrete keeps its 100 margin only on the two other sides.
+    <Fact>
+    Public Sub VMD_edge_footing_stands_by_its_corner_on_the_picked_point()
+        Ui.OnShown(Of MongDonNew)(
+            Sub(f)
+                FillFooting(f, "4")
+                Fill(f, "txt_btl", "100")
+                CType(Ctl(f, "rdo_Lech_X_Y"), Windows.Forms.RadioButton).Checked = True
+                Host.AddAnswers({"0,0"})
+                CType(Ctl(f, "btn_vemong"), Windows.Forms.Button).PerformClick()
+            End Sub)
+        Call New MongDonNew().Ve_Mong_Don()
+
+        Dim boxes = Ents(Of Polyline)().Select(Function(p) p.Layer & " " & Box(p)).ToList()
+        Assert.Contains(LA_BT() & " 0,0-2000,1800", boxes)
+        Assert.Contains(LA_BT() & " 0,0-300,300", boxes)
+        Assert.Contains(LA_KHAC() & " 0,0-2100,1900", boxes)
+    End Sub
+
     ' CKN_SXCAD: the bored pile window draws the pile's elevation, its sections and the cage's bars once
     ' the licence check passes (its draw button runs Ve_coc_kn then, called here on the shown window).
     <Fact>
@@ -172,8 +194,10 @@ Public Class FootingWindowsTests
     <Fact>
     Public Sub VMB_draws_the_strip_footing_over_the_picked_axes()
         ScheduleBlocks()
+        Dim window As Mong_bang_new = Nothing
         Ui.OnShown(Of Mong_bang_new)(
             Sub(f)
+                window = f
                 CType(Ctl(f, "btn_del_all"), Windows.Forms.Button).PerformClick()
                 Host.AddAnswers({"0,0", "4000,0", "9000,0", ""})
                 CType(Ctl(f, "btn_Get_dataX"), Windows.Forms.Button).PerformClick()
@@ -183,6 +207,7 @@ Public Class FootingWindowsTests
                 If f.Visible Then f.Close()
             End Sub)
         Call New Mong_bang_new().Ve_Mong_Bang1()
+        window.Dispose()    ' with the licence window it owns (see VMD_refuses_an_odd_column_bar_count)
         Host.AddAnswers({"0,0"})
         Call New Ve_Mong_bang_CAD().Ve_Mot_MongBang()
 

@@ -244,4 +244,44 @@ Public Class Frame3dTests
         Assert.Equal(150000000.0, m.Volume, 3)
         Assert.Equal(900000.0, m.FormworkArea, 3)
     End Sub
+
+    ' The frame's quantities: a column stands up to the underside of the deepest beam framing into
+    ' its top (3600 - 600 here), giving its concrete and its formwork rows.
+    <Fact>
+    Public Sub Frame_column_quantity_stops_under_the_deepest_beam()
+        Dim grid As New KHUNG_BTCT_3D.GridSystem()
+        grid.AxesZ.Add(New KHUNG_BTCT_3D.GridAxis With {.Id = "Z1", .Name = "T1", .StoryHeight = 3600})
+        Dim members As New KHUNG_BTCT_3D.MemberCollection()
+        members.Members.AddRange({
+            New KHUNG_BTCT_3D.Member With {.Type = KHUNG_BTCT_3D.MemberType.Column, .B = 300, .H = 400, .StoryId = "Z1", .AxisIdStart = "X2", .AxisIdEnd = "Y2"},
+            New KHUNG_BTCT_3D.Member With {.Type = KHUNG_BTCT_3D.MemberType.Beam, .B = 220, .H = 500, .StoryId = "Mái", .AxisIdStart = "X1", .AxisIdEnd = "X2", .AxisIdPerp = "Y2"},
+            New KHUNG_BTCT_3D.Member With {.Type = KHUNG_BTCT_3D.MemberType.Beam, .B = 220, .H = 600, .StoryId = "Mái", .AxisIdStart = "Y1", .AxisIdEnd = "Y2", .AxisIdPerp = "X2"},
+            New KHUNG_BTCT_3D.Member With {.Type = KHUNG_BTCT_3D.MemberType.Beam, .B = 220, .H = 900, .StoryId = "Mái", .AxisIdStart = "X1", .AxisIdEnd = "X3", .AxisIdPerp = "Y1"}})
+        Dim dm = DuToan.TaiFileDinhMuc.TaiFile(Nothing)
+        Dim kl As List(Of DuToan.DinhMuc) = CType(DuToan.TaiFileDinhMuc.TaiFileKhoiLuongDemo(dm), List(Of DuToan.DinhMuc))
+        Dim rows As New List(Of List(Of String))
+        KHUNG_BTCT_3D.KL_Cot_3D.TinhKLCot(grid, members, rows, 1, kl.Select(Function(x) x.MaHieu).ToList(), kl.Select(Function(x) x.TenCongViec).ToList(),
+                                          kl.Select(Function(x) x.DonVi).ToList(), kl.Select(Function(x) x.DonGia).ToList(), kl)
+        Dim cells = rows.SelectMany(Function(r) r).ToList()
+        Assert.Contains("T1 - 300x400: 1×2×(0.3+0.4)×3 = 4.20", cells)
+        Assert.Contains("T1 - 300x400: 1×0.3×0.4×3 = 0.36", cells)
+    End Sub
+
+    ' MHE_VALLAVAN's wall loads: a wall weighs on each parallel beam within 800 of it, over the part
+    ' of the beam it stands on: brick (less its openings) plus plaster over the clear height.
+    <Fact>
+    Public Sub Etabs_wall_load_goes_on_the_beam_under_it_less_its_openings()
+        Dim wall As New WallInfor With {.Name = "T1", .B = 220, .P01 = New Point3d(0, 0, 0), .P02 = New Point3d(3000, 0, 0)}
+        Dim door As New Mat_Bang_Dam.ItemSegment With {.P01 = New Point3d(1000, 100, 0), .P02 = New Point3d(2000, 100, 0), .H = 2100}
+        Dim beams As New List(Of Mat_Bang_Dam.BeamInfor) From {
+            New Mat_Bang_Dam.BeamInfor With {.Name = "D1", .P01 = New Point3d(-1000, 50, 0), .P02 = New Point3d(6000, 50, 0)},
+            New Mat_Bang_Dam.BeamInfor With {.Name = "D2", .P01 = New Point3d(1500, -3000, 0), .P02 = New Point3d(1500, 3000, 0)},
+            New Mat_Bang_Dam.BeamInfor With {.Name = "D3", .P01 = New Point3d(0, 1000, 0), .P02 = New Point3d(3000, 1000, 0)}}
+        Dim r = vallavan.ETABS.WallLoadCalculator.Calculate(New List(Of WallInfor) From {wall}, New List(Of Mat_Bang_Dam.ItemSegment) From {door}, beams, 3300, 400).Single()
+        Assert.Equal("D1", r.BeamName)
+        Assert.Equal(2900.0, r.HeightNet)
+        Assert.Equal(1000.0 * 2100 / (3000 * 2900), r.DoorWindowRatio, 6)
+        Assert.Equal(Math.Round(18 * 0.22 * 2.9 * (1 - r.DoorWindowRatio) + 0.6 * 2.9, 2), r.LoadPerMeter)
+        Assert.Equal({Math.Round(1 / 7.0, 4), Math.Round(4 / 7.0, 4)}, {r.StartDist, r.EndDist})
+    End Sub
 End Class

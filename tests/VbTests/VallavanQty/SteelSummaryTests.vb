@@ -12,12 +12,9 @@ Public Class SteelSummaryTests
 
     ' A bar mark "TH.n" carries its diameter DK and weight TL as attributes, as the schedule rows do.
     Private Shared Sub Marks(ParamArray inserts As String())
-        Using tr = Db().TransactionManager.StartTransaction()
-            Dim bt = CType(tr.GetObject(Db().BlockTableId, OpenMode.ForRead), BlockTable)
-            For Each b In {"TH.2", "TH.5"}.Where(Function(n) Not bt.Has(n)).ToList()
-                Draw("block " & b, "attdef DK 0,0 25 0", "attdef TL 100,0 25 0", "endblock")
-            Next
-        End Using
+        For Each b In {"TH.2", "TH.5"}
+            Draw("block " & b, "attdef DK 0,0 25 0", "attdef TL 100,0 25 0", "endblock")
+        Next
         Draw(inserts)
     End Sub
 
@@ -43,12 +40,8 @@ Public Class SteelSummaryTests
     ' window's grid from the top row down, and its Excel button writes the grid to a new workbook.
     <Fact>
     Public Sub A2E_exports_the_picked_schedule_rows_top_down()
-        Using tr = Db().TransactionManager.StartTransaction()
-            If Not CType(tr.GetObject(Db().BlockTableId, OpenMode.ForRead), BlockTable).Has("ROW.BTK") Then
-                Draw("block ROW.BTK", "attdef SH 0,0 25 0", "attdef DK 100,0 25 0", "attdef DAI 200,0 25 0", "attdef SL1 300,0 25 0",
-                     "attdef SLA 400,0 25 0", "attdef DT 500,0 25 0", "attdef TL 600,0 25 0", "endblock")
-            End If
-        End Using
+        Draw("block ROW.BTK", "attdef SH 0,0 25 0", "attdef DK 100,0 25 0", "attdef DAI 200,0 25 0", "attdef SL1 300,0 25 0",
+             "attdef SLA 400,0 25 0", "attdef DT 500,0 25 0", "attdef TL 600,0 25 0", "endblock")
         Draw("insert ROW.BTK 0,0 SH=2 DK=10 DAI=1500 SL1=4 SLA=8 DT=12 TL=7.4",
              "insert ROW.BTK 0,90 SH=1 DK=16 DAI=3000 SL1=2 SLA=4 DT=12 TL=18.96")
         Ui.OnShown(Of Xuat_bang_thong_ke_excel)(
@@ -69,11 +62,7 @@ Public Class SteelSummaryTests
     ' (type 6: L1 + L2), total count (per member x members), total length and weight are written back.
     <Fact>
     Public Sub EDD_recomputes_the_edited_marks_length_count_and_weight()
-        Using tr = Db().TransactionManager.StartTransaction()
-            If Not CType(tr.GetObject(Db().BlockTableId, OpenMode.ForRead), BlockTable).Has("TH.6") Then
-                Draw({"block TH.6"}.Concat({"SH", "DK", "L1", "L2", "SL1", "SLA", "DAI", "DT", "TL"}.Select(Function(t, i) "attdef " & t & " " & (i * 100) & ",0 25 0")).Concat({"endblock"}).ToArray())
-            End If
-        End Using
+        Draw({"block TH.6"}.Concat({"SH", "DK", "L1", "L2", "SL1", "SLA", "DAI", "DT", "TL"}.Select(Function(t, i) "attdef " & t & " " & (i * 100) & ",0 25 0")).Concat({"endblock"}).ToArray())
         Draw("insert TH.6 0,0 SH=1 DK=12 L1=300 L2=2000 SL1=4 SLA=8 DAI=2300 DT=18.4 TL=16.34")
         Ui.OnShown(Of frm_edit_tk)(
             Sub(f)

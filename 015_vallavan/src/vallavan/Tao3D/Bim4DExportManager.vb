@@ -196,7 +196,7 @@ Public Class Bim4DExportManager
                         ' below.
                         If ent0 Is Nothing OrElse Not ent0.Bounds.HasValue Then Continue For
                         Dim cv0 = TryCast(ent0, Curve)
-                        If cv0 IsNot Nothing AndAlso ent0.GetXDataForApplication("MONGDON_SXCAD_MB") IsNot Nothing Then
+                        If cv0 IsNot Nothing AndAlso ent0.GetXDataForApplication("MONGDON_VALLAVAN_MB") IsNot Nothing Then
                             Dim inf As MongDonInfor = MongDonInfor.ReadFrom(cv0)
                             If inf IsNot Nothing Then
                                 ' The key is the XY centre of the curve rounded to whole units,
@@ -279,7 +279,7 @@ Public Class Bim4DExportManager
                                 If appname = "MIVELIA.MBD.ColumnInfor.3DSOLID" Then hasColumnXdata = True
                                 If appname = "MIVELIA.MBD.BeamInfor.3DSOLID" Then hasBeamXdata = True
                                 If appname = "MIVELIA.MBD.MongCocInfor.3DSOLID" OrElse appname = "MIVELIA.MBD.MongDonInfor.3DSOLID" Then hasFoundationXdata = True
-                                If appname = "sxCAD.MBT.WallInfor.3DSOLID" Then hasWallXdata = True
+                                If appname = WallInfor.SOLID Then hasWallXdata = True
                                 If appname = "MIVELIA.PRC.3DSOLID" Then
                                     Dim prcCategory As String = ""
                                     ' The PRC category is taken only from the string item right
