@@ -250,7 +250,7 @@ Module molBreakBeam
                         Dim LBT = TryCast(acEnt, Line)
                         Dim dbObj As DBObject = acTrans.GetObject(LBT.ObjectId, OpenMode.ForRead)
                         'B2------------------------------
-                        Dim resBuf As ResultBuffer = dbObj.GetXDataForApplication("XDVIETNAM.COM")
+                        Dim resBuf As ResultBuffer = dbObj.GetXDataForApplication(SYS_XData_App)
                         ' A line with no string in its xdata keeps "-1", which only matches when
                         ' SUP_ID - 1 is -1.
                         Dim str As String = CStr(-1)
@@ -327,7 +327,7 @@ Module molBreakBeam
                         Dim LBT = TryCast(acEnt, Line)
                         Dim dbObj As DBObject = acTrans.GetObject(LBT.ObjectId, OpenMode.ForRead)
                         'B2------------------------------
-                        Dim resBuf As ResultBuffer = dbObj.GetXDataForApplication("XDVIETNAM.COM")
+                        Dim resBuf As ResultBuffer = dbObj.GetXDataForApplication(SYS_XData_App)
                         Dim str As String = CStr(-1)
                         Dim code As Integer
                         If (Not (resBuf) Is Nothing) Then
@@ -404,7 +404,7 @@ Module molBreakBeam
                         If Line.StartPoint.Y = Line.EndPoint.Y And (Math.Abs(Line.EndPoint.X - X_R) < SYS_Bar_Ao1 _
                             Or Math.Abs(Line.StartPoint.X - X_R) < SYS_Bar_Ao1) Then
                             Dim dbObj As DBObject = acTrans.GetObject(Line.ObjectId, OpenMode.ForRead)
-                            Dim resBuf As ResultBuffer = dbObj.GetXDataForApplication("XDVIETNAM.COM")
+                            Dim resBuf As ResultBuffer = dbObj.GetXDataForApplication(SYS_XData_App)
                             Dim str As String = "2220"
                             Dim code As Integer
                             If (Not (resBuf) Is Nothing) Then
@@ -473,7 +473,7 @@ Module molBreakBeam
                         If Line.StartPoint.Y = Line.EndPoint.Y And (Math.Abs(Line.StartPoint.X - X_L) < SYS_Bar_Ao1 _
                                                                     Or Math.Abs(Line.EndPoint.X - X_L) < SYS_Bar_Ao1) Then
                             Dim dbObj As DBObject = acTrans.GetObject(Line.ObjectId, OpenMode.ForRead)
-                            Dim resBuf As ResultBuffer = dbObj.GetXDataForApplication("XDVIETNAM.COM")
+                            Dim resBuf As ResultBuffer = dbObj.GetXDataForApplication(SYS_XData_App)
                             Dim str As String = "2220"
                             Dim code As Integer
                             If (Not (resBuf) Is Nothing) Then
@@ -542,7 +542,7 @@ Module molBreakBeam
                             Dim dbObj As DBObject = acTrans.GetObject(Line.ObjectId, OpenMode.ForRead)
 
                             'B2------------------------------
-                            Dim resBuf As ResultBuffer = dbObj.GetXDataForApplication("XDVIETNAM.COM")
+                            Dim resBuf As ResultBuffer = dbObj.GetXDataForApplication(SYS_XData_App)
                             If (Not (resBuf) Is Nothing) Then
                                 For Each rb As TypedValue In resBuf
                                     If (rb.TypeCode = CInt(DxfCode.ExtendedDataReal)) Then EL = CType(rb.Value, Decimal)
@@ -601,7 +601,7 @@ Module molBreakBeam
                             Dim dbObj As DBObject = acTrans.GetObject(Line.ObjectId, OpenMode.ForRead)
 
                             'B2------------------------------
-                            Dim resBuf As ResultBuffer = dbObj.GetXDataForApplication("XDVIETNAM.COM")
+                            Dim resBuf As ResultBuffer = dbObj.GetXDataForApplication(SYS_XData_App)
                             If (Not (resBuf) Is Nothing) Then
                                 For Each rb As TypedValue In resBuf
                                     If (rb.TypeCode = CInt(DxfCode.ExtendedDataReal)) Then EL = CType(rb.Value, Decimal)
@@ -1127,7 +1127,7 @@ Module molBreakBeam
     End Sub
 
     ''' <summary>
-    ''' Like BB_Copy_Objects, but curves that carry XDVIETNAM.COM xdata or lie on LA_DUT are
+    ''' Like BB_Copy_Objects, but curves that carry the beam's xdata (SYS_XData_App) or lie on LA_DUT are
     ''' exploded into pieces. LA_DUT entities that carry MIVELIA.HK3.TTH xdata are not copied at all.
     ''' </summary>
     Public Sub BB_Copy_Objects_AndExplode_Steel(ByVal acSSet_Source As SelectionSet, ByRef acSSet_DEST As ArrayList, ByVal tPoint1 As Point3d, ByVal tPoint2 As Point3d)
@@ -1169,7 +1169,7 @@ Module molBreakBeam
                 'Explode Object
                 Try
 
-                    Dim resBuf1 As ResultBuffer = acEnt.GetXDataForApplication("XDVIETNAM.COM")
+                    Dim resBuf1 As ResultBuffer = acEnt.GetXDataForApplication(SYS_XData_App)
 
                     'B2------------------------------
                     If resBuf1 Is Nothing = False OrElse mdl_MongDonNew.Eq(acEnt.Layer, LA_DUT) Then
@@ -1185,7 +1185,7 @@ Module molBreakBeam
                                 ' the shorter ones.
                                 If ent2 Is Nothing = False AndAlso Curves.Length(ent2) > 1.0 Then
                                     If ent2 Is Nothing = False AndAlso Curves.Length(ent2) > 100.0 Then
-                                        ent2.XData = acEnt.GetXDataForApplication("XDVIETNAM.COM")
+                                        ent2.XData = acEnt.GetXDataForApplication(SYS_XData_App)
                                     End If
                                     If EDs.isDeveloper Then ent2.ColorIndex = 30
                                     acBlkTblRec.AppendEntity(ent2)

@@ -6,7 +6,7 @@ Imports vallavan
 ' Area beams of the vallavan plug-in: the beam drawing program (VDAM_VALLAVAN draws the beams of a
 ' project written by cbd.exe), run on the AutoCAD stand-in's drawing as the runner does.
 <Collection("vallavan")>
-Public Class BeamsTests
+Partial Public Class BeamsTests
 
     Private Shared Function Db() As Database
         Return Application.DocumentManager.MdiActiveDocument.Database

@@ -1,0 +1,108 @@
+Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports AcStandIn
+Imports vallavan
+
+' Area beams: the commands that cut up a drawn beam (CHIADAM_VALLAVAN, BreakBeamMirror_1) and
+' renumber its sections (doitenmatcat_1), on a beam VDAM_VALLAVAN drew.
+Partial Public Class BeamsTests
+
+    ' Runs Job on a drawing of its own holding a drawn two-span beam; Job gets the drawn entities
+    ' and returns what the command added.
+    Private Shared Function OnDrawnBeam(Job As Action(Of List(Of Entity))) As List(Of Entity)
+        Dim doc = Application.DocumentManager.Add("")
+        Application.DocumentManager.MdiActiveDocument = doc
+        Try
+            Dim drawn = DrawBeam()
+            Dim before = Host.SpaceEntities(Db()).Count()
+            Job(drawn)
+            Return Host.SpaceEntities(Db()).Skip(before).ToList()
+        Finally
+            doc.CloseAndDiscard()
+        End Try
+    End Function
+
+    ' VDAM_VALLAVAN: the window confirmed without a picked beam draws nothing and says so.
+    <Fact>
+    Public Sub Beam_drawing_needs_a_picked_beam()
+        Dim file = CbdProject()
+        Dim said As New List(Of String)
+        Ui.ChooseFile(file)
+        Ui.OnShown(Of frmMain1)(Sub(f)
+                                    ID_Array = New ArrayList
+                                    Ui.Answer("OK", said)
+                                    f.DialogResult = Windows.Forms.DialogResult.OK
+                                End Sub)
+        Dim before = Host.SpaceEntities(Db()).Count()
+        Call New myCommand().rcb_draw()
+        Assert.Equal("Chưa Chọn dầm", Assert.Single(said))
+        Assert.Equal(before, Host.SpaceEntities(Db()).Count())
+    End Sub
+
+    ' A window around the beam's elevation: its axis lines (the top ones; the section below has its
+    ' own), whose length follows the drawing scale.
+    Private Shared Function Window(drawn As List(Of Entity)) As String()
+        Dim axes = drawn.OfType(Of Line)().Where(Function(l) l.Layer = LA_TRUC()).ToList()
+        Dim top = axes.Max(Function(l) Math.Max(l.StartPoint.Y, l.EndPoint.Y))
+        axes = axes.Where(Function(l) Math.Max(l.StartPoint.Y, l.EndPoint.Y) = top).ToList()
+        Dim low = axes.Min(Function(l) Math.Min(l.StartPoint.Y, l.EndPoint.Y))
+        Return {(axes.Min(Function(l) l.StartPoint.X) - 1000) & "," & (low - 1), (axes.Max(Function(l) l.StartPoint.X) + 1000) & "," & (top + 1)}
+    End Function
+
+    ' CHIADAM_VALLAVAN at the middle axis: a copy of the left span (cut right of axis 2) at the
+    ' picked point, and one of the right span a row lower.
+    <Fact>
+    Public Sub Beam_is_broken_at_the_middle_axis()
+        Dim axes As New List(Of String)
+        Dim added = OnDrawnBeam(
+            Sub(drawn)
+                Ui.OnShown(Of frmBreak_Beam)(Sub(f)
+                                                 axes.AddRange(f.lstAxisList.Items.Cast(Of String))
+                                                 f.lstAxisList.SetItemChecked(0, True)
+                                                 Host.AddAnswers({"0,-30000"})
+                                                 f.butOK.PerformClick()
+                                             End Sub)
+                Host.AddAnswers(Window(drawn))
+                Call New myCommand().Break_Beam()
+            End Sub)
+        Assert.Equal(1, axes.Count)
+        Assert.StartsWith("Trục: 2", axes(0))
+        Assert.NotEmpty(added)
+        Assert.True(added.All(Function(e) e.GeometricExtents.MaxPoint.Y < -5000))
+        Assert.Contains(added.OfType(Of Polyline)(), Function(p) p.Layer = LA_KHAC())
+    End Sub
+
+    ' BreakBeamMirror_1: the beam is copied to the picked point and cut at its middle axis.
+    <Fact>
+    Public Sub Beam_is_copied_and_cut_for_a_mirror()
+        Dim added = OnDrawnBeam(
+            Sub(drawn)
+                Host.AddAnswers(Window(drawn).Concat({"0,-30000"}))
+                Call New myCommand().Break_Neam_Mirror()
+            End Sub)
+        Assert.NotEmpty(added)
+        Assert.True(added.All(Function(e) e.GeometricExtents.MaxPoint.Y < -5000))
+        Assert.Contains(added.OfType(Of Polyline)(), Function(p) p.Layer = LA_KHAC())
+    End Sub
+
+    ' doitenmatcat_1: the section marks of the window are renumbered from the typed number, in
+    ' their order.
+    <Fact>
+    Public Sub Section_marks_are_renumbered()
+        Dim before As New List(Of String)
+        Dim after As New List(Of String)
+        OnDrawnBeam(
+            Sub(drawn)
+                Dim win = Window(drawn)
+                Dim marks = drawn.OfType(Of DBText)().Where(Function(t) t.Layer = LA_TEXT_MC() AndAlso Val(t.TextString) > 0 AndAlso
+                                                           t.Position.Y > Val(win(0).Split(","c)(1))).ToList()
+                before.AddRange(marks.Select(Function(t) t.TextString))
+                Host.AddAnswers(win.Concat({"7"}))
+                Call New myCommand().Doi_Ten_Mat_Cat()
+                after.AddRange(marks.Select(Function(t) CType(t.ObjectId.GetObject(OpenMode.ForRead), DBText).TextString))
+            End Sub)
+        Assert.NotEmpty(before)
+        Dim low = before.Min(Function(t) CInt(Val(t)))
+        Assert.Equal(before.Select(Function(t) CStr(CInt(Val(t)) - low + 7)), after)
+    End Sub
+End Class
