@@ -115,7 +115,7 @@ Public Class ctrMain
         ' The trailing space acts as Enter to run the command, and the command is queued, so it
         ' starts only after this handler returns. This line runs whether or not SYS_GET_OUT_SAN is
         ' set.
-        acDoc.SendStringToExecute("vethepsan_vallavan ", True, False, False)
+        acDoc.SendStringToExecute("vethepsan_sxcad ", True, False, False)
     End Sub
 
     Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button4.Click
@@ -131,18 +131,18 @@ Public Class ctrMain
     Private Sub Button6_Click(sender As Object, e As EventArgs) Handles Button6.Click
 
         Dim acDoc As Document = Core.Application.DocumentManager.MdiActiveDocument
-        acDoc.SendStringToExecute("CLT_VALLAVAN ", True, False, False)
+        acDoc.SendStringToExecute("CLT_SXCAD ", True, False, False)
 
     End Sub
 
     Private Sub Button5_Click(sender As Object, e As EventArgs) Handles Button5.Click
         Dim acDoc As Document = Core.Application.DocumentManager.MdiActiveDocument
-        acDoc.SendStringToExecute("STS_VALLAVAN ", True, False, False)
+        acDoc.SendStringToExecute("STS_SXCAD ", True, False, False)
     End Sub
 
     Private Sub Button8_Click(sender As Object, e As EventArgs) Handles Button8.Click
         Dim acDoc As Document = Core.Application.DocumentManager.MdiActiveDocument
-        acDoc.SendStringToExecute("CT1_VALLAVAN ", True, False, False)
+        acDoc.SendStringToExecute("CT1_SXCAD ", True, False, False)
     End Sub
 #End Region
 
@@ -152,6 +152,6 @@ Public Class ctrMain
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         Dim acDoc As Document = Core.Application.DocumentManager.MdiActiveDocument
-        acDoc.SendStringToExecute("CDS_VALLAVAN ", True, False, False)
+        acDoc.SendStringToExecute("CDS_SXCAD ", True, False, False)
     End Sub
 End Class

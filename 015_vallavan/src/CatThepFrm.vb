@@ -19,7 +19,7 @@ Public Class CatThepFrm
             Me.Close()
             'Phần gửi lệnh cho CAD chạy
             Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
-            doc.SendStringToExecute("CATTHEP_SXCAD ", True, False, False)
+            doc.SendStringToExecute("CATTHEP_VALLAVAN ", True, False, False)
         End Using
     End Sub
 

@@ -125,7 +125,7 @@ Public Class ChenThepWPF
         Dim dwg As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         ' No lock and no copying of fields here, so the schedule command sees whatever values the
         ' last drawing button stored.
-        dwg.SendStringToExecute("XTK_VALLAVAN ", True, False, False)
+        dwg.SendStringToExecute("XTK_SXCAD ", True, False, False)
     End Sub
 
     Public Sub AddCOB()

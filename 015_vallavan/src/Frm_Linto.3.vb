@@ -75,7 +75,7 @@ Partial Public Class Frm_Linto
             End If
             Me.Hide()
             Dim acDocx As Document = Application.DocumentManager.MdiActiveDocument
-            acDocx.SendStringToExecute("THONGKELANHTO_VALLAVAN ", True, False, False)
+            acDocx.SendStringToExecute("THONGKELANHTO_SXCAD ", True, False, False)
         End Using
 
     End Sub

@@ -25,7 +25,7 @@ Partial Public Class MelroNiaWPF
     Private Sub btnXuatKL_Click(sender As Object, e As RoutedEventArgs)
         Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         ' This only queues the command. No panel values are copied into sys_MelroNia here.
-        doc.SendStringToExecute("TKL_SXCAD ", True, False, False)
+        doc.SendStringToExecute("TKL_VALLAVAN ", True, False, False)
     End Sub
 
     Private Sub btnVeMB_Click(sender As Object, e As RoutedEventArgs)
@@ -58,7 +58,7 @@ Partial Public Class MelroNiaWPF
             Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
             ' The trailing space acts as Enter. The command is queued and runs after this handler
             ' returns, so sys_MelroNia has to be filled before this call.
-            doc.SendStringToExecute("VELANHTO_SXCAD ", True, False, False)
+            doc.SendStringToExecute("VELANHTO_VALLAVAN ", True, False, False)
             Dim ed As Editor = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor
             ed.WriteMessage(vbLf & "sxCAD chúc bạn làm việc hiệu quả *_*")
         End Using

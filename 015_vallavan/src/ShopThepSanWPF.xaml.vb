@@ -111,7 +111,7 @@ Partial Public Class ShopThepSanWPF
 
         ' The _. prefix calls the command by its global name and its built-in definition. The
         ' trailing space submits it.
-        acDoc.SendStringToExecute("_._XTK_VALLAVAN ", False, False, False)
+        acDoc.SendStringToExecute("_._XTK_SXCAD ", False, False, False)
 
     End Sub
 

@@ -114,7 +114,7 @@ Partial Public Class ShopThepWPF
         Dim mdiActiveDocument = dm.MdiActiveDocument
         ' The "_." prefix calls the command by its global name, skipping localisation and
         ' redefinitions. The trailing space acts as Enter.
-        mdiActiveDocument?.SendStringToExecute("_.XTK_VALLAVAN ", False, False, False)
+        mdiActiveDocument?.SendStringToExecute("_.XTK_SXCAD ", False, False, False)
     End Sub
 
     Private Sub ISOVIEW_Click(sender As Object, e As RoutedEventArgs)
@@ -365,7 +365,7 @@ Partial Public Class ShopThepWPF
     Private Sub SaoChepThuocTinhThep_OnClick(sender As Object, e As RoutedEventArgs)
         Dim dm = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
         Dim mdiActiveDocument = dm.MdiActiveDocument
-        mdiActiveDocument?.SendStringToExecute("_.MPS_vallaVan ", False, False, False)
+        mdiActiveDocument?.SendStringToExecute("_.MPS_SXCAD ", False, False, False)
     End Sub
     Private Sub BBrust_OnClick(sender As Object, e As RoutedEventArgs)
         Dim dm = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager

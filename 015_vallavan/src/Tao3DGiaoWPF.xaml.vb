@@ -147,7 +147,7 @@ Public Class Tao3DGiaoWPF
         If Not activem.Kiem_Tra_Ban_Quyen99 = True Then
             Application.ShowModalDialog(activem) : Exit Sub
         End If
-        EDs.RunCmdAsync(Me, "TAO3DGIAO_VALLAVAN ") ' Có thể chạy trực tếp mà ko cần thông qua Dialog 
+        EDs.RunCmdAsync(Me, "TAO3DGIAO_SXCAD ") ' Có thể chạy trực tếp mà ko cần thông qua Dialog 
     End Sub
 
 

@@ -396,7 +396,7 @@ Public Class TuongWPF
     End Sub
 
     Private Sub btnMatCat_Click(sender As Object, e As RoutedEventArgs)
-        SendCommand("TMATCAT_SXCAD")
+        SendCommand("TMATCAT_VALLAVAN")
     End Sub
 
     ' =====================================================================

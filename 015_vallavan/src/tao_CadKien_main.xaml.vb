@@ -193,7 +193,7 @@ Public Class TaoTuongWPF
         Dim doc = docs.MdiActiveDocument
         If doc Is Nothing Then Exit Sub
         ' The trailing space acts as Enter for the command.
-        doc.SendStringToExecute("_.MBKC_SXCAD ", False, False, False)
+        doc.SendStringToExecute("_.MBKC_VALLAVAN ", False, False, False)
     End Sub
 
     ''' <summary>

@@ -236,7 +236,7 @@ Partial Public Class TaoCKWPF
         Dim docs As DocumentCollection = Core.Application.DocumentManager
         Dim acDoc As Document = docs.MdiActiveDocument
         If acDoc Is Nothing Then Return
-        Dim strCmd As String = "_.MBKC_SXCAD "
+        Dim strCmd As String = "_.MBKC_VALLAVAN "
         acDoc.SendStringToExecute(strCmd, False, False, False)
     End Sub
     ''' <summary>

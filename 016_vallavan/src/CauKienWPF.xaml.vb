@@ -98,11 +98,11 @@ Partial Public Class CauKienWPF
     ' Nút ẩn/hiện/toggle liên kết
     '------------------------------------------------------------------
     Private Sub btnAnCK_Click(sender As Object, e As RoutedEventArgs)
-        SendCommand("CKAN_SXCAD")
+        SendCommand("CKAN_VALLAVAN")
     End Sub
 
     Private Sub btnHienCK_Click(sender As Object, e As RoutedEventArgs)
-        SendCommand("CKHIEN_SXCAD")
+        SendCommand("CKHIEN_VALLAVAN")
     End Sub
 
     Private Sub btnTatNoiCK_Click(sender As Object, e As RoutedEventArgs)
@@ -351,47 +351,47 @@ Partial Public Class CauKienWPF
     End Sub
 
     Private Sub btnVeCK_Click(sender As Object, e As RoutedEventArgs)
-        SendCommand("CKVE_SXCAD")
+        SendCommand("CKVE_VALLAVAN")
     End Sub
 
     Private Sub btnChuyenCK_Click(sender As Object, e As RoutedEventArgs)
-        SendCommand("CKCHUYEN_SXCAD")
+        SendCommand("CKCHUYEN_VALLAVAN")
     End Sub
 
     Private Sub btnMoLoCK_Click(sender As Object, e As RoutedEventArgs)
-        SendCommand("CKMOLO_SXCAD")
+        SendCommand("CKMOLO_VALLAVAN")
     End Sub
 
     Private Sub btnDongBoLT_Click(sender As Object, e As RoutedEventArgs)
-        SendCommand("CKDONGBOLT_SXCAD")
+        SendCommand("CKDONGBOLT_VALLAVAN")
     End Sub
 
     Private Sub btnTrimDam_Click(sender As Object, e As RoutedEventArgs)
-        SendCommand("CKDONGIAO_SXCAD")
+        SendCommand("CKDONGIAO_VALLAVAN")
     End Sub
 
     Private Sub btnSuaLoCK_Click(sender As Object, e As RoutedEventArgs)
-        SendCommand("CKSUALO_SXCAD")
+        SendCommand("CKSUALO_VALLAVAN")
     End Sub
 
     Private Sub btnXoaLoCK_Click(sender As Object, e As RoutedEventArgs)
-        SendCommand("CKXOALO_SXCAD")
+        SendCommand("CKXOALO_VALLAVAN")
     End Sub
 
     Private Sub btnGhiChuCot_Click(sender As Object, e As RoutedEventArgs)
-        SendCommand("CKGHICHU_SXCAD")
+        SendCommand("CKGHICHU_VALLAVAN")
     End Sub
 
     Private Sub btnSuaCK_Click(sender As Object, e As RoutedEventArgs)
-        SendCommand("CKSUA_SXCAD")
+        SendCommand("CKSUA_VALLAVAN")
     End Sub
 
     Private Sub btnXoaCK_Click(sender As Object, e As RoutedEventArgs)
-        SendCommand("CKXOA_SXCAD")
+        SendCommand("CKXOA_VALLAVAN")
     End Sub
 
     Private Sub btnThongKeCK_Click(sender As Object, e As RoutedEventArgs)
-        SendCommand("CKTHONGKE_SXCAD")
+        SendCommand("CKTHONGKE_VALLAVAN")
     End Sub
 
     Private Sub btnCapNhatCK_Click(sender As Object, e As RoutedEventArgs)

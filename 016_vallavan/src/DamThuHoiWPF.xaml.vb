@@ -125,6 +125,6 @@ Public Class DamThuHoiWPF
         Dim acDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         ' The trailing space ends the command like Enter. The command runs after this handler
         ' returns.
-        acDoc.SendStringToExecute("XTK_VALLAVAN ", True, False, False)
+        acDoc.SendStringToExecute("XTK_SXCAD ", True, False, False)
     End Sub
 End Class

@@ -83,15 +83,15 @@ Partial Public Class GarnovoSxcadPaletteWPF
     End Function
 
     Private Sub btnChuyenThep_Click(sender As Object, e As RoutedEventArgs)
-        SendCommand("GARNOVO_RUN_SXCAD")
+        SendCommand("GARNOVO_RUN_VALLAVAN")
     End Sub
 
     Private Sub btnChonThep_Click(sender As Object, e As RoutedEventArgs)
-        SendCommand("GARNOVO_PICK_SXCAD")
+        SendCommand("GARNOVO_PICK_VALLAVAN")
     End Sub
 
     Private Sub btnChenBTK_Click(sender As Object, e As RoutedEventArgs)
-        SendCommand("BTK_SXCAD")
+        SendCommand("BTK_VALLAVAN")
     End Sub
 
     Private Sub btnThemMau_Click(sender As Object, e As RoutedEventArgs)
@@ -344,7 +344,7 @@ Partial Public Class GarnovoSxcadPaletteWPF
     End Sub
 
     Private Sub btnCTT_Click(sender As Object, e As RoutedEventArgs)
-        SendCommand("CTT_SXCAD")
+        SendCommand("CTT_VALLAVAN")
     End Sub
 
     Private Sub btnVeShop_Click(sender As Object, e As RoutedEventArgs)
@@ -357,7 +357,7 @@ Partial Public Class GarnovoSxcadPaletteWPF
         End If
         ' The shared scale is set before the command is queued.
         TyLeShop = ty
-        SendCommand("VESHOP_BTK_SXCAD")
+        SendCommand("VESHOP_BTK_VALLAVAN")
     End Sub
 
 #End Region

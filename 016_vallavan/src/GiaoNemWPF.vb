@@ -49,12 +49,12 @@ Partial Public Class GiaoNemWPF
             ' The trailing space acts as Enter at the command line. The arguments bring the
             ' window forward, do not wrap up an inactive document, and keep the command text
             ' from being echoed.
-            Application.DocumentManager.MdiActiveDocument.SendStringToExecute("VWS_VALLAVAN ", True, False, False)
+            Application.DocumentManager.MdiActiveDocument.SendStringToExecute("VWS_SXCAD ", True, False, False)
         End If
     End Sub
     Private Sub btnVGD_Click(sender As Object, e As RoutedEventArgs) Handles btnVGD.Click
         If Application.DocumentManager.MdiActiveDocument IsNot Nothing Then
-            Application.DocumentManager.MdiActiveDocument.SendStringToExecute("VGD_VALLAVAN ", True, False, False)
+            Application.DocumentManager.MdiActiveDocument.SendStringToExecute("VGD_SXCAD ", True, False, False)
         End If
     End Sub
 
@@ -72,12 +72,12 @@ Partial Public Class GiaoNemWPF
             Return ' Dừng thực hiện nếu chưa kích hoạt
         End If
         If Application.DocumentManager.MdiActiveDocument IsNot Nothing Then
-            Application.DocumentManager.MdiActiveDocument.SendStringToExecute("VWD_VALLAVAN ", True, False, False)
+            Application.DocumentManager.MdiActiveDocument.SendStringToExecute("VWD_SXCAD ", True, False, False)
         End If
     End Sub
     Private Sub btnVCC2_Click(sender As Object, e As RoutedEventArgs) Handles btnVCC2.Click
         If Application.DocumentManager.MdiActiveDocument IsNot Nothing Then
-            Application.DocumentManager.MdiActiveDocument.SendStringToExecute("VCC2_VALLAVAN ", True, False, False)
+            Application.DocumentManager.MdiActiveDocument.SendStringToExecute("VCC2_SXCAD ", True, False, False)
         End If
     End Sub
     ''' <summary>
@@ -91,7 +91,7 @@ Partial Public Class GiaoNemWPF
             Return ' Dừng thực hiện nếu chưa kích hoạt
         End If
         If Application.DocumentManager.MdiActiveDocument IsNot Nothing Then
-            Application.DocumentManager.MdiActiveDocument.SendStringToExecute("THXG_VALLAVAN ", True, False, False)
+            Application.DocumentManager.MdiActiveDocument.SendStringToExecute("THXG_SXCAD ", True, False, False)
         End If
     End Sub
     Private Sub btnXG2_Click(sender As Object, e As RoutedEventArgs) Handles btnXG2.Click
@@ -102,7 +102,7 @@ Partial Public Class GiaoNemWPF
             Return ' Dừng thực hiện nếu chưa kích hoạt
         End If
         If Application.DocumentManager.MdiActiveDocument IsNot Nothing Then
-            Application.DocumentManager.MdiActiveDocument.SendStringToExecute("THXG2_VALLAVAN ", True, False, False)
+            Application.DocumentManager.MdiActiveDocument.SendStringToExecute("THXG2_SXCAD ", True, False, False)
         End If
     End Sub
     Private Sub btnXGDam_Click(sender As Object, e As RoutedEventArgs) Handles btnXGDam.Click
@@ -113,7 +113,7 @@ Partial Public Class GiaoNemWPF
             Return ' Dừng thực hiện nếu chưa kích hoạt
         End If
         If Application.DocumentManager.MdiActiveDocument IsNot Nothing Then
-            Application.DocumentManager.MdiActiveDocument.SendStringToExecute("THXGDAM_VALLAVAN ", True, False, False)
+            Application.DocumentManager.MdiActiveDocument.SendStringToExecute("THXGDAM_SXCAD ", True, False, False)
         End If
     End Sub
 
@@ -125,7 +125,7 @@ Partial Public Class GiaoNemWPF
             Return ' Dừng thực hiện nếu chưa kích hoạt
         End If
         If Application.DocumentManager.MdiActiveDocument IsNot Nothing Then
-            Application.DocumentManager.MdiActiveDocument.SendStringToExecute("MCSAN_VALLAVAN ", True, False, False)
+            Application.DocumentManager.MdiActiveDocument.SendStringToExecute("MCSAN_SXCAD ", True, False, False)
         End If
     End Sub
     Private Sub btnMCDam_Click(sender As Object, e As RoutedEventArgs) Handles btnMCDam.Click
@@ -136,7 +136,7 @@ Partial Public Class GiaoNemWPF
             Return ' Dừng thực hiện nếu chưa kích hoạt
         End If
         If Application.DocumentManager.MdiActiveDocument IsNot Nothing Then
-            Application.DocumentManager.MdiActiveDocument.SendStringToExecute("MCDAM_VALLAVAN ", True, False, False)
+            Application.DocumentManager.MdiActiveDocument.SendStringToExecute("MCDAM_SXCAD ", True, False, False)
         End If
     End Sub
     Private Sub btnRVSan_Click(sender As Object, e As RoutedEventArgs) Handles btnRVSan.Click

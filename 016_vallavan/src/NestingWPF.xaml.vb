@@ -208,7 +208,7 @@ Partial Public Class NestingWPF
             Dim doc As Document = Application.DocumentManager.MdiActiveDocument
             If doc Is Nothing Then Return
             ' Luôn gửi command
-            doc.SendStringToExecute("_NEST_FIND_SXCAD ", False, False, False)
+            doc.SendStringToExecute("_NEST_FIND_VALLAVAN ", False, False, False)
 
         Catch
         End Try

@@ -192,7 +192,7 @@ Public Class TaoDamWPF
         Dim doc1 = acDocMgr.MdiActiveDocument
         If doc1 Is Nothing Then Exit Sub
         ' The trailing space acts as Enter to start the command.
-        doc1.SendStringToExecute("_.MBKC_SXCAD ", False, False, False)
+        doc1.SendStringToExecute("_.MBKC_VALLAVAN ", False, False, False)
     End Sub
 
     Private Sub bChenSanThap_Click(sender As Object, e As RoutedEventArgs)

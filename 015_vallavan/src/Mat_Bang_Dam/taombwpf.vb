@@ -102,7 +102,7 @@ Public Class TaoMBWPF
 
             Dim doc As Document = Core.Application.DocumentManager.MdiActiveDocument
             ' The trailing space submits the command; it runs after this handler returns.
-            doc.SendStringToExecute("TKL_SXCAD ", True, False, False)
+            doc.SendStringToExecute("TKL_VALLAVAN ", True, False, False)
         End If
     End Sub
     Private Sub bTrai_Click(sender As Object, e As RoutedEventArgs)

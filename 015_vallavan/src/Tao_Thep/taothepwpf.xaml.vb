@@ -689,13 +689,13 @@ Public Class TaoThepWPF
         Dim docs As DocumentCollection = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
         Dim doc As Document = docs.MdiActiveDocument
         If doc Is Nothing Then Exit Sub
-        doc.SendStringToExecute("_.DTS_SXCAD ", False, False, False)
+        doc.SendStringToExecute("_.DTS_VALLAVAN ", False, False, False)
     End Sub
     Private Sub BCopyThep_OnClick(sender As Object, e As RoutedEventArgs)
         Dim docs As DocumentCollection = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
         Dim doc As Document = docs.MdiActiveDocument
         If doc Is Nothing Then Exit Sub
-        doc.SendStringToExecute("_.CCT_SXCAD ", False, False, False)
+        doc.SendStringToExecute("_.CCT_VALLAVAN ", False, False, False)
     End Sub
 
     Private Sub bGhiChuThep3_Click(sender As Object, e As RoutedEventArgs) Handles bGhiChuThep3.Click
@@ -780,12 +780,12 @@ Public Class TaoThepWPF
         Dim docs As DocumentCollection = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
         Dim doc As Document = docs.MdiActiveDocument
         If doc Is Nothing Then Exit Sub
-        doc.SendStringToExecute("_.BeThep_sxCAD ", False, False, False)
+        doc.SendStringToExecute("_.BeThep_vallaVan ", False, False, False)
     End Sub
 
     Private Sub btn_Chuyen_PLINE_Thep_Click(sender As Object, e As RoutedEventArgs)
 
-        EDs.DOC().SendStringToExecute("ChuyenPline_Thep_SXCAD ", False, True, False)
+        EDs.DOC().SendStringToExecute("ChuyenPline_Thep_VALLAVAN ", False, True, False)
     End Sub
     Private Sub btn_SaoChepThuocTinhThep_Click(sender As Object, e As RoutedEventArgs)
         Dim docs As DocumentCollection = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager

@@ -117,7 +117,7 @@ Public Class ThepMien
 
     Private Sub bThepSanCu2_Click(sender As Object, e As Windows.RoutedEventArgs)
         ' The trailing space acts as Enter, so the command starts without further input.
-        EDs.DOC().SendStringToExecute("VTS_sxCAD ", False, True, False)
+        EDs.DOC().SendStringToExecute("VTS_VALLAVAN ", False, True, False)
     End Sub
 
     Private Sub BFloorCrossSection_OnClick(sender As Object, e As Windows.RoutedEventArgs)

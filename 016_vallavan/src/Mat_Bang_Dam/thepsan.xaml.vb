@@ -121,7 +121,7 @@ Namespace Mat_Bang_Dam
                 ' command string acts as Enter.
                 SYS_VeTheoPalette = True
                 Dim doc = acApp.DocumentManager.MdiActiveDocument
-                doc.SendStringToExecute("vethepsan_vallavan ", True, False, False)
+                doc.SendStringToExecute("vethepsan_sxcad ", True, False, False)
             End Using
         End Sub
 
@@ -151,7 +151,7 @@ Namespace Mat_Bang_Dam
 
         ''' <summary>
         ''' This handler follows BVeThepSan_OnClick, but it also calls CONFIG_Save and updates the
-        ''' dimension style, then runs vethepsans_vallavan for a closed outline with holes.
+        ''' dimension style, then runs vethepsans_sxcad for a closed outline with holes.
         ''' </summary>
         Private Sub BChonVungKin_OnClick(sender As Object, e As RoutedEventArgs)
             SaveSetting("SXCAD.MBD", Me.GetType().Name, tSoHieu.Name, tSoHieu.Text)
@@ -202,7 +202,7 @@ Namespace Mat_Bang_Dam
                 Ed.WriteMessage(vbLf & "vallaVan chúc bạn làm việc hiệu quả *_*")
                 SYS_VeTheoPalette = True
                 Dim doc = acApp.DocumentManager.MdiActiveDocument
-                doc.SendStringToExecute("vethepsans_vallavan ", True, False, False)
+                doc.SendStringToExecute("vethepsans_sxcad ", True, False, False)
 
             End Using
         End Sub

@@ -83,7 +83,7 @@ Public Class TkThepBatKyWPF
         If Doc Is Nothing Then Exit Sub
         ' The "_." prefix asks for the global, non-localized command name, and the built-in
         ' definition even if the command has been undefined.
-        Doc.SendStringToExecute("_.XTK_VALLAVAN ", False, False, False)
+        Doc.SendStringToExecute("_.XTK_SXCAD ", False, False, False)
     End Sub
 
     Private Sub bChuyenPline_Thep_Click(sender As Object, e As RoutedEventArgs)

@@ -97,7 +97,7 @@ Namespace Shop_Thep_Giang
 			Dim docs As DocumentCollection = Core.Application.DocumentManager
 			Dim curDoc As Document = docs.MdiActiveDocument
 			If (curDoc Is Nothing) Then Return
-			curDoc.SendStringToExecute("_.XTK_VALLAVAN ", False, False, False)
+			curDoc.SendStringToExecute("_.XTK_SXCAD ", False, False, False)
 		End Sub
 
 		Private Sub bAnalyzerLayers_Click(sender As Object, e As RoutedEventArgs)
@@ -399,7 +399,7 @@ Namespace Shop_Thep_Giang
 			Dim docs As DocumentCollection = Core.Application.DocumentManager
 			Dim curDoc As Document = docs.MdiActiveDocument
 			If (curDoc Is Nothing) Then Return
-			curDoc.SendStringToExecute("_.MPS_vallaVan ", False, False, False)
+			curDoc.SendStringToExecute("_.MPS_SXCAD ", False, False, False)
 		End Sub
 
 		Private Sub BBrust_OnClick(sender As Object, e As RoutedEventArgs)

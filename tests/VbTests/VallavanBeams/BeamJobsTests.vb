@@ -1,0 +1,248 @@
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.Geometry
+Imports AcStandIn
+Imports vallavan
+
+' Area beams of the vallavan plug-in: the commands that work on what the user drew (break lines,
+' beam dimensions for cbd, the beam's Excel take-off, rebar details) and the beam palettes' drawing
+' jobs (the WPF palettes do not load under Mono: their buttons' methods are called).
+<Collection("vallavan")>
+Public Class BeamJobsTests
+    Inherits DrawingTests
+
+    Public Sub New()
+        While Host.AnswersLeft > 0
+            Host.Ask("")
+        End While
+    End Sub
+
+    Private Shared Function Texts() As List(Of String)
+        Return Ents(Of DBText)().Select(Function(t) t.TextString).ToList()
+    End Function
+
+    ' The drawing set up as the commands do, with the schedule's blocks (TIEUDE.BTKD, TH.n) that
+    ' the empty block library (My.Resources.ThuVien) does not give.
+    Private Shared Sub Setup()
+        Khoi_Tao_sxcad()
+        Using tr = Db().TransactionManager.StartTransaction()
+            If CType(tr.GetObject(Db().BlockTableId, OpenMode.ForRead), BlockTable).Has("TH.9") Then Return
+        End Using
+        For Each b In {"TIEUDE.BTKD"}.Concat(Enumerable.Range(1, 66).Select(Function(i) "TH." & i))
+            Draw("block " & b, "line 0,0 100,0", "endblock")
+        Next
+    End Sub
+
+    ' Break_Line_X_1: a break line between the two picked X, at the first point's Y, with its zigzag
+    ' in the middle and as far past each end (25 at scale 25).
+    <Fact>
+    Public Sub Break_line_X_runs_between_the_picked_points()
+        Host.AddAnswers({"0,0", "1000,300"})
+        Call New myCommand().Break_Line_X()
+        Dim pl = Assert.Single(Ents(Of Polyline)())
+        Assert.Equal(LA_KHAC(), pl.Layer)
+        Dim a = pl.GetPoint2dAt(0), b = pl.GetPoint2dAt(pl.NumberOfVertices - 1)
+        Assert.True(a.X < 0)
+        Assert.Equal(1000 - a.X, b.X, 6)
+        Assert.Equal({0.0, 0.0}, {a.Y, b.Y})
+        Assert.Equal(500, (pl.GetPoint2dAt(2).X + pl.GetPoint2dAt(3).X) / 2, 3)
+    End Sub
+
+    ' Break_Line_Y2_1 draws two vertical break lines 50 apart; a cancelled second point draws none.
+    <Fact>
+    Public Sub Break_line_Y2_draws_two_lines_and_stops_on_cancel()
+        Host.AddAnswers({"0,0", "esc"})
+        Call New myCommand().Break_Line_Y2()
+        Assert.Empty(Ents(Of Polyline)())
+        Host.AddAnswers({"0,0", "0,1000"})
+        Call New myCommand().Break_Line_Y2()
+        Dim xs = Ents(Of Polyline)().Select(Function(p) p.GetPoint2dAt(0).X).OrderBy(Function(x) x).ToList()
+        Assert.Equal({0.0, 50.0}, xs)
+    End Sub
+
+    ' getbeamdim_1: the picked axes and column edges become cbd's span and support records beside
+    ' the plug-in (cbd3.arx: span length, b, h; cbd4.arx: support width).
+    <Fact>
+    Public Sub Beam_dimensions_are_written_for_cbd()
+        Dim folder = Path.GetDirectoryName(GetType(myCommand).Assembly.Location)
+        File.Delete(Path.Combine(folder, "cbd3.arx"))
+        Ui.OnShown(Of frmGetBeamDIM)(Sub(f)
+                                         f.txtSPAN_B.Text = "220"
+                                         f.txtSPAN_H.Text = "400"
+                                         Host.AddAnswers({"6000,0", "0,0", "13500,0", "enter"})
+                                         f.butAXIS_New.PerformClick()
+                                         Host.AddAnswers({"-200,0", "200,0", "5800,0", "6200,0", "13300,0", "13700,0", "enter"})
+                                         f.butSUP_New.PerformClick()
+                                         f.butSave_Exit.PerformClick()
+                                     End Sub)
+        Call New myCommand().Get_Beam_Dimention()
+        Dim spans As New List(Of STR_BEAM_DIM_SPAN_INFO)
+        Dim n = FreeFile()
+        FileOpen(n, Path.Combine(folder, "cbd3.arx"), Microsoft.VisualBasic.OpenMode.Random, OpenAccess.Read, OpenShare.Default, Len(New STR_BEAM_DIM_SPAN_INFO))
+        For i = 1 To 2
+            Dim s As New STR_BEAM_DIM_SPAN_INFO
+            FileGet(n, s, i)
+            spans.Add(s)
+        Next
+        FileClose(n)
+        Assert.Equal({6000D, 7500D}, spans.Select(Function(s) CDec(s.A_L)))
+        Assert.All(spans, Sub(s) Assert.Equal(400D, CDec(s.C_H)))
+        Dim sups As New STR_BEAM_DIM_SUP_INFO
+        n = FreeFile()
+        FileOpen(n, Path.Combine(folder, "cbd4.arx"), Microsoft.VisualBasic.OpenMode.Random, OpenAccess.Read, OpenShare.Default, Len(sups))
+        FileGet(n, sups, 2)
+        FileClose(n)
+        Assert.Equal(400D, CDec(sups.A_B))
+    End Sub
+
+    ' Fewer than two axis points are refused with a message, and the axis list stays as it was.
+    <Fact>
+    Public Sub Beam_dimensions_need_two_axes()
+        Dim said As New List(Of String)
+        Dim rows = -1
+        Ui.OnShown(Of frmGetBeamDIM)(Sub(f)
+                                         Ui.Answer("OK", said)
+                                         Host.AddAnswers({"0,0", "enter"})
+                                         f.butAXIS_New.PerformClick()
+                                         rows = f.dataGEO_Axis.RowCount
+                                         f.butExit.PerformClick()
+                                     End Sub)
+        Call New myCommand().Get_Beam_Dimention()
+        Assert.Equal("Số lượng điểm chọn tối thiểu là 2!", Assert.Single(said))
+        Assert.Equal(0, rows)
+    End Sub
+
+    ' D2E_VALLAVAN: a beam line's XData (D^type^L^b^h) gives the take-off in a copy of
+    ' Data\TL_DAM.xls: concrete b*L*h in D5, formwork L*b + 2*h*b in D7.
+    <Fact>
+    Public Sub Beam_take_off_is_written_to_excel()
+        Draw("line 0,0 6000,0 xdata=DAM_DAM|1000:0.5^1^6000^220^400")
+        Dim file = Path.Combine(Ui.TempFolder(), "dam.xls")
+        ' CreateObject finds the Excel stand-in among the loaded assemblies.
+        Assert.NotNull(GetType(Microsoft.Office.Interop.Excel.Application).Assembly)
+        ' The save dialog opens while the form loads: the host's dialog driver answers it, as in the runner.
+        Host.StartDialogDriver()
+        Host.AddAnswers({"all", "file " & file, "close"})
+        myCommand.E_DAM()
+        ' The Excel stand-in keeps an xlsx workbook under the template's .xls name.
+        Using wb As New ClosedXML.Excel.XLWorkbook(IO.File.OpenRead(file))
+            Dim ws = wb.Worksheet(1)
+            Assert.Equal(0.528, ws.Cell("D5").GetDouble(), 6)
+            Assert.Equal(1.496, ws.Cell("D7").GetDouble(), 6)
+            Assert.Equal("0.22*6*0.4 = 0.528", ws.Cell("B6").GetString())
+        End Using
+    End Sub
+
+    ' CLL: a line of 11700 or more becomes an 11700 bar and a second bar over the rest, lapped 600
+    ' and 100 above; a shorter line is only dimensioned.
+    <Fact>
+    Public Sub Long_lines_are_cut_into_stock_bars()
+        Setup()
+        Draw("line 0,0 15000,0", "line 0,500 3000,500")
+        Host.AddAnswers({"all"})
+        Call New main_detail().ExtendLines1()
+        Dim bars = Ents(Of Line)().Where(Function(l) l.Layer = LA_BT()).OrderBy(Function(l) l.StartPoint.Y).ToList()
+        Assert.Equal(2, bars.Count)
+        Assert.Equal(11700, bars(0).Length, 3)
+        Assert.Equal(New Point3d(11100, 100, 0), bars(1).StartPoint)
+        Assert.Equal(New Point3d(15000, 100, 0), bars(1).EndPoint)
+        Assert.Equal({11700.0, 3000.0}, Ents(Of RotatedDimension)().Select(Function(d) Math.Round(d.Measurement)).OrderByDescending(Function(x) x))
+    End Sub
+
+    ' DATA_DETAIL writes a bar's data on a marker line with its label; THONGKE_DETAIL_THEP reads
+    ' the markers back into a bar schedule.
+    <Fact>
+    Public Sub Rebar_detail_is_labelled_and_scheduled()
+        Setup()
+        Dim f As New main_detail
+        f.txtL1.Text = "2400"
+        Host.AddAnswers({"100,100"})
+        f.DATA_DETAIL()
+        Dim marker = Assert.Single(Ents(Of Line)())
+        Assert.NotNull(marker.GetXDataForApplication("detail1"))
+        Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString.EndsWith("L=2400"))
+        Dim before = Host.SpaceEntities(Db()).Count()
+        Host.AddAnswers({"all", "0,-2000"})
+        f.THONGKE_DETAIL_THEP()
+        Assert.True(Host.SpaceEntities(Db()).Count() > before)
+    End Sub
+
+    ' VD1 colours the selection green.
+    <Fact>
+    Public Sub Selection_is_coloured_green()
+        Draw("line 0,0 100,0")
+        Host.AddAnswers({"all"})
+        Call New main_detail().DocHelp123()
+        Assert.Equal(3S, Assert.Single(Ents(Of Line)()).ColorIndex)
+    End Sub
+
+    ' GetPolyVertices lists the vertices of the picked polyline.
+    <Fact>
+    Public Sub Polyline_vertices_are_listed()
+        Draw("pline 0,0 1000,0 1000,500")
+        Host.AddAnswers({"pick 1"})
+        Dim said As New StringWriter
+        Dim was = Console.Out
+        Console.SetOut(said)
+        Try
+            VeDamNhieuToaDo.GetPolyVertices()
+        Finally
+            Console.SetOut(was)
+        End Try
+        Assert.Contains("X=1000, Y=500", said.ToString())
+    End Sub
+
+    ' DamCongWPF's "Vẽ": the curved beam's bars and stirrups along the picked curve.
+    <Fact>
+    Public Sub Curved_beam_is_drawn_along_the_curve()
+        Setup()
+        Draw("arc 0,0 5000 0 90")
+        Host.AddAnswers({"all"})
+        VeDamCong.ChonVeDamCong(New DamCong With {.TenCK = "DC1", .SoLuongCK = 1, .H = 350, .B = 220, .Hs = 100, .Bc = 250,
+            .NorlazoVeThep = 25, .SL1 = 3, .DK1 = 18, .SL2 = 3, .DK2 = 18, .DKdai = 6, .adai = 200, .Lneo = 40, .Lnoi = 30, .CVeChieuDuong = True})
+        Assert.Contains("%%uCHI TIẾT DẦM DC1 (SL:1)", Texts())
+        Assert.Contains("%%c6a200", Texts())
+    End Sub
+
+    ' DamMatCatWPF's "Vẽ + thống kê": the section of a beam at a picked point.
+    <Fact>
+    Public Sub Beam_section_palette_draws_the_section()
+        Setup()
+        Host.AddAnswers({"0,0"})
+        VeDamMatCat.bwo(New DamMatCat With {.TenCK = "D1", .SoLuongCK = 1, .L = 3500, .H = 300, .B = 220, .B1 = 250, .Hs = 250, .H1 = 250, .H2 = 250,
+            .NorlazoVeThep = 25, .SL1 = 3, .DK1 = 18, .SL2 = 3, .DK2 = 18, .SL3 = 3, .DK3 = 18, .SL4 = 3, .DK4 = 18, .DKdai = 6, .adai = 200,
+            .SL5 = 3, .DK5 = 18, .DKdaiphinh = 6, .adaiphinh = 200, .Lneo = 40, .Lnoi = 30, .cdmai = 7800, .DamCoSan = True})
+        Assert.Contains("%%uDẦM D1 (SL: 1 L=3500)", Texts())
+    End Sub
+
+    ' DamThuHoiWPF's "Vẽ + thống kê": the raked beam of two spans.
+    <Fact>
+    Public Sub Raked_beam_palette_draws_the_beam()
+        Setup()
+        Host.AddAnswers({"0,0"})
+        VeDamThuHoi.bwq(New DamThuHoi With {.TenCK = "DTH", .SoLuongCK = 1, .Hth = 2000, .L1 = 3500, .L2 = 2500, .Hd = 300, .Bd = 220, .Bc = 250,
+            .NorlazoVeThep = 25, .SL1 = 3, .DK1 = 18, .SL2 = 3, .DK2 = 18, .DK3 = 6, .a3 = 200, .Lneo = 40, .Lnoi = 30, .cdmai = 7800})
+        Assert.Contains("%%uCHI TIẾT DẦM DTH (SL:1)", Texts())
+    End Sub
+
+    ' DamNhieuToaDoWPF's "Vẽ + thống kê": a two-span beam from picked support points.
+    <Fact>
+    Public Sub Multi_span_palette_draws_the_beam()
+        Setup()
+        Host.AddAnswers({"0,0", "5000,1000", "11000,0", "0,-5000"})
+        VeDamNhieuToaDo.bwp(New DamNhieuToaDo With {.TenCK = "D2", .SoLuongCK = 1, .H = 350, .B = 220, .Hs = 100, .Bc = 250,
+            .NorlazoVeThep = 25, .SL1 = 3, .DK1 = 18, .SL2 = 3, .DK2 = 18, .DKdai = 6, .adai = 200, .Lneo = 40, .Lnoi = 30, .Dam2Nhip = True})
+        Assert.Contains("%%uCHI TIẾT DẦM D2 (SL:1)", Texts())
+    End Sub
+
+    ' Support points that all stand at one level (within 500) are refused with a message.
+    <Fact>
+    Public Sub Multi_span_beam_needs_supports_at_two_levels()
+        Setup()
+        Dim said As New List(Of String)
+        Ui.Answer("OK", said)
+        Host.AddAnswers({"0,0", "5000,0", "11000,0"})
+        VeDamNhieuToaDo.bwp(New DamNhieuToaDo With {.TenCK = "D2", .SoLuongCK = 1, .H = 350, .B = 220, .Dam2Nhip = True})
+        Assert.Equal("Dầm có cao độ Y không phù hợp!", Assert.Single(said))
+        Assert.Empty(Ents(Of Polyline)())
+    End Sub
+End Class
