@@ -48,7 +48,8 @@ Public Class MbdTests
     Public Sub ReadFrom_reads_each_sheet_of_an_etabs_export_as_a_table()
         Dim dir = Path.Combine(Path.GetTempPath(), "mbd-etabs")
         Directory.CreateDirectory(dir)
-        Dim wb = New Xl.Application().Workbooks.Add()
+        Dim xlApp = New Xl.Application()
+        Dim wb = xlApp.Workbooks.Add()
         Dim ws = CType(wb.Worksheets(1), Xl.Worksheet)
         ws.Name = "Beam Object Connectivity"
         CType(ws.Cells(1, 1), Xl.Range).Value2 = "Unique Name"
@@ -59,5 +60,8 @@ Public Class MbdTests
         Dim ds = vallavan.Mat_Bang_Dam.ReadXlsxFiles.ReadFrom(f)
         Assert.Equal("B12", CStr(ds.Tables("Beam Object Connectivity").Rows(1)(0)))
         Assert.Null(vallavan.Mat_Bang_Dam.ReadXlsxFiles.ReadFrom(Path.Combine(dir, "MODEL.XLSX")))
+        ' The workbook and its Excel go, so that no later export finds them running.
+        wb.Close(False)
+        xlApp.Quit()
     End Sub
 End Class
