@@ -208,7 +208,7 @@ Public Class IfcExportManager
                                     If appName = "MIVELIA.MBD.ColumnInfor.3DSOLID" Then isColumn = True
                                     If appName = "MIVELIA.MBD.BeamInfor.3DSOLID" Then isBeam = True
                                     If appName = "MIVELIA.MBD.MongCocInfor.3DSOLID" OrElse appName = "MIVELIA.MBD.MongDonInfor.3DSOLID" Then isFooting = True
-                                    If appName = WallInfor.SOLID Then isWall = True
+                                    If appName = "sxCAD.MBT.WallInfor.3DSOLID" Then isWall = True
                                     If appName = "MIVELIA.MBD.ThangBoInfor.3DSOLID" Then isStair = True
 
                                     If appName = "MIVELIA.PRC.3DSOLID" Then
