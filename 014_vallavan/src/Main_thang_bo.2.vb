@@ -37,7 +37,7 @@ Partial Public Class Main_thang_bo
             ' The environment and dimension styles are set up before Ve_ThangBo so the stair is
             ' drawn with them.
             Call molDraw_ORG.Khoi_Tao_Moi_Truong_Do_Hoa()
-            Call molDraw_ORG.Create_Dim_Style_Sub()
+            Call Create_Dim_Style_Sub()
 
             Call Ve_ThangBo()
 

@@ -2,7 +2,7 @@ Imports Autodesk.AutoCAD.Geometry
 
 Module molDrawLT
     Public Sub Draw_MelroNia_LT(P1 As Point3d, P2 As Point3d, Type_ID As Integer, B As Integer, L1 As Integer, T As Integer)
-        Dim Lth As Integer = (Return_Khoang_Cach_LT(P1.X, P1.Y, P2.X, P2.Y))
+        Dim Lth As Integer = (molFuncLT.Return_Khoang_Cach_LT(P1.X, P1.Y, P2.X, P2.Y))
         Dim L As Integer = Lth + 2 * SYS_Work_Log_LT.Config_Lke
         ' Fields are "^"-separated in the fixed order Type_ID, Lth, L, B, L1, T. Readers of this
         ' XData depend on that order.
@@ -278,7 +278,7 @@ Module molDrawLT
             Dim midP As Decimal = (P0.X / 2) + (P2.X / 2)
             Dim midQ As Decimal = (P0.Y / 2) + (P2.Y / 2)
             Dim Alpha0 As Decimal = Math.Atan2((P2.Y - P0.Y), (P2.X - P0.X))
-            Alpha0 = Xoay_Goc_Ve_Chuan_Quy_Uoc_LT(CDbl(Alpha0))
+            Alpha0 = molFuncLT.Xoay_Goc_Ve_Chuan_Quy_Uoc_LT(CDbl(Alpha0))
             '---> Xoay lai goc cho dem
             Dim Distan As Decimal = 1.5 * SYS_Work_Log_LT.Config_Plan_DScale
             ' Offsets the label 1.5 plan-scale units along the left normal of Alpha0, so it sits
@@ -302,14 +302,14 @@ Module molDrawLT
             Dim midP As Decimal = (P0.X / 2) + (P2.X / 2)
             Dim midQ As Decimal = (P0.Y / 2) + (P2.Y / 2)
             Dim Alpha0 As Decimal = Math.Atan2((P2.Y - P0.Y), (P2.X - P0.X))
-            Alpha0 = Xoay_Goc_Ve_Chuan_Quy_Uoc_LT(CDbl(Alpha0))
+            Alpha0 = molFuncLT.Xoay_Goc_Ve_Chuan_Quy_Uoc_LT(CDbl(Alpha0))
             '---> Xoay lai goc cho dem
             Dim Distan As Decimal = 1.5 * SYS_Work_Log_LT.Config_Plan_DScale
             midP = midP - Distan * Math.Sin(Alpha0)
             midQ = midQ + Distan * Math.Cos(Alpha0)
 
             Dim SckSize As Decimal = SYS_Text_Height_LT * SYS_Work_Log_LT.Config_Plan_DScale
-            Add_Text_M_SMText_LT_with_Height_Rotation1(midP, midQ, E.WGet_Label_LT(), SckSize, Alpha0)
+            molDraw_ORGLT.Add_Text_M_SMText_LT_with_Height_Rotation1(midP, midQ, E.WGet_Label_LT(), SckSize, Alpha0)
         Next
     End Sub
 End Module

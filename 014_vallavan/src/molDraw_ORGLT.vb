@@ -334,11 +334,11 @@ Module molDraw_ORGLT
                 ' because assigning XData whose 1001 group names an unregistered application
                 ' throws. The registration runs in a transaction nested inside this one, so it is
                 ' rolled back too if this outer transaction ends without a commit.
-                AddRegAppTableRecord("APPXDATA")
+                AddRegAppTableRecord(SYS_XData_App_LT)
                 ' The 1001 group must come first and name the registered application. The 1000
                 ' group after it carries the caller's string as given.
                 Dim Xd() As TypedValue = _
-                        {New TypedValue(1001, "APPXDATA"), _
+                        {New TypedValue(1001, SYS_XData_App_LT), _
                          New TypedValue(1000, XData_String)}
                 Dim xdata As New ResultBuffer(Xd)
                 acPolyline.XData = xdata

@@ -37,7 +37,7 @@ Module molFuncLT
 
         Dim tmpSt As String
 
-        tmpSt = SYS_Work_Log_LT.Config_Width_Index
+        tmpSt = SYS_Work_Log_LT.Config_Width_Index.Trim
 
         Dim tmpAr() As String
         tmpAr = tmpSt.Split("^")

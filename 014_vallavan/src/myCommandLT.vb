@@ -40,13 +40,13 @@ Public Class myCommandLT
         '                           Lấy toạ độ P1                |
         Dim p1 As New Autodesk.AutoCAD.Geometry.Point3d
         Dim p2 As New Autodesk.AutoCAD.Geometry.Point3d
-        p1 = Get_Point_LT("Chọn điểm thứ nhất")
+        p1 = molDraw_ORGLT.Get_Point_LT("Chọn điểm thứ nhất")
         ' A cancelled pick still jumps to the save step, so the project settings are written
         ' either way.
         If SYS_GET_OUT_LT Then GoTo Ghi_Cau_Hinh
         '------------------------------------------------------+
         '                           Lấy toạ độ P2                |
-        p2 = Get_Point_LT_with_RLine(p1, vbLf & "Chọn điểm thứ hai")
+        p2 = molDraw_ORGLT.Get_Point_LT_with_RLine(p1, vbLf & "Chọn điểm thứ hai")
         If SYS_GET_OUT_LT Then GoTo Ghi_Cau_Hinh
         ' Direction 1 is used when the saved settings mark the element as a cantilever, otherwise
         ' 2.
@@ -101,7 +101,7 @@ Ghi_Cau_Hinh:
             Return_Thong_Ke_List_LT()
             '------------------------------------------------------+
             '                           Ve thong ke                 |
-            p_base = Get_Point_LT(vbLf & "Chọn điểm đặt bảng thống kê")
+            p_base = molDraw_ORGLT.Get_Point_LT(vbLf & "Chọn điểm đặt bảng thống kê")
             ' A cancel here skips all drawing, though the lists and totals are already built.
             If SYS_GET_OUT_LT Then GoTo Ket_Thuc
             Draw_Thong_Ke_LT(p_base)

@@ -104,11 +104,11 @@ Partial Public Class Frm_Linto
 
         Dim PTDAU = New Point3d
         Dim PTCUOI = New Point3d
-        PTDAU = Get_Point_LT("Chọn điểm thứ nhất")
+        PTDAU = mdl_ve.Get_Point_LT("Chọn điểm thứ nhất")
         ' This is checked after each pick so that ESC on either point stops the command before
         ' anything is drawn.
         If SYS_GET_OUT = True Then Exit Sub ' Nếu ấn ESC hoặc kiểu sai thì dừng cả Lt
-        PTCUOI = Get_Point_LT_with_RLine(PTDAU, vbLf & "Chọn điểm thứ hai")
+        PTCUOI = mdl_ve.Get_Point_LT_with_RLine(PTDAU, vbLf & "Chọn điểm thứ hai")
         If SYS_GET_OUT = True Then Exit Sub
 
         Draw_MelroNia_LT2(PTDAU, PTCUOI, NgamTuong_LT, B1_LT, B2_LT, H1_LT, H2_LT, CDo_LT, SL1_LT, Fi1_LT, Fi2_LT, A2_LT, Fi3_LT, A3_LT, Fi4_LT, A4_LT, Loai_LT)
@@ -118,7 +118,7 @@ Partial Public Class Frm_Linto
     ''' values, the other the computed weight.
     ''' </summary>
     Public Sub Draw_MelroNia_LT2(ByVal P1 As Point3d, ByVal P2 As Point3d, ByVal NgamTuong As Double, ByVal b1 As Double, ByVal b2 As Double, ByVal h1 As Double, ByVal h2 As Double, ByVal CDo As Double, ByVal Sl1 As Double, ByVal Fi11 As Double, ByVal Fi2 As Double, ByVal A2 As Double, ByVal Fi3 As Double, ByVal A3 As Double, ByVal Fi4 As Double, ByVal A4 As Double, ByVal Loai_LT As Double)
-        Dim Ltuong As Double = CType(Return_Khoang_Cach_LT(P1.X, P1.Y, P2.X, P2.Y), Double)
+        Dim Ltuong As Double = CType(mdl_ve.Return_Khoang_Cach_LT(P1.X, P1.Y, P2.X, P2.Y), Double)
         Dim DinhMai_LT As Double = Ltuong + 2 * NgamTuong
 
         ' Weights are computed from this value, the distance between the picked points, not from

@@ -469,7 +469,7 @@ Partial Class Frm_Linto
                         ' Every label in the group is rotated by the first member's angle,
                         ' normalised by Xoay_Goc_Ve_Chuan_Quy_Uoc_LT.
                         Dim Goc As Decimal = Math.Atan2(P2Y - P1Y, P2X - P1X)
-                        Goc = Xoay_Goc_Ve_Chuan_Quy_Uoc_LT(Goc)
+                        Goc = mdl_ve.Xoay_Goc_Ve_Chuan_Quy_Uoc_LT(Goc)
 
                         Dim kc1 As Decimal = 1.5
                         X1 -= kc1 * Math.Sin(Goc)
@@ -564,7 +564,7 @@ Partial Class Frm_Linto
                         Dim X1 As Decimal = (P1X / 2) + (P2X / 2)
                         Dim y1 As Decimal = (P1Y / 2) + (P2Y / 2)
                         Dim Goc As Decimal = Math.Atan2(P2Y - P1Y, P2X - P1X)
-                        Goc = Xoay_Goc_Ve_Chuan_Quy_Uoc_LT(Goc)
+                        Goc = mdl_ve.Xoay_Goc_Ve_Chuan_Quy_Uoc_LT(Goc)
 
                         Dim kc1 As Decimal = 1.5
                         X1 -= kc1 * Math.Sin(Goc)
@@ -730,7 +730,7 @@ Partial Class Frm_Linto
                         Dim X1 As Decimal = (P1X / 2) + (P2X / 2)
                         Dim y1 As Decimal = (P1Y / 2) + (P2Y / 2)
                         Dim Goc As Decimal = Math.Atan2(P2Y - P1Y, P2X - P1X)
-                        Goc = Xoay_Goc_Ve_Chuan_Quy_Uoc_LT(Goc)
+                        Goc = mdl_ve.Xoay_Goc_Ve_Chuan_Quy_Uoc_LT(Goc)
 
                         Dim kc1 As Decimal = 1.5
                         X1 -= kc1 * Math.Sin(Goc)
