@@ -141,7 +141,9 @@ Partial Public Class Xuat_Tien_luong_main
                 mdl_steel.KhoiTao("KL_DT_1")
                 mdl_steel.KhoiTao("KL_DT_2")
                 mdl_steel.KhoiTao("KL_DT_3")
-                frmMainPFD.xuat_tien_luong_mong_coc()
+                ' The pile-cap, footing and beam quantities to AutoCAD are the project quantity window's
+                ' (TKL_VALLAVAN), as the built frmMainPFD and MongDonNew send it from their bTKL_cad.
+                Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.SendStringToExecute("TKL_VALLAVAN ", True, False, False)
                 Me.Close()
             ElseIf Xuat_txt.Checked = True Then
                 Dim dt As DataTable = Create_Data_COC("")
@@ -401,7 +403,7 @@ Partial Public Class Xuat_Tien_luong_main
                 mdl_steel.KhoiTao("KL_DT_1")
                 mdl_steel.KhoiTao("KL_DT_2")
                 mdl_steel.KhoiTao("KL_DT_3")
-                Main_MongDon.xuat_tien_luong_mong_don()
+                Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.SendStringToExecute("TKL_VALLAVAN ", True, False, False)
                 Me.Close()
             ElseIf Xuat_txt.Checked = True Then
                 Dim dt As DataTable = Create_Data_DON("")
@@ -425,13 +427,13 @@ Partial Public Class Xuat_Tien_luong_main
                 ' The leading "_." calls the global, non-redefined command name, and the trailing
                 ' space ends the input like Enter. The command is queued and runs after this
                 ' handler returns, and the dialog stays open.
-                acDoc.SendStringToExecute("_.XTL_SXCAD" & " ", False, False, False)
+                acDoc.SendStringToExecute("_.XTL_VALLAVAN" & " ", False, False, False)
             ElseIf Xuat_autocad.Checked = True Then
                 Dim dm As DocumentCollection = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
                 Dim acDoc As Document = dm.MdiActiveDocument
                 If acDoc Is Nothing Then Exit Sub
                 ' The AutoCAD output sends the same command as the Excel output above.
-                acDoc.SendStringToExecute("_.XTL_SXCAD" & " ", False, False, False)
+                acDoc.SendStringToExecute("_.XTL_VALLAVAN" & " ", False, False, False)
             ElseIf Xuat_txt.Checked = True Then
                 Dim dt As DataTable = Create_Data_COT("")
                 Dim myDataSet As New DataSet()
@@ -450,7 +452,7 @@ Partial Public Class Xuat_Tien_luong_main
                 myCommand.E_DAM()
                 Me.Close()
             ElseIf Xuat_autocad.Checked = True Then
-                myCommand.EX_rcb1()
+                Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.SendStringToExecute("TKL_VALLAVAN ", True, False, False)
                 Me.Close()
             ElseIf Xuat_txt.Checked = True Then
                 Dim dt As DataTable = Create_Data_DAM("")

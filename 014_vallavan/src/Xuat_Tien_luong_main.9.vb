@@ -42,7 +42,7 @@ Partial Public Class Xuat_Tien_luong_main
                     Dim dbObj As DBObject = trans.GetObject(ln.ObjectId, OpenMode.ForRead)
                     ' This returns Nothing when the line has no XData under this application name,
                     ' and that line is then skipped.
-                    Dim filRes As ResultBuffer = dbObj.GetXDataForApplication(XData_mongdon)
+                    Dim filRes As ResultBuffer = dbObj.GetXDataForApplication(XData_MAT_BANG_KET_CAU)
                     If filRes IsNot Nothing Then
                         Dim str As String = ""
                         For Each tv As TypedValue In filRes

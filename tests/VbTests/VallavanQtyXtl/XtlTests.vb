@@ -1,0 +1,110 @@
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports AcStandIn
+Imports vallavan
+
+' XTL1_VALLAVAN (Xuat_Tien_luong_main): a structure kind and an output are picked, then "Thực hiện"
+' reads the selected line's XData and writes the take-off to AutoCAD, Excel or a text file.
+<Collection("vallavan")>
+Public Class XtlTests
+    Inherits DrawingTests
+
+    Const MONG_BANG As String = "line 0,0 1000,0 xdata=MONG_BANG_TL|1000:1000^500^500^200^300^400^1500^200^300^2^400^300^500^250^300^45.6^12.5"
+
+    ' Picks the kind and the output and clicks "Thực hiện", as the user does (the form is not shown).
+    Private Shared Sub Run(kind As Func(Of Xuat_Tien_luong_main, Windows.Forms.RadioButton),
+                           output As Func(Of Xuat_Tien_luong_main, Windows.Forms.RadioButton))
+        Using f As New Xuat_Tien_luong_main()
+            kind(f).Checked = True
+            output(f).Checked = True
+            GetType(Windows.Forms.Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.btn_thuc_hien, {EventArgs.Empty})
+        End Using
+    End Sub
+
+    Private Shared Function Texts() As List(Of DBText)
+        Return Ents(Of DBText)()
+    End Function
+
+    ' Strip footing to AutoCAD: the table's top-left corner is the picked point; each item holds its
+    ' formula, each group its total, and the steel row the mass as stored.
+    <Fact>
+    Public Sub Strip_footing_table_is_drawn_at_the_picked_point()
+        Draw(MONG_BANG)
+        Host.AddAnswers({"all", "5000,5000"})
+        Run(Function(f) f.rdo_mong_bang, Function(f) f.Xuat_autocad)
+
+        Dim t = Texts().Select(Function(x) x.TextString).ToList()
+        Assert.Equal("BẢNG TIÊN LƯỢNG DỰ TOÁN MÓNG BĂNG", t(0))
+        Assert.Contains("(0.5+1+0.5)*0.2*0.1 = 0.04", t)
+        Assert.Contains("2*2*(0.4+0.3)*0.5 = 1.40", t)
+        Assert.Equal("-2.570", t(t.IndexOf("2. Ván khuôn móng băng (m2)") + 1))
+        Assert.Equal(2, t.Where(Function(x) x = "45.6").Count())
+        Dim grid = Ents(Of Line)().Where(Function(l) l.Layer = "LA.BT").ToList()
+        Assert.Equal(5000, grid.Min(Function(l) Math.Min(l.StartPoint.X, l.EndPoint.X)))
+        Assert.Equal(5000, grid.Max(Function(l) Math.Max(l.StartPoint.Y, l.EndPoint.Y)))
+        Assert.Equal(5000 - 15 * 500, grid.Min(Function(l) Math.Min(l.StartPoint.Y, l.EndPoint.Y)))
+    End Sub
+
+    ' Structural plan to AutoCAD: only MAT_BANG_KET_CAU data feeds it (a footing line after it is
+    ' not read), and the quantity is the formula's result.
+    <Fact>
+    Public Sub Structural_plan_table_reads_the_plan_line()
+        Draw("line 0,0 1000,0 xdata=MAT_BANG_KET_CAU|1000:2^24300^12000^120^4^24300^220^400^5^12000^220^380^20^3600^220^220",
+             "line 0,500 1000,500 xdata=MONG_DON|1000:1^2^3^4^5^6^7^8^9^10^11^12^13^14^15^16")
+        Host.AddAnswers({"all", "0,0"})
+        Run(Function(f) f.rdo_cot_dam_san, Function(f) f.Xuat_autocad)
+
+        Dim t = Texts().Select(Function(x) x.TextString).ToList()
+        Assert.Equal({"BẢNG TIÊN LƯỢNG DỰ TOÁN CỘT, DẦM, SÀN", "Nội dung công việc", "Diễn giải", "Khối lượng", "1. Ván khuôn cột (m2)",
+                      "10*3.6*2*(0.22+0.22)-2*0.12*2*(0.22+0.22) = 31.469", "31.469"}, t)
+    End Sub
+
+    ' Single footing to Excel: formulas in column B and totals in column D of the TL_MD copy.
+    <Fact>
+    Public Sub Single_footing_take_off_is_written_to_excel()
+        Draw("line 0,0 1000,0 xdata=MONG_DON|1000:100^1000^1200^300^500^400^500^600^85.2")
+        Dim file = Path.Combine(Path.GetTempPath(), "xtl_md.xls")
+        IO.File.Delete(file)   ' an existing file makes the save dialog ask to replace it
+        Assert.NotNull(GetType(Microsoft.Office.Interop.Excel.Application).Assembly)
+        Host.StartDialogDriver()
+        Host.AddAnswers({"all", "file " & file})
+        Run(Function(f) f.rdo_mong_don, Function(f) f.Xuat_excel)
+
+        Using wb As New ClosedXML.Excel.XLWorkbook(IO.File.OpenRead(file))
+            Dim ws = wb.Worksheet(1)
+            Assert.Equal("1.2*1.4*0.1 = 0.168", ws.Cell("B6").GetString())
+            Assert.Equal(0.168, ws.Cell("D5").GetDouble(), 6)
+            Assert.Equal(0.868, ws.Cell("D14").GetDouble(), 6)
+            Assert.Equal(85.2, ws.Cell("D22").GetDouble(), 6)
+        End Using
+    End Sub
+
+    ' Strip footing to a text file: one line a row, the title first.
+    <Fact>
+    Public Sub Strip_footing_take_off_is_written_to_a_text_file()
+        Draw(MONG_BANG)
+        Dim file = Path.Combine(Path.GetTempPath(), "xtl_mb.txt")
+        IO.File.Delete(file)
+        Host.StartDialogDriver()
+        Host.AddAnswers({"all", "file " & file})
+        Run(Function(f) f.rdo_mong_bang, Function(f) f.Xuat_txt)
+
+        Dim lines = IO.File.ReadAllLines(file)
+        Assert.Equal("BẢNG TIÊN LƯỢNG DỰ TOÁN MÓNG BĂNG", lines(0))
+        Assert.Equal("(0.5+1+0.5)*0.2*0.1 = 0.04", lines(4))
+        Assert.Equal(30, lines.Length)
+    End Sub
+
+    ' Pile caps, single footings and beams to AutoCAD go to the project quantity window, columns to
+    ' the plan's quantity palette.
+    <Fact>
+    Public Sub Pile_cap_footing_beam_and_column_to_AutoCAD_open_the_quantity_commands()
+        Dim kinds As Func(Of Xuat_Tien_luong_main, Windows.Forms.RadioButton)() = {Function(f) f.rdo_mong_coc, Function(f) f.rdo_mong_don, Function(f) f.rdo_dam}
+        For Each kind In kinds
+            Run(kind, Function(f) f.Xuat_autocad)
+            Assert.Equal({"TKL_VALLAVAN "}, Host.TakeQueued())
+        Next
+        Run(Function(f) f.rdo_cot, Function(f) f.Xuat_autocad)
+        Assert.Equal({"_.XTL_VALLAVAN "}, Host.TakeQueued())
+        Assert.Empty(Texts())
+    End Sub
+End Class
