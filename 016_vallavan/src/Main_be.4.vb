@@ -29,12 +29,12 @@ Partial Public Class Main_be
 
     End Sub
 
-    Private Sub Main_be_Load(sender As Object, e As EventArgs)
+    Private Sub Main_be_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         RestoreFormSetting(Me)
         Khoi_Tao_sxcad()
     End Sub
 
-    Private Sub Main_be_FormClosing(sender As Object, e As FormClosingEventArgs)
+    Private Sub Main_be_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         SaveFormSertting(Me, "BEPHOT")
     End Sub
 

@@ -153,7 +153,6 @@ Namespace BE_NUOC_3D
             Using lk = doc.LockDocument(), tr = doc.Database.TransactionManager.StartTransaction()
                 Khoi_Tao_sxcad()
                 Dim ck = WallDrawModule_Be3D.DrawWall(wd, Point3d.Origin, grid.NorlazoVeThep, grid.TyLeBanVe)
-                tr.Commit()
                 Return ck.Steels.Sum(Function(s) Mat_Bang_Dam.Maths.CDouble(s.TL, 0))
             End Using
         End Function
