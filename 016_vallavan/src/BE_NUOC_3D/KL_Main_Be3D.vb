@@ -22,26 +22,18 @@ Namespace BE_NUOC_3D
         Friend Sub TinhVaHienThi(grid As TankGridSystem)
             Try
                 Dim listcv = TinhKhoiLuong(grid)
-                Dim p = New KL_du_anWPF()
-                If listcv.Count > 1 Then p.LoadData3D(mdll_TKL.TaoDataTable(listcv))
-                p.txt_tong_gia_tri_cong_trinh.Text = "Tổng giá trị bể nước: " & mdll_TKL.TinhTongCong(listcv).ToString("#,###") & " VNĐ"
-                Autodesk.AutoCAD.ApplicationServices.Core.Application.ShowModelessWindow(p)
+                KHUNG_BTCT_3D.KL_Main_3D.HienThi(listcv, "Tổng giá trị bể nước: " & mdll_TKL.TinhTongCong(listcv).ToString("#,###") & " VNĐ")
             Catch ex As Exception
                 System.Windows.MessageBox.Show("Lỗi tính khối lượng: " & ex.Message,
                                 "BE_NUOC_3D", System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Error)
             End Try
         End Sub
 
-        ''' <summary>The table's rows (row 0 the header), priced from the norm files as KL_Main_3D prices them.</summary>
+        ''' <summary>The table's rows (row 0 the header), priced by KL_Main_3D.TaiDonGiaDemo.</summary>
         Friend Function TinhKhoiLuong(grid As TankGridSystem) As List(Of List(Of String))
-            Dim listDinhMuc = TaiFileDinhMuc.TaiFile(Nothing)
-            Dim dkl As List(Of DinhMuc) = CType(TaiFileDinhMuc.TaiFileKhoiLuongDemo(listDinhMuc), List(Of DinhMuc))
-            Dim vname = GetType(DinhMuc).GetType.Namespace
-            TinhDonGia.Calculate(dkl, listDinhMuc, TaiFileDinhMuc.TaiFileGiaThang(),
-                                 Mat_Bang_Dam.Maths.CDouble(GetSetting(vname, "Setting", "cpGT", "10.9"), 10.9),
-                                 Mat_Bang_Dam.Maths.CDouble(GetSetting(vname, "Setting", "cpLN", "12.0"), 12.0),
-                                 Mat_Bang_Dam.Maths.CDouble(GetSetting(vname, "Setting", "cpVAT", "8.0"), 8.0))
-            For Each x In dkl : x.KhoiLuong = 0 : Next
+            Dim dkl = KHUNG_BTCT_3D.KL_Main_3D.TaiDonGiaDemo()
+            Dim lm = dkl.Select(Function(x) x.MaHieu).ToList, lt = dkl.Select(Function(x) x.TenCongViec).ToList
+            Dim ldv = dkl.Select(Function(x) x.DonVi).ToList, ld = dkl.Select(Function(x) x.DonGia).ToList
 
             Dim listcv As New List(Of List(Of String)) From {New List(Of String) From {
                 "STT", "Mã hiệu", "Nội dung công việc", "Đơn vị", "Khối lượng", "Đơn giá", "Thành tiền",
@@ -49,8 +41,7 @@ Namespace BE_NUOC_3D
             Dim stt As Integer = 1
             Dim them = Sub(idx As Integer, dongs As List(Of Dong))
                            If dongs.Count = 0 OrElse dkl.Count <= idx Then Return
-                           mdll_TKL.ThemHangMuc(listcv, stt, idx, idx, dkl.Select(Function(x) x.MaHieu).ToList, dkl.Select(Function(x) x.TenCongViec).ToList,
-                                                dkl.Select(Function(x) x.DonVi).ToList, dkl.Select(Function(x) x.DonGia).ToList, dkl, dongs,
+                           mdll_TKL.ThemHangMuc(listcv, stt, idx, idx, lm, lt, ldv, ld, dkl, dongs,
                                                 Function(d) d.Ten, Function(d) d.DienGiai, Function(d) d.KL, Function(d) d.Cot, "BỂ NƯỚC")
                        End Sub
 

@@ -16,26 +16,7 @@ Namespace KHUNG_BTCT_3D
 
             ' Any failure shows a message box, and no result window opens.
             Try
-                ' ---- Tải dữ liệu đơn giá ----
-                Dim pathGia = TaiFileDinhMuc.TaiFileGiaThang()
-                Dim listDinhMuc = TaiFileDinhMuc.TaiFile(Nothing)
-                Dim listKhoiLuongDemo As List(Of DinhMuc) = CType(TaiFileDinhMuc.TaiFileKhoiLuongDemo(listDinhMuc), List(Of DinhMuc))
-
-                ' ---- Tính đơn giá ----
-                Dim VNAME$ = GetType(DinhMuc).GetType.Namespace
-                ' Overhead, profit and VAT percentages come from the stored settings. They default
-                ' to 10.9, 12.0 and 8.0 when nothing is stored.
-                Dim cpGiaThang = Mat_Bang_Dam.Maths.CDouble(
-                    GetSetting(VNAME, "Setting", "cpGT", "10.9"), 10.9)
-                Dim cpLoiNhuan = Mat_Bang_Dam.Maths.CDouble(
-                    GetSetting(VNAME, "Setting", "cpLN", "12.0"), 12.0)
-                Dim cpVAT = Mat_Bang_Dam.Maths.CDouble(
-                    GetSetting(VNAME, "Setting", "cpVAT", "8.0"), 8.0)
-                TinhDonGia.Calculate(listKhoiLuongDemo, listDinhMuc, pathGia,
-                                     cpGiaThang, cpLoiNhuan, cpVAT)
-                ' Pricing runs first. Quantities are then cleared so only the members of this
-                ' model accumulate, while the unit prices stay.
-                For Each x In listKhoiLuongDemo : x.KhoiLuong = 0 : Next
+                Dim listKhoiLuongDemo = TaiDonGiaDemo()
 
                 ' ---- Xây dựng lookup ----
                 Dim ld = listKhoiLuongDemo.Select(Function(x) x.DonGia).ToList
@@ -71,19 +52,52 @@ Namespace KHUNG_BTCT_3D
                 Dim tongCong = mdll_TKL.TinhTongCong(listcv)
                 Dim txt = "Tổng giá trị kết cấu bê tông: " & tongCong.ToString("#,###") & " VNĐ"
 
-                Dim p = New KL_du_anWPF()
-                ' With only the header row, no table is loaded, but the total is still shown.
-                If listcv.Count > 1 Then
-                    p.LoadData3D(mdll_TKL.TaoDataTable(listcv))
-                End If
-                p.txt_tong_gia_tri_cong_trinh.Text = txt
-                ' Modeless, so the drawing stays usable while the estimate is open.
-                Autodesk.AutoCAD.ApplicationServices.Core.Application.ShowModelessWindow(p)
+                HienThi(listcv, txt)
 
             Catch ex As Exception
                 System.Windows.MessageBox.Show("Lỗi tính khối lượng: " & ex.Message,
                                 "KHUNG_BTCT_3D", System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Error)
             End Try
+        End Sub
+
+        ''' <summary>
+        ''' The demo quantity list priced from the norm and monthly price files and the stored
+        ''' overhead, profit and VAT, its quantities cleared for a model's members to accumulate.
+        ''' </summary>
+        Friend Function TaiDonGiaDemo() As List(Of DinhMuc)
+            ' ---- Tải dữ liệu đơn giá ----
+            Dim pathGia = TaiFileDinhMuc.TaiFileGiaThang()
+            Dim listDinhMuc = TaiFileDinhMuc.TaiFile(Nothing)
+            Dim listKhoiLuongDemo As List(Of DinhMuc) = CType(TaiFileDinhMuc.TaiFileKhoiLuongDemo(listDinhMuc), List(Of DinhMuc))
+
+            ' ---- Tính đơn giá ----
+            Dim VNAME$ = GetType(DinhMuc).GetType.Namespace
+            ' Overhead, profit and VAT percentages come from the stored settings. They default
+            ' to 10.9, 12.0 and 8.0 when nothing is stored.
+            Dim cpGiaThang = Mat_Bang_Dam.Maths.CDouble(
+                GetSetting(VNAME, "Setting", "cpGT", "10.9"), 10.9)
+            Dim cpLoiNhuan = Mat_Bang_Dam.Maths.CDouble(
+                GetSetting(VNAME, "Setting", "cpLN", "12.0"), 12.0)
+            Dim cpVAT = Mat_Bang_Dam.Maths.CDouble(
+                GetSetting(VNAME, "Setting", "cpVAT", "8.0"), 8.0)
+            TinhDonGia.Calculate(listKhoiLuongDemo, listDinhMuc, pathGia,
+                                 cpGiaThang, cpLoiNhuan, cpVAT)
+            ' Pricing runs first. Quantities are then cleared so only the members of this
+            ' model accumulate, while the unit prices stay.
+            For Each x In listKhoiLuongDemo : x.KhoiLuong = 0 : Next
+            Return listKhoiLuongDemo
+        End Function
+
+        ''' <summary>Shows the quantity table (row 0 the header) and its total in KL_du_anWPF.</summary>
+        Friend Sub HienThi(listcv As List(Of List(Of String)), txt As String)
+            Dim p = New KL_du_anWPF()
+            ' With only the header row, no table is loaded, but the total is still shown.
+            If listcv.Count > 1 Then
+                p.LoadData3D(mdll_TKL.TaoDataTable(listcv))
+            End If
+            p.txt_tong_gia_tri_cong_trinh.Text = txt
+            ' Modeless, so the drawing stays usable while the estimate is open.
+            Autodesk.AutoCAD.ApplicationServices.Core.Application.ShowModelessWindow(p)
         End Sub
 
     End Module
