@@ -20,12 +20,7 @@ Public Module mdl_Chung
         CURRENT_TLBV = tl
         Dim db = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
         mdl_setup_sxcad.Khoi_Tao_Dim_Style(CInt(tl))
-        Using tr = db.TransactionManager.StartTransaction()
-            Dim dst As DimStyleTable = tr.GetObject(db.DimStyleTableId, OpenMode.ForRead)
-            Dim name = mdl_setup_sxcad.SYS_DIMSTYLE_SXC & CInt(tl)
-            CURRENT_DIMSTYLE_ID = If(dst.Has(name), dst(name), db.Dimstyle)
-            tr.Commit()
-        End Using
+        CURRENT_DIMSTYLE_ID = Tbls.Search(db, mdl_setup_sxcad.SYS_DIMSTYLE_SXC & CInt(tl), Tbls.TBType.DimStyle)
     End Sub
 
     ''' <summary>Ô "Tỷ lệ bản vẽ" của palette Cài đặt giáo, 0 khi palette chưa mở.</summary>
@@ -44,11 +39,7 @@ Public Module mdl_Chung
     ''' <summary>Kiểu chữ STEXT nếu bản vẽ có, không thì kiểu chữ hiện hành.</summary>
     Public Function GetTextStyleId() As ObjectId
         Dim db = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
-        Using tr = db.TransactionManager.StartTransaction()
-            Dim ts As TextStyleTable = tr.GetObject(db.TextStyleTableId, OpenMode.ForRead)
-            Dim id = If(ts.Has(mdl_setup_sxcad.SYS_TEXTSTYLE_SXC), ts(mdl_setup_sxcad.SYS_TEXTSTYLE_SXC), db.Textstyle)
-            tr.Commit()
-            Return id
-        End Using
+        Dim id = Tbls.Search(db, mdl_setup_sxcad.SYS_TEXTSTYLE_SXC, Tbls.TBType.TextStyle)
+        Return If(id.IsNull, db.Textstyle, id)
     End Function
 End Module

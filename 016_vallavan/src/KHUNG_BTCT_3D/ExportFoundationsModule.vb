@@ -1,6 +1,5 @@
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
-Imports vallavan.KHUNG_BTCT_3D.mdl_setup_vallavan
 Imports vallavan.Mat_Bang_Dam
 Namespace KHUNG_BTCT_3D
     ''' <summary>
