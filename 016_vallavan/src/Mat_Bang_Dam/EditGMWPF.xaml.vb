@@ -15,10 +15,7 @@ Partial Public Class EditGMWPF
     Public Sub New()
         InitializeComponent()
         cbLoaiMongKhac.ItemsSource = TaoGMWPF.CacLoaiMong
-        For Each tb In New List(Of TextBox) From {tbH1, tbH2, tbThanhSo1, tbThanhSo2, tbThanhFa, tbThanhDai, tbThanhSo3, tbThanhSo4, tbThanhSo5, tbCaoDo}
-            tb.Text = GetSetting("SXCAD.MBD", "EditGMWPF", tb.Name, tb.Text)
-            AddHandler tb.TextChanged, Sub() SaveSetting("SXCAD.MBD", "EditGMWPF", tb.Name, tb.Text)
-        Next
+        PaletteUtils.AssignSaveAndGetSettings(New List(Of UIElement) From {tbH1, tbH2, tbThanhSo1, tbThanhSo2, tbThanhFa, tbThanhDai, tbThanhSo3, tbThanhSo4, tbThanhSo5, tbCaoDo}, "SXCAD.MBD", "EditGMWPF")
     End Sub
     Sub ReadSteel(gm As GiangMong)
         tbTienToKhac.Text = gm.Name

@@ -11,10 +11,7 @@ Partial Public Class TaoCotWPF
     Public CLS As New List(Of ColumnInfor)
     Public Sub New()
         InitializeComponent()
-        For Each tb In New List(Of TextBox) From {tbTienTo, tbChieuCao, tbChieuCaoCot}
-            tb.Text = GetSetting("SXCAD.MBD", "TaoCotWPF", tb.Name, tb.Text)
-            AddHandler tb.TextChanged, Sub() SaveSetting("SXCAD.MBD", "TaoCotWPF", tb.Name, tb.Text)
-        Next
+        PaletteUtils.AssignSaveAndGetSettings(New List(Of UIElement) From {tbTienTo, tbChieuCao, tbChieuCaoCot}, "SXCAD.MBD", "TaoCotWPF")
     End Sub
     ''' <summary>
     ''' The column type typed in the edit boxes, which replaces every picked column.

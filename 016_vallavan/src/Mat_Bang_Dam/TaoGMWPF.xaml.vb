@@ -17,10 +17,7 @@ Partial Public Class TaoGMWPF
         InitializeComponent()
         cbLoaiMong.ItemsSource = CacLoaiMong
         cbLoaiMong.SelectedIndex = 0
-        For Each tb In New List(Of TextBox) From {tbTienTo, tbChieuCao, tbRongGiang, BHx, BHy}
-            tb.Text = GetSetting("SXCAD.MBD", "TaoGMWPF", tb.Name, tb.Text)
-            AddHandler tb.TextChanged, Sub() SaveSetting("SXCAD.MBD", "TaoGMWPF", tb.Name, tb.Text)
-        Next
+        PaletteUtils.AssignSaveAndGetSettings(New List(Of UIElement) From {tbTienTo, tbChieuCao, tbRongGiang, BHx, BHy}, "SXCAD.MBD", "TaoGMWPF")
     End Sub
     ''' <summary>
     ''' The tie beam typed in the boxes; BHx/BHy are the widths of the wall under the beams

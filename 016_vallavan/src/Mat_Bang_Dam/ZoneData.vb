@@ -109,18 +109,9 @@ Public Class ZoneData
     End Function
 
     ' ---------------- XData ----------------
-    Private Shared Sub EnsureRegApp(tr As Transaction, db As Database, app As String)
-        Dim rat As RegAppTable = tr.GetObject(db.RegAppTableId, OpenMode.ForRead)
-        If rat.Has(app) Then Return
-        rat.UpgradeOpen()
-        Dim rec As New RegAppTableRecord With {.Name = app}
-        rat.Add(rec)
-        tr.AddNewlyCreatedDBObject(rec, True)
-    End Sub
-
     ''' <summary>Gắn (thay) chuỗi thông số dưới tên ứng dụng app.</summary>
     Public Shared Sub AttachParamXData(ent As Entity, tr As Transaction, db As Database, app As String, s As String)
-        EnsureRegApp(tr, db, app)
+        Shop_Tuong.WallEngine.EnsureRegApp(db, tr, app)
         If Not ent.IsWriteEnabled Then ent.UpgradeOpen()
         ent.XData = New ResultBuffer(New TypedValue(DxfCode.ExtendedDataRegAppName, app),
                                      New TypedValue(DxfCode.ExtendedDataAsciiString, If(s, "")))

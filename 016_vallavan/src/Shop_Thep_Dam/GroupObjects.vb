@@ -22,7 +22,7 @@ Partial Public Module GroupObjects
         Dim res As New List(Of T)
         ' All ids are taken to share the first id's database and are read in one transaction.
         Using tr = ids.FirstOrDefault.Database.TransactionManager.StartTransaction()
-            res = Clone(Of T)(ids, tr, predicate)
+            res = MIVELIA_Clone.MIVELIA.Clone(Of T)(ids, tr, predicate)
             tr.Commit()
         End Using
 
