@@ -64,6 +64,9 @@ Partial Public Module Mod_Draw_Ringlock
         Using tr As Transaction = db.TransactionManager.StartTransaction()
             Dim bt As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
             Dim btr As BlockTableRecord = tr.GetObject(db.CurrentSpaceId, OpenMode.ForWrite)
+            Dim hasPost = bt.Has("ChongRingMB")
+            ' The post layer is made when the first post is drawn.
+            Dim postLayer As String = Nothing
             For Each id In slabIds
                 Dim slab = TryCast(tr.GetObject(id, OpenMode.ForWrite), Polyline)
                 If slab Is Nothing OrElse Not slab.Bounds.HasValue Then Continue For
@@ -79,14 +82,20 @@ Partial Public Module Mod_Draw_Ringlock
                                Return lst
                            End Function
                 Dim xs = axes(ext.MinPoint.X, ext.MaxPoint.X), ys = axes(ext.MinPoint.Y, ext.MaxPoint.Y)
-                Dim inside = Function(i As Integer, j As Integer) i < xs.Count AndAlso j < ys.Count AndAlso
-                                 ScaffoldHelper.IsPointInPolygon(New Point3d(xs(i), ys(j), 0), slab)
+                Dim inPoly(xs.Count - 1, ys.Count - 1) As Boolean
+                For i = 0 To xs.Count - 1
+                    For j = 0 To ys.Count - 1
+                        inPoly(i, j) = ScaffoldHelper.IsPointInPolygon(New Point3d(xs(i), ys(j), 0), slab)
+                    Next
+                Next
+                Dim inside = Function(i As Integer, j As Integer) i < xs.Count AndAlso j < ys.Count AndAlso inPoly(i, j)
                 For i = 0 To xs.Count - 1
                     For j = 0 To ys.Count - 1
                         If Not inside(i, j) Then Continue For
-                        If bt.Has("ChongRingMB") Then
+                        If hasPost Then
                             Dim br As New BlockReference(New Point3d(xs(i), ys(j), 0), bt("ChongRingMB"))
-                            br.Layer = ScaffoldHelper.EnsureLayer("VK_GIAO_NUT", 1)
+                            If postLayer Is Nothing Then postLayer = ScaffoldHelper.EnsureLayer("VK_GIAO_NUT", 1)
+                            br.Layer = postLayer
                             btr.AppendEntity(br)
                             tr.AddNewlyCreatedDBObject(br, True)
                             ZoneData.AttachParamXData(br, tr, db, app, xData)
