@@ -54,6 +54,11 @@ Friend Module Ui
         Return Nothing
     End Function
 
+    ''' <summary>The control named Name of window F (at any depth).</summary>
+    Function Ctl(f As Windows.Forms.Form, name As String) As Windows.Forms.Control
+        Return f.Controls.Find(name, True).Single()
+    End Function
+
     ''' <summary>Clicks a control of a window that is not shown (PerformClick needs a shown one).</summary>
     Sub Click(c As Windows.Forms.Control)
         GetType(Windows.Forms.Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {EventArgs.Empty})

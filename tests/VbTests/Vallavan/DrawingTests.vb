@@ -8,6 +8,14 @@ Public MustInherit Class DrawingTests
 
     Protected Sub New()
         Host.TakeQueued()
+        While Host.AnswersLeft > 0
+            Host.Ask("")
+        End While
+        NewDrawing()
+    End Sub
+
+    ' A new active document, for a second drawing within one test.
+    Protected Shared Sub NewDrawing()
         Dim docs = Application.DocumentManager
         docs.MdiActiveDocument = docs.Add("")
     End Sub
@@ -35,4 +43,40 @@ Public MustInherit Class DrawingTests
             Host.AddDrawingLine(Db(), l)
         Next
     End Sub
+
+    ' Defines block Name of the given lines in the drawing, unless it has one.
+    Protected Shared Sub Def(name As String, ParamArray lines As String())
+        If CType(Db().BlockTableId.GetObject(OpenMode.ForRead), BlockTable).Has(name) Then Return
+        Draw({"block " & name}.Concat(lines).Concat({"endblock"}).ToArray())
+    End Sub
+
+    ' Stand-ins (one line each) for blocks of the drawing template, which the stand-in's drawing lacks.
+    Protected Shared Sub Blocks(names As IEnumerable(Of String))
+        For Each name In names
+            Def(name, "line 0,0 100,0")
+        Next
+    End Sub
+
+    ' The names of the bar-shape blocks TH.1 to TH.count.
+    Protected Shared Function BarShapes(count As Integer) As IEnumerable(Of String)
+        Return Enumerable.Range(1, count).Select(Function(i) "TH." & i)
+    End Function
+
+    ' A block reference's attribute values by tag.
+    Protected Shared Function Atts(b As BlockReference) As Dictionary(Of String, String)
+        Return b.AttributeCollection.Cast(Of ObjectId)().Select(Function(i) CType(i.GetObject(OpenMode.ForRead), AttributeReference)).
+            ToDictionary(Function(a) a.Tag, Function(a) a.TextString)
+    End Function
+
+    ' What Run writes on the command line (the console).
+    Protected Shared Function Output(run As Action) As String
+        Dim old = Console.Out, sw As New StringWriter()
+        Console.SetOut(sw)
+        Try
+            run()
+        Finally
+            Console.SetOut(old)
+        End Try
+        Return sw.ToString()
+    End Function
 End Class

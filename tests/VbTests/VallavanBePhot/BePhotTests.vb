@@ -1,4 +1,3 @@
-Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 Imports AcStandIn
@@ -18,13 +17,6 @@ Public Class BePhotTests
 
     Private Shared Sub Setup()
         Khoi_Tao_sxcad()
-    End Sub
-
-    ' A second drawing within one test, set up the same way.
-    Private Shared Sub NewDrawing()
-        Dim docs = Application.DocumentManager
-        docs.MdiActiveDocument = docs.Add("")
-        Setup()
     End Sub
 
     ' Draws at 1000,2000 with the window's values as set by setup, and reads the tank back.
@@ -74,7 +66,7 @@ Public Class BePhotTests
         Assert.Equal(Math.Round(2 * (3.4 + 2.8) * 1.35 * 0.2, 6), Math.Round(CDbl(one.xay), 6))
         Assert.Equal(2, SectionWalls())
 
-        NewDrawing()
+        NewDrawing() : Setup()
         Dim three = Ve(Sub(f) f.RDO_be_3_ngan_2.Checked = True)
         Assert.Equal(3.0, three.LoaiBe)
         Assert.Equal(3, SectionWalls())
@@ -92,7 +84,7 @@ Public Class BePhotTests
                       End Sub)
         Assert.Equal({"5", "6"}, Marks())
 
-        NewDrawing()
+        NewDrawing() : Setup()
         Dim one = Ve(Sub(f)
                          f.RDO_co_thep_1_lop.Checked = True
                          f.rdo_Khong_bo_tri_thep_tuong.Checked = True

@@ -1,4 +1,3 @@
-Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports AcStandIn
 Imports vallavan
@@ -7,19 +6,13 @@ Imports vallavan
 ' renumber its sections (doitenmatcat_1), on a beam VDAM_VALLAVAN drew.
 Partial Public Class BeamsTests
 
-    ' Runs Job on a drawing of its own holding a drawn two-span beam; Job gets the drawn entities
+    ' Runs Job on the drawing holding a drawn two-span beam; Job gets the drawn entities
     ' and returns what the command added.
     Private Shared Function OnDrawnBeam(Job As Action(Of List(Of Entity))) As List(Of Entity)
-        Dim doc = Application.DocumentManager.Add("")
-        Application.DocumentManager.MdiActiveDocument = doc
-        Try
-            Dim drawn = DrawBeam()
-            Dim before = Host.SpaceEntities(Db()).Count()
-            Job(drawn)
-            Return Host.SpaceEntities(Db()).Skip(before).ToList()
-        Finally
-            doc.CloseAndDiscard()
-        End Try
+        Dim drawn = DrawBeam()
+        Dim before = Host.SpaceEntities(Db()).Count()
+        Job(drawn)
+        Return Host.SpaceEntities(Db()).Skip(before).ToList()
     End Function
 
     ' VDAM_VALLAVAN: the window confirmed without a picked beam draws nothing and says so.

@@ -10,12 +10,6 @@ Imports vallavan
 Public Class BeamJobsTests
     Inherits DrawingTests
 
-    Public Sub New()
-        While Host.AnswersLeft > 0
-            Host.Ask("")
-        End While
-    End Sub
-
     Private Shared Function Texts() As List(Of String)
         Return Ents(Of DBText)().Select(Function(t) t.TextString).ToList()
     End Function
@@ -24,12 +18,7 @@ Public Class BeamJobsTests
     ' the empty block library (My.Resources.ThuVien) does not give.
     Private Shared Sub Setup()
         Khoi_Tao_sxcad()
-        Using tr = Db().TransactionManager.StartTransaction()
-            If CType(tr.GetObject(Db().BlockTableId, OpenMode.ForRead), BlockTable).Has("TH.9") Then Return
-        End Using
-        For Each b In {"TIEUDE.BTKD"}.Concat(Enumerable.Range(1, 66).Select(Function(i) "TH." & i))
-            Draw("block " & b, "line 0,0 100,0", "endblock")
-        Next
+        Blocks({"TIEUDE.BTKD"}.Concat(BarShapes(66)))
     End Sub
 
     ' Break_Line_X_1: a break line between the two picked X, at the first point's Y, with its zigzag
@@ -180,15 +169,8 @@ Public Class BeamJobsTests
     Public Sub Polyline_vertices_are_listed()
         Draw("pline 0,0 1000,0 1000,500")
         Host.AddAnswers({"pick 1"})
-        Dim said As New StringWriter
-        Dim was = Console.Out
-        Console.SetOut(said)
-        Try
-            VeDamNhieuToaDo.GetPolyVertices()
-        Finally
-            Console.SetOut(was)
-        End Try
-        Assert.Contains("X=1000, Y=500", said.ToString())
+        Dim said = Output(Sub() VeDamNhieuToaDo.GetPolyVertices())
+        Assert.Contains("X=1000, Y=500", said)
     End Sub
 
     ' DamCongWPF's "Vẽ": the curved beam's bars and stirrups along the picked curve.

@@ -11,9 +11,9 @@ Public Class BeamSectionTests
 
     ' The schedule rows are the template's blocks TH.n, whose attributes hold the row's values.
     Private Shared Sub ScheduleBlocks()
-        For Each b In Enumerable.Range(1, 70).Select(Function(i) "TH." & i)
-            Draw("block " & b, "attdef SH 0,0 25 0", "attdef L2 100,0 25 0", "attdef M 200,0 25 0", "attdef DK 300,0 25 0",
-                 "attdef DAI 400,0 25 0", "attdef SL1 500,0 25 0", "attdef SLA 600,0 25 0", "endblock")
+        For Each b In BarShapes(70)
+            Def(b, "attdef SH 0,0 25 0", "attdef L2 100,0 25 0", "attdef M 200,0 25 0", "attdef DK 300,0 25 0",
+                "attdef DAI 400,0 25 0", "attdef SL1 500,0 25 0", "attdef SLA 600,0 25 0")
         Next
     End Sub
 

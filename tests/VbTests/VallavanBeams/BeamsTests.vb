@@ -1,4 +1,3 @@
-Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports AcStandIn
 Imports vallavan
@@ -7,10 +6,7 @@ Imports vallavan
 ' project written by cbd.exe), run on the AutoCAD stand-in's drawing as the runner does.
 <Collection("vallavan")>
 Partial Public Class BeamsTests
-
-    Private Shared Function Db() As Database
-        Return Application.DocumentManager.MdiActiveDocument.Database
-    End Function
+    Inherits DrawingTests
 
     ' A cbd.exe project with one two-span beam D1 (bottom and top main bars over both spans), made
     ' through cbd's own window as its tests do.
@@ -43,15 +39,7 @@ Partial Public Class BeamsTests
     ' Returns what was drawn.
     Private Shared Function DrawBeam() As List(Of Entity)
         Dim file = CbdProject()
-        Using tr = Db().TransactionManager.StartTransaction()
-            If Not CType(tr.GetObject(Db().BlockTableId, OpenMode.ForRead), BlockTable).Has("TIEUDE.BTKD") Then
-                For Each b In {"TIEUDE.BTKD"}.Concat(Enumerable.Range(1, 66).Select(Function(i) "TH." & i))
-                    For Each l In {"block " & b, "line 0,0 100,0", "endblock"}
-                        Host.AddDrawingLine(Db(), l)
-                    Next
-                Next
-            End If
-        End Using
+        Blocks({"TIEUDE.BTKD"}.Concat(BarShapes(66)))
         Dim before = Host.SpaceEntities(Db()).Count()
         Ui.ChooseFile(file)
         Ui.OnShown(Of frmMain1)(Sub(f)
@@ -65,15 +53,7 @@ Partial Public Class BeamsTests
 
     <Fact>
     Public Sub Beam_of_a_cbd_project_is_drawn()
-        ' A drawing of its own, so that the blocks added here stay out of the other tests' drawing.
-        Dim doc = Application.DocumentManager.Add("")
-        Application.DocumentManager.MdiActiveDocument = doc
-        Dim drawn As List(Of Entity)
-        Try
-            drawn = DrawBeam()
-        Finally
-            doc.CloseAndDiscard()
-        End Try
+        Dim drawn = DrawBeam()
         Dim bars = drawn.OfType(Of Polyline)().Where(Function(p) p.Layer = LA_TC()).ToList()
         ' The bottom and the top main bar run over both spans, the bottom one below the top one.
         Assert.Equal(2, bars.Count)

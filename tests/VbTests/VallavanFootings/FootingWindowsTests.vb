@@ -8,20 +8,9 @@ Imports vallavan
 Public Class FootingWindowsTests
     Inherits DrawingTests
 
-    Private Shared Function Ctl(f As Windows.Forms.Form, name As String) As Windows.Forms.Control
-        Return f.Controls.Find(name, True).Single()
-    End Function
-
     Private Shared Sub Fill(f As Windows.Forms.Form, ParamArray pairs As String())
         For i = 0 To pairs.Length - 1 Step 2
             Ctl(f, pairs(i)).Text = pairs(i + 1)
-        Next
-    End Sub
-
-    ' The schedule blocks TH.n come with the drawing template, which the stand-in's drawing lacks.
-    Private Shared Sub ScheduleBlocks()
-        For Each b In Enumerable.Range(1, 70).Select(Function(i) "TH." & i)
-            Draw("block " & b, "line 0,0 100,0", "endblock")
         Next
     End Sub
 
@@ -128,7 +117,7 @@ Public Class FootingWindowsTests
     ' passes (its button runs VE_MONGDOI then).
     <Fact>
     Public Sub MOD_draws_the_double_footing_from_its_spans()
-        ScheduleBlocks()
+        Blocks(BarShapes(70))
         Ui.OnShown(Of Main_mong_doi)(
             Sub(f)
                 Fill(f, "txt_X1", "500", "txt_X2", "400", "txt_X3", "1000", "txt_X4", "400", "txt_X5", "500",
@@ -168,7 +157,7 @@ Public Class FootingWindowsTests
     ' known by their data, get their sections A-A and B-B and their plan, drawn at the picked point.
     <Fact>
     Public Sub XMD_draws_the_sections_of_the_picked_footing()
-        ScheduleBlocks()
+        Blocks(BarShapes(70))
         Ui.OnShown(Of MongDonNew)(
             Sub(f)
                 FillFooting(f, "4")
@@ -193,7 +182,7 @@ Public Class FootingWindowsTests
     ' footing's long section: the spans between the axes plus the two overhangs.
     <Fact>
     Public Sub VMB_draws_the_strip_footing_over_the_picked_axes()
-        ScheduleBlocks()
+        Blocks(BarShapes(70))
         Dim window As Mong_bang_new = Nothing
         Ui.OnShown(Of Mong_bang_new)(
             Sub(f)
@@ -220,7 +209,7 @@ Public Class FootingWindowsTests
     ' sections A-A (along X, 2000) and B-B (along Y, 1800) and its detailed plan.
     <Fact>
     Public Sub VEMONGDON_ALL_draws_plan_and_both_sections_of_the_kept_footing()
-        ScheduleBlocks()
+        Blocks(BarShapes(70))
         Ui.OnShown(Of MongDonNew)(
             Sub(f)
                 FillFooting(f, "4")

@@ -1,4 +1,3 @@
-Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports AcStandIn
 Imports vallavan
@@ -7,36 +6,14 @@ Imports vallavan
 ' on the AutoCAD stand-in's drawing, at the point picked from Host's answers.
 <Collection("vallavan")>
 Public Class FootingsTests
-
-    Private Shared Function Db() As Database
-        Return Application.DocumentManager.MdiActiveDocument.Database
-    End Function
+    Inherits DrawingTests
 
     ' VCE_VALLAVAN shows Main_coc; its draw button runs VE_COC once the licence check passes, which is
     ' called here on the shown form with a 6 m body of 300 x 300 and a 5 m tip.
     <Fact>
     Public Sub Precast_pile_is_drawn_at_the_picked_point()
-        ' A drawing of its own, so that the template blocks added here stay out of the other tests' drawing.
-        Dim doc = Application.DocumentManager.Add("")
-        Application.DocumentManager.MdiActiveDocument = doc
-        Try
-            DrawPile()
-        Finally
-            doc.CloseAndDiscard()
-        End Try
-    End Sub
-
-    Private Shared Sub DrawPile()
-        ' The schedule's blocks come with the drawing template, which the stand-in's drawing lacks.
-        Using tr = Db().TransactionManager.StartTransaction()
-            Dim bt = CType(tr.GetObject(Db().BlockTableId, OpenMode.ForRead), BlockTable)
-            For Each b In {"CHI_TIET_COC", "TK_BANMA_COC", "TK_BANNOI_COC", "TK_LUOI_COC", "TK_MOCCAU_COC", "TK_THEPMUI_COC", "TK_XOAN_COC"}.Concat(Enumerable.Range(1, 66).Select(Function(i) "TH." & i))
-                If bt.Has(b) Then Continue For
-                For Each l In {"block " & b, "line 0,0 100,0", "endblock"}
-                    Host.AddDrawingLine(Db(), l)
-                Next
-            Next
-        End Using
+        ' The schedule's blocks come with the drawing template.
+        Blocks({"CHI_TIET_COC", "TK_BANMA_COC", "TK_BANNOI_COC", "TK_LUOI_COC", "TK_MOCCAU_COC", "TK_THEPMUI_COC", "TK_XOAN_COC"}.Concat(BarShapes(66)))
         Dim before = Host.SpaceEntities(Db()).Count()
         Ui.OnShown(Of Main_coc)(
             Sub(f)

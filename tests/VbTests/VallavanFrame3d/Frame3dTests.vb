@@ -10,19 +10,6 @@ Imports vallavan.HinhKhoi3d
 Public Class Frame3dTests
     Inherits DrawingTests
 
-    ' What a command writes on the command line while it runs.
-    Private Shared Function Output(command As Action) As String
-        Dim old = Console.Out
-        Dim sw As New StringWriter()
-        Console.SetOut(sw)
-        Try
-            Host.RunCommand(command)
-        Finally
-            Console.SetOut(old)
-        End Try
-        Return sw.ToString()
-    End Function
-
     Private Shared Function DrawBox() As List(Of Polyline)
         Dim before = Host.SpaceEntities(Db()).Count()
         Host.AddAnswers({"HinhHopChuNhat", "1000", "500", "300", "100,100"})
@@ -93,7 +80,7 @@ Public Class Frame3dTests
         DrawBox()
         Add(New Line(Point3d.Origin, New Point3d(100, 0, 0)))
         Host.AddAnswers({"all"})
-        Dim said = Output(AddressOf TestKhoi3dcmd.Cmd_Chen_khoi3d_md_LayThongTin)
+        Dim said = Output(Sub() Host.RunCommand(AddressOf TestKhoi3dcmd.Cmd_Chen_khoi3d_md_LayThongTin))
         Assert.Equal(3, said.Split({"Volumn="}, StringSplitOptions.None).Length - 1)
         Assert.Contains("Volumn=0.15", said)
     End Sub

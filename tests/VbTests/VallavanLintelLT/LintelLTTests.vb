@@ -19,8 +19,7 @@ Public Class LintelLTTests
     End Sub
 
     Private Shared Function Rows(block As String) As List(Of Dictionary(Of String, String))
-        Return Ents(Of BlockReference)().Where(Function(b) b.Name = block).Select(Function(b) b.AttributeCollection.Cast(Of ObjectId)().
-            Select(Function(i) CType(i.GetObject(OpenMode.ForRead), AttributeReference)).ToDictionary(Function(a) a.Tag, Function(a) a.TextString)).ToList()
+        Return Ents(Of BlockReference)().Where(Function(b) b.Name = block).Select(Function(b) Atts(b)).ToList()
     End Function
 
     ' Two 1200 openings and one of 2000: each polyline runs 150 into both walls; the schedule

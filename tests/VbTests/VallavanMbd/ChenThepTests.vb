@@ -1,4 +1,3 @@
-Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 Imports AcStandIn
@@ -9,36 +8,28 @@ Imports vallavan
 ' so each test stores the boxes as the button does and runs the command.
 <Collection("vallavan")>
 Public Class ChenThepTests
+    Inherits DrawingTests
 
     <Fact>
     Public Sub CDD_draws_the_bars_and_the_tie_of_the_window_in_the_picked_rectangle()
-        Dim doc = Application.DocumentManager.Add("")
-        Application.DocumentManager.MdiActiveDocument = doc
-        Try
-            Host.AddDrawingLine(doc.Database, "layer " & mdl_setup_sxcad.LA_TD())
-            For Each blk In {"BLOCK.TC", "BLOCK.TC_1"}
-                Host.AddDrawingLine(doc.Database, "block " & blk)
-                Host.AddDrawingLine(doc.Database, "circle 0,0 10")
-                Host.AddDrawingLine(doc.Database, "endblock")
-            Next
-            With ChenThepCommands.sys_ChenThep
-                .TenCK = "C1" : .KHThep = "1" : .SLCK = 1 : .H = 3000 : .LoaiThep = 0 : .DK = 20
-                .SL_A = 1 : .SLX = 3 : .SLY = 4 : .SoLe = 0 : .CoDai = 1
-                .LoaiDai = 0 : .KHDai = "2" : .DK_Dai = 8 : .a_Dai = "200" : .bv = 25 : .MocThep = 0
-            End With
-            Host.AddAnswers({"0,0", "400,600"})
-            ChenThepCommands.ChenThepDocDai()
-            Dim drawn = Host.SpaceEntities(doc.Database).ToList()
-            Dim bars = drawn.OfType(Of BlockReference)().Select(Function(b) b.Position).ToList()
-            Assert.Equal(10, bars.Count)
-            Assert.Contains(New Point3d(38, 38, 0), bars)
-            Assert.Contains(New Point3d(362, 562, 0), bars)
-            Assert.DoesNotContain(bars, Function(p) p.X > 40 AndAlso p.X < 360 AndAlso p.Y > 40 AndAlso p.Y < 560)
-            Dim tie = vallavan.Mat_Bang_Dam.SteelInfor.ReadFrom(drawn.OfType(Of Polyline)().Single())
-            Assert.Equal({"TH.14", "600", "400"}, {tie.Block, tie.L1, tie.L2})
-        Finally
-            doc.CloseAndDiscard()
-        End Try
+        Draw("layer " & mdl_setup_sxcad.LA_TD())
+        Def("BLOCK.TC", "circle 0,0 10")
+        Def("BLOCK.TC_1", "circle 0,0 10")
+        With ChenThepCommands.sys_ChenThep
+            .TenCK = "C1" : .KHThep = "1" : .SLCK = 1 : .H = 3000 : .LoaiThep = 0 : .DK = 20
+            .SL_A = 1 : .SLX = 3 : .SLY = 4 : .SoLe = 0 : .CoDai = 1
+            .LoaiDai = 0 : .KHDai = "2" : .DK_Dai = 8 : .a_Dai = "200" : .bv = 25 : .MocThep = 0
+        End With
+        Host.AddAnswers({"0,0", "400,600"})
+        ChenThepCommands.ChenThepDocDai()
+        Dim drawn = Ents(Of Entity)()
+        Dim bars = drawn.OfType(Of BlockReference)().Select(Function(b) b.Position).ToList()
+        Assert.Equal(10, bars.Count)
+        Assert.Contains(New Point3d(38, 38, 0), bars)
+        Assert.Contains(New Point3d(362, 562, 0), bars)
+        Assert.DoesNotContain(bars, Function(p) p.X > 40 AndAlso p.X < 360 AndAlso p.Y > 40 AndAlso p.Y < 560)
+        Dim tie = vallavan.Mat_Bang_Dam.SteelInfor.ReadFrom(drawn.OfType(Of Polyline)().Single())
+        Assert.Equal({"TH.14", "600", "400"}, {tie.Block, tie.L1, tie.L2})
     End Sub
 
 End Class

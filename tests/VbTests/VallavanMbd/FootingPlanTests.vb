@@ -1,4 +1,3 @@
-Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 Imports AcStandIn
@@ -8,6 +7,7 @@ Imports vallavan.Mat_Bang_Dam
 ' rotated dimension carrying its sizes, from which the plan draws the footing's outlines and joins them.
 <Collection("vallavan")>
 Public Class FootingPlanTests
+    Inherits DrawingTests
 
     Private Shared Function Footing(db As Database, p1 As Point3d, p2 As Point3d) As ObjectId
         Dim mb As New MongBang With {.Name = "MB1", .B = 400, .H = 500, .Dx = 200, .W = 1000, .DWx = 500}
@@ -39,18 +39,11 @@ Public Class FootingPlanTests
     ' corner (FCIDSMB), the inner ones trimmed where they cross.
     <Fact>
     Public Sub MB_apply_draws_the_outlines_of_each_footing_and_joins_them_at_the_corner()
-        Dim doc = Application.DocumentManager.Add("")
-        Application.DocumentManager.MdiActiveDocument = doc
-        Try
-            Dim db = doc.Database
-            Host.AddDrawingLine(db, "layer " & vallavan.mdl_setup_sxcad.LA_BT())
-            Dim a = Footing(db, New Point3d(0, 0, 0), New Point3d(6000, 0, 0))
-            Dim b = Footing(db, New Point3d(6000, 0, 0), New Point3d(6000, 5000, 0))
-            MBApply.MB_apply(New ObjectIdCollection({a, b}), False)
-            Assert.Equal({"0,-200 6200,-200", "0,200 5800,200", "5800,200 5800,5000", "6200,-200 6200,5000"}, Outlines(db, MongBang.XMIA))
-        Finally
-            doc.CloseAndDiscard()
-        End Try
+        Draw("layer " & vallavan.mdl_setup_sxcad.LA_BT())
+        Dim a = Footing(Db(), New Point3d(0, 0, 0), New Point3d(6000, 0, 0))
+        Dim b = Footing(Db(), New Point3d(6000, 0, 0), New Point3d(6000, 5000, 0))
+        MBApply.MB_apply(New ObjectIdCollection({a, b}), False)
+        Assert.Equal({"0,-200 6200,-200", "0,200 5800,200", "5800,200 5800,5000", "6200,-200 6200,5000"}, Outlines(Db(), MongBang.XMIA))
     End Sub
 
     ' GM_apply (the tie-beam plan, VGM_VALLAVAN): a tie beam 300 wide with Dx 100 gets its outlines 200
@@ -58,19 +51,12 @@ Public Class FootingPlanTests
     ' joined at the corner (FCIDSGM).
     <Fact>
     Public Sub GM_apply_draws_the_tie_beam_outlines_off_the_axis_by_Dx_and_joins_them()
-        Dim doc = Application.DocumentManager.Add("")
-        Application.DocumentManager.MdiActiveDocument = doc
-        Try
-            Dim db = doc.Database
-            Host.AddDrawingLine(db, "layer " & vallavan.mdl_setup_sxcad.LA_BT())
-            Dim gm As New GiangMong With {.Name = "GM1", .B = 300, .H = 500, .Dx = 100, .W = 300, .DWx = 100, .LoaiMong = "Không xây"}
-            Dim a = Strip(db, New Point3d(0, 0, 0), New Point3d(6000, 0, 0), AddressOf gm.SaveTo)
-            Dim b = Strip(db, New Point3d(6000, 0, 0), New Point3d(6000, 4000, 0), AddressOf gm.SaveTo)
-            GMApply.GM_apply(New ObjectIdCollection({a, b}), False)
-            Assert.Equal({"0,-100 6100,-100", "0,200 5800,200", "5800,200 5800,4000", "6100,-100 6100,4000"}, Outlines(db, GiangMong.XMIA))
-        Finally
-            doc.CloseAndDiscard()
-        End Try
+        Draw("layer " & vallavan.mdl_setup_sxcad.LA_BT())
+        Dim gm As New GiangMong With {.Name = "GM1", .B = 300, .H = 500, .Dx = 100, .W = 300, .DWx = 100, .LoaiMong = "Không xây"}
+        Dim a = Strip(Db(), New Point3d(0, 0, 0), New Point3d(6000, 0, 0), AddressOf gm.SaveTo)
+        Dim b = Strip(Db(), New Point3d(6000, 0, 0), New Point3d(6000, 4000, 0), AddressOf gm.SaveTo)
+        GMApply.GM_apply(New ObjectIdCollection({a, b}), False)
+        Assert.Equal({"0,-100 6100,-100", "0,200 5800,200", "5800,200 5800,4000", "6100,-100 6100,4000"}, Outlines(Db(), GiangMong.XMIA))
     End Sub
 
     ' The strip panel (TaoMBWPF) saves each box as it changes; a footing read for drawing takes its

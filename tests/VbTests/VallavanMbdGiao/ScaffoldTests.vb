@@ -11,12 +11,6 @@ Imports vallavan.Mat_Bang_Dam
 Public Class ScaffoldTests
     Inherits DrawingTests
 
-    ' Defines a block in the test's drawing (once).
-    Private Shared Sub Def(name As String, ParamArray lines As String())
-        If CType(Db().BlockTableId.GetObject(OpenMode.ForRead), BlockTable).Has(name) Then Return
-        Draw({"block " & name}.Concat(lines).Concat({"endblock"}).ToArray())
-    End Sub
-
     Private Shared Function Cell(t As Table, r As Integer, c As Integer) As String
         Return t.Cells(r, c).TextString
     End Function

@@ -16,17 +16,6 @@ Public Class QtyTests
         Return Host.SpaceEntities(Db()).OfType(Of DBText)().Select(Function(t) t.TextString).ToList()
     End Function
 
-    Private Shared Function Output(run As Action) As String
-        Dim old = Console.Out, sw As New StringWriter()
-        Console.SetOut(sw)
-        Try
-            run()
-        Finally
-            Console.SetOut(old)
-        End Try
-        Return sw.ToString()
-    End Function
-
     ' TKAF_VALLAVAN: one row per layer, sorted by name, whose field sums the areas of that layer's shapes.
     <Fact>
     Public Sub TKAF_draws_one_area_field_row_per_layer_in_name_order()

@@ -75,11 +75,7 @@ Public Class SteelSummaryTests
         Call New clsThongKe().Hieu_Chinh_Thong_Ke()
 
         Dim mark = Ents(Of BlockReference)().Single()
-        Dim att = mark.AttributeCollection.Cast(Of ObjectId)().Select(Function(i) CType(i.GetObject(OpenMode.ForRead), AttributeReference)).ToDictionary(Function(a) a.Tag, Function(a) a.TextString)
+        Dim att = Atts(mark)
         Assert.Equal({"2700", "3000", "12", "36", "31.96"}, {"L2", "DAI", "SLA", "DT", "TL"}.Select(Function(t) att(t)))
     End Sub
-
-    Private Shared Function Ctl(f As Windows.Forms.Form, name As String) As Windows.Forms.Control
-        Return f.Controls.Find(name, True).Single()
-    End Function
 End Class

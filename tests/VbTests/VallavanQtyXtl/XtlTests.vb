@@ -16,7 +16,7 @@ Public Class XtlTests
         Using f As New Xuat_Tien_luong_main()
             kind(f).Checked = True
             output(f).Checked = True
-            GetType(Windows.Forms.Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.btn_thuc_hien, {EventArgs.Empty})
+            Ui.Click(f.btn_thuc_hien)
         End Using
     End Sub
 

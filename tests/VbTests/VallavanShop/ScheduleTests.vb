@@ -1,4 +1,3 @@
-Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 Imports AcStandIn
@@ -6,23 +5,16 @@ Imports AcStandIn
 ' BTK_VALLAVAN (Thong_ke_thep): the steel schedule's table block is placed where the user picks.
 <Collection("vallavan")>
 Public Class ScheduleTests
+    Inherits DrawingTests
 
     <Fact>
     Public Sub BTK_places_the_schedule_block_at_the_picked_point()
-        Dim doc = Application.DocumentManager.Add("")
-        Application.DocumentManager.MdiActiveDocument = doc
-        Try
-            For Each l In {"block BANG_THONG_KE_THEP_MAU", "line 0,0 500,0", "endblock"}
-                Host.AddDrawingLine(doc.Database, l)
-            Next
-            Host.AddAnswers({"100,200"})
-            Call New vallavan.Thong_ke_thep().CHENBANGTHONGKE()
-            Dim br = Host.SpaceEntities(doc.Database).OfType(Of BlockReference)().Single()
-            Assert.Equal("BANG_THONG_KE_THEP_MAU", br.Name)
-            Assert.Equal(New Point3d(100, 200, 0), br.Position)
-        Finally
-            doc.CloseAndDiscard()
-        End Try
+        Def("BANG_THONG_KE_THEP_MAU", "line 0,0 500,0")
+        Host.AddAnswers({"100,200"})
+        Call New vallavan.Thong_ke_thep().CHENBANGTHONGKE()
+        Dim br = Ents(Of BlockReference)().Single()
+        Assert.Equal("BANG_THONG_KE_THEP_MAU", br.Name)
+        Assert.Equal(New Point3d(100, 200, 0), br.Position)
     End Sub
 
 End Class

@@ -34,17 +34,6 @@ Public Class ShopwallTests
         Return id
     End Function
 
-    Private Shared Function Ghi(job As Action) As String
-        Dim cu = Console.Out, sw As New StringWriter()
-        Console.SetOut(sw)
-        Try
-            job()
-        Finally
-            Console.SetOut(cu)
-        End Try
-        Return sw.ToString()
-    End Function
-
     ' TVE_SXCAD / TTHONGKE_SXCAD: the wall's two faces stand 100 either side of the centerline, and
     ' the count gives 6 x 3.2 x 0.2 = 3.84 m3.
     <Fact>
@@ -137,7 +126,7 @@ Public Class ShopwallTests
     <Fact>
     Public Sub Check_reports_a_copied_door_tag()
         TuongCoCua()
-        Assert.Contains("KẾT QUẢ: PASS", Ghi(Sub() KiemTraCommands.TKIEMTRA_SXCAD()))
+        Assert.Contains("KẾT QUẢ: PASS", Output(Sub() KiemTraCommands.TKIEMTRA_SXCAD()))
         Dim tag = Ents(Of BlockReference)().Single(Function(b) b.Layer = "SXC_GHICHUCUA")
         Using tr = Db().TransactionManager.StartTransaction()
             Dim ms = CType(tr.GetObject(Db().CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
@@ -145,7 +134,7 @@ Public Class ShopwallTests
             ms.AppendEntity(ban) : tr.AddNewlyCreatedDBObject(ban, True)
             tr.Commit()
         End Using
-        Dim bao = Ghi(Sub() KiemTraCommands.TKIEMTRA_SXCAD())
+        Dim bao = Output(Sub() KiemTraCommands.TKIEMTRA_SXCAD())
         Assert.Contains("[FAIL] B.", bao)
     End Sub
     ' CKVE_VALLAVAN / CKTHONGKE_VALLAVAN: two slabs of one name count together as area x thickness,

@@ -1,4 +1,3 @@
-Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports AcStandIn
 Imports vallavan
@@ -8,10 +7,7 @@ Imports Ccd = Concrete_Column_Design.molSYS_VAR
 ' column elevation sheets (mdl1) on the AutoCAD stand-in's drawing; prompts are answered from Host's list.
 <Collection("vallavan")>
 Public Class ColumnTests
-
-    Private Shared Function Db() As Database
-        Return Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
-    End Function
+    Inherits DrawingTests
 
     ' One column C1 of 300 x 400 over two stories (one story group each), as a project file holds it.
     Private Shared Sub OneColumnProject()
@@ -35,15 +31,9 @@ Public Class ColumnTests
 
     ' What the drawing template brings: the text style STEXT, the linetype HIDDEN and the blocks the sheets insert and explode.
     Private Shared Sub TemplateBlocks()
-        If Not CType(Db().TextStyleTableId.GetObject(OpenMode.ForRead), TextStyleTable).Has("STEXT") Then Host.AddDrawingLine(Db(), "style STEXT")
-        If Not CType(Db().LinetypeTableId.GetObject(OpenMode.ForRead), LinetypeTable).Has("HIDDEN") Then Host.AddDrawingLine(Db(), "linetype HIDDEN")
-        For Each name In {"_ArchTick", "BLOCK.COS", "BLOCK.COSMI", "BLOCK.TC", "FRAME_BLOCK_1", "FRAME_BLOCK_2_2500", "FRAME_BLOCK_3_2500", "FRAME_BLOCK_4", "TIEUDE.BTKD"}.Concat(Enumerable.Range(1, 20).Select(Function(i) "TH." & i))
-            Dim bt = CType(Db().BlockTableId.GetObject(OpenMode.ForRead), BlockTable)
-            If bt.Has(name) Then Continue For
-            Host.AddDrawingLine(Db(), "block " & name)
-            Host.AddDrawingLine(Db(), "line 0,0 100,0")
-            Host.AddDrawingLine(Db(), "endblock")
-        Next
+        If Not CType(Db().TextStyleTableId.GetObject(OpenMode.ForRead), TextStyleTable).Has("STEXT") Then Draw("style STEXT")
+        If Not CType(Db().LinetypeTableId.GetObject(OpenMode.ForRead), LinetypeTable).Has("HIDDEN") Then Draw("linetype HIDDEN")
+        Blocks({"_ArchTick", "BLOCK.COS", "BLOCK.COSMI", "BLOCK.TC", "FRAME_BLOCK_1", "FRAME_BLOCK_2_2500", "FRAME_BLOCK_3_2500", "FRAME_BLOCK_4", "TIEUDE.BTKD"}.Concat(BarShapes(20)))
     End Sub
 
     ' VCOT1_SXCAD after its dialog: style 1 (ordinary elevation) draws the sheet at the picked point.
@@ -150,19 +140,13 @@ Public Class ColumnTests
     ' MCC_SXCAD draws the sample column's elevation, one part a story, with the story heights dimensioned.
     <Fact>
     Public Sub MCC_draws_the_column_elevation_story_by_story()
-        Dim doc = Application.DocumentManager.Add("")
-        Application.DocumentManager.MdiActiveDocument = doc
-        Try
-            Host.AddAnswers({"0,0"})
-            Call New VeMCDocCot().VeNhieuMCDocCot_cmd()
-            Dim dims = Host.SpaceEntities(Db()).OfType(Of Dimension)().Select(Function(d) Math.Round(d.Measurement)).ToList()
-            For Each h In {3900.0, 3500.0, 3300.0, 3000.0}
-                Assert.Contains(h, dims)
-            Next
-            Assert.Contains(Host.SpaceEntities(Db()).OfType(Of DBText)(), Function(t) t.TextString = "%%c8a100")
-        Finally
-            doc.CloseAndDiscard()
-        End Try
+        Host.AddAnswers({"0,0"})
+        Call New VeMCDocCot().VeNhieuMCDocCot_cmd()
+        Dim dims = Ents(Of Dimension)().Select(Function(d) Math.Round(d.Measurement)).ToList()
+        For Each h In {3900.0, 3500.0, 3300.0, 3000.0}
+            Assert.Contains(h, dims)
+        Next
+        Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString = "%%c8a100")
     End Sub
 
 End Class

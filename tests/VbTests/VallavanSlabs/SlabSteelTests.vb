@@ -17,16 +17,6 @@ Public Class SlabSteelTests
         Next
     End Sub
 
-    ' A schedule row's attribute values by tag.
-    Private Shared Function Values(b As BlockReference) As Dictionary(Of String, String)
-        Dim d As New Dictionary(Of String, String)
-        For Each id As ObjectId In b.AttributeCollection
-            Dim a = CType(id.GetObject(OpenMode.ForRead), AttributeReference)
-            d(a.Tag) = a.TextString
-        Next
-        Return d
-    End Function
-
     ' TKS1_SXCAD: the bars in the picked window are counted by shape and size into the schedule placed at the third point;
     ' two 10@200 bars of 3000 share one row, and the bar-support length (type 101) makes the "CT" row of Ø6.
     <Fact>
@@ -41,7 +31,7 @@ Public Class SlabSteelTests
         Call New myCommandsan().VTS_Danh_So_Thep_San()
 
         Dim rows = Ents(Of BlockReference)().Where(Function(b) b.Name = "TH.2").
-            Select(Function(b) Values(b)).ToList()
+            Select(Function(b) Atts(b)).ToList()
         Assert.Equal(3, rows.Count)
         Assert.Contains(rows, Function(r) r("DK") = "10" AndAlso r("SLA") = "32" AndAlso r("TL") = "59.19")
         Assert.Contains(rows, Function(r) r("DK") = "12" AndAlso r("SLA") = "20")
@@ -145,7 +135,7 @@ Public Class SlabSteelTests
         Dim bar = Ents(Of BlockReference)().Single(Function(b) b.ObjectId = id)
         Assert.Equal("THEP-LOAI 1", bar.Name)
         Assert.True(bar.Position.DistanceTo(New Point3d(2000, 0, 0)) < 0.001)
-        Dim v = Values(bar)
+        Dim v = Atts(bar)
         Assert.Equal("%%C10a200", v("DKT"))
         Assert.Equal("S1", v("KHT"))
     End Sub

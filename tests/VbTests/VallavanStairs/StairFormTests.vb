@@ -15,7 +15,7 @@ Public Class StairFormTests
             f.Show()
             f.thang_loai3.Checked = True
             Host.AddAnswers({"0,0", "0,1000", "0,3700", "0,4900", "1200,4900", "2700,4900", "4200,4900", "0,6000", "0,3300", "0,0", "0,1500", "0,2400", "0,3600"})
-            GetType(Windows.Forms.Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.Laykichthuoc, {EventArgs.Empty})
+            Ui.Click(f.Laykichthuoc)
             Assert.Equal({"1000", "2700", "1200", "1200", "1500", "1500", "2700", "1500", "900", "1200"},
                          {f.Thang_L1, f.Thang_L2, f.Thang_L3, f.Thang_B1, f.Thang_B2, f.Thang_B3, f.Thang_L22, f.Thang_H1, f.Thang_H2, f.Thang_H3}.Select(Function(t) t.Text).ToArray())
         End Using

@@ -12,9 +12,7 @@ Public Class Tank3dQuantityTests
 
     ' The template blocks the wall section inserts (water stop, title, level mark, bar shapes).
     Public Sub New()
-        For Each b In {"NGAN.NUOC", "TIEUDE.BTKD", "CAODO_SXC"}.Concat(Enumerable.Range(1, 40).Select(Function(i) "TH." & i))
-            Draw("block " & b, "line 0,0 100,0", "endblock")
-        Next
+        Blocks({"NGAN.NUOC", "TIEUDE.BTKD", "CAODO_SXC"}.Concat(BarShapes(40)))
     End Sub
 
     ' The window's default tank: axes A, B 4000 apart and 1, 2 3000 apart, walls 200, 3000 high,

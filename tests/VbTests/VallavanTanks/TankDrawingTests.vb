@@ -14,10 +14,7 @@ Public Class TankDrawingTests
     ' The template blocks the drawings insert (water stop, title, level mark, bar shapes).
     Public Sub New()
         Khoi_Tao_sxcad()
-        Dim bt = CType(Db().BlockTableId.GetObject(OpenMode.ForRead), BlockTable)
-        For Each b In {"NGAN.NUOC", "TIEUDE.BTKD", "CAODO_SXC"}.Concat(Enumerable.Range(1, 40).Select(Function(i) "TH." & i))
-            If Not bt.Has(b) Then Draw("block " & b, "line 0,0 100,0", "endblock")
-        Next
+        Blocks({"NGAN.NUOC", "TIEUDE.BTKD", "CAODO_SXC"}.Concat(BarShapes(40)))
     End Sub
 
     Private Shared Function LinesOn(layer As String) As List(Of Line)
