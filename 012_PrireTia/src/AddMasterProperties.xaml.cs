@@ -83,9 +83,9 @@ namespace PrireTia
             };
 
             cName = grSingleAdd.AddProperty<DarkTextBox>(kpath, "Name", "", "Master Name");
-            cName.ShowBDist(PickType.Textstring, "❑", "Click to select text", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
+            cName.ShowBDist(PickType.DWG, "❑", "Click to select text", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
             DimensionTemplate = grSingleAdd.AddProperty<DarkTextBox>(kpath, nameof(DimensionTemplate), "", "Ký hiệu kt");
-            DimensionTemplate.ShowBDist(PickType.Textstring, "❑", "Click to select text", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
+            DimensionTemplate.ShowBDist(PickType.DWG, "❑", "Click to select text", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
             DimensionTemplate.TB.TextChanged += (s1, e1) =>
             {
                 // Dashes are stripped and each token is matched to ItemBase.Params in this order:
@@ -110,7 +110,7 @@ namespace PrireTia
                 ParamsExchange.UpdateValue(rs.Join("|"));
             };
             Dimension = grSingleAdd.AddProperty<DarkTextBox>(kpath, nameof(Dimension), "500x300x10x15", "Kích thước");
-            Dimension.ShowBDist(PickType.Textstring, "❑", "Click to select text", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
+            Dimension.ShowBDist(PickType.DWG, "❑", "Click to select text", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
 
             // The same bss list is the item source for both ParamsExchange and MParamsExchange.
             var bss = ItemBase.Params.Select(x => new SelectableObject<string>(x)).ToList();
@@ -123,7 +123,7 @@ namespace PrireTia
             var ls = GetInputs.GetFloors(20).Select(x => new SelectableObject<string>(x));
             BaseLevel = grSingleAdd.AddProperty<CheckCombobox>(kpath, nameof(BaseLevel), "1FL", "Base Level", "", false, true, ls.ToArray());
             BaseLevel.Splitter = "|";
-            BaseLevel.ShowBDist(PickType.Textstring, "❑", "Click to select text");
+            BaseLevel.ShowBDist(PickType.Text, "❑", "Click to select text");
             BaseLevel.BTN.MouseLeftButtonUp += (s1, e1) =>
             {
                 var id = EDs.ED().Select(0, "*TEXT");

@@ -106,7 +106,7 @@ namespace PrireTia
             SyncPros.Add(ItemType.Name, ItemType);
 
             cName = Palettes.AddProperty<DarkTextBox>(grPros, kpath, "Name", "", "Tên Cấu kiện", "", false, true);
-            cName.ShowBDist(PickType.Textstring, "❑", "Click to select text", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
+            cName.ShowBDist(PickType.Text, "❑", "Click to select text", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
             SyncPros.Add(cName.Name, cName);
 
             Dimension = Palettes.AddProperty<DarkCombobox>(grPros, kpath, "Dimension", "50", "Kích thước (BxH)", "", false, true);

@@ -114,7 +114,7 @@ namespace PrireTia
 
             CLayerText = Palettes.AddProperty<ColorCombobox>(grColumn, kpath, "CLayerText", "0", "Text Layer", "", true, false);
             CName = Palettes.AddProperty<DarkTextBox>(grColumn, kpath, "CName", "", "Tên Cấu kiện", "", false, true);
-            CName.ShowBDist(PickType.Textstring, "❑", "Click to select text");
+            CName.ShowBDist(PickType.Text3d, "❑", "Click to select text");
             CDimension = Palettes.AddProperty<DarkCombobox>(grColumn, kpath, "CDimension", "50", "Kích thước (BxH)", "", false, true, "300x300");
             CBaseLevel = Palettes.AddProperty<CheckCombobox>(grColumn, kpath, "CBaseLevel", "", "Base Level", "", false, true, Floors.ToArray());
             CZ12 = Palettes.AddProperty<DarkTextBox>(grColumn, kpath, "CZ12", "", "Chiều cao Z1,Z2", "", false, true);
@@ -155,7 +155,7 @@ namespace PrireTia
 
             LayerText = Palettes.AddProperty<ColorCombobox>(grBeam, kpath, "LayerText", "0", "Text Layer", "", true, false);
             BName = Palettes.AddProperty<DarkTextBox>(grBeam, kpath, "BName", "", "Tên Cấu kiện", "", false, true);
-            BName.ShowBDist(PickType.Textstring, "❑", "Click to select text");
+            BName.ShowBDist(PickType.Text3d, "❑", "Click to select text");
             // Uses kp, not kpath, so the beam size is stored per beam layer. kp stays "" when the
             // Layer has no key at load time.
             BDimension = Palettes.AddProperty<DarkCombobox>(grBeam, kp, "Dimension", "50", "Kích thước (BxH)", "", false, true, "300x300");
@@ -188,7 +188,7 @@ namespace PrireTia
 
 
             FName = Palettes.AddProperty<DarkTextBox>(grFloors, kpath, "FName", "", "Tên Cấu kiện", "", false, true);
-            FName.ShowBDist(PickType.Textstring, "❑", "Click to select text");
+            FName.ShowBDist(PickType.Text3d, "❑", "Click to select text");
             FDimension = Palettes.AddProperty<DarkCombobox>(grFloors, kpath, "FDimension", "300", "Kích thước (H)", "", false, true
                 , "100",
                 "150",
@@ -205,7 +205,7 @@ namespace PrireTia
             this.grFloors.SyncImage(PrireTia.ItemType.Floor);
 
             WName = Palettes.AddProperty<DarkTextBox>(grWalls, kpath, "WName", "", "Tên Cấu kiện", "", false, true);
-            WName.ShowBDist(PickType.Textstring, "❑", "Click to select text");
+            WName.ShowBDist(PickType.Text3d, "❑", "Click to select text");
             WDimension = Palettes.AddProperty<DarkCombobox>(grWalls, kpath, "WDimension", "3000", "Chiều cao (H)", "", false, true
                 , "1000",
                 "1500",
@@ -251,7 +251,7 @@ namespace PrireTia
             // the OType handler whenever the type text changes.
             UpdateOFamily();
             OName = Palettes.AddProperty<DarkTextBox>(grOpenings, kpath, "OName", "", "Tên Cấu kiện", "", false, true);
-            OName.ShowBDist(PickType.Textstring, "❑", "Click to select text");
+            OName.ShowBDist(PickType.Text3d, "❑", "Click to select text");
             ODimension = Palettes.AddProperty<DarkCombobox>(grOpenings, kpath, "ODimension", "3000", "Chiều cao (H)", "", false, true
                 , "1000",
                 "1500",

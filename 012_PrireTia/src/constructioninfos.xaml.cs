@@ -57,7 +57,7 @@ namespace PrireTia
                 GridLevelsWPF s = new(ItemType.Grid);
                 s.ShowDialog();
             });
-            GetGrids.ShowBDist(PickType.None, "+", "Add", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
+            GetGrids.ShowBDist(PickType.OpenFilesDia, "+", "Add", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
             ((selleMex)GetGrids).BTN.MouseLeftButtonUp += (s1, e1) => cmdUtils.RunCmdAsync(this, "BRGrids");
             GetLevels = grConstruction.AddButtonProperty("Hệ tầng", "", nameof(GetLevels), "Quản lý");
             GetLevels.BT.Click += new RoutedEventHandler((s1, e1) =>
@@ -65,7 +65,7 @@ namespace PrireTia
                 GridLevelsWPF s = new(ItemType.Level);
                 s.ShowDialog();
             });
-            GetLevels.ShowBDist(PickType.None, "+", "Add", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
+            GetLevels.ShowBDist(PickType.OpenFilesDia, "+", "Add", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
             ((selleMex)GetLevels).BTN.MouseLeftButtonUp += (s1, e1) => cmdUtils.RunCmdAsync(this, "BRLevels");
             #endregion grConstruction
             #region grMasters
@@ -80,7 +80,7 @@ namespace PrireTia
                 f.CreateFamilyViewer(MyCommands.MS.Families);
                 f.ShowDialog();
             };
-            TTFamily.ShowBDist(PickType.None, "🗁", "Import", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
+            TTFamily.ShowBDist(PickType.OpenFilesDia, "🗁", "Import", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
             ((selleMex)TTFamily).BTN.MouseLeftButtonUp += (s1, e1) =>
             {
                 // InitList runs before the Families check so that Families.Any() is not called on
@@ -139,7 +139,7 @@ namespace PrireTia
                 EDs.Princ("MyCommands.MS.Families=" + string.Join(", ", MyCommands.MS.Families.Select(x => x.CategoryName)));
                 MyCommands.ShowPaletteMasterView(ItemType.Column);
             };
-            TTCot.ShowBDist(PickType.None, "+", "Add", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
+            TTCot.ShowBDist(PickType.OpenFilesDia, "+", "Add", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
             ((selleMex)TTCot).BTN.MouseLeftButtonUp += (s1, e1) => ReadTables.ReadTableContents(MyCommands.MS, ItemType.Column);
 
             TTDam = grMasters.AddButtonProperty("Thông tin Dầm", "", "GetBeamInfors", "Quản lý");
@@ -149,7 +149,7 @@ namespace PrireTia
                 EDs.Princ("MyCommands.MS.Families=" + string.Join(", ", MyCommands.MS.Families.Select(x => x.CategoryName)));
                 MyCommands.ShowPaletteMasterView(ItemType.Beam);
             };
-            TTDam.ShowBDist(PickType.None, "+", "Add", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
+            TTDam.ShowBDist(PickType.OpenFilesDia, "+", "Add", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
             ((selleMex)TTDam).BTN.MouseLeftButtonUp += (s1, e1) => ReadTables.ReadTableContents(MyCommands.MS, ItemType.Beam);
 
             TTSan = grMasters.AddButtonProperty("Thông tin Sàn", "", "GetFloorInfors", "Quản lý");
@@ -158,7 +158,7 @@ namespace PrireTia
                 MyCommands.MS.InitList();
                 MyCommands.ShowPaletteMasterView(ItemType.Floor);
             };
-            TTSan.ShowBDist(PickType.None, "+", "Add", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
+            TTSan.ShowBDist(PickType.OpenFilesDia, "+", "Add", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
             ((selleMex)TTSan).BTN.MouseLeftButtonUp += (s1, e1) => ReadTables.ReadTableContents(MyCommands.MS, ItemType.Floor);
 
             TTWall = grMasters.AddButtonProperty("Thông tin Tường", "", "GetWallInfors", "Quản lý");
@@ -167,7 +167,7 @@ namespace PrireTia
                 MyCommands.MS.InitList();
                 MyCommands.ShowPaletteMasterView(ItemType.Wall);
             };
-            TTWall.ShowBDist(PickType.None, "+", "Add", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
+            TTWall.ShowBDist(PickType.OpenFilesDia, "+", "Add", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
             ((selleMex)TTWall).BTN.MouseLeftButtonUp += (s1, e1) => ReadTables.ReadTableContents(MyCommands.MS, ItemType.Wall);
 
 
@@ -177,7 +177,7 @@ namespace PrireTia
                 MyCommands.MS.InitList();
                 MyCommands.ShowPaletteMasterView(ItemType.Foundation);
             };
-            TTMong.ShowBDist(PickType.None, "+", "Add", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
+            TTMong.ShowBDist(PickType.OpenFilesDia, "+", "Add", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
             ((selleMex)TTMong).BTN.MouseLeftButtonUp += (s1, e1) => ReadTables.ReadTableContents(MyCommands.MS, ItemType.Foundation);
 
             TTModel = grMasters.AddButtonProperty("Thông tin Mô hình", "", "GetModelInfors", "Quản lý");
@@ -186,7 +186,7 @@ namespace PrireTia
                 MyCommands.MS.InitList();
                 MyCommands.ShowPaletteMasterView(ItemType.GenericModel);
             };
-            TTModel.ShowBDist(PickType.None, "+", "Add", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
+            TTModel.ShowBDist(PickType.OpenFilesDia, "+", "Add", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
             ((selleMex)TTModel).BTN.MouseLeftButtonUp += (s1, e1) => ReadTables.ReadTableContents(MyCommands.MS, ItemType.GenericModel);
 
             ButtonProperty Export = grExport.AddButtonProperty("Xuất thông tin", "", "ExportMasters", "Export");

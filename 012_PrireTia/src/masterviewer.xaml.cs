@@ -59,7 +59,7 @@ namespace PrireTia
             SyncPros.Add("BaseLevelList", BaseLevel);
             RevitTypeName = Palettes.AddProperty<DarkTextBox>(grPros, "", "FamilyTypeName", "", "Family type name", "");
             SyncPros.Add(RevitTypeName.Name, RevitTypeName);
-            RevitTypeName.ShowBDist(PickType.GetFile, "⚙", "Điều chỉnh Name style", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
+            RevitTypeName.ShowBDist(PickType.OpenFileName, "⚙", "Điều chỉnh Name style", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
             RevitTypeName.BTN.MouseLeftButtonUp += (s1, e1) =>
             {
                 MyCommands.prcpalette.Activate("[C] - Settings");

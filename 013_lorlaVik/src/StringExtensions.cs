@@ -29,11 +29,11 @@ namespace lorlaVik
         public static bool Cons(this string source, string toCheck) => source != null && toCheck != null && source.IndexOf(toCheck, StringComparison.OrdinalIgnoreCase) >= 0;
         /// <summary>Equal ignoring case; null equals only null.</summary>
         public static bool Eq(this string a, string b) => string.Equals(a, b, StringComparison.OrdinalIgnoreCase);
-        /// <summary>Removes every occurrence of each of strs.</summary>
+        /// <summary>Removes every occurrence of each of strs, ignoring case.</summary>
         public static string Rem(this string str, params string[] strs)
         {
             if (str == null) return null;
-            foreach (var s in strs.Where(x => !string.IsNullOrEmpty(x))) str = str.Replace(s, "");
+            foreach (var s in strs.Where(x => !string.IsNullOrEmpty(x))) str = str.ReplaceIgnoreCase(s, "");
             return str;
         }
         /// <summary>Removes every occurrence of each of strs (as Rem).</summary>

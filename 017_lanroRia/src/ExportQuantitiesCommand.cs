@@ -94,19 +94,11 @@ namespace lanroRia
                     .OfCategory(BuiltInCategory.OST_StructuralColumns)
                     .WhereElementIsNotElementType().ToList();
 
-                // Chiều dày sàn toàn project (từ project chứ KHÔNG phải tường)
-                double slabThickM = 0;
-                var allFloors = new FilteredElementCollector(doc)
-                    .OfCategory(BuiltInCategory.OST_Floors)
-                    .WhereElementIsNotElementType().ToList();
-                if (allFloors.Any())
-                {
-                    double t = GetSlabThickness(allFloors.First());
-                    // One project-wide slab thickness is taken from the first floor the collector
-                    // returns, whichever that is, converted from feet to metres. Every beam and
-                    // floor below uses it whenever it is greater than 0.
-                    if (t > 0) slabThickM = Math.Round(t * 0.3048, 3);
-                }
+                // Chiều dày sàn theo tầng (từ sàn chứ KHÔNG phải tường): the beams of a level take
+                // the thickest floor of that level, in metres, and 0 where the level has none.
+                var slabByLv = new FilteredElementCollector(doc).OfCategory(BuiltInCategory.OST_Floors).WhereElementIsNotElementType()
+                    .GroupBy(f => GetLevelName(doc, f)).ToDictionary(g => g.Key, g => g.Max(f => GetSlabThicknessM(f)));
+                Func<string, double> slabAt = lv => slabByLv.TryGetValue(lv, out double t) ? t : 0;
 
                 // ═══════════════════════════════════════════════════
                 // VÁN KHUÔN CỘT = CHU VI × CHIỀU CAO
@@ -210,6 +202,7 @@ namespace lanroRia
                     // The net length is clamped at 0, so overlaps longer than the beam cannot give
                     // a negative length.
                     D = Math.Max(0, Math.Round(lm - overlap, 3));
+                    double slabThickM = slabAt(GetLevelName(doc, beam));
                     // VKB = round(max(H - slab, H>slab ? H-slab : H), 3)
                     double tenH = Math.Round(Math.Max(h - slabThickM, (h > slabThickM) ? h - slabThickM : h), 3);
                     // When the beam is deeper than the slab, tenH is h minus slab thickness;
@@ -269,7 +262,7 @@ namespace lanroRia
                             totalBtBm += kl;
                             // The displayed depth adds the slab thickness back onto the net depth,
                             // while the volume itself uses the net depth only.
-                            string tên = "D " + Fmt(b.Key.B) + "x" + Fmt(b.Key.HNet + slabThickM);
+                            string tên = "D " + Fmt(b.Key.B) + "x" + Fmt(b.Key.HNet + slabAt(g.Key));
                             btList.Add(new string[] { "", "", tên + ": " + sl + "*" + Fmt(b.Key.Ltt) + "*" + Fmt(b.Key.B) + "*" + Fmt(b.Key.HNet) + " = " + FmtKL(kl), "", "", "", "", tên, sl.ToString(), Fmt(b.Key.Ltt), Fmt(b.Key.B), Fmt(b.Key.HNet) });
                         }
                     }
@@ -283,9 +276,7 @@ namespace lanroRia
                 var flData = floors.Select(f =>
                 {
                     double a = Math.Round(GetFloorAreaM2(f), 3);
-                    // Each floor's own thickness is used only when no project-wide thickness was
-                    // found.
-                    double tH = slabThickM > 0 ? slabThickM : GetSlabThicknessM(f);
+                    double tH = GetSlabThicknessM(f);
                     return new { Area = a, Thick = Math.Round(tH, 3), Lv = GetLevelName(doc, f) };
                 }).ToList();
                 var flByLv = flData.GroupBy(x => x.Lv).OrderBy(g => g.Key);

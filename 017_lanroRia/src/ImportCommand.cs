@@ -84,7 +84,9 @@ namespace lanroRia
                             // close together.
                             if (Math.Abs(g.X1 - g.X2) < 1.0 && Math.Abs(g.Y1 - g.Y2) < 1.0) continue;
                             Line line = Line.CreateBound(new XYZ(g.X1 / UNIT_FT_TO_MM, g.Y1 / UNIT_FT_TO_MM, 0), new XYZ(g.X2 / UNIT_FT_TO_MM, g.Y2 / UNIT_FT_TO_MM, 0));
-                            Grid.Create(doc, line);
+                            Grid grid = Grid.Create(doc, line);
+                            // As with the levels, a name already taken leaves Revit's own name.
+                            try { grid.Name = g.Name; } catch {}
                         }
                     }
 

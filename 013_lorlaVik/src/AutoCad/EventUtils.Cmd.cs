@@ -13,8 +13,8 @@ namespace lorlaVik.AutoCad
 {
     /// <summary>
     /// Extension helpers that wire WPF controls to drawing commands. Recursion only enters panels
-    /// whose exact type is Grid or WrapPanel, so subclasses of those panels and other containers
-    /// are not walked.
+    /// whose exact type is Grid or WrapPanel (AssignCMDAsync also StackPanel and ScrollViewer), so
+    /// subclasses of those panels and other containers are not walked.
     /// </summary>
     public static class cmdUtils
     {
@@ -75,6 +75,8 @@ namespace lorlaVik.AutoCad
             // own tooltips.
             if (gr.GetType() == typeof(Grid)) foreach (UIElement grr in (gr as Grid).Children) AssignCMDAsync(grr, cmd);
             else if (gr.GetType() == typeof(WrapPanel)) foreach (UIElement grr in (gr as WrapPanel).Children) AssignCMDAsync(grr, cmd);
+            else if (gr.GetType() == typeof(StackPanel)) foreach (UIElement grr in (gr as StackPanel).Children) AssignCMDAsync(grr, cmd);
+            else if (gr.GetType() == typeof(ScrollViewer) && (gr as ScrollViewer).Content is UIElement svc) AssignCMDAsync(svc, cmd);
             else if (gr.GetType() == typeof(Image) && gr as Image is Image i && (cmd != "" || i.Name.Any(new[] { "CMD" })))
             {
                 if (tooltip.Length > 0) i.ToolTip = tooltip; i.Cursor = Cursors.Hand;

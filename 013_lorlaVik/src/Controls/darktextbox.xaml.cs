@@ -268,7 +268,7 @@ namespace lorlaVik.Controls
                 string t = AutoCad.Gets.GetLineType();
                 if (t != "") TB.Text = t;
             }
-            else if(prop == PickType.Textstring)
+            else if(prop == PickType.Textstring || prop == PickType.Text || prop == PickType.Text3d)
             {
                 string t = AutoCad.Gets.GetText();
                 if (t != "") TB.Text = t;
@@ -278,7 +278,7 @@ namespace lorlaVik.Controls
                 string t = AutoCad.Gets.GetLayerName();
                 if (t != "") TB.Text = t;
             }
-            else if (prop == PickType.GetFile)
+            else if (prop == PickType.GetFile || prop == PickType.OpenFileName || prop == PickType.DWG)
             {
                 List<string> getFiles = IO.Files.GetPath(kpath, Name, false, "", TB.Text, (b.Name.Any("2") ? Filter2 : Filter1));
                 if (getFiles.Any()) TB.Text = getFiles.FirstOrDefault();

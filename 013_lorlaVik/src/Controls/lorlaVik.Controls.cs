@@ -23,6 +23,11 @@ namespace lorlaVik.Controls
         GetSavePath,
         lhColor,
         OpenFolder,
-        MultipleBlockName
+        MultipleBlockName,
+        OpenFileName,
+        OpenFilesDia,
+        DWG,
+        Text,
+        Text3d
     }
 }

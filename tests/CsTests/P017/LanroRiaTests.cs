@@ -68,7 +68,7 @@ namespace CsTests.P017
             // "Tầng 1" at 0 reuses the template's Level 1; the other two levels are new, each with a plan view.
             Assert.Equal(new[] { "Level 1:0", "Tầng 2:3600", "Mái:6900" }, All<Level>(doc).Select(l => l.Name + ":" + Math.Round(l.Elevation * MM)));
             Assert.Equal(new[] { "MBKC - Tầng 2", "MBKC - Mái" }, All<ViewPlan>(doc).Select(v => v.Name));
-            Assert.Equal(4, All<Grid>(doc).Count);
+            Assert.Equal(new[] { "A", "B", "1", "2" }, All<Grid>(doc).Select(g => g.Name));
 
             var columns = Instances(doc, BuiltInCategory.OST_StructuralColumns);
             Assert.Equal(8, columns.Count);
@@ -103,10 +103,12 @@ namespace CsTests.P017
             // Columns: 4*2*(0.3+0.4)*3.6 + 4*2*(0.3+0.3)*3.3.
             Assert.Equal("36", totals["AF.81132"]);
             Assert.Equal("2.916", totals["AF.12213"]);
-            // Beams lose the two 0.3 m columns they frame into (5.4 and 3.9 m), sides at 0.5 - 0.12 slab.
-            Assert.Equal("36.456", totals["AF.81141"]);
-            Assert.Equal("3.1099", totals["AF.12313"]);
+            // Beams lose the two 0.3 m columns they frame into (5.4 and 3.9 m), sides at 0.5 less their level's slab:
+            // 0.12 on Tầng 2, 0.1 on Mái. Each slab is billed at its own thickness: 27*0.12 + 23.62*0.1.
+            Assert.Equal("37.2", totals["AF.81141"]);
+            Assert.Equal("3.1918", totals["AF.12313"]);
             Assert.Equal("50.62", totals["AF.81151"]);
+            Assert.Equal("5.602", totals["AF.12413"]);
         }
 
         [Fact]
