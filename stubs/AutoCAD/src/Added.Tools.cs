@@ -27,7 +27,7 @@ namespace Autodesk.AutoCAD.PlottingServices
     using System.Linq;
     using Autodesk.AutoCAD.DatabaseServices;
 
-    public enum RefreshCode { All = 0, AllDoIdleNoWait = 1, AllDoIdleWait = 2 }
+    public enum RefreshCode { All = 0 }
 
     /// <summary>One plot device's configuration: "None" has no paper, the PDF device the stand-in's sizes.</summary>
     public class PlotConfig

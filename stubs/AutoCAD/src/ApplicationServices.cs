@@ -13,7 +13,7 @@ using AcStandIn;
 
 namespace Autodesk.AutoCAD.ApplicationServices
 {
-    public enum DocumentLockMode { NotLocked = 0, AutoWrite = 1, Read = 4, ProtectedAutoWrite = 20, Write = 8, ExclusiveWrite = 8 }
+    public enum DocumentLockMode { Read = 4, Write = 8 }
 
     public sealed partial class DocumentLock : IDisposable
     {
@@ -35,17 +35,12 @@ namespace Autodesk.AutoCAD.ApplicationServices
         public bool IsActive => Application.DocumentManager.MdiActiveDocument == this;
         public bool IsReadOnly { get; internal set; }
         public bool IsNamedDrawing => System.IO.Path.IsPathRooted(Name);
-        public string CommandInProgress => Host.CurrentCommand ?? "";
-        public DocumentLockMode LockMode(bool includeMyLocks = false) => DocumentLockMode.Write;
         public Windows.Window Window { get; } = new Windows.Window();
         public object AcadDocument => new Interop.AcadDocument(this);
-        public object GetAcadDocument() => AcadDocument;
         public DocumentLock LockDocument() => new DocumentLock();
         public DocumentLock LockDocument(DocumentLockMode mode, string globalCommandName, string localCommandName, bool promptIfFails) => new DocumentLock();
         /// <summary>Queues the string; the host runs it after the current command.</summary>
         public void SendStringToExecute(string command, bool activate, bool wrapUpInactiveDoc, bool echoCommand) => Host.Queue(command);
-        public void CloseAndDiscard() => Application.DocumentManager.Remove(this);
-        public void CloseAndSave(string fileName) { Database.SaveAs(fileName, DwgVersion.Current); Application.DocumentManager.Remove(this); }
         public override string ToString() => Name;
 
         internal void RaiseCommandWillStart(string name) => CommandWillStart?.Invoke(this, new CommandEventArgs(name));
@@ -54,15 +49,9 @@ namespace Autodesk.AutoCAD.ApplicationServices
         public event CommandEventHandler CommandWillStart;
         public event CommandEventHandler CommandEnded;
         public event CommandEventHandler CommandCancelled;
-        public event CommandEventHandler CommandFailed;
-        public event CommandEventHandler UnknownCommand;
         public event EventHandler ImpliedSelectionChanged;
         public event DocumentBeginCloseEventHandler BeginDocumentClose;
-        public event EventHandler CloseWillStart;
         public event EventHandler ViewChanged;
-        public event LispWillStartEventHandler LispWillStart;
-        public event EventHandler LispEnded;
-        public event EventHandler LispCancelled;
     }
 
     public delegate void CommandEventHandler(object sender, CommandEventArgs e);
@@ -72,9 +61,7 @@ namespace Autodesk.AutoCAD.ApplicationServices
         public string GlobalCommandName { get; }
     }
     public delegate void DocumentBeginCloseEventHandler(object sender, DocumentBeginCloseEventArgs e);
-    public partial class DocumentBeginCloseEventArgs : EventArgs { public void Veto() { } }
-    public delegate void LispWillStartEventHandler(object sender, LispWillStartEventArgs e);
-    public partial class LispWillStartEventArgs : EventArgs { public string FirstLine { get; internal set; } }
+    public partial class DocumentBeginCloseEventArgs : EventArgs { }
     public delegate void DocumentCollectionEventHandler(object sender, DocumentCollectionEventArgs e);
     public partial class DocumentCollectionEventArgs : EventArgs
     {
@@ -87,8 +74,6 @@ namespace Autodesk.AutoCAD.ApplicationServices
         public DocumentDestroyedEventArgs(string fileName) { FileName = fileName; }
         public string FileName { get; }
     }
-    public delegate void DocumentLockModeChangedEventHandler(object sender, DocumentLockModeChangedEventArgs e);
-    public partial class DocumentLockModeChangedEventArgs : EventArgs { }
 
     public sealed partial class DocumentCollection : IEnumerable
     {
@@ -102,8 +87,6 @@ namespace Autodesk.AutoCAD.ApplicationServices
         }
         public Document CurrentDocument => MdiActiveDocument;
         public int Count => docs.Count;
-        public bool IsApplicationContext => false;
-        public bool DocumentActivationEnabled { get; set; } = true;
         internal Document NewDocument(string name, Database db)
         {
             var d = new Document(db, name); docs.Add(d);
@@ -119,8 +102,6 @@ namespace Autodesk.AutoCAD.ApplicationServices
             if (active == d) { active = docs.FirstOrDefault(); if (active != null) HostApplicationServices.WorkingDatabase = active.Database; }
             DocumentDestroyed?.Invoke(this, new DocumentDestroyedEventArgs(d.Name));
         }
-        public Document GetDocument(Database db) => docs.FirstOrDefault(d => d.Database == db);
-        public void ExecuteInApplicationContext(ExecuteInApplicationContextCallback callback, object userData) => callback(userData);
         public System.Threading.Tasks.Task ExecuteInCommandContextAsync(Func<object, System.Threading.Tasks.Task> callback, object userData) => callback(userData);
         public IEnumerator GetEnumerator() => docs.ToList().GetEnumerator();
         public event DocumentCollectionEventHandler DocumentActivated;
@@ -129,11 +110,8 @@ namespace Autodesk.AutoCAD.ApplicationServices
         public event DocumentDestroyedEventHandler DocumentDestroyed;
         public event DocumentCollectionEventHandler DocumentBecameCurrent;
         public event DocumentCollectionEventHandler DocumentToBeDeactivated;
-        public event DocumentCollectionEventHandler DocumentToBeActivated;
         public event DocumentCollectionEventHandler DocumentCreateStarted;
-        public event DocumentLockModeChangedEventHandler DocumentLockModeChanged;
     }
-    public delegate void ExecuteInApplicationContextCallback(object userData);
 
     public static partial class DocumentCollectionExtension
     {
@@ -152,13 +130,10 @@ namespace Autodesk.AutoCAD.ApplicationServices
             dc.MdiActiveDocument = d;
             return d;
         }
-        public static void CloseAll(this DocumentCollection dc) { foreach (Document d in dc) dc.Remove(d); }
     }
 
     public static partial class DocumentExtension
     {
-        public static void CloseAndDiscard(this Document d) => d.CloseAndDiscard();
-        public static void CloseAndSave(this Document d, string fileName) => d.CloseAndSave(fileName);
     }
 
     public static partial class Application
@@ -166,7 +141,6 @@ namespace Autodesk.AutoCAD.ApplicationServices
         public static DocumentCollection DocumentManager { get; } = new DocumentCollection();
         public static Windows.Window MainWindow { get; } = new Windows.Window();
         public static Version Version => new Version(24, 0);
-        public static bool IsQuiescent => true;
         public static object AcadApplication { get; } = new Interop.AcadApplication();
 
         public static System.Windows.Forms.DialogResult ShowModalDialog(System.Windows.Forms.Form form) => ShowModalDialog(null, form, true);
@@ -174,20 +148,28 @@ namespace Autodesk.AutoCAD.ApplicationServices
         public static System.Windows.Forms.DialogResult ShowModalDialog(System.Windows.Forms.IWin32Window owner, System.Windows.Forms.Form form, bool persist)
         {
             Host.Write("\n[dialog " + form.Name + " \"" + form.Text + "\"]");
-            // As in AutoCAD, a modal form that hides itself ends its dialog (Mono's ShowDialog would keep waiting).
-            EventHandler hidden = (s, e) => { if (!form.Visible && form.Modal && form.DialogResult == System.Windows.Forms.DialogResult.None) form.DialogResult = System.Windows.Forms.DialogResult.Cancel; };
-            form.VisibleChanged += hidden;
+            // As in AutoCAD, a modal form that hides itself ends its dialog (Mono's ShowDialog would keep waiting), and
+            // when it shows itself again (the user picked in the drawing) it stays open, modeless, and the user goes on in it.
+            bool hid = false, shownAgain = false;
+            EventHandler changed = (s, e) =>
+            {
+                if (!form.Modal || ByDialogLoop()) return;
+                if (!form.Visible && form.DialogResult == System.Windows.Forms.DialogResult.None) { form.DialogResult = System.Windows.Forms.DialogResult.Cancel; hid = true; }
+                else if (hid) shownAgain = form.Visible;
+            };
+            form.VisibleChanged += changed;
             var r = form.ShowDialog();
-            form.VisibleChanged -= hidden;
+            form.VisibleChanged -= changed;
             Host.Write("\n[dialog " + form.Name + " closed: " + r + "]");
+            if (shownAgain && !form.IsDisposed) { Host.Write("\n[dialog " + form.Name + " shown again, modeless]"); form.Show(); }
             return r;
         }
-        public static void ShowModelessDialog(System.Windows.Forms.Form form) => ShowModelessDialog(null, form, true);
-        public static void ShowModelessDialog(System.Windows.Forms.IWin32Window owner, System.Windows.Forms.Form form) => ShowModelessDialog(owner, form, true);
-        public static void ShowModelessDialog(System.Windows.Forms.IWin32Window owner, System.Windows.Forms.Form form, bool persist)
+        /// <summary>Whether the form's visibility changes by ShowDialog itself (its start or end), not by the form's code.</summary>
+        private static bool ByDialogLoop()
         {
-            Host.Write("\n[modeless dialog " + form.Name + " \"" + form.Text + "\"]");
-            form.Show();
+            var swf = typeof(System.Windows.Forms.Form).Assembly;
+            var caller = new System.Diagnostics.StackTrace().GetFrames().Select(f => f.GetMethod()).SkipWhile(m => m?.DeclaringType?.Assembly != swf).FirstOrDefault(m => m?.DeclaringType?.Assembly != swf);
+            return caller?.DeclaringType == typeof(Application);
         }
         public static bool? ShowModalWindow(System.Windows.Window window) => ShowModalWindow(IntPtr.Zero, window, true);
         public static bool? ShowModalWindow(IntPtr owner, System.Windows.Window window) => ShowModalWindow(owner, window, true);
@@ -201,15 +183,11 @@ namespace Autodesk.AutoCAD.ApplicationServices
 
         public static object GetSystemVariable(string name) => SysVars.Get(name);
         public static void SetSystemVariable(string name, object value) { SysVars.Set(name, value); SystemVariableChanged?.Invoke(null, new SystemVariableChangedEventArgs(name, true)); }
-        public static bool TryGetSystemVariable(string name, out object value) { value = SysVars.Get(name); return value != null; }
 
         public static event EventHandler Idle;
         public static event EventHandler QuitWillStart;
         public static event EventHandler BeginQuit;
-        public static event EventHandler EnterModal;
-        public static event EventHandler LeaveModal;
         public static event SystemVariableChangedEventHandler SystemVariableChanged;
-        public static event SystemVariableChangingEventHandler SystemVariableChanging;
         internal static void RaiseIdle() => Idle?.Invoke(null, EventArgs.Empty);
         internal static void RaiseQuit() { BeginQuit?.Invoke(null, EventArgs.Empty); QuitWillStart?.Invoke(null, EventArgs.Empty); }
     }
@@ -221,8 +199,6 @@ namespace Autodesk.AutoCAD.ApplicationServices
         public string Name { get; }
         public bool Changed { get; }
     }
-    public delegate void SystemVariableChangingEventHandler(object sender, SystemVariableChangingEventArgs e);
-    public partial class SystemVariableChangingEventArgs : EventArgs { public string Name { get; internal set; } }
 
     /// <summary>System variables: those the database keeps are read from it, the rest are kept here.</summary>
     internal static partial class SysVars
@@ -318,7 +294,6 @@ namespace Autodesk.AutoCAD.ApplicationServices.Core
         public static Version Version => ApplicationServices.Application.Version;
         public static object GetSystemVariable(string name) => ApplicationServices.Application.GetSystemVariable(name);
         public static void SetSystemVariable(string name, object value) => ApplicationServices.Application.SetSystemVariable(name, value);
-        public static bool TryGetSystemVariable(string name, out object value) => ApplicationServices.Application.TryGetSystemVariable(name, out value);
         public static void ShowAlertDialog(string message) => ApplicationServices.Application.ShowAlertDialog(message);
         public static void UpdateScreen() { }
         public static bool? ShowModalWindow(System.Windows.Window window) => ApplicationServices.Application.ShowModalWindow(window);

@@ -3,9 +3,9 @@ using System;
 
 namespace Autodesk.AutoCAD.Colors
 {
-    public enum ColorMethod { ByLayer = 192, ByBlock = 193, ByColor = 194, ByAci = 195, ByPen = 196, Foreground = 197, LayerOff = 198, LayerFrozen = 199, None = 200 }
+    public enum ColorMethod { ByLayer = 192, ByBlock = 193, ByColor = 194, ByAci = 195, Foreground = 197, None = 200 }
 
-    public enum TransparencyMethod { ByLayer = 0, ByBlock = 1, ByAlpha = 2, ErrorValue = 3 }
+    public enum TransparencyMethod { ByLayer = 0, ByBlock = 1, ByAlpha = 2 }
 
     public partial struct EntityColor
     {
@@ -26,7 +26,6 @@ namespace Autodesk.AutoCAD.Colors
         public Transparency(TransparencyMethod m) { Alpha = 255; TransparencyMethod = m; }
         public byte Alpha { get; }
         public TransparencyMethod TransparencyMethod { get; }
-        public bool IsByAlpha => TransparencyMethod == TransparencyMethod.ByAlpha;
         public bool IsByLayer => TransparencyMethod == TransparencyMethod.ByLayer;
         public bool IsByBlock => TransparencyMethod == TransparencyMethod.ByBlock;
     }
@@ -40,13 +39,10 @@ namespace Autodesk.AutoCAD.Colors
         public byte Green { get; }
         public byte Blue { get; }
         public string ColorName { get; private set; }
-        public string BookName { get; private set; }
         public bool IsByLayer => ColorMethod == ColorMethod.ByLayer;
         public bool IsByBlock => ColorMethod == ColorMethod.ByBlock;
         public bool IsByAci => ColorMethod == ColorMethod.ByAci;
         public bool IsByColor => ColorMethod == ColorMethod.ByColor;
-        public bool IsNone => ColorMethod == ColorMethod.None;
-        public bool IsForeground => ColorMethod == ColorMethod.Foreground;
         public EntityColor EntityColor => IsByColor ? new EntityColor(Red, Green, Blue) : new EntityColor(ColorMethod, ColorIndex);
         public static Color FromColorIndex(ColorMethod m, short index)
         {
@@ -56,10 +52,7 @@ namespace Autodesk.AutoCAD.Colors
         }
         public static Color FromRgb(byte r, byte g, byte b) => new Color(ColorMethod.ByColor, Aci.Nearest(r, g, b), r, g, b);
         public static Color FromColor(System.Drawing.Color c) => FromRgb(c.R, c.G, c.B);
-        public static Color FromNames(string colorName, string bookName) => new Color(ColorMethod.ByColor, -1, 0, 0, 0) { ColorName = colorName, BookName = bookName };
-        public static Color FromEntityColor(EntityColor e) => e.ColorMethod == ColorMethod.ByColor ? FromRgb(e.Red, e.Green, e.Blue) : FromColorIndex(e.ColorMethod, e.ColorIndex);
         public System.Drawing.Color ColorValue => System.Drawing.Color.FromArgb(Red, Green, Blue);
-        public string ColorNameForDisplay => ToString();
         public string Description => ToString();
         public override string ToString()
         {

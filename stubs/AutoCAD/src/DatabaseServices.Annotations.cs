@@ -15,11 +15,9 @@ namespace Autodesk.AutoCAD.DatabaseServices
     public enum AttachmentPoint
     {
         TopLeft = 1, TopCenter = 2, TopRight = 3, MiddleLeft = 4, MiddleCenter = 5, MiddleRight = 6, BottomLeft = 7,
-        BottomCenter = 8, BottomRight = 9, BaseLeft = 10, BaseCenter = 11, BaseRight = 12, BaseAlign = 13, BottomAlign = 14,
-        MiddleAlign = 15, TopAlign = 16, BaseFit = 17, BottomFit = 18, MiddleFit = 19, TopFit = 20, BaseMid = 21, BottomMid = 22,
-        MiddleMid = 23, TopMid = 24
+        BottomCenter = 8, BottomRight = 9, BaseAlign = 13, BaseFit = 17, MiddleMid = 23
     }
-    public enum FlowDirection { LeftToRight = 1, RightToLeft = 2, TopToBottom = 3, BottomToTop = 4, ByStyle = 5, NotSet = 0 }
+    public enum FlowDirection { LeftToRight = 1, RightToLeft = 2, TopToBottom = 3, BottomToTop = 4 }
 
     public partial class DBText : Entity
     {
@@ -100,7 +98,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             var a = Math.Atan2(dir.Y, dir.X); Rotation = a < 0 ? a + 2 * Math.PI : a;
         }
         public string getTextWithFieldCodes() => TextString;
-        public void ConvertFieldToText() { }
         internal override string Describe() => Head() + " at " + Position + " height=" + Fmt.N(Height) + (Rotation != 0 ? " rotation=" + Fmt.N(Rotation) : "") + " text=\"" + TextString + "\"";
     }
 
@@ -116,20 +113,14 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public double Width { get; set; }
         public double Rotation { get; set; }
         public double LineSpacingFactor { get; set; } = 1;
-        public LineSpacingStyle LineSpacingStyle { get; set; }
         public Vector3d Normal { get; set; } = Vector3d.ZAxis;
         public Vector3d Direction { get => new Vector3d(Math.Cos(Rotation), Math.Sin(Rotation), 0); set { var a = Math.Atan2(value.Y, value.X); Rotation = a; } }
         public AttachmentPoint Attachment { get; set; } = AttachmentPoint.TopLeft;
         public FlowDirection FlowDirection { get; set; } = FlowDirection.LeftToRight;
-        public bool BackgroundFill { get; set; }
-        public bool UseBackgroundColor { get; set; }
-        public Color BackgroundFillColor { get; set; }
-        public double BackgroundScaleFactor { get; set; } = 1.5;
         public ObjectId TextStyleId { get => textStyleId; set => textStyleId = value; }
         public string TextStyleName => (textStyleId.obj as TextStyleTableRecord)?.Name ?? "Standard";
         public double ActualHeight => Text.Split('\n').Length * TextHeight * 1.667 * LineSpacingFactor;
         public double ActualWidth => Text.Split('\n').Max(l => l.Length) * TextHeight * 0.8;
-        public void SetAttachmentMovingLocation(AttachmentPoint a) { Attachment = a; }
         public static string Plain(string s)
         {
             // strip the common formatting codes: \P paragraphs, {\..;} groups, \~ and escapes
@@ -161,17 +152,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
                 t.SetPropertiesFrom(this); result.Add(t);
             }
         }
-        public void ExplodeFragments(MTextFragmentCallback cb) { foreach (var l in Text.Split('\n')) if (cb(new MTextFragment { Text = l, CapsHeight = TextHeight, Location = Location }, null) == MTextFragmentCallbackStatus.Terminate) break; }
         internal override string Describe() => Head() + " at " + Location + " height=" + Fmt.N(TextHeight) + " text=\"" + Text.Replace("\n", "\\n") + "\"";
-    }
-    public enum LineSpacingStyle { AtLeast = 1, Exactly = 2 }
-    public enum MTextFragmentCallbackStatus { Continue = 1, Terminate = 0 }
-    public delegate MTextFragmentCallbackStatus MTextFragmentCallback(MTextFragment fragment, object userData);
-    public partial class MTextFragment
-    {
-        public string Text { get; set; }
-        public double CapsHeight { get; set; }
-        public Point3d Location { get; set; }
     }
 
     public partial class AttributeDefinition : DBText
@@ -183,10 +164,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public string Prompt { get; set; } = "";
         public bool Constant { get; set; }
         public bool Invisible { get; set; }
-        public bool Verifiable { get; set; }
         public bool Preset { get; set; }
-        public bool LockPositionInBlock { get; set; }
-        public bool IsMTextAttributeDefinition { get; set; }
         internal override string Describe() => Head() + " tag=" + Tag + " at " + Position + " default=\"" + TextString + "\"";
     }
 
@@ -197,7 +175,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public string Tag { get; set; } = "";
         public bool Invisible { get; set; }
         public bool IsConstant { get; set; }
-        public bool LockPositionInBlock { get; set; }
         public bool IsMTextAttribute { get; set; }
         public void SetAttributeFromBlock(Matrix3d blockTransform) { TransformBy(blockTransform); }
         public void SetAttributeFromBlock(AttributeDefinition def, Matrix3d blockTransform)
@@ -239,7 +216,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public Vector3d Normal { get; set; } = Vector3d.ZAxis;
         public ObjectId BlockTableRecord { get => blockTableRecord; set => blockTableRecord = value; }
         public ObjectId DynamicBlockTableRecord => blockTableRecord;
-        public ObjectId AnonymousBlockTableRecord => ObjectId.Null;
         public string Name => (blockTableRecord.obj as BlockTableRecord)?.Name ?? "";
         public bool IsDynamicBlock => false;
         public DynamicBlockReferencePropertyCollection DynamicBlockReferencePropertyCollection { get; } = new DynamicBlockReferencePropertyCollection();
@@ -261,9 +237,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
                 ScaleFactors = new Scale3d(sx, sy, ScaleFactors.Z);
             }
         }
-        public void ResetBlock() { }
-        public void ConvertToStaticBlock() { }
-        public void ConvertToStaticBlock(string newName) { }
         internal override void OnAppended() { }
         internal IEnumerable<Entity> Exploded()
         {
@@ -327,21 +300,16 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public string DimensionStyleName { get => (dimStyleId.obj as DimStyleTableRecord)?.Name ?? "Standard"; set { var d = db ?? HostApplicationServices.WorkingDatabase; dimStyleId = ((DimStyleTable)d.DimStyleTableId.obj)[value]; } }
         public string DimensionText { get; set; } = "";
         public Point3d TextPosition { get; set; }
-        public double TextRotation { get; set; }
         public bool UsingDefaultTextPosition { get; set; } = true;
         public Vector3d Normal { get; set; } = Vector3d.ZAxis;
         public double Elevation { get; set; }
-        public double HorizontalRotation { get; set; }
         public ObjectId DimBlockId { get; set; }
-        public Point3d DimBlockPosition { get; set; }
         public string Prefix { get; set; } = "";
         public string Suffix { get; set; } = "";
-        public string FormatMeasurement(double measurement, string dimensionText) => Fmt.N(measurement);
         public abstract double Measurement { get; }
         public void GenerateLayout() { }
         public void RecomputeDimensionBlock(bool forceUpdate) { }
         public void SetDimstyleData(DimStyleTableRecord r) { dimStyleId = r.ObjectId; }
-        public DimStyleTableRecord GetDimstyleData() => dimStyleId.obj as DimStyleTableRecord ?? new DimStyleTableRecord();
         internal string TextShown => string.IsNullOrEmpty(DimensionText) || DimensionText == "<>" ? Prefix + Fmt.N(Measurement * Dimlfac) + Suffix : DimensionText.Replace("<>", Fmt.N(Measurement * Dimlfac));
         internal override string Describe() => Head() + " style=" + DimensionStyleName + " measurement=" + Fmt.N(Measurement) + " text=\"" + TextShown + "\"" + DimPoints();
         internal virtual string DimPoints() => "";
@@ -428,7 +396,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public Point3d XLine1Point { get; set; }
         public Point3d XLine2Point { get; set; }
         public Point3d ArcPoint { get; set; }
-        public int ArcSymbolType { get; set; }
         public override double Measurement => (XLine1Point - Center).GetAngleTo(XLine2Point - Center) * Center.DistanceTo(XLine1Point);
         public override void TransformBy(Matrix3d m) { Center = Center.TransformBy(m); XLine1Point = XLine1Point.TransformBy(m); XLine2Point = XLine2Point.TransformBy(m); ArcPoint = ArcPoint.TransformBy(m); }
     }
@@ -475,11 +442,8 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
     // ---------- hatches ----------
 
-    public enum HatchPatternType { UserDefined = 0, PreDefined = 1, CustomDefined = 2 }
-    [Flags] public enum HatchLoopTypes { Default = 0, External = 1, Polyline = 2, Derived = 4, Textbox = 8, Outermost = 16, NotClosed = 32, SelfIntersecting = 64, TextIsland = 128, Duplicate = 256 }
-    public enum HatchStyle { Normal = 0, Outer = 1, Ignore = 2 }
-    public enum HatchObjectType { HatchObject = 0, GradientObject = 1 }
-    public enum GradientPatternType { PreDefinedGradient = 0, UserDefinedGradient = 1 }
+    public enum HatchPatternType { UserDefined = 0, PreDefined = 1 }
+    [Flags] public enum HatchLoopTypes { Default = 0, External = 1, Polyline = 2, Derived = 4, Textbox = 8, Outermost = 16, Duplicate = 256 }
 
     public partial struct BulgeVertex
     {
@@ -527,16 +491,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public double PatternScale { get; set; } = 1;
         public double PatternAngle { get; set; }
         public double PatternSpace { get; set; } = 1;
-        public bool PatternDouble { get; set; }
         public bool Associative { get; set; }
-        public HatchStyle HatchStyle { get; set; }
-        public HatchObjectType HatchObjectType { get; set; }
-        public bool IsGradient => HatchObjectType == HatchObjectType.GradientObject;
-        public bool IsSolidFill => string.Equals(PatternName, "SOLID", StringComparison.OrdinalIgnoreCase);
-        public string GradientName { get; private set; } = "";
-        public double GradientAngle { get; set; }
-        public float GradientShift { get; set; }
-        public bool GradientOneColorMode { get; set; }
         public Color BackgroundColor { get; set; }
         public Vector3d Normal { get; set; } = Vector3d.ZAxis;
         public double Elevation { get; set; }
@@ -544,8 +499,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public int NumberOfLoops => loops.Count;
         public Plane GetPlane() => new Plane(Point3d.Origin + Normal * Elevation, Normal);
         public void SetHatchPattern(HatchPatternType type, string name) { PatternType = type; PatternName = name; }
-        public void SetGradient(GradientPatternType type, string name) { GradientName = name; HatchObjectType = HatchObjectType.GradientObject; }
-        public void SetGradientColors(GradientColor[] colors) { }
         public void AppendLoop(HatchLoopTypes type, ObjectIdCollection ids)
         {
             // a loop from closed boundary curves: their vertices as a polyline loop
@@ -567,12 +520,9 @@ namespace Autodesk.AutoCAD.DatabaseServices
             loops.Add(l);
         }
         public void AppendLoop(HatchLoop loop) { loops.Add(loop); }
-        public void InsertLoopAt(int index, HatchLoopTypes type, ObjectIdCollection ids) { AppendLoop(type, ids); var l = loops.Last(); loops.RemoveAt(loops.Count - 1); loops.Insert(index, l); }
         public void RemoveLoopAt(int i) => loops.RemoveAt(i);
         public HatchLoop GetLoopAt(int i) => loops[i];
-        public HatchLoopTypes LoopTypeAt(int i) => loops[i].LoopType;
         public void EvaluateHatch(bool underEstimateNumLines) { }
-        public ObjectIdCollection GetAssociatedObjectIds() => new ObjectIdCollection();
         /// <summary>Outer loops add, inner loops take away.</summary>
         public double Area
         {
@@ -603,12 +553,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         }
         internal override string Describe() => Head() + " pattern=" + PatternName + " scale=" + Fmt.N(PatternScale) + " loops=" + loops.Count + " area=" + Fmt.N(Area);
     }
-    public partial struct GradientColor
-    {
-        public GradientColor(Color c, float value) { Color = c; Value = value; }
-        public Color Color { get; }
-        public float Value { get; }
-    }
 
     // ---------- leaders ----------
 
@@ -619,11 +563,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public int NumVertices => pts.Count;
         public int AppendVertex(Point3d p) { pts.Add(p); return pts.Count - 1; }
         public Point3d VertexAt(int i) => pts[i];
-        public void SetVertexAt(int i, Point3d p) => pts[i] = p;
-        public void RemoveLastVertex() => pts.RemoveAt(pts.Count - 1);
         public bool HasArrowHead { get; set; } = true;
-        public bool HasHookLine { get; set; }
-        public bool IsSplined { get; set; }
         public ObjectId Annotation { get; set; }
         public ObjectId DimensionStyle { get => dimStyleId; set => dimStyleId = value; }
         public double Dimasz { get; set; } = 2.5;
@@ -631,7 +571,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public double Dimscale { get; set; } = 1;
         public ObjectId Dimldrblk { get; set; }
         public Color Dimclrd { get; set; }
-        public void EvaluateLeader() { }
         public Vector3d Normal { get; set; } = Vector3d.ZAxis;
         internal override List<Piece> Pieces()
         {
@@ -643,29 +582,15 @@ namespace Autodesk.AutoCAD.DatabaseServices
         internal override string Describe() => Head() + " vertices=" + string.Join(" ", pts);
     }
 
-    public enum ContentType { NoneContent = 0, BlockContent = 1, MTextContent = 2, ToleranceContent = 3 }
+    public enum ContentType { MTextContent = 2 }
 
     public partial class MLeader : Entity
     {
         internal List<List<Point3d>> lines = new List<List<Point3d>>();
         public ContentType ContentType { get; set; } = ContentType.MTextContent;
         public MText MText { get; set; }
-        public ObjectId MLeaderStyle { get; set; }
         public double ArrowSize { get; set; } = 2.5;
-        public double LandingGap { get; set; }
-        public bool EnableLanding { get; set; } = true;
-        public bool EnableDogleg { get; set; } = true;
-        public double DoglegLength { get; set; }
-        public Point3d TextLocation { get => MText?.Location ?? Point3d.Origin; set { if (MText != null) MText.Location = value; } }
         public int AddLeader() { lines.Add(new List<Point3d>()); return lines.Count - 1; }
-        public int AddLeaderLine(int leaderIndex) { if (lines.Count == 0) lines.Add(new List<Point3d>()); return leaderIndex; }
-        public int AddLeaderLine(Point3d p) { lines.Add(new List<Point3d> { p }); return lines.Count - 1; }
-        public void AddFirstVertex(int line, Point3d p) => lines[line].Insert(0, p);
-        public void AddLastVertex(int line, Point3d p) => lines[line].Add(p);
-        public void SetFirstVertex(int line, Point3d p) { if (lines[line].Count == 0) lines[line].Add(p); else lines[line][0] = p; }
-        public void SetLastVertex(int line, Point3d p) { if (lines[line].Count == 0) lines[line].Add(p); else lines[line][lines[line].Count - 1] = p; }
-        public Point3d GetFirstVertex(int line) => lines[line][0];
-        public Point3d GetLastVertex(int line) => lines[line].Last();
         internal override IEnumerable<Point3d> ExtentPoints() => lines.SelectMany(l => l).Concat(MText != null ? MText.ExtentPoints() : Enumerable.Empty<Point3d>());
         public override void TransformBy(Matrix3d m) { foreach (var l in lines) for (int i = 0; i < l.Count; i++) l[i] = l[i].TransformBy(m); MText?.TransformBy(m); }
         internal override string Describe() => Head() + " vertices=" + string.Join(" ", lines.SelectMany(l => l)) + " text=\"" + (MText?.Text ?? "") + "\"";
@@ -748,7 +673,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
     {
         private readonly List<Point2d> boundary = new List<Point2d>();
         public void SetFrom(Point2dCollection points, Vector3d normal) { boundary.Clear(); foreach (Point2d p in points) boundary.Add(p); }
-        public Point2dCollection GetVertices() => new Point2dCollection(boundary.ToArray());
         internal override IEnumerable<Point3d> ExtentPoints() => boundary.Select(p => new Point3d(p.X, p.Y, 0));
         public override void TransformBy(Matrix3d m) { for (int i = 0; i < boundary.Count; i++) { var q = new Point3d(boundary[i].X, boundary[i].Y, 0).TransformBy(m); boundary[i] = new Point2d(q.X, q.Y); } }
         internal override string Describe() => Head() + " boundary=" + string.Join(" ", boundary);

@@ -6,80 +6,47 @@ namespace Autodesk.AutoCAD.DatabaseServices
 {
     public partial class DimStyleTableRecord : SymbolTableRecord
     {
-        public double Dimaltf { get; set; } = 25.4;
-        public double Dimaltrnd { get; set; }
         public double Dimasz { get; set; } = 2.5;
         public double Dimcen { get; set; } = 2.5;
         public double Dimdle { get; set; }
         public double Dimdli { get; set; } = 3.75;
         public double Dimexe { get; set; } = 1.25;
         public double Dimexo { get; set; } = 0.625;
-        public double Dimfxlen { get; set; }
         public double Dimgap { get; set; } = 0.625;
-        public double Dimjogang { get; set; }
         public double Dimlfac { get; set; } = 1;
         public double Dimrnd { get; set; }
         public double Dimscale { get; set; } = 1;
-        public double Dimtfac { get; set; } = 1;
-        public double Dimtm { get; set; }
-        public double Dimtp { get; set; }
         public double Dimtsz { get; set; }
-        public double Dimtvp { get; set; }
         public double Dimtxt { get; set; } = 2.5;
-        public int Dimadec { get; set; } = 0;
         public int Dimaltd { get; set; }
-        public int Dimaltu { get; set; }
         public int Dimalttd { get; set; }
         public int Dimatfit { get; set; } = 3;
-        public int Dimaunit { get; set; }
-        public int Dimazin { get; set; }
         public int Dimdec { get; set; } = 4;
-        public int Dimfrac { get; set; }
-        public int Dimjust { get; set; }
-        public int Dimlunit { get; set; } = 2;
         public int Dimtad { get; set; }
         public int Dimtdec { get; set; }
         public int Dimtmove { get; set; }
-        public int Dimtolj { get; set; }
         public int Dimtzin { get; set; }
         public int Dimzin { get; set; }
-        public int Dimarcsym { get; set; }
         public int Dimaltz { get; set; }
         public int Dimalttz { get; set; }
-        public bool Dimalt { get; set; }
-        public bool Dimlim { get; set; }
         public bool Dimsah { get; set; }
         public bool Dimsd1 { get; set; }
         public bool Dimsd2 { get; set; }
         public bool Dimse1 { get; set; }
         public bool Dimse2 { get; set; }
-        public bool Dimsoxd { get; set; } = false;
         public bool Dimtih { get; set; } = true;
         public bool Dimtix { get; set; }
         public bool Dimtofl { get; set; }
         public bool Dimtoh { get; set; } = true;
-        public bool Dimtol { get; set; }
-        public bool Dimupt { get; set; }
-        public bool DimfxlenOn { get; set; }
-        public bool Dimtxtdirection { get; set; }
         public ObjectId Dimblk { get; set; }
         public ObjectId Dimblk1 { get; set; }
         public ObjectId Dimblk2 { get; set; }
         public ObjectId Dimldrblk { get; set; }
         public ObjectId Dimtxsty { get; set; }
-        public ObjectId Dimltype { get; set; }
-        public ObjectId Dimltex1 { get; set; }
-        public ObjectId Dimltex2 { get; set; }
         public Color Dimclrd { get; set; } = Color.FromColorIndex(ColorMethod.ByBlock, 0);
         public Color Dimclre { get; set; } = Color.FromColorIndex(ColorMethod.ByBlock, 0);
         public Color Dimclrt { get; set; } = Color.FromColorIndex(ColorMethod.ByBlock, 0);
-        public string Dimapost { get; set; } = "";
-        public string Dimpost { get; set; } = "";
-        public char Dimdsep { get; set; } = '.';
-        public LineWeight Dimlwd { get; set; } = LineWeight.ByBlock;
-        public LineWeight Dimlwe { get; set; } = LineWeight.ByBlock;
         public void CopyFrom(DimStyleTableRecord other) { foreach (var p in typeof(DimStyleTableRecord).GetProperties()) if (p.CanWrite && p.Name.StartsWith("Dim")) p.SetValue(this, p.GetValue(other)); }
-        public bool IsModifiedForRecompute => false;
     }
 
     /// <summary>A dimension reads its style's variables until it sets one: then it keeps its own copy (an override).</summary>
@@ -100,13 +67,10 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public double Dimscale { get => Vars.Dimscale; set => Own.Dimscale = value; }
         public double Dimtsz { get => Vars.Dimtsz; set => Own.Dimtsz = value; }
         public double Dimtxt { get => Vars.Dimtxt; set => Own.Dimtxt = value; }
-        public int Dimadec { get => Vars.Dimadec; set => Own.Dimadec = value; }
         public int Dimaltd { get => Vars.Dimaltd; set => Own.Dimaltd = value; }
         public int Dimalttd { get => Vars.Dimalttd; set => Own.Dimalttd = value; }
         public int Dimatfit { get => Vars.Dimatfit; set => Own.Dimatfit = value; }
         public int Dimdec { get => Vars.Dimdec; set => Own.Dimdec = value; }
-        public int Dimjust { get => Vars.Dimjust; set => Own.Dimjust = value; }
-        public int Dimlunit { get => Vars.Dimlunit; set => Own.Dimlunit = value; }
         public int Dimtad { get => Vars.Dimtad; set => Own.Dimtad = value; }
         public int Dimtdec { get => Vars.Dimtdec; set => Own.Dimtdec = value; }
         public int Dimtmove { get => Vars.Dimtmove; set => Own.Dimtmove = value; }
@@ -114,7 +78,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public int Dimzin { get => Vars.Dimzin; set => Own.Dimzin = value; }
         public int Dimaltz { get => Vars.Dimaltz; set => Own.Dimaltz = value; }
         public int Dimalttz { get => Vars.Dimalttz; set => Own.Dimalttz = value; }
-        public bool Dimalt { get => Vars.Dimalt; set => Own.Dimalt = value; }
         public bool Dimsah { get => Vars.Dimsah; set => Own.Dimsah = value; }
         public bool Dimsd1 { get => Vars.Dimsd1; set => Own.Dimsd1 = value; }
         public bool Dimsd2 { get => Vars.Dimsd2; set => Own.Dimsd2 = value; }
@@ -132,7 +95,5 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public Color Dimclrd { get => Vars.Dimclrd; set => Own.Dimclrd = value; }
         public Color Dimclre { get => Vars.Dimclre; set => Own.Dimclre = value; }
         public Color Dimclrt { get => Vars.Dimclrt; set => Own.Dimclrt = value; }
-        public string Dimapost { get => Vars.Dimapost; set => Own.Dimapost = value; }
-        public string Dimpost { get => Vars.Dimpost; set => Own.Dimpost = value; }
     }
 }

@@ -14,11 +14,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
     public enum LineWeight
     {
-        ByLineWeightDefault = -3, ByBlock = -2, ByLayer = -1, LineWeight000 = 0, LineWeight005 = 5, LineWeight009 = 9,
-        LineWeight013 = 13, LineWeight015 = 15, LineWeight018 = 18, LineWeight020 = 20, LineWeight025 = 25, LineWeight030 = 30,
-        LineWeight035 = 35, LineWeight040 = 40, LineWeight050 = 50, LineWeight053 = 53, LineWeight060 = 60, LineWeight070 = 70,
-        LineWeight080 = 80, LineWeight090 = 90, LineWeight100 = 100, LineWeight106 = 106, LineWeight120 = 120,
-        LineWeight140 = 140, LineWeight158 = 158, LineWeight200 = 200, LineWeight211 = 211
+        ByLineWeightDefault = -3, ByBlock = -2, ByLayer = -1, LineWeight050 = 50
     }
 
     /// <summary>A piece of a curve: a line or an arc over a parameter range.</summary>
@@ -187,10 +183,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public bool Visible { get; set; } = true;
         public Transparency Transparency { get; set; }
         public string Material { get; set; } = "ByLayer";
-        public ObjectId MaterialId { get; set; }
-        public string PlotStyleName { get; set; } = "ByLayer";
-        public bool CastShadows { get; set; }
-        public bool ReceiveShadows { get; set; }
         public ObjectId BlockId => ownerId;
         public string BlockName => (ownerId.obj as BlockTableRecord)?.Name ?? "";
         public bool IsPlanar => true;
@@ -240,7 +232,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public Extents3d? Bounds { get { try { return GeometricExtents; } catch (Runtime.Exception) { return null; } } }
 
         public virtual void TransformBy(Matrix3d m) { }
-        public Entity GetTransformedCopy(Matrix3d m) { var c = (Entity)Clone(); c.TransformBy(m); return c; }
         public virtual void Explode(DBObjectCollection result) { throw new Runtime.Exception(ErrorStatus.NotApplicable, "cannot explode " + GetType().Name); }
 
         public void IntersectWith(Entity other, Intersect mode, Point3dCollection points, IntPtr thisGsMarker, IntPtr otherGsMarker) => IntersectWith(other, mode, points, 0L, 0L);
@@ -268,8 +259,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         {
             foreach (var p in ExtentPoints()) grips.Add(p);
         }
-        public void GetStretchPoints(Point3dCollection pts) { foreach (var p in ExtentPoints()) pts.Add(p); }
-        public void MoveStretchPointsAt(IntegerCollection indices, Vector3d offset) => TransformBy(Matrix3d.Displacement(offset));
 
         /// <summary>One line describing the entity for the host runner's listing.</summary>
         internal virtual string Describe() => DxfNames.Of(GetType()) + " layer=" + Layer;
@@ -353,8 +342,10 @@ namespace Autodesk.AutoCAD.DatabaseServices
         }
         public Vector3d GetFirstDerivative(double param) { CheckParam(param); return PieceAt(param, Pieces()).Tangent(param); }
         public Vector3d GetFirstDerivative(Point3d p) => GetFirstDerivative(GetParameterAtPoint(p));
-        public Vector3d GetSecondDerivative(double param) => new Vector3d();
-        public Vector3d GetSecondDerivative(Point3d p) => new Vector3d();
+        /// <summary>Nil on a line; on an arc (or a polyline's arc segment) taken by its angle, as AutoCAD gives it: the
+        /// vector from the point to the centre.</summary>
+        public Vector3d GetSecondDerivative(double param) { CheckParam(param); return PieceAt(param, Pieces()) is ArcPiece a ? a.C - a.At(param) : new Vector3d(); }
+        public Vector3d GetSecondDerivative(Point3d p) => GetSecondDerivative(GetParameterAtPoint(p));
         public Plane GetPlane() => new Plane(StartPoint, CurveNormal);
 
         public virtual DBObjectCollection GetOffsetCurves(double offsetDist)
@@ -364,7 +355,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             if (c != null) { c.SetPropertiesFrom(this); r.Add(c); }
             return r;
         }
-        public DBObjectCollection GetOffsetCurvesGivenPlaneNormal(Vector3d normal, double offsetDist) => GetOffsetCurves(offsetDist);
         internal virtual Curve OffsetCurve(double d) => throw new Runtime.Exception(ErrorStatus.NotImplementedYet, "offset of " + GetType().Name);
 
         public virtual DBObjectCollection GetSplitCurves(DoubleCollection parameters)
@@ -421,8 +411,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             if (ps.Count == 1 && ps[0] is ArcPiece ap) return new CircularArc3d(ap.C, ap.N, ap.Xr, ap.R, ap.A0, ap.A0 + ap.Sweep);
             throw new Runtime.Exception(ErrorStatus.NotImplementedYet, "GetGeCurve of " + GetType().Name);
         }
-        public Curve GetProjectedCurve(Plane p, Vector3d dir) => (Curve)GetTransformedCopy(Matrix3d.Projection(p, dir));
-        public Curve GetOrthoProjectedCurve(Plane p) => (Curve)GetTransformedCopy(Matrix3d.Projection(p, p.Normal));
         public static Curve CreateFromGeCurve(Curve3d c)
         {
             if (c is LineSegment3d ls) return new Line(ls.StartPoint, ls.EndPoint);
@@ -543,15 +531,12 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public double Elevation { get; set; }
         public Vector3d Normal { get; set; } = Vector3d.ZAxis;
         public double Thickness { get; set; }
-        public bool Plinegen { get; set; }
         public double ConstantWidth
         {
             get => v.Count == 0 ? 0 : v[0].Sw;
             set { for (int i = 0; i < v.Count; i++) { var x = v[i]; x.Sw = x.Ew = value; v[i] = x; } }
         }
-        public bool HasWidth => v.Any(x => x.Sw != 0 || x.Ew != 0);
         public bool HasBulges => v.Any(x => x.Bulge != 0);
-        public bool IsOnlyLines => !HasBulges;
         public int NumberOfVertices => v.Count;
         public double Length => NumberOfSegments() == 0 ? 0 : Pieces().Sum(p => p.Length);
         internal override Vector3d CurveNormal => Normal;
@@ -570,11 +555,8 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public void SetPointAt(int i, Point2d p) { Check(i); var x = v[i]; x.P = p; v[i] = x; }
         public double GetBulgeAt(int i) { Check(i); return v[i].Bulge; }
         public void SetBulgeAt(int i, double b) { Check(i); var x = v[i]; x.Bulge = b; v[i] = x; }
-        public double GetStartWidthAt(int i) { Check(i); return v[i].Sw; }
-        public double GetEndWidthAt(int i) { Check(i); return v[i].Ew; }
         public void SetStartWidthAt(int i, double w) { Check(i); var x = v[i]; x.Sw = w; v[i] = x; }
         public void SetEndWidthAt(int i, double w) { Check(i); var x = v[i]; x.Ew = w; v[i] = x; }
-        public bool OnSegmentAt(int i, Point2d p, double param) => GetSegmentType(i) != SegmentType.Empty;
         public SegmentType GetSegmentType(int i)
         {
             Check(i);
@@ -590,11 +572,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             var p = Seg(i) as ArcPiece; if (p == null) throw new Runtime.Exception(ErrorStatus.InvalidInput, "not an arc segment");
             var n = p.Sweep < 0 ? p.N.Negate() : p.N; var s = p.At(p.P0);
             return new CircularArc3d(p.C, n, (s - p.C).GetNormal(), p.R, 0, Math.Abs(p.Sweep));
-        }
-        public CircularArc2d GetArcSegment2dAt(int i)
-        {
-            var p = Seg(i) as ArcPiece; if (p == null) throw new Runtime.Exception(ErrorStatus.InvalidInput, "not an arc segment");
-            return new CircularArc2d(To2d(p.At(p.P0)), To2d(p.At((p.P0 + p.P1) / 2)), To2d(p.At(p.P1)));
         }
         private Piece Seg(int i)
         {
@@ -723,8 +700,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             }
         }
         public void ConvertFrom(Entity e, bool transferId) { }
-        public void MinimizeMemory() { }
-        public void MaximizeMemory() { }
         internal override string Describe()
         {
             var pts = string.Join(" ", v.Select(x => To3d(x.P).ToString() + (x.Bulge != 0 ? "b" + Fmt.N(x.Bulge) : "")));
@@ -732,9 +707,8 @@ namespace Autodesk.AutoCAD.DatabaseServices
         }
     }
 
-    public enum Poly2dType { SimplePoly = 0, FitCurvePoly = 1, QuadSplinePoly = 2, CubicSplinePoly = 3 }
-    public enum Poly3dType { SimplePoly = 0, QuadSplinePoly = 1, CubicSplinePoly = 2 }
-    public enum Vertex3dType { SimpleVertex = 0, ControlVertex = 1, FitVertex = 2 }
+    public enum Poly2dType { SimplePoly = 0 }
+    public enum Poly3dType { SimplePoly = 0 }
 
     /// <summary>A 3D polyline; its vertices are objects owned by it, put in the database when it is enumerated.</summary>
     public partial class Polyline3d : Curve, System.Collections.IEnumerable, IOwner
@@ -755,7 +729,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             return r;
         }
         public ObjectId AppendVertex(PolylineVertex3d vx) { verts.Add(vx); return db == null ? ObjectId.Null : db.AddObject(vx, ObjectId); }
-        public ObjectId InsertVertexAt(ObjectId indexVertexId, PolylineVertex3d vx) { var i = verts.FindIndex(v => v.ObjectId == indexVertexId); verts.Insert(i + 1, vx); return db == null ? ObjectId.Null : db.AddObject(vx, ObjectId); }
         public System.Collections.IEnumerator GetEnumerator()
         {
             foreach (var v in verts.ToList()) { if (db != null && v.db == null) db.AddObject(v, ObjectId); if (!v.erased) yield return v.ObjectId; }
@@ -773,7 +746,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public override void ReverseCurve() => verts.Reverse();
         public override void Explode(DBObjectCollection result) { foreach (LinePiece p in Pieces()) { var l = new Line(p.A, p.B); l.SetPropertiesFrom(this); result.Add(l); } }
         public override object Clone() { var c = (Polyline3d)base.Clone(); c.verts = verts.Where(v => !v.erased).Select(v => new PolylineVertex3d(v.Position)).ToList(); return c; }
-        public void ConvertToPolyType(Poly3dType t) { PolyType = t; }
         internal override string Describe() => Head() + (closed ? " closed" : "") + " vertices=" + string.Join(" ", pts) + LengthText();
     }
 
@@ -782,12 +754,9 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public PolylineVertex3d() { }
         public PolylineVertex3d(Point3d p) { Position = p; }
         public Point3d Position { get; set; }
-        public Vertex3dType VertexType { get; set; }
         internal override IEnumerable<Point3d> ExtentPoints() { yield return Position; }
         public override void TransformBy(Matrix3d m) { Position = Position.TransformBy(m); }
     }
-
-    public enum Vertex2dType { SimpleVertex = 0, CurveFitVertex = 1, SplineFitVertex = 2, SplineControlVertex = 3 }
 
     public partial class Vertex2d : Entity
     {
@@ -798,8 +767,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public double StartWidth { get; set; }
         public double EndWidth { get; set; }
         public double Tangent { get; set; }
-        public bool TangentUsed { get; set; }
-        public Vertex2dType VertexType { get; set; }
         internal override IEnumerable<Point3d> ExtentPoints() { yield return Position; }
         public override void TransformBy(Matrix3d m) { Position = Position.TransformBy(m); }
     }
@@ -821,8 +788,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public Vector3d Normal { get; set; } = Vector3d.ZAxis;
         public double Thickness { get; set; }
         public double ConstantWidth { get; set; }
-        public double DefaultStartWidth { get; set; }
-        public double DefaultEndWidth { get; set; }
         public double Length => Pieces().Sum(p => p.Length);
         internal override Vector3d CurveNormal => Normal;
         private List<Vertex2d> Live => verts.Where(v => !v.erased).ToList();
@@ -848,8 +813,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             foreach (var v in Live) pl.AddVertexAt(i++, new Point2d(v.Position.X, v.Position.Y), v.Bulge, v.StartWidth, v.EndWidth);
             pl.Explode(result);
         }
-        public void ConvertToPolyType(Poly2dType t) { PolyType = t; }
-        public void Straighten() { PolyType = Poly2dType.SimplePoly; }
         internal override string Describe() => Head() + (closed ? " closed" : "") + " vertices=" + string.Join(" ", Live.Select(v => v.Position.ToString() + (v.Bulge != 0 ? "b" + Fmt.N(v.Bulge) : ""))) + LengthText();
     }
 
@@ -904,7 +867,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public int NumFitPoints => fit.Count;
         public int NumControlPoints => fit.Count;
         public Point3d GetFitPointAt(int i) => fit[i];
-        public Point3d GetControlPointAt(int i) => fit[i];
         internal override List<Piece> Pieces()
         {
             var r = new List<Piece>();
@@ -921,7 +883,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
     {
         public Point3d BasePoint { get; set; }
         public Vector3d UnitDir { get; set; } = Vector3d.XAxis;
-        public Point3d SecondPoint { get => BasePoint + UnitDir; set => UnitDir = (value - BasePoint).GetNormal(); }
         internal override List<Piece> Pieces() => new List<Piece> { new LinePiece(BasePoint, BasePoint + UnitDir, 0, 1) };
         internal override bool Extendable(int count, int index) => true;
         public override void TransformBy(Matrix3d m) { BasePoint = BasePoint.TransformBy(m); UnitDir = UnitDir.TransformBy(m).GetNormal(); }

@@ -10,8 +10,8 @@ using Autodesk.AutoCAD.Runtime;
 
 namespace Autodesk.AutoCAD.DatabaseServices
 {
-    [Flags] public enum FieldCodeFlags { AddMarkers = 1, EvaluatedText = 2, EvaluatedChildren = 4, FieldCode = 8, ObjectReference = 16, StripOptions = 32, PreserveFields = 64, PreserveOptions = 128, ForExpression = 256 }
-    public enum FieldEvaluationStatus { NotYetEvaluated = 1, Success = 2, EvaluatorNotFound = 4, SyntaxError = 8, InvalidCode = 16, InvalidContext = 32, OtherError = 64 }
+    [Flags] public enum FieldCodeFlags { AddMarkers = 1, EvaluatedText = 2, FieldCode = 8 }
+    public enum FieldEvaluationStatus { NotYetEvaluated = 1, Success = 2 }
 
     /// <summary>A text field. Evaluate resolves object properties (%&lt;\AcObjProp Object(%&lt;\_ObjId n&gt;%).Name&gt;%)
     /// of this drawing, a few variables (Date, Filename) and leaves other text as it is.</summary>
@@ -25,8 +25,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public FieldEvaluationStatus EvaluationStatus { get; private set; } = FieldEvaluationStatus.NotYetEvaluated;
         public string GetFieldCode() => code;
         public string GetFieldCode(FieldCodeFlags flags) => (flags & FieldCodeFlags.EvaluatedText) != 0 ? Value : code;
-        public void SetFieldCode(string c) { code = c ?? ""; Value = Strip(code); }
-        public string GetStringValue() => Value;
         public override string ToString() => Value;
         public int Evaluate() { Value = Eval(code); EvaluationStatus = FieldEvaluationStatus.Success; return 1; }
         public int Evaluate(int context, Database db) => Evaluate();
@@ -73,8 +71,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public ObjectId SetField(string propertyName, Field f) => SetField(f);
         public ObjectId GetField() => field == null ? ObjectId.Null : field.ObjectId;
         public ObjectId GetField(string propertyName) => GetField();
-        public bool HasFields => field != null;
-        public void RemoveField() { field = null; }
     }
 
     public partial struct RegionAreaProperties
@@ -112,8 +108,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
     {
         public bool Closed { get; set; }
         public bool Ruled { get; set; }
-        public bool Periodic { get; set; }
-        public bool ArcLengthParameterization { get; set; }
     }
 
     public partial class Solid3d

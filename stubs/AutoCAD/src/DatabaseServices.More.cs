@@ -21,18 +21,12 @@ namespace Autodesk.AutoCAD.DatabaseServices
             MaxPoint = new Point3d(Math.Max(MaxPoint.X, p.X), Math.Max(MaxPoint.Y, p.Y), Math.Max(MaxPoint.Z, p.Z));
         }
         public void AddExtents(Extents3d e) { if (!e.set) return; AddPoint(e.MinPoint); AddPoint(e.MaxPoint); }
-        public void AddBlockExtents(BlockTableRecord btr)
-        {
-            foreach (var id in btr) if (id.obj is Entity e) { try { AddExtents(e.GeometricExtents); } catch (Runtime.Exception) { } }
-        }
         public void Set(Point3d min, Point3d max) { MinPoint = min; MaxPoint = max; set = true; }
         public void TransformBy(Matrix3d m)
         {
             var a = MinPoint; var b = MaxPoint; set = false;
             foreach (var x in new[] { a.X, b.X }) foreach (var y in new[] { a.Y, b.Y }) foreach (var z in new[] { a.Z, b.Z }) AddPoint(new Point3d(x, y, z).TransformBy(m));
         }
-        public void ExpandBy(Vector3d v) { MinPoint -= v; MaxPoint += v; }
-        public bool IsValidExtents => set;
         public override string ToString() => "(" + MinPoint + "," + MaxPoint + ")";
     }
 
@@ -84,23 +78,17 @@ namespace Autodesk.AutoCAD.DatabaseServices
             Box(new Point3d(-r, -Math.Max(yRadius, topXRadius * yRadius / Math.Max(xRadius, 1e-12)), -height / 2), new Point3d(r, Math.Max(yRadius, topXRadius * yRadius / Math.Max(xRadius, 1e-12)), height / 2),
                 Math.PI * height / 3 * (xRadius * yRadius + Math.Sqrt(xRadius * yRadius * topXRadius * topXRadius * yRadius / Math.Max(xRadius, 1e-12)) + topXRadius * topXRadius * yRadius / Math.Max(xRadius, 1e-12)));
         }
-        public void CreateSphere(double r) => Box(new Point3d(-r, -r, -r), new Point3d(r, r, r), 4.0 / 3 * Math.PI * r * r * r);
-        public void CreateWedge(double x, double y, double z) => Box(new Point3d(-x / 2, -y / 2, -z / 2), new Point3d(x / 2, y / 2, z / 2), x * y * z / 2);
         /// <summary>Extrudes a region or closed curve along its normal by height.</summary>
         public void Extrude(Region region, double height, double taperAngle) => FromProfile(region.GeometricExtents, region.Area, Vector3d.ZAxis * height);
         public void CreateExtrudedSolid(Entity profile, Vector3d direction, SweepOptions options) => FromProfile(profile.GeometricExtents, ProfileArea(profile), direction);
         public void CreateSweptSolid(Entity profile, Entity path, SweepOptions options)
         {
+            // along a straight path the profile sweeps into a prism
+            if (path is Line straight) { CreateExtrudedSolid(profile, straight.Delta, options); return; }
             var len = path is Curve c ? c.GetDistanceAtParameter(c.EndParam) : 0;
             var pe = profile.GeometricExtents; var size = pe.MaxPoint - pe.MinPoint; var half = Math.Max(size.X, Math.Max(size.Y, size.Z)) / 2;
             var e = path.GeometricExtents;
             Box(e.MinPoint - new Vector3d(half, half, half), e.MaxPoint + new Vector3d(half, half, half), ProfileArea(profile) * len);
-        }
-        public void ExtrudeAlongPath(Region region, Curve path, double taperAngle) => CreateSweptSolid(region, path, null);
-        public void CreateRevolvedSolid(Entity profile, Point3d axisPoint, Vector3d axisDir, double angle, double startAngle, RevolveOptions options)
-        {
-            var e = profile.GeometricExtents; var r = Math.Max(e.MinPoint.DistanceTo(axisPoint), e.MaxPoint.DistanceTo(axisPoint));
-            Box(axisPoint - new Vector3d(r, r, r), axisPoint + new Vector3d(r, r, r), ProfileArea(profile) * angle * r / 2);
         }
         private static double ProfileArea(Entity e) => e is Region rg ? rg.Area : e is Curve c ? c.Area : 0;
         private void FromProfile(Extents3d e, double area, Vector3d dir)
@@ -117,8 +105,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public void CleanBody() { }
         /// <summary>A box holds one body: nothing to separate.</summary>
         public Solid3d[] SeparateBody() => new Solid3d[0];
-        public bool RecordHistory { get; set; }
-        public bool ShowHistory { get; set; }
         /// <summary>Union joins the boxes and adds volumes; subtract keeps this box and takes away the overlap; intersect keeps the overlap.</summary>
         public void BooleanOperation(BooleanOperationType op, Solid3d other)
         {
@@ -143,6 +129,31 @@ namespace Autodesk.AutoCAD.DatabaseServices
         }
         public void Slice(Plane plane) { volume /= 2; }
         internal override IEnumerable<Point3d> ExtentPoints() { if (!empty) { yield return min; yield return max; } }
+        /// <summary>The box's faces as regions facing out: bottom, top, then the four sides.</summary>
+        public override void Explode(DBObjectCollection result)
+        {
+            if (empty) return;
+            double x0 = min.X, y0 = min.Y, z0 = min.Z, x1 = max.X, y1 = max.Y, z1 = max.Z;
+            var faces = new[]
+            {
+                new[] { new Point3d(x0, y0, z0), new Point3d(x0, y1, z0), new Point3d(x1, y1, z0), new Point3d(x1, y0, z0) },
+                new[] { new Point3d(x0, y0, z1), new Point3d(x1, y0, z1), new Point3d(x1, y1, z1), new Point3d(x0, y1, z1) },
+                new[] { new Point3d(x0, y0, z0), new Point3d(x1, y0, z0), new Point3d(x1, y0, z1), new Point3d(x0, y0, z1) },
+                new[] { new Point3d(x0, y1, z0), new Point3d(x0, y1, z1), new Point3d(x1, y1, z1), new Point3d(x1, y1, z0) },
+                new[] { new Point3d(x0, y0, z0), new Point3d(x0, y0, z1), new Point3d(x0, y1, z1), new Point3d(x0, y1, z0) },
+                new[] { new Point3d(x1, y0, z0), new Point3d(x1, y1, z0), new Point3d(x1, y1, z1), new Point3d(x1, y0, z1) },
+            };
+            foreach (var f in faces)
+            {
+                var n = (f[1] - f[0]).CrossProduct(f[2] - f[1]);
+                if (n.Length < 1e-12) continue;
+                n = n.GetNormal();
+                var plane = new Plane(Point3d.Origin, n);
+                var loop = new Polyline { Normal = n, Elevation = (f[0] - Point3d.Origin).DotProduct(n), Closed = true };
+                for (int i = 0; i < 4; i++) loop.AddVertexAt(i, f[i].Convert2d(plane), 0, 0, 0);
+                var r = new Region { Normal = n }; r.outer.Add(loop); r.SetPropertiesFrom(this); result.Add(r);
+            }
+        }
         public override void TransformBy(Matrix3d m)
         {
             var e = new Extents3d(min, max); e.TransformBy(m); var s = m.GetScale();
@@ -153,14 +164,12 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
     public partial class SweepOptions
     {
-        public double TwistAngle { get; set; }
         public double ScaleFactor { get; set; } = 1;
-        public double DraftAngle { get; set; }
         public Point3d BasePoint { get; set; }
         public bool Bank { get; set; }
         public SweepOptionsAlignOption Align { get; set; }
     }
-    public enum SweepOptionsAlignOption { NoAlignment = 0, AlignSweepEntityToPath = 1, TranslateSweepEntityToPath = 2, TranslatePathToSweepEntity = 3 }
+    public enum SweepOptionsAlignOption { AlignSweepEntityToPath = 1 }
     public partial class SweepOptionsBuilder
     {
         private readonly SweepOptions o = new SweepOptions();
@@ -169,11 +178,9 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public SweepOptionsAlignOption Align { get => o.Align; set => o.Align = value; }
         public bool Bank { get => o.Bank; set => o.Bank = value; }
         public Point3d BasePoint { get => o.BasePoint; set => o.BasePoint = value; }
-        public double TwistAngle { get => o.TwistAngle; set => o.TwistAngle = value; }
         public double ScaleFactor { get => o.ScaleFactor; set => o.ScaleFactor = value; }
         public SweepOptions ToSweepOptions() => o;
     }
-    public partial class RevolveOptions { }
 
     // ---------- tables ----------
 
@@ -254,15 +261,10 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public void SetAlignment(CellAlignment a, int rowTypes) { foreach (var r in cells) foreach (var c in r) c.Alignment = a; }
         public void SetTextStyle(int row, int col, ObjectId style) { cells[row][col].TextStyleId = style; }
         public void MergeCells(CellRange range) { merged.Add(range); }
-        public void UnmergeCells(CellRange range) { merged.RemoveAll(m => m.TopRow == range.TopRow && m.LeftColumn == range.LeftColumn); }
         public void InsertRows(int row, double height, int rows) { for (int i = 0; i < rows; i++) { Rows.Insert(row, new Row { Height = height }); cells.Insert(row, Enumerable.Range(0, Columns.Count).Select(_ => new Cell()).ToList()); } }
         public void DeleteRows(int row, int rows) { for (int i = 0; i < rows; i++) { Rows.RemoveAt(row); cells.RemoveAt(row); } }
         public void InsertColumns(int col, double width, int cols) { for (int i = 0; i < cols; i++) { Columns.Insert(col, new Column { Width = width }); foreach (var r in cells) r.Insert(col, new Cell()); } }
-        public void DeleteColumns(int col, int cols) { for (int i = 0; i < cols; i++) { Columns.RemoveAt(col); foreach (var r in cells) r.RemoveAt(col); } }
         public void GenerateLayout() { }
-        public void RecomputeTableBlock(bool forceUpdate) { }
-        public bool IsTitleSuppressed { get; set; }
-        public bool IsHeaderSuppressed { get; set; }
         internal override IEnumerable<Point3d> ExtentPoints() { yield return Position; yield return Position + new Vector3d(Width, -Height, 0); }
         internal override List<Piece> Pieces() => new List<Piece>();
         public override void TransformBy(Matrix3d m) { Position = Position.TransformBy(m); }
@@ -295,19 +297,9 @@ namespace Autodesk.AutoCAD.DatabaseServices
         private readonly Point3d[] v = new Point3d[4];
         public Face() { }
         public Face(Point3d a, Point3d b, Point3d c, Point3d d, bool e1, bool e2, bool e3, bool e4) { v[0] = a; v[1] = b; v[2] = c; v[3] = d; }
-        public Point3d GetVertexAt(short i) => v[i];
-        public void SetVertexAt(short i, Point3d p) => v[i] = p;
         internal override IEnumerable<Point3d> ExtentPoints() => v;
         public override void TransformBy(Matrix3d m) { for (int i = 0; i < 4; i++) v[i] = v[i].TransformBy(m); }
         internal override string Describe() => Head() + " vertices=" + string.Join(" ", v);
-    }
-
-    public partial class ProxyEntity : Entity { }
-    public partial class RasterImage : Entity
-    {
-        public ObjectId ImageDefId { get; set; }
-        public bool ShowImage { get; set; } = true;
-        public CoordinateSystem3d Orientation { get; set; }
     }
 }
 
@@ -330,7 +322,6 @@ namespace Autodesk.AutoCAD.DatabaseServices.Filters
     public partial class SpatialFilter : DBObject
     {
         public SpatialFilterDefinition Definition { get; set; }
-        public Extents3d GetQueryBounds() { var e = new Extents3d(); foreach (Point2d p in Definition.GetPoints()) e.AddPoint(new Point3d(p.X, p.Y, 0)); return e; }
     }
 
     public partial class Filter : DBObject { }

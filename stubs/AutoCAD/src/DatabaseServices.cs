@@ -13,11 +13,11 @@ using Autodesk.AutoCAD.Colors;
 
 namespace Autodesk.AutoCAD.DatabaseServices
 {
-    public enum OpenMode { ForRead = 0, ForWrite = 1, ForNotify = 2 }
-    public enum DuplicateRecordCloning { NotApplicable = 0, Ignore = 1, Replace = 2, XrefMangleName = 3, MangleName = 4, Merge = 5, MustBeUnique = 6 }
-    public enum DwgVersion { Current = 33, AC1800 = 27, AC1015 = 23, AC1021 = 29, AC1024 = 31, AC1027 = 33, AC1032 = 35, Newest = 35, MC0To0 = 0 }
-    public enum FindFileHint { Default = 0, FontFile = 1, CompiledShapeFile = 2, TrueTypeFontFile = 3, EmbeddedImageFile = 4, XRefDrawing = 5, PatternFile = 6, ARXApplication = 7, FontMapFile = 8, UnderlayFile = 9 }
-    public enum UnitsValue { Undefined = 0, Inches = 1, Feet = 2, Miles = 3, Millimeters = 4, Centimeters = 5, Meters = 6, Kilometers = 7 }
+    public enum OpenMode { ForRead = 0, ForWrite = 1 }
+    public enum DuplicateRecordCloning { NotApplicable = 0, Ignore = 1, Replace = 2, MangleName = 4, Merge = 5 }
+    public enum DwgVersion { Current = 33, Newest = 35 }
+    public enum FindFileHint { Default = 0, FontFile = 1 }
+    public enum UnitsValue { Undefined = 0, Feet = 2, Millimeters = 4, Meters = 6 }
 
     public partial struct Handle
     {
@@ -39,10 +39,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public bool IsNull => obj == null;
         public bool IsValid => obj != null && obj.Database != null;
         public bool IsErased => obj != null && obj.IsErased;
-        public bool IsEffectivelyErased => IsErased;
-        public bool IsResident => obj != null;
-        public bool IsWellBehaved => obj != null;
-        public bool IsFullyValid => IsValid;
         public Database Database => obj?.Database;
         public Handle Handle => obj == null ? new Handle(0) : obj.Handle;
         public long OldId => obj == null ? 0 : obj.Handle.Value;
@@ -88,18 +84,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public Handle Handle => new Handle(handle);
         public bool IsErased => erased;
         public bool IsWriteEnabled => openMode == OpenMode.ForWrite;
-        public bool IsReadEnabled => true;
-        public bool IsNotifyEnabled => openMode == OpenMode.ForNotify;
-        public bool IsNewObject => db == null;
-        public bool IsModified => true;
-        public bool IsTransactionResident => db != null;
-        public bool IsAProxy => false;
-        public bool IsUndoing => false;
-        public bool IsCancelling => false;
-        public bool IsErasing => false;
-        public bool IsObjectIdsInFlux => false;
-        public bool HasSaveVersionOverride { get; set; }
-        public bool MergeStyle { get; set; }
         public ObjectId ExtensionDictionary => extDict;
         public override bool IsPersistent => db != null;
 
@@ -115,8 +99,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             openMode = OpenMode.ForWrite;
         }
         public void DowngradeOpen() { openMode = OpenMode.ForRead; }
-        public void UpgradeFromNotify() { openMode = OpenMode.ForWrite; }
-        public void DowngradeToNotify(bool wasWritable) { openMode = OpenMode.ForNotify; }
         public void Close() { }
         public void Cancel() { }
         public void Erase() => Erase(true);
@@ -175,7 +157,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             if (db != null) { db.AddObject(d, ObjectId); db.TransactionManager.TopTransaction?.NoteNew(d); }
             extDict = d.ObjectId.IsNull ? new ObjectId(d) : d.ObjectId;
         }
-        public void ReleaseExtensionDictionary() { extDict = ObjectId.Null; }
 
         /// <summary>A copy that is not in any database.</summary>
         public override object Clone()
@@ -192,14 +173,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             map?.Add(new IdPair(ObjectId, c.ObjectId, true, isPrimary, true));
             return c;
         }
-        public DBObject WblockClone(RXObject owner, IdMapping map, bool isPrimary) => DeepClone(owner as DBObject, map, isPrimary);
-        public void SwapIdWith(ObjectId other, bool swapXdata, bool swapExtDict)
-        {
-            var o = other.obj; if (o == null || db == null) return;
-            db.Swap(this, o);
-        }
-        public void HandOverTo(DBObject newObject, bool keepXData, bool keepExtDict) { db?.Swap(this, newObject); }
-        public virtual void SetXDataForApplication(string app, ResultBuffer rb) { RemoveXData(app); if (rb != null) xdata.AddRange(rb.AsArray()); }
         public override string ToString() => GetType().FullName;
 
         public event ObjectEventHandler Modified;
@@ -337,7 +310,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public Transaction StartTransaction() { var t = new Transaction(this); stack.Add(t); return t; }
         public OpenCloseTransaction StartOpenCloseTransaction() { var t = new OpenCloseTransaction(this); stack.Add(t); return t; }
         public Transaction TopTransaction => stack.Count == 0 ? null : stack[stack.Count - 1];
-        public int NumberOfActiveTransactions => stack.Count;
         internal Transaction Pop(Transaction t)
         {
             var i = stack.IndexOf(t); if (i < 0) return null;
@@ -353,8 +325,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         }
         public void AddNewlyCreatedDBObject(DBObject obj, bool add) => TopTransaction?.AddNewlyCreatedDBObject(obj, add);
         public void QueueForGraphicsFlush() { }
-        public void FlushGraphics() { }
-        public void EnableGraphicsFlush(bool enable) { }
     }
 
     public sealed partial class Database : RXObject, IDisposable
@@ -417,12 +387,10 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public ObjectId TableStyleDictionaryId { get; }
         public ObjectId MLStyleDictionaryId { get; }
         public ObjectId CurrentSpaceId { get; set; }
-        public ObjectId PaperSpaceVportId => ObjectId.Null;
         public ObjectId Clayer { get; set; }
         public ObjectId Textstyle { get; set; }
         public ObjectId Dimstyle { get; set; }
         public ObjectId Celtype { get; set; }
-        public ObjectId MLeaderstyle { get; set; }
         public ObjectId Tablestyle { get; set; }
         public Color Cecolor { get; set; } = Color.FromColorIndex(ColorMethod.ByLayer, 256);
         public LineWeight Celweight { get; set; } = LineWeight.ByLayer;
@@ -434,34 +402,19 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public int Pdmode { get; set; }
         public bool Orthomode { get; set; }
         public bool TileMode { get; set; } = true;
-        public bool Regenmode { get; set; } = true;
         public int Lunits { get; set; } = 2;
         public int Luprec { get; set; } = 4;
-        public int Auprec { get; set; }
-        public int Aunits { get; set; }
         public double Angbase { get; set; }
-        public bool Angdir { get; set; }
         public UnitsValue Insunits { get; set; } = UnitsValue.Millimeters;
         public MeasurementValue Measurement { get; set; } = MeasurementValue.Metric;
         public double Thickness { get; set; }
         public double Elevation { get; set; }
         public Point3d Insbase { get; set; }
-        public Point3d Limmin { get; set; }
-        public Point3d Limmax { get; set; } = new Point3d(420, 297, 0);
         public Point3d Ucsorg { get; set; }
         public Vector3d Ucsxdir { get; set; } = Vector3d.XAxis;
         public Vector3d Ucsydir { get; set; } = Vector3d.YAxis;
-        public bool Psltscale { get; set; } = true;
-        public bool Msltscale { get; set; } = true;
-        public bool LineWeightDisplay { get; set; }
-        public short Cmljust { get; set; }
-        public double Cmlscale { get; set; } = 1;
-        public bool Fillmode { get; set; } = true;
         public string Filename { get; internal set; } = "";
-        public string OriginalFileName => Filename;
-        public bool IsPartiallyOpened => false;
         public bool CloseInput(bool closeFile) => true;
-        public int ApproxNumObjects => objects.Count;
 
         public System.Drawing.Bitmap ThumbnailBitmap { get; set; }
         public Point3d Pextmin => Extmin;
@@ -475,10 +428,8 @@ namespace Autodesk.AutoCAD.DatabaseServices
                 if (id.obj is Entity en) { try { e.AddExtents(en.GeometricExtents); any = true; } catch (Runtime.Exception) { } }
             return any ? e : new Extents3d(new Point3d(1e20, 1e20, 1e20), new Point3d(-1e20, -1e20, -1e20));
         }
-        public void UpdateExt(bool bestFit) { }
         /// <summary>Makes the style's values the current dimension variables: the style becomes current.</summary>
         public void SetDimstyleData(DimStyleTableRecord style) { if (!style.ObjectId.IsNull) Dimstyle = style.ObjectId; Dimscale = style.Dimscale; }
-        public DimStyleTableRecord GetDimstyleData() => (DimStyleTableRecord)Dimstyle.obj;
 
         /// <summary>Adds the named linetype (no .lin reader: the record gets the name and a plain description).</summary>
         public void LoadLineTypeFile(string linetypeName, string fileName)
@@ -625,26 +576,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
                 if (tid.obj.GetType() == src.GetType()) return (SymbolTable)tid.obj;
             return null;
         }
-        public Database Wblock()
-        {
-            var d = new Database(true, true);
-            d.Insert(Matrix3d.Identity, this, true);
-            return d;
-        }
-        public Database Wblock(ObjectIdCollection ids, Point3d basePoint)
-        {
-            var d = new Database(true, true);
-            var ms = (BlockTableRecord)d.CurrentSpaceId.obj;
-            foreach (ObjectId id in ids) if (id.obj is Entity e) { var c = (Entity)e.Clone(); c.TransformBy(Matrix3d.Displacement(basePoint.GetVectorTo(Point3d.Origin))); ms.AppendEntity(c); }
-            return d;
-        }
-        public Database Wblock(ObjectId blockId)
-        {
-            var d = new Database(true, true);
-            var ms = (BlockTableRecord)d.CurrentSpaceId.obj;
-            foreach (var id in (BlockTableRecord)blockId.obj) if (id.obj is Entity e) ms.AppendEntity((Entity)e.Clone());
-            return d;
-        }
         public void Purge(ObjectIdCollection ids)
         {
             // keep in the collection only the ids that nothing references
@@ -680,8 +611,9 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public void ReadDwgFile(string fileName, FileOpenMode mode, bool allowCPConversion, string password) => Read(fileName);
         private void Read(string fileName)
         {
-            var full = System.IO.Path.GetFullPath(fileName);
-            if (!System.IO.File.Exists(full)) throw new Runtime.Exception(ErrorStatus.FileNotFound, fileName);
+            // no name (or none a path can have) is a file not found, as in AutoCAD
+            var full = string.IsNullOrWhiteSpace(fileName) || fileName.IndexOfAny(System.IO.Path.GetInvalidPathChars()) >= 0 ? "" : System.IO.Path.GetFullPath(fileName);
+            if (!System.IO.File.Exists(full)) throw new Runtime.Exception(ErrorStatus.FileNotFound, "eFileNotFound " + fileName);
             Filename = full;
             if (saved.TryGetValue(full, out var src)) Insert(Matrix3d.Identity, src, true);
             else AcStandIn.Host.ReadDrawingFile(this, full);
@@ -696,13 +628,10 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
         public event ObjectEventHandler2 ObjectAppended;
         public event ObjectErasedEventHandler ObjectErased;
-        public event ObjectEventHandler2 ObjectModified;
-        public event EventHandler BeginSave;
-        public event EventHandler SaveComplete;
     }
 
     public enum MeasurementValue { English = 0, Metric = 1 }
-    public enum FileOpenMode { OpenForReadAndReadShare = 1, OpenForReadAndWriteNoShare = 2, OpenForReadAndAllShare = 3, OpenTryForReadShare = 4 }
+    public enum FileOpenMode { OpenForReadAndAllShare = 3 }
     public partial class ObjectIdGraph { }
 
     public partial class HostApplicationServices
@@ -722,7 +651,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         }
 
         public string MachineRegistryProductRootKey => @"Software\StandIn\AutoCAD\R24.0\ACAD-0001:409";
-        public string UserRegistryProductRootKey => MachineRegistryProductRootKey;
         public string Product => "AutoCAD stand-in";
         public string Program => "acad";
         public string FindFile(string fileName, Database db, FindFileHint hint)
@@ -737,31 +665,12 @@ namespace Autodesk.AutoCAD.DatabaseServices
     public static partial class SymbolUtilityServices
     {
         public const string BlockModelSpaceName = "*Model_Space";
-        public const string BlockPaperSpaceName = "*Paper_Space";
-        public const string LinetypeContinuousName = "Continuous";
-        public const string LinetypeByLayerName = "ByLayer";
-        public const string LinetypeByBlockName = "ByBlock";
-        public const string LayerZeroName = "0";
-        public const string TextStyleStandardName = "Standard";
         public static ObjectId GetBlockModelSpaceId(Database db) => ((BlockTable)db.BlockTableId.obj)[BlockModelSpaceName];
-        public static ObjectId GetBlockPaperSpaceId(Database db) => ((BlockTable)db.BlockTableId.obj)[BlockPaperSpaceName];
-        public static ObjectId GetLinetypeContinuousId(Database db) => ((LinetypeTable)db.LinetypeTableId.obj)[LinetypeContinuousName];
-        public static ObjectId GetLinetypeByLayerId(Database db) => ((LinetypeTable)db.LinetypeTableId.obj)[LinetypeByLayerName];
-        public static ObjectId GetLayerZeroId(Database db) => ((LayerTable)db.LayerTableId.obj)["0"];
-        public static ObjectId GetTextStyleStandardId(Database db) => ((TextStyleTable)db.TextStyleTableId.obj)["Standard"];
-        public static bool IsBlockModelSpaceName(string n) => string.Equals(n, BlockModelSpaceName, StringComparison.OrdinalIgnoreCase);
-        public static bool IsBlockPaperSpaceName(string n) => n != null && n.StartsWith(BlockPaperSpaceName, StringComparison.OrdinalIgnoreCase);
         private const string Bad = "<>/\\\":;?*|,=`";
         public static void ValidateSymbolName(string name, bool allowVerticalBar)
         {
             if (string.IsNullOrEmpty(name) || name.Length > 255 || name.Trim() != name) throw new Runtime.Exception(ErrorStatus.InvalidInput, "bad symbol name: " + name);
             foreach (var ch in name) if (Bad.IndexOf(ch) >= 0 && !(allowVerticalBar && ch == '|')) throw new Runtime.Exception(ErrorStatus.InvalidInput, "bad symbol name: " + name);
-        }
-        public static string RepairSymbolName(string name, bool allowVerticalBar)
-        {
-            var s = new System.Text.StringBuilder();
-            foreach (var ch in name ?? "") s.Append(Bad.IndexOf(ch) >= 0 && !(allowVerticalBar && ch == '|') ? '_' : ch);
-            return s.ToString().Trim();
         }
     }
 
@@ -847,8 +756,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public bool Contains(ObjectId key) => pairs.ContainsKey(key);
         public IdPair Lookup(ObjectId key) => pairs[key];
         public void Delete(ObjectId key) => pairs.Remove(key);
-        public Database DestinationDatabase => pairs.Values.Select(p => p.Value.Database).FirstOrDefault();
-        public Database OriginalDatabase => pairs.Values.Select(p => p.Key.Database).FirstOrDefault();
         public IEnumerator<IdPair> GetEnumerator() => pairs.Values.GetEnumerator();
         IEnumerator IEnumerable.GetEnumerator() => GetEnumerator();
         public void Dispose() { }
@@ -859,8 +766,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
     public enum LispDataType
     {
         None = 5000, Double = 5001, Point2d = 5002, Int16 = 5003, Angle = 5004, Text = 5005, ObjectId = 5006,
-        SelectionSet = 5007, Orientation = 5008, Point3d = 5009, Int32 = 5010, Void = 5014, ListBegin = 5016,
-        ListEnd = 5017, DottedPair = 5018, Nil = 5019, T_atom = 5021
+        SelectionSet = 5007, Orientation = 5008, Point3d = 5009, Int32 = 5010, Void = 5014, Nil = 5019
     }
 
     public partial struct TypedValue
@@ -886,7 +792,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public TypedValue[] AsArray() => values.ToArray();
         public IEnumerator<TypedValue> GetEnumerator() => values.GetEnumerator();
         IEnumerator IEnumerable.GetEnumerator() => values.GetEnumerator();
-        public ResultBufferEnumerator GetResultBufferEnumerator() => new ResultBufferEnumerator(values);
         public override string ToString() => "(" + string.Join(")(", values.Select(v => v.TypeCode + "," + v.Value)) + ")";
     }
 
@@ -903,34 +808,14 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
     public enum DxfCode
     {
-        Invalid = -9999, XDictionary = -6, PReactors = -5, Operator = -4, XDataStart = -3, FirstEntityId = -2, HeaderId = -2,
-        End = -1, Start = 0, Text = 1, XRefPath = 1, ShapeName = 2, BlockName = 2, AttributeTag = 2, SymbolTableName = 2,
-        MlineStyleName = 2, SymbolTableRecordName = 2, AttributePrompt = 3, DimStyleName = 3, LinetypeProse = 3,
-        TextFontFile = 3, Description = 3, DimPostString = 3, TextBigFontFile = 4, DimensionAlternativePrefixSuffix = 4,
-        CLShapeName = 4, SymbolTableRecordComments = 4, Handle = 5, DimensionBlock = 5, LinetypeName = 6, DimBlk1 = 6,
-        TextStyleName = 7, DimBlk2 = 7, LayerName = 8, Layer = 8, CLShapeText = 9, XCoordinate = 10, YCoordinate = 20, ZCoordinate = 30,
-        Elevation = 38, Thickness = 39, Real = 40, TxtSize = 40, ViewportHeight = 40, TxtStyleXScale = 41, ViewWidth = 41,
-        TxtStylePSize = 42, ViewLensLength = 42, ViewFrontClip = 43, ViewBackClip = 44, ShapeXOffset = 44, ShapeYOffset = 45,
-        ViewHeight = 45, ShapeScale = 46, PixelScale = 47, LinetypeScale = 48, DashLength = 49, MlineOffset = 49,
-        LinetypeElement = 49, Angle = 50, ViewportSnapAngle = 50, ViewportTwist = 51, Visibility = 60, LayerLinetype = 61,
-        Color = 62, HasSubentities = 66, ViewportVisibility = 67, ViewportActive = 68, ViewportNumber = 69, Int16 = 70,
-        ViewMode = 71, TxtStyleFlags = 71, RegAppFlags = 71, CircleSides = 72, LinetypeAlign = 72, ViewportZoom = 73,
-        LinetypePdc = 73, ViewportIcon = 74, ViewportSnap = 75, ViewportGrid = 76, ViewportSnapStyle = 77,
-        ViewportSnapPair = 78, Int32 = 90, Subclass = 100, EmbeddedObjectStart = 101, ControlString = 102, DimVarHandle = 105,
-        UcsOrg = 110, UcsOrientationX = 111, UcsOrientationY = 112, XReal = 140, ViewBrightness = 141, ViewContrast = 142,
-        Int64 = 160, XInt16 = 170, NormalX = 210, NormalY = 220, NormalZ = 230, XXInt16 = 270, Int8 = 280, RenderMode = 281,
-        Bool = 290, XTextString = 300, BinaryChunk = 310, ArbitraryHandle = 320, SoftPointerId = 330, HardPointerId = 340,
-        SoftOwnershipId = 350, HardOwnershipId = 360, LineWeight = 370, PlotStyleNameType = 380, PlotStyleNameId = 390,
-        ExtendedInt16 = 400, LayoutName = 410, ColorRgb = 420, ColorName = 430, Alpha = 440, GradientObjType = 450,
-        GradientPatType = 451, GradientTintType = 452, GradientColCount = 453, GradientAngle = 460, GradientShift = 461,
-        GradientTintVal = 462, GradientColVal = 463, GradientName = 470, Comment = 999, ExtendedDataAsciiString = 1000,
-        ExtendedDataRegAppName = 1001, ExtendedDataControlString = 1002, ExtendedDataLayerName = 1003,
-        ExtendedDataBinaryChunk = 1004, ExtendedDataHandle = 1005, ExtendedDataXCoordinate = 1010,
-        ExtendedDataWorldXCoordinate = 1011, ExtendedDataWorldXDisp = 1012, ExtendedDataWorldXDir = 1013,
-        ExtendedDataYCoordinate = 1020, ExtendedDataWorldYCoordinate = 1021, ExtendedDataWorldYDisp = 1022,
-        ExtendedDataWorldYDir = 1023, ExtendedDataZCoordinate = 1030, ExtendedDataWorldZCoordinate = 1031,
-        ExtendedDataWorldZDisp = 1032, ExtendedDataWorldZDir = 1033, ExtendedDataReal = 1040, ExtendedDataDist = 1041,
-        ExtendedDataScale = 1042, ExtendedDataInteger16 = 1070, ExtendedDataInteger32 = 1071
+        Invalid = -9999, Operator = -4, XDataStart = -3, End = -1, Start = 0, Text = 1, BlockName = 2,
+        DimStyleName = 3, Description = 3, Handle = 5, LinetypeName = 6, DimBlk1 = 6, TextStyleName = 7, DimBlk2 = 7,
+        LayerName = 8, Layer = 8, Elevation = 38, Thickness = 39, Real = 40, TxtSize = 40, ViewWidth = 41,
+        ViewHeight = 45, LinetypeScale = 48, Angle = 50, Visibility = 60, LayerLinetype = 61, Color = 62, Int16 = 70,
+        Int32 = 90, Subclass = 100, UcsOrg = 110, NormalX = 210, NormalY = 220, Bool = 290, LineWeight = 370,
+        LayoutName = 410, ColorRgb = 420, ColorName = 430, Alpha = 440, Comment = 999, ExtendedDataAsciiString = 1000,
+        ExtendedDataRegAppName = 1001, ExtendedDataHandle = 1005, ExtendedDataXCoordinate = 1010,
+        ExtendedDataReal = 1040, ExtendedDataInteger16 = 1070
     }
 
     // ---------- owners: symbol tables, block records, dictionaries ----------
@@ -955,7 +840,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             }
         }
         public bool IsDependent => name.Contains("|");
-        public bool IsResolved => true;
         public override string ToString() => name;
     }
 
@@ -984,7 +868,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             records.Add(id);
             return id;
         }
-        public SymbolTable IncludingErased => this;
         void IOwner.Release(DBObject o) => records.Remove(new ObjectId(o));
         void IOwner.Replace(DBObject old, DBObject now) { var i = records.IndexOf(new ObjectId(old)); if (i >= 0) records[i] = new ObjectId(now); }
         public IEnumerator<ObjectId> GetEnumerator() => records.Where(i => !i.IsErased).ToList().GetEnumerator();
@@ -994,7 +877,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
     public partial class BlockTable : SymbolTable { }
     public partial class LayerTable : SymbolTable
     {
-        public void GenerateUsageData() { }
     }
     public partial class TextStyleTable : SymbolTable { }
     public partial class DimStyleTable : SymbolTable { }
@@ -1012,18 +894,14 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public Point3d Origin { get; set; }
         public string Comments { get; set; } = "";
         public string PathName { get; set; } = "";
-        public bool Explodable { get; set; } = true;
         public UnitsValue Units { get; set; }
-        public BlockScaling BlockScaling { get; set; }
         public ObjectId LayoutId { get; set; }
         public bool IsLayout => Name.StartsWith("*Model_Space", StringComparison.OrdinalIgnoreCase) || Name.StartsWith("*Paper_Space", StringComparison.OrdinalIgnoreCase);
         public bool IsAnonymous => Name.StartsWith("*") && !IsLayout;
         public bool IsFromExternalReference { get; set; }
-        public bool IsFromOverlayReference { get; set; }
         public bool IsDynamicBlock => false;
         public bool HasPreviewIcon => false;
         public System.Drawing.Bitmap PreviewIcon { get; set; }
-        public bool HasAttributeDefinitions => entities.Any(i => i.obj is AttributeDefinition && !i.IsErased);
         public ObjectId DrawOrderTableId
         {
             get { if (drawOrder == null) drawOrder = new DrawOrderTable(this); return drawOrder.ObjectId.IsNull && db != null ? db.AddObject(drawOrder, ObjectId) : drawOrder.ObjectId; }
@@ -1038,23 +916,15 @@ namespace Autodesk.AutoCAD.DatabaseServices
             e.OnAppended();
             return id;
         }
-        public void AssumeOwnershipOf(ObjectIdCollection ids)
-        {
-            foreach (ObjectId id in ids) { var o = id.obj; (o.ownerId.obj as IOwner)?.Release(o); o.ownerId = ObjectId; entities.Add(id); }
-        }
         public ObjectIdCollection GetBlockReferenceIds(bool directOnly, bool forceValidity)
         {
             var r = new ObjectIdCollection();
             if (db != null) foreach (var o in db.objects.Values) if (o is BlockReference br && !br.erased && br.blockTableRecord == ObjectId) r.Add(br.ObjectId);
             return r;
         }
-        public ObjectIdCollection GetAnonymousBlockIds() => new ObjectIdCollection();
-        public ObjectIdCollection GetErasedBlockReferenceIds() => new ObjectIdCollection();
-        public void UpdateAnonymousBlocks() { }
         public BlockTableRecordEnumerator GetEnumerator() => new BlockTableRecordEnumerator(entities.Where(i => !i.IsErased).ToList());
         IEnumerator<ObjectId> IEnumerable<ObjectId>.GetEnumerator() => GetEnumerator();
         IEnumerator IEnumerable.GetEnumerator() => GetEnumerator();
-        public IEnumerable<ObjectId> IncludingErased => entities.ToList();
         void IOwner.Release(DBObject o) => entities.Remove(new ObjectId(o));
         void IOwner.Replace(DBObject old, DBObject now) { var i = entities.IndexOf(new ObjectId(old)); if (i >= 0) entities[i] = new ObjectId(now); }
         internal void MoveOrder(IEnumerable<ObjectId> ids, bool top)
@@ -1076,16 +946,11 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public void Dispose() { }
     }
 
-    public enum BlockScaling { Any = 0, Uniform = 1 }
-
     public partial class DrawOrderTable : DBObject
     {
         private readonly BlockTableRecord owner;
         internal DrawOrderTable(BlockTableRecord b) { owner = b; }
-        public void MoveToTop(ObjectIdCollection ids) => owner.MoveOrder(ids, true);
         public void MoveToBottom(ObjectIdCollection ids) => owner.MoveOrder(ids, false);
-        public void MoveAbove(ObjectIdCollection ids, ObjectId target) => Place(ids, target, 1);
-        public void MoveBelow(ObjectIdCollection ids, ObjectId target) => Place(ids, target, 0);
         private void Place(ObjectIdCollection ids, ObjectId target, int after)
         {
             var list = ids.Cast<ObjectId>().Where(owner.entities.Contains).ToList();
@@ -1093,7 +958,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             var at = owner.entities.IndexOf(target); if (at < 0) at = owner.entities.Count - after;
             owner.entities.InsertRange(at + after, list);
         }
-        public ObjectIdCollection GetFullDrawOrder(byte honorSortentsMask) => new ObjectIdCollection(owner.entities.ToArray());
         public ObjectId BlockId => owner.ObjectId;
     }
 
@@ -1103,17 +967,11 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public bool IsOff { get; set; }
         public bool IsFrozen { get; set; }
         public bool IsLocked { get; set; }
-        public bool IsHidden { get; set; }
         public bool IsPlottable { get; set; } = true;
-        public bool IsUsed => true;
-        public bool IsReconciled { get; set; } = true;
         public ObjectId LinetypeObjectId { get; set; }
         public LineWeight LineWeight { get; set; } = LineWeight.ByLineWeightDefault;
         public string Description { get; set; } = "";
         public Transparency Transparency { get; set; }
-        public string PlotStyleName { get; set; } = "";
-        public ObjectId MaterialId { get; set; }
-        public bool ViewportVisibilityDefault { get; set; }
     }
 
     public partial class TextStyleTableRecord : SymbolTableRecord
@@ -1122,11 +980,8 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public string BigFontFileName { get; set; } = "";
         public double TextSize { get; set; }
         public double XScale { get; set; } = 1;
-        public double ObliquingAngle { get; set; }
-        public double PriorSize { get; set; } = 2.5;
         public bool IsShapeFile { get; set; }
         public bool IsVertical { get; set; }
-        public byte FlagBits { get; set; }
         public GraphicsInterface.FontDescriptor Font { get; set; }
     }
 
@@ -1136,12 +991,9 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public string AsciiDescription { get; set; } = "";
         public string Comments { get; set; } = "";
         public double PatternLength { get; set; }
-        public bool IsScaledToFit { get; set; }
         public int NumDashes { get => dashes.Count; set { while (dashes.Count < value) dashes.Add(0); while (dashes.Count > value) dashes.RemoveAt(dashes.Count - 1); } }
-        public double DashLengthAt(int i) => dashes[i];
         public void SetDashLengthAt(int i, double v) => dashes[i] = v;
         public void SetShapeStyleAt(int i, ObjectId style) { }
-        public void SetShapeNumberAt(int i, int n) { }
         public void SetShapeOffsetAt(int i, Vector2d v) { }
         public void SetShapeScaleAt(int i, double s) { }
         public void SetShapeRotationAt(int i, double r) { }
@@ -1158,25 +1010,14 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public Vector3d ViewDirection { get; set; } = Vector3d.ZAxis;
         public Point3d Target { get; set; }
         public double ViewTwist { get; set; }
-        public double LensLength { get; set; } = 50;
-        public bool PerspectiveEnabled { get; set; }
     }
     public partial class ViewTableRecord : AbstractViewTableRecord { }
-    public partial class ViewportTableRecord : AbstractViewTableRecord { }
-    public partial class UcsTableRecord : SymbolTableRecord
-    {
-        public Point3d Origin { get; set; }
-        public Vector3d XAxis { get; set; } = Vector3d.XAxis;
-        public Vector3d YAxis { get; set; } = Vector3d.YAxis;
-    }
 
     public partial struct DBDictionaryEntry
     {
         public DBDictionaryEntry(string key, ObjectId value) { Key = key; Value = value; }
         public string Key { get; }
         public ObjectId Value { get; }
-        public string m_key => Key;
-        public ObjectId m_value => Value;
     }
 
     public partial class DBDictionary : DBObject, IEnumerable<DBDictionaryEntry>, IEnumerable, IOwner
@@ -1210,8 +1051,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         }
         public void Remove(ObjectId id) { var k = NameAt(id); if (k != null) Remove(k); }
         public string NameAt(ObjectId id) => entries.Where(kv => kv.Value == id).Select(kv => kv.Key).FirstOrDefault();
-        public void SetName(string oldName, string newName) { var id = Remove(oldName); entries[newName] = id; order.Add(newName); }
-        public bool TreatElementsAsHard { get; set; }
         public DbDictionaryEnumerator GetEnumerator() => new DbDictionaryEnumerator(order.Where(Contains).Select(k => new DBDictionaryEntry(k, entries[k])).ToList());
         IEnumerator<DBDictionaryEntry> IEnumerable<DBDictionaryEntry>.GetEnumerator() => GetEnumerator();
         IEnumerator IEnumerable.GetEnumerator() => GetEnumerator();
@@ -1234,7 +1073,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
     {
         public ResultBuffer Data { get => data == null ? null : new ResultBuffer(data.ToArray()); set => data = value == null ? null : new List<TypedValue>(value.AsArray()); }
         internal List<TypedValue> data;
-        public bool XlateReferences { get; set; }
     }
 
     public partial class Group : DBObject
@@ -1246,7 +1084,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public bool Selectable { get; set; } = true;
         public string Name => (ownerId.obj as DBDictionary)?.NameAt(ObjectId) ?? "";
         public bool IsAnonymous => Name.StartsWith("*");
-        public int NumEntities => ids.Count(i => !i.IsErased);
         public void Append(ObjectId id) { if (!ids.Contains(id)) ids.Add(id); }
         public void InsertAt(int index, ObjectId id) { if (!ids.Contains(id)) ids.Insert(index, id); }
         public void Append(ObjectIdCollection c) { foreach (ObjectId id in c) Append(id); }
@@ -1255,7 +1092,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public void Clear() => ids.Clear();
         public bool Has(Entity e) => ids.Contains(e.ObjectId);
         public ObjectId[] GetAllEntityIds() => ids.Where(i => !i.IsErased).ToArray();
-        public void SetAnonymous() { }
     }
 
     public partial class Layout : PlotSettings
@@ -1263,10 +1099,8 @@ namespace Autodesk.AutoCAD.DatabaseServices
         internal ObjectId blockId;
         public string LayoutName { get; set; }
         public int TabOrder { get; set; }
-        public bool TabSelected { get; set; }
         public ObjectId BlockTableRecordId => blockId;
         public bool ModelType => string.Equals(LayoutName, "Model", StringComparison.OrdinalIgnoreCase);
-        public ObjectIdCollection GetViewports() => new ObjectIdCollection();
         public void Initialize() { }
     }
 
@@ -1274,7 +1108,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
     {
         public PlotSettings() { }
         public PlotSettings(bool modelType) { }
-        public string PlotSettingsName { get; set; } = "";
         public string PlotConfigurationName { get; internal set; } = "";
         public string CanonicalMediaName { get; internal set; } = "";
         public string CurrentStyleSheet { get; internal set; } = "";
@@ -1292,18 +1125,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
             get { var d = (DBDictionary)Db.LayoutDictionaryId.obj; foreach (var e in d) if (((Layout)e.Value.obj).blockId == Db.CurrentSpaceId) return e.Key; return "Model"; }
             set { Db.CurrentSpaceId = ((Layout)GetLayoutId(value).obj).blockId; }
         }
-        public int LayoutCount => ((DBDictionary)Db.LayoutDictionaryId.obj).Count;
         public ObjectId GetLayoutId(string name) => ((DBDictionary)Db.LayoutDictionaryId.obj).GetAt(name);
         public bool LayoutExists(string name) => ((DBDictionary)Db.LayoutDictionaryId.obj).Contains(name);
-        public ObjectId CreateLayout(string name)
-        {
-            var bt = (BlockTable)Db.BlockTableId.obj;
-            var ps = new BlockTableRecord { Name = "*Paper_Space" + LayoutCount }; bt.Add(ps);
-            var l = new Layout { LayoutName = name, TabOrder = LayoutCount }; l.blockId = ps.ObjectId;
-            return ps.LayoutId = ((DBDictionary)Db.LayoutDictionaryId.obj).SetAt(name, l);
-        }
-        public void DeleteLayout(string name) { ((DBDictionary)Db.LayoutDictionaryId.obj).Remove(name); }
-        public void RenameLayout(string oldName, string newName) { ((DBDictionary)Db.LayoutDictionaryId.obj).SetName(oldName, newName); ((Layout)GetLayoutId(newName).obj).LayoutName = newName; }
-        public ObjectId GetNonRectangularViewportIdFromClipId(ObjectId id) => ObjectId.Null;
     }
 }

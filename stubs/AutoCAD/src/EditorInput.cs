@@ -87,16 +87,12 @@ namespace Autodesk.AutoCAD.EditorInput
         public PromptPointOptions(string messageAndKeywords, string globalKeywords) : base(messageAndKeywords, globalKeywords) { }
         public Point3d BasePoint { get; set; }
         public bool UseBasePoint { get; set; }
-        public bool UseDashedLine { get; set; }
-        public bool LimitsChecked { get; set; }
         public bool AllowArbitraryInput { get; set; }
     }
     public partial class PromptCornerOptions : PromptEditorOptions
     {
         public PromptCornerOptions(string message, Point3d basePoint) : base(message) { BasePoint = basePoint; }
         public Point3d BasePoint { get; set; }
-        public bool UseDashedLine { get; set; }
-        public bool LimitsChecked { get; set; }
     }
     public partial class PromptNumericalOptions : PromptEditorOptions
     {
@@ -119,8 +115,6 @@ namespace Autodesk.AutoCAD.EditorInput
         public PromptDistanceOptions(string m, string k) : base(m, k) { }
         public Point3d BasePoint { get; set; }
         public bool UseBasePoint { get; set; }
-        public bool UseDashedLine { get; set; }
-        public bool Only2d { get; set; }
     }
     public partial class PromptAngleOptions : PromptDoubleOptions
     {
@@ -128,8 +122,6 @@ namespace Autodesk.AutoCAD.EditorInput
         public PromptAngleOptions(string m, string k) : base(m, k) { }
         public Point3d BasePoint { get; set; }
         public bool UseBasePoint { get; set; }
-        public bool UseDashedLine { get; set; }
-        public bool UseAngleBase { get; set; }
     }
     public partial class PromptIntegerOptions : PromptNumericalOptions
     {
@@ -162,29 +154,20 @@ namespace Autodesk.AutoCAD.EditorInput
         public bool AllowObjectOnLockedLayer { get; set; }
         public void SetRejectMessage(string message) { reject = message; }
         public void AddAllowedClass(Type t, bool exactMatch) { allowed.Add(Tuple.Create(t, exactMatch)); }
-        public void RemoveAllowedClass(Type t) { allowed.RemoveAll(a => a.Item1 == t); }
         internal bool Allows(Entity e) => allowed.Count == 0 || allowed.Any(a => a.Item2 ? e.GetType() == a.Item1 : a.Item1.IsInstanceOfType(e));
     }
     public partial class PromptNestedEntityOptions : PromptEditorOptions
     {
         public PromptNestedEntityOptions(string message) : base(message) { }
-        public bool UseNonInteractivePickPoint { get; set; }
-        public Point3d NonInteractivePickPoint { get; set; }
     }
     public partial class PromptSelectionOptions : PromptOptions
     {
         public string MessageForAdding { get; set; } = "";
         public string MessageForRemoval { get; set; } = "";
         public bool SingleOnly { get; set; }
-        public bool SinglePickInSpace { get; set; }
         public bool AllowDuplicates { get; set; }
         public bool RejectObjectsOnLockedLayers { get; set; }
-        public bool RejectObjectsFromNonCurrentSpace { get; set; }
-        public bool RejectPaperspaceViewport { get; set; }
         public bool AllowSubSelections { get; set; }
-        public bool ForceSubSelections { get; set; }
-        public bool SelectEverythingInAperture { get; set; }
-        public bool PrepareOptionalDetails { get; set; }
         public event SelectionTextInputEventHandler KeywordInput;
         internal bool RaiseKeyword(string kw) { if (KeywordInput == null) return false; KeywordInput(this, new SelectionTextInputEventArgs(kw)); return true; }
     }
@@ -193,28 +176,18 @@ namespace Autodesk.AutoCAD.EditorInput
     {
         internal SelectionTextInputEventArgs(string input) { Input = input; }
         public string Input { get; }
-        public void AddObjects(ObjectId[] ids) { }
     }
     public partial class PromptOpenFileOptions : PromptOptions
     {
         public PromptOpenFileOptions(string message) : base(message) { }
         public string Filter { get; set; }
-        public int FilterIndex { get; set; }
         public string InitialDirectory { get; set; }
         public string InitialFileName { get; set; }
-        public string DialogCaption { get; set; }
-        public string DialogName { get; set; }
-        public bool PreferCommandLine { get; set; }
-        public bool AllowUrls { get; set; }
-        public bool SearchPath { get; set; }
         public bool TransferRemoteFiles { get; set; }
     }
     public partial class PromptSaveFileOptions : PromptOpenFileOptions
     {
         public PromptSaveFileOptions(string message) : base(message) { }
-        public bool DeriveInitialFilenameFromDrawingName { get; set; }
-        public bool DisplaySaveOptionsMenuItem { get; set; }
-        public bool ForceOverwriteWarningForScriptsAndLisp { get; set; }
     }
 
     public partial class PromptResult
@@ -263,7 +236,7 @@ namespace Autodesk.AutoCAD.EditorInput
         public bool ReadOnly => false;
     }
 
-    public enum SelectionMethod { NonGraphical = 0, PickPoint = 1, Window = 2, Crossing = 3, Fence = 4, SubEntity = 5, Unavailable = -1 }
+    public enum SelectionMethod { NonGraphical = 0, PickPoint = 1, Window = 2, Crossing = 3, Fence = 4, Unavailable = -1 }
 
     public partial class SelectedObject
     {
@@ -271,11 +244,8 @@ namespace Autodesk.AutoCAD.EditorInput
         public ObjectId ObjectId { get; }
         public SelectionMethod SelectionMethod { get; }
         public long GraphicsSystemMarker { get; }
-        public IntPtr GraphicsSystemMarkerPtr => IntPtr.Zero;
-        public SelectedSubObject[] GetSubentities() => new SelectedSubObject[0];
         public override string ToString() => ObjectId.ToString();
     }
-    public partial class SelectedSubObject { }
 
     public partial class SelectionSet : IEnumerable<SelectedObject>, IEnumerable, IDisposable
     {
@@ -296,7 +266,6 @@ namespace Autodesk.AutoCAD.EditorInput
     {
         private readonly TypedValue[] values;
         public SelectionFilter(TypedValue[] value) { values = value ?? new TypedValue[0]; }
-        public TypedValue[] GetFilter() => values;
         internal bool Matches(Entity e) => FilterMatch.Eval(values, 0, values.Length, e);
     }
 
@@ -416,16 +385,12 @@ namespace Autodesk.AutoCAD.EditorInput
     // ---------- jigs ----------
 
     public enum SamplerStatus { OK = 0, NoChange = 1, Cancel = 2 }
-    public enum DragStatus { Normal = 0, Other = 1 }
     [Flags]
     public enum UserInputControls
     {
-        Accept3dCoordinates = 128, AcceptMouseUpAsPoint = 256, AcceptOtherInputString = 2048, AnyBlankTerminatesInput = 512,
-        DoNotEchoCancelForCtrlC = 4, DoNotUpdateLastPoint = 8, GovernedByOrthoMode = 1, GovernedByUCSDetect = 4096,
-        InitialBlankTerminatesInput = 1024, NoDwgLimitsChecking = 16, NoNegativeResponseAccepted = 64,
-        NoZDirectionOrtho = 8192, NoZeroResponseAccepted = 32, NullResponseAccepted = 2, UseBasePointElevation = 16384
+        Accept3dCoordinates = 128, NoNegativeResponseAccepted = 64, NoZeroResponseAccepted = 32, NullResponseAccepted = 2, UseBasePointElevation = 16384
     }
-    public enum CursorType { NotSpecified = 0, Crosshair = 1, RectangularCursor = 2, RubberBand = 3, NoRubberBand = 4, EntitySelect = 5, Parallelogram = 6, EntitySelectNoPersp = 7, PickfirstOrGrips = 8, CrosshairNoRotate = 9, Invisible = 10 }
+    public enum CursorType { Crosshair = 1, RectangularCursor = 2, RubberBand = 3, Invisible = 10 }
 
     public abstract partial class JigPromptOptions : PromptOptions
     {
@@ -463,12 +428,6 @@ namespace Autodesk.AutoCAD.EditorInput
         public JigPromptAngleOptions(string m, string k) : base(m, k) { }
         public double DefaultValue { get; set; }
     }
-    public partial class JigPromptStringOptions : JigPromptOptions
-    {
-        public JigPromptStringOptions() { }
-        public JigPromptStringOptions(string message) : base(message) { }
-        public string DefaultValue { get; set; }
-    }
 
     /// <summary>Each acquisition takes one answer line from the host.</summary>
     public partial class JigPrompts
@@ -482,20 +441,12 @@ namespace Autodesk.AutoCAD.EditorInput
         }
         public PromptPointResult AcquirePoint(string message) => AcquirePoint(new JigPromptPointOptions(message));
         public PromptPointResult AcquirePoint() => AcquirePoint(new JigPromptPointOptions(""));
-        public PromptDoubleResult AcquireDistance(JigPromptDistanceOptions o)
-        {
-            var r = Editor.AskNumber(o.Text, o.Keywords, o.UseBasePoint ? o.BasePoint : (Point3d?)null, false, true, (o.UserInputControls & UserInputControls.NullResponseAccepted) != 0);
-            last = r; return r;
-        }
-        public PromptDoubleResult AcquireDistance(string message) => AcquireDistance(new JigPromptDistanceOptions(message));
         public PromptDoubleResult AcquireAngle(JigPromptAngleOptions o)
         {
             var r = Editor.AskNumber(o.Text, o.Keywords, o.UseBasePoint ? o.BasePoint : (Point3d?)null, true, false, (o.UserInputControls & UserInputControls.NullResponseAccepted) != 0);
             last = r; return r;
         }
         public PromptDoubleResult AcquireAngle(string message) => AcquireAngle(new JigPromptAngleOptions(message));
-        public PromptResult AcquireString(JigPromptStringOptions o) { var r = Editor.AskString(o.Text, true); last = r; return r; }
-        public PromptResult AcquireString(string message) => AcquireString(new JigPromptStringOptions(message));
     }
 
     public abstract partial class Jig
@@ -534,10 +485,6 @@ namespace Autodesk.AutoCAD.EditorInput
         internal Editor(Document d) { doc = d; }
         public Document Document => doc;
         public Matrix3d CurrentUserCoordinateSystem { get; set; } = Matrix3d.Identity;
-        public bool IsQuiescent => true;
-        public bool IsDragging => false;
-        public bool IsQuiescentForTransparentCommand => true;
-        public bool UseCommandLineInterface => true;
         internal ViewTableRecord view = new ViewTableRecord { CenterPoint = new Point2d(210, 148.5), Height = 297, Width = 420 };
         internal static Point3d lastPoint;
         internal static SelectionSet previous;
@@ -746,16 +693,11 @@ namespace Autodesk.AutoCAD.EditorInput
         public PromptSelectionResult SelectCrossingWindow(Point3d a, Point3d b) => SelectCrossingWindow(a, b, null);
         public PromptSelectionResult SelectCrossingWindow(Point3d a, Point3d b, SelectionFilter f) => Quiet(Candidates().Where(e => Host.Crossing(e, a, b)), f, SelectionMethod.Crossing);
         public PromptSelectionResult SelectCrossingWindow(Point3d a, Point3d b, SelectionFilter f, bool forceSubEntitySelection) => SelectCrossingWindow(a, b, f);
-        public PromptSelectionResult SelectWindowPolygon(Point3dCollection poly) => SelectWindowPolygon(poly, null);
-        public PromptSelectionResult SelectWindowPolygon(Point3dCollection poly, SelectionFilter f) => Quiet(Candidates().Where(e => Host.InsidePolygon(e, poly)), f, SelectionMethod.Window);
         public PromptSelectionResult SelectCrossingPolygon(Point3dCollection poly) => SelectCrossingPolygon(poly, null);
         public PromptSelectionResult SelectCrossingPolygon(Point3dCollection poly, SelectionFilter f) => Quiet(Candidates().Where(e => Host.CrossingPolygon(e, poly)), f, SelectionMethod.Crossing);
         public PromptSelectionResult SelectFence(Point3dCollection fence) => SelectFence(fence, null);
         public PromptSelectionResult SelectFence(Point3dCollection fence, SelectionFilter f) => Quiet(Candidates().Where(e => Host.Fence(e, fence)), f, SelectionMethod.Fence);
-        public PromptSelectionResult SelectAtPoint(Point3d p) => SelectAtPoint(p, null);
-        public PromptSelectionResult SelectAtPoint(Point3d p, SelectionFilter f) { var h = Host.PickEntity(doc, Host.Fmt(p)); return Quiet(h == null ? new Entity[0] : new[] { (Entity)h.Item1.obj }, f, SelectionMethod.PickPoint); }
         public PromptSelectionResult SelectLast() { var l = Candidates().LastOrDefault(); return Quiet(l == null ? new Entity[0] : new[] { l }, null, SelectionMethod.NonGraphical); }
-        public PromptSelectionResult SelectPrevious() => previous == null ? new PromptSelectionResult(PromptStatus.Error, null) : new PromptSelectionResult(PromptStatus.OK, previous);
         public PromptSelectionResult SelectImplied() => implied == null || implied.Count == 0 ? new PromptSelectionResult(PromptStatus.Error, null) : new PromptSelectionResult(PromptStatus.OK, implied);
         public void SetImpliedSelection(ObjectId[] ids) { implied = ids == null ? null : new SelectionSet(ids, SelectionMethod.NonGraphical); }
         public void SetImpliedSelection(SelectionSet s) { implied = s; }
@@ -787,20 +729,7 @@ namespace Autodesk.AutoCAD.EditorInput
         public void SetCurrentView(ViewTableRecord v) { view = (ViewTableRecord)v.Clone(); }
         public void Regen() { }
         public void UpdateScreen() { }
-        public void UpdateTiledViewportsFromDatabase() { }
-        public void UpdateTiledViewportsInDatabase() { }
-        public Point3d PointToWorld(System.Windows.Point p) => new Point3d(p.X, p.Y, 0);
-        public System.Windows.Point PointToScreen(Point3d p, int viewportNumber) => new System.Windows.Point(p.X, p.Y);
-        public ObjectId ActiveViewportId => ObjectId.Null;
-        public ObjectId CurrentViewportObjectId => ObjectId.Null;
-        public void SwitchToModelSpace() { }
         public void SwitchToPaperSpace() { }
-        public void TurnForcedPickOn() { }
-        public void TurnForcedPickOff() { }
-        public void PostCommandPrompt() { }
-        public void DrawVector(Point3d from, Point3d to, int color, bool highlighted) { }
-        public void DrawVectors(ResultBuffer rb, Matrix3d transform) { }
-        public int GetViewportNumber(System.Drawing.Point p) => 2;
 
         /// <summary>Native commands are not built into this stand-in: they are printed, not run.</summary>
         public void Command(params object[] parameter) { Host.Write("\n(native command not run: " + string.Join(" ", parameter.Select(Host.Arg)) + ")"); }
@@ -810,12 +739,6 @@ namespace Autodesk.AutoCAD.EditorInput
         public PromptFileNameResult GetFileNameForOpen(PromptOpenFileOptions o) { var r = AskString(o.Message, true); return new PromptFileNameResult(r.Status, r.StringResult); }
         public PromptFileNameResult GetFileNameForSave(string message) => GetFileNameForSave(new PromptSaveFileOptions(message));
         public PromptFileNameResult GetFileNameForSave(PromptSaveFileOptions o) { var r = AskString(o.Message, true); return new PromptFileNameResult(r.Status, r.StringResult); }
-
-        public event PointMonitorEventHandler PointMonitor;
-        public event PromptPointResultEventHandler PromptedForPoint;
-        public event SelectionAddedEventHandler SelectionAdded;
-        public event EventHandler EnteringQuiescentState;
-        public event EventHandler LeavingQuiescentState;
     }
 
     public partial class CommandResult
@@ -825,11 +748,4 @@ namespace Autodesk.AutoCAD.EditorInput
         public void GetResult() { }
         public void OnCompleted(Action a) => a();
     }
-
-    public delegate void PointMonitorEventHandler(object sender, PointMonitorEventArgs e);
-    public partial class PointMonitorEventArgs : EventArgs { }
-    public delegate void PromptPointResultEventHandler(object sender, PromptPointResultEventArgs e);
-    public partial class PromptPointResultEventArgs : EventArgs { }
-    public delegate void SelectionAddedEventHandler(object sender, SelectionAddedEventArgs e);
-    public partial class SelectionAddedEventArgs : EventArgs { }
 }

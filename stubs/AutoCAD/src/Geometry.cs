@@ -69,9 +69,7 @@ namespace Autodesk.AutoCAD.Geometry
         public Point3d DivideBy(double f) => new Point3d(X / f, Y / f, Z / f);
         public Point3d TransformBy(Matrix3d m) => m.Apply(this);
         public Point3d RotateBy(double a, Vector3d axis, Point3d c) => TransformBy(Matrix3d.Rotation(a, axis, c));
-        public Point3d ScaleBy(double f, Point3d c) => TransformBy(Matrix3d.Scaling(f, c));
         public Point3d Mirror(Plane p) => TransformBy(Matrix3d.Mirroring(p));
-        public Point3d OrthoProject(Plane p) => p.ClosestPointTo(this);
         public Point3d Project(Plane p, Vector3d dir) => p.ProjectAlong(this, dir);
         public Point2d Convert2d(Plane p) => p.ToPlane(this);
         public bool IsEqualTo(Point3d p) => IsEqualTo(p, Tolerance.Global);
@@ -113,7 +111,6 @@ namespace Autodesk.AutoCAD.Geometry
         public Vector2d Add(Vector2d v) => new Vector2d(X + v.X, Y + v.Y);
         public Vector2d Subtract(Vector2d v) => new Vector2d(X - v.X, Y - v.Y);
         public double DotProduct(Vector2d v) => X * v.X + Y * v.Y;
-        public Vector2d GetPerpendicularVector() => new Vector2d(-Y, X);
         public Vector2d RotateBy(double a) => new Vector2d(X * Math.Cos(a) - Y * Math.Sin(a), X * Math.Sin(a) + Y * Math.Cos(a));
         public Vector2d TransformBy(Matrix2d m) => m.Apply(this);
         public double GetAngleTo(Vector2d v) { var c = DotProduct(v) / (Length * v.Length); return Math.Acos(Math.Max(-1, Math.Min(1, c))); }
@@ -164,11 +161,6 @@ namespace Autodesk.AutoCAD.Geometry
         public Vector3d TransformBy(Matrix3d m) => m.Apply(this);
         public Vector3d RotateBy(double a, Vector3d axis) => TransformBy(Matrix3d.Rotation(a, axis, Point3d.Origin));
         public Vector3d Mirror(Vector3d normalToPlane) { var n = normalToPlane.GetNormal(); return this - n * (2 * DotProduct(n)); }
-        public Vector3d GetPerpendicularVector()
-        {
-            var a = Math.Abs(X) < 1.0 / 64 && Math.Abs(Y) < 1.0 / 64 ? Vector3d.YAxis.CrossProduct(this) : Vector3d.ZAxis.CrossProduct(this);
-            return a.GetNormal();
-        }
         public double GetAngleTo(Vector3d v) { var l = Length * v.Length; if (l == 0) return 0; var c = DotProduct(v) / l; return Math.Acos(Math.Max(-1, Math.Min(1, c))); }
         public double GetAngleTo(Vector3d v, Vector3d reference)
         {
@@ -181,7 +173,6 @@ namespace Autodesk.AutoCAD.Geometry
             return v.Angle;
         }
         public Vector2d Convert2d(Plane p) => new Vector2d(DotProduct(p.XAxisOf), DotProduct(p.YAxisOf));
-        public Vector3d OrthoProject(Vector3d planeNormal) { var n = planeNormal.GetNormal(); return this - n * DotProduct(n); }
         public bool IsParallelTo(Vector3d v) => IsParallelTo(v, Tolerance.Global);
         public bool IsParallelTo(Vector3d v, Tolerance t) => GetNormal().CrossProduct(v.GetNormal()).Length <= Math.Max(t.EqualVector, 1e-9);
         public bool IsPerpendicularTo(Vector3d v) => Math.Abs(GetNormal().DotProduct(v.GetNormal())) <= 1e-9;
@@ -190,7 +181,6 @@ namespace Autodesk.AutoCAD.Geometry
         public bool IsCodirectionalTo(Vector3d v, Tolerance t) => IsParallelTo(v, t) && DotProduct(v) > 0;
         public bool IsZeroLength() => Length <= Tolerance.Global.EqualVector;
         public bool IsZeroLength(Tolerance t) => Length <= t.EqualVector;
-        public bool IsUnitLength() => Math.Abs(Length - 1) <= 1e-9;
         public bool IsEqualTo(Vector3d v) => (this - v).Length <= Tolerance.Global.EqualVector;
         public bool IsEqualTo(Vector3d v, Tolerance t) => (this - v).Length <= t.EqualVector;
         public double[] ToArray() => new[] { X, Y, Z };
@@ -216,7 +206,6 @@ namespace Autodesk.AutoCAD.Geometry
         public double Y { get; }
         public double Z { get; }
         public static Scale3d Identity => new Scale3d(1);
-        public bool IsProportional() => X == Y && Y == Z;
         public override string ToString() => "(" + Fmt.N(X) + "," + Fmt.N(Y) + "," + Fmt.N(Z) + ")";
     }
 
@@ -239,7 +228,6 @@ namespace Autodesk.AutoCAD.Geometry
         public double this[int row, int col] => M[row * 4 + col];
         public double ElementAt(int row, int col) => M[row * 4 + col];
         public static Matrix3d Identity => new Matrix3d(new double[] { 1, 0, 0, 0, 0, 1, 0, 0, 0, 0, 1, 0, 0, 0, 0, 1 });
-        public static Matrix3d NoTransformation => Identity;
         public bool IsEqualTo(Matrix3d o) { for (int i = 0; i < 16; i++) if (Math.Abs(M[i] - o.M[i]) > 1e-10) return false; return true; }
         public double[] ToArray() => (double[])M.Clone();
 
@@ -263,13 +251,10 @@ namespace Autodesk.AutoCAD.Geometry
             for (int i = 0; i < 4; i++) for (int j = 0; j < 4; j++) { double s = 0; for (int k = 0; k < 4; k++) s += x[i * 4 + k] * y[k * 4 + j]; r[i * 4 + j] = s; }
             return new Matrix3d(r);
         }
-        public Matrix3d PreMultiplyBy(Matrix3d left) => left * this;
         public Matrix3d PostMultiplyBy(Matrix3d right) => this * right;
         public Vector3d Translation => new Vector3d(M[3], M[7], M[11]);
         public double GetScale() => Apply(Vector3d.XAxis).Length;
-        public bool IsUniscaledOrtho() => true;
         public CoordinateSystem3d CoordinateSystem3d => new CoordinateSystem3d(Apply(Point3d.Origin), Apply(Vector3d.XAxis), Apply(Vector3d.YAxis));
-        public Matrix3d Transpose() { var r = new double[16]; for (int i = 0; i < 4; i++) for (int j = 0; j < 4; j++) r[i * 4 + j] = M[j * 4 + i]; return new Matrix3d(r); }
         public double Determinant { get { var a = M; return a[0] * (a[5] * a[10] - a[6] * a[9]) - a[1] * (a[4] * a[10] - a[6] * a[8]) + a[2] * (a[4] * a[9] - a[5] * a[8]); } }
 
         public Matrix3d Inverse()
@@ -325,8 +310,6 @@ namespace Autodesk.AutoCAD.Geometry
             new Matrix3d(new double[] { x.X, y.X, z.X, o.X, x.Y, y.Y, z.Y, o.Y, x.Z, y.Z, z.Z, o.Z, 0, 0, 0, 1 });
         public static Matrix3d PlaneToWorld(Vector3d normal) => PlaneToWorld(new Plane(Point3d.Origin, normal));
         public static Matrix3d PlaneToWorld(Plane p) => Basis(p.PointOnPlane, p.XAxisOf, p.YAxisOf, p.Normal);
-        public static Matrix3d WorldToPlane(Vector3d normal) => PlaneToWorld(normal).Inverse();
-        public static Matrix3d WorldToPlane(Plane p) => PlaneToWorld(p).Inverse();
         public static Matrix3d Projection(Plane p, Vector3d dir)
         {
             var n = p.Normal.GetNormal(); var d = dir.GetNormal(); var dn = d.DotProduct(n); var o = p.PointOnPlane.GetAsVector();
@@ -411,7 +394,6 @@ namespace Autodesk.AutoCAD.Geometry
         public double Parameter { get; }
         public Point3d Point { get; }
         public Point3d GetPoint() => Point;
-        public double GetParameter() => Parameter;
     }
 
     public abstract partial class Curve3d : Entity3d
@@ -470,8 +452,6 @@ namespace Autodesk.AutoCAD.Geometry
         public bool IsParallelTo(LinearEntity3d o) => Direction.IsParallelTo(o.Direction);
         public bool IsParallelTo(LinearEntity3d o, Tolerance t) => Direction.IsParallelTo(o.Direction, t);
         public bool IsPerpendicularTo(LinearEntity3d o) => Direction.IsPerpendicularTo(o.Direction);
-        public bool IsColinearTo(LinearEntity3d o) => IsParallelTo(o) && new Line3d(PointOnLine, Direction).GetDistanceTo(o.PointOnLine) < 1e-9;
-        public bool IsColinearTo(LinearEntity3d o, Tolerance t) => IsParallelTo(o, t) && new Line3d(PointOnLine, Direction).GetDistanceTo(o.PointOnLine) <= Math.Max(t.EqualPoint, 1e-9);
         public Line3d GetLine() => new Line3d(PointOnLine, Direction);
         public Point3d[] IntersectWith(Plane p) => p.IntersectWith(this);
         public override Entity3d TransformBy(Matrix3d m) { PointOnLine = PointOnLine.TransformBy(m); Direction = Direction.TransformBy(m); return this; }
@@ -486,7 +466,6 @@ namespace Autodesk.AutoCAD.Geometry
         public void Set(Point3d p, Vector3d d) { PointOnLine = p; Direction = d.GetNormal(); }
         public override Interval GetInterval() => new Interval(-1e99, 1e99, 0);
         public override double GetParameterOf(Point3d p) => (p - PointOnLine).DotProduct(Direction);
-        public Plane GetPerpendicularPlane(Point3d p) => new Plane(p, Direction);
     }
 
     public partial class LineSegment3d : LinearEntity3d
@@ -500,16 +479,6 @@ namespace Autodesk.AutoCAD.Geometry
         public Point3d MidPoint => PointOnLine + Direction * 0.5;
         public new Point3d StartPoint => PointOnLine;
         public new Point3d EndPoint => PointOnLine + Direction;
-        public Plane GetBisector() => new Plane(MidPoint, Direction);
-    }
-
-    public partial class Ray3d : LinearEntity3d
-    {
-        public Ray3d() : base(Point3d.Origin, Vector3d.XAxis) { }
-        public Ray3d(Point3d p, Vector3d dir) : base(p, dir.GetNormal()) { }
-        public Ray3d(Point3d a, Point3d b) : base(a, (b - a).GetNormal()) { }
-        public override Interval GetInterval() => new Interval(0, 1e99, 0);
-        internal override bool IsParamOn(double s) => s >= -1e-9;
     }
 
     public partial class CircularArc3d : Curve3d
@@ -618,7 +587,6 @@ namespace Autodesk.AutoCAD.Geometry
     {
         public int Degree { get; set; } = 3;
         public bool Rational { get; set; }
-        public bool Periodic { get; set; }
         public Point2dCollection ControlPoints { get; set; } = new Point2dCollection();
         public KnotCollection Knots { get; set; } = new KnotCollection();
         public DoubleCollection Weights { get; set; } = new DoubleCollection();

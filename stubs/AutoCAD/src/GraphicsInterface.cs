@@ -31,18 +31,6 @@ namespace Autodesk.AutoCAD.GraphicsInterface
         public int PitchAndFamily { get; }
     }
 
-    public partial class SubEntityTraits
-    {
-        public short Color { get; set; }
-        public Colors.EntityColor TrueColor { get; set; }
-        public ObjectId Layer { get; set; }
-        public ObjectId LineType { get; set; }
-        public LineWeight LineWeight { get; set; }
-        public FillType FillType { get; set; }
-        public Colors.Transparency Transparency { get; set; }
-    }
-    public enum FillType { FillAlways = 1, FillNever = 2 }
-
     /// <summary>Keeps what a jig or transient draws (the entities and the number of primitives).</summary>
     public partial class WorldGeometry
     {
@@ -53,27 +41,16 @@ namespace Autodesk.AutoCAD.GraphicsInterface
         public bool Polygon(Point3dCollection pts) { drawn.Add(pts); return true; }
         public bool WorldLine(Point3d a, Point3d b) { drawn.Add(new[] { a, b }); return true; }
         public bool Circle(Point3d center, double radius, Vector3d normal) { drawn.Add(center); return true; }
-        public bool CircularArc(Point3d center, double radius, Vector3d normal, Vector3d startVector, double sweepAngle, ArcType arcType) { drawn.Add(center); return true; }
         public bool Text(Point3d position, Vector3d normal, Vector3d direction, double height, double width, double oblique, string message) { drawn.Add(message); return true; }
         public void PushModelTransform(Matrix3d m) { }
         public void PopModelTransform() { }
-        public void PushPositionTransform(PositionBehavior b, Point3d p) { }
-        public void PopPositionTransform() { }
     }
-    public enum ArcType { ArcSimple = 0, ArcSector = 1, ArcChord = 2 }
-    public enum PositionBehavior { Screen = 0, Pixel = 1 }
 
     public partial class WorldDraw
     {
         public WorldGeometry Geometry { get; } = new WorldGeometry();
-        public SubEntityTraits SubEntityTraits { get; } = new SubEntityTraits();
-        public bool RegenAbort => false;
-        public bool IsDragging => true;
-        public int NumberOfIsolines => 4;
-        public RegenType RegenType => RegenType.StandardDisplay;
     }
     public partial class ViewportDraw : WorldDraw { }
-    public enum RegenType { StandardDisplay = 2, HideOrShadeCommand = 3, ShadedDisplay = 5 }
 
     public enum TransientDrawingMode { DirectShortTerm = 0, DirectTopmost = 1, Main = 2, Highlight = 3, Contrast = 4 }
 
@@ -84,7 +61,6 @@ namespace Autodesk.AutoCAD.GraphicsInterface
         internal readonly List<Drawable> items = new List<Drawable>();
         public bool AddTransient(Drawable d, TransientDrawingMode mode, int subDrawingMode, IntegerCollection viewportNumbers) { items.Add(d); return true; }
         public bool EraseTransient(Drawable d, IntegerCollection viewportNumbers) => items.Remove(d);
-        public void EraseTransients(TransientDrawingMode mode, int subDrawingMode, IntegerCollection viewportNumbers) { items.Clear(); }
         public void UpdateTransient(Drawable d, IntegerCollection viewportNumbers) { }
     }
 }

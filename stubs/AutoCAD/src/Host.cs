@@ -159,7 +159,6 @@ namespace AcStandIn
         }
         private static Point3dCollection Rect(Point3d a, Point3d b) => new Point3dCollection(new[] { new Point3d(a.X, a.Y, 0), new Point3d(b.X, a.Y, 0), new Point3d(b.X, b.Y, 0), new Point3d(a.X, b.Y, 0) });
         public static bool Crossing(Entity e, Point3d a, Point3d b) => CrossingPolygon(e, Rect(a, b));
-        public static bool InsidePolygon(Entity e, Point3dCollection poly) { var pts = Pts(e); return pts.Count > 0 && pts.All(p => InPoly(poly, p)); }
         public static bool CrossingPolygon(Entity e, Point3dCollection poly)
         {
             if (Pts(e).Any(p => InPoly(poly, p))) return true;
@@ -494,15 +493,17 @@ namespace AcStandIn
             }
             return null;
         }
-        /// <summary>Pumps messages while forms are open and dialog lines remain (for modeless forms and palettes).</summary>
-        public static void PumpDialogs()
+        /// <summary>Pumps messages while forms are open and dialog lines remain (for modeless forms and palettes), until a
+        /// click queues a command; true when one did.</summary>
+        public static bool PumpDialogs()
         {
-            while (AnyFormOpen && IsDialogLine(PeekAnswer()))
+            while (queued.Count == 0 && AnyFormOpen && IsDialogLine(PeekAnswer()))
             {
                 WinForms.Application.DoEvents();
                 System.Threading.Thread.Sleep(20);
             }
             WinForms.Application.DoEvents();
+            return queued.Count > 0;
         }
 
         /// <summary>One line per entity of a space, numbered from 1.</summary>

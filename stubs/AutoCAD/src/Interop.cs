@@ -15,8 +15,6 @@ namespace Autodesk.AutoCAD.Interop
         public bool Visible { get; set; } = true;
         public AcadPreferences Preferences { get; } = new AcadPreferences();
         public AcadDocument ActiveDocument => new AcadDocument(ApplicationServices.Application.DocumentManager.MdiActiveDocument);
-        public void ZoomExtents() { }
-        public void ZoomAll() { }
         public void Update() { }
     }
 
@@ -28,8 +26,6 @@ namespace Autodesk.AutoCAD.Interop
     public partial class AcadPreferencesFiles
     {
         public string SupportPath { get; set; } = AppDomain.CurrentDomain.BaseDirectory.TrimEnd('\\', '/');
-        public string TemplateDwgPath { get; set; } = "";
-        public string PrinterConfigPath { get; set; } = "";
     }
 
     public partial class AcadDocument
@@ -42,7 +38,5 @@ namespace Autodesk.AutoCAD.Interop
         /// <summary>Like SendStringToExecute: the string is queued for the host.</summary>
         public void SendCommand(string command) => AcStandIn.Host.Queue(command);
         public void Regen(int which) { }
-        public object GetVariable(string name) => ApplicationServices.Application.GetSystemVariable(name);
-        public void SetVariable(string name, object value) => ApplicationServices.Application.SetSystemVariable(name, value);
     }
 }

@@ -28,9 +28,6 @@ namespace Autodesk.AutoCAD.Internal
     {
         /// <summary>The last entity of the current space.</summary>
         public static ObjectId EntLast() => Host.SpaceEntities(HostApplicationServices.WorkingDatabase).Select(e => e.ObjectId).LastOrDefault();
-        public static void SetFocusToDwgView() { }
-        public static void PostCommandPrompt() { }
-        public static bool IsCommandActive(string name) => string.Equals(Host.CurrentCommand, name, StringComparison.OrdinalIgnoreCase);
     }
 }
 
@@ -94,39 +91,6 @@ namespace Autodesk.AutoCAD.Windows
 
 namespace Autodesk.AutoCAD.Publishing
 {
-    public partial class DsdEntry
-    {
-        public string DwgName { get; set; }
-        public string Layout { get; set; }
-        public string Title { get; set; }
-        public string NpsSourceDwg { get; set; }
-        public string Nps { get; set; }
-    }
-    public partial class DsdEntryCollection : List<DsdEntry> { }
-    public enum SheetType { SinglePdf = 0, MultiPdf = 1, SingleDwf = 2, MultiDwf = 3, OriginalDevice = 4 }
-    public partial class DsdData : IDisposable
-    {
-        private DsdEntryCollection entries = new DsdEntryCollection();
-        public void SetDsdEntryCollection(DsdEntryCollection c) { entries = c; }
-        public DsdEntryCollection GetDsdEntryCollection() => entries;
-        public string ProjectPath { get; set; }
-        public string LogFilePath { get; set; }
-        public SheetType SheetType { get; set; }
-        public int NumberOfCopies { get; set; } = 1;
-        public string DestinationName { get; set; }
-        public bool IsHomogeneous { get; set; }
-        public bool PromptForDwfName { get; set; }
-        public string SheetSetName { get; set; }
-        public void WriteDsd(string path) { System.IO.File.WriteAllLines(path, entries.Select(e => e.DwgName + "|" + e.Layout)); }
-        public void ReadDsd(string path) { }
-        public void SetUnrecognizedData(string a, string b) { }
-        public void Dispose() { }
-    }
-    public partial class Publisher
-    {
-        public void PublishExecute(DsdData data, object config) { foreach (var e in data.GetDsdEntryCollection()) Host.Write("\n[publish] " + e.DwgName + " " + e.Layout + " -> " + data.DestinationName); }
-        public void PublishDsd(string dsdFile, object dialog) { Host.Write("\n[publish] " + dsdFile); }
-    }
 }
 
 namespace Autodesk.AutoCAD.GraphicsSystem
@@ -139,16 +103,18 @@ namespace Autodesk.AutoCAD.GraphicsSystem
 
 namespace Autodesk.AutoCAD.BoundaryRepresentation
 {
-    /// <summary>The boundary of a solid or region: here only its box (no modeller).</summary>
+    /// <summary>The boundary of a solid or region: its box, and a solid's faces (a solid here is a box: six planar faces).</summary>
     public partial class Brep : IDisposable
     {
         public Brep(Entity e) { Entity = e; }
         public Entity Entity { get; }
-        public Extents3d BoundBlock => Entity.GeometricExtents;
-        public IEnumerable<Face> Faces => new Face[0];
+        public IEnumerable<Face> Faces
+        {
+            get { var c = new DBObjectCollection(); if (Entity is Solid3d s) s.Explode(c); return c.Cast<Region>().Select(r => new Face { region = r }).ToList(); }
+        }
         public void Dispose() { }
     }
-    public partial class Face { }
+    public partial class Face { internal Region region; }
 }
 
 namespace Autodesk.AutoCAD.Internal

@@ -18,9 +18,9 @@ using PdfSharp.Pdf;
 namespace Autodesk.AutoCAD.DatabaseServices
 {
     public enum PlotType { Display = 0, Extents = 1, Limits = 2, View = 3, Window = 4, Layout = 5 }
-    public enum PlotRotation { Degrees000 = 0, Degrees090 = 1, Degrees180 = 2, Degrees270 = 3 }
-    public enum PlotPaperUnit { Inches = 0, Millimeters = 1, Pixels = 2 }
-    public enum StdScaleType { ScaleToFit = 0, StdScale1To1 = 16 }
+    public enum PlotRotation { Degrees000 = 0, Degrees090 = 1, Degrees270 = 3 }
+    public enum PlotPaperUnit { Millimeters = 1, Pixels = 2 }
+    public enum StdScaleType { ScaleToFit = 0 }
     public struct CustomScale
     {
         public CustomScale(double numerator, double denominator) { Numerator = numerator; Denominator = denominator; }
@@ -98,10 +98,10 @@ namespace Autodesk.AutoCAD.PlottingServices
 {
     using Autodesk.AutoCAD.DatabaseServices;
 
-    public enum ProcessPlotState { NotPlotting = 0, ForegroundPlotting = 1, BackgroundPlotting = 2 }
+    public enum ProcessPlotState { NotPlotting = 0, ForegroundPlotting = 1 }
     public enum PreviewEndPlotStatus { Normal = 0, Plot = 1, Cancel = 2, Next = 3, Previous = 4 }
     [Flags] public enum PreviewEngineFlags { Plot = 1, NextSheet = 2, PreviousSheet = 4 }
-    public enum MatchingPolicy { MatchDisabled = 1, MatchEnabled = 2, MatchEnabledCustom = 3, MatchEnabledTmpCustom = 4 }
+    public enum MatchingPolicy { MatchEnabled = 2 }
     public enum PlotMessageIndex
     {
         DialogTitle = 0, CancelJobButtonMessage = 1, CancelSheetButtonMessage = 2, SheetSetProgressCaption = 3,
@@ -163,8 +163,6 @@ namespace Autodesk.AutoCAD.PlottingServices
         public void set_PlotMsgString(PlotMessageIndex i, string s) => msgs[i] = s;
         public string get_PlotMsgString(PlotMessageIndex i) => msgs.TryGetValue(i, out var s) ? s : "";
         public bool IsVisible { get; set; }
-        public bool IsPlotCancelled => false;
-        public bool IsSheetCancelled => false;
         public void OnBeginPlot() { }
         public void OnEndPlot() { }
         public void OnBeginSheet() { }
@@ -188,7 +186,6 @@ namespace Autodesk.AutoCAD.PlottingServices
         readonly bool preview; readonly int flags;
         PdfDocument pdf; string file; PlotInfo page;
         internal PlotEngine(bool preview, int flags) { this.preview = preview; this.flags = flags; }
-        public bool IsBackgroundPackaging => false;
         public void BeginPlot(PlotProgressDialog dlg, object parameters) => PlotFactory.ProcessPlotState = ProcessPlotState.ForegroundPlotting;
         public void BeginDocument(PlotInfo info, string documentName, object parameters, int copies, bool plotToFile, string fileName)
         {

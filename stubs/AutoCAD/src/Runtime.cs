@@ -7,11 +7,7 @@ namespace Autodesk.AutoCAD.Runtime
     [Flags]
     public enum CommandFlags
     {
-        Modal = 0, Transparent = 1, UsePickSet = 2, Redraw = 4, NoPerspective = 8, NoMultiple = 16, NoTileMode = 32,
-        NoPaperSpace = 64, NoOem = 256, Undefined = 512, InProgress = 1024, Defun = 2048, NoNewStack = 65536,
-        NoInternalLock = 131072, DocReadLock = 524288, DocExclusiveLock = 1048576, Session = 2097152,
-        Interruptible = 4194304, NoHistory = 8388608, NoUndoMarker = 16777216, NoBlockEditor = 33554432,
-        NoActionRecording = 67108864, ActionMacro = 134217728, NoInferConstraint = 1073741824
+        Modal = 0, Transparent = 1, UsePickSet = 2, Redraw = 4, Undefined = 512, Defun = 2048, Session = 2097152
     }
 
     [AttributeUsage(AttributeTargets.Method, AllowMultiple = true)]
@@ -28,15 +24,6 @@ namespace Autodesk.AutoCAD.Runtime
         public string LocalizedNameId { get; }
         public CommandFlags Flags { get; }
         public string HelpTopic { get; }
-    }
-
-    [AttributeUsage(AttributeTargets.Method, AllowMultiple = true)]
-    public sealed partial class LispFunctionAttribute : Attribute
-    {
-        public LispFunctionAttribute(string globalName) { GlobalName = globalName; }
-        public LispFunctionAttribute(string globalName, string localizedNameId) { GlobalName = globalName; LocalizedNameId = localizedNameId; }
-        public string GlobalName { get; }
-        public string LocalizedNameId { get; }
     }
 
     [AttributeUsage(AttributeTargets.Assembly)]
@@ -80,7 +67,6 @@ namespace Autodesk.AutoCAD.Runtime
     {
         public bool IsDisposed { get; private set; }
         public IntPtr UnmanagedObject => IntPtr.Zero;
-        public bool AutoDelete { get; set; }
         public void Dispose() { IsDisposed = true; GC.SuppressFinalize(this); }
         protected virtual void DeleteUnmanagedObject() { }
     }
@@ -89,7 +75,6 @@ namespace Autodesk.AutoCAD.Runtime
     {
         public static RXClass GetClass(Type t) => RXClass.GetClass(t);
         public virtual object Clone() => MemberwiseClone();
-        public RXClass GetRXClass() => RXClass.GetClass(GetType());
     }
 
     public sealed partial class RXClass : RXObject
@@ -101,7 +86,6 @@ namespace Autodesk.AutoCAD.Runtime
         public string Name => "AcDb" + Type.Name;
         public string DxfName => DxfNames.Of(Type);
         public string AppName => "ObjectDBX Classes";
-        public RXClass MyParent => Type.BaseType == null ? null : GetClass(Type.BaseType);
         public bool IsDerivedFrom(RXClass other) => other.Type.IsAssignableFrom(Type);
         public override bool Equals(object o) => o is RXClass c && c.Type == Type;
         public override int GetHashCode() => Type.GetHashCode();

@@ -16,8 +16,6 @@ namespace Autodesk.AutoCAD.Windows
         public virtual bool Visible { get; set; } = true;
         public virtual Point Location { get; set; }
         public virtual Size Size { get; set; } = new Size(1280, 720);
-        public System.Windows.Size DeviceIndependentSize { get; set; } = new System.Windows.Size(1280, 720);
-        public System.Windows.Point DeviceIndependentLocation { get; set; }
         public System.Windows.Forms.FormWindowState WindowState { get; set; } = System.Windows.Forms.FormWindowState.Maximized;
         public Icon Icon { get; set; }
         public void Focus() { }
@@ -26,13 +24,10 @@ namespace Autodesk.AutoCAD.Windows
     [Flags]
     public enum PaletteSetStyles
     {
-        NameEditable = 1, ShowPropertiesMenu = 2, ShowAutoHideButton = 4, ShowCloseButton = 8, Snappable = 16,
-        ShowTabForSingle = 64, UsePaletteNameAsTitleForSingle = 128, NotifyOnCancel = 256, SingleRowDock = 512,
-        SingleColDock = 1024, PauseAutoRollupForChildModalDialog = 2048
+        ShowPropertiesMenu = 2, ShowAutoHideButton = 4, ShowCloseButton = 8, Snappable = 16, UsePaletteNameAsTitleForSingle = 128, PauseAutoRollupForChildModalDialog = 2048
     }
     [Flags] public enum DockSides { None = 0, Left = 4096, Right = 8192, Top = 16384, Bottom = 32768 }
-    public enum PaletteSetTitleBarLocation { Left = 0, Right = 1 }
-    public enum StateEventIndex { Hide = 0, Show = 1, ThemeChange = 2 }
+    public enum StateEventIndex { Hide = 0, Show = 1 }
 
     public partial class Palette
     {
@@ -100,14 +95,8 @@ namespace Autodesk.AutoCAD.Windows
         public DockSides Dock { get; set; }
         public DockSides DockEnabled { get; set; } = DockSides.Left | DockSides.Right;
         public PaletteSetStyles Style { get; set; }
-        public bool KeepFocus { get; set; }
         public int Opacity { get; set; } = 100;
-        public bool AutoRollUp { get; set; }
-        public bool RolledUp { get; set; }
-        public PaletteSetTitleBarLocation TitleBarLocation { get; set; }
-        public bool EnableTransparency(bool value) => true;
         public void SetSize(Size s) { form.Size = s; }
-        public void SetLocation(Point p) { form.Location = p; }
         public void Close() { Visible = false; }
         public void Dispose() { form.Dispose(); }
         public event PaletteSetStateEventHandler StateChanged;
@@ -121,7 +110,6 @@ namespace Autodesk.AutoCAD.Windows
     {
         public Color Color { get; set; } = Color.FromColorIndex(ColorMethod.ByAci, 7);
         public bool IncludeByBlockByLayer { get; set; }
-        public void SetDialogTabs(ColorTabs tabs) { }
         public System.Windows.Forms.DialogResult ShowDialog()
         {
             using (var f = new System.Windows.Forms.Form { Name = "ColorDialog", Text = "Select Color", Width = 240, Height = 140 })
@@ -144,7 +132,6 @@ namespace Autodesk.AutoCAD.Windows
             }
         }
         public void Dispose() { }
-        [Flags] public enum ColorTabs { ACITab = 1, TrueColorTab = 2, ColorBookTab = 4 }
     }
 
     /// <summary>The host's file dialogs: the file name is taken from the next answer line.</summary>
@@ -153,7 +140,6 @@ namespace Autodesk.AutoCAD.Windows
         public OpenFileDialog(string title, string defaultName, string extension, string dialogName, OpenFileDialogFlags flags) { Title = title; Filename = defaultName; }
         public string Title { get; }
         public string Filename { get; private set; }
-        public string[] GetFilenames() => new[] { Filename };
         public System.Windows.Forms.DialogResult ShowDialog()
         {
             var a = Host.Ask(Title);
@@ -161,7 +147,7 @@ namespace Autodesk.AutoCAD.Windows
             Filename = a; return System.Windows.Forms.DialogResult.OK;
         }
         [Flags]
-        public enum OpenFileDialogFlags { NoUrls = 1, DefaultIsFolder = 2, ForceDefaultFolder = 4, NoShellExtensions = 8, SearchPath = 16, AllowAnyExtension = 32, AllowMultiple = 64, DoNotWarnIfFileExist = 128, DoNotTransferRemoteFiles = 256, NoFtpSites = 512 }
+        public enum OpenFileDialogFlags { AllowMultiple = 64 }
     }
 
     public partial class SaveFileDialog
@@ -176,6 +162,6 @@ namespace Autodesk.AutoCAD.Windows
             Filename = a; return System.Windows.Forms.DialogResult.OK;
         }
         [Flags]
-        public enum SaveFileDialogFlags { NoUrls = 1, DefaultIsFolder = 2, ForceDefaultFolder = 4, NoShellExtensions = 8, AllowAnyExtension = 32, DoNotWarnIfFileExist = 128, DoNotTransferRemoteFiles = 256, NoFtpSites = 512 }
+        public enum SaveFileDialogFlags { }
     }
 }

@@ -73,4 +73,17 @@ Public Class FootingPlanTests
         End Try
     End Sub
 
+
+    ' MDMake3d: an isolated footing (2000 x 1800; base 500 thick, slope 300, pedestal 400 x 400 rising
+    ' 1000 to the outline's level) becomes one solid, from 1800 down up to the pedestal's top.
+    <Fact>
+    Public Sub MDMake3d_makes_one_solid_from_the_base_to_the_pedestal_top()
+        Draw("pline -1000,-900 1000,-900 1000,900 -1000,900 closed xdata=MONGDON_VALLAVAN_MB|1040:0|1040:2000|1040:1800|1040:300|1040:500|1040:1000|1040:400|1040:400",
+             "pline -200,-200 200,-200 200,200 -200,200 closed layer=" & vallavan.mdl_setup_sxcad.LA_BT())
+        Host.AddAnswers({"all"})
+        Make3dMongThang.PRCMake3d_don_thang()
+        Dim box = Assert.Single(Ents(Of Solid3d)()).GeometricExtents
+        Assert.Equal({-1000.0, -900.0, -1800.0, 1000.0, 900.0, 0.0},
+                     {box.MinPoint.X, box.MinPoint.Y, box.MinPoint.Z, box.MaxPoint.X, box.MaxPoint.Y, box.MaxPoint.Z}.Select(Function(v) Math.Round(v, 6)))
+    End Sub
 End Class

@@ -64,14 +64,15 @@ Public Class ToolsTests
         Assert.True(refs.Zip(refs.Skip(1), Function(a, b) b.Position.Y < a.Position.Y).All(Function(x) x))
     End Sub
 
-    ' 4T_VALLAVAN: one aligned dimension per line and one arc dimension per arc.
+    ' 4T_VALLAVAN: one aligned dimension per line and one arc dimension per arc segment, about the
+    ' segment's centre (a half circle of radius 500 measures 1570.80).
     <Fact>
     Public Sub Dim_4T_dimensions_lines_and_arcs()
-        Draw("line 0,0 1000,0", "arc 3000,0 500 0 90")
+        Draw("line 0,0 1000,0", "pline 2000,0:1 3000,0")
         Host.AddAnswers({"all"})
         Call New Cmd2_DimDoanThang_Cung().GetType().GetMethods().Single(Function(m) m.GetCustomAttributes(GetType(Autodesk.AutoCAD.Runtime.CommandMethodAttribute), False).Any()).Invoke(New Cmd2_DimDoanThang_Cung(), Nothing)
         Assert.Equal(1000, Assert.Single(Ents(Of AlignedDimension)()).Measurement, 6)
-        Assert.Single(Ents(Of ArcDimension)())
+        Assert.Equal(500 * Math.PI, Assert.Single(Ents(Of ArcDimension)()).Measurement, 6)
     End Sub
 
     ' R1_VALLAVAN writes "<>\X<count>%%c<diameter>a<spacing>" on each dimension; R2_VALLAVAN sums
