@@ -101,17 +101,25 @@ Partial Public Class cmd_Khoi3D
                     Next
                 End If
                 If DictM_M3d.Count > 0 Then
-                    ' Every merged shape is redrawn as a HinhMongDon section ("MD") whatever its
-                    ' LoaiKhoi was. SLCauKien is passed as 1, so HinhMongDon rebuilds SLA from
-                    ' SL1, and the summed M.SLA passed here is not used.
+                    ' Each merged shape is redrawn as a section ("MD") of its own LoaiKhoi; single
+                    ' footings and unknown shapes go through HinhMongDon. SLCauKien is passed as 1,
+                    ' so HinhMongDon rebuilds SLA from SL1, and the summed M.SLA is not used there.
                     For Each M In DictM_M3d
                         ' Each shape is stacked above pt by its list index times its own height
-                        ' plus 1000. For example, a shape at index 2 with H1+H2+H3 = 1500 lands at
+                        ' plus 1000. For example, a shape at index 2 with H+H1+H2+H3 = 1500 lands at
                         ' pt.Y + 2 × 2500 = pt.Y + 5000.
-                        HinhMongDon(pt.X, pt.Y + DictM_M3d.IndexOf(M) * (M.H1 + M.H2 + M.H3 + 1000),
+                        Dim y0 = pt.Y + DictM_M3d.IndexOf(M) * (M.H + M.H1 + M.H2 + M.H3 + 1000)
+                        Select Case M.LoaiKhoi
+                            Case Khoi3dType.HinhHopChuNhat : HinhHopChuNhat(pt.X, y0, M.GhiChu, "LA.TC", M.L1, M.L2, M.H, "MD", M.SH, M.SL1, M.SLA)
+                            Case Khoi3dType.HinhMong : HinhMong(pt.X, y0, M.GhiChu, "LA.TC", M.B1, M.B2, M.B3, M.L1, M.L2, M.L3, M.H1, M.H2, "MD", M.SH, M.SL1, M.SLA)
+                            Case Khoi3dType.HinhTruTron : HinhTruTron(pt.X, y0, M.GhiChu, "LA.TC", M.D, M.H, "MD", M.SH, M.SL1, M.SLA)
+                            Case Khoi3dType.Hinh5Canh : Hinh5Canh(pt.X, y0, M.GhiChu, "LA.TC", M.L1, M.L2, M.H, M.V1, M.V2, "MD", M.SH, M.SL1, M.SLA)
+                            Case Khoi3dType.Hinh6Canh : Hinh6Canh(pt.X, y0, M.GhiChu, "LA.TC", M.L1, M.L2, M.H, M.V1, M.V2, M.V3, M.V4, "MD", M.SH, M.SL1, M.SLA)
+                            Case Else : HinhMongDon(pt.X, y0,
                                      M.GhiChu, "LA.TC", M.B1, M.B2, M.B3,
                                      M.L1, M.L2, M.L3, M.H1, M.H2, M.H3,
                                      M.V1, M.V2, M.V3, M.V4, "MD", mdl_khoi3Ds.Khoi3dMongDon, M.SL1, M.SLA, "TENCK", 1)
+                        End Select
 
                         MsgBox(M.GhiChu)
                     Next

@@ -50,7 +50,7 @@ Partial Public Class NestingWPF
             ' The arguments go in order: width, height, kerf, flip, rotate. The trailing space
             ' acts as Enter for the last argument.
             doc.SendStringToExecute(
-                $"_NEST_VK_SXCAD {sheetW} {sheetH} {kerf} {If(allowFlip = True, 1, 0)} {If(allowRot = True, 1, 0)} ",
+                $"_NEST_VK_VALLAVAN {sheetW} {sheetH} {kerf} {If(allowFlip = True, 1, 0)} {If(allowRot = True, 1, 0)} ",
                 False, False, False)
 
         Catch ex As Autodesk.AutoCAD.Runtime.Exception

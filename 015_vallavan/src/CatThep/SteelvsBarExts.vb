@@ -124,8 +124,12 @@ Module SteelvsBarExts
 
         Dim frmCut = New CutResultWPF()
         frmCut.InAutOCAD = True
-        ' Input goes through a shared field and must be set before ShowDialog.
+        ' Input goes through a shared field and must be set before ShowDialog; the stock length
+        ' (m, as CTT1_SXCAD saves it) and the lap (in diameters) go where the window restores its
+        ' boxes from.
         CutResultWPF.datas = datas
+        jalviRen.Regs.Set("MIVELIA\SCD", "plankLength", (maxLength1() * 1000).ToString())
+        jalviRen.Regs.Set("MIVELIA\SCD", "NoiThepD", lapLength1().ToString())
         frmCut.ShowDialog()
 
         If frmCut.ShouldBeDrawn AndAlso IsNN(CutResultWPF.BestCut) Then

@@ -683,7 +683,7 @@ Public Class TaoThepWPF
         Dim docs As DocumentCollection = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
         Dim doc As Document = docs.MdiActiveDocument
         If doc Is Nothing Then Exit Sub
-        doc.SendStringToExecute("_.GCT_SXCAD ", False, False, False)
+        doc.SendStringToExecute("_.GCH_SXCAD ", False, False, False)
     End Sub
     Private Sub bDimThep_Click(sender As Object, e As RoutedEventArgs) Handles bDimThep.Click
         Dim docs As DocumentCollection = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager

@@ -46,7 +46,7 @@ Namespace CatThep
             Return ReadValueFromFile(3)
         End Function
         Sub ReadParams()
-            lapLength = 0
+            lapLength = lapLength1()
         End Sub
         ''' <summary>
         ''' Splits bars longer than the stock length into full stock pieces plus one remainder. The

@@ -86,12 +86,12 @@ Public Module EDs
     Private Function ToSelectionFilter(pairs() As Object) As SelectionFilter
         Dim fvals As New List(Of TypedValue)
 
-        ' Pairs are flat code, value entries. An ExtendedDataRegAppName code takes one slot alone,
-        ' so stepping back one makes the next entry a code again. For example,
-        ' {0,"LINE",1001,8,"A"} gives (0,"LINE"), (1001), (8,"A"). A trailing unpaired entry is
+        ' Pairs are flat code, value entries. An XDataStart code (-3) takes one slot alone, so
+        ' stepping back one makes the next entry a code again. For example,
+        ' {0,"LINE",-3,1001,"A"} gives (0,"LINE"), (-3), (1001,"A"). A trailing unpaired entry is
         ' never read.
         For i = 0 To pairs.Length - 1 - 1 Step 2
-            If CInt(pairs(i)) = DxfCode.ExtendedDataRegAppName Then
+            If CInt(pairs(i)) = DxfCode.XDataStart Then
 
                 fvals.Add(New TypedValue(CInt(pairs(i))))
                 i -= 1

@@ -18,7 +18,7 @@ Module MBCve3D
         ' The -3 code followed by 1001 keeps only entities carrying xdata for this application.
         Dim r = ed.GetSelection(New SelectionFilter({New TypedValue(DxfCode.Start, "*POLYLINE,CIRCLE"),
                                                     New TypedValue(-3),
-                                                    New TypedValue(1001, "MIVELIA.IXSATOR.COL")}))
+                                                    New TypedValue(1001, ColumnInfor.XName)}))
         If r.Status <> PromptStatus.OK Then Return New List(Of ColumnInfor)
         Dim db = Autodesk.AutoCAD.DatabaseServices.HostApplicationServices.WorkingDatabase,
             bs As New List(Of List(Of String)),

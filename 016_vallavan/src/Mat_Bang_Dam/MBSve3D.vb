@@ -219,7 +219,7 @@ Namespace Mat_Bang_Dam
 
                     ' Thickness is read from the form for each text. Entries below 1, and outlines
                     ' with fewer than 3 vertices, are skipped.
-                    Dim sanDayTot = Maths.CDouble(MyCommands.taodamwpf.tbChieuDaySan, 0)
+                    Dim sanDayTot = Maths.CDouble(MyCommands.taodamwpf.tbChieuDaySan.Text, 0)
                     If sanDayTot < 1 OrElse fl.Coordinates.Count < 3 Then Continue For
                     fl.Curve = Curves.FromVertexs(fl.Coordinates.ToArray)
                     Dim section = GetSection(fl.Curve)

@@ -62,9 +62,9 @@ Public Class FloorInfor
                 Prefix = vals(2).Value
                 Note = vals(3).Value
                 Coordinates = New List(Of Point3d)
-                ' Every entry from index 6 to the end is cast to Point3d, so a non-point value
-                ' there throws.
-                For i As Integer = 6 To vals.Length - 1
+                ' Every entry from index 7 (after the three place holders SaveTo writes) to the
+                ' end is cast to Point3d, so a non-point value there throws.
+                For i As Integer = 7 To vals.Length - 1
                     Coordinates.Add(CType(vals(i).Value, Point3d))
                 Next
                 Curve = Curves.FromVertexs(Coordinates.ToArray)
@@ -76,7 +76,7 @@ Public Class FloorInfor
         txt.TextString = Name
         Dim rb As ResultBuffer = InitXdata(XName, Thickness, Prefix, Note, "A", "B", "C")
         For Each pt In Coordinates
-            rb.Add(New TypedValue(DxfCode.ExtendedDataXCoordinate, PickLocation))
+            rb.Add(New TypedValue(DxfCode.ExtendedDataXCoordinate, pt))
         Next
         txt.XData = rb
     End Sub
@@ -95,7 +95,7 @@ Public Class FloorInfor
                 Thickness = vals(4).Value
                 Level = vals(5).Value
                 Coordinates = New List(Of Point3d)
-                For i As Integer = 6 To vals.Length - 1
+                For i As Integer = 7 To vals.Length - 1
                     Coordinates.Add(CType(vals(i).Value, Point3d))
                 Next
                 ' Curve is replaced by one rebuilt from the stored points, so it no longer refers
@@ -109,7 +109,7 @@ Public Class FloorInfor
     Sub SaveTo(ByVal txt As Curve)
         Dim rb As ResultBuffer = InitXdata(XName, Name, Prefix, Note, Thickness, Level, If(HasWall, 1, 0))
         For Each pt In Coordinates
-            rb.Add(New TypedValue(DxfCode.ExtendedDataXCoordinate, PickLocation))
+            rb.Add(New TypedValue(DxfCode.ExtendedDataXCoordinate, pt))
         Next
         txt.XData = rb
     End Sub

@@ -449,7 +449,7 @@ Public Class MyCommands
             cmdReadSTables.dics.Remove(srcName)
             Dim oldKeys As New List(Of String)
             For Each kv In cmdReadSTables.dics
-                If ThuVienScale.ThuVien_Scale.Cons(kv.Key, srcName) AndAlso kv.Key.Length > srcName AndAlso kv.Key Then oldKeys.Add(kv.Key)
+                If ThuVienScale.ThuVien_Scale.Cons(kv.Key, srcName) AndAlso kv.Key.Length > srcName.Length AndAlso kv.Key.StartsWith(srcName & "_", StringComparison.OrdinalIgnoreCase) Then oldKeys.Add(kv.Key)
             Next
             For Each key In oldKeys
                 cmdReadSTables.dics.Remove(key)
@@ -888,7 +888,7 @@ Public Class MyCommands
     End Sub
     <CommandMethod("MCMake3d", CommandFlags.UsePickSet Or CommandFlags.Redraw)>
     Public Sub PRCMake3d_mong_coc_thang()
-
+        Ve3DMongCocExts.PRCMake3d_don_thang()
     End Sub
     <CommandMethod("MDDel3d", CommandFlags.UsePickSet Or CommandFlags.Redraw)>
     Public Shared Sub Del3d_Mong_don_Solid()
@@ -1445,7 +1445,6 @@ Public Class MyCommands
         ed.WriteMessage(vbLf & $">> ĐÃ VẼ SƠ ĐỒ CẮT VÁN THÀNH CÔNG! Tổng: {totalSheets} tấm nguyên.")
 
         ' === PUSH DỮ LIỆU LÊN BẢNG GIẢI PHÁP (WPF) ===
-        If _NestingWPF IsNot Nothing Then
             ' Any exception while building the result table or pushing it to the palette is
             ' swallowed; the drawing is already committed by this point.
             Try
@@ -1495,9 +1494,8 @@ Public Class MyCommands
                         resultList.Add(dtItem)
                     Next
                 Next
-                ' _PanelMap is rebuilt only inside this block. If the nesting palette was never
-                ' created, NEST_FIND_VALLAVAN keeps whatever map an earlier run left, or finds
-                ' none.
+                ' _PanelMap is rebuilt on every run, whether or not the nesting palette is open,
+                ' for NEST_FIND_VALLAVAN.
                 _PanelMap.Clear()
                 For Each p In resultList
                     _PanelMap.Add(New PanelMapItem() With {
@@ -1511,7 +1509,7 @@ Public Class MyCommands
 
 
                 ' Invoke luồng UI
-                _NestingWPF.Dispatcher.Invoke(Sub()
+                _NestingWPF?.Dispatcher.Invoke(Sub()
                                                   Dim summaryStr As String = "✅ Đã xếp xong!" & vbLf &
                                                    $"• Tấm nguyên: {fullPanels.Count}" & vbLf &
                                                    $"• Tấm cắt: {smallPanels.Count} → {sheets.Count} tấm"
@@ -1525,7 +1523,6 @@ Public Class MyCommands
             Catch ex As System.Exception
 
             End Try
-        End If
 
     End Sub
 

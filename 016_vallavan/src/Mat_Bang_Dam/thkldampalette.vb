@@ -10,6 +10,7 @@ Public Class THKLDAMPalette
     Private Shared wasVisible As Boolean = False
     Sub New()
         MyBase.New("Khối lượng dầm", New Guid("B76C14E4-5676-4F68-80EC-9F3B5D52B0B9"))
+        AddVisual("Khối lượng dầm", MyCommands.thkldamwpf)
         ' The palette hides when activation brings no document.
         AddHandler Application.DocumentManager.DocumentActivated, Sub(s, e) Visible = Not IsNothing(e.Document) AndAlso wasVisible
         AddHandler Application.DocumentManager.DocumentBecameCurrent, Sub(s, e) Visible = wasVisible

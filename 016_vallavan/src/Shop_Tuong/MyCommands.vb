@@ -553,6 +553,33 @@ Public Class MyCommands
         End Try
     End Sub
 
+    ''' <summary>"Tạo 3D" (TuongWPF): the selected walls and members become solids
+    ''' (Shop3DEngine.Tao3D).</summary>
+    <CommandMethod("TS3D_SXCAD")>
+    Public Shared Sub TS3D_SXCAD()
+        If Not BanQuyenShop.CoBanQuyenShop() Then Return
+        Dim doc As Document = Application.DocumentManager.MdiActiveDocument
+        Dim kq As PromptSelectionResult = doc.Editor.GetSelection()
+        If kq.Status <> PromptStatus.OK Then Return
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Shop3DEngine.Tao3D(doc.Database, tr, kq.Value.GetObjectIds().ToList())
+            tr.Commit()
+        End Using
+    End Sub
+
+    ''' <summary>"Xóa 3D" (TuongWPF): the solids Shop3DEngine made (LaKhoi3D) are erased.</summary>
+    <CommandMethod("TS3DXOA_SXCAD")>
+    Public Shared Sub TS3DXOA_SXCAD()
+        If Not BanQuyenShop.CoBanQuyenShop() Then Return
+        Dim doc As Document = Application.DocumentManager.MdiActiveDocument
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            For Each id In Mat_Bang_Dam.EDs.SelectAll(doc.Editor, 0, "3DSOLID")
+                If Shop3DEngine.LaKhoi3D(tr, id) Then tr.GetObject(id, OpenMode.ForWrite).Erase()
+            Next
+            tr.Commit()
+        End Using
+    End Sub
+
     ''' <summary>Lập bảng khối lượng tường + cửa thành table AutoCAD.</summary>
     <CommandMethod("TBANGKL_SXCAD")>
     Public Shared Sub TBANGKL_SXCAD()

@@ -184,11 +184,11 @@ Partial Public Module WallEngine
                     Continue For
                 End If
             End If
-            ' Markers other than these four are never erased.
+            ' Markers other than these five are never erased.
             If m = MARK_FACE Then
                 dels.Add(id)
-            ElseIf m = MARK_OPTAG Then
-                ' text tag cua chi xoa khi xoa han (roi lop cua), khong xoa khi
+            ElseIf m = MARK_OPTAG OrElse m = MARK_TAG Then
+                ' text tag cua (va tag ghi chu tuong) chi xoa khi xoa han (roi lop cua), khong xoa khi
                 ' chi chop miter (de tu cuon theo tim khi tim duoc tai lap)
                 If xoaTagCua Then dels.Add(id)
             ElseIf m = MARK_HATCH Then

@@ -20,15 +20,14 @@ Module EDs
         If re.Status = PromptStatus.OK Then Return re.Value.GetObjectIds.ToList Else Return New List(Of ObjectId)
     End Function
     ''' <summary>
-    ''' pairs is a flat list of code, value, code, value. A regapp-name code carries no value, so i
-    ''' -= 1 makes the loop advance by one slot. For example, (0, "TEXT",
-    ''' DxfCode.ExtendedDataRegAppName, 8, "0") gives three entries. A trailing unpaired element is
-    ''' skipped.
+    ''' pairs is a flat list of code, value, code, value. An XDataStart code (-3) carries no value,
+    ''' so i -= 1 makes the loop advance by one slot. For example, (0, "TEXT", -3, 1001, "APP")
+    ''' gives three entries. A trailing unpaired element is skipped.
     ''' </summary>
     Private Function ToSelectionFilter(ByVal pairs() As Object) As SelectionFilter
         Dim l As New List(Of TypedValue)
         For i = 0 To pairs.Length - 1 - 1 Step 2
-            If CInt(pairs(i)) = DxfCode.ExtendedDataRegAppName Then
+            If CInt(pairs(i)) = DxfCode.XDataStart Then
                 l.Add(New TypedValue(CInt(pairs(i))))
                 i -= 1
             Else

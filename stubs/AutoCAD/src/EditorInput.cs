@@ -371,7 +371,8 @@ namespace Autodesk.AutoCAD.EditorInput
         {
             // -3 opens the xdata part of a filter: the entity carries xdata (the 1001 items after it name the apps)
             if (tv.TypeCode == -3) return e.XData != null;
-            if (tv.TypeCode == 1001) return e.GetXDataForApplication(Convert.ToString(tv.Value)) != null || Wild.Match(Convert.ToString(tv.Value), "*") && e.XData != null && Wild.Match("*", Convert.ToString(tv.Value));
+            // 1001: one of the entity's xdata apps matches the name, which may be a wildcard or comma list
+            if (tv.TypeCode == 1001) return e.XData != null && e.XData.AsArray().Any(x => x.TypeCode == 1001 && Wild.Match(Convert.ToString(x.Value), Convert.ToString(tv.Value)));
             var val = Value(tv.TypeCode, e);
             if (val == null) return tv.TypeCode == 67 || tv.TypeCode == 410 || tv.TypeCode == 100;
             if (val is string s) return Wild.Match(s, Convert.ToString(tv.Value));

@@ -85,11 +85,12 @@ Public Class Frame3dTests
         Assert.Contains("Volumn=0.15", said)
     End Sub
 
-    ' DOCKHOI_SXCAD: equal footings count as one shape, redrawn once with their counts summed (and its
-    ' note shown in a message box).
+    ' DOCKHOI_SXCAD: equal footings count as one shape, redrawn once as a section of its own shape
+    ' (the six-sided footing's 300 x 400) with their counts summed (and its note shown in a message
+    ' box); an outline of another application is not read.
     <Fact>
     Public Sub DOCKHOI_merges_equal_footings_and_sums_their_count()
-        Draw("layer LA.TC")
+        Draw("layer LA.TC", "pline 0,2000 300,2000 300,2400 0,2400 closed xdata=MIVELIA.VHH.COL|1000:C1")
         For Each p In {"500,500", "3000,500"}
             Host.AddAnswers({p})
             Call New vallavan.cmd_Khoi3D().ve_khoi3d_test()
@@ -99,11 +100,25 @@ Public Class Frame3dTests
         Ui.Answer("OK")
         Call New vallavan.cmd_Khoi3D().doc_khoi3d_test()
         Dim drawn = Ents(Of Entity)().Skip(before).ToList()
-        Assert.NotEmpty(drawn)
         Assert.All(drawn, Sub(e) Assert.True(e.GeometricExtents.MaxPoint.Y < 0))
-        Dim tagged = drawn.OfType(Of Polyline)().Where(Function(pl) pl.GetXDataForApplication("MIVELIA.HK3.TTH") IsNot Nothing).ToList()
-        Assert.NotEmpty(tagged)
-        Assert.All(tagged, Sub(pl) Assert.Equal(2.0, Khoi3d.ReadFrom(pl, Nothing, False).SL1))
+        Dim pl = Assert.Single(drawn.OfType(Of Polyline)())
+        Dim k = Khoi3d.ReadFrom(pl, Nothing, False)
+        Assert.Equal(Khoi3dType.Hinh6Canh, k.LoaiKhoi)
+        Assert.Equal(2.0, k.SL1)
+        Assert.Equal(300.0 * 400, pl.Area, 6)
+    End Sub
+
+    ' MCDel3d (the 3D palette's pile-cap delete): the caps' solids and 3D lines go; the cap outline
+    ' and the column solid, which carry other applications' data, stay.
+    <Fact>
+    Public Sub Pile_cap_3d_delete_takes_only_the_caps_solids_and_lines()
+        Draw("pline 0,0 2400,0 2400,1200 0,1200 closed xdata=MONGCOC_VALLAVAN.TH|1000:M1",
+             "box 0,0,-900 2400,1200,0 xdata=MIVELIA.MBD.MongCocInfor.3DSOLID|1000:x",
+             "line 0,0 2400,0 xdata=MIVELIA.MBD.MongCocInfor.3DLINE|1000:x",
+             "box 0,0,0 300,300,3000 xdata=MIVELIA.MBD.ColumnInfor.3DSOLID|1000:x")
+        Ve3DMongCocExts.Del3d_Mong_coc_Solid()
+        Assert.Equal({"Polyline MONGCOC_VALLAVAN.TH", "Solid3d MIVELIA.MBD.ColumnInfor.3DSOLID"},
+                     Ents(Of Entity)().Select(Function(e) e.GetType().Name & " " & CStr(e.XData.AsArray()(0).Value)))
     End Sub
 
     ' MHE_VALLAVAN: the plan's axes go to ETABS as grid lines A, B... and 1, 2... measured from the

@@ -137,6 +137,33 @@ Public Class ShopwallTests
         Dim bao = Output(Sub() KiemTraCommands.TKIEMTRA_SXCAD())
         Assert.Contains("[FAIL] B.", bao)
     End Sub
+    ' TXOA_SXCAD after the check: the wall goes with its faces and the name tag TGHICHU_SXCAD gave
+    ' it, so TKIEMTRA_SXCAD finds no wall and nothing derived from one.
+    <Fact>
+    Public Sub Deleted_wall_leaves_no_tag_behind()
+        Dim id = VeTuong(New Point2d(0, 0), New Point2d(6000, 0))
+        WallEngine.GhiChuTatCa(Db(), New ObjectIdCollection({id}), 0)
+        Assert.Single(Ents(Of BlockReference)(), Function(b) b.Layer = WallSettings.Current.TagLayer)
+        WallEngine.DeleteWall(Db(), id)
+        Assert.Contains("Tường: 0 | entity dẫn xuất: 0", Output(Sub() KiemTraCommands.TKIEMTRA_SXCAD()))
+    End Sub
+
+    ' TS3D_SXCAD after the check: the 6 m wall stands 200 thick and 3200 high from the floor's
+    ' bottom level; TS3DXOA_SXCAD knows the solid as one it made.
+    <Fact>
+    Public Sub Wall_3d_stands_on_the_floor_level()
+        Dim id = VeTuong(New Point2d(0, 0), New Point2d(6000, 0))
+        Dim z0 = WallSettings.Current.FloorBottomElev
+        Using tr = Db().TransactionManager.StartTransaction()
+            Dim ids = Shop3DEngine.Tao3D(Db(), tr, New List(Of ObjectId) From {id})
+            Assert.True(Shop3DEngine.LaKhoi3D(tr, Assert.Single(ids)))
+            tr.Commit()
+        End Using
+        Dim ext = Assert.Single(Ents(Of Solid3d)()).GeometricExtents
+        Assert.Equal(New Point3d(0, -100, z0), ext.MinPoint)
+        Assert.Equal(New Point3d(6000, 100, z0 + 3200), ext.MaxPoint)
+    End Sub
+
     ' CKVE_VALLAVAN / CKTHONGKE_VALLAVAN: two slabs of one name count together as area x thickness,
     ' a skirting by its length.
     <Fact>

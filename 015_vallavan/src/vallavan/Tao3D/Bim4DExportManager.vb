@@ -279,7 +279,7 @@ Public Class Bim4DExportManager
                                 If appname = "MIVELIA.MBD.ColumnInfor.3DSOLID" Then hasColumnXdata = True
                                 If appname = "MIVELIA.MBD.BeamInfor.3DSOLID" Then hasBeamXdata = True
                                 If appname = "MIVELIA.MBD.MongCocInfor.3DSOLID" OrElse appname = "MIVELIA.MBD.MongDonInfor.3DSOLID" Then hasFoundationXdata = True
-                                If appname = "sxCAD.MBT.WallInfor.3DSOLID" Then hasWallXdata = True
+                                If appname = QtoXdataConsts.QTO_APP AndAlso rbdindex + 1 < rbds.Length AndAlso CStr(rbds(rbdindex + 1).Value) = QtoXdataConsts.TYPE_WALL Then hasWallXdata = True
                                 If appname = "MIVELIA.PRC.3DSOLID" Then
                                     Dim prcCategory As String = ""
                                     ' The PRC category is taken only from the string item right

@@ -49,7 +49,7 @@ Public Class IfcExportManager
             ' 3. Khởi tạo DatabaseIfc & Core Entities
             Dim ifcDb As New DatabaseIfc()
             Dim ifcSite As New IfcSite(ifcDb, "Vi tri Cong trinh")
-            Dim ifcProject As New IfcProject(ifcSite, "sxCAD Project", IfcUnitAssignment.Length.Metre)
+            Dim ifcProject As New IfcProject(ifcSite, "sxCAD Project", IfcUnitAssignment.Length.Millimetre)
             Dim ifcBuilding As New IfcBuilding(ifcSite, "Toa nha sxCAD")
 
             ' 4. Tạo tầng IFC từ dữ liệu TangZManager (đúng tên + cao độ thực tế)
@@ -208,7 +208,7 @@ Public Class IfcExportManager
                                     If appName = "MIVELIA.MBD.ColumnInfor.3DSOLID" Then isColumn = True
                                     If appName = "MIVELIA.MBD.BeamInfor.3DSOLID" Then isBeam = True
                                     If appName = "MIVELIA.MBD.MongCocInfor.3DSOLID" OrElse appName = "MIVELIA.MBD.MongDonInfor.3DSOLID" Then isFooting = True
-                                    If appName = "sxCAD.MBT.WallInfor.3DSOLID" Then isWall = True
+                                    If appName = QtoXdataConsts.QTO_APP AndAlso xi + 1 < xArr.Length AndAlso CStr(xArr(xi + 1).Value) = QtoXdataConsts.TYPE_WALL Then isWall = True
                                     If appName = "MIVELIA.MBD.ThangBoInfor.3DSOLID" Then isStair = True
 
                                     If appName = "MIVELIA.PRC.3DSOLID" Then
