@@ -229,8 +229,8 @@ Partial Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' This recomputes on every keystroke, so a height box that is briefly empty reaches the
-    ''' division by Hdb. txt_Bdb has no handler, so writing the result does not re-enter this code.
+    ''' This recomputes on every keystroke, so a height box can be briefly empty. txt_Bdb has no
+    ''' handler, so writing the result does not re-enter this code.
     ''' </summary>
     Private Sub txt_Ldam_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txt_Ldam.TextChanged
         Tinh_Dien_tich_Dam()
@@ -281,9 +281,8 @@ Partial Public Class Form1
         txt_B22.Text = Math.Round(Hd * Val(txt_B2.Text), 0)
         ' Equivalent width keeps b·h³ constant, so a section of height Hd and width Bd has the
         ' same stiffness as one of height Hdb and width Bdb. Example: Hd 500, Bd 200, Hdb 400
-        ' gives 200 × 500³ / 400³ = 390.6, shown as 391. Every operand is Decimal, so an empty or
-        ' zero Hdb throws DivideByZeroException.
-        txt_Bdb.Text = Math.Round(Hd * Hd * Hd * (Bd / (Hdb * Hdb * Hdb)), 0)
+        ' gives 200 × 500³ / 400³ = 390.6, shown as 391. An empty or zero Hdb gives 0.
+        txt_Bdb.Text = If(Hdb = 0, 0, Math.Round(Hd * Hd * Hd * (Bd / (Hdb * Hdb * Hdb)), 0))
 
     End Sub
 
@@ -302,7 +301,7 @@ Partial Public Class Form1
         txt_L22.Text = Math.Round(Ldam / Val(txt_L2.Text), 0)
         txt_B11.Text = Math.Round(Hd * Val(txt_B1.Text), 0)
         txt_B22.Text = Math.Round(Hd * Val(txt_B2.Text), 0)
-        txt_Bdb.Text = Math.Round(Hd * Hd * Hd * (Bd / (Hdb * Hdb * Hdb)), 0)
+        txt_Bdb.Text = If(Hdb = 0, 0, Math.Round(Hd * Hd * Hd * (Bd / (Hdb * Hdb * Hdb)), 0))
 
     End Sub
 
@@ -367,18 +366,18 @@ Partial Public Class Form1
         txt_Dien_tich_cot.Text = Math.Round(Val(txt_Tong_tai_trong.Text) / (Rb * 1000) * 100 * 100, 0)
         ' Height comes from area / width, then width is rebuilt from that rounded height, so the
         ' width can drift. Example: area 166, width 20 gives height 8.3, shown as 8. Width then
-        ' becomes 166 / 8 = 20.75, shown as 21. Val returns Double here, so a zero or empty width
-        ' gives a non-finite result instead of an exception.
+        ' becomes 166 / 8 = 20.75, shown as 21. A zero or empty width gives 0 for both (the two
+        ' boxes' handlers).
         txt_H_cot.Text = Math.Round(Val(txt_Dien_tich_cot.Text) / Val(txt_B_cot.Text), 0)
         txt_B_cot.Text = Math.Round(Val(txt_Dien_tich_cot.Text) / Val(txt_H_cot.Text), 0)
     End Sub
 
     Private Sub txt_B_cot_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txt_B_cot.TextChanged
-        txt_H_cot.Text = Math.Round(Val(txt_Dien_tich_cot.Text) / Val(txt_B_cot.Text), 0)
+        txt_H_cot.Text = If(Val(txt_B_cot.Text) = 0, 0, Math.Round(Val(txt_Dien_tich_cot.Text) / Val(txt_B_cot.Text), 0))
     End Sub
 
     Private Sub txt_H_cot_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txt_H_cot.TextChanged
-        txt_B_cot.Text = Math.Round(Val(txt_Dien_tich_cot.Text) / Val(txt_H_cot.Text), 0)
+        txt_B_cot.Text = If(Val(txt_H_cot.Text) = 0, 0, Math.Round(Val(txt_Dien_tich_cot.Text) / Val(txt_H_cot.Text), 0))
     End Sub
 
     'Form overrides dispose to clean up the component list.

@@ -1,3 +1,6 @@
+// Stand-in for the message-box library lhMSG that vallavan's callers use (MSG.Show with up to three answer texts,
+// MSG.Start), which stands nowhere here, over WPF's MessageBox; lordeTro.MSG is the reporter's plain message over
+// Windows Forms' MessageBox.
 using System.Diagnostics;
 using System.Windows;
 

@@ -1,3 +1,5 @@
+// Stand-in for the system's Marshal.GetActiveObject (COM's running objects), which Mono lacks: the running instance
+// of a class of this process that carries the ProgId (the Excel stand-in's Running).
 using System;
 using System.Linq;
 using System.Reflection;

@@ -26,6 +26,19 @@ Partial Public Class KHUNG_BTCT_3D_WPF
     Private _pilecapListForm As PilecapListForm
     Private _pilecapDetailForm As PilecapDetailForm
 
+#If False Then ' fields the XAML generates (the build takes those)
+    Friend WithEvents btn_ViewElev As Button
+    Friend WithEvents chk_ShowCol As CheckBox
+    Friend WithEvents chk_ShowBeam As CheckBox
+    Friend WithEvents chk_ShowSlab As CheckBox
+    Friend WithEvents chk_ShowGrid As CheckBox
+    Friend WithEvents chk_ShowFoundation As CheckBox
+    Friend WithEvents txt_Scale As TextBox
+    Friend WithEvents lbl_TextHeight As TextBlock
+    Friend WithEvents cbo_ExportStory As ComboBox
+    Friend WithEvents chk_ColToDamBot As CheckBox
+    Friend WithEvents chk_DimCol As CheckBox
+#End If
 
     ' ════════════════════════════════════════════════════════════════
     '  VIEW MENU

@@ -212,3 +212,17 @@ Partial Public Class frm_lay_text_dim
     End Sub
 
 End Class
+#If False Then ' 016 Layer.vb holds this class, which the build takes
+''' <summary>
+''' Serializable so a Layer can be serialized.
+''' </summary>
+<Serializable()>
+Class Layer
+    Public Name As String
+    Public Color As System.Drawing.Color
+    Public Sub New(_name As String, _color As System.Drawing.Color)
+        Name = _name
+        Color = _color
+    End Sub
+End Class
+#End If

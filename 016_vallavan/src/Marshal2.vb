@@ -13,8 +13,15 @@ Namespace sxCAD
             Throw New System.Runtime.InteropServices.COMException("Operation unavailable", &H800401E3)
         End Function
 
-        ''' <summary>Type.GetTypeFromProgID: the loaded class that carries the ProgId.</summary>
+        ''' <summary>Type.GetTypeFromProgID: the class that carries the ProgId, among the assemblies loaded and those this
+        ''' plug-in references (as the registry knows classes not loaded yet).</summary>
         Public Shared Function GetTypeFromProgID(progID As String, Optional throwOnError As Boolean = False) As Type
+            For Each r In GetType(Marshal2).Assembly.GetReferencedAssemblies()
+                Try
+                    AppDomain.CurrentDomain.Load(r)
+                Catch ex As System.IO.IOException
+                End Try
+            Next
             For Each asm As System.Reflection.Assembly In AppDomain.CurrentDomain.GetAssemblies()
                 If asm.IsDynamic Then Continue For
                 Dim types As Type()

@@ -80,9 +80,9 @@ Public Class cls_chatbot
                             ' The webhook call runs off the AutoCAD thread. Entities are sent one
                             ' at a time in selection order, one request each.
                             Dim result As String = Await Task.Run(Function() mdl_webhook_chatbot.DichVanBan(promptContent))
-                            ' A reply starting with "Lỗi:" counts as an error, and the entity is
+                            ' A reply starting with "Lỗi" counts as an error, and the entity is
                             ' left unchanged.
-                            If Not result.StartsWith("Lỗi:") Then
+                            If Not result.StartsWith("Lỗi") Then
                                 ent.UpgradeOpen()
                                 If TypeOf ent Is DBText Then
                                     CType(ent, DBText).TextString = result
@@ -153,7 +153,7 @@ Public Class cls_chatbot
 
                         ' The error prefix is checked after cleanup, so a quoted or escaped error
                         ' reply is still caught.
-                        If Not finalText.StartsWith("Lỗi:") Then
+                        If Not finalText.StartsWith("Lỗi") Then
                             ent.UpgradeOpen()
 
                             ' 1. Xử lý Font: Nếu font hiện tại có vẻ là Font cũ (VNI/TCVN), chuyển sang Unicode Style

@@ -6,6 +6,9 @@ Imports Autodesk.AutoCAD.Windows
 Imports System.Windows.Forms
 
 Partial Module mdlVeSan
+#If False Then ' mdlVeSan.vb declares SYS_TK_ROW_HEIGHT, which the build takes
+    Public Const SYS_TK_ROW_HEIGHT = 90
+#End If
 
     Public Structure LAYER_INFO
         <VBFixedString(20)> Public A_Label As String

@@ -331,7 +331,7 @@ Module mdl_webhook_chatbot
 
     ''' <summary>
     ''' Same request and reply handling as CallN8N, sending the text under the key "name" to the
-    ''' translation webhook. Every failure starts with "Lỗi:", which the translate commands test
+    ''' translation webhook. Every failure starts with "Lỗi", which the translate commands test
     ''' before they change a text.
     ''' </summary>
     Public Function DichVanBan(noidung As String) As String
@@ -384,9 +384,9 @@ Module mdl_webhook_chatbot
             End Using
 
         Catch ex As WebException
-            Return "Lỗi: kết nối: " & ex.Message
+            Return "Lỗi kết nối: " & ex.Message
         Catch ex As Exception
-            Return "Lỗi: xử lý: " & ex.Message
+            Return "Lỗi xử lý: " & ex.Message
         End Try
     End Function
 

@@ -1,5 +1,5 @@
 // Plain stand-in for the ExcelDataReader.DataSet package (not served here): the members 012 GalleRia
-// (ThuVien.ReadExcel_API) calls. Each sheet becomes one DataTable named as the sheet.
+// (ThuVien.ReadExcel_API) and vallavan (ReadXlsxFiles) call. Each sheet becomes one DataTable named as the sheet.
 using System;
 using System.Data;
 

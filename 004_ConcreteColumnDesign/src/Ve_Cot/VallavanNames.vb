@@ -1,5 +1,5 @@
 ' The names by which the forms linked in from vallavan's Ve_Cot (the newer version of this program)
-' reach vallavan's own modules. In this program they point at its own forms and links.
+' reach vallavan's own modules. In this program they point at its own forms.
 Namespace Ve_Cot
     Module FRMS
         ''' <summary>
@@ -12,10 +12,3 @@ Namespace Ve_Cot
         End Property
     End Module
 End Namespace
-
-Module Module_vallavan
-    Public link_WB As String = "http://vendor.example/"
-    Public link_FB As String = "https://www.facebook.com/examplepage"
-    Public link_ZL As String = "https://zalo.me/0123456789"
-    Public link_YTB As String = "https://www.youtube.com/@ExampleChannel/featured"
-End Module

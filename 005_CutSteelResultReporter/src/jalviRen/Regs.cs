@@ -4,6 +4,13 @@ using CutSteelResultReporter;
 using Microsoft.Win32;
 
 namespace jalviRen;
+#if false // an older RegTFType; the build takes 006's jalviRen/RegTFType.cs
+public enum RegTFType
+{
+    TrueFalse,
+    YesNo,
+}
+#endif
 public static partial class Regs
 {
     /// <summary>

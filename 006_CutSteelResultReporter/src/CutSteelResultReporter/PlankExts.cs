@@ -66,6 +66,16 @@ namespace CutSteelResultReporter
             return re;
         }
 
+#if false // a repeat of 005's CutPlankExts.Eq, which the build takes
+        /// <summary>
+        /// Strictly less than the tolerance. With 0.001, 2.0 and 2.0005 are equal but 2.0 and 2.002
+        /// are not. NaN on either side always gives false.
+        /// </summary>
+        public static bool Eq(this double a, double b, double tolerance = 0.001)
+        {
+            return Math.Abs(a - b) < tolerance;
+        }
+#endif
         /// <summary>
         /// Fills the list box with planks and allows Shift/Ctrl multi-selection.
         /// </summary>

@@ -404,6 +404,13 @@ namespace lorlaVik.AutoCad
 
     public static partial class GeometryExtensions
     {
+#if false // repeats of 002's GeometryExtensions members (GeometryExtensions.cs), which the build takes
+        public static bool InsideP(this Point3d pt, Extents3d ext2)
+        {
+            return Coords.Inside(pt, new Point3dCollection { ext2.MaxPoint, ext2.TopLeft(), ext2.MinPoint, ext2.BottomRight() });
+        }
+#endif
+
         /// <summary>
         /// ext1 與 ext2 範圍相交
         /// </summary>
@@ -436,6 +443,18 @@ namespace lorlaVik.AutoCad
             var p2 = new List<Point3d> { ext2.MaxPoint, ext2.TopLeft(), ext2.MinPoint, ext2.BottomRight(), ext2.MaxPoint, ext2.Center(), ext2.MinPoint };
             return p1.CrossP(p2);
         }
+
+#if false // repeats of 002's GeometryExtensions members (GeometryExtensions.cs), which the build takes
+        public static Point3dCollection Bound(this Extents3d ext)
+        {
+            return new Point3dCollection() { ext.MinPoint, ext.BottomRight(), ext.MaxPoint, ext.TopLeft() };
+        }
+
+        public static Point3dCollection Bound(this Entity ext)
+        {
+            return new Point3dCollection() { ext.MinPoint(), ext.BottomRight(), ext.MaxPoint(), ext.TopLeft() };
+        }
+#endif
     }
 
 }

@@ -12,6 +12,28 @@ using lorlaVik.AutoCad;
 
 namespace lorlaVik.Controls
 {
+#if false // a copy of PickType in lorlaVik.Controls.cs, which the build takes
+    /// <summary>
+    /// Selects what the button beside the text box does when clicked; each control keeps one value
+    /// per button.
+    /// </summary>
+    public enum PickType
+    {
+        None,
+        Distance,
+        Coordinates,
+        Angle,
+        BlockName,
+        GetFile,
+        Textstring,
+        Layername,
+        LineWeight,
+        LineType,
+        Clear,
+        Copy,
+        MultipleLayername
+    }
+#endif
     /// <summary>
     /// Interaction logic for TextBoxWithGetDist.xaml
     /// </summary>

@@ -8,6 +8,30 @@ Namespace KHUNG_BTCT_3D
 Partial Public Class BeamSteelDesignForm
     Inherits Window
 
+#If False Then ' fields the XAML generates (the build takes those)
+    Friend WithEvents lblCurrentSupport As TextBlock
+    Friend WithEvents cboSUP_Type As ComboBox
+    Friend WithEvents txtSUP_Cx As TextBox
+    Friend WithEvents txtSUP_Dx As TextBox
+    Friend WithEvents txtSUP_H As TextBox
+    Friend WithEvents chkSUP_HasTypical As CheckBox
+    Friend WithEvents txtSUP_Stirrup_Num As TextBox
+    Friend WithEvents txtSUP_Axis_Label As TextBox
+    Friend WithEvents cboMBB_Fi As ComboBox
+    Friend WithEvents cboMBB_SNode As ComboBox
+    Friend WithEvents cboMBB_ENode As ComboBox
+    Friend WithEvents cboMBB_Quantity As ComboBox
+    Friend WithEvents lstMBB_Bar As ListBox
+    Friend WithEvents cboABB_Loc As ComboBox
+    Friend WithEvents cboABB_SNode As ComboBox
+    Friend WithEvents cboABB_ENode As ComboBox
+    Friend WithEvents cboABB_Quantity As ComboBox
+    Friend WithEvents lstABB_Bar As ListBox
+    Friend WithEvents cboATB_Loc As ComboBox
+    Friend WithEvents cboATB_SNode As ComboBox
+    Friend WithEvents cboATB_ENode As ComboBox
+    Friend WithEvents cboATB_Quantity As ComboBox
+#End If
 
 #Region "SLAB"
 

@@ -12,6 +12,16 @@ Namespace KHUNG_BTCT_3D
 Partial Public Class BeamSteelDesignForm
     Inherits System.Windows.Window
 
+#If False Then ' fields the XAML generates (the build takes those)
+    Friend WithEvents picModel As System.Windows.Controls.Canvas
+    Friend WithEvents tabMain As System.Windows.Controls.TabControl
+    Friend WithEvents cboABB_SType As System.Windows.Controls.ComboBox
+    Friend WithEvents cboABB_EType As System.Windows.Controls.ComboBox
+    Friend WithEvents cboMTB_SNode As System.Windows.Controls.ComboBox
+    Friend WithEvents cboMTB_ENode As System.Windows.Controls.ComboBox
+    Friend WithEvents cboATB_SType As System.Windows.Controls.ComboBox
+    Friend WithEvents cboATB_EType As System.Windows.Controls.ComboBox
+#End If
 
 
     Private Sub CalcDrawTransform(canvasW As Double, canvasH As Double)

@@ -8,46 +8,89 @@ Namespace KHUNG_BTCT_3D
 Partial Public Class BeamSteelDesignForm
     Inherits System.Windows.Window
 
+#If False Then ' fields the XAML generates (the build takes those)
+    Friend WithEvents lblBeamKey As System.Windows.Controls.TextBlock
 
+    Friend WithEvents lblStory As System.Windows.Controls.TextBlock
 
+    Friend WithEvents lblCurrentSpan As System.Windows.Controls.TextBlock
 
+    Friend WithEvents txtSPAN_Quantity As System.Windows.Controls.TextBox
 
+    Friend WithEvents txtSPAN_L As System.Windows.Controls.TextBox
 
+    Friend WithEvents txtSPAN_B As System.Windows.Controls.TextBox
 
+    Friend WithEvents txtSPAN_H As System.Windows.Controls.TextBox
 
+    Friend WithEvents txtSPAN_Dx As System.Windows.Controls.TextBox
 
+    Friend WithEvents cboSPAN_BarCapacity As System.Windows.Controls.ComboBox
 
+    Friend WithEvents butSPAN_ApplyToAfter As System.Windows.Controls.Button
 
+    Friend WithEvents butSPAN_ApplyToAll As System.Windows.Controls.Button
 
+    Friend WithEvents cboSLAB_Type As System.Windows.Controls.ComboBox
 
+    Friend WithEvents lblSLAB_Hf1 As System.Windows.Controls.TextBlock
 
+    Friend WithEvents txtSLAB_Hf1 As System.Windows.Controls.TextBox
 
+    Friend WithEvents lblSLAB_Cf1 As System.Windows.Controls.TextBlock
 
+    Friend WithEvents txtSLAB_Cf1 As System.Windows.Controls.TextBox
 
+    Friend WithEvents lblSLAB_Hf2 As System.Windows.Controls.TextBlock
 
+    Friend WithEvents txtSLAB_Hf2 As System.Windows.Controls.TextBox
 
+    Friend WithEvents lblSLAB_Cf2 As System.Windows.Controls.TextBlock
 
+    Friend WithEvents txtSLAB_Cf2 As System.Windows.Controls.TextBox
 
+    Friend WithEvents butSLB_ApplyToAfter As System.Windows.Controls.Button
 
+    Friend WithEvents butSLB_ApplyToAll As System.Windows.Controls.Button
 
+    Friend WithEvents lblSUP_H As System.Windows.Controls.TextBlock
 
+    Friend WithEvents lblSUP_StirrupNum As System.Windows.Controls.TextBlock
 
+    Friend WithEvents butSUP_ApplyToAfter As System.Windows.Controls.Button
 
+    Friend WithEvents butSUP_AutoLabel As System.Windows.Controls.Button
 
+    Friend WithEvents butMBB_Add As System.Windows.Controls.Button
 
+    Friend WithEvents butMBB_AddReActive As System.Windows.Controls.Button
 
+    Friend WithEvents butMBB_Mod As System.Windows.Controls.Button
 
+    Friend WithEvents butMBB_Del As System.Windows.Controls.Button
 
+    Friend WithEvents butMBB_Clear As System.Windows.Controls.Button
 
+    Friend WithEvents cboABB_Fi As System.Windows.Controls.ComboBox
 
+    Friend WithEvents butABB_Add As System.Windows.Controls.Button
 
+    Friend WithEvents butABB_AddReActive As System.Windows.Controls.Button
 
+    Friend WithEvents butABB_Mod As System.Windows.Controls.Button
 
+    Friend WithEvents butABB_Del As System.Windows.Controls.Button
 
+    Friend WithEvents butABB_Clear As System.Windows.Controls.Button
 
+    Friend WithEvents cboMTB_Fi As System.Windows.Controls.ComboBox
 
+    Friend WithEvents cboMTB_Quantity As System.Windows.Controls.ComboBox
 
+    Friend WithEvents butMTB_Add As System.Windows.Controls.Button
 
+    Friend WithEvents butMTB_AddReActive As System.Windows.Controls.Button
+#End If
 
     Private Sub btnLuu_Click(sender As Object, e As RoutedEventArgs)
         ' Validation: Check if all spans have major bottom and top bars before saving

@@ -8,6 +8,12 @@ Namespace KHUNG_BTCT_3D
     Partial Public Class BeamSteelDesignForm
         Inherits Window
 
+#If False Then ' BeamSteelDesignForm.2.xaml.vb declares ResultData, which the build takes
+#Region "Public properties"
+        Public Property ResultData As BeamDesignData
+#End Region
+#End If
+
 #Region "Private properties"
         Private _beamKey As String
         Private _displayName As String

@@ -59,22 +59,24 @@ Public Module StringExtensions
     ''' </summary>
     <Extension()>
     Public Function SplitToDouble(str As String, ParamArray separators As String()) As List(Of Double)
-        Dim seps = If(separators Is Nothing OrElse separators.Length = 0, {" ", ",", ";", "x", "X"}, separators)
-        Return If(str, "").Split(seps, StringSplitOptions.RemoveEmptyEntries).Select(Function(x) Val(x.Trim())).ToList()
+        Return Parts(str, separators).Select(Function(x) Val(x)).ToList()
     End Function
 
     ''' <summary>As SplitToDouble, but parts that hold no number are left out.</summary>
     <Extension()>
     Public Function SplitToDoubleExtra(str As String, ParamArray separators As String()) As List(Of Double)
-        Dim seps = If(separators Is Nothing OrElse separators.Length = 0, {" ", ",", ";", "x", "X"}, separators)
-        Return If(str, "").Split(seps, StringSplitOptions.RemoveEmptyEntries).Where(Function(x) IsNumeric(x.Trim())).Select(Function(x) CDbl(x.Trim())).ToList()
+        Return Parts(str, separators).Where(Function(x) IsNumeric(x)).Select(Function(x) CDbl(x)).ToList()
     End Function
-    ''' <summary>"Yes", "True" or a number other than 0 (ignoring case and spaces): the Yes/No boxes and the 0/1 xdata flags.</summary>
+
+    Private Function Parts(str As String, separators As String()) As IEnumerable(Of String)
+        Dim seps = If(separators Is Nothing OrElse separators.Length = 0, {" ", ",", ";", "x", "X"}, separators)
+        Return If(str, "").Split(seps, StringSplitOptions.RemoveEmptyEntries).Select(Function(x) x.Trim())
+    End Function
+    ''' <summary>The bar-cutting reporter's jalviRen IsTrue: the text holds "true", "yes", "y" or "1", ignoring case (the
+    ''' Yes/No boxes and the 0/1 xdata flags).</summary>
     <Extension()>
     Public Function IsTrue(str As String) As Boolean
-        Dim s As String = If(str, "").Trim()
-        If s.Equals("Yes", StringComparison.OrdinalIgnoreCase) OrElse s.Equals("True", StringComparison.OrdinalIgnoreCase) Then Return True
-        Return IsNumeric(s) AndAlso Val(s) <> 0
+        Return jalviRen.Regs.IsTrue(str)
     End Function
 
     ''' <summary>String.Split by a whole separator text, as str.Split(vbTab, StringSplitOptions.None) is called.</summary>

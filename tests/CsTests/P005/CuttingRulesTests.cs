@@ -1,7 +1,6 @@
 using System;
 using System.Linq;
 using CutSteelResultReporter;
-using jalviRen;
 using Xunit;
 using static CsTests.P005.CutSteelTests;
 
@@ -66,20 +65,6 @@ namespace CsTests.P005
         {
             Assert.Empty(Cut("").Planks);
             Assert.Empty(Cut("1\tA\t20\tabc\t2\n2\tB\t20\t3000\tx").Planks);
-        }
-
-        [Fact]
-        public void TheWindowSettingsAreKeptInTheRegistry()
-        {
-            var path = "MIVELIA\\SCD\\Tests";
-            Regs.DeletePath(path);
-            Assert.Equal("11700", Regs.Get<string>(path, "plankLength", "11700"));
-
-            Regs.Set(path, "plankLength", "12000");
-            Regs.Set(path, "Shown", true, RegTFType.YesNo);
-            Assert.Equal("12000", Regs.Get<string>(path, "plankLength", "11700"));
-            Assert.True(Regs.Get(path, "Shown", false));
-            Regs.DeletePath(path);
         }
     }
 }

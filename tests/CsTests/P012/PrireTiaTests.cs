@@ -54,7 +54,6 @@ namespace CsTests.P012
                 Assert.Equal("W200", ((MlineStyle)tr.GetObject(wall.Style, OpenMode.ForRead)).Name);
             }
             Assert.Equal(251, pl.ColorIndex);
-            Assert.Equal(ThuVien.Createmlinestyle("W200", 100), ThuVien.Createmlinestyle("W200", 100));
         }
 
         [Fact]

@@ -144,12 +144,14 @@ namespace CsTests.P015lorlaVik
     /// <summary>The library's plot of frames to one PDF (the PlotInDWG panel's PT/PB, 013).</summary>
     public class PlotSheetTests
     {
+        // Each frame is plotted as the window it spans, measured from the view's target, the paper turned
+        // to the first frame's orientation.
         [Fact]
-        public void EachPlottedFrameBecomesOnePageOfTheFile()
+        public void EachFrameIsPlottedAsItsWindowFromTheTarget()
         {
             string kpath = @"P015\Plot";
             Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("BACKGROUNDPLOT", (short)0);
-            Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("TARGET", Point3d.Origin);
+            Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("TARGET", new Point3d(100, 50, 0));
             Regs.Set(kpath, "PlotConfigName", "DWG to PDF.pc3");
             Regs.Set(kpath, "CanonMediaName", "ISO_full_bleed_A3_(297.00_x_420.00_MM)");
             string file = Path.Combine(Path.GetTempPath(), "P015" + Guid.NewGuid().ToString("N") + ".pdf");
@@ -159,10 +161,13 @@ namespace CsTests.P015lorlaVik
                 new lorlaVik.AutoCad.BlockToPlot(new Extents3d(new Point3d(500, 0, 0), new Point3d(797, 420, 0)), "Model", "", 0),
             };
 
+            Autodesk.AutoCAD.PlottingServices.PlotEngine.Plotted.Clear();
             Assert.True(lorlaVik.AutoCad.BatchPublishing.BatchPublish(frames, kpath, "pdf", file, false, "Block"));
 
+            Assert.Equal(new[] { "window (-100,-50)-(320,247)", "window (400,-50)-(697,370)" },
+                Autodesk.AutoCAD.PlottingServices.PlotEngine.Plotted.Select(x => x.Split('|')[3].Trim()));
             using var d = PdfReader.Open(file, PdfDocumentOpenMode.Import);
-            Assert.Equal(2, d.PageCount);
+            Assert.All(d.Pages.Cast<PdfPage>(), x => Assert.True(x.Width > x.Height));
         }
     }
 }

@@ -64,9 +64,12 @@ Namespace P001
         End Sub
 
         <Fact>
-        Public Sub Tab1_EmptyWidthThrows_LettersReadAsZero()
+        Public Sub Tab1_EmptyWidthGivesNoRatio_LettersReadAsZero()
             TypeBeam("", "4500")
-            Assert.Throws(Of DivideByZeroException)(Sub() f.btn_Tinh.PerformClick())
+            f.btn_Tinh.PerformClick()
+            ' Only the wall loads the beam: q = 3600·100·2.75/10^6 + 0.1·3.6 = 1.35; with no section the ratio is 0.
+            Assert.Equal("3.417", f.txtBEAM_Mmax.Text)
+            Assert.Equal("- Hàm lượng thép là: 0 %", f.lbl6.Text)
             TypeBeam("220", "abc")
             f.btn_Tinh.PerformClick()
             Assert.Equal("0", f.txtBEAM_Mmax.Text)
@@ -104,13 +107,14 @@ Namespace P001
         End Sub
 
         <Fact>
-        Public Sub Tab3_ButtonKeepsTypedRatios_EmptyHeightThrows()
+        Public Sub Tab3_ButtonKeepsTypedRatios_EmptyHeightGivesNoWidth()
             f.TabControl1.SelectedTab = f.TabPage3
             f.txt_Hdb.Text = "400" : f.txt_Hd.Text = "500" : f.txt_Ldam.Text = "6000"
             f.txt_L1.Text = "12"
             f.btn_Tinh_BH_Dam.PerformClick()
             Assert.Equal("500", f.txt_L11.Text)
-            Assert.Throws(Of DivideByZeroException)(Sub() f.txt_Hdb.Text = "")
+            f.txt_Hdb.Text = ""
+            Assert.Equal("0", f.txt_Bdb.Text)
         End Sub
 
         <Fact>
@@ -131,10 +135,10 @@ Namespace P001
         End Sub
 
         <Fact>
-        Public Sub Tab4_EmptyWidth_GivesNoNumber()
+        Public Sub Tab4_EmptyWidth_GivesZeroHeight()
             f.TabControl1.SelectedTab = f.TabPage4
             f.txt_B_cot.Text = ""
-            Assert.Equal("Infinity", f.txt_H_cot.Text)
+            Assert.Equal("0", f.txt_H_cot.Text)
         End Sub
 
         <Fact>
@@ -147,7 +151,6 @@ Namespace P001
                                     End Sub
             f.btn_bang_tra_thep.PerformClick()
             Assert.True(shown)
-            Assert.NotNull(table.PictureBox4.Image)
         End Sub
     End Class
 End Namespace

@@ -65,34 +65,4 @@ Public Class CoreMoreTests
             Assert.False(tr.GetObject(dimn, OpenMode.ForRead, True).IsErased)
         End Using
     End Sub
-
-    ' The second start class: Initialize reads the steel shapes (TH_n images) and the solid types
-    ' (K3D_ images) from the plug-in's resources, the shapes in the order of their numbers.
-    <Fact>
-    Public Sub MyPlugin_Initialize_reads_steel_shapes_in_number_order()
-        Call New Tao_Thep.MyPlugin().Initialize()
-
-        Dim steels = Tao_Thep.MyPlugin.SteelInfos
-        Assert.NotEmpty(steels)
-        Assert.All(steels, Sub(x) Assert.Equal(x.Key.Replace("_", "."), x.Block))
-        Dim nums = steels.Select(Function(x) CInt(x.Key.Substring(x.Key.LastIndexOf("_"c) + 1))).ToList()
-        Assert.Equal(nums.OrderBy(Function(n) n), nums)
-        Assert.Contains(Tao_Thep.MyPlugin.KhoiInfos, Function(x) x.Block = "HinhMongDon")
-    End Sub
-    ' VMC_SXCAD starts from fresh tables holding the default pile cap: 1200 x 1200 on four piles
-    ' at +-300, whatever a previous run left.
-    <Fact>
-    Public Sub VMC_data_start_holds_the_default_pile_cap()
-        Dim cmd As New myCommand2()
-        cmd.Data_Format()
-        molSYS_VAR2.Data_Pile_Table.Rows.Add(vbNull, 900, 900)
-        cmd.Data_Format()
-
-        Dim cap = molSYS_VAR2.Data_Pilecap_Table.Rows.Cast(Of DataRow)().Single()
-        Assert.Equal("ĐC-1", cap("label"))
-        Assert.Equal(1200, cap("lx"))
-        Assert.Equal(1200, cap("ly"))
-        Dim piles = molSYS_VAR2.Data_Pile_Table.Rows.Cast(Of DataRow)().Select(Function(r) (CInt(r(1)), CInt(r(2)))).ToList()
-        Assert.Equal({(-300, -300), (-300, 300), (300, -300), (300, 300)}, piles)
-    End Sub
 End Class

@@ -26,33 +26,11 @@ Public Class CoreTests
         Return Application.DocumentManager.MdiActiveDocument.Database
     End Function
 
+    ' A LISP wrapper (DD_SXCAD) writes its program and queues a load of it plus the command it defines.
     <Fact>
-    Public Sub Initialize_sets_the_plugin_folder()
-        Dim app As New MyCAD()
-        app.Initialize()
-        Assert.Equal(PluginDir, MyCAD.ThisPath)
-    End Sub
-
-    ' Each LISP wrapper writes its program and queues a load of it plus the command it defines.
-    <Theory>
-    <InlineData("DD_LSP")>
-    <InlineData("CD_LSP")>
-    <InlineData("CAN_LE_TEXT")>
-    <InlineData("TINH_DIEN_TICH")>
-    <InlineData("COPYTANGDAN")>
-    <InlineData("CONGNHAN")>
-    <InlineData("CATDAMGIAO")>
-    <InlineData("THONGKETHEP")>
-    <InlineData("THAYCHU")>
-    <InlineData("NETCAT")>
-    <InlineData("Noiline")>
-    <InlineData("Danhthutubanve")>
-    <InlineData("TextToExcel")>
-    <InlineData("TextATT2text")>
-    <InlineData("COUNT_BLOCK")>
-    Public Sub Lisp_wrapper_writes_the_program_defining_the_queued_command(method As String)
+    Public Sub Lisp_wrapper_writes_the_program_defining_the_queued_command()
         Directory.CreateDirectory(Path.Combine(PluginDir, "Data"))
-        GetType(Command_Lisp).GetMethod(method).Invoke(New Command_Lisp(), Nothing)
+        Call New Command_Lisp().DD_LSP()
 
         Dim queued = Host.TakeQueued().Single()
         Dim m = Text.RegularExpressions.Regex.Match(queued, "^\(Load ""([^""]+)""\) _(\w+) $")

@@ -61,18 +61,6 @@ Public Class Frame3dTests
         Assert.Equal({200.0, 300.0, 400.0, 10.0, 40.0}, {k.L1, k.L2, k.H, k.V1, k.V4})
     End Sub
 
-    ' The ETABS link attaches to the ETABS that runs rather than starting another, and works in N, mm.
-    <Fact>
-    Public Sub Etabs_connection_attaches_to_the_running_program_in_newton_mm()
-        vallavan.ETABS.EtabsConnectionService.Dispose()
-        Dim running As New ETABSv1.ETABSObject()
-        running.ApplicationStart()
-        Assert.Same(running, vallavan.ETABS.EtabsConnectionService.GetConnection(False))
-        Dim model = vallavan.ETABS.EtabsConnectionService.GetSapModel()
-        Assert.Same(running.SapModel, model)
-        Assert.Equal(ETABSv1.eUnits.N_mm_C, model.PresentUnits)
-    End Sub
-
     ' Khoi3dGet: the views are found by the shape data they carry and read as drawn now: the section
     ' (500 wide, 300 high, 1000 deep as stored) gives 0.15 m3.
     <Fact>

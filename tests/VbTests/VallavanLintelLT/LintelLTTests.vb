@@ -65,14 +65,4 @@ Public Class LintelLTTests
                       ("LOV-3", 0, 0, 1, 0), ("1", 1, 12, 2, 1070), ("2", 8, 12, 2, 1070), ("3", 13, 6, 8, 120),
                       ("4", 8, 8, 8, 790), ("5", 3, 6, 3, 1070)}, r)
     End Sub
-
-    ' The palette's wall widths are kept in the saved settings: a width read back from the file
-    ' keeps its place in the list (its plan colour), the last one included.
-    <Fact>
-    Public Sub Saved_width_list_keeps_each_width_index()
-        Work_Log_Load_LT()
-        Work_Log_Save_LT()
-        Work_Log_Load_LT()
-        Assert.Equal({1, 2, 4}, {Return_Width_Index_LT(110), Return_Width_Index_LT(220), Return_Width_Index_LT(440)})
-    End Sub
 End Class

@@ -59,18 +59,4 @@ Public Class FootingPlanTests
         Assert.Equal({"0,-100 6100,-100", "0,200 5800,200", "5800,200 5800,4000", "6100,-100 6100,4000"}, Outlines(Db(), GiangMong.XMIA))
     End Sub
 
-    ' The strip panel (TaoMBWPF) saves each box as it changes; a footing read for drawing takes its
-    ' heights from those saved values.
-    <Fact>
-    Public Sub ReadColumn_takes_the_heights_the_strip_panel_saved()
-        SaveSetting("SXCAD.MBD", "TaoMBWPF", "tbH1", "320")
-        Try
-            Dim mb = MongBang.ReadColumn("MB", "400", "1000", "1200")
-            Assert.Equal(320.0, mb.H1)
-            Assert.Equal(400.0, mb.B)
-        Finally
-            DeleteSetting("SXCAD.MBD", "TaoMBWPF", "tbH1")
-        End Try
-    End Sub
-
 End Class

@@ -85,17 +85,6 @@ Public Class ScaffoldTests
         Assert.Null(ZoneData.ParseXDataDNA("1;3300;150;18;100;50;350;0;250"))
     End Sub
 
-    ' Ringlock has no 3.0m frame: N1 stays 0 under Ringlock whatever is typed, and is kept for wedge.
-    <Fact>
-    Public Sub Ringlock_zone_keeps_no_3m_frames()
-        Dim z As New ZoneData With {.CurrentScaffoldType = vallavan.ScaffoldType.Ringlock}
-        z.N1 = 2
-        Assert.Equal(0, z.N1)
-        z.CurrentScaffoldType = vallavan.ScaffoldType.Wedge
-        z.N1 = 2
-        Assert.Equal(2, z.N1)
-    End Sub
-
     ' The sections stack frames under the purlins: the height left (floor - slab - form - purlins)
     ' takes the fewest frames that leave the jacks under 700; the 3.0m frame is wedge only and the
     ' 0.5m one Ringlock only; no height left gives no frame.

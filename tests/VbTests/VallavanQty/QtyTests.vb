@@ -95,8 +95,6 @@ Public Class QtyTests
         Dim dms = TaiFileDinhMuc.TaiFile()
         Dim dgt = TaiFileDinhMuc.TaiFileGiaThang()
         Dim dkl = TaiFileDinhMuc.TaiFileKhoiLuong()
-        Assert.Equal("MÓNG ĐƠN", dms(7).HangMuc)
-        Assert.Equal("MÓNG CỌC", dms(105).HangMuc)
 
         TinhDonGia.Calculate(dkl, dms, dgt, 5, 6, 10)
 

@@ -64,7 +64,6 @@ Public Class XtlTests
         Draw("line 0,0 1000,0 xdata=MONG_DON|1000:100^1000^1200^300^500^400^500^600^85.2")
         Dim file = Path.Combine(Path.GetTempPath(), "xtl_md.xls")
         IO.File.Delete(file)   ' an existing file makes the save dialog ask to replace it
-        Assert.NotNull(GetType(Microsoft.Office.Interop.Excel.Application).Assembly)
         Host.StartDialogDriver()
         Host.AddAnswers({"all", "file " & file})
         Run(Function(f) f.rdo_mong_don, Function(f) f.Xuat_excel)

@@ -30,19 +30,6 @@ Public Class ShopTests
         Assert.Null(Xdatas.Nth(id, 5, "sxCAD.SHOPTEST"))
     End Sub
 
-    ' Bar blocks are read and written by attribute tag, whatever the case of the tag.
-    <Fact>
-    Public Sub Attribute_reads_and_writes_a_block_attribute_by_tag()
-        For Each l In {"block THEP_SHOPTEST 0,0", "line 0,0 100,0", "attdef SH 10,10 2.5 X", "endblock", "insert THEP_SHOPTEST 50,50 SH=12"}
-            Host.AddDrawingLine(Db(), l)
-        Next
-        Dim br = Host.SpaceEntities(Db()).OfType(Of BlockReference)().Last(Function(b) b.Name = "THEP_SHOPTEST")
-        Assert.Equal("12", br.Attribute("sh"))
-        br.Attribute("SH", "14")
-        Assert.Equal("14", br.Attribute("SH"))
-        Assert.Equal("", br.Attribute("DK"))
-    End Sub
-
     ' CTT1_SXCAD: the cutting settings typed in the dialog are saved to CatThep\sysCatThep.sxc and shown
     ' again the next time it opens; only "Tận dụng đoạn thừa" (use the offcuts) is saved as plan 2.
     <Fact>

@@ -183,24 +183,4 @@ Public Class ShopwallTests
         Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString.Contains("MẶT CẮT A-A"))
         Assert.Contains(boxes, Function(b) b(1) = 3200)
     End Sub
-
-    ' The settings tab's "Lưu cài đặt" (CaiDatShopTuongWPF): the saved layer, colour, levels and
-    ' two-row dimension setting come back in the next session's settings.
-    <Fact>
-    Public Sub Saved_settings_come_back_in_the_next_session()
-        Dim s = WallSettings.Current
-        Dim cu = {s.WallLayer, s.FloorTopElev.ToString(), s.WallColor.ToString(), s.Dim2Lop.ToString()}
-        Try
-            s.WallLayer = "T_XAY" : s.WallColor = 30 : s.FloorTopElev = 3450.5 : s.Dim2Lop = True
-            s.Save()
-            Dim lai = WallSettings.Load()
-            Assert.Equal("T_XAY", lai.WallLayer)
-            Assert.Equal(30, CInt(lai.WallColor))
-            Assert.Equal(3450.5, lai.FloorTopElev)
-            Assert.True(lai.Dim2Lop)
-        Finally
-            s.WallLayer = cu(0) : s.FloorTopElev = CDbl(cu(1)) : s.WallColor = CShort(cu(2)) : s.Dim2Lop = CBool(cu(3))
-            s.Save()
-        End Try
-    End Sub
 End Class

@@ -45,12 +45,51 @@ namespace lorlaVik.AutoCad
 
         }
 
+#if false // repeats of 013's ExtentsExtensions members, which the build takes
+        public static Point3d MiddleCenter(this Extents3d ext)
+        {
+            // Unlike Center, this sets Z to 0.
+            return new Point3d(0.5 * (ext.MaxPoint.X + ext.MinPoint.X), 0.5 * (ext.MinPoint.Y + ext.MaxPoint.Y), 0);
+        }
+
+        public static Point3d MiddleLeft(this Extents3d ext)
+        {
+            return new Point3d(ext.MinPoint.X, 0.5 * (ext.MinPoint.Y + ext.MaxPoint.Y), 0);
+        }
+        public static Point3d MiddleRight(this Extents3d ext)
+        {
+            return new Point3d(ext.MaxPoint.X, 0.5 * (ext.MinPoint.Y + ext.MaxPoint.Y), 0);
+        }
+        /// <summary>
+        /// The derived corner and middle points all use Z = 0, while TopRight and BottomLeft return
+        /// the stored points with their own Z.
+        /// </summary>
+        public static Point3d TopLeft(this Extents3d ext)
+        {
+            return new Point3d(ext.MinPoint.X, ext.MaxPoint.Y, 0);
+        }
+
+        public static Point3d TopCenter(this Extents3d ext)
+        {
+            return new Point3d(0.5 * (ext.MinPoint.X + ext.MaxPoint.X), ext.MaxPoint.Y, 0);
+        }
+
+        public static Point3d BottomCenter(this Extents3d ext)
+        {
+            return new Point3d(0.5 * (ext.MinPoint.X + ext.MaxPoint.X), ext.MinPoint.Y, 0);
+        }
 
 
+        public static Point3d TopRight(this Extents3d ext)
+        {
+            return ext.MaxPoint;
+        }
 
-
-
-
+        public static Point3d BottomRight(this Extents3d ext)
+        {
+            return new Point3d(ext.MaxPoint.X, ext.MinPoint.Y, 0);
+        }
+#endif
 
         /// <summary>
         /// The corners run counter-clockwise from the bottom-left.
@@ -76,6 +115,12 @@ namespace lorlaVik.AutoCad
             };
         }
 
+#if false // repeats of 013's ExtentsExtensions members, which the build takes
+        public static Point3d BottomLeft(this Extents3d ext)
+        {
+            return ext.MinPoint;
+        }
+#endif
         #endregion 
 
         #region 기하학
@@ -145,6 +190,13 @@ namespace lorlaVik.AutoCad
             return p.TransformBy(Matrix3d.Scaling(scale, center));
         }
 
+#if false // repeats of 013's ExtentsExtensions members, which the build takes
+        public static Point3d Center(this Extents3d ext)
+        {
+            // This is the midpoint of the box and includes Z.
+            return ext.MaxPoint.MidPointTo(ext.MinPoint, 0.5);
+        }
+#endif
 
         /// <summary>
         /// This is true when this box lies within extother in X and Y. Edges that touch count as
@@ -156,6 +208,16 @@ namespace lorlaVik.AutoCad
                 && extother.MaxPoint.X >= ext.MaxPoint.X && extother.MaxPoint.Y >= ext.MaxPoint.Y;
         }
 
+#if false // repeats of 013's ExtentsExtensions members, which the build takes
+        public static bool Inside(this Point3d ext, Extents3d extother)
+        {
+            bool ins = false;
+            if (extother.MinPoint.X <= ext.X && extother.MinPoint.Y <= ext.Y
+                && extother.MaxPoint.X >= ext.X && extother.MaxPoint.Y >= ext.Y)
+                ins = true;
+            return ins;
+        }
+#endif
 
         /// <summary>
         /// A point lies on the segment p1–p2 when its distances to the ends add up to the segment's

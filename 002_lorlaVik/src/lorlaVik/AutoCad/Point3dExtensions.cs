@@ -95,6 +95,19 @@ namespace lorlaVik.AutoCad
             return !thatpts.Any(x => !x.Inside(pts.ToCollection()));
         }
 
+#if false // repeats of 013's ExtentsExtensions members, which the build takes
+        public static List<Point3d> Coordinates(this Extents3d ext)
+        {
+            return new List<Point3d>() { ext.MinPoint, ext.TopLeft(), ext.MaxPoint, ext.BottomRight() };
+        }
+        /// <summary>
+        /// Closed ring of the four box corners that repeats MinPoint at the end.
+        /// </summary>
+        public static List<Point3d> CoordinatesFull(this Extents3d ext)
+        {
+            return new List<Point3d>() { ext.MinPoint, ext.TopLeft(), ext.MaxPoint, ext.BottomRight(), ext.MinPoint};
+        }
+#endif
         public static bool IsLeft(this Point3d check, Point3d a, Point3d b)
         {
 
@@ -227,6 +240,15 @@ namespace lorlaVik.AutoCad
         {
             return p.Near(pts.ToList());
         }
+#if false // a repeat of 013's CollectionExtensions member, which the build takes
+        /// <summary>
+        /// Count() may enumerate the source a second time before ToArray.
+        /// </summary>
+        public static Point3dCollection ToCollection(this IEnumerable<Point3d> dbs)
+        {
+            return dbs.Count() > 0 ? new Point3dCollection(dbs.ToArray()) : new Point3dCollection();
+        }
+#endif
 
         /// <summary>
         /// Nearest point farther than tol from p; if none qualifies, returns the farthest point.
@@ -281,6 +303,12 @@ namespace lorlaVik.AutoCad
             foreach (Point3d pt in ptsthat)
                 pts.Add(pt);
         }
+#if false // a repeat of 013's CollectionExtensions member, which the build takes
+        public static List<Point3d> ToList(this Point3dCollection pts)
+        {
+            return pts.ToArray().ToList();
+        }
+#endif
         public static Point3d[] ToArray(this Point3dCollection pts)
         {
             Point3d[] arr = new Point3d[pts.Count];
