@@ -15,10 +15,10 @@ Partial Public Class frm_MBKC
 
     <CommandMethod("MBKC_VALLAVAN")> _
     Public Sub form()
-        Khoi_Tao_Moi_Truong_Do_Hoa()
+        Khoi_Tao_Moi_Truong_Do_Hoa_LT()
         ' The environment and dimension style are set up before the form opens, because picking
         ' and drawing depend on them.
-        Create_Dim_Style(100)
+        Khoi_Tao_Dim_Style(100)
         Dim Frm_moments_sagging_reinforcement As New frm_MBKC
         ' ShowModalDialog blocks the command until the form closes.
         Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(Frm_moments_sagging_reinforcement)

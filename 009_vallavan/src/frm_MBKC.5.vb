@@ -289,7 +289,7 @@ Partial Public Class frm_MBKC
 
     Private Sub btn_xuat_ban_ve_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btn_xuat_ban_ve.Click
 
-        molDraw_ORG.Khoi_Tao_Moi_Truong_Do_Hoa()
+        Khoi_Tao_Moi_Truong_Do_Hoa_LT()
 
         Try
             If Liv_Y.Items.Count = 0 Then

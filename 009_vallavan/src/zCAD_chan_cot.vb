@@ -409,7 +409,7 @@ Public Class zCAD_chan_cot
             .ShowDialog()
         End With
 
-        Call molDraw_ORG.Khoi_Tao_Moi_Truong_Do_Hoa()
+        Call Khoi_Tao_Moi_Truong_Do_Hoa_LT()
         Call mdl_setup_sxcad.Create_Dim_Style_Sub()
     End Sub
 

@@ -59,7 +59,7 @@ Partial Public Class Main_Steel
     End Sub
 
     Private Sub Main_Steel_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Khoi_Tao_Moi_Truong_Do_Hoa()
+        Khoi_Tao_Moi_Truong_Do_Hoa_LT()
         Create_Dim_Style_Sub()
         ' Details view is needed for the subitem columns to show.
         Me.ListView1.View = View.Details

@@ -36,7 +36,7 @@ Partial Public Class Main_thang_bo
             Me.Hide() 'ẩn form Main hiện tại
             ' The environment and dimension styles are set up before Ve_ThangBo so the stair is
             ' drawn with them.
-            Call molDraw_ORG.Khoi_Tao_Moi_Truong_Do_Hoa()
+            Call Khoi_Tao_Moi_Truong_Do_Hoa_LT()
             Call Create_Dim_Style_Sub()
 
             Call Ve_ThangBo()

@@ -95,7 +95,7 @@ Public Class ctrMain
             End If
         End With
 
-        Call molDraw_ORG.Khoi_Tao_Moi_Truong_Do_Hoa()
+        Call Khoi_Tao_Moi_Truong_Do_Hoa_LT()
         If SYS_GET_OUT_SAN = True Then
         Else
             ' Focus moves to the AutoCAD main window so the drawing, not this panel, receives the

@@ -33,7 +33,7 @@ Public Class myCommandsan
         Dim ed As Editor
         'khhoi tao cac tham so ban dau
         SYS_GET_OUT_SAN = False
-        molDraw_ORG.Khoi_Tao_Moi_Truong_Do_Hoa()
+        Khoi_Tao_Moi_Truong_Do_Hoa_LT()
         'yeu cau chon cac doi tuong
         If SYS_GET_OUT_SAN Then GoTo DONG_LENH
         ed = Application.DocumentManager.MdiActiveDocument.Editor

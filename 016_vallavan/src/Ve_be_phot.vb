@@ -16,7 +16,7 @@ Partial Public Class Main_be
         If SYS_GET_OUT2 = True Then Exit Sub
         Using currentDocLock As DocumentLock = DOC().LockDocument
             ' The schedule's blocks (TIEUDE.BTKD, TH.*) come from Data\Template.dwg.
-            Khoi_Tao_Moi_Truong_Do_Hoa()
+            Khoi_Tao_Moi_Truong_Do_Hoa_LT()
             Dim L1 As Double = CDbl(txtL1.Text), L2 As Double = CDbl(txtL2.Text), B As Double = CDbl(txtB.Text)
             Dim H1 As Double = CDbl(txtH1.Text), H2 As Double = CDbl(txtH2.Text), H3 As Double = CDbl(txtH3.Text), H4 As Double = CDbl(txtH4.Text)
             Dim Lm As Double = CDbl(txt_L_be_moc.Text), Ln As Double = CDbl(txt_L_noi.Text)

@@ -326,6 +326,8 @@ Public Module ScaffoldHelper
             ' arguments.
             If Not bt.Has(blkName) Then
                 Dim btr As New BlockTableRecord With {.Name = blkName}
+                bt.Add(btr)
+                tr.AddNewlyCreatedDBObject(btr, True)
                 ' Polyline chữ nhật mặc định: (0, -w/2) -> (len, -w/2) -> (len, w/2) -> (0, w/2)
                 Dim pline As New Polyline
                 ' The outline starts at the origin and runs along +X for len, centred on width.
@@ -350,9 +352,6 @@ Public Module ScaffoldHelper
                 bInfo.AlignmentPoint = New Point3d(len / 2.0, 0, 0)
                 bInfo.ColorIndex = color
                 btr.AppendEntity(bInfo)
-
-                bt.Add(btr)
-                tr.AddNewlyCreatedDBObject(btr, True)
             End If
             tr.Commit()
         End Using
@@ -758,6 +757,8 @@ Public Module ScaffoldHelper
             Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForWrite)
             If Not bt.Has(blkN) Then
                 Dim btr As New BlockTableRecord With {.Name = blkN}
+                bt.Add(btr)
+                tr.AddNewlyCreatedDBObject(btr, True)
                 ' Polyline chính
                 Dim pline As New Polyline
                 ' The base is at the origin, 60 wide centred on X, and height tall.
@@ -790,9 +791,6 @@ Public Module ScaffoldHelper
                     btr.AppendEntity(ln)
                     k += 500.0
                 End While
-
-                bt.Add(btr)
-                tr.AddNewlyCreatedDBObject(btr, True)
             End If
             tr.Commit()
         End Using
@@ -811,6 +809,8 @@ Public Module ScaffoldHelper
                 ' The table is upgraded to write only when a definition must be added.
                 bt.UpgradeOpen()
                 Dim btr As New BlockTableRecord With {.Name = "MCXGP-50x50"}
+                bt.Add(btr)
+                tr.AddNewlyCreatedDBObject(btr, True)
 
                 ' Outer (50x50 polyline centered at origin)
                 Dim outer As New Polyline
@@ -840,15 +840,14 @@ Public Module ScaffoldHelper
                 Dim l2 As New Line(New Point3d(-20, 20, 0), New Point3d(20, -20, 0)) With {.ColorIndex = 8}
                 btr.AppendEntity(l1)
                 btr.AppendEntity(l2)
-
-                bt.Add(btr)
-                tr.AddNewlyCreatedDBObject(btr, True)
             End If
 
             ' 2. Block MCXGC-50x100
             If Not bt.Has("MCXGC-50x100") Then
                 bt.UpgradeOpen()
                 Dim btr As New BlockTableRecord With {.Name = "MCXGC-50x100"}
+                bt.Add(btr)
+                tr.AddNewlyCreatedDBObject(btr, True)
 
                 ' Outer (50x100 polyline centered at origin)
                 Dim outer As New Polyline
@@ -877,9 +876,6 @@ Public Module ScaffoldHelper
                 Dim l2 As New Line(New Point3d(-20, 45, 0), New Point3d(20, -45, 0)) With {.ColorIndex = 8}
                 btr.AppendEntity(l1)
                 btr.AppendEntity(l2)
-
-                bt.Add(btr)
-                tr.AddNewlyCreatedDBObject(btr, True)
             End If
 
             tr.Commit()

@@ -242,7 +242,15 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public ObjectId AnonymousBlockTableRecord => ObjectId.Null;
         public string Name => (blockTableRecord.obj as BlockTableRecord)?.Name ?? "";
         public bool IsDynamicBlock => false;
-        public DynamicBlockReferencePropertyCollection DynamicBlockReferencePropertyCollection { get; } = new DynamicBlockReferencePropertyCollection();
+        private DynamicBlockReferencePropertyCollection dyn;
+        /// <summary>The dynamic properties its block declares (drawing line dynprop), each reference with its own values.</summary>
+        public DynamicBlockReferencePropertyCollection DynamicBlockReferencePropertyCollection => dyn ?? (dyn = Props((blockTableRecord.obj as BlockTableRecord)?.dynProps));
+        private static DynamicBlockReferencePropertyCollection Props(IEnumerable<DynamicBlockReferenceProperty> from)
+        {
+            var c = new DynamicBlockReferencePropertyCollection();
+            if (from != null) c.AddRange(from.Select(p => new DynamicBlockReferenceProperty { PropertyName = p.PropertyName, Value = p.Value, Show = true, UnitsType = p.UnitsType }));
+            return c;
+        }
         public AttributeCollection AttributeCollection => new AttributeCollection(this);
         public Matrix3d BlockTransform
         {
@@ -296,7 +304,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public override void Erase(bool erasing) { base.Erase(erasing); foreach (var a in atts) if (a.obj != null) a.obj.erased = erasing; }
         void IOwner.Release(DBObject o) => atts.Remove(new ObjectId(o));
         void IOwner.Replace(DBObject old, DBObject now) { var i = atts.IndexOf(new ObjectId(old)); if (i >= 0) atts[i] = new ObjectId(now); }
-        public override object Clone() { var c = (BlockReference)base.Clone(); c.atts = new List<ObjectId>(); return c; }
+        public override object Clone() { var c = (BlockReference)base.Clone(); c.atts = new List<ObjectId>(); c.dyn = dyn == null ? null : Props(dyn); return c; }
         internal override string Describe()
         {
             var s = Head() + " block=" + Name + " at " + Position + (Rotation != 0 ? " rotation=" + Fmt.N(Rotation) : "") + (ScaleFactors.X != 1 || ScaleFactors.Y != 1 ? " scale=" + ScaleFactors : "");

@@ -1009,6 +1009,8 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public const string ModelSpace = "*Model_Space";
         public const string PaperSpace = "*Paper_Space";
         internal List<ObjectId> entities = new List<ObjectId>();
+        /// <summary>The dynamic properties the block declares, with their defaults (drawing line dynprop NAME value).</summary>
+        internal List<DynamicBlockReferenceProperty> dynProps = new List<DynamicBlockReferenceProperty>();
         public Point3d Origin { get; set; }
         public string Comments { get; set; } = "";
         public string PathName { get; set; } = "";

@@ -214,10 +214,10 @@ namespace AcStandIn
 
         /// <summary>Adds one drawing line's entity to the model space (or to the block being defined).
         /// line x,y x,y | pline x,y[:bulge] ... [closed] | circle x,y r | arc x,y r startDeg endDeg |
-        /// text x,y height "string" | mtext x,y height "string" | point x,y | layer NAME [color] |
+        /// text x,y height "string" | mtext x,y height "string" | point x,y | layer NAME [color] [linetype=NAME] |
         /// hatch PATTERN x,y x,y x,y ... | dim x1,y1 x2,y2 x,y ["text"] (aligned) | box x,y,z x,y,z (solid) | linetype NAME ["description"] |
         /// style NAME [font=FILE bigfont=FILE height=H width=W] | dimstyle NAME [textstyle=NAME dimtxt=2.5 ...] |
-        /// block NAME [x,y] ... endblock | attdef TAG x,y height "default" | insert NAME x,y [TAG=value ...];
+        /// block NAME [x,y] ... endblock | attdef TAG x,y height "default" | dynprop NAME value | insert NAME x,y [TAG=value ...];
         /// options on entity lines: layer=NAME color=N rotation=deg scale=s xdata=APP|code:value|...</summary>
         public static void AddDrawingLine(Database db, string line)
         {
@@ -234,7 +234,12 @@ namespace AcStandIn
             var lt = (LayerTable)db.LayerTableId.obj;
             if (kind == "layer")
             {
-                if (!lt.Has(args[0])) { var l = new LayerTableRecord { Name = args[0] }; if (args.Count > 1) l.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByAci, short.Parse(args[1])); lt.Add(l); }
+                if (!lt.Has(args[0]))
+                {
+                    var l = new LayerTableRecord { Name = args[0] }; if (args.Count > 1) l.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByAci, short.Parse(args[1]));
+                    if (opts.TryGetValue("linetype", out var ltn)) l.LinetypeObjectId = ((LinetypeTable)db.LinetypeTableId.obj)[ltn];
+                    lt.Add(l);
+                }
                 return;
             }
             if (kind == "style")
@@ -276,6 +281,13 @@ namespace AcStandIn
                 bt.Add(defining); return;
             }
             if (kind == "endblock") { defining = null; return; }
+            if (kind == "dynprop")
+            {
+                // dynprop NAME value: a dynamic property of the block being defined, a number or a text
+                var num = double.TryParse(args[1], NumberStyles.Float, inv, out var dv);
+                defining.dynProps.Add(new DynamicBlockReferenceProperty { PropertyName = args[0], Value = num ? (object)dv : args[1], UnitsType = num ? DynamicBlockReferencePropertyUnitsType.Distance : DynamicBlockReferencePropertyUnitsType.NoUnits });
+                return;
+            }
             Entity e;
             switch (kind)
             {
@@ -333,6 +345,7 @@ namespace AcStandIn
                 foreach (var p in parts.Skip(1))
                 {
                     var cv = p.Split(new[] { ':' }, 2); var code = int.Parse(cv[0]);
+                    if (code == 1001 && !ra.Has(cv[1])) ra.Add(new RegAppTableRecord { Name = cv[1] }); // 1001:APP starts another application's data
                     object v = code == 1070 ? (object)short.Parse(cv[1]) : code == 1071 ? (object)int.Parse(cv[1]) : code >= 1010 && code <= 1042 && code != 1010 ? (object)N(cv[1]) : code == 1010 ? (object)P(cv[1]) : cv[1];
                     vals.Add(new TypedValue(code, v));
                 }

@@ -44,23 +44,12 @@ Public MustInherit Class DrawingTests
         Next
     End Sub
 
-    ' Defines block Name of the given lines in the drawing, unless it has one.
+    ' Defines block Name of the given lines in the drawing, unless it has one: a block of the user's own drawing
+    ' (the product's blocks come from its setup template and libraries).
     Protected Shared Sub Def(name As String, ParamArray lines As String())
         If CType(Db().BlockTableId.GetObject(OpenMode.ForRead), BlockTable).Has(name) Then Return
         Draw({"block " & name}.Concat(lines).Concat({"endblock"}).ToArray())
     End Sub
-
-    ' Stand-ins (one line each) for blocks of the drawing template, which the stand-in's drawing lacks.
-    Protected Shared Sub Blocks(names As IEnumerable(Of String))
-        For Each name In names
-            Def(name, "line 0,0 100,0")
-        Next
-    End Sub
-
-    ' The names of the bar-shape blocks TH.1 to TH.count.
-    Protected Shared Function BarShapes(count As Integer) As IEnumerable(Of String)
-        Return Enumerable.Range(1, count).Select(Function(i) "TH." & i)
-    End Function
 
     ' A block reference's attribute values by tag.
     Protected Shared Function Atts(b As BlockReference) As Dictionary(Of String, String)

@@ -14,11 +14,9 @@ Public Class BeamJobsTests
         Return Ents(Of DBText)().Select(Function(t) t.TextString).ToList()
     End Function
 
-    ' The drawing set up as the commands do, with the schedule's blocks (TIEUDE.BTKD, TH.n) that
-    ' the empty block library (My.Resources.ThuVien) does not give.
+    ' The drawing set up as the commands do: the setup template brings the schedule's blocks (TIEUDE.BTKD, TH.n).
     Private Shared Sub Setup()
         Khoi_Tao_sxcad()
-        Blocks({"TIEUDE.BTKD"}.Concat(BarShapes(66)))
     End Sub
 
     ' Break_Line_X_1: a break line between the two picked X, at the first point's Y, with its zigzag

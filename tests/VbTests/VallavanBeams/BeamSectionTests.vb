@@ -9,14 +9,6 @@ Imports vallavan
 Public Class BeamSectionTests
     Inherits DrawingTests
 
-    ' The schedule rows are the template's blocks TH.n, whose attributes hold the row's values.
-    Private Shared Sub ScheduleBlocks()
-        For Each b In BarShapes(70)
-            Def(b, "attdef SH 0,0 25 0", "attdef L2 100,0 25 0", "attdef M 200,0 25 0", "attdef DK 300,0 25 0",
-                "attdef DAI 400,0 25 0", "attdef SL1 500,0 25 0", "attdef SLA 600,0 25 0")
-        Next
-    End Sub
-
     Private Shared Function Att(br As BlockReference, tag As String) As String
         Return br.AttributeCollection.Cast(Of ObjectId)().Select(Function(i) CType(i.GetObject(OpenMode.ForRead), AttributeReference)).
             Single(Function(a) a.Tag = tag).TextString
@@ -27,7 +19,6 @@ Public Class BeamSectionTests
     ' whose row 6 is the side bars' tie: 220 - 2 x 25 with two 50 hooks, one every 400 of the length.
     <Fact>
     Public Sub VCD_draws_the_section_and_the_tie_row_of_its_schedule()
-        ScheduleBlocks()
         Ui.OnShown(Of Main_Dam_Mat_Cat)(
             Sub(f)
                 Host.AddAnswers({"0,0"})

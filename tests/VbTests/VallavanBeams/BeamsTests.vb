@@ -34,12 +34,10 @@ Partial Public Class BeamsTests
     End Function
 
     ' VDAM_VALLAVAN: opens the project, and frmMain1 hands on the picked beam as its buttons do once
-    ' the licence check passes; the beam is drawn at (0,0). The drawing already holds the schedule's
-    ' blocks (TIEUDE.BTKD, TH.n), which the empty block library (My.Resources.ThuVien) does not give.
-    ' Returns what was drawn.
+    ' the licence check passes; the beam is drawn at (0,0), its schedule's blocks (TIEUDE.BTKD, TH.n)
+    ' from the setup template that VDAM_VALLAVAN loads first. Returns what was drawn.
     Private Shared Function DrawBeam() As List(Of Entity)
         Dim file = CbdProject()
-        Blocks({"TIEUDE.BTKD"}.Concat(BarShapes(66)))
         Dim before = Host.SpaceEntities(Db()).Count()
         Ui.ChooseFile(file)
         Ui.OnShown(Of frmMain1)(Sub(f)

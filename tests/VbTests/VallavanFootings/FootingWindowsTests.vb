@@ -117,7 +117,6 @@ Public Class FootingWindowsTests
     ' passes (its button runs VE_MONGDOI then).
     <Fact>
     Public Sub MOD_draws_the_double_footing_from_its_spans()
-        Blocks(BarShapes(70))
         Ui.OnShown(Of Main_mong_doi)(
             Sub(f)
                 Fill(f, "txt_X1", "500", "txt_X2", "400", "txt_X3", "1000", "txt_X4", "400", "txt_X5", "500",
@@ -157,7 +156,6 @@ Public Class FootingWindowsTests
     ' known by their data, get their sections A-A and B-B and their plan, drawn at the picked point.
     <Fact>
     Public Sub XMD_draws_the_sections_of_the_picked_footing()
-        Blocks(BarShapes(70))
         Ui.OnShown(Of MongDonNew)(
             Sub(f)
                 FillFooting(f, "4")
@@ -182,7 +180,6 @@ Public Class FootingWindowsTests
     ' footing's long section: the spans between the axes plus the two overhangs.
     <Fact>
     Public Sub VMB_draws_the_strip_footing_over_the_picked_axes()
-        Blocks(BarShapes(70))
         Dim window As Mong_bang_new = Nothing
         Ui.OnShown(Of Mong_bang_new)(
             Sub(f)
@@ -209,7 +206,6 @@ Public Class FootingWindowsTests
     ' sections A-A (along X, 2000) and B-B (along Y, 1800) and its detailed plan.
     <Fact>
     Public Sub VEMONGDON_ALL_draws_plan_and_both_sections_of_the_kept_footing()
-        Blocks(BarShapes(70))
         Ui.OnShown(Of MongDonNew)(
             Sub(f)
                 FillFooting(f, "4")

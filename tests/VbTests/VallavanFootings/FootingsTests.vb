@@ -12,8 +12,6 @@ Public Class FootingsTests
     ' called here on the shown form with a 6 m body of 300 x 300 and a 5 m tip.
     <Fact>
     Public Sub Precast_pile_is_drawn_at_the_picked_point()
-        ' The schedule's blocks come with the drawing template.
-        Blocks({"CHI_TIET_COC", "TK_BANMA_COC", "TK_BANNOI_COC", "TK_LUOI_COC", "TK_MOCCAU_COC", "TK_THEPMUI_COC", "TK_XOAN_COC"}.Concat(BarShapes(66)))
         Dim before = Host.SpaceEntities(Db()).Count()
         Ui.OnShown(Of Main_coc)(
             Sub(f)

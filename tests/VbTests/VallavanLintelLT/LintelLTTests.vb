@@ -10,11 +10,12 @@ Imports vallavan
 Public Class LintelLTTests
     Inherits DrawingTests
 
-    ' The styles, layers and bar-dot block of the user's drawing; no saved settings (the defaults:
-    ' lintel, wall 220, bearing 150).
+    ' The styles and layers of the user's drawing, set up (the bar-dot block BLOCK.TC comes with the setup template); no
+    ' saved settings (the defaults: lintel, wall 220, bearing 150).
     Public Sub New()
         Draw("layer LA.KHAC", "layer LA.TEXT", "layer LA.BT", "layer LA.TC", "layer LA.DIM", "style S.STEXT", "style S.BTEXT",
-             "dimstyle S.DIM25 textstyle=S.STEXT dimtxt=2.5", "block BLOCK.TC", "circle 0,0 6", "endblock")
+             "dimstyle S.DIM25 textstyle=S.STEXT dimtxt=2.5")
+        Khoi_Tao_sxcad()
         File.Delete(Path.Combine(Return_App_Path_LT(), "Data", "Tem_lt.dwg"))
     End Sub
 

@@ -13,8 +13,7 @@ Public Class ChenThepTests
     <Fact>
     Public Sub CDD_draws_the_bars_and_the_tie_of_the_window_in_the_picked_rectangle()
         Draw("layer " & mdl_setup_sxcad.LA_TD())
-        Def("BLOCK.TC", "circle 0,0 10")
-        Def("BLOCK.TC_1", "circle 0,0 10")
+        Khoi_Tao_sxcad()
         With ChenThepCommands.sys_ChenThep
             .TenCK = "C1" : .KHThep = "1" : .SLCK = 1 : .H = 3000 : .LoaiThep = 0 : .DK = 20
             .SL_A = 1 : .SLX = 3 : .SLY = 4 : .SoLe = 0 : .CoDai = 1

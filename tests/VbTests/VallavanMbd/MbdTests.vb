@@ -13,19 +13,20 @@ Public Class MbdTests
         Return Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
     End Function
 
+    ' A bar block at x with its lengths L1 and L3 set: the setup template's slab bar "THEP-LOAI 1", or KHAC, a dynamic
+    ' block of the user's own drawing with the same properties. Returns its text position "Position1 X".
     Private Shared Function Bar(name As String, x As Double, l1 As Double, l3 As Double) As DynamicBlockReferenceProperty
+        vallavan.mdl_setup_sxcad.Khoi_Tao_sxcad()
         If Not CType(Db().BlockTableId.GetObject(OpenMode.ForRead), BlockTable).Has(name) Then
-            Host.AddDrawingLine(Db(), "block """ & name & """")
-            Host.AddDrawingLine(Db(), "line 0,0 100,0")
-            Host.AddDrawingLine(Db(), "endblock")
+            For Each l In {"block KHAC", "line 0,0 100,0", "dynprop L1 0", "dynprop L3 0", "dynprop ""Position1 X"" 0", "endblock"}
+                Host.AddDrawingLine(Db(), l)
+            Next
         End If
         Host.AddDrawingLine(Db(), "insert """ & name & """ " & x & ",0")
-        Dim br = Host.SpaceEntities(Db()).OfType(Of BlockReference)().Last()
-        Dim pos As New DynamicBlockReferenceProperty With {.PropertyName = "Position1 X", .Value = 0.0}
-        br.DynamicBlockReferencePropertyCollection.Add(New DynamicBlockReferenceProperty With {.PropertyName = "L1", .Value = l1})
-        br.DynamicBlockReferencePropertyCollection.Add(New DynamicBlockReferenceProperty With {.PropertyName = "L3", .Value = l3})
-        br.DynamicBlockReferencePropertyCollection.Add(pos)
-        Return pos
+        Dim props = Host.SpaceEntities(Db()).OfType(Of BlockReference)().Last().DynamicBlockReferencePropertyCollection.Cast(Of DynamicBlockReferenceProperty)()
+        props.Single(Function(p) p.PropertyName = "L1").Value = l1
+        props.Single(Function(p) p.PropertyName = "L3").Value = l3
+        Return props.Single(Function(p) p.PropertyName = "Position1 X")
     End Function
 
     ' DOT_VALLAVAN: the text of each slab bar goes to the picked point along the bar, held 100 short

@@ -14,12 +14,13 @@ Public Class SteelTableTests
     ' top row first; a row under no heading goes to the group "Không ten".
     <Fact>
     Public Sub DocBangTHs_groups_bar_rows_under_their_member_heading()
-        For Each l In {"block b.bangdauck", "line 0,0 1000,0", "line 0,500 1000,500", "attdef TENCK 10,10 2.5 X", "endblock",
-                       "block th.1", "line 0,0 100,0", "line 0,20 100,20", "attdef SH 0,5 2.5 X", "attdef DK 20,5 2.5 X", "attdef DAI 40,5 2.5 X", "attdef SLA 60,5 2.5 X", "endblock",
-                       "insert b.bangdauck 900000,900000 TENCK=D1",
-                       "insert th.1 900100,900200 SH=2 DK=12 DAI=3000 SLA=4",
-                       "insert th.1 900100,900300 SH=1 DK=16 DAI=6500 SLA=2",
-                       "insert th.1 900100,901000 SH=3 DK=10 DAI=1200 SLA=8"}
+        ' The schedule's blocks of the setup template; the member heading stands as high as its rows (scaled, as the
+        ' stand-in does not stretch it by its Height).
+        vallavan.mdl_setup_sxcad.Khoi_Tao_sxcad()
+        For Each l In {"insert B.BangDauCK 900000,900500 scale=5 TENCK=D1",
+                       "insert TH.1 900100,900200 SH=2 DK=12 DAI=3000 SLA=4",
+                       "insert TH.1 900100,900300 SH=1 DK=16 DAI=6500 SLA=2",
+                       "insert TH.1 900100,901000 SH=3 DK=10 DAI=1200 SLA=8"}
             Host.AddDrawingLine(Db(), l)
         Next
         Host.AddAnswers({"window 899000,899000 910000,910000"})

@@ -20,8 +20,9 @@ Public Class ScaffoldTests
     ' _SXCAD_BOM_LIGHT_, and BOM_TATDEN erases them.
     <Fact>
     Public Sub QTO_table_rows_light_their_blocks_until_BOM_TATDEN()
-        Def("ChongRingMB", "circle 0,0 30")
-        Def("RingGN1200MB", "line 0,0 1200,0")
+        ' The posts and ledger an earlier grid command laid from the Ringlock library.
+        ScaffoldHelper.EnsureBlockFromDwg(ScaffoldHelper.RinglockDwgPath, "ChongRingMB")
+        ScaffoldHelper.EnsureBlockFromDwg(ScaffoldHelper.RinglockDwgPath, "RingGN1200MB")
         Draw("insert ChongRingMB 0,0", "insert ChongRingMB 1200,0", "insert RingGN1200MB 0,0")
         Dim brs = Ents(Of BlockReference)()
         Mod_Draw_Ringlock.BOMWindowData.TableBOMMap.Clear()
@@ -114,17 +115,15 @@ Public Class ScaffoldTests
         Assert.Empty(ZoneData.ComputeAutoStackRinglock(300, 150, 18, 50, 100))
     End Sub
 
-    ' VWS/VGD lay each wedge bar as the MBGiaoNemGN<step> block from the template drawing, carrying
-    ' the zone XData; without the template (nor the block in the drawing) a plain line on
-    ' VKW_GIAO_THANH stands for the bar.
+    ' VWS/VGD lay each wedge bar as the MBGiaoNemGN<step> block from the wedge library (Data\giaonem.dwg),
+    ' carrying the zone XData; a step the library has no block for gets a plain line on VKW_GIAO_THANH.
     <Fact>
     Public Sub Wedge_bar_is_the_step_block_with_zone_XData_or_a_line_without_template()
-        ScaffoldHelper.InsertWedgeBarBlock(1200, New Point3d(0, 0, 0), New Point3d(1200, 0, 0), 0, ZoneData.SanNemXDataRegAppName, "zone")
+        ScaffoldHelper.InsertWedgeBarBlock(1300, New Point3d(0, 0, 0), New Point3d(1300, 0, 0), 0, ZoneData.SanNemXDataRegAppName, "zone")
         Dim ln = Ents(Of Line)().Single()
         Assert.Equal("VKW_GIAO_THANH", ln.Layer)
-        Assert.Equal(1200.0, ln.Length, 6)
+        Assert.Equal(1300.0, ln.Length, 6)
 
-        Def("MBGiaoNemGN900", "line -450,0 450,0")
         ScaffoldHelper.InsertWedgeBarBlock(900, New Point3d(0, 100, 0), New Point3d(0, 1000, 0), Math.PI / 2, ZoneData.SanNemXDataRegAppName, "zone")
         Dim br = Ents(Of BlockReference)().Single()
         Assert.Equal(New Point3d(0, 550, 0), br.Position)
@@ -146,7 +145,7 @@ Public Class ScaffoldTests
         Dim defs = New List(Of ScaffoldHelper.PurlinDef) From {New ScaffoldHelper.PurlinDef(4000, 6), New ScaffoldHelper.PurlinDef(3000, 4),
                                                                 New ScaffoldHelper.PurlinDef(2000, 3), New ScaffoldHelper.PurlinDef(1000, 2)}
         For Each d In defs
-            Def("XGC-50x100X" & d.Length, "line 0,0 " & d.Length & ",0")
+            ScaffoldHelper.EnsurePurlinBlock("XGC-50x100X" & d.Length, d.Length, 50.0, d.Color)
         Next
         Dim hole As New Polyline()
         For Each p In {New Point2d(5000, -500), New Point2d(6500, -500), New Point2d(6500, 500), New Point2d(5000, 500)}
@@ -167,13 +166,9 @@ Public Class ScaffoldTests
     ' VRS1_SXCAD lays the Ringlock slab grid: steps from the grid text over the slab less both edge
     ' distances (6000 - 800 -> 1200,1200,1200,900,600; 3600 - 800 -> 1200,900,600), centred on the
     ' slab; a ChongRingMB post at each node, a ledger between neighbouring nodes (the RingGN block of
-    ' its length, or a line on VK_GIAO_<step> when the drawing lacks it); all carry the zone XData.
+    ' its length, from the Ringlock library Data\ringlock.dwg); all carry the zone XData.
     <Fact>
     Public Sub VRS1_lays_the_ringlock_grid_centred_in_the_slab()
-        For Each b In {"ChongRingMB", "MCXGP-50x50", "MCXGC-50x100"}
-            Def(b, "circle 0,0 20")
-        Next
-        Def("RingGN1200MB", "line 0,0 1200,0")
         Draw("pline 0,0 6000,0 6000,3600 0,3600 closed")
         Mod_Draw_Ringlock.DrawRinglockSlabGrid({Ents(Of Polyline)().Single().ObjectId}, "1200x900x600", 400, "zone")
 
@@ -185,8 +180,7 @@ Public Class ScaffoldTests
         Dim gn1200 = Ents(Of BlockReference)().Where(Function(b) b.Name = "RingGN1200MB").ToList()
         Assert.Equal(4 * 3 + 6, gn1200.Count)
         Assert.All(posts.Concat(gn1200), Sub(b) Assert.Equal("zone", ZoneData.ReadParamXData(b, ZoneData.SanRinglockXDataRegAppName)))
-        Dim ledgers = Ents(Of Line)()
-        Assert.Equal({10, 10}, {"VK_GIAO_900", "VK_GIAO_600"}.Select(Function(n) ledgers.Where(Function(l) l.Layer = n AndAlso Math.Abs(l.Length - CDbl(n.Substring(8))) < 0.001).Count()).ToArray())
-        Assert.Equal(20, ledgers.Count)
+        Assert.Equal({10, 10}, {"900", "600"}.Select(Function(n) Ents(Of BlockReference)().Where(Function(b) b.Name = "RingGN" & n & "MB" AndAlso b.Layer = "VK_GIAO_" & n).Count()).ToArray())
+        Assert.Empty(Ents(Of Line)())
     End Sub
 End Class

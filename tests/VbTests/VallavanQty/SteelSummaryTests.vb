@@ -10,11 +10,9 @@ Imports Xl = Microsoft.Office.Interop.Excel
 Public Class SteelSummaryTests
     Inherits DrawingTests
 
-    ' A bar mark "TH.n" carries its diameter DK and weight TL as attributes, as the schedule rows do.
+    ' Bar marks "TH.n", the setup template's schedule rows, carrying their diameter DK and weight TL.
     Private Shared Sub Marks(ParamArray inserts As String())
-        For Each b In {"TH.2", "TH.5"}
-            Draw("block " & b, "attdef DK 0,0 25 0", "attdef TL 100,0 25 0", "endblock")
-        Next
+        Khoi_Tao_sxcad()
         Draw(inserts)
     End Sub
 
@@ -62,7 +60,7 @@ Public Class SteelSummaryTests
     ' (type 6: L1 + L2), total count (per member x members), total length and weight are written back.
     <Fact>
     Public Sub EDD_recomputes_the_edited_marks_length_count_and_weight()
-        Draw({"block TH.6"}.Concat({"SH", "DK", "L1", "L2", "SL1", "SLA", "DAI", "DT", "TL"}.Select(Function(t, i) "attdef " & t & " " & (i * 100) & ",0 25 0")).Concat({"endblock"}).ToArray())
+        Khoi_Tao_sxcad()
         Draw("insert TH.6 0,0 SH=1 DK=12 L1=300 L2=2000 SL1=4 SLA=8 DAI=2300 DT=18.4 TL=16.34")
         Ui.OnShown(Of frm_edit_tk)(
             Sub(f)

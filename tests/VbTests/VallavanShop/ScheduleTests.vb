@@ -9,7 +9,6 @@ Public Class ScheduleTests
 
     <Fact>
     Public Sub BTK_places_the_schedule_block_at_the_picked_point()
-        Def("BANG_THONG_KE_THEP_MAU", "line 0,0 500,0")
         Host.AddAnswers({"100,200"})
         Call New vallavan.Thong_ke_thep().CHENBANGTHONGKE()
         Dim br = Ents(Of BlockReference)().Single()

@@ -90,21 +90,20 @@ Public Class ShopThepDamTests
         End Try
     End Sub
 
-    ' ONKR_SXCAD / OFFKR_SXCAD: the RANGE property of every bar block (name with "thep-loai") is switched; other
-    ' blocks keep theirs.
+    ' ONKR_SXCAD / OFFKR_SXCAD: the RANGE property of every bar block (name with "thep-loai", here the setup template's
+    ' slab bar) is switched; other blocks (KHAC, a dynamic block of the user's drawing) keep theirs.
     <Fact>
     Public Sub OnOff_KhoangRai_switches_the_range_of_bar_blocks_only()
-        Draw("block THEP-LOAI1", "line 0,0 100,0", "endblock", "block KHAC", "line 0,0 100,0", "endblock",
-             "insert THEP-LOAI1 0,0", "insert KHAC 500,0")
-        For Each br In Ents(Of BlockReference)()
-            br.DynamicBlockReferencePropertyCollection.Add(New DynamicBlockReferenceProperty With {.PropertyName = "RANGE", .Value = "OFF"})
-        Next
+        vallavan.mdl_setup_sxcad.Khoi_Tao_sxcad()
+        Def("KHAC", "line 0,0 100,0", "dynprop RANGE OFF")
+        Draw("insert ""THEP-LOAI 1"" 0,0", "insert KHAC 500,0")
         Call New vallavan.clsThepCoKhoangRai().OnKhoangRai()
-        Dim range = Function(name As String) Ents(Of BlockReference)().Single(Function(b) b.Name = name).DynamicBlockReferencePropertyCollection(0).Value
-        Assert.Equal("ON", range("THEP-LOAI1"))
+        Dim range = Function(name As String) Ents(Of BlockReference)().Single(Function(b) b.Name = name).DynamicBlockReferencePropertyCollection.
+            Cast(Of DynamicBlockReferenceProperty)().Single(Function(p) p.PropertyName = "RANGE").Value
+        Assert.Equal("ON", range("THEP-LOAI 1"))
         Assert.Equal("OFF", range("KHAC"))
         Call New vallavan.clsThepCoKhoangRai().OffKhoangRai()
-        Assert.Equal("OFF", range("THEP-LOAI1"))
+        Assert.Equal("OFF", range("THEP-LOAI 1"))
     End Sub
 
     ' DatLaiSoHieuThep_vallaVan: bar marks sort by their padded parts, so "2.10" comes after "2.9".
@@ -128,11 +127,10 @@ Public Class ShopThepDamTests
     End Sub
 
     ' XTK_SXCAD / DatLaiSoHieuThep_vallaVan: the schedule puts one row block per bar of a member under its header, each
-    ' row as high as its shape's label (90 for TH.2), with the bar's values in the row and the member's in the header.
+    ' row as high as its shape's label (90 for TH.2), with the bar's values in the row and the member's in the header
+    ' (the setup template's blocks, which the schedule loads first).
     <Fact>
     Public Sub Schedule_lists_a_members_bars_under_its_header()
-        Draw("block TH.2", "line 0,0 1740,0", "attdef STT 10,10 50 X", "attdef DuongKinh 100,10 50 X", "attdef ToanBo 200,10 50 X", "endblock",
-             "block B.BangDauCK", "line 0,0 150,0", "attdef TenCK 10,10 50 X", "attdef SoluongCK 10,60 50 X", "endblock")
         Dim ck As New vallavan.Tao_Thep.CauKienInfor With {.TenCK = "D1", .SoluongCK = "3", .Steels = New List(Of vallavan.Tao_Thep.SteelInfor) From {
             New vallavan.Tao_Thep.SteelInfor With {.Block = "TH.2", .SH = "1", .DK = "16", .DAI = "3000", .SL1 = "2", .SLA = "6"},
             New vallavan.Tao_Thep.SteelInfor With {.Block = "TH.2", .SH = "2", .DK = "20", .DAI = "5000", .SL1 = "1", .SLA = "3"}}}
@@ -140,8 +138,8 @@ Public Class ShopThepDamTests
         Dim att = Function(b As BlockReference, tag As String) vallavan.Tao_Thep.BlockReferenceExtensions.Attribute(b, tag)
         Dim rows = Ents(Of BlockReference)().Where(Function(b) b.Name = "TH.2").ToList()
         Assert.Equal({New Point3d(150, -320, 0), New Point3d(150, -410, 0)}, rows.Select(Function(b) b.Position))
-        Assert.Equal({"1", "16", "6"}, {att(rows(0), "STT"), att(rows(0), "DuongKinh"), att(rows(0), "ToanBo")})
-        Assert.Equal("2", att(rows(1), "STT"))
+        Assert.Equal({"1", "16", "6"}, {att(rows(0), "SH"), att(rows(0), "DK"), att(rows(0), "SLA")})
+        Assert.Equal("2", att(rows(1), "SH"))
         Dim head = Ents(Of BlockReference)().Single(Function(b) b.Name = "B.BangDauCK")
         Assert.Equal({"D1", "SL: 3"}, {att(head, "TenCK"), att(head, "SoluongCK")})
     End Sub

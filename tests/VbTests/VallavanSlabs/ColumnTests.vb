@@ -29,18 +29,10 @@ Public Class ColumnTests
         Next
     End Sub
 
-    ' What the drawing template brings: the text style STEXT, the linetype HIDDEN and the blocks the sheets insert and explode.
-    Private Shared Sub TemplateBlocks()
-        If Not CType(Db().TextStyleTableId.GetObject(OpenMode.ForRead), TextStyleTable).Has("STEXT") Then Draw("style STEXT")
-        If Not CType(Db().LinetypeTableId.GetObject(OpenMode.ForRead), LinetypeTable).Has("HIDDEN") Then Draw("linetype HIDDEN")
-        Blocks({"_ArchTick", "BLOCK.COS", "BLOCK.COSMI", "BLOCK.TC", "FRAME_BLOCK_1", "FRAME_BLOCK_2_2500", "FRAME_BLOCK_3_2500", "FRAME_BLOCK_4", "TIEUDE.BTKD"}.Concat(BarShapes(20)))
-    End Sub
-
     ' VCOT1_SXCAD after its dialog: style 1 (ordinary elevation) draws the sheet at the picked point.
     <Fact>
     Public Sub VCOT1_draws_the_column_sheet_at_the_picked_point()
         OneColumnProject()
-        TemplateBlocks()
         Khoi_Tao_sxcad()
         Config_Load_Page_Size()
         SYS_Page_Size_ID = 1 : SYS_Vi_Tri_Noi_Thep = 1 : SYS_Chieu_Dai_Noi_Thep = 40
@@ -60,7 +52,6 @@ Public Class ColumnTests
     <Fact>
     Public Sub VCOT1_style_2_draws_the_scaled_elevation()
         OneColumnProject()
-        TemplateBlocks()
         Khoi_Tao_sxcad()
         SYS_Ti_Le_Mat_Dung = 50 : SYS_Vi_Tri_Noi_Thep = 2 : SYS_Chieu_Dai_Noi_Thep = 30
         SYS_DIMSTYLE_SUBcc = "SDIM25." & SYS_Ti_Le_Mat_Dung
@@ -80,7 +71,6 @@ Public Class ColumnTests
     ' (behind the licence check of "Vẽ") the ordinary elevation that rcc_draw_Columns draws after its page dialog.
     <Fact>
     Public Sub TKCNEW_draws_the_column_entered_in_its_windows()
-        TemplateBlocks()
         Khoi_Tao_sxcad()
         Ve_Cot.molSYS_VAR.Data_Story_Num = 0
         VbTests.Ui.OnShown(Of Ve_Cot.frmProject_New)(Sub(f)

@@ -45,7 +45,7 @@ Public Class SlabSteelTests
     Public Sub MCS_draws_the_slab_section_of_the_picked_spans()
         SetUpDrawing()
         Draw("layer LA.TRUC 7", "layer LA.DIM 7", "layer LA.TD 7")
-        If Not CType(Db().BlockTableId.GetObject(OpenMode.ForRead), BlockTable).Has("_ArchTick") Then Draw("block _ArchTick", "line -0.5,-0.5 0.5,0.5", "endblock")
+        Khoi_Tao_sxcad()
         Config_Load_Layer_list()
         CONFIG_Load()
         Project_Section_New()

@@ -10,11 +10,6 @@ Imports vallavan.BE_NUOC_3D
 Public Class Tank3dQuantityTests
     Inherits DrawingTests
 
-    ' The template blocks the wall section inserts (water stop, title, level mark, bar shapes).
-    Public Sub New()
-        Blocks({"NGAN.NUOC", "TIEUDE.BTKD", "CAODO_SXC"}.Concat(BarShapes(40)))
-    End Sub
-
     ' The window's default tank: axes A, B 4000 apart and 1, 2 3000 apart, walls 200, 3000 high,
     ' base 200, lid 120.
     Private Shared Function Tank() As TankGridSystem

@@ -11,10 +11,10 @@ Imports vallavan.BE_NUOC_3D
 Public Class TankDrawingTests
     Inherits DrawingTests
 
-    ' The template blocks the drawings insert (water stop, title, level mark, bar shapes).
+    ' The drawing set up as the commands do: the setup template brings the blocks the drawings insert (water stop,
+    ' title, level mark, bar shapes).
     Public Sub New()
         Khoi_Tao_sxcad()
-        Blocks({"NGAN.NUOC", "TIEUDE.BTKD", "CAODO_SXC"}.Concat(BarShapes(40)))
     End Sub
 
     Private Shared Function LinesOn(layer As String) As List(Of Line)
