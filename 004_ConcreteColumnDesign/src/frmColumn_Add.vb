@@ -163,6 +163,7 @@ Public Class frmColumn_Add
             .B_Story_Start = Start_ID
             .C_Story_End = End_ID
             .D_Quantity = iValue
+            .F_Rectangle = True
         End With
 
         '   Chen du lieu vao Mang Properties

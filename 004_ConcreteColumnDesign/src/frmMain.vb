@@ -44,6 +44,7 @@ Public Class frmMain
         Try
             If Command() <> "" Then
                 ' The registered .ccd file type passes the project file, in quotes.
+                Project_Clear()
                 SYS_FILE_PROJECT = Command().Trim().Trim(""""c)
                 Dim tOpen_Done As Boolean
                 Project_Open_Ex(SYS_FILE_PROJECT, tOpen_Done)

@@ -40,6 +40,10 @@ Module molSYS_TYPE
         Dim B_Story_Start As Integer
         Dim C_Story_End As Integer
         Dim D_Quantity As Integer
+        Dim F_Rectangle As Boolean
+        Dim G_A1 As Boolean
+        Dim H_A2 As Boolean
+        Dim I_A3 As Boolean
 
     End Structure
 
@@ -92,6 +96,7 @@ Module molSYS_TYPE
         Dim B_Section As COLUMN_SECTION_INFO
         Dim C_Bar As COLUMN_BAR_INFO
         Dim D_Stirrup As COLUMN_STIRRUP_INFO
+        Dim E_New As Boolean
     End Structure
 
     ''' <summary>

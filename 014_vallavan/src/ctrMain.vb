@@ -120,12 +120,12 @@ Public Class ctrMain
 
     Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button4.Click
         Dim acDoc As Document = Core.Application.DocumentManager.MdiActiveDocument
-        acDoc.SendStringToExecute("TKS_VALLAVAN1 ", True, False, False)
+        acDoc.SendStringToExecute("TKS1_SXCAD ", True, False, False)
     End Sub
 
     Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
         Dim acDoc As Document = Core.Application.DocumentManager.MdiActiveDocument
-        acDoc.SendStringToExecute("MCS_VALLAVAN ", True, False, False)
+        acDoc.SendStringToExecute("MCS_SXCAD ", True, False, False)
     End Sub
 
     Private Sub Button6_Click(sender As Object, e As EventArgs) Handles Button6.Click

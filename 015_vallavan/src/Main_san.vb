@@ -55,7 +55,7 @@ Public Class Main_san
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         Me.Hide()
         Dim acDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
-        acDoc.SendStringToExecute("MCS1_SXCAD ", True, False, False)
+        acDoc.SendStringToExecute("MCS_SXCAD ", True, False, False)
     End Sub
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
         Me.Hide()

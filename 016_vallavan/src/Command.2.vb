@@ -105,7 +105,7 @@ Public Class Command
                     psi.FileName = updateExePath
                     ' The updater starts in the add-in folder instead of inheriting the host's
                     ' current directory.
-                    psi.WorkingDirectory = Return_App_Path() ' Thư mục gốc của sxCAD
+                    psi.WorkingDirectory = Path.GetDirectoryName(updateExePath) ' Thư mục gốc của sxCAD
                     ' With UseShellExecute False, FileName must be an executable, and it is
                     ' started directly rather than through the shell.
                     psi.UseShellExecute = False
@@ -140,7 +140,7 @@ Public Class Command
                 ' Tạo ProcessStartInfo với WorkingDirectory
                 Dim psi As New ProcessStartInfo()
                 psi.FileName = updateExePath
-                psi.WorkingDirectory = Return_App_Path() ' Thư mục gốc của sxCAD
+                psi.WorkingDirectory = Path.GetDirectoryName(updateExePath) ' Thư mục gốc của sxCAD
                 psi.UseShellExecute = False
                 Process.Start(psi)
             Catch ex As Autodesk.AutoCAD.Runtime.Exception

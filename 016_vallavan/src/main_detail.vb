@@ -848,10 +848,10 @@ Public Class main_detail
                     Call Addline0(xdem + 11700 - 600, ydem + 100, xdem + lengthline, ydem + 100, LA_BT)
                     ' Only the first 11700 piece is dimensioned when a line is split. Shorter
                     ' lines keep their geometry and get a dimension 100 below.
-                    AddDimDetail_Fa(xdem, ydem, xdem + 11700, ydem, 0, -100, 0)
+                    AddDimDetail_Fa(xdem, ydem, xdem + 11700, ydem, xdem, ydem - 100, 0)
 
                 Else
-                    AddDimDetail_Fa(xdem, ydem, xem, yem, 0, -100, 0)
+                    AddDimDetail_Fa(xdem, ydem, xem, yem, xdem, ydem - 100, 0)
                 End If
 
             Next

@@ -894,16 +894,16 @@ Module molBreakBeam
         Dim TextH = CDec(1.6 * SYS_D_TextH_SM)
         Dim Fr = CDec(0.5 * TextH)
         If Has_M1 = False Then
-            ' Each xdata string is sliced as Left(s, 2), Mid(s, 2, 2) and Mid(s, 4). For "31650"
-            ' that gives 31, 16 and 50, and the first two slices share the second character. CInt
+            ' Each xdata string is the count and diameter, two digits each, then the mark, as the
+            ' bar lines are written: Left(s, 2), Mid(s, 3, 2), Mid(s, 5); "03203" gives 3, 20, 3. CInt
             ' raises an error on a non-numeric slice. The last argument is False on the right cut
             ' and True on the left cut.
-            Add_Bar_Label(Right_Support_X + SYS_Break_At_Lenght + Fr, Y_Top + TextH - SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData11, 4), 0), CInt(Mid(tXData11, 2, 2)), CInt(Left(tXData11, 2)), False)
+            Add_Bar_Label(Right_Support_X + SYS_Break_At_Lenght + Fr, Y_Top + TextH - SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData11, 5), 0), CInt(Mid(tXData11, 3, 2)), CInt(Left(tXData11, 2)), False)
         Else
             ' Any exception from the paired label is swallowed. No top label is drawn in that
             ' case, but the leader line below is still drawn.
             Try
-                Add_Bar_Label_2(Right_Support_X + SYS_Break_At_Lenght + Fr, Y_Top + TextH - SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData11, 4), 0), CInt(Mid(tXData11, 2, 2)), CInt(Left(tXData11, 2)), Mat_Bang_Dam.Maths.ToInt(Mid(tXData12, 4), 0), CInt(Mid(tXData12, 2, 2)), CInt(Left(tXData12, 2)), False)
+                Add_Bar_Label_2(Right_Support_X + SYS_Break_At_Lenght + Fr, Y_Top + TextH - SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData11, 5), 0), CInt(Mid(tXData11, 3, 2)), CInt(Left(tXData11, 2)), Mat_Bang_Dam.Maths.ToInt(Mid(tXData12, 5), 0), CInt(Mid(tXData12, 3, 2)), CInt(Left(tXData12, 2)), False)
             Catch ex As Exception
 
             End Try
@@ -915,23 +915,23 @@ Module molBreakBeam
         If Has_K1 Then
 
             ' The second top label goes TextH below the top border and gets its own leader.
-            Add_Bar_Label(Right_Support_X + SYS_Break_At_Lenght + Fr, Y_Top - TextH - 2D * SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData13, 4), 0), CInt(Mid(tXData13, 2, 2)), CInt(Left(tXData13, 2)), False)
+            Add_Bar_Label(Right_Support_X + SYS_Break_At_Lenght + Fr, Y_Top - TextH - 2D * SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData13, 5), 0), CInt(Mid(tXData13, 3, 2)), CInt(Left(tXData13, 2)), False)
             Add_Line(Right_Support_X + SYS_Break_At_Lenght, Y_Top - 2D * SYS_Bar_Ao1, Right_Support_X + SYS_Break_At_Lenght + Fr, Y_Top - TextH - 2D * SYS_Bar_Ao1, LA_KHAC)
 
         End If
 
         ' The bottom labels mirror the top ones about Y_Bottom.
         If Has_M2 = False Then
-            Add_Bar_Label(Right_Support_X + SYS_Break_At_Lenght + Fr, Y_Bottom - TextH + SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData21, 4), 0), Mat_Bang_Dam.Maths.ToInt(Mid(tXData21, 2, 2), 0), Mat_Bang_Dam.Maths.ToInt(Left(tXData21, 2), 0), False)
+            Add_Bar_Label(Right_Support_X + SYS_Break_At_Lenght + Fr, Y_Bottom - TextH + SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData21, 5), 0), Mat_Bang_Dam.Maths.ToInt(Mid(tXData21, 3, 2), 0), Mat_Bang_Dam.Maths.ToInt(Left(tXData21, 2), 0), False)
         Else
-            Add_Bar_Label_2(Right_Support_X + SYS_Break_At_Lenght + Fr, Y_Bottom - TextH + SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData21, 4), 0), CInt(Mid(tXData21, 2, 2)), CInt(Left(tXData21, 2)), Mat_Bang_Dam.Maths.ToInt(Mid(tXData22, 4), 0), CInt(Mid(tXData22, 2, 2)), CInt(Left(tXData22, 2)), False)
+            Add_Bar_Label_2(Right_Support_X + SYS_Break_At_Lenght + Fr, Y_Bottom - TextH + SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData21, 5), 0), CInt(Mid(tXData21, 3, 2)), CInt(Left(tXData21, 2)), Mat_Bang_Dam.Maths.ToInt(Mid(tXData22, 5), 0), CInt(Mid(tXData22, 3, 2)), CInt(Left(tXData22, 2)), False)
         End If
 
         Add_Line(Right_Support_X + SYS_Break_At_Lenght, Y_Bottom + SYS_Bar_Ao1, Right_Support_X + SYS_Break_At_Lenght + Fr, Y_Bottom - TextH + SYS_Bar_Ao1, LA_KHAC)
 
 
         If Has_K2 Then
-            Add_Bar_Label(Right_Support_X + SYS_Break_At_Lenght + Fr, Y_Bottom + TextH + SYS_Bar_Ao1 * 2, Mat_Bang_Dam.Maths.ToInt(Mid(tXData23, 4), 0), CInt(Mid(tXData23, 2, 2)), CInt(Left(tXData23, 2)), False)
+            Add_Bar_Label(Right_Support_X + SYS_Break_At_Lenght + Fr, Y_Bottom + TextH + SYS_Bar_Ao1 * 2, Mat_Bang_Dam.Maths.ToInt(Mid(tXData23, 5), 0), CInt(Mid(tXData23, 3, 2)), CInt(Left(tXData23, 2)), False)
             Add_Line(Right_Support_X + SYS_Break_At_Lenght, Y_Bottom + SYS_Bar_Ao1 * 2, Right_Support_X + SYS_Break_At_Lenght + Fr, Y_Bottom + TextH + SYS_Bar_Ao1 * 2, LA_KHAC)
         End If
 
@@ -980,24 +980,24 @@ Module molBreakBeam
         Dim TextH = CDec(1.6 * SYS_D_TextH_SM)
         Dim Fr = CDec(0.5 * TextH)
         If Has_M1 = False Then
-            Add_Bar_Label(Left_Support_X - SYS_Break_At_Lenght - Fr, Y_Top_R + TextH - SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData11, 4), 0), CInt(Mid(tXData11, 2, 2)), CInt(Left(tXData11, 2)), True)
+            Add_Bar_Label(Left_Support_X - SYS_Break_At_Lenght - Fr, Y_Top_R + TextH - SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData11, 5), 0), CInt(Mid(tXData11, 3, 2)), CInt(Left(tXData11, 2)), True)
         Else
-            Add_Bar_Label_2(Left_Support_X - SYS_Break_At_Lenght - Fr, Y_Top_R + TextH - SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData11, 4), 0), CInt(Mid(tXData11, 2, 2)), CInt(Left(tXData11, 2)), Mat_Bang_Dam.Maths.ToInt(Mid(tXData12, 4), 0), CInt(Mid(tXData12, 2, 2)), CInt(Left(tXData12, 2)), True)
+            Add_Bar_Label_2(Left_Support_X - SYS_Break_At_Lenght - Fr, Y_Top_R + TextH - SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData11, 5), 0), CInt(Mid(tXData11, 3, 2)), CInt(Left(tXData11, 2)), Mat_Bang_Dam.Maths.ToInt(Mid(tXData12, 5), 0), CInt(Mid(tXData12, 3, 2)), CInt(Left(tXData12, 2)), True)
         End If
 
         Add_Line(Left_Support_X - SYS_Break_At_Lenght, Y_Top_R - SYS_Bar_Ao1, Left_Support_X - SYS_Break_At_Lenght - Fr, Y_Top_R + TextH - SYS_Bar_Ao1, LA_KHAC)
         If Has_K1 Then
-            Add_Bar_Label(Left_Support_X - SYS_Break_At_Lenght - Fr, Y_Top_R - TextH - 2D * SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData13, 4), 0), CInt(Mid(tXData13, 2, 2)), CInt(Left(tXData13, 2)), True)
+            Add_Bar_Label(Left_Support_X - SYS_Break_At_Lenght - Fr, Y_Top_R - TextH - 2D * SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData13, 5), 0), CInt(Mid(tXData13, 3, 2)), CInt(Left(tXData13, 2)), True)
             Add_Line(Left_Support_X - SYS_Break_At_Lenght, Y_Top_R - 2D * SYS_Bar_Ao1, Left_Support_X - SYS_Break_At_Lenght - Fr, Y_Top_R - TextH - 2D * SYS_Bar_Ao1, LA_KHAC)
         End If
         If Has_M2 = False Then
-            Add_Bar_Label(Left_Support_X - SYS_Break_At_Lenght - Fr, Y_Bottom_R - TextH + SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData21, 4), 0), CInt(Mid(tXData21, 2, 2)), CInt(Left(tXData21, 2)), True)
+            Add_Bar_Label(Left_Support_X - SYS_Break_At_Lenght - Fr, Y_Bottom_R - TextH + SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData21, 5), 0), CInt(Mid(tXData21, 3, 2)), CInt(Left(tXData21, 2)), True)
         Else
-            Add_Bar_Label_2(Left_Support_X - SYS_Break_At_Lenght - Fr, Y_Bottom_R - TextH + SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData21, 4), 0), CInt(Mid(tXData21, 2, 2)), CInt(Left(tXData21, 2)), Mat_Bang_Dam.Maths.ToInt(Mid(tXData22, 4), 0), CInt(Mid(tXData22, 2, 2)), CInt(Left(tXData22, 2)), True)
+            Add_Bar_Label_2(Left_Support_X - SYS_Break_At_Lenght - Fr, Y_Bottom_R - TextH + SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData21, 5), 0), CInt(Mid(tXData21, 3, 2)), CInt(Left(tXData21, 2)), Mat_Bang_Dam.Maths.ToInt(Mid(tXData22, 5), 0), CInt(Mid(tXData22, 3, 2)), CInt(Left(tXData22, 2)), True)
         End If
         Add_Line(Left_Support_X - SYS_Break_At_Lenght, Y_Bottom_R + SYS_Bar_Ao1, Left_Support_X - SYS_Break_At_Lenght - Fr, Y_Bottom_R - TextH + SYS_Bar_Ao1, LA_KHAC)
         If Has_K2 Then
-            Add_Bar_Label(Left_Support_X - SYS_Break_At_Lenght - Fr, Y_Bottom_R + TextH + SYS_Bar_Ao1 * 2, Mat_Bang_Dam.Maths.ToInt(Mid(tXData23, 4), 0), CInt(Mid(tXData23, 2, 2)), CInt(Left(tXData23, 2)), True)
+            Add_Bar_Label(Left_Support_X - SYS_Break_At_Lenght - Fr, Y_Bottom_R + TextH + SYS_Bar_Ao1 * 2, Mat_Bang_Dam.Maths.ToInt(Mid(tXData23, 5), 0), CInt(Mid(tXData23, 3, 2)), CInt(Left(tXData23, 2)), True)
             Add_Line(Left_Support_X - SYS_Break_At_Lenght, Y_Bottom_R + SYS_Bar_Ao1 * 2, Left_Support_X - SYS_Break_At_Lenght - Fr, Y_Bottom_R + TextH + SYS_Bar_Ao1 * 2, LA_KHAC)
         End If
 
@@ -1035,28 +1035,28 @@ Module molBreakBeam
         Dim TextH = CDec(1.6 * SYS_D_TextH_SM)
         Dim Fr = CDec(0.5 * TextH)
         If Has_M1 = False Then
-            Add_Bar_Label(X + SYS_Break_At_Lenght + Fr, Y_Top + TextH - SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData11, 4), 0), CInt(Mid(tXData11, 2, 2)), CInt(Left(tXData11, 2)), False)
+            Add_Bar_Label(X + SYS_Break_At_Lenght + Fr, Y_Top + TextH - SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData11, 5), 0), CInt(Mid(tXData11, 3, 2)), CInt(Left(tXData11, 2)), False)
         Else
-            Add_Bar_Label_2(X + SYS_Break_At_Lenght + Fr, Y_Top + TextH - SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData11, 4), 0), CInt(Mid(tXData11, 2, 2)), CInt(Left(tXData11, 2)), Mat_Bang_Dam.Maths.ToInt(Mid(tXData12, 4), 0), CInt(Mid(tXData12, 2, 2)), CInt(Left(tXData12, 2)), False)
+            Add_Bar_Label_2(X + SYS_Break_At_Lenght + Fr, Y_Top + TextH - SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData11, 5), 0), CInt(Mid(tXData11, 3, 2)), CInt(Left(tXData11, 2)), Mat_Bang_Dam.Maths.ToInt(Mid(tXData12, 5), 0), CInt(Mid(tXData12, 3, 2)), CInt(Left(tXData12, 2)), False)
         End If
 
         Add_Line(X + SYS_Break_At_Lenght, Y_Top - SYS_Bar_Ao1, X + SYS_Break_At_Lenght + Fr, Y_Top + TextH - SYS_Bar_Ao1, LA_KHAC)
         If Has_K1 Then
-            Add_Bar_Label(X + SYS_Break_At_Lenght + Fr, Y_Top - TextH - 2D * SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData13, 4), 0), CInt(Mid(tXData13, 2, 2)), CInt(Left(tXData13, 2)), False)
+            Add_Bar_Label(X + SYS_Break_At_Lenght + Fr, Y_Top - TextH - 2D * SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData13, 5), 0), CInt(Mid(tXData13, 3, 2)), CInt(Left(tXData13, 2)), False)
             Add_Line(X + SYS_Break_At_Lenght, Y_Top - 2D * SYS_Bar_Ao1, X + SYS_Break_At_Lenght + Fr, Y_Top - TextH - 2D * SYS_Bar_Ao1, LA_KHAC)
         End If
 
         If Has_M2 = False Then
-            Add_Bar_Label(X + SYS_Break_At_Lenght + Fr, Y_Bottom - TextH + SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData21, 4), 0), CInt(Mid(tXData21, 2, 2)), CInt(Left(tXData21, 2)), False)
+            Add_Bar_Label(X + SYS_Break_At_Lenght + Fr, Y_Bottom - TextH + SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData21, 5), 0), CInt(Mid(tXData21, 3, 2)), CInt(Left(tXData21, 2)), False)
         Else
-            Add_Bar_Label_2(X + SYS_Break_At_Lenght + Fr, Y_Bottom - TextH + SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData21, 4), 0), CInt(Mid(tXData21, 2, 2)), CInt(Left(tXData21, 2)), Mat_Bang_Dam.Maths.ToInt(Mid(tXData22, 4), 0), CInt(Mid(tXData22, 2, 2)), CInt(Left(tXData22, 2)), False)
+            Add_Bar_Label_2(X + SYS_Break_At_Lenght + Fr, Y_Bottom - TextH + SYS_Bar_Ao1, Mat_Bang_Dam.Maths.ToInt(Mid(tXData21, 5), 0), CInt(Mid(tXData21, 3, 2)), CInt(Left(tXData21, 2)), Mat_Bang_Dam.Maths.ToInt(Mid(tXData22, 5), 0), CInt(Mid(tXData22, 3, 2)), CInt(Left(tXData22, 2)), False)
         End If
 
         Add_Line(X + SYS_Break_At_Lenght, Y_Bottom + SYS_Bar_Ao1, X + SYS_Break_At_Lenght + Fr, Y_Bottom - TextH + SYS_Bar_Ao1, LA_KHAC)
 
 
         If Has_K2 Then
-            Add_Bar_Label(X + SYS_Break_At_Lenght + Fr, Y_Bottom + TextH + SYS_Bar_Ao1 * 2, Mat_Bang_Dam.Maths.ToInt(Mid(tXData23, 4), 0), CInt(Mid(tXData23, 2, 2)), CInt(Left(tXData23, 1)), False)
+            Add_Bar_Label(X + SYS_Break_At_Lenght + Fr, Y_Bottom + TextH + SYS_Bar_Ao1 * 2, Mat_Bang_Dam.Maths.ToInt(Mid(tXData23, 5), 0), CInt(Mid(tXData23, 3, 2)), CInt(Left(tXData23, 2)), False)
             Add_Line(X + SYS_Break_At_Lenght, Y_Bottom + SYS_Bar_Ao1 * 2, X + SYS_Break_At_Lenght + Fr, Y_Bottom + TextH + SYS_Bar_Ao1 * 2, LA_KHAC)
         End If
 
@@ -2036,7 +2036,7 @@ LT:
 
                     Dim acEnt As Entity = acTrans.GetObject(acSSObj.ObjectId,
                                                             OpenMode.ForRead)
-                    If acEnt.GetType.Name = "DBText" And acEnt.Layer = LA_TEXT_MC Then
+                    If acEnt.GetType.Name = "DBText" And acEnt.Layer = LA_TEXT_MC AndAlso InStr(CType(acEnt, DBText).TextString, "-") = 0 Then
                         Dim Txt As DBText = acEnt
                         ' Val reads the leading number and gives 0 for text that does not start
                         ' with one, so such text counts as 0.
@@ -2056,14 +2056,14 @@ LT:
 
                     Dim acEnt As Entity = acTrans.GetObject(acSSObj.ObjectId,
                                                             OpenMode.ForWrite)
-                    If acEnt.GetType.Name = "DBText" And acEnt.Layer = LA_TEXT_MC Then
+                    If acEnt.GetType.Name = "DBText" And acEnt.Layer = LA_TEXT_MC AndAlso InStr(CType(acEnt, DBText).TextString, "-") = 0 Then
                         Dim Txt As DBText = acEnt
                         Dim cNo = CInt(Val(Txt.TextString))
                         Txt.TextString = cNo + deltaNo
                     End If
 
 
-                    If acEnt.GetType.Name = "DBText" And acEnt.Layer = LA_TEXT Then
+                    If acEnt.GetType.Name = "DBText" And acEnt.Layer = LA_TEXT_MC Then
                         Dim Txt As DBText = acEnt
                         Dim cName = Txt.TextString
                         Dim vtri = 0
@@ -2074,14 +2074,14 @@ LT:
                             If Mid(cName, i, 1) = "-" Then vtri = i : isMToText = True : Exit For
                         Next
                         If isMToText = False Then Continue For
-                        ' The number is read from the fourth character of the part before "-",
-                        ' skipping a three-character prefix. For example, "%%u5-5" with a shift of
-                        ' 7 becomes "%%u12-12".
-                        Dim cNo = CInt(Val(Mid(Left(cName, vtri - 1), 4)))
+                        ' The number is read from the seventh character of the part before "-",
+                        ' skipping the title's prefix "%%uMC " (Draw_Section_Name). For example,
+                        ' "%%uMC 5-5" with a shift of 7 becomes "%%uMC 12-12".
+                        Dim cNo = CInt(Val(Mid(Left(cName, vtri - 1), 7)))
                         Dim cNo2 = cNo + deltaNo
                         ' Both sides of the "-" get the same new number. In AutoCAD text, "%%u"
                         ' switches underlining on.
-                        Txt.TextString = "%%u" & cNo2 & "-" & cNo2
+                        Txt.TextString = "%%uMC " & cNo2 & "-" & cNo2
                     End If
 
                 End If

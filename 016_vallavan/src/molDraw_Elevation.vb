@@ -95,6 +95,8 @@ Partial Module molDraw
         Dim D_Rec_Height As Decimal
 
         B = tSection.A_B * molSYS_VAR.SYS_Draw_Scale_factor
+        ' The unscaled width, read back with the spans' LxH by the schedule's DAM_DAM line (molThongKe).
+        My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\sxcad_altarix.com", "Bdam", tSection.A_B)
         H = tSection.B_H * molSYS_VAR.SYS_Draw_Scale_factor
         Dx = tSection.C_Dx * molSYS_VAR.SYS_Draw_Scale_factor
         D_Rec_1 = 700 * molSYS_VAR.SYS_Draw_Scale_factor

@@ -37,7 +37,7 @@ Public Class myCommand
             ' resolve there and not in AutoCAD's current folder.
             Dim psi As New ProcessStartInfo With {
                 .FileName = exePath,           ' Đường dẫn đầy đủ tới cbd.exe
-                .WorkingDirectory = addinDir,  ' Làm thư mục làm việc = thư mục add-in
+                .WorkingDirectory = Path.GetDirectoryName(exePath),  ' Làm thư mục làm việc = thư mục add-in
                 .UseShellExecute = False       ' Không mở cửa sổ shell riêng biệt
             }
 
@@ -328,7 +328,7 @@ Public Class myCommand
 
                         '2.4. Chép đổi tượng sang bên phải
                         Dim BM_acSSet As New ArrayList
-                        BB_Copy_Objects(BB_acSSet, BM_acSSet, PT1, PT2)
+                        BB_Copy_Objects_AndExplode_Steel(BB_acSSet, BM_acSSet, PT1, PT2)
 
                         '2.5. Lấy mẫu bên trái và chép ngược lại
                         Call BB_Break_Mirror(BM_acSSet)

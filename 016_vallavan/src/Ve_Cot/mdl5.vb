@@ -93,6 +93,10 @@ Module mdl5
         Dim B_Story_Start As Integer                    '1
         Dim C_Story_End As Integer                      '5
         Dim D_Quantity As Integer
+        Dim F_Rectangle As Boolean
+        Dim G_A1 As Boolean
+        Dim H_A2 As Boolean
+        Dim I_A3 As Boolean
     End Structure
     ''' <summary>
     ''' The nested structures are held by value. Copying a DATA_COLUMN_PROPERTIES_INFO copies
@@ -104,6 +108,7 @@ Module mdl5
         Public B_Section As COLUMN_SECTION_INFO
         Public C_Bar As COLUMN_BAR_INFO
         Public D_Stirrup As COLUMN_STIRRUP_INFOc   'Toan bo thep dai/dia/doan ghim
+        Public E_New As Boolean
     End Structure
     Public Structure DATA_GRID_LINE_INFO
         <VBFixedString(50)> Dim A_Label As String             '50: Ten cap so

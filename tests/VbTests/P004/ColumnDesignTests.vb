@@ -14,7 +14,7 @@ Namespace Global.Concrete_Column_Design.Tests
         End Sub
 
         ' A new project of Stories stories of Height mm, typed into frmProject_New.
-        Private Shared Function NewProject(Stories As String, Height As String) As frmMain
+        Friend Shared Function NewProject(Stories As String, Height As String) As frmMain
             Dim Main = My.Forms.frmMain
             VbTests.Ui.OnShown(Of Ve_Cot.frmProject_New)(Sub(f)
                                                      f.txtStory_num.Text = Stories
@@ -26,7 +26,7 @@ Namespace Global.Concrete_Column_Design.Tests
         End Function
 
         ' Adds column Name of Cx x Cy over all story groups through frmColumn_Add.
-        Private Shared Sub AddColumn(Main As frmMain, Name As String, Cx As String, Cy As String)
+        Friend Shared Sub AddColumn(Main As frmMain, Name As String, Cx As String, Cy As String)
             VbTests.Ui.OnShown(Of frmColumn_Add)(Sub(f)
                                              f.txtColumn_Name.Text = Name
                                              f.txtColumn_Quantity.Text = "2"

@@ -60,9 +60,8 @@ Partial Public Class BeamsTests
             End Sub)
         Assert.Equal(1, axes.Count)
         Assert.StartsWith("Trục: 2", axes(0))
-        Assert.NotEmpty(added)
         Assert.True(added.All(Function(e) e.GeometricExtents.MaxPoint.Y < -5000))
-        Assert.Contains(added.OfType(Of Polyline)(), Function(p) p.Layer = LA_KHAC())
+        CutRightOfAxis2(added.Where(Function(e) e.GeometricExtents.MinPoint.Y > -32000).ToList())
     End Sub
 
     ' BreakBeamMirror_1: the beam is copied to the picked point and cut at its middle axis.
@@ -73,29 +72,36 @@ Partial Public Class BeamsTests
                 Host.AddAnswers(Window(drawn).Concat({"0,-30000"}))
                 Call New myCommand().Break_Neam_Mirror()
             End Sub)
-        Assert.NotEmpty(added)
         Assert.True(added.All(Function(e) e.GeometricExtents.MaxPoint.Y < -5000))
-        Assert.Contains(added.OfType(Of Polyline)(), Function(p) p.Layer = LA_KHAC())
+        CutRightOfAxis2(added)
     End Sub
 
-    ' doitenmatcat_1: the section marks of the window are renumbered from the typed number, in
-    ' their order.
+    ' The copy (axis 1 at X 0) is cut right of axis 2 (3900): its bars, exploded into lines, end at the
+    ' break line, the break length (6 x the drawing scale) past the support face (4010), beside which
+    ' the labels read the bars as drawn: 4Ø20 mark 1 (bottom) and 2Ø18 mark 2 (top).
+    Private Shared Sub CutRightOfAxis2(copy As List(Of Entity))
+        Dim cut = 4010 + SYS_Break_At_Lenght
+        Dim bars = copy.OfType(Of Line)().Where(Function(l) l.Layer = LA_TC()).ToList()
+        Assert.Equal(2, bars.Count)
+        Assert.All(bars, Sub(l) Assert.Equal(cut, Math.Max(l.StartPoint.X, l.EndPoint.X), 3))
+        Dim labels = copy.OfType(Of DBText)().Where(Function(t) t.Position.X > cut AndAlso (t.TextString.Contains("%%c") OrElse IsNumeric(t.TextString)))
+        Assert.Equal({"1", "2", "2%%c18", "4%%c20"}, labels.Select(Function(t) t.TextString).OrderBy(Function(t) t))
+    End Sub
+
+    ' doitenmatcat_1 over the whole drawing: the beam's section marks ("1" at each cut) and the title
+    ' of its section ("%%uMC 1-1") are renumbered from the typed number.
     <Fact>
     Public Sub Section_marks_are_renumbered()
-        Dim before As New List(Of String)
         Dim after As New List(Of String)
         OnDrawnBeam(
             Sub(drawn)
-                Dim win = Window(drawn)
-                Dim marks = drawn.OfType(Of DBText)().Where(Function(t) t.Layer = LA_TEXT_MC() AndAlso Val(t.TextString) > 0 AndAlso
-                                                           t.Position.Y > Val(win(0).Split(","c)(1))).ToList()
-                before.AddRange(marks.Select(Function(t) t.TextString))
-                Host.AddAnswers(win.Concat({"7"}))
+                Dim marks = drawn.OfType(Of DBText)().Where(Function(t) t.Layer = LA_TEXT_MC()).ToList()
+                Dim ext = drawn.Select(Function(e) e.GeometricExtents)
+                Host.AddAnswers({(ext.Min(Function(x) x.MinPoint.X) - 1) & "," & (ext.Min(Function(x) x.MinPoint.Y) - 1),
+                                 (ext.Max(Function(x) x.MaxPoint.X) + 1) & "," & (ext.Max(Function(x) x.MaxPoint.Y) + 1), "7"})
                 Call New myCommand().Doi_Ten_Mat_Cat()
                 after.AddRange(marks.Select(Function(t) CType(t.ObjectId.GetObject(OpenMode.ForRead), DBText).TextString))
             End Sub)
-        Assert.NotEmpty(before)
-        Dim low = before.Min(Function(t) CInt(Val(t)))
-        Assert.Equal(before.Select(Function(t) CStr(CInt(Val(t)) - low + 7)), after)
+        Assert.Equal({"%%uMC 7-7", "7", "7", "7", "7"}, after.OrderBy(Function(t) t))
     End Sub
 End Class

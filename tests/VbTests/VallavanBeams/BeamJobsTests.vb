@@ -100,33 +100,13 @@ Public Class BeamJobsTests
         Assert.Equal(0, rows)
     End Sub
 
-    ' D2E_VALLAVAN: a beam line's XData (D^type^L^b^h) gives the take-off in a copy of
-    ' Data\TL_DAM.xls: concrete b*L*h in D5, formwork L*b + 2*h*b in D7.
-    <Fact>
-    Public Sub Beam_take_off_is_written_to_excel()
-        Draw("line 0,0 6000,0 xdata=DAM_DAM|1000:0.5^1^6000^220^400")
-        Dim file = Path.Combine(Ui.TempFolder(), "dam.xls")
-        ' CreateObject finds the Excel stand-in among the loaded assemblies.
-        Assert.NotNull(GetType(Microsoft.Office.Interop.Excel.Application).Assembly)
-        ' The save dialog opens while the form loads: the host's dialog driver answers it, as in the runner.
-        Host.StartDialogDriver()
-        Host.AddAnswers({"all", "file " & file, "close"})
-        myCommand.E_DAM()
-        ' The Excel stand-in keeps an xlsx workbook under the template's .xls name.
-        Using wb As New ClosedXML.Excel.XLWorkbook(IO.File.OpenRead(file))
-            Dim ws = wb.Worksheet(1)
-            Assert.Equal(0.528, ws.Cell("D5").GetDouble(), 6)
-            Assert.Equal(1.496, ws.Cell("D7").GetDouble(), 6)
-            Assert.Equal("0.22*6*0.4 = 0.528", ws.Cell("B6").GetString())
-        End Using
-    End Sub
-
     ' CLL: a line of 11700 or more becomes an 11700 bar and a second bar over the rest, lapped 600
-    ' and 100 above; a shorter line is only dimensioned.
+    ' and 100 above; a shorter line is only dimensioned. Each dimension line runs 100 below the
+    ' start of its line.
     <Fact>
     Public Sub Long_lines_are_cut_into_stock_bars()
         Setup()
-        Draw("line 0,0 15000,0", "line 0,500 3000,500")
+        Draw("line 0,0 15000,0", "line 2000,500 5000,500")
         Host.AddAnswers({"all"})
         Call New main_detail().ExtendLines1()
         Dim bars = Ents(Of Line)().Where(Function(l) l.Layer = LA_BT()).OrderBy(Function(l) l.StartPoint.Y).ToList()
@@ -134,25 +114,32 @@ Public Class BeamJobsTests
         Assert.Equal(11700, bars(0).Length, 3)
         Assert.Equal(New Point3d(11100, 100, 0), bars(1).StartPoint)
         Assert.Equal(New Point3d(15000, 100, 0), bars(1).EndPoint)
-        Assert.Equal({11700.0, 3000.0}, Ents(Of RotatedDimension)().Select(Function(d) Math.Round(d.Measurement)).OrderByDescending(Function(x) x))
+        Dim dims = Ents(Of RotatedDimension)().OrderByDescending(Function(d) d.Measurement).ToList()
+        Assert.Equal({11700.0, 3000.0}, dims.Select(Function(d) Math.Round(d.Measurement)))
+        Assert.Equal({New Point3d(0, -100, 0), New Point3d(2000, 400, 0)}, dims.Select(Function(d) d.DimLinePoint))
     End Sub
 
-    ' DATA_DETAIL writes a bar's data on a marker line with its label; THONGKE_DETAIL_THEP reads
-    ' the markers back into a bar schedule.
+    ' DATA_DETAIL writes a bar's data on a marker line with its label; THONGKE_DETAIL_THEP reads the
+    ' markers back into a bar schedule: two markers of one bar (mark 1, 2 Ø20 of 2400) make one row,
+    ' of the straight-bar shape TH.2 and two members, below its title at the picked point.
     <Fact>
     Public Sub Rebar_detail_is_labelled_and_scheduled()
         Setup()
         Dim f As New main_detail
         f.txtL1.Text = "2400"
-        Host.AddAnswers({"100,100"})
+        Host.AddAnswers({"100,100", "100,300"})
         f.DATA_DETAIL()
-        Dim marker = Assert.Single(Ents(Of Line)())
-        Assert.NotNull(marker.GetXDataForApplication("detail1"))
-        Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString.EndsWith("L=2400"))
-        Dim before = Host.SpaceEntities(Db()).Count()
+        f.DATA_DETAIL()
+        Assert.Equal(2, Ents(Of Line)().Where(Function(l) l.GetXDataForApplication("detail1") IsNot Nothing).Count())
+        Assert.Equal(2, Ents(Of DBText)().Where(Function(t) t.TextString = "(1) 2d20 L=2400").Count())
         Host.AddAnswers({"all", "0,-2000"})
         f.THONGKE_DETAIL_THEP()
-        Assert.True(Host.SpaceEntities(Db()).Count() > before)
+        Dim row = Assert.Single(Ents(Of BlockReference)(), Function(b) b.Name.StartsWith("TH."))
+        Assert.Equal(("TH.2", New Point3d(0, -2090, 0)), (row.Name, row.Position))
+        ' The row's figures, which the shape block's attributes show.
+        With Thong_Ke_List_dt(1)
+            Assert.Equal({1D, 2400D, 2D, 20D, 2D}, {Thong_Ke_Num_dt, .Dai_Thep1, .SL_Thep, .DK_Thep, .SoLuong_DT})
+        End With
     End Sub
 
     ' VD1 colours the selection green.
@@ -173,7 +160,8 @@ Public Class BeamJobsTests
         Assert.Contains("X=1000, Y=500", said)
     End Sub
 
-    ' DamCongWPF's "Vẽ": the curved beam's bars and stirrups along the picked curve.
+    ' DamCongWPF's "Vẽ": the curved beam's bars follow the picked arc, three a face across the 220
+    ' width at cover 25 (radius 5025, 5110, 5195), and 40 stirrups stand 200 apart along it.
     <Fact>
     Public Sub Curved_beam_is_drawn_along_the_curve()
         Setup()
@@ -181,11 +169,14 @@ Public Class BeamJobsTests
         Host.AddAnswers({"all"})
         VeDamCong.ChonVeDamCong(New DamCong With {.TenCK = "DC1", .SoLuongCK = 1, .H = 350, .B = 220, .Hs = 100, .Bc = 250,
             .NorlazoVeThep = 25, .SL1 = 3, .DK1 = 18, .SL2 = 3, .DK2 = 18, .DKdai = 6, .adai = 200, .Lneo = 40, .Lnoi = 30, .CVeChieuDuong = True})
-        Assert.Contains("%%uCHI TIẾT DẦM DC1 (SL:1)", Texts())
+        Dim radii = Ents(Of Arc)().Where(Function(a) a.Layer = LA_TC()).Select(Function(a) a.Radius).Distinct().OrderBy(Function(r) r)
+        Assert.Equal({5025.0, 5110.0, 5195.0}, radii)
+        Assert.Equal(40, Ents(Of Line)().Where(Function(l) l.Layer = LA_TD()).Count())
         Assert.Contains("%%c6a200", Texts())
     End Sub
 
-    ' DamMatCatWPF's "Vẽ + thống kê": the section of a beam at a picked point.
+    ' DamMatCatWPF's "Vẽ + thống kê": the section of the 220 x 300 beam at the picked point, its three
+    ' bars a face 40 in from the faces (cover 25, stirrup Ø6, half a Ø18).
     <Fact>
     Public Sub Beam_section_palette_draws_the_section()
         Setup()
@@ -193,27 +184,40 @@ Public Class BeamJobsTests
         VeDamMatCat.bwo(New DamMatCat With {.TenCK = "D1", .SoLuongCK = 1, .L = 3500, .H = 300, .B = 220, .B1 = 250, .Hs = 250, .H1 = 250, .H2 = 250,
             .NorlazoVeThep = 25, .SL1 = 3, .DK1 = 18, .SL2 = 3, .DK2 = 18, .SL3 = 3, .DK3 = 18, .SL4 = 3, .DK4 = 18, .DKdai = 6, .adai = 200,
             .SL5 = 3, .DK5 = 18, .DKdaiphinh = 6, .adaiphinh = 200, .Lneo = 40, .Lnoi = 30, .cdmai = 7800, .DamCoSan = True})
+        Dim bars = Ents(Of BlockReference)().Where(Function(b) b.Name = "BLOCK.TC").Select(Function(b) b.Position).ToList()
+        Assert.Equal({40.0, 110.0, 180.0}, bars.Select(Function(p) p.X).Distinct().OrderBy(Function(x) x))
+        Assert.Equal({40.0, 260.0}, bars.Select(Function(p) p.Y).Distinct().OrderBy(Function(y) y))
         Assert.Contains("%%uDẦM D1 (SL: 1 L=3500)", Texts())
     End Sub
 
-    ' DamThuHoiWPF's "Vẽ + thống kê": the raked beam of two spans.
+    ' DamThuHoiWPF's "Vẽ + thống kê": the raked beam of two spans, its levels from the ridge (7.80)
+    ' down by the 2000 rise, its stirrups 300 - 2 x 25 long.
     <Fact>
     Public Sub Raked_beam_palette_draws_the_beam()
         Setup()
         Host.AddAnswers({"0,0"})
         VeDamThuHoi.bwq(New DamThuHoi With {.TenCK = "DTH", .SoLuongCK = 1, .Hth = 2000, .L1 = 3500, .L2 = 2500, .Hd = 300, .Bd = 220, .Bc = 250,
             .NorlazoVeThep = 25, .SL1 = 3, .DK1 = 18, .SL2 = 3, .DK2 = 18, .DK3 = 6, .a3 = 200, .Lneo = 40, .Lnoi = 30, .cdmai = 7800})
-        Assert.Contains("%%uCHI TIẾT DẦM DTH (SL:1)", Texts())
+        Assert.Contains("+ 7.80", Texts())
+        Assert.Contains("+ 5.80", Texts())
+        Dim stirrups = Ents(Of Polyline)().Where(Function(p) p.Layer = LA_TD() AndAlso p.NumberOfVertices = 2).ToList()
+        Assert.NotEmpty(stirrups)
+        Assert.All(stirrups, Sub(p) Assert.Equal(250, p.Length, 6))
     End Sub
 
-    ' DamNhieuToaDoWPF's "Vẽ + thống kê": a two-span beam from picked support points.
+    ' DamNhieuToaDoWPF's "Vẽ + thống kê": a two-span beam from picked support points, dimensioned
+    ' span by span, its stirrups 350 - 2 x 25 long.
     <Fact>
     Public Sub Multi_span_palette_draws_the_beam()
         Setup()
         Host.AddAnswers({"0,0", "5000,1000", "11000,0", "0,-5000"})
         VeDamNhieuToaDo.bwp(New DamNhieuToaDo With {.TenCK = "D2", .SoLuongCK = 1, .H = 350, .B = 220, .Hs = 100, .Bc = 250,
             .NorlazoVeThep = 25, .SL1 = 3, .DK1 = 18, .SL2 = 3, .DK2 = 18, .DKdai = 6, .adai = 200, .Lneo = 40, .Lnoi = 30, .Dam2Nhip = True})
-        Assert.Contains("%%uCHI TIẾT DẦM D2 (SL:1)", Texts())
+        Dim spans = Ents(Of RotatedDimension)().Select(Function(d) Math.Round(d.Measurement)).ToList()
+        Assert.True({5000.0, 6000.0, 11000.0}.All(Function(m) spans.Contains(m)))
+        Dim stirrups = Ents(Of Polyline)().Where(Function(p) p.Layer = LA_TD() AndAlso p.NumberOfVertices = 2).ToList()
+        Assert.NotEmpty(stirrups)
+        Assert.All(stirrups, Sub(p) Assert.Equal(300, p.Length, 6))
     End Sub
 
     ' Support points that all stand at one level (within 500) are refused with a message.

@@ -62,21 +62,26 @@ Partial Public Class BeamsTests
         Assert.Contains(drawn.OfType(Of Polyline)(), Function(p) p.Layer = LA_TD())
     End Sub
 
-    ' SDAM_VALLAVAN shows the beam settings filled from the stored config; OK stores what was typed,
-    ' so the next drawing (Load_Config_Info) takes the new scale.
+    ' D2E_VALLAVAN on the drawn beam: the schedule's DAM_DAM line (weight^spans^width^L^h of each span)
+    ' gives the take-off in a copy of Data\TL_DAM.xls: concrete 0.22 x (3.68 x 0.4 + 3.68 x 0.4) in D5,
+    ' formwork (3.68 + 3.68) x 0.22 + 2 x (0.4 x 3.68 + 3.68 x 0.4) in D7.
     <Fact>
-    Public Sub Beam_settings_are_stored_for_the_next_drawing()
-        Dim shown As String = ""
-        Ui.OnShown(Of frmConfig_san)(Sub(f)
-                                         shown = f.txtMISC_Draw_Scale.Text
-                                         f.txtMISC_Draw_Scale.Text = If(shown = "75", "50", "75")
-                                         f.butOK.PerformClick()
-                                     End Sub)
-        Call New myCommand().rcb_config()
-        SYS_Draw_Scale = 0
-        Load_Config_Info()
-        Assert.Equal(If(shown = "75", 50, 75), CInt(SYS_Draw_Scale))
-        SYS_Draw_Scale = CInt(shown)
-        Save_Config_Info()
+    Public Sub Take_off_of_the_drawn_beam_is_written_to_excel()
+        ' The width is the one the drawing stores, not one an earlier run left.
+        Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\sxcad_altarix.com", True)?.DeleteValue("Bdam", False)
+        DrawBeam()
+        Dim file = Path.Combine(Ui.TempFolder(), "dam.xls")
+        ' Excel runs beside AutoCAD: CreateObject finds the Excel stand-in among the loaded assemblies.
+        Dim excel = GetType(Microsoft.Office.Interop.Excel.Application).Assembly
+        ' The save dialog opens while the form loads: the host's dialog driver answers it, as in the runner.
+        Host.StartDialogDriver()
+        Host.AddAnswers({"all", "file " & file, "close"})
+        myCommand.E_DAM()
+        ' The Excel stand-in keeps an xlsx workbook under the template's .xls name.
+        Using wb As New ClosedXML.Excel.XLWorkbook(IO.File.OpenRead(file))
+            Dim ws = wb.Worksheet(1)
+            Assert.Equal(0.648, ws.Cell("D5").GetDouble(), 6)
+            Assert.Equal(7.507, ws.Cell("D7").GetDouble(), 6)
+        End Using
     End Sub
 End Class

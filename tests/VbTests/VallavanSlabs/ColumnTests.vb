@@ -36,7 +36,8 @@ Public Class ColumnTests
         Blocks({"_ArchTick", "BLOCK.COS", "BLOCK.COSMI", "BLOCK.TC", "FRAME_BLOCK_1", "FRAME_BLOCK_2_2500", "FRAME_BLOCK_3_2500", "FRAME_BLOCK_4", "TIEUDE.BTKD"}.Concat(BarShapes(20)))
     End Sub
 
-    ' VCOT1_SXCAD after its dialog: style 1 (ordinary elevation) draws the sheet at the picked point.
+    ' VCOT1_SXCAD after its dialog: style 1 (ordinary elevation) draws the sheet at the picked point: 2 x 2 + 2 x 3 - 4 = 6
+    ' bars of Ø18, and the steel of story T1 for the two columns, 12 bars of 3600 + a lap of 40 x 18 at 1.998 kg/m.
     <Fact>
     Public Sub VCOT1_draws_the_column_sheet_at_the_picked_point()
         OneColumnProject()
@@ -44,7 +45,6 @@ Public Class ColumnTests
         Khoi_Tao_sxcad()
         Config_Load_Page_Size()
         SYS_Page_Size_ID = 1 : SYS_Vi_Tri_Noi_Thep = 1 : SYS_Chieu_Dai_Noi_Thep = 40
-        Dim before = Host.SpaceEntities(Db()).Count()
         Host.AddAnswers({"0,0"})
         Draw_Column_Type1_Ex()
 
@@ -52,8 +52,8 @@ Public Class ColumnTests
         ' 400 is the largest Cy: 1400 + 400 = 1800 rounds up to the 2500 frame.
         Assert.Equal(2500, SYS_Frame_Cy)
         Dim texts = Host.SpaceEntities(Db()).OfType(Of DBText)().Select(Function(t) t.TextString).ToList()
-        Assert.True(Host.SpaceEntities(Db()).Count() > before)
-        Assert.Contains(texts, Function(t) t.Contains("C1"))
+        Assert.Contains("6%%c18", texts)
+        Assert.Contains("%%c18: 103.6", texts)
     End Sub
 
     ' Style 2 (townhouse elevation) draws the elevation at scale SYS_Ti_Le_Mat_Dung and its own frame width.
@@ -77,7 +77,8 @@ Public Class ColumnTests
     End Sub
 
     ' TKCNEW (VCOT_VALLAVAN, CCD_VALLAVAN): a two-story project and one column entered in the Ve_Cot program's windows, then
-    ' (behind the licence check of "Vẽ") the ordinary elevation that rcc_draw_Columns draws after its page dialog.
+    ' (behind the licence check of "Vẽ") the ordinary elevation that rcc_draw_Columns draws after its page dialog: the
+    ' window's 300 x 300 column with 3 bars a face (8 Ø18) on two stories of 3900.
     <Fact>
     Public Sub TKCNEW_draws_the_column_entered_in_its_windows()
         TemplateBlocks()
@@ -104,9 +105,10 @@ Public Class ColumnTests
         Host.AddAnswers({"0,0"})
         Ve_Cot.Draw_Column_Type1_ThongThuongs.Draw_Column_Type1_Ex()
 
-        Assert.False(Ve_Cot.mdl6.SYS_GET_OUTc)
+        Assert.Equal({300.0, 300.0, 300.0, 300.0}, Ents(Of Dimension)().Select(Function(d) d.Measurement))
         Dim texts = Host.SpaceEntities(Db()).OfType(Of DBText)().Select(Function(t) t.TextString).ToList()
-        Assert.Contains(texts, Function(t) t.Contains("C7"))
+        Assert.Contains("8%%c18", texts)
+        Assert.Contains("+7.800", texts)
     End Sub
 
     ' VCOT1_SXCAD opens the project that ccd.exe saves: its story, group, column, section and stirrup records.
@@ -135,6 +137,27 @@ Public Class ColumnTests
         Assert.Equal("C1", Data_Column_List(1).A_Label.Trim)
         Assert.Equal(400D, Data_Column_Properties_List(1, 1).B_Section.B_Cy)
         Assert.Equal(7, Data_Column_Stirrup_Y_List(1, 1, 1).C_Bar_ID_1)
+    End Sub
+
+    ' CCD_VALLAVAN's Open reads the project that ccd.exe saves from its windows, both writing one layout of records: the
+    ' column and its section, a rectangular one as ccd.exe designs.
+    <Fact>
+    Public Sub CCD_opens_the_project_ccd_exe_saves()
+        Dim File = IO.Path.Combine(VbTests.Ui.TempFolder(), "ccd.ccd")
+        Dim Ccd = Concrete_Column_Design.Tests.ColumnDesignTests.NewProject("3", "3300")
+        Concrete_Column_Design.Tests.ColumnDesignTests.AddColumn(Ccd, "C2", "600", "400")
+        VbTests.Ui.ChooseFile(File)
+        VbTests.Ui.Click(Ccd.Button4)
+        Concrete_Column_Design.My.MyProject.Forms.frmMain = Nothing
+        Using main As New Ve_Cot.frmMain
+            VbTests.Ui.ChooseFile(File)
+            VbTests.Ui.Click(main.bOpenProject)
+        End Using
+        Assert.Equal(3, Ve_Cot.molSYS_VAR.Data_Story_Num)
+        Dim C2 = Ve_Cot.molSYS_VAR.Data_Column_List(Assert.Single(Enumerable.Range(1, Ve_Cot.molSYS_VAR.Data_Column_Num)))
+        Assert.Equal(("C2", 2, True), (C2.A_Label.Trim, C2.D_Quantity, C2.F_Rectangle))
+        Dim S = Ve_Cot.molSYS_VAR.Data_Column_Properties_List(1, 3).B_Section
+        Assert.Equal({600D, 400D}, {S.A_Cx, S.B_Cy})
     End Sub
 
     ' MCC_SXCAD draws the sample column's elevation, one part a story, with the story heights dimensioned.

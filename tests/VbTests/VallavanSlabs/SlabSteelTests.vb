@@ -17,8 +17,9 @@ Public Class SlabSteelTests
         Next
     End Sub
 
-    ' TKS1_SXCAD: the bars in the picked window are counted by shape and size into the schedule placed at the third point;
-    ' two 10@200 bars of 3000 share one row, and the bar-support length (type 101) makes the "CT" row of Ø6.
+    ' TKS1_SXCAD, which the slab palette's schedule button queues: the bars in the picked window are counted by shape and
+    ' size into the schedule placed at the third point; two 10@200 bars of 3000 share one row, and the bar-support length
+    ' (type 101) makes the "CT" row of Ø6.
     <Fact>
     Public Sub TKS1_schedules_the_slab_bars_in_the_window()
         SetUpDrawing()
@@ -28,7 +29,7 @@ Public Class SlabSteelTests
              "text 1200,0 125 GIA layer=LA.KHAC xdata=ZENVONIX|1000:30000|1070:101",
              "pline 0,9000 3000,9000 layer=LA.TC xdata=ZENVONIX|1000:B9!16@100#5$3000|1070:2")
         Host.AddAnswers({"-100,-100", "5000,2000", "0,-3000"})
-        Call New myCommandsan().VTS_Danh_So_Thep_San()
+        SlabPanelTests.RunButton("Button4")
 
         Dim rows = Ents(Of BlockReference)().Where(Function(b) b.Name = "TH.2").
             Select(Function(b) Atts(b)).ToList()
