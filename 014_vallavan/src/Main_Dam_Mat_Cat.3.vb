@@ -1030,6 +1030,8 @@ Partial Public Class Main_Dam_Mat_Cat
         End If
 
 
+        ' The marker line the schedule (Button7) reads back.
+        Add_Line_With_XData_MCD(0, 0, 10, 0, L, H, H1, Hs, H2, B, B1, cover, As1, As2, As3, As4, As5, As11, As22, As33, As44, As55, As555, As6, As66, As7, As77, ten, SoLuong, pt.X, pt.Y)
     End Sub
 
 

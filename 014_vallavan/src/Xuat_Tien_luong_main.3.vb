@@ -246,8 +246,8 @@ Partial Public Class Xuat_Tien_luong_main
                                 Dim S_a As Decimal = Math.Round((Ry + Rx + H1) * H2 * D2, 3)
                                 ' The text and S_b on the next line spell out the same expression,
                                 ' so a change to one must be made to the other.
-                                Dim Vb As String = Hth & "/" & 6 & "*" & "(" & H2 & "*" & "(" & Ry & "+" & Rx & "+" & H1 & ")" & "+" & "(" & H2 & "+" & H_coc & ")" & "*" & "(" & Ry & "+" & Rx & "+" & H1 & "+" & b & "+" & Rx & ")" & "+" & H_coc & "+" & (b + Rx) & ") = " & Math.Round(Hth / 6 * ((H2 * (Ry + Rx + H1)) + ((H2 + H_coc) * (Ry + Rx + H1 + b + Rx)) + H_coc + (b + Rx)), 3)
-                                Dim S_b As Decimal = Math.Round(Hth / 6 * ((H2 * (Ry + Rx + H1)) + ((H2 + H_coc) * (Ry + Rx + H1 + b + Rx)) + H_coc + (b + Rx)), 3)
+                                Dim Vb As String = Hth & "/" & 6 & "*" & "(" & H2 & "*" & "(" & Ry & "+" & Rx & "+" & H1 & ")" & "+" & "(" & H2 & "+" & H_coc & ")" & "*" & "(" & Ry & "+" & Rx & "+" & H1 & "+" & b & "+" & Rx & ")" & "+" & H_coc & "*" & (b + Rx) & ") = " & Math.Round(Hth / 6 * ((H2 * (Ry + Rx + H1)) + ((H2 + H_coc) * (Ry + Rx + H1 + b + Rx)) + H_coc * (b + Rx)), 3)
+                                Dim S_b As Decimal = Math.Round(Hth / 6 * ((H2 * (Ry + Rx + H1)) + ((H2 + H_coc) * (Ry + Rx + H1 + b + Rx)) + H_coc * (b + Rx)), 3)
                                 Dim Vc As String = "(" & b / 2 & "+" & Rx & "+" & b / 2 & ")" & "*" & H_coc & "*" & (Hbt - D2 - Hth) & " = " & Math.Round((b / 2 + Rx + b / 2) * H_coc * (Hbt - D2 - Hth), 3)
                                 Dim S_c As Decimal = Math.Round((b / 2 + Rx + b / 2) * H_coc * (Hbt - D2 - Hth), 3)
                                 Dim Vd As String = L3 & "*" & b & "*" & l & "*" & h & " = " & Math.Round(L3 * b * l * h, 3)

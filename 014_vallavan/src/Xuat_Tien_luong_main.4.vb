@@ -109,8 +109,8 @@ Partial Public Class Xuat_Tien_luong_main
 
                         ' dai_de + dai_lot_mb is likewise summed before printing, so the text
                         ' shows one number where the result adds two terms.
-                        Dim Kcanh_be As String = h_canh & "/" & 6 & "*(" & day_lot_mb & "*(" & ngan_lot_mb & "+" & dai_lot_mb & "+" & cao_lot_mb & ")+(" & day_lot_mb & "+" & cao_he & ")*(" & ngan_lot_mb & "+" & dai_lot_mb & "+" & cao_lot_mb & "+" & dai_de & "+" & dai_lot_mb & ")+" & cao_he & "+" & dai_de + dai_lot_mb & ") = " _
-                                              & Math.Round(h_canh / 6 * (day_lot_mb * (ngan_lot_mb + dai_lot_mb + cao_lot_mb) + (day_lot_mb + cao_he) * (ngan_lot_mb + dai_lot_mb + cao_lot_mb + dai_de + dai_lot_mb) + cao_he + (dai_de + dai_lot_mb)), 3)
+                        Dim Kcanh_be As String = h_canh & "/" & 6 & "*(" & day_lot_mb & "*(" & ngan_lot_mb & "+" & dai_lot_mb & "+" & cao_lot_mb & ")+(" & day_lot_mb & "+" & cao_he & ")*(" & ngan_lot_mb & "+" & dai_lot_mb & "+" & cao_lot_mb & "+" & dai_de & "+" & dai_lot_mb & ")+" & cao_he & "*" & dai_de + dai_lot_mb & ") = " _
+                                              & Math.Round(h_canh / 6 * (day_lot_mb * (ngan_lot_mb + dai_lot_mb + cao_lot_mb) + (day_lot_mb + cao_he) * (ngan_lot_mb + dai_lot_mb + cao_lot_mb + dai_de + dai_lot_mb) + cao_he * (dai_de + dai_lot_mb)), 3)
                         Dim Kco_be As String = sl_cot & "*" & dai_de & "*" & ngan_de & "*" & cao_de & " = " _
                                             & Math.Round(sl_cot * dai_de * ngan_de * cao_de, 3)
                         ' The factor after cao_he prints as the single value of a_canh - a_de -

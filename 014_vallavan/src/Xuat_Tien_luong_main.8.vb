@@ -140,10 +140,9 @@ Partial Public Class Xuat_Tien_luong_main
                             Xdata = rbItem.Value
                         End If
                     Next
-                    ' The string must have at least 16 fields separated by '^', given in
+                    ' The string must have at least 17 fields separated by '^', given in
                     ' millimetres. Dividing by 1000 gives metres, for example 1200 becomes 1.2.
-                    ' Field 9 is not divided. Field 15 is read twice: once in metres and once
-                    ' unscaled.
+                    ' Field 9 (a count) and field 16 (the steel in kg) are not divided.
                     Dim xdataParts() As String = Xdata.Split(CType("^", Char))
                     L_mongdon_C1 = CType((CDbl(xdataParts(0)) / 1000), Decimal)
                     B1_mongdon_C1 = CType((CDbl(xdataParts(1)) / 1000), Decimal)
@@ -161,7 +160,7 @@ Partial Public Class Xuat_Tien_luong_main
                     H_CO_MONGDON = CType((CDbl(xdataParts(13)) / 1000), Decimal)
                     H_DAYMONG = CType((CDbl(xdataParts(14)) / 1000), Decimal)
                     B_THEP_MONG = CType((CDbl(xdataParts(15)) / 1000), Decimal)
-                    B_THEPMONGBANG = CType((CDbl(xdataParts(15))), Decimal)
+                    B_THEPMONGBANG = CType((CDbl(xdataParts(16))), Decimal)
                 End If
             End If
         Next
@@ -197,8 +196,8 @@ Partial Public Class Xuat_Tien_luong_main
         CATXBM1000X20000_CO__KL_ = (Math.Round(((2 * (H_CO_MONGDON + H_DAYMONG)) * B_THEP_MONG), 3))
         COFFA_BETONG_CO = "(" & B1_mongdon_C1 & "+" & L_mongdon_C1 & "+" & B2_Mongdon_C1 & ")*" & H_mongdon_C1 & "*" & H_CONGXON & " = " & (Math.Round(((B1_mongdon_C1 + L_mongdon_C1 + B2_Mongdon_C1) * H_mongdon_C1) * H_CONGXON, 3))
         COFFA_BETONG_CO_KL_ = (Math.Round(((B1_mongdon_C1 + L_mongdon_C1 + B2_Mongdon_C1) * H_mongdon_C1) * H_CONGXON, 3))
-        DGBM1_TL_ĐAO_ĐAT_SAN_MONG_MD = M_CONGXON & "/" & 6 & "*(" & H_mongdon_C1 & "*(" & B1_mongdon_C1 & "+" & L_mongdon_C1 & "+" & B2_Mongdon_C1 & ")+(" & H_mongdon_C1 & "+" & H3_mongdon_C1 & ")*(" & B1_mongdon_C1 & "+" & L_mongdon_C1 & "+" & B2_Mongdon_C1 & "+" & L2_mongdon_C1 & "+" & L_mongdon_C1 & ")+" & H3_mongdon_C1 & "+" & (L2_mongdon_C1 + L_mongdon_C1) & ") = " & (Math.Round(((M_CONGXON / 6) * (H_mongdon_C1 * (B1_mongdon_C1 + L_mongdon_C1 + B2_Mongdon_C1) + (H_mongdon_C1 + H3_mongdon_C1) * (B1_mongdon_C1 + L_mongdon_C1 + B2_Mongdon_C1 + L2_mongdon_C1 + L_mongdon_C1) + H3_mongdon_C1 + (L2_mongdon_C1 + L_mongdon_C1))), 3))
-        DGBM1_TL_ĐAO_ĐAT_SAN_MONG_MD_KL_ = (Math.Round(((M_CONGXON / 6) * (H_mongdon_C1 * (B1_mongdon_C1 + L_mongdon_C1 + B2_Mongdon_C1) + (H_mongdon_C1 + H3_mongdon_C1) * (B1_mongdon_C1 + L_mongdon_C1 + B2_Mongdon_C1 + L2_mongdon_C1 + L_mongdon_C1) + H3_mongdon_C1 + (L2_mongdon_C1 + L_mongdon_C1))), 3))
+        DGBM1_TL_ĐAO_ĐAT_SAN_MONG_MD = M_CONGXON & "/" & 6 & "*(" & H_mongdon_C1 & "*(" & B1_mongdon_C1 & "+" & L_mongdon_C1 & "+" & B2_Mongdon_C1 & ")+(" & H_mongdon_C1 & "+" & H3_mongdon_C1 & ")*(" & B1_mongdon_C1 & "+" & L_mongdon_C1 & "+" & B2_Mongdon_C1 & "+" & L2_mongdon_C1 & "+" & L_mongdon_C1 & ")+" & H3_mongdon_C1 & "*" & (L2_mongdon_C1 + L_mongdon_C1) & ") = " & (Math.Round(((M_CONGXON / 6) * (H_mongdon_C1 * (B1_mongdon_C1 + L_mongdon_C1 + B2_Mongdon_C1) + (H_mongdon_C1 + H3_mongdon_C1) * (B1_mongdon_C1 + L_mongdon_C1 + B2_Mongdon_C1 + L2_mongdon_C1 + L_mongdon_C1) + H3_mongdon_C1 * (L2_mongdon_C1 + L_mongdon_C1))), 3))
+        DGBM1_TL_ĐAO_ĐAT_SAN_MONG_MD_KL_ = (Math.Round(((M_CONGXON / 6) * (H_mongdon_C1 * (B1_mongdon_C1 + L_mongdon_C1 + B2_Mongdon_C1) + (H_mongdon_C1 + H3_mongdon_C1) * (B1_mongdon_C1 + L_mongdon_C1 + B2_Mongdon_C1 + L2_mongdon_C1 + L_mongdon_C1) + H3_mongdon_C1 * (L2_mongdon_C1 + L_mongdon_C1))), 3))
         DGBM1_TL_ĐẮP_ĐẤT_MD = "(" & (L2_mongdon_C1 / 2) & "+" & L_mongdon_C1 & "+" & (L2_mongdon_C1 / 2) & ")*" & H3_mongdon_C1 & "*" & (L_THEPMONGBANG - H_CONGXON - M_CONGXON) & " = " & (Math.Round((((L2_mongdon_C1 / 2) + L_mongdon_C1 + (L2_mongdon_C1 / 2)) * H3_mongdon_C1) * (L_THEPMONGBANG - H_CONGXON - M_CONGXON), 3))
         DGBM1_TL_ĐẮP_ĐẤT_MD_KL_ = (Math.Round((((L2_mongdon_C1 / 2) + L_mongdon_C1 + (L2_mongdon_C1 / 2)) * H3_mongdon_C1) * (L_THEPMONGBANG - H_CONGXON - M_CONGXON), 3))
         DGBM1_TL_ĐỔ_BÊTÔNG_MD = L1_mongdon_C1 & "*" & L2_mongdon_C1 & "*" & N_mongdon_C1 & "*" & B_CO_MONGDON & " = " & (Math.Round(((L1_mongdon_C1 * L2_mongdon_C1) * N_mongdon_C1) * B_CO_MONGDON, 3))

@@ -80,8 +80,8 @@ Module mdl_dam_mat_cat
 
 
     ''' <summary>
-    ''' Draws one line in model space carrying 23 xdata entries, one per dimension. name_dam and
-    ''' Soluong_dam are not written to it.
+    ''' Draws one line in model space carrying 24 xdata entries, one per dimension and the beam count
+    ''' Soluong_dam. name_dam is not written to it.
     ''' </summary>
     Public Sub Add_Line_With_XData_MCD(X1 As Decimal, Y1 As Decimal, X2 As Decimal, Y2 As Decimal, L As Decimal, H As Decimal, H1 As Decimal, Hs As Decimal, H2 As Decimal, B As Decimal, B1 As Decimal, bv As Decimal, S1 As Decimal, S2 As Decimal, S3 As Decimal, S4 As Decimal, S5 As Decimal, S11 As Decimal, S22 As Decimal, S33 As Decimal, S44 As Decimal, S55 As Decimal, S555 As Decimal, S6 As Decimal, S66 As Decimal, S7 As Decimal, S77 As Decimal, name_dam As String, Soluong_dam As Decimal, X0 As Decimal, Y0 As Decimal)
 
@@ -293,6 +293,8 @@ Module mdl_dam_mat_cat
                                                         New TypedValue(1070, S77) _
                                                     )
             acLine.XData() = MyDataMCD23
+            AddRegAppTableRecord_MCD(XData_MCD25)
+            acLine.XData() = New ResultBuffer(New TypedValue(1001, XData_MCD25), New TypedValue(1070, Soluong_dam))
             ' The line is added to model space only after all xdata is attached. If any step above
             ' throws, Using ends acTrans1 without commit and no line is left in the drawing.
             acBlkTblRec1.AppendEntity(acLine)

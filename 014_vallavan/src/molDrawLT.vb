@@ -2,11 +2,11 @@ Imports Autodesk.AutoCAD.Geometry
 
 Module molDrawLT
     Public Sub Draw_MelroNia_LT(P1 As Point3d, P2 As Point3d, Type_ID As Integer, B As Integer, L1 As Integer, T As Integer)
-        Dim Lth As Integer = (molFuncLT.Return_Khoang_Cach_LT(P1.X, P1.Y, P2.X, P2.Y))
-        Dim L As Integer = Lth + 2 * SYS_Work_Log_LT.Config_Lke
-        ' Fields are "^"-separated in the fixed order Type_ID, Lth, L, B, L1, T. Readers of this
+        Dim L As Integer = (molFuncLT.Return_Khoang_Cach_LT(P1.X, P1.Y, P2.X, P2.Y))
+        Dim Lth As Integer = L + 2 * SYS_Work_Log_LT.Config_Lke
+        ' Fields are "^"-separated in the fixed order Type_ID, L, Lth, B, L1, T. Readers of this
         ' XData depend on that order.
-        Dim strData As String = Type_ID & "^" & Lth & "^" & L & "^" & B & "^" & L1 & "^" & T
+        Dim strData As String = Type_ID & "^" & L & "^" & Lth & "^" & B & "^" & L1 & "^" & T
         Dim xP1 As Decimal = P1.X
         Dim yP1 As Decimal = P1.Y
         Dim xP2 As Decimal = P2.X
@@ -15,7 +15,7 @@ Module molDrawLT
 
         Dim Distan As Decimal = SYS_Work_Log_LT.Config_Lke
         ' Each end is pushed outward by Config_Lke along the P1-to-P2 direction, so the polyline
-        ' length matches L. For example, Lth 1200 and Config_Lke 200 give 1600. When P1 equals P2,
+        ' length matches Lth. For example, L 1200 and Config_Lke 200 give 1600. When P1 equals P2,
         ' Atan2(0, 0) is 0 and the extension runs along +X.
         xP1 = xP1 - Distan * Math.Cos(Alpha)
         yP1 = yP1 - Distan * Math.Sin(Alpha)

@@ -32,7 +32,8 @@ Public Class myCommandLT
     Public Sub KCS_LAT_VE_MELRONIA_Ex()
         '------------------------------------------------------+
         '                   Đọc file cấu hình của dự án        |
-        Work_Log_Load_LT()
+        ' Once VELANHTO1 has shown the palette, its values are the settings (read and saved).
+        If ps Is Nothing Then Work_Log_Load_LT() Else Work_Log_Save_LT()
         '------------------------------------------------------+
         '                           Khoi tao doi tuong           |
         Khoi_Tao_Moi_Truong_Do_Hoa_LT()

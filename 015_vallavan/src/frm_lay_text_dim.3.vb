@@ -472,6 +472,7 @@ Partial Public Class frm_lay_text_dim
                     ' references. A style that is still in use, for example by other dimension
                     ' types, is removed from ids.
                     dwg.Purge(ids)
+                    If ids.Count > 0 Then dimsTableRecord.Erase()
                     trans.Commit()
                 End Using
 

@@ -774,7 +774,6 @@ Public Class Command_Lisp
         ss = ss & "    )           " & vbCrLf
         ss = ss & ")          " & vbCrLf
         ss = ss & ")          " & vbCrLf
-        ss = ss & ")          " & vbCrLf
         Dim ghi As String = "sxCAD - Pham Quoc Norlazo - cadtools.example"
         ss = ss & "(grtext -1 """ & ghi & """)"
         Dim sWriter As New System.IO.StreamWriter(path, False)
@@ -1808,7 +1807,7 @@ Public Class Command_Lisp
         ss = ss & ")" & vbCrLf
         ss = ss & "(reverse lstent)" & vbCrLf
         ss = ss & ")" & vbCrLf
-        ss = ss & "(princ))" & vbCrLf
+        ss = ss & "(princ)" & vbCrLf
         Dim ghi As String = "sxCAD - Pham Quoc Norlazo - cadtools.example"
         ss = ss & "(grtext -1 """ & ghi & """)"
         Dim sWriter As New System.IO.StreamWriter(path, False)
@@ -1897,7 +1896,7 @@ Public Class Command_Lisp
         ss = ss & "(COMMAND""UNDO""""_END"")(SETQ *ERROR* QQJ)(SETVAR""cmdecho""Q@@)" & vbCrLf
         ss = ss & "(PRINC)" & vbCrLf
         ss = ss & ")" & vbCrLf
-        ss = ss & "(princ))" & vbCrLf
+        ss = ss & "(princ)" & vbCrLf
         Dim ghi As String = "sxCAD - Pham Quoc Norlazo - cadtools.example"
         ss = ss & "(grtext -1 """ & ghi & """)"
         Dim sWriter As New System.IO.StreamWriter(path, False)
@@ -2791,7 +2790,7 @@ Public Class Command_Lisp
         ss = ss & "    (eval (list 'defun 'count:acdoc 'nil (vla-get-activedocument (vlax-get-acad-object))))" & vbCrLf
         ss = ss & "    (count:acdoc)" & vbCrLf
         ss = ss & ")" & vbCrLf
-        ss = ss & "(princ))" & vbCrLf
+        ss = ss & "(princ)" & vbCrLf
         Dim ghi As String = "sxCAD - Pham Quoc Norlazo - cadtools.example"
         ss = ss & "(grtext -1 """ & ghi & """)"
 

@@ -115,7 +115,7 @@ Partial Public Class Main_be
 
         Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         ' The trailing space acts as Enter to start the command.
-        doc.SendStringToExecute("TKL_SXCAD ", True, False, False)
+        doc.SendStringToExecute("TKL_VALLAVAN ", True, False, False)
     End Sub
 
     Private Sub LinkLabel1_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked

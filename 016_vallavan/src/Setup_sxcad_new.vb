@@ -543,7 +543,7 @@ Public Class Setup_sxcad_new
                 If lspLines(i).Contains(startPattern) Then
                     ' Tìm vị trí của dấu ":" và thay thế phần sau đó
                     Dim colonIndex As Integer = lspLines(i).IndexOf(":") + 1
-                    Dim newLine As String = lspLines(i).Substring(0, colonIndex) & newCode & "()"
+                    Dim newLine As String = lspLines(i).Substring(0, colonIndex) & newCode & lspLines(i).Substring(colonIndex + oldCode.Length)
                     lspLines(i) = newLine
 
                     ' Cập nhật lại dòng định nghĩa trong thông tin lệnh

@@ -357,7 +357,7 @@ Partial Public Class main_coc_khoan_nhoi
 
         Insert_Block1(A12, B12, "CAODO_SXC", pt.X, pt.Y)
         AddTextSXC(A12 + 107, B12 + 62, cao_do_chan_Coc_KN / 1000, caochu_MD, LA_TEXT, 0.7, 0, pt.X, pt.Y, False)
-        AddTextSXC(A12 + 100, B12 - 100, "COS ĐẦU CỌC", caochu_MD, LA_TEXT, 0.7, 0, pt.X, pt.Y, False)
+        AddTextSXC(A12 + 100, B12 - 100, "COS CHÂN CỌC", caochu_MD, LA_TEXT, 0.7, 0, pt.X, pt.Y, False)
 
         Ve_Thep_L(A39, B39, A40, B40, LA_TC, 0, 200, 30, pt.X, pt.Y)
         Ve_Thep_L(A43, B43, A44, B44, LA_TC, 0, -200, -30, pt.X, pt.Y)

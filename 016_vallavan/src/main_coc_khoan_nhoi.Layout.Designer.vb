@@ -1,6 +1,7 @@
 Partial Class main_coc_khoan_nhoi
     ' The form's designer layout stands in no file of the tree: this is its plainest form, written from the
-    ' controls that its code declares and uses (named as the code names them, laid out in a scrolling flow).
+    ' controls that its code declares and uses (named as the code names them, laid out in a scrolling flow;
+    ' the grid holds the six declared columns its rows fill).
     <System.Diagnostics.DebuggerStepThrough()>
     Private Sub InitializeComponent()
         components = New System.ComponentModel.Container()
@@ -71,6 +72,9 @@ Partial Class main_coc_khoan_nhoi
         Me.Button2.Name = "Button2" : Me.Button2.Text = "Button2" : Me.Button2.AutoSize = True
         Me.btn_xuat_excel.Name = "btn_xuat_excel" : Me.btn_xuat_excel.Text = "btn_xuat_excel" : Me.btn_xuat_excel.AutoSize = True
         Me.Data123.Name = "Data123"
+        Me.STT = New DataGridViewTextBoxColumn() : Me.NoiDung = New DataGridViewTextBoxColumn() : Me.DonVi = New DataGridViewTextBoxColumn()
+        Me.Cong = New DataGridViewTextBoxColumn() : Me.dongia = New DataGridViewTextBoxColumn() : Me.thanhtien = New DataGridViewTextBoxColumn()
+        Me.Data123.Columns.AddRange(New DataGridViewColumn() {Me.STT, Me.NoiDung, Me.DonVi, Me.Cong, Me.dongia, Me.thanhtien})
         Me.Button1.Name = "Button1" : Me.Button1.Text = "Button1" : Me.Button1.AutoSize = True
         Me.picDetail.Name = "picDetail"
         flow.Controls.Add(Me.txt_cdc)

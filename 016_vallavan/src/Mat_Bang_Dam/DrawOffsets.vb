@@ -123,8 +123,10 @@ Namespace Mat_Bang_Dam
                     ' The clone is kept before the original is moved to LA_TRUC and tagged, so
                     ' later work uses unmodified copies.
                     lg.Add(TryCast(cv.Clone, Curve))
+                    lcg.Add(cv)
                     SetLayer(cv, LA_TRUC)
                     AddXdata(cv, "MIVELIA.MBD.GRI", "MIVELIA.MBD.GRI")
+                Next
                     ' Curves whose Width is under 5% of Length are lettered from left to right by
                     ' StartPoint.X.
                     Dim lsx = lg.
@@ -137,22 +139,22 @@ Namespace Mat_Bang_Dam
                         OrderBy(Function(x) -x.StartPoint.Y).ToList
                     Dim lsz = lg.Except(lsx).Except(lsy).ToList
 
+                    ' Each name goes on the grid curve whose copy it was given to.
                     For Each c In lsx
-                        AddXdata(cv, "vallaVan.MBKC.Grid",
+                        AddXdata(lcg(lg.IndexOf(c)), "vallaVan.MBKC.Grid",
                                  ToABCD(lsx.IndexOf(c), True), 0, c.StartPoint)
                     Next
                     For Each c In lsy
-                        AddXdata(cv, "vallaVan.MBKC.Grid",
+                        AddXdata(lcg(lg.IndexOf(c)), "vallaVan.MBKC.Grid",
                                  (lsy.IndexOf(c) + 1).ToString, 0, c.StartPoint)
                     Next
                     ' The remaining curves continue the lettering after both groups. With 3 in lsx
                     ' and 4 in lsy, the first one here gets index 7.
                     For Each c In lsz
-                        AddXdata(cv, "vallaVan.MBKC.Grid",
+                        AddXdata(lcg(lg.IndexOf(c)), "vallaVan.MBKC.Grid",
                                  ToABCD(lsz.IndexOf(c) + lsx.Count + lsy.Count, True), 0, c.StartPoint)
                     Next
 
-                Next
                 tr.Commit()
             End Using
         End Sub

@@ -6,7 +6,7 @@ Namespace Mat_Bang_Dam
 ''' <summary>
 ''' Thông số vùng giáo (palette Cài đặt giáo) và chuỗi XData "DNA" gắn lên pline sàn, tim dầm và block giáo.
 ''' Chuỗi: 0 loại giáo (1 Ringlock, 0 Nêm); 1 cao tầng; 2 dày sàn / cao dầm; 3 dày ván; 4 cao xà gồ chính;
-''' 5 cao xà gồ phụ; 6 khoảng cách xà gồ phụ; 7 loại xà gồ chính; 8 đầu kích L1; 9 tự động xếp giáo;
+''' 5 cao xà gồ phụ; 6 khoảng cách xà gồ phụ; 7 số xà gồ chính (ô chọn loại + 1); 8 đầu kích L1; 9 tự động xếp giáo;
 ''' 10..14 N1..N5; 15 số giằng ngang; 16 số giằng chéo; từ 17 các giá trị thêm (rộng dầm, dài xà gồ chính).
 ''' </summary>
 Public Class ZoneData
@@ -68,7 +68,7 @@ Public Class ZoneData
     Public Function BuildXDataString(hSanDam As Double, kcXgPhu As Double, loaiXgChinh As Integer, Optional extra As String() = Nothing) As String
         Dim vals As New List(Of String) From {
             If(_type = ScaffoldType.Ringlock, "1", "0"), Num(CaoTang), Num(hSanDam), Num(DayVan), Num(CaoXGChinh), Num(CaoXGPhu),
-            Num(kcXgPhu), loaiXgChinh.ToString(), Num(DauKich_L1), If(IsAutoStack, "1", "0"),
+            Num(kcXgPhu), If(loaiXgChinh > -1, loaiXgChinh + 1, 1).ToString(), Num(DauKich_L1), If(IsAutoStack, "1", "0"),
             N1.ToString(), N2.ToString(), N3.ToString(), N4.ToString(), N5.ToString(), SoGiangNgang.ToString(), SoGiangCheo.ToString()}
         If extra IsNot Nothing Then vals.AddRange(extra)
         Return String.Join(";", vals)

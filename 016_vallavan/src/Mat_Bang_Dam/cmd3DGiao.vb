@@ -168,16 +168,16 @@ Public Module cmd3DGiao
                     If dAppData Is Nothing Then dAppData = ZoneData.ReadParamXData(dEnt, ZoneData.DamRinglockXDataRegAppName)
 
                     If dAppData IsNot Nothing Then
-                        Dim dp As String() = dAppData.Split("|"c)
-                        ' Fields: 0 story height, 1 beam depth, 2 beam width, 4 form thickness, 5
-                        ' main purlin, 6 secondary purlin. Fields 3, 7 and 8 are not read here.
-                        If dp.Length >= 9 Then
-                            Double.TryParse(dp(0), H_giao_mat_day_cot)
-                            Double.TryParse(dp(1), H_xago_chinh)
-                            Double.TryParse(dp(2), W_dam)
-                            Double.TryParse(dp(4), aH_san)
-                            Double.TryParse(dp(5), H_xago_phu)
-                            Double.TryParse(dp(6), H_chan_kich)
+                        Dim dp As String() = dAppData.Split(";"c)
+                        ' Fields (ZoneData): 1 story height, 2 beam depth, 3 form thickness, 4 main
+                        ' purlin, 5 secondary purlin, 17 beam width.
+                        If dp.Length >= 19 Then
+                            Double.TryParse(dp(1), H_giao_mat_day_cot)
+                            Double.TryParse(dp(2), H_xago_chinh)
+                            Double.TryParse(dp(17), W_dam)
+                            Double.TryParse(dp(3), aH_san)
+                            Double.TryParse(dp(4), H_xago_phu)
+                            Double.TryParse(dp(5), H_chan_kich)
                             hasSavedParams = True
                             ed.WriteMessage(vbLf & String.Format(">> 3D: Đọc H_dam={0}, W_dam={1} từ XData tim dầm.", H_xago_chinh, W_dam))
                         End If
@@ -191,15 +191,15 @@ Public Module cmd3DGiao
                     If sAppData Is Nothing Then sAppData = ZoneData.ReadParamXData(sEnt, ZoneData.SanRinglockXDataRegAppName)
 
                     If sAppData IsNot Nothing Then
-                        Dim sp As String() = sAppData.Split("|"c)
-                        ' Fields: 0 story height, 1 slab thickness, 2 form thickness, 3 main
-                        ' purlin, 4 secondary purlin.
-                        If sp.Length >= 7 Then
-                            Double.TryParse(sp(0), H_giao_mat_day_cot)
-                            Double.TryParse(sp(1), H_giao)
-                            Double.TryParse(sp(2), aH_san)
-                            Double.TryParse(sp(3), H_xago_phu)
-                            Double.TryParse(sp(4), H_chan_kich)
+                        Dim sp As String() = sAppData.Split(";"c)
+                        ' Fields (ZoneData): 1 story height, 2 slab thickness, 3 form thickness, 4
+                        ' main purlin, 5 secondary purlin.
+                        If sp.Length >= 17 Then
+                            Double.TryParse(sp(1), H_giao_mat_day_cot)
+                            Double.TryParse(sp(2), H_giao)
+                            Double.TryParse(sp(3), aH_san)
+                            Double.TryParse(sp(4), H_xago_phu)
+                            Double.TryParse(sp(5), H_chan_kich)
                             ed.WriteMessage(vbLf & String.Format(">> 3D: Đọc H_betong={0} từ XData bo sàn.", H_giao))
                             Exit For
                         End If

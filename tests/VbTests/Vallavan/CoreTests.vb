@@ -61,6 +61,55 @@ Public Class CoreTests
         Assert.EndsWith("/Data/Temp_lsp.sxc", file)
         Dim lisp = IO.File.ReadAllText(Path.Combine(PluginDir, "Data", "Temp_lsp.sxc"))
         Assert.Matches("(?i)\(DEFUN C:" & m.Groups(2).Value & "[\s(]", lisp)
+        Assert.Equal(0, OpenParens(lisp))
+    End Sub
+
+    ' The parens a LISP text leaves open (strings and comments skipped), -1 once a ")" closes none.
+    Private Shared Function OpenParens(lisp As String) As Integer
+        Dim depth = 0, i = 0
+        While i < lisp.Length
+            Select Case lisp(i)
+                Case """"c
+                    i += 1
+                    While lisp(i) <> """"c
+                        i += If(lisp(i) = "\"c, 2, 1)
+                    End While
+                Case ";"c
+                    While i < lisp.Length AndAlso lisp(i) <> vbLf
+                        i += 1
+                    End While
+                Case "("c
+                    depth += 1
+                Case ")"c
+                    depth -= 1
+                    If depth < 0 Then Return -1
+            End Select
+            i += 1
+        End While
+        Return depth
+    End Function
+
+    ' SSETUP_SXCAD's shortcut tab: a new name replaces the old one in its defun, which keeps the
+    ' command it calls, and the file is loaded again (here a copy of the shipped shortcut file).
+    <Fact>
+    Public Sub Setup_renames_a_shortcut_keeping_its_command()
+        Dim lsp = Path.Combine(Path.GetTempPath(), "sxcad_shortcuts.lsp")
+        IO.File.Copy(Path.Combine(PluginDir, "@sxCAD.lsp"), lsp, True)
+        Ui.OnShown(Of Setup_sxcad_new)(
+            Sub(f)
+                f.pathlispFile = lsp
+                f.TabControl1.SelectedIndex = 1
+                f.lv_tenLenh.Items(0).Selected = True
+                f.lv_tenLenh.Items(0).Focused = True
+                f.lenhTat.Text = "ST2"
+                Ui.Answer("OK")
+                Ui.Click(f.bSuaLuu)
+                f.Close()
+            End Sub)
+        Call New Setup_sxcad_new().sxCAD_SETUP_new()
+
+        Assert.Contains("(defun c:ST2()(command ""SSETUP_SXCAD"")(princ))", IO.File.ReadAllLines(lsp))
+        Assert.EndsWith("sxcad_shortcuts.lsp"") " & vbCr, Host.TakeQueued().Single())
     End Sub
 
     <Fact>

@@ -95,4 +95,14 @@ Public Class BePhotTests
         Dim bar2 = Math.Round((Math.Round((3600 - 2 * a) / 200, 0) + 1) * (3000 - 2 * a + 400) * kg, 2)
         Assert.Equal(Math.Round(none.tong_kl_thep + bar1 + bar2, 2), Math.Round(one.tong_kl_thep, 2))
     End Sub
+
+    ' The window's quantity button closes it and queues the project quantity command, TKL_VALLAVAN.
+    <Fact>
+    Public Sub Quantity_button_queues_the_project_quantity_command()
+        Host.TakeQueued()
+        Using f As New Main_be
+            Ui.Click(f.bTKL_cad)
+        End Using
+        Assert.Equal({"TKL_VALLAVAN "}, Host.TakeQueued())
+    End Sub
 End Class

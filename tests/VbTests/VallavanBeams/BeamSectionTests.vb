@@ -41,4 +41,24 @@ Public Class BeamSectionTests
         Assert.Equal("TH.3", tie.Name)
         Assert.Equal({"170", "50", "6", "270", "10", "50"}, {"L2", "M", "DK", "DAI", "SL1", "SLA"}.Select(Function(t) Att(tie, t)))
     End Sub
+
+    ' The window's schedule button (Button7) reads the beams' marker lines back: the drawn beam (5 of
+    ' them) comes out as one group, its tie row as in the section's own schedule.
+    <Fact>
+    Public Sub VCD_schedule_reads_the_drawn_beam_back()
+        ScheduleBlocks()
+        Dim before = 0
+        Ui.OnShown(Of Main_Dam_Mat_Cat)(
+            Sub(f)
+                Host.AddAnswers({"0,0"})
+                f.Ve_dam_mat_cat()
+                before = Host.SpaceEntities(Db()).Count()
+                Host.AddAnswers({"all", "0,-20000"})
+                Ui.Click(f.Button7)
+            End Sub)
+        Call New Main_Dam_Mat_Cat().VeThang()
+
+        Dim tie = Host.SpaceEntities(Db()).Skip(before).OfType(Of BlockReference)().Single(Function(b) b.Name.StartsWith("TH.") AndAlso Att(b, "SH") = "6")
+        Assert.Equal({"170", "50", "6", "270", "10", "50"}, {"L2", "M", "DK", "DAI", "SL1", "SLA"}.Select(Function(t) Att(tie, t)))
+    End Sub
 End Class

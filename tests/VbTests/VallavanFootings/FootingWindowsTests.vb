@@ -86,19 +86,24 @@ Public Class FootingWindowsTests
         Assert.Contains(LA_KHAC() & " 0,0-2100,1900", boxes)
     End Sub
 
-    ' CKN_SXCAD: the bored pile window draws the pile's elevation, its sections and the cage's bars once
-    ' the licence check passes (its draw button runs Ve_coc_kn then, called here on the shown window).
+    ' The bored pile window's 2 piles of 1000, from 0.9 (ground) to -30, drawn at 0,0 as its draw
+    ' button does once the licence check passes (Ve_coc_kn, called on the shown window).
+    Private Shared Sub DrawPiles(f As main_coc_khoan_nhoi)
+        Fill(f, "txt_ten", "CKN1", "txt_sl", "2", "txt_dk_coc", "1000", "txt_ctn", "900", "txt_cdd", "-2000", "txt_cdc", "-30000",
+             "txt_ngam_coc_dai", "700", "txt_noi_thep_coc", "1000", "txt_bv", "75", "txt_a_con_ke", "2000", "txt_dk_dai_xoan", "10",
+             "txt_a_dai_xoan", "200", "txt_a_xoan_noi", "100", "txt_dk_dai_tron", "16", "txt_a_dai_tron", "2000", "txt_sl_thep_11", "20",
+             "txt_sl_thep_22", "10", "txt_sl_thep_33", "10", "txt_dk_thep_11", "25", "txt_dk_thep_22", "20", "txt_dk_thep_33", "16",
+             "txt_D_sieu_am", "60", "txt_day_sieu_am", "3", "txt_D_lay_loi", "114", "txt_day_lay_loi", "5")
+        Host.AddAnswers({"0,0", "esc"})
+        f.Ve_coc_kn()
+    End Sub
+
+    ' CKN_SXCAD: the bored pile window draws the pile's elevation, its sections and the cage's bars.
     <Fact>
     Public Sub CKN_draws_the_bored_pile_with_its_levels_and_bars()
         Ui.OnShown(Of main_coc_khoan_nhoi)(
             Sub(f)
-                Fill(f, "txt_ten", "CKN1", "txt_sl", "2", "txt_dk_coc", "1000", "txt_ctn", "900", "txt_cdd", "-2000", "txt_cdc", "-30000",
-                     "txt_ngam_coc_dai", "700", "txt_noi_thep_coc", "1000", "txt_bv", "75", "txt_a_con_ke", "2000", "txt_dk_dai_xoan", "10",
-                     "txt_a_dai_xoan", "200", "txt_a_xoan_noi", "100", "txt_dk_dai_tron", "16", "txt_a_dai_tron", "2000", "txt_sl_thep_11", "20",
-                     "txt_sl_thep_22", "10", "txt_sl_thep_33", "10", "txt_dk_thep_11", "25", "txt_dk_thep_22", "20", "txt_dk_thep_33", "16",
-                     "txt_D_sieu_am", "60", "txt_day_sieu_am", "3", "txt_D_lay_loi", "114", "txt_day_lay_loi", "5")
-                Host.AddAnswers({"0,0", "esc"})
-                f.Ve_coc_kn()
+                DrawPiles(f)
                 f.Close()
             End Sub)
         Call New main_coc_khoan_nhoi().Ve_CKN()
@@ -107,10 +112,30 @@ Public Class FootingWindowsTests
         Assert.Equal(4, Ents(Of Circle)().Where(Function(c) c.Layer = LA_BT() AndAlso c.Radius = 500).Count())
         Dim texts = Ents(Of DBText)().Select(Function(t) t.TextString).ToList()
         Assert.Contains("-2", texts)
-        Assert.Contains("-30", texts)
+        Assert.Equal("COS CHÂN CỌC", texts(texts.IndexOf("-30") + 1))
         Assert.Contains("20%%c25", texts)
         Assert.Contains("10%%c20", texts)
         Assert.Contains("10%%c16", texts)
+    End Sub
+
+    ' Its quantity button bills the drawn piles in the window's grid: the boring 2 x 30.9 m, the
+    ' concrete 2 x 30.9 x 3.14 x 0.5 x 0.5 m3, each with its formula below it.
+    <Fact>
+    Public Sub CKN_quantity_button_bills_the_drawn_piles()
+        Dim rows As New List(Of String())
+        Ui.OnShown(Of main_coc_khoan_nhoi)(
+            Sub(f)
+                DrawPiles(f)
+                Host.AddAnswers({"all"})
+                Ui.Click(f.Button2)
+                rows = f.Data123.Rows.Cast(Of Windows.Forms.DataGridViewRow)().Select(Function(r) r.Cells.Cast(Of Windows.Forms.DataGridViewCell)().Select(Function(c) CStr(c.Value)).ToArray()).ToList()
+                f.Close()
+            End Sub)
+        Call New main_coc_khoan_nhoi().Ve_CKN()
+
+        Assert.Equal("61.80", rows(1)(3))
+        Assert.Equal("2*30.9*3.14*0.5*0.5 = 48.51", rows(6)(1))
+        Assert.Equal("48.51", rows(5)(3))
     End Sub
     ' MOD_SXCAD: the double footing window draws the footing's plan (outline and its two columns,
     ' placed by the X and Y spans) at the picked point, and its section A-A, once the licence check
@@ -176,12 +201,12 @@ Public Class FootingWindowsTests
         Assert.Contains("0,-20000-2000,-18200", drawn.OfType(Of Polyline)().Where(Function(p) p.Layer = LA_BT()).Select(Function(p) Box(p)))
         Assert.Equal(0, Host.AnswersLeft)
     End Sub
-    ' VMB_VALLAVAN: the strip footing window (its axes of an earlier run cleared) takes its axes from
-    ' points picked in the drawing; its draw
-    ' button keeps the footing and queues VEMONGBANG_VALLAVAN past the licence check, which draws the
-    ' footing's long section: the spans between the axes plus the two overhangs.
-    <Fact>
-    Public Sub VMB_draws_the_strip_footing_over_the_picked_axes()
+
+    ' The strip footing window's footing MB2 (its axes of an earlier run cleared): axes picked at 0,
+    ' 4000 and 9000, overhangs 500 and 800, the rest as the window has it (1400 wide, heights 250,
+    ' 250 and 700, beam 300, necks 440 x 300 x 1000); its draw button keeps it and queues
+    ' VEMONGBANG_VALLAVAN past the licence check, which draws it at 0,0.
+    Friend Shared Sub DrawStripFooting()
         Blocks(BarShapes(70))
         Dim window As Mong_bang_new = Nothing
         Ui.OnShown(Of Mong_bang_new)(
@@ -199,6 +224,13 @@ Public Class FootingWindowsTests
         window.Dispose()    ' with the licence window it owns (see VMD_refuses_an_odd_column_bar_count)
         Host.AddAnswers({"0,0"})
         Call New Ve_Mong_bang_CAD().Ve_Mot_MongBang()
+    End Sub
+
+    ' VMB_VALLAVAN: the strip footing window takes its axes from points picked in the drawing, and
+    ' the footing's long section runs over the spans between the axes plus the two overhangs.
+    <Fact>
+    Public Sub VMB_draws_the_strip_footing_over_the_picked_axes()
+        DrawStripFooting()
 
         Dim footing = Ents(Of Polyline)().First(Function(p) p.Layer = LA_BT()).GeometricExtents
         Assert.Equal({-500.0, 9800.0}, {footing.MinPoint.X, footing.MaxPoint.X})

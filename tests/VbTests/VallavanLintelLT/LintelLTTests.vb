@@ -45,6 +45,23 @@ Public Class LintelLTTests
         Assert.Contains("(SL: 2)", labels)
     End Sub
 
+    ' VELANHTO1 shows the LAT palette with the saved settings; a wall width typed in it is the one
+    ' VLTOV1 then draws the lintel with.
+    <Fact>
+    Public Sub A_width_typed_in_the_palette_reaches_the_lintel()
+        Dim c As New myCommandLT
+        c.KCS_LAT_VE_MELRONIA()
+        Try
+            Assert.Equal("220", myPalette_LT.txtB.Text)
+            myPalette_LT.txtB.Text = "330"
+            Host.AddAnswers({"1000,1000", "2200,1000"})
+            c.KCS_LAT_VE_MELRONIA_Ex()
+        Finally
+            myCommandLT.ps = Nothing
+        End Try
+        Assert.Equal("1^1200^1500^330^600^60", Ents(Of Polyline)().Single().GetXDataForApplication(SYS_XData_App_LT).AsArray()(1).Value)
+    End Sub
+
     ' Opening 3000: a beam 300 high, bars d14 top and bottom, closed links; opening 900 on a 110
     ' wall: a flat lintel, one hooked d8 bar and cross bars B - 2 x 15; the canopy lintel sorts
     ' after the lintels, though shorter, and adds its flange bars (4, 5). (Moving the canopy back

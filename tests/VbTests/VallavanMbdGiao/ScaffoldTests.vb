@@ -54,14 +54,15 @@ Public Class ScaffoldTests
 
     ' The zone XData that VWS/VGD/VRD write on the slab outline, beam line and every bar is read back
     ' by the sections and QTO: BuildXDataString lays the fields in their order (type, floor height,
-    ' slab, form, purlins, spacing, purlin type, jack, auto stack, N1..N5, ledgers, braces, extras),
-    ' and a second Attach replaces the first under the same application.
+    ' slab, form, purlins, spacing, main purlin count (the purlin combo's index + 1, which the sections
+    ' read), jack, auto stack, N1..N5, ledgers, braces, extras), and a second Attach replaces the first
+    ' under the same application.
     <Fact>
     Public Sub Zone_XData_is_written_on_the_entity_and_read_back_as_the_zone()
         Dim z As New ZoneData With {.CurrentScaffoldType = vallavan.ScaffoldType.Wedge, .CaoTang = 4500, .IsAutoStack = False}
         z.N1 = 1 : z.N3 = 2 : z.SoGiangNgang = 5
         Dim s = z.BuildXDataString(500, 350, 1, {"300", "1500"})
-        Assert.Equal("0;4500;500;18;100;50;350;1;250;0;1;1;2;0;0;5;0;300;1500", s)
+        Assert.Equal("0;4500;500;18;100;50;350;2;250;0;1;1;2;0;0;5;0;300;1500", s)
 
         Dim id = Add(New Line(Point3d.Origin, New Point3d(1000, 0, 0)))
         Using tr = Db().TransactionManager.StartTransaction()
@@ -76,6 +77,15 @@ Public Class ScaffoldTests
         Assert.Equal(vallavan.ScaffoldType.Wedge, back.CurrentScaffoldType)
         Assert.Equal({4500.0, 500.0, 1.0, 2.0, 5.0}, {back.CaoTang, back.HSanDam, back.N1, back.N3, back.SoGiangNgang})
         Assert.False(back.IsAutoStack)
+    End Sub
+
+    ' Lines made grid axes are named each on its own line: the verticals A, B from the left, the
+    ' horizontals 1, 2, 3 from the top.
+    <Fact>
+    Public Sub Grid_conversion_names_each_axis_on_its_own_line()
+        Draw("line 0,0 0,9000", "line 6000,0 6000,9000", "line -500,0 7000,0", "line -500,4500 7000,4500", "line -500,9000 7000,9000")
+        DrawOffsets.ConvertLuoiTruc(Ents(Of Line)().Select(Function(l) l.ObjectId).ToList())
+        Assert.Equal({"A", "B", "3", "2", "1"}, Ents(Of Line)().Select(Function(l) CStr(l.GetXDataForApplication("vallaVan.MBKC.Grid").AsArray()(1).Value)))
     End Sub
 
     ' Fewer than the 17 fields is no zone: QTO then falls back to the palette or the defaults.

@@ -24,22 +24,26 @@ Public Class XtlTests
         Return Ents(Of DBText)()
     End Function
 
-    ' Strip footing to AutoCAD: the table's top-left corner is the picked point; each item holds its
-    ' formula, each group its total, and the steel row the mass as stored.
+    ' Strip footing to AutoCAD, on the footing the strip footing window draws (10.3 m long, 1.4 wide,
+    ' its beam 0.3 x 0.2 over 9.44 m, three necks 0.3 x 0.44 x 1): the table's top-left corner is the
+    ' picked point; each item holds its formula, each group its total, and the steel row the mass of
+    ' the footing's steel table.
     <Fact>
     Public Sub Strip_footing_table_is_drawn_at_the_picked_point()
-        Draw(MONG_BANG)
-        Host.AddAnswers({"all", "5000,5000"})
+        FootingWindowsTests.DrawStripFooting()
+        Dim before = Host.SpaceEntities(Db()).Count()
+        Host.AddAnswers({"all", "50000,5000"})
         Run(Function(f) f.rdo_mong_bang, Function(f) f.Xuat_autocad)
 
-        Dim t = Texts().Select(Function(x) x.TextString).ToList()
+        Dim drawn = Host.SpaceEntities(Db()).Skip(before).ToList()
+        Dim t = drawn.OfType(Of DBText)().Select(Function(x) x.TextString).ToList()
         Assert.Equal("BẢNG TIÊN LƯỢNG DỰ TOÁN MÓNG BĂNG", t(0))
-        Assert.Contains("(0.5+1+0.5)*0.2*0.1 = 0.04", t)
-        Assert.Contains("2*2*(0.4+0.3)*0.5 = 1.40", t)
-        Assert.Equal("-2.570", t(t.IndexOf("2. Ván khuôn móng băng (m2)") + 1))
-        Assert.Equal(2, t.Where(Function(x) x = "45.6").Count())
-        Dim grid = Ents(Of Line)().Where(Function(l) l.Layer = "LA.BT").ToList()
-        Assert.Equal(5000, grid.Min(Function(l) Math.Min(l.StartPoint.X, l.EndPoint.X)))
+        Assert.Contains("(0.7+0+0.7)*10.3*0.1 = 1.442", t)
+        Assert.Contains("3*2*(0.3+0.44)*1 = 4.44", t)
+        Assert.Equal("14.186", t(t.IndexOf("2. Ván khuôn móng băng (m2)") + 1))
+        Assert.Equal(2, t.Where(Function(x) x = "448.52").Count())
+        Dim grid = drawn.OfType(Of Line)().Where(Function(l) l.Layer = "LA.BT").ToList()
+        Assert.Equal(50000, grid.Min(Function(l) Math.Min(l.StartPoint.X, l.EndPoint.X)))
         Assert.Equal(5000, grid.Max(Function(l) Math.Max(l.StartPoint.Y, l.EndPoint.Y)))
         Assert.Equal(5000 - 15 * 500, grid.Min(Function(l) Math.Min(l.StartPoint.Y, l.EndPoint.Y)))
     End Sub

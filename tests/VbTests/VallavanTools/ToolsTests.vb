@@ -111,6 +111,30 @@ Public Class ToolsTests
         End Using
     End Sub
 
+    ' TLL_VALLAVAN's dim-style change moves the rotated dimensions of the old style to the new one
+    ' and removes the old style, which nothing uses any more.
+    <Fact>
+    Public Sub TLL_dim_style_change_moves_the_dimensions_and_removes_the_old_style()
+        Draw("dimstyle OLD", "dimstyle NEW")
+        Dim old As ObjectId
+        Using tr = Db().TransactionManager.StartTransaction()
+            old = CType(tr.GetObject(Db().DimStyleTableId, OpenMode.ForRead), DimStyleTable)("OLD")
+        End Using
+        Add(New RotatedDimension(0, New Point3d(0, 0, 0), New Point3d(1000, 0, 0), New Point3d(0, 300, 0), "", old))
+        Using f As New frm_lay_text_dim()
+            f.Add_ten_layer_cob()
+            f.cbxDimStyle0.SelectedItem = "OLD"
+            f.cbxDimStyle1.SelectedItem = "NEW"
+            Ui.Answer("OK")
+            Ui.Click(f.btnChuyenDim)
+        End Using
+
+        Assert.Equal("NEW", Ents(Of RotatedDimension)().Single().DimensionStyleName)
+        Using tr = Db().TransactionManager.StartTransaction()
+            Assert.False(CType(tr.GetObject(Db().DimStyleTableId, OpenMode.ForRead), DimStyleTable).Has("OLD"))
+        End Using
+    End Sub
+
     ' SF_VALLAVAN frames the objects a text's field reads (its _ObjId references); a text without a
     ' field has none.
     <Fact>
