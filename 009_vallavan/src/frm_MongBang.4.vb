@@ -11,6 +11,7 @@ Imports sxcad.SharedFunctions
 Partial Public Class frm_MongBang
     Inherits System.Windows.Forms.Form
 
+#If False Then ' declared again by 014's frm_MongBang pieces, which the build takes
     Friend WithEvents PicMB As System.Windows.Forms.PictureBox
 
     ''' <summary>
@@ -43,6 +44,7 @@ Partial Public Class frm_MongBang
     ''' </summary>
     Dim mox As Integer
     Dim moy As Integer
+#End If
 
     ''' <summary>
     ''' Redraws the preview from the list. Each row holds the axis name as Text; SubItem 1 is the
@@ -218,7 +220,7 @@ Partial Public Class frm_MongBang
         End If
     End Sub
 
-    Private Sub btn_ThemTrucMB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btn_ThemTrucMB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_ThemTrucMB.Click
         ' The list is updated before the redraw, so the new axis is included in the preview.
         Call THEM_LISTVIEW()
         Call main()

@@ -8,6 +8,7 @@ Imports System.Math
 Partial Public Class frm_MongBang
     Inherits System.Windows.Forms.Form
 
+#If False Then ' declared again by 014's frm_MongBang pieces, which the build takes
     Friend WithEvents txtTenCauKien As System.Windows.Forms.TextBox
     Friend WithEvents txtB As System.Windows.Forms.TextBox
     Friend WithEvents txtB1 As System.Windows.Forms.TextBox
@@ -33,13 +34,19 @@ Partial Public Class frm_MongBang
     Friend WithEvents DK_fa3 As System.Windows.Forms.ComboBox
     Friend WithEvents DK_fa2 As System.Windows.Forms.ComboBox
     Friend WithEvents DK_fa1 As System.Windows.Forms.ComboBox
+#End If
 
 #Region "Khai norlazo bien"
     ' Tao buiderBitmap
     ' Thiet lap bo cuc
+#If False Then ' declared again by 014's frm_MongBang pieces, which the build takes
+    Dim y As Integer                ' ban kinh cho hinh chu nhat bang dan tron canh 
+    Dim r As Integer                         ' ban kinh vong tron cot thep
     Dim maxsl As Integer                    'so luong cot thep lon nhat
+    Dim drag As Boolean
     Dim dragCursor As System.Drawing.Point
     Dim dragForm As System.Drawing.Point
+#End If
 #End Region
 
 #Region "Export, import"
@@ -48,7 +55,7 @@ Partial Public Class frm_MongBang
     ''' with "-". Import splits on "-", so that trailing dash becomes an empty sixth column, and a
     ''' "-" inside a cell would split the cell into extra columns.
     ''' </summary>
-    Private Sub btn_Export_Click(sender As Object, e As EventArgs)
+    Private Sub btn_Export_Click(sender As Object, e As EventArgs) Handles btn_Export.Click
         Dim savefile As New SaveFileDialog
         savefile.Title = "Export file"
         savefile.FileName = txtTenCauKien.Text.ToLower
@@ -74,7 +81,7 @@ Partial Public Class frm_MongBang
     ''' Imported rows are appended to the rows already in the list, which is not cleared first.
     ''' Main() runs whether or not a file was chosen.
     ''' </summary>
-    Private Sub btn_Import_Click(sender As Object, e As EventArgs)
+    Private Sub btn_Import_Click(sender As Object, e As EventArgs) Handles btn_Import.Click
         Dim OPF As New OpenFileDialog
         OPF.Title = "Import file"
         OPF.FileName = ""
@@ -396,10 +403,10 @@ Partial Public Class frm_MongBang
         End If
         Return max
     End Function
-    Private Sub txtdktruc_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub txtdktruc_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtdktruc.GotFocus, txtSL_3_1.GotFocus, txtSL_3_2.GotFocus, txtSL_4_1.GotFocus, txtSL_4_2.GotFocus, txtSL_6.GotFocus
         Main1()
     End Sub
-    Private Sub txtsllop1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub txtsllop1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtSL_3_1.TextChanged, txtSL_3_2.TextChanged, txtSL_4_1.TextChanged, txtSL_4_2.TextChanged, txtSL_6.TextChanged
         Try
             ' Max5so starts from 0, so negative counts give 0. If any box fails to convert, the
             ' Try leaves maxsl at its previous value.
@@ -415,7 +422,7 @@ Partial Public Class frm_MongBang
     End Sub
 #End Region
 
-    Private Sub CheckBox1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CheckBox1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox1.CheckedChanged
         If CheckBox1.Checked = True Then
             txtdktruc.Enabled = False
 
@@ -427,7 +434,7 @@ Partial Public Class frm_MongBang
         End If
         Main1()
     End Sub
-    Private Sub txtdktruc_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub txtdktruc_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtdktruc.TextChanged
         Try
             r = CDbl(txtdktruc.Text) / 2
             Main1()
@@ -482,12 +489,12 @@ Partial Public Class frm_MongBang
         Me.WindowState = FormWindowState.Minimized
     End Sub
 
-    Private Sub Button7_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Button7_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button7.Click
         molDRAW_ORG2.View_AutoCAD()
     End Sub
 
     ''''''''''ACAD
-    Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.Click
         molDRAW_ORG2.View_AutoCAD()
     End Sub
     Private Sub btnDong_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -524,33 +531,33 @@ Partial Public Class frm_MongBang
             txt_Phai.Text = 800
         End If
     End Sub
-    Private Sub Lech_trai_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Lech_trai_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Lech_trai.CheckedChanged
         Mong_bang_lech()
     End Sub
-    Private Sub Thong_thuong_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Thong_thuong_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Thong_thuong.CheckedChanged
         Mong_bang_lech()
     End Sub
-    Private Sub Lech_Phai_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Lech_Phai_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Lech_Phai.CheckedChanged
         Mong_bang_lech()
     End Sub
-    Private Sub txt_L_phu_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub txt_L_phu_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txt_L_phu.TextChanged
         ' This always sets the full length whatever offset mode is chosen. The offsets are
         ' subtracted only when an offset option changes.
         txt_KhoangCach.Text = txt_L_phu.Text
     End Sub
-    Private Sub Lech_2_ben_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Lech_2_ben_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Lech_2_ben.CheckedChanged
         Mong_bang_lech()
     End Sub
 
-    Private Sub mc_thuong_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub mc_thuong_CheckedChanged(sender As Object, e As EventArgs) Handles mc_thuong.CheckedChanged
         MC_mong_bang_lech()
     End Sub
 
-    Private Sub mc_lech_trai_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub mc_lech_trai_CheckedChanged(sender As Object, e As EventArgs) Handles mc_lech_trai.CheckedChanged
         MC_mong_bang_lech()
     End Sub
 
-    Private Sub mc_lech_phai_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub mc_lech_phai_CheckedChanged(sender As Object, e As EventArgs) Handles mc_lech_phai.CheckedChanged
         MC_mong_bang_lech()
     End Sub
 
@@ -572,19 +579,19 @@ Partial Public Class frm_MongBang
         End If
     End Sub
 
-    Private Sub txtB_TextChanged(sender As Object, e As EventArgs)
+    Private Sub txtB_TextChanged(sender As Object, e As EventArgs) Handles txtB.TextChanged
         MC_mong_bang_lech()
     End Sub
 
-    Private Sub txtBD_TextChanged(sender As Object, e As EventArgs)
+    Private Sub txtBD_TextChanged(sender As Object, e As EventArgs) Handles txtBD.TextChanged
         MC_mong_bang_lech()
     End Sub
 
-    Private Sub txt_phu_mc_mb_TextChanged(sender As Object, e As EventArgs)
+    Private Sub txt_phu_mc_mb_TextChanged(sender As Object, e As EventArgs) Handles txt_phu_mc_mb.TextChanged
         txtB1.Text = txt_phu_mc_mb.Text
     End Sub
 
-    Private Sub DK_fa1_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub DK_fa1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles DK_fa1.SelectedIndexChanged
         ' L2cc is 30 times the chosen diameter, so 16 gives 480. The other two diameter boxes
         ' follow DK_fa1.
         L2cc.Text = CDbl(DK_fa1.Text) * 30
@@ -592,7 +599,7 @@ Partial Public Class frm_MongBang
         DK_fa3.Text = DK_fa1.Text
     End Sub
 
-    Private Sub VAO_ACAD_Click(sender As Object, e As EventArgs)
+    Private Sub VAO_ACAD_Click(sender As Object, e As EventArgs) Handles VAO_ACAD.Click
         molDRAW_ORG2.View_AutoCAD()
     End Sub
 

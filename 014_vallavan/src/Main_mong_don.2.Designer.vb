@@ -15,7 +15,7 @@ Partial Class Main_mong_don
     Friend WithEvents CheckBox2 As System.Windows.Forms.CheckBox
     Friend WithEvents btn_excel As System.Windows.Forms.Button
     Friend WithEvents GroupBox6 As System.Windows.Forms.GroupBox
-    Friend WithEvents pic_vallaVan As System.Windows.Forms.PictureBox
+    Friend WithEvents pic_sxCAD As System.Windows.Forms.PictureBox
     Friend WithEvents pic_youtube As System.Windows.Forms.PictureBox
     Friend WithEvents pic_zalo As System.Windows.Forms.PictureBox
     Friend WithEvents Pic_facebook As System.Windows.Forms.PictureBox

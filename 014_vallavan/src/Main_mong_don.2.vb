@@ -38,13 +38,13 @@ Partial Public Class Main_mong_don
 
             ' Diameter in mm is divided by 10 to get cm, so the area is in cm². Example: 8 bars of
             ' D16 give π × 1.6² / 4 × 8 = 16.08 cm².
-            Dim fe As Decimal = Round(Math.PI * ((DK / 10) * (DK / 10)) / 4 * (nx + ny), 2)
+            Dim fe As Decimal = Math.Round(Math.PI * ((DK / 10) * (DK / 10)) / 4 * (nx + ny), 2)
             lbl_dientich.Text = "- Tổng diện tích cốt thép là: " & fe & " cm2"
 
             ' Steel ratio in percent, with the column sides in mm: cm² / mm² × 100 mm²/cm² × 100
             ' %. Example: 16.08 cm² on a 300 × 300 column gives 16.08 / 90000 × 10000 = 1.79 %. A
             ' zero side throws, and the error is swallowed.
-            lbl_hamluong.Text = "- Hàm lượng cốt thép là : " & Round(Math.PI * ((DK / 10) * (DK / 10)) / 4 * (nx + ny) / (a * b) * 10000, 2) & " %"
+            lbl_hamluong.Text = "- Hàm lượng cốt thép là : " & Math.Round(Math.PI * ((DK / 10) * (DK / 10)) / 4 * (nx + ny) / (a * b) * 10000, 2) & " %"
         Catch ex As Exception
         End Try
     End Sub
@@ -57,7 +57,7 @@ Partial Public Class Main_mong_don
     Public Sub Drawdashdotline(ByVal p1 As Point, p2 As Point, d As Double)
         Dim i As Integer
         For h As Double = p1.Y To p2.Y Step d
-            g.DrawLine(System.Drawing.Pens.White, p1.X, h + 10 * i, p2.X, h + d + 10 * i)
+            g.DrawLine(System.Drawing.Pens.White, p1.X, CInt(h + 10 * i), p2.X, CInt(h + d + 10 * i))
             ' The second short tick is drawn only while more than 7 steps remain before p2.Y.
             If h < p2.Y - d * 7 Then
                 g.DrawLine(System.Drawing.Pens.White, p1.X, CInt(h + d + 10 * i) + 4, p2.X, CInt(h + d + 10 * i) + 6)

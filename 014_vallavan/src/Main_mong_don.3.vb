@@ -224,7 +224,7 @@ Partial Public Class Main_mong_don
     End Sub
 
     ' vẽ bản vẽ Móng Đơn
-    <CommandMethod("VMD_SXCAD")> _
+    <CommandMethod("VMD_SXCAD1")> _
     Public Sub Ve_Mong_Don()
         ' Khai norlazo form
         Dim frm_ve_mong_don As New Main_mong_don
@@ -238,7 +238,7 @@ Partial Public Class Main_mong_don
     End Sub
 
     ' Ghi dữ liệu ra excel
-    <CommandMethod("XMD_SXCAD")> _
+    <CommandMethod("XMD_SXCAD1")> _
     Public Sub Xuat_Mong_Don()
         XuatMongThongKe()
     End Sub
@@ -344,19 +344,19 @@ Partial Public Class Main_mong_don
         Dim scra_y As Decimal = Ymong / a_X
         ' Math.Round on a Decimal rounds halves to even, so 7.5 bars becomes 8 and 8.5 also
         ' becomes 8.
-        Dim chan_scra_y As Decimal = Round(scra_y)
+        Dim chan_scra_y As Decimal = Math.Round(scra_y)
         Dim sl_rai_ytren As Decimal = chan_scra_y * sx
         Dim nhom_y_tren As Decimal = dai_aytren * sl_rai_ytren
         ' Weight is total length times m_xoay times diameter squared, rounded to two decimals. The
         ' other three weight steps use the same form.
-        Dim kl_y_tren As Decimal = Round(nhom_y_tren * m_xoay * FaX ^ 2, 2)
+        Dim kl_y_tren As Decimal = Math.Round(nhom_y_tren * m_xoay * FaX ^ 2, 2)
         Dim va_dai_aduoi As Decimal = Ymong - (2 * baove_thep_MD)
         Dim dai_ayduoi As Decimal = va_dai_aduoi
         Dim scra_X As Decimal = Xmong / a_Y
-        Dim chan_scra_X As Decimal = Round(scra_X)
+        Dim chan_scra_X As Decimal = Math.Round(scra_X)
         Dim sl_rai_ayduoi As Decimal = chan_scra_X * sx
         Dim nhom_y_duoi As Decimal = dai_ayduoi * sl_rai_ayduoi
-        Dim kl_y_duoi As Decimal = Round(nhom_y_duoi * m_xoay * FaY ^ 2, 2)
+        Dim kl_y_duoi As Decimal = Math.Round(nhom_y_duoi * m_xoay * FaY ^ 2, 2)
         ' The vertical bar length is the three heights plus anchorage as a multiple of bar
         ' diameter, minus cover. With Neo_thep_MD 30 and a 16 bar, anchorage adds 480.
         Dim coc_buoc_vuong_goc As Decimal = Hdm1 + Hcm + Hcom + Neo_thep_MD * DK_Thep1 - baove_thep_MD
@@ -364,7 +364,7 @@ Partial Public Class Main_mong_don
         Dim sl_thep_buoc_dung As Decimal = SLCx1 + SLCy1
         Dim scr_thep_buoc_dung As Decimal = sl_thep_buoc_dung * sx
         Dim kl_thep_buoc_dung As Decimal = scr_thep_buoc_dung * dai_thep_dung
-        Dim nhom_thep_buoc_ngang As Decimal = Round(kl_thep_buoc_dung * m_xoay * DK_Thep1 ^ 2, 2)
+        Dim nhom_thep_buoc_ngang As Decimal = Math.Round(kl_thep_buoc_dung * m_xoay * DK_Thep1 ^ 2, 2)
         Dim canh_dai_Y As Decimal = Ycot1 - (2 * baove_thep_MD)
         Dim canh_dai_X As Decimal = Xcot1 - (2 * baove_thep_MD)
         ' Each tie is the column section less cover on both sides, times two, plus a fixed 120. A
@@ -373,10 +373,10 @@ Partial Public Class Main_mong_don
 
         ' The tie count spans the three heights less a fixed 150, plus one for the end tie. A 1150
         ' height with aDai1 200 gives Round(5) + 1 = 6 ties.
-        Dim soluong_TV_can_de_chay_thep As Decimal = Round((Hdm1 + Hcm + Hcom - 150) / aDai1) + 1
+        Dim soluong_TV_can_de_chay_thep As Decimal = Math.Round((Hdm1 + Hcm + Hcom - 150) / aDai1) + 1
         Dim sluong_vong_xoan_TVC As Decimal = soluong_TV_can_de_chay_thep * sx
         Dim cd_thep_xuan_tt As Decimal = sluong_vong_xoan_TVC * Chu_vi_vong_xoan_doc
-        Dim nhom_thep_xoan_tron_vong_cung As Decimal = Round(cd_thep_xuan_tt * m_xoay * FaDai1 ^ 2, 2)
+        Dim nhom_thep_xoan_tron_vong_cung As Decimal = Math.Round(cd_thep_xuan_tt * m_xoay * FaDai1 ^ 2, 2)
         Dim tong_nhom As Decimal = kl_y_tren + kl_y_duoi + nhom_thep_buoc_ngang + nhom_thep_xoan_tron_vong_cung
         ' The total steel weight goes into the polyline's extended data together with all the
         ' design inputs.

@@ -73,7 +73,7 @@ Partial Public Class Main_mong_don
             ' column by column from left to right, and from top to bottom within a column,
             ' since Y is negated. Centers are rounded to 0.1, so X 1000.04 and 1000.02 both
             ' count as 1000.0 and are then ordered by Y.
-            curves = curves.OrderBy(Function(x) Math.Round(Coords.Center(x.Bounds.Value).X, 1)).ThenBy(Function(x) Math.Round(-Coords.Center(x.Bounds.Value).Y, 1)).ToList()
+            curves = curves.OrderBy(Function(x) Math.Round(Mat_Bang_Cot.Coords.Center(x.Bounds.Value).X, 1)).ThenBy(Function(x) Math.Round(-Mat_Bang_Cot.Coords.Center(x.Bounds.Value).Y, 1)).ToList()
             ' Clears the label points of slots 0 through curves.Count, one more than the
             ' number of curves. Each line adds at most one type, so every slot used below gets
             ' a fresh collection instead of points from an earlier run.
@@ -496,21 +496,21 @@ Partial Public Class Main_mong_don
                 Insert_Block1(lx + btl + 90, yccyyy, "TX", pt.X, pt.Y + dich_md)
                 NewProject("TY", "Data\Template.dwg")
                 Insert_Block1(xccxxx, -btl - 420, "TY", pt.X, pt.Y + dich_md)
-                AddDimok(0, -250, 0 + xccxxx, -250, 0, -400, 0, pt.X, pt.Y + dich_md)
-                AddDimok(0 + xccxxx, -250, 0 + lx, -250, 0, -400, 0, pt.X, pt.Y + dich_md)
-                AddDimok(0, -250, 0 + lx, -250, 0, -400 - KetCapDimMD, 0, pt.X, pt.Y + dich_md)
-                AddDimok(-250, 0, -250, 0 + yccyyy, -400, 0, 90, pt.X, pt.Y + dich_md)
-                AddDimok(-250, 0 + yccyyy, -250, 0 + ly, -400, 0, 90, pt.X, pt.Y + dich_md)
-                AddDimok(-250, 0, -250, 0 + ly, -400 - KetCapDimMD, 0, 90, pt.X, pt.Y + dich_md)
+                AddDimSXC(0, -250, 0 + xccxxx, -250, 0, -400, 0, pt.X, pt.Y + dich_md)
+                AddDimSXC(0 + xccxxx, -250, 0 + lx, -250, 0, -400, 0, pt.X, pt.Y + dich_md)
+                AddDimSXC(0, -250, 0 + lx, -250, 0, -400 - KetCapDimMD, 0, pt.X, pt.Y + dich_md)
+                AddDimSXC(-250, 0, -250, 0 + yccyyy, -400, 0, 90, pt.X, pt.Y + dich_md)
+                AddDimSXC(-250, 0 + yccyyy, -250, 0 + ly, -400, 0, 90, pt.X, pt.Y + dich_md)
+                AddDimSXC(-250, 0, -250, 0 + ly, -400 - KetCapDimMD, 0, 90, pt.X, pt.Y + dich_md)
                 ' %%c is the AutoCAD code for the diameter sign. With fax 12 and fay 200, the
                 ' label is %%c12, then the registry symbol, then 200. Decimal values print
                 ' with the current culture's decimal separator.
                 Dim ssx As String = "%%c" & fax & KyHieuCuaThep & fay
                 Dim sxcot As String = "%%c" & a_fa_x & KyHieuCuaThep & a_fa_y
-                AddTextok(lx - 509, ly + 227, ssx, CaoChuMD, "LA.TEXT", 0.7, 0, pt.X, pt.Y + dich_md)
-                AddTextok(lx + 120, ly - 237, sxcot, CaoChuMD, "LA.TEXT", 0.7, 0, pt.X, pt.Y + dich_md)
-                AddTextok(lx - 606, ly + 169, "1", CaoChuMD, "LA.TEXT", 0.7, 0, pt.X, pt.Y + dich_md)
-                AddTextok(lx + 525, ly - 286, "2", CaoChuMD, "LA.TEXT", 0.7, 0, pt.X, pt.Y + dich_md)
+                AddTextSXC(lx - 509, ly + 227, ssx, CaoChuMD, "LA.TEXT", 0.7, 0, pt.X, pt.Y + dich_md)
+                AddTextSXC(lx + 120, ly - 237, sxcot, CaoChuMD, "LA.TEXT", 0.7, 0, pt.X, pt.Y + dich_md)
+                AddTextSXC(lx - 606, ly + 169, "1", CaoChuMD, "LA.TEXT", 0.7, 0, pt.X, pt.Y + dich_md)
+                AddTextSXC(lx + 525, ly - 286, "2", CaoChuMD, "LA.TEXT", 0.7, 0, pt.X, pt.Y + dich_md)
                 ' Both hold the same cover value from the registry, one as Double and one as
                 ' Decimal.
                 Dim Cdaid As Double = DuogKinhBVMD
@@ -534,9 +534,9 @@ Partial Public Class Main_mong_don
                            "LA.KHAC", "LA.KHAC", "AR-CONC", True, HatchBtMD, pt.X, pt.Y + dich_md)
                     Hacth6(0, ly, 0, ly + btl, lx + btl, ly + btl, lx + btl, 0, lx, 0, lx, ly, _
                            "LA.KHAC", "LA.KHAC", "AR-CONC", True, HatchBtMD, pt.X, pt.Y + dich_md)
-                    AddDimok(0 + lx, -250, 0 + lx + btl, -250, 0, -400, 0, pt.X, pt.Y + dich_md)
-                    AddDimok(-250, 0 - btl, -250, 0, -400, 0, 90, pt.X, pt.Y + dich_md)
-                    AddDimok(-250, 0 + ly, -250, 0 + ly + btl, -400, 0, 90, pt.X, pt.Y + dich_md)
+                    AddDimSXC(0 + lx, -250, 0 + lx + btl, -250, 0, -400, 0, pt.X, pt.Y + dich_md)
+                    AddDimSXC(-250, 0 - btl, -250, 0, -400, 0, 90, pt.X, pt.Y + dich_md)
+                    AddDimSXC(-250, 0 + ly, -250, 0 + ly + btl, -400, 0, 90, pt.X, pt.Y + dich_md)
                 ElseIf y1yyy = yccyyy AndAlso xccxxx > x1xxx Then
                     AddPL4(xccxxx + x1xxx - xcotyyy - dt, yccyyy + y1yyy + dt, xccxxx + x1xxx + dt, yccyyy + y1yyy + dt, xccxxx + x1xxx + dt, yccyyy + y1yyy - ycotxxx, xccxxx + x1xxx - xcotyyy - dt, yccyyy + y1yyy - ycotxxx, "LA.KHAC", 0, True, pt.X, pt.Y + dich_md)
                     Addline1(0, ly, xccxxx + x1xxx - xcotyyy - dt, yccyyy + y1yyy + dt, "LA.KHAC", pt.X, pt.Y + dich_md)
@@ -549,9 +549,9 @@ Partial Public Class Main_mong_don
                            "LA.KHAC", "LA.KHAC", "AR-CONC", True, HatchBtMD, pt.X, pt.Y + dich_md)
                     Hacth6(0, ly, 0, ly + btl, lx + btl, ly + btl, lx + btl, 0, lx, 0, lx, ly, _
                            "LA.KHAC", "LA.KHAC", "AR-CONC", True, HatchBtMD, pt.X, pt.Y + dich_md)
-                    AddDimok(-btl, -250, 0, -250, 0, -400, 0, pt.X, pt.Y + dich_md)
-                    AddDimok(0 + lx, -250, 0 + lx + btl, -250, 0, -400, 0, pt.X, pt.Y + dich_md)
-                    AddDimok(-250, 0 + ly, -250, 0 + ly + btl, -400, 0, 90, pt.X, pt.Y + dich_md)
+                    AddDimSXC(-btl, -250, 0, -250, 0, -400, 0, pt.X, pt.Y + dich_md)
+                    AddDimSXC(0 + lx, -250, 0 + lx + btl, -250, 0, -400, 0, pt.X, pt.Y + dich_md)
+                    AddDimSXC(-250, 0 + ly, -250, 0 + ly + btl, -400, 0, 90, pt.X, pt.Y + dich_md)
                 ElseIf y1yyy = yccyyy AndAlso x1xxx = xccxxx Then
                     AddPL4(xccxxx + x1xxx - xcotyyy, yccyyy + y1yyy + dt, xccxxx + x1xxx + dt, yccyyy + y1yyy + dt, xccxxx + x1xxx + dt, yccyyy + y1yyy - ycotxxx, xccxxx + x1xxx - xcotyyy, yccyyy + y1yyy - ycotxxx, "LA.KHAC", 0, True, pt.X, pt.Y + dich_md)
                     Addline1(lx, ly, xccxxx + x1xxx + dt, yccyyy + y1yyy + dt, "LA.KHAC", pt.X, pt.Y + dich_md)
@@ -561,8 +561,8 @@ Partial Public Class Main_mong_don
                     Addline1(0, ly + btl, 0, 0, "LA.KHAC", pt.X, pt.Y + dich_md)
                     Hacth6(0, ly, 0, ly + btl, lx + btl, ly + btl, lx + btl, 0, lx, 0, lx, ly, _
                            "LA.KHAC", "LA.KHAC", "AR-CONC", True, HatchBtMD, pt.X, pt.Y + dich_md)
-                    AddDimok(0 + lx, -250, 0 + lx + btl, -250, 0, -400, 0, pt.X, pt.Y + dich_md)
-                    AddDimok(-250, 0 + ly, -250, 0 + ly + btl, -400, 0, 90, pt.X, pt.Y + dich_md)
+                    AddDimSXC(0 + lx, -250, 0 + lx + btl, -250, 0, -400, 0, pt.X, pt.Y + dich_md)
+                    AddDimSXC(-250, 0 + ly, -250, 0 + ly + btl, -400, 0, 90, pt.X, pt.Y + dich_md)
                 ElseIf x1xxx = lx - xccxxx Then
                     AddPL4(xccxxx + x1xxx - xcotyyy - dt, yccyyy + y1yyy + dt, xccxxx + x1xxx, yccyyy + y1yyy + dt, xccxxx + x1xxx, yccyyy + y1yyy - ycotxxx - dt, xccxxx + x1xxx - xcotyyy - dt, yccyyy + y1yyy - ycotxxx - dt, "LA.KHAC", 0, True, pt.X, pt.Y + dich_md)
                     Addline1(0, ly, xccxxx + x1xxx - xcotyyy - dt, yccyyy + y1yyy + dt, "LA.KHAC", pt.X, pt.Y + dich_md)
@@ -581,20 +581,20 @@ Partial Public Class Main_mong_don
                            "LA.KHAC", "LA.KHAC", "AR-CONC", True, HatchBtMD, pt.X, pt.Y + dich_md)
                     Hacth6(0, ly, 0, ly + btl, lx + btl, ly + btl, lx + btl, 0, lx, 0, lx, ly, _
                            "LA.KHAC", "LA.KHAC", "AR-CONC", True, HatchBtMD, pt.X, pt.Y + dich_md)
-                    AddDimok(-btl, -250, 0, -250, 0, -400, 0, pt.X, pt.Y + dich_md)
-                    AddDimok(0 + lx, -250, 0 + lx + btl, -250, 0, -400, 0, pt.X, pt.Y + dich_md)
-                    AddDimok(-250, 0 - btl, -250, 0, -400, 0, 90, pt.X, pt.Y + dich_md)
-                    AddDimok(-250, 0 + ly, -250, 0 + ly + btl, -400, 0, 90, pt.X, pt.Y + dich_md)
+                    AddDimSXC(-btl, -250, 0, -250, 0, -400, 0, pt.X, pt.Y + dich_md)
+                    AddDimSXC(0 + lx, -250, 0 + lx + btl, -250, 0, -400, 0, pt.X, pt.Y + dich_md)
+                    AddDimSXC(-250, 0 - btl, -250, 0, -400, 0, 90, pt.X, pt.Y + dich_md)
+                    AddDimSXC(-250, 0 + ly, -250, 0 + ly + btl, -400, 0, 90, pt.X, pt.Y + dich_md)
                 End If
-                Dim sld1d As Decimal = Round((hdmxxx + hcmyyy + hcomxxx - 150) / a_fa_dai_cc, 0) + 1
+                Dim sld1d As Decimal = Math.Round((hdmxxx + hcmyyy + hcomxxx - 150) / a_fa_dai_cc, 0) + 1
                 VeDaiHCN_Xdata_thep(xccxxx + x1xxx - xcotyyy, yccyyy + y1yyy - ycotxxx, xccxxx + x1xxx, yccyyy + y1yyy, "LA.TD", 2, Cdaid, pt.X, pt.Y + dich_md, 4, fa_dai_cc, sld1d)
                 ' The bar dots are inset Cdaid + 25 from each column face.
                 Hacth_Array2(xccxxx + x1xxx - xcotyyy + Cdaid + 25, yccyyy + y1yyy - ycotxxx + Cdaid + 25, 15, "LA.TC", "LA.TC", 2, sl_fa_y_cc / 2 + 2, xcotyyy - 2 * (Cdaid + 25), ycotxxx - 2 * (Cdaid + 25), pt.X, pt.Y + dich_md)
                 Hacth_Array2(xccxxx + x1xxx - xcotyyy + Cdaid + 25, yccyyy + y1yyy - ycotxxx + Cdaid + 25, 15, "LA.TC", "LA.TC", sl_fa_x_cc / 2, 2, xcotyyy - 2 * (Cdaid + 25), ycotxxx - 2 * (Cdaid + 25), pt.X, pt.Y + dich_md)
-                AddDimok(xccxxx, yccyyy + y1yyy - ycotxxx - 70, xccxxx + x1xxx, yccyyy + y1yyy - ycotxxx - 70, pt.X, yccyyy + y1yyy - ycotxxx - 150, 0, pt.X, pt.Y + dich_md)
-                AddDimok(xccxxx + x1xxx - xcotyyy, yccyyy + y1yyy - ycotxxx - 70, xccxxx + x1xxx, yccyyy + y1yyy - ycotxxx - 70, pt.X, yccyyy + y1yyy - ycotxxx - 250, 0, pt.X, pt.Y + dich_md)
-                AddDimok(xccxxx + x1xxx + 70, yccyyy, xccxxx + x1xxx + 70, yccyyy + y1yyy, xccxxx + x1xxx + 150, pt.Y + dich_md, 90, pt.X, pt.Y + dich_md)
-                AddDimok(xccxxx + x1xxx + 70, yccyyy + y1yyy - ycotxxx, xccxxx + x1xxx + 70, yccyyy + y1yyy, xccxxx + x1xxx + 250, pt.Y + dich_md, 90, pt.X, pt.Y + dich_md)
+                AddDimSXC(xccxxx, yccyyy + y1yyy - ycotxxx - 70, xccxxx + x1xxx, yccyyy + y1yyy - ycotxxx - 70, pt.X, yccyyy + y1yyy - ycotxxx - 150, 0, pt.X, pt.Y + dich_md)
+                AddDimSXC(xccxxx + x1xxx - xcotyyy, yccyyy + y1yyy - ycotxxx - 70, xccxxx + x1xxx, yccyyy + y1yyy - ycotxxx - 70, pt.X, yccyyy + y1yyy - ycotxxx - 250, 0, pt.X, pt.Y + dich_md)
+                AddDimSXC(xccxxx + x1xxx + 70, yccyyy, xccxxx + x1xxx + 70, yccyyy + y1yyy, xccxxx + x1xxx + 150, pt.Y + dich_md, 90, pt.X, pt.Y + dich_md)
+                AddDimSXC(xccxxx + x1xxx + 70, yccyyy + y1yyy - ycotxxx, xccxxx + x1xxx + 70, yccyyy + y1yyy, xccxxx + x1xxx + 250, pt.Y + dich_md, 90, pt.X, pt.Y + dich_md)
                 Addline1(xccxxx + x1xxx - xcotyyy + Cdaid + 25, yccyyy + y1yyy - Cdaid - 25, xccxxx + x1xxx - Cdaid - 25, yccyyy + y1yyy - ycotxxx + Cdaid + 25, "LA.DIM", pt.X, pt.Y + dich_md)
                 Addline1(xccxxx + x1xxx - xcotyyy + Cdaid + 25, yccyyy + y1yyy - ycotxxx + Cdaid + 25, xccxxx + x1xxx - Cdaid - 25, yccyyy + y1yyy - Cdaid - 25, "LA.DIM", pt.X, pt.Y + dich_md)
                 ' Total vertical column bars. The same sum is used in both sections and in
@@ -603,15 +603,15 @@ Partial Public Class Main_mong_don
                 KyHieuL(xccxxx + x1xxx - xcotyyy / 2, yccyyy + y1yyy - ycotxxx / 2, xccxxx + x1xxx - xcotyyy / 2 - 55, yccyyy + y1yyy + 95, xccxxx + x1xxx - xcotyyy / 2 - 55 - 240, yccyyy + y1yyy + 95, "LA.DIM", CaoChuMD, sl_thep & "%%c" & fa_cc, "3", CaoChuMD, 0.7, "LA.TEXT", pt.X, pt.Y + dich_md)
                 KyHieuL(xccxxx + x1xxx - xcotyyy + Cdaid, yccyyy + y1yyy - ycotxxx / 2, xccxxx + x1xxx - xcotyyy - CdaidM, yccyyy + y1yyy - ycotxxx / 2 - 100, xccxxx + x1xxx - xcotyyy - 50 - 290, yccyyy + y1yyy - ycotxxx / 2 - 100, "LA.DIM", CaoChuMD, "%%c" & fa_dai_cc & KyHieuCuaThep & a_fa_dai_cc, "4", CaoChuMD, 0.7, "LA.TEXT", pt.X, pt.Y + dich_md)
                 AddPL2(0 - 150, 0 + yccyyy + 80, 0 - 300, 0 + yccyyy + 80, "LA.KHAC", 2, pt.X, pt.Y + dich_md)
-                AddTextok(0 - 150 - 109, 0 + yccyyy + 97, "A", CaoChuMD * 1.5, "LA.TEXT", 0.7, 0, pt.X, pt.Y + dich_md)
+                AddTextSXC(0 - 150 - 109, 0 + yccyyy + 97, "A", CaoChuMD * 1.5, "LA.TEXT", 0.7, 0, pt.X, pt.Y + dich_md)
                 AddPL2(0 + lx + 450, 0 + yccyyy + 80, 0 + lx + 600, 0 + yccyyy + 80, "LA.KHAC", 2, pt.X, pt.Y + dich_md)
-                AddTextok(0 + lx + 492, 0 + yccyyy + 97, "A", CaoChuMD * 1.5, "LA.TEXT", 0.7, 0, pt.X, pt.Y + dich_md)
+                AddTextSXC(0 + lx + 492, 0 + yccyyy + 97, "A", CaoChuMD * 1.5, "LA.TEXT", 0.7, 0, pt.X, pt.Y + dich_md)
                 AddPL2(0 + xccxxx + 100, 0 + ly + 250, 0 + xccxxx + 100, 0 + ly + 400, "LA.KHAC", 2, pt.X, pt.Y + dich_md)
-                AddTextok(0 + xccxxx + 140, 0 + ly + 267, "B", CaoChuMD * 1.5, "LA.TEXT", 0.7, 0, pt.X, pt.Y + dich_md)
+                AddTextSXC(0 + xccxxx + 140, 0 + ly + 267, "B", CaoChuMD * 1.5, "LA.TEXT", 0.7, 0, pt.X, pt.Y + dich_md)
                 AddPL2(0 + xccxxx + 100, 0 - 150, 0 + xccxxx + 100, 0 - 300, "LA.KHAC", 2, pt.X, pt.Y + dich_md)
-                AddTextok(0 + xccxxx + 140, -283, "B", CaoChuMD * 1.5, "LA.TEXT", 0.7, 0, pt.X, pt.Y + dich_md)
+                AddTextSXC(0 + xccxxx + 140, -283, "B", CaoChuMD * 1.5, "LA.TEXT", 0.7, 0, pt.X, pt.Y + dich_md)
                 ' %%u underlines the title; SL is the number of marker lines of this type.
-                AddTextok(0, -900 - CaoChuMD, "%%uMẶT BẰNG MÓNG MĐ" & i & " (SL : " & sl_mong_don & ")", CaoChuMD * 1.5, "LA.TEXT", 0.7, 0, pt.X, pt.Y + dich_md)
+                AddTextSXC(0, -900 - CaoChuMD, "%%uMẶT BẰNG MÓNG MĐ" & i & " (SL : " & sl_mong_don & ")", CaoChuMD * 1.5, "LA.TEXT", 0.7, 0, pt.X, pt.Y + dich_md)
 
                 ' Mặt cắt A-A
                 Dim psh As Decimal = pt.Y + ly + 1500 + dich_md
@@ -665,7 +665,7 @@ Partial Public Class Main_mong_don
                 AddPL2(xccxxx + x1xxx, hdmxxx + hcmyyy + hcomxxx - CaodoThunhien, lx, hdmxxx + hcmyyy + hcomxxx - CaodoThunhien, "LA.KHAC", 2, pthp, psh)
                 NewProject("CAODO", "Data\Template.dwg")
                 Insert_Block1(lx, hdmxxx + hcmyyy + hcomxxx - CaodoThunhien, "CAODO", pthp, psh)
-                AddTextok(lx + 150, hdmxxx + hcmyyy + hcomxxx - CaodoThunhien + 62, "-" & CaodoThunhien / 1000, CaoChuMD, "LA.TEXT", 0.7, 0, pthp, psh)
+                AddTextSXC(lx + 150, hdmxxx + hcmyyy + hcomxxx - CaodoThunhien + 62, "-" & CaodoThunhien / 1000, CaoChuMD, "LA.TEXT", 0.7, 0, pthp, psh)
                 NewProject("dat_trai", "Data\Template.dwg")
                 NewProject("dat_phai", "Data\Template.dwg")
                 Insert_Block1(xccxxx + x1xxx - xcotyyy, hdmxxx + hcmyyy + hcomxxx - CaodoThunhien, "dat_trai", pthp, psh)
@@ -678,7 +678,7 @@ Partial Public Class Main_mong_don
                     ' The bar count passed here, Round(ly / fay, 0), is the count schedule row
                     ' 1 uses: ly 2000 and fay 200 give 10. Halves round to even, so ly 2100
                     ' also gives 10.
-                    AddPL4_Xdata_thep(70, 60, 30, 30, lx - 30, 30, lx - 70, 60, "LA.TC", 0, False, pthp, psh + 30, 1, fax, Round(ly / fay, 0))
+                    AddPL4_Xdata_thep(70, 60, 30, 30, lx - 30, 30, lx - 70, 60, "LA.TC", 0, False, pthp, psh + 30, 1, fax, Math.Round(ly / fay, 0))
                     ' The dots in section are spaced at a fixed 200, not at the bar spacing.
                     ' lx 2000 gives 1840 / 200 + 1 = 10.2, and the fraction is passed on.
                     Dim sl_x As Decimal = (lx - 160) / 200 + 1
@@ -687,7 +687,7 @@ Partial Public Class Main_mong_don
                     AddLeader(280, 45, 80, -220, 460, -220, "LA.DIM", pthp, psh)
                     KyHieuL(lx - 130, 60, lx - 130, 190, lx - 130 - 315, 190, "LA.DIM", CaoChuMD, "%%c" & fax & KyHieuCuaThep & fay, "1", CaoChuMD, 0.7, "LA.TEXT", pthp, psh)
                 Else
-                    AddPL4_Xdata_thep(70, 60, 30, 30, lx - 30, 30, lx - 70, 60, "LA.TC", 0, False, pthp, psh, 1, fax, Round(ly / fay, 0))
+                    AddPL4_Xdata_thep(70, 60, 30, 30, lx - 30, 30, lx - 70, 60, "LA.TC", 0, False, pthp, psh, 1, fax, Math.Round(ly / fay, 0))
                     Dim sl_x As Decimal = (lx - 160) / 200 + 1
                     Hacth_Array2(80, 45, 15, "LA.TC", "LA.TC", sl_x, 0, lx - 160, 0, pthp, psh)
                     KyHieuR(80, 45, 80, -220, 460, -220, "LA.DIM", CaoChuMD, "%%c" & a_fa_x & KyHieuCuaThep & a_fa_y, "2", CaoChuMD, 0.7, "LA.TEXT", pthp, psh)
@@ -732,7 +732,7 @@ Partial Public Class Main_mong_don
                 Else
                     Ve_Thep_Doc_Co_Cot1_XDATA_THEP(tx1, ty1, tx2, ty2, tx3, ty3, tx4, ty4, tx5, ty5, tx6, ty6, "LA.TC", 0, 0.41421123542850447, pthp, psh, 3, fa_cc, sl_fa_x_cc + sl_fa_y_cc)
                     HacthHCN(-btl, -btl, lx + btl, 0, "LA.KHAC", "LA.KHAC", "AR-CONC", False, HatchBtMD, pthp, psh)
-                    AddDimok(0 - btl, -250, 0, -250, 0, -400, 0, pthp, psh)
+                    AddDimSXC(0 - btl, -250, 0, -250, 0, -400, 0, pthp, psh)
                 End If
                 Ve_Thep_Doc_Co_Cot1_XDATA_THEP(px1, py1, px2, py2, px3, py3, px4, py4, px5, py5, px6, py6, "LA.TC", 0, -0.41421123542850447, pthp, psh, 3, fa_cc, sl_fa_x_cc + sl_fa_y_cc)
                 ' Pitch of the copied bars in A-A is (xcot - 2 × Cdaid) / (sl_fa_x_cc / 2 -
@@ -745,7 +745,7 @@ Partial Public Class Main_mong_don
                 Else
                     Ve_Thep_Doc_Co_Cot_AR11(tx1, ty1, tx2, ty2, tx3, ty3, tx4, ty4, tx5, ty5, tx6, ty6, "LA.TC", 0, 0.41421123542850447, sl_fa_x_cc / 2 - 1, kc_thep, pthp, psh)
                     HacthHCN(-btl, -btl, lx + btl, 0, "LA.KHAC", "LA.KHAC", "AR-CONC", False, HatchBtMD, pthp, psh)
-                    AddDimok(0 - btl, -250, 0, -250, 0, -400, 0, pthp, psh)
+                    AddDimSXC(0 - btl, -250, 0, -250, 0, -400, 0, pthp, psh)
                 End If
                 ' Stirrup count in section is (total height + anchorage - 200) / spacing,
                 ' rounded on conversion to Integer. (1500 + 480 - 200) / 200 = 8.9 gives 9.
@@ -764,25 +764,25 @@ Partial Public Class Main_mong_don
                 Dim sl_thep_doc As Decimal = sl_fa_x_cc + sl_fa_y_cc
                 KyHieuL(xccxxx + x1xxx - CdaidM, hdmxxx + hcmyyy + 350, xccxxx + x1xxx - CdaidM, hdmxxx + hcmyyy + 350, xccxxx + x1xxx - xcotyyy - 300, hdmxxx + hcmyyy + 350, "LA.DIM", CaoChuMD, sl_thep_doc & "%%c" & fa_cc, "3", CaoChuMD, 0.7, "LA.TEXT", pthp, psh)
                 AddLeader(xccxxx + x1xxx - xcotyyy + CdaidM, hdmxxx + hcmyyy + 350, xccxxx + x1xxx - xcotyyy + CdaidM, hdmxxx + hcmyyy + 350, xccxxx + x1xxx - xcotyyy - 300, hdmxxx + hcmyyy + 350, "LA.DIM", pthp, psh)
-                AddDimok(xccxxx + x1xxx - xcotyyy, hdmxxx + hcmyyy + hcomxxx - hgxxx, xccxxx + x1xxx, hdmxxx + hcmyyy + hcomxxx - hgxxx, 0, hdmxxx + hcmyyy + hcomxxx - hgxxx - 150, 0, pthp, psh)
+                AddDimSXC(xccxxx + x1xxx - xcotyyy, hdmxxx + hcmyyy + hcomxxx - hgxxx, xccxxx + x1xxx, hdmxxx + hcmyyy + hcomxxx - hgxxx, 0, hdmxxx + hcmyyy + hcomxxx - hgxxx - 150, 0, pthp, psh)
                 NewProject("CAODO", "Data\Template.dwg")
                 Insert_Block1(lx, hdmxxx + hcmyyy + hcomxxx, "CAODO", pthp, psh)
-                AddTextok(lx + 150, hdmxxx + hcmyyy + hcomxxx + 62, "%%p0.00", CaoChuMD, "LA.TEXT", 0.7, 0, pthp, psh)
+                AddTextSXC(lx + 150, hdmxxx + hcmyyy + hcomxxx + 62, "%%p0.00", CaoChuMD, "LA.TEXT", 0.7, 0, pthp, psh)
                 Insert_Block1(lx, 0, "CAODO", pthp, psh)
-                AddTextok(lx + 150, 62, "-" & (hdmxxx + hcmyyy + hcomxxx) / 1000, CaoChuMD, "LA.TEXT", 0.7, 0, pthp, psh)
+                AddTextSXC(lx + 150, 62, "-" & (hdmxxx + hcmyyy + hcomxxx) / 1000, CaoChuMD, "LA.TEXT", 0.7, 0, pthp, psh)
                 Addline3(xccxxx, -btl - 100, xccxxx, hdmxxx + hcmyyy + hcomxxx + DuongKinhDaiMD * fa_cc, "LA.TRUC", "ByLayer", 5, pthp, psh)
-                AddDimok(-250, -btl, -250, 0, -400, 0, 90, pthp, psh)
-                AddDimok(-250, 0, -250, hdmxxx, -400, 0, 90, pthp, psh)
-                AddDimok(-250, 0 + hdmxxx, -250, 0 + hdmxxx + hcmyyy, -400, 0, 90, pthp, psh)
-                AddDimok(-250, 0 + hdmxxx + hcmyyy, -250, 0 + hdmxxx + hcmyyy + hcomxxx - hgxxx, -400, 0, 90, pthp, psh)
-                AddDimok(-250, 0 + hdmxxx + hcmyyy + hcomxxx - hgxxx, -250, 0 + hdmxxx + hcmyyy + hcomxxx, -400, 0, 90, pthp, psh)
-                AddDimok(-250, 0 + hdmxxx + hcmyyy + hcomxxx, -250, 0 + hdmxxx + hcmyyy + hcomxxx + DuongKinhDaiMD * fa_cc, -400, 0, 90, pthp, psh)
-                AddDimok(-250, 0, -250, 0 + hdmxxx + hcmyyy + hcomxxx, -400 - KetCapDimMD, 0, 90, pthp, psh)
-                AddDimok(0, -250, 0 + xccxxx, -250, 0, -400, 0, pthp, psh)
-                AddDimok(0 + xccxxx, -250, 0 + lx, -250, 0, -400, 0, pthp, psh)
-                AddDimok(0 + lx, -250, 0 + lx + btl, -250, 0, -400, 0, pthp, psh)
-                AddDimok(0, -250, 0 + lx, -250, 0, -400 - KetCapDimMD, 0, pthp, psh)
-                AddTextok(0, hdmxxx + hcmyyy + hcomxxx + DuongKinhDaiMD * fa_cc + CaoChuMD * 2, "%%uMẶT CẮT A-A", CaoChuMD * 1.5, "LA.TEXT", 0.7, 0, pthp, psh)
+                AddDimSXC(-250, -btl, -250, 0, -400, 0, 90, pthp, psh)
+                AddDimSXC(-250, 0, -250, hdmxxx, -400, 0, 90, pthp, psh)
+                AddDimSXC(-250, 0 + hdmxxx, -250, 0 + hdmxxx + hcmyyy, -400, 0, 90, pthp, psh)
+                AddDimSXC(-250, 0 + hdmxxx + hcmyyy, -250, 0 + hdmxxx + hcmyyy + hcomxxx - hgxxx, -400, 0, 90, pthp, psh)
+                AddDimSXC(-250, 0 + hdmxxx + hcmyyy + hcomxxx - hgxxx, -250, 0 + hdmxxx + hcmyyy + hcomxxx, -400, 0, 90, pthp, psh)
+                AddDimSXC(-250, 0 + hdmxxx + hcmyyy + hcomxxx, -250, 0 + hdmxxx + hcmyyy + hcomxxx + DuongKinhDaiMD * fa_cc, -400, 0, 90, pthp, psh)
+                AddDimSXC(-250, 0, -250, 0 + hdmxxx + hcmyyy + hcomxxx, -400 - KetCapDimMD, 0, 90, pthp, psh)
+                AddDimSXC(0, -250, 0 + xccxxx, -250, 0, -400, 0, pthp, psh)
+                AddDimSXC(0 + xccxxx, -250, 0 + lx, -250, 0, -400, 0, pthp, psh)
+                AddDimSXC(0 + lx, -250, 0 + lx + btl, -250, 0, -400, 0, pthp, psh)
+                AddDimSXC(0, -250, 0 + lx, -250, 0, -400 - KetCapDimMD, 0, pthp, psh)
+                AddTextSXC(0, hdmxxx + hcmyyy + hcomxxx + DuongKinhDaiMD * fa_cc + CaoChuMD * 2, "%%uMẶT CẮT A-A", CaoChuMD * 1.5, "LA.TEXT", 0.7, 0, pthp, psh)
 
                 ' Mặt cắt B-B
                 Dim psh2 As Decimal = pt.Y + ly + 1500 + dich_md
@@ -809,14 +809,14 @@ Partial Public Class Main_mong_don
                 NetCatY(0 + ly, 0 + hdmxxx + hcmyyy + hcomxxx - hgxxx, 0 + ly, 0 + hdmxxx + hcmyyy + hcomxxx, "LA.KHAC", 30, pthp2, psh2)
                 If Not cob_lop_duoi_x.Checked Then
                     ' Same count rule as schedule row 2: Round(lx / a_fa_y, 0).
-                    AddPL4_Xdata_thep(70, 60, 30, 30, ly - 30, 30, ly - 70, 60, "LA.TC", 0, False, pthp2, psh2, 2, a_fa_x, Round(lx / a_fa_y, 0))
+                    AddPL4_Xdata_thep(70, 60, 30, 30, ly - 30, 30, ly - 70, 60, "LA.TC", 0, False, pthp2, psh2, 2, a_fa_x, Math.Round(lx / a_fa_y, 0))
                     Dim sl_y As Decimal = (ly - 160) / 200 + 1
                     Hacth_Array2(80, 45, 15, "LA.TC", "LA.TC", sl_y, 0, ly - 160, 0, pthp2, psh2)
                     KyHieuR(80, 45, 80, -220, 460, -220, "LA.DIM", CaoChuMD, "%%c" & fax & KyHieuCuaThep & fay, "1", CaoChuMD, 0.7, "LA.TEXT", pthp2, psh2)
                     AddLeader(280, 45, 80, -220, 460, -220, "LA.DIM", pthp2, psh2)
                     KyHieuL(ly - 130, 30, ly - 130, 190, ly - 130 - 315, 190, "LA.DIM", CaoChuMD, "%%c" & a_fa_x & KyHieuCuaThep & a_fa_y, "2", CaoChuMD, 0.7, "LA.TEXT", pthp2, psh2)
                 Else
-                    AddPL4_Xdata_thep(70, 60, 30, 30, ly - 30, 30, ly - 70, 60, "LA.TC", 0, False, pthp2, psh2 + 30, 2, a_fa_x, Round(lx / a_fa_y, 0))
+                    AddPL4_Xdata_thep(70, 60, 30, 30, ly - 30, 30, ly - 70, 60, "LA.TC", 0, False, pthp2, psh2 + 30, 2, a_fa_x, Math.Round(lx / a_fa_y, 0))
                     Dim sl_y As Decimal = (ly - 160) / 200 + 1
                     Hacth_Array2(80, 45, 15, "LA.TC", "LA.TC", sl_y, 0, ly - 160, 0, pthp2, psh2)
                     KyHieuR(80, 45, 80, -220, 460, -220, "LA.DIM", CaoChuMD, "%%c" & fax & KyHieuCuaThep & fay, "1", CaoChuMD, 0.7, "LA.TEXT", pthp2, psh2)
@@ -853,7 +853,7 @@ Partial Public Class Main_mong_don
                 Else
                     Ve_Thep_Doc_Co_Cot1_XDATA_THEP(tbx1, tby1, tbx2, tby2, tbx3, tby3, tbx4, tby4, tbx5, tby5, tbx6, tby6, "LA.TC", 0, 0.41421123542850447, pthp2, psh2, 3, fa_cc, sl_fa_x_cc + sl_fa_y_cc)
                     HacthHCN(-btl, -btl, ly + btl, 0, "LA.KHAC", "LA.KHAC", "AR-CONC", False, HatchBtMD, pthp2, psh2)
-                    AddDimok(0 - btl, -250, 0, -250, 0, -400, 0, pthp2, psh2)
+                    AddDimSXC(0 - btl, -250, 0, -250, 0, -400, 0, pthp2, psh2)
                 End If
                 Ve_Thep_Doc_Co_Cot1_XDATA_THEP(pbx1, pby1, pbx2, pby2, pbx3, pby3, pbx4, pby4, pbx5, pby5, pbx6, pby6, "LA.TC", 0, -0.41421123542850447, pthp2, psh2, 3, fa_cc, sl_fa_x_cc + sl_fa_y_cc)
                 ' The pitch in B-B divides by sl_fa_y_cc / 2 + 1 and copies that many bars.
@@ -865,7 +865,7 @@ Partial Public Class Main_mong_don
                 Else
                     Ve_Thep_Doc_Co_Cot_AR11(tbx1, tby1, tbx2, tby2, tbx3, tby3, tbx4, tby4, tbx5, tby5, tbx6, tby6, "LA.TC", 0, 0.41421123542850447, sl_fa_y_cc / 2 + 1, kc_thep2, pthp2, psh2)
                     HacthHCN(-btl, -btl, ly + btl, 0, "LA.KHAC", "LA.KHAC", "AR-CONC", False, HatchBtMD, pthp2, psh2)
-                    AddDimok(0 - btl, -250, 0, -250, 0, -400, 0, pthp2, psh2)
+                    AddDimSXC(0 - btl, -250, 0, -250, 0, -400, 0, pthp2, psh2)
                 End If
                 Dim sl_dai2 As Integer = (hdmxxx + hcmyyy + hcomxxx + DuongKinhDaiMD * fa_cc - 200) / a_fa_dai_cc
                 Ve_Line_Ar(pthp2 + yccyyy + y1yyy - ycotxxx + CdaidM, psh2 + 110, pthp2 + yccyyy + y1yyy - CdaidM, psh2 + 110, "LA.TD", 0, 0, sl_dai2, a_fa_dai_cc)
@@ -878,34 +878,34 @@ Partial Public Class Main_mong_don
                 Dim sl_thep_doc2 As Decimal = sl_fa_x_cc + sl_fa_y_cc
                 KyHieuL(yccyyy + y1yyy - CdaidM, hdmxxx + hcmyyy + 350, yccyyy + y1yyy - CdaidM, hdmxxx + hcmyyy + 350, yccyyy + y1yyy - ycotxxx - 300, hdmxxx + hcmyyy + 350, "LA.DIM", CaoChuMD, sl_thep_doc2 & "%%c" & fa_cc, "3", CaoChuMD, 0.7, "LA.TEXT", pthp2, psh2)
                 AddLeader(yccyyy + y1yyy - ycotxxx + CdaidM, hdmxxx + hcmyyy + 350, yccyyy + y1yyy - ycotxxx + CdaidM, hdmxxx + hcmyyy + 350, yccyyy + y1yyy - ycotxxx - 300, hdmxxx + hcmyyy + 350, "LA.DIM", pthp2, psh2)
-                AddDimok(yccyyy + y1yyy - ycotxxx, hdmxxx + hcmyyy + hcomxxx - hgxxx, yccyyy + y1yyy, hdmxxx + hcmyyy + hcomxxx - hgxxx, 0, hdmxxx + hcmyyy + hcomxxx - hgxxx - 150, 0, pthp2, psh2)
+                AddDimSXC(yccyyy + y1yyy - ycotxxx, hdmxxx + hcmyyy + hcomxxx - hgxxx, yccyyy + y1yyy, hdmxxx + hcmyyy + hcomxxx - hgxxx, 0, hdmxxx + hcmyyy + hcomxxx - hgxxx - 150, 0, pthp2, psh2)
                 AddPL2(yccyyy + y1yyy - ycotxxx, hdmxxx + hcmyyy + hcomxxx - CaodoThunhien, 0, hdmxxx + hcmyyy + hcomxxx - CaodoThunhien, "LA.KHAC", 2, pthp2, psh2)
                 AddPL2(yccyyy + y1yyy, hdmxxx + hcmyyy + hcomxxx - CaodoThunhien, ly, hdmxxx + hcmyyy + hcomxxx - CaodoThunhien, "LA.KHAC", 2, pthp2, psh2)
                 NewProject("CAODO", "Data\Template.dwg")
                 Insert_Block1(ly, hdmxxx + hcmyyy + hcomxxx - CaodoThunhien, "CAODO", pthp2, psh2)
-                AddTextok(ly + 150, hdmxxx + hcmyyy + hcomxxx - CaodoThunhien + 62, "-" & CaodoThunhien / 1000, CaoChuMD, "LA.TEXT", 0.7, 0, pthp2, psh2)
+                AddTextSXC(ly + 150, hdmxxx + hcmyyy + hcomxxx - CaodoThunhien + 62, "-" & CaodoThunhien / 1000, CaoChuMD, "LA.TEXT", 0.7, 0, pthp2, psh2)
                 NewProject("dat_trai", "Data\Template.dwg")
                 NewProject("dat_phai", "Data\Template.dwg")
                 Insert_Block1(yccyyy + y1yyy - ycotxxx, hdmxxx + hcmyyy + hcomxxx - CaodoThunhien, "dat_trai", pthp2, psh2)
                 Insert_Block1(yccyyy + y1yyy, hdmxxx + hcmyyy + hcomxxx - CaodoThunhien, "dat_phai", pthp2, psh2)
                 NewProject("CAODO", "Data\Template.dwg")
                 Insert_Block1(ly, hdmxxx + hcmyyy + hcomxxx, "CAODO", pthp2, psh2)
-                AddTextok(ly + 150, hdmxxx + hcmyyy + hcomxxx + 62, "%%p0.00", CaoChuMD, "LA.TEXT", 0.7, 0, pthp2, psh2)
+                AddTextSXC(ly + 150, hdmxxx + hcmyyy + hcomxxx + 62, "%%p0.00", CaoChuMD, "LA.TEXT", 0.7, 0, pthp2, psh2)
                 Insert_Block1(ly, 0, "CAODO", pthp2, psh2)
-                AddTextok(ly + 150, 62, "-" & (hdmxxx + hcmyyy + hcomxxx) / 1000, CaoChuMD, "LA.TEXT", 0.7, 0, pthp2, psh2)
+                AddTextSXC(ly + 150, 62, "-" & (hdmxxx + hcmyyy + hcomxxx) / 1000, CaoChuMD, "LA.TEXT", 0.7, 0, pthp2, psh2)
                 Addline3(yccyyy, -btl - 100, yccyyy, hdmxxx + hcmyyy + hcomxxx + DuongKinhDaiMD * fa_cc, "LA.TRUC", "ByLayer", 5, pthp2, psh2)
-                AddDimok(-250, -btl, -250, 0, -400, 0, 90, pthp2, psh2)
-                AddDimok(-250, 0, -250, hdmxxx, -400, 0, 90, pthp2, psh2)
-                AddDimok(-250, 0 + hdmxxx, -250, 0 + hdmxxx + hcmyyy, -400, 0, 90, pthp2, psh2)
-                AddDimok(-250, 0 + hdmxxx + hcmyyy, -250, 0 + hdmxxx + hcmyyy + hcomxxx - hgxxx, -400, 0, 90, pthp2, psh2)
-                AddDimok(-250, 0 + hdmxxx + hcmyyy + hcomxxx - hgxxx, -250, 0 + hdmxxx + hcmyyy + hcomxxx, -400, 0, 90, pthp2, psh2)
-                AddDimok(-250, 0 + hdmxxx + hcmyyy + hcomxxx, -250, 0 + hdmxxx + hcmyyy + hcomxxx + DuongKinhDaiMD * fa_cc, -400, 0, 90, pthp2, psh2)
-                AddDimok(-250, 0, -250, 0 + hdmxxx + hcmyyy + hcomxxx, -400 - KetCapDimMD, 0, 90, pthp2, psh2)
-                AddDimok(0, -250, 0 + yccyyy, -250, 0, -400, 0, pthp2, psh2)
-                AddDimok(0 + yccyyy, -250, 0 + ly, -250, 0, -400, 0, pthp2, psh2)
-                AddDimok(0 + ly, -250, 0 + ly + btl, -250, 0, -400, 0, pthp2, psh2)
-                AddDimok(0, -250, 0 + ly, -250, 0, -400 - KetCapDimMD, 0, pthp2, psh2)
-                AddTextok(0, hdmxxx + hcmyyy + hcomxxx + DuongKinhDaiMD * fa_cc + CaoChuMD * 2, "%%uMẶT CẮT B-B", CaoChuMD * 1.5, "LA.TEXT", 0.7, 0, pthp2, psh2)
+                AddDimSXC(-250, -btl, -250, 0, -400, 0, 90, pthp2, psh2)
+                AddDimSXC(-250, 0, -250, hdmxxx, -400, 0, 90, pthp2, psh2)
+                AddDimSXC(-250, 0 + hdmxxx, -250, 0 + hdmxxx + hcmyyy, -400, 0, 90, pthp2, psh2)
+                AddDimSXC(-250, 0 + hdmxxx + hcmyyy, -250, 0 + hdmxxx + hcmyyy + hcomxxx - hgxxx, -400, 0, 90, pthp2, psh2)
+                AddDimSXC(-250, 0 + hdmxxx + hcmyyy + hcomxxx - hgxxx, -250, 0 + hdmxxx + hcmyyy + hcomxxx, -400, 0, 90, pthp2, psh2)
+                AddDimSXC(-250, 0 + hdmxxx + hcmyyy + hcomxxx, -250, 0 + hdmxxx + hcmyyy + hcomxxx + DuongKinhDaiMD * fa_cc, -400, 0, 90, pthp2, psh2)
+                AddDimSXC(-250, 0, -250, 0 + hdmxxx + hcmyyy + hcomxxx, -400 - KetCapDimMD, 0, 90, pthp2, psh2)
+                AddDimSXC(0, -250, 0 + yccyyy, -250, 0, -400, 0, pthp2, psh2)
+                AddDimSXC(0 + yccyyy, -250, 0 + ly, -250, 0, -400, 0, pthp2, psh2)
+                AddDimSXC(0 + ly, -250, 0 + ly + btl, -250, 0, -400, 0, pthp2, psh2)
+                AddDimSXC(0, -250, 0 + ly, -250, 0, -400 - KetCapDimMD, 0, pthp2, psh2)
+                AddTextSXC(0, hdmxxx + hcmyyy + hcomxxx + DuongKinhDaiMD * fa_cc + CaoChuMD * 2, "%%uMẶT CẮT B-B", CaoChuMD * 1.5, "LA.TEXT", 0.7, 0, pthp2, psh2)
 
                 ' Bảng thống kê thép
                 Dim pthpms As Decimal = pt.X + 8000
@@ -938,7 +938,7 @@ Partial Public Class Main_mong_don
                 Addline1(0 + 705, 0, 0 + 1740, 0, "LA.BT", pthpms, psbl)
                 Addline1(0 + 705, 0 - 90, 0 + 1740, 0 - 90, "LA.BT", pthpms, psbl)
                 Addline1(0 + 705, 0 - 90 - 90, 0 + 1740, 0 - 90 - 90, "LA.BT", pthpms, psbl)
-                AddTextok(0 - 60, 0 - 90 - 120, "MÓNG MĐ" & i & " (SL: " & sl_mong_don & ")", 25, "LA.TEXT", 0.7, 90, pthpms, psbl)
+                AddTextSXC(0 - 60, 0 - 90 - 120, "MÓNG MĐ" & i & " (SL: " & sl_mong_don & ")", 25, "LA.TEXT", 0.7, 90, pthpms, psbl)
                 ' Mass of a bar set is total length × he_so_tl × diameter², rounded to 2
                 ' places. Row 1 with bars 1940 long, 10 bars, 3 footings and diameter 12:
                 ' 58200 × 0.0000061654 × 144 = 51.67.
@@ -948,20 +948,20 @@ Partial Public Class Main_mong_don
                 Dim DaiDuoi As Decimal = lx - 2 * Cdaid
                 Dim DuongKinhD As Decimal = fax
                 Dim xx As Decimal = lx - 2 * Cdaid
-                Dim yy As Decimal = Round(ly / fay, 0)
+                Dim yy As Decimal = Math.Round(ly / fay, 0)
                 Dim zz As Decimal = yy * sl_mong_don
                 Dim sl1dm As Decimal = xx * zz
-                Dim xlm As Decimal = Round(sl1dm * he_so_tl * fax ^ 2, 2)
+                Dim xlm As Decimal = Math.Round(sl1dm * he_so_tl * fax ^ 2, 2)
                 Add_TK_Type1_Ex_MD(pthpms, psbl, 1, xx, DuongKinhD, yy, sl_mong_don)
                 Dim DaiDuoi2 As Decimal = ly - 2 * Cdaid
                 Dim DuongKinh As Decimal = a_fa_x
                 Dim xx2 As Decimal = ly - 2 * Cdaid
                 ' Row 2 is the mesh running the other way: length ly less cover, count
                 ' Round(lx / a_fa_y, 0).
-                Dim yy2 As Decimal = Round(lx / a_fa_y, 0)
+                Dim yy2 As Decimal = Math.Round(lx / a_fa_y, 0)
                 Dim zz2 As Decimal = yy2 * sl_mong_don
                 Dim sl1dm2 As Decimal = xx2 * zz2
-                Dim xlm2 As Decimal = Round(sl1dm2 * he_so_tl * a_fa_x ^ 2, 2)
+                Dim xlm2 As Decimal = Math.Round(sl1dm2 * he_so_tl * a_fa_x ^ 2, 2)
                 Add_TK_Type1_Ex_MD(pthpms, psbl - 90, 2, xx2, DuongKinh, yy2, sl_mong_don)
                 ' Column bar length is the section height plus anchorage less cover, and the
                 ' bottom leg DuongKinhXienMD is added for the mass. 1500 + 480 - 30 = 1950,
@@ -972,7 +972,7 @@ Partial Public Class Main_mong_don
                 Dim sl4d As Decimal = sl_fa_x_cc + sl_fa_y_cc
                 Dim zz4 As Decimal = sl4d * sl_mong_don
                 Dim sl1dm4 As Decimal = KC4h * zz4
-                Dim xlm4 As Decimal = Round(sl1dm4 * he_so_tl * fa_cc ^ 2, 2)
+                Dim xlm4 As Decimal = Math.Round(sl1dm4 * he_so_tl * fa_cc ^ 2, 2)
                 Add_TK_Type5_Ex_MD(pthpms, psbl - 180, 3, DuongKinhXienMD, L4, DuongKinh4, sl4d, sl_mong_don)
                 Dim xx6 As Decimal = ycotxxx - 2 * Cdaid
                 Dim yy6 As Decimal = xcotyyy - 2 * Cdaid
@@ -981,17 +981,17 @@ Partial Public Class Main_mong_don
                 ' Stirrup length is the perimeter inside cover plus 120 for the hooks, 60 each
                 ' (zz6). With ycot 300, xcot 400 and cover 30: (240 + 340) × 2 + 120 = 1280.
                 Dim zzz6 As Decimal = (xx6 + yy6) * 2 + 120
-                Dim sl_de4 As Decimal = Round((hdmxxx + hcmyyy + hcomxxx - 150) / a_fa_dai_cc, 0) + 1
+                Dim sl_de4 As Decimal = Math.Round((hdmxxx + hcmyyy + hcomxxx - 150) / a_fa_dai_cc, 0) + 1
                 Dim sl_de8 As Decimal = sl_de4 * sl_mong_don
                 Dim sl16 As Decimal = zzz6 * sl_de8
-                Dim xlm6 As Decimal = Round(sl16 * he_so_tl * fa_dai_cc ^ 2, 2)
+                Dim xlm6 As Decimal = Math.Round(sl16 * he_so_tl * fa_dai_cc ^ 2, 2)
                 Add_TK_Type13_Ex_MD(pthpms, psbl - 270, 4, xx6, yy6, zz6, DuongKinh6, sl_de4, sl_mong_don)
                 Dim aass As Decimal = 200
                 ' Every marker line of the type gets the tag MĐ-i, offset (-100, +100) from
                 ' its midpoint and 200 high. i is the same number used in the titles and
                 ' schedule.
                 For Each pl As Point3d In Thong_Ke_List(i).Point3dCollection
-                    Add_Text_M_SMText_LT_with_Height_Rotation1(pl.X - 100, pl.Y + 100, "MĐ-" & i, aass, 0)
+                    molDraw_ORGLT.Add_Text_M_SMText_LT_with_Height_Rotation1(pl.X - 100, pl.Y + 100, "MĐ-" & i, aass, 0)
                 Next
 
                 ' Sum of the four rounded masses of this type.

@@ -8,7 +8,7 @@ Partial Public Class Main_mong_don
     Dim DMS As New List(Of DuToan.DinhMuc)
     Public DKL As New List(Of DuToan.DinhMuc)
     Dim DGT As New List(Of DuToan.DinhMuc)
-    Public REGEDIT_MD As String = "HKEY_CURRENT_USER\Software\sxcad_cadtools.example\mong_don"
+    Public REGEDIT_MD As String = "HKEY_CURRENT_USER\Software\sxcad_altarix.com\mong_don"
     Public REGEDIT_MD_cu As String = "HKEY_CURRENT_USER\Software\sxCAD\mong_don"
 
     Dim x As Integer = 5

@@ -50,14 +50,14 @@ Partial Public Class Main_mong_don
             ' This order fixes which curve becomes a group's representative and the numbers shown
             ' in the detail rows.
             Dim orderListCV = listCV _
-                .OrderBy(Function(x) Math.Round(Coords.Center(x.Bounds.Value).X, 1)).ThenBy(Function(x) Math.Round(-Coords.Center(x.Bounds.Value).Y, 1)) _
+                .OrderBy(Function(x) Math.Round(Mat_Bang_Cot.Coords.Center(x.Bounds.Value).X, 1)).ThenBy(Function(x) Math.Round(-Mat_Bang_Cot.Coords.Center(x.Bounds.Value).Y, 1)) _
                 .Select(Function(x) New RecInfo(x)).ToList()
 
             Dim listRec As List(Of RecInfo) = New List(Of RecInfo)
             For Each rc In orderListCV
-                ' A curve whose center matches an earlier group through EqCenter is merged into
-                ' it. Count rises and the curve joins CVS. Otherwise it starts a new group.
-                Dim rcFind As RecInfo = listRec.FirstOrDefault(Function(r) r.EqCenter(rc))
+                ' A curve with the same footing sizes and steel as an earlier group (IsEquals) is
+                ' merged into it. Count rises and the curve joins CVS. Otherwise it starts a new group.
+                Dim rcFind As RecInfo = listRec.FirstOrDefault(Function(r) r.IsEquals(rc))
 
                 If rcFind IsNot Nothing Then
                     rcFind.Count += 1
@@ -93,7 +93,7 @@ Partial Public Class Main_mong_don
             Dim cpVAT As String = GetSetting(GetType(vallavan.DuToan.DinhMuc).GetType().Namespace, "Setting", "cpVAT", "8.0")
 
             ' DonGia is read from DKL only after Calculate has run with the three rate settings.
-            vallavan.DuToan.TinhDonGia.Calculate(DKL, DMS, DGT, vallavan.DuToan.TaiFileDinhMuc.CDouble(cpGT, 0), vallavan.DuToan.TaiFileDinhMuc.CDouble(cpLN, 0), vallavan.DuToan.TaiFileDinhMuc.CDouble(cpVAT, 0))
+            vallavan.DuToan.TinhDonGia.Calculate(DKL, DMS, DGT, vallavan.DuToan.TaiFileDinhMuc.CDouble2(cpGT, 0), vallavan.DuToan.TaiFileDinhMuc.CDouble2(cpLN, 0), vallavan.DuToan.TaiFileDinhMuc.CDouble2(cpVAT, 0))
 
             Dim list_don_gia As List(Of Double) = DKL.Select(Function(x) x.DonGia).ToList()
             Dim list_ma_hieu As List(Of String) = DKL.Select(Function(x) x.MaHieu).ToList()

@@ -30,7 +30,7 @@ Partial Public Class frm_MongBang
         Call Checkbox_ok()
         ' VB's And is not short-circuit, so both licence checks always run. The inputs lock only
         ' when both return False.
-        If Kiem_Tra_Ban_Quyen() = False And Kiem_Tra_Ban_Quyen1() = False Then
+        If VallavanGuardWrapper.KiemTraHDD() = False And VallavanGuardWrapper.KiemTraUSB() = False Then
             Me.txtB.Enabled = False
             Me.txtHD.Enabled = False
             Me.txtBD.Enabled = False

@@ -544,7 +544,7 @@ Partial Public Class frm_MongBang
 
         ' The member name is written rotated 90° in the merged first column, from the raw text
         ' without ToUnicode.
-        AddTextOk(-60, -210, "MÓNG " & txtTenCauKien.Text & " (SL: " & SoLuong & ")", 25, "LA.TEXT", 0.7, 90, pX_Bang, pY_Bang)
+        AddTextSXC(-60, -210, "MÓNG " & txtTenCauKien.Text & " (SL: " & SoLuong & ")", 25, "LA.TEXT", 0.7, 90, pX_Bang, pY_Bang)
 
         'Phần thép dọc 3.2
         Dim Fi_Mong_3_2 As Decimal = Fi_3_2
@@ -621,7 +621,7 @@ Partial Public Class frm_MongBang
             'Add thép gia cường dọc
             Add_TK_Type1_Ex_MD(pX_Bang, pY_Bang - 360, 5, TDai_7, Fi_Mong_7, Tong_S_Mong_7, SoLuong)
             'Add thép bổ sung
-            Add_TK_Type3_Ex_md(pX_Bang, pY_Bang - 450, 6, GT_to_mong_6_dai, GT_to_mong_6_ngang, Fi_to_mong_6_ngang, S_to_mong_6, SoLuong)
+            Add_TK_Type3_Ex_MB(pX_Bang, pY_Bang - 450, 6, GT_to_mong_6_dai, GT_to_mong_6_ngang, Fi_to_mong_6_ngang, S_to_mong_6, SoLuong)
 
         ElseIf cb_3_Lop2.Checked = True And cb_4_Lop2.Checked = False And cbThepBoSung.Checked = True Then
             'Add thép 3_2
@@ -629,7 +629,7 @@ Partial Public Class frm_MongBang
             'Add thép gia cường dọc
             Add_TK_Type1_Ex_MD(pX_Bang, pY_Bang - 450, 6, TDai_7, Fi_Mong_7, Tong_S_Mong_7, SoLuong)
             'Add thép bổ sung
-            Add_TK_Type3_Ex_md(pX_Bang, pY_Bang - 540, 7, GT_to_mong_6_dai, GT_to_mong_6_ngang, Fi_to_mong_6_ngang, S_to_mong_6, SoLuong)
+            Add_TK_Type3_Ex_MB(pX_Bang, pY_Bang - 540, 7, GT_to_mong_6_dai, GT_to_mong_6_ngang, Fi_to_mong_6_ngang, S_to_mong_6, SoLuong)
 
         ElseIf cb_3_Lop2.Checked = False And cb_4_Lop2.Checked = True And cbThepBoSung.Checked = True Then
             'Add thép 4_2
@@ -637,7 +637,7 @@ Partial Public Class frm_MongBang
             'Add thép gia cường dọc
             Add_TK_Type1_Ex_MD(pX_Bang, pY_Bang - 450, 6, TDai_7, Fi_Mong_7, Tong_S_Mong_7, SoLuong)
             'Add thép bổ sung
-            Add_TK_Type3_Ex_md(pX_Bang, pY_Bang - 540, 7, GT_to_mong_6_dai, GT_to_mong_6_ngang, Fi_to_mong_6_ngang, S_to_mong_6, SoLuong)
+            Add_TK_Type3_Ex_MB(pX_Bang, pY_Bang - 540, 7, GT_to_mong_6_dai, GT_to_mong_6_ngang, Fi_to_mong_6_ngang, S_to_mong_6, SoLuong)
 
         ElseIf cb_3_Lop2.Checked = True And cb_4_Lop2.Checked = True And cbThepBoSung.Checked = True Then
             'Add thép 3_2
@@ -647,7 +647,7 @@ Partial Public Class frm_MongBang
             'Add thép gia cường dọc
             Add_TK_Type1_Ex_MD(pX_Bang, pY_Bang - 540, 7, TDai_7, Fi_Mong_7, Tong_S_Mong_7, SoLuong)
             'Add thép bổ sung
-            Add_TK_Type3_Ex_md(pX_Bang, pY_Bang - 630, 8, GT_to_mong_6_dai, GT_to_mong_6_ngang, Fi_to_mong_6_ngang, S_to_mong_6, SoLuong)
+            Add_TK_Type3_Ex_MB(pX_Bang, pY_Bang - 630, 8, GT_to_mong_6_dai, GT_to_mong_6_ngang, Fi_to_mong_6_ngang, S_to_mong_6, SoLuong)
 
         End If
         '********************************************

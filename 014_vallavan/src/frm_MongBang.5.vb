@@ -10,7 +10,7 @@ Partial Public Class frm_MongBang
     ''' origin.
     ''' </summary>
     Public Sub VeDoanThang(ByVal X1 As Integer, ByVal Y1 As Integer, ByVal X2 As Integer, ByVal Y2 As Integer, ByVal la As String, ByVal Xo As Integer, ByVal Yo As Integer)
-        mdlMongBang.Addline(Xo + X1, Yo + Y1, Xo + X2, Yo + Y2, la)
+        Addline(Xo + X1, Yo + Y1, Xo + X2, Yo + Y2, la)
     End Sub
     ''' <summary>
     ''' Only Yes closes the form. No and Cancel both leave it open.

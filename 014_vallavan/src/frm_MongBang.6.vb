@@ -55,9 +55,9 @@ Partial Public Class frm_MongBang
         '----------------------------------
         Dim Tp As Decimal = SL_fa11 + 2 * (SL_fa21 + SL_fa31)
         Call KyHieuL(norlazo_ve1 + 30, Ycc1 - norlazo_ve1 - 30, 0, Ycc1 + 100, -300, Ycc1 + 100, "LA.DIM", 70, Tp & "%%c" & DK_fa11, "1", 70, 0.7, "LA.TEXT", pt.X, pt.Y)
-        Call AddDimok(0, -100, Xcc1, -100, 0, -250, 0, pt.X, pt.Y)
-        Call AddDimok(Xcc1 + 100, 0, Xcc1 + 100, Ycc1, Xcc1 + 100 + 150, 0, 90, pt.X, pt.Y)
-        Call AddTextok(-100, -500, "%%uCỔ CỘT " & ten_cc1, 100, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
+        Call AddDimSXC(0, -100, Xcc1, -100, 0, -250, 0, pt.X, pt.Y)
+        Call AddDimSXC(Xcc1 + 100, 0, Xcc1 + 100, Ycc1, Xcc1 + 100 + 150, 0, 90, pt.X, pt.Y)
+        Call AddTextSXC(-100, -500, "%%uCỔ CỘT " & ten_cc1, 100, "LA.TEXT", 0.7, 0, pt.X, pt.Y)
         'Ve mat cat co cot
         Dim X_Start_Point As Decimal = pt.X - 3000 - Xcc1
         Dim Y_Start_Point As Decimal = pt.Y
@@ -70,13 +70,13 @@ Partial Public Class frm_MongBang
         Call Addline1(500 + Xcc1, Hdam1, 500 + Xcc1, Hdam1 + L_cc1, "LA.BT", X_Start_Point, Y_start_point)
         Call Addline1(500, Hdam1 + L_cc1, 500 + Xcc1, Hdam1 + L_cc1, "LA.KHAC", X_Start_Point, Y_start_point)
         Call Addline1(500 + Xcc1, Hdam1 + L_cc1, 1000 + Xcc1, Hdam1 + L_cc1, "LA.KHAC", X_Start_Point, Y_start_point)
-        Call AddDimok(500, -100, 500 + Xcc1, -100, 0, -250, 0, X_Start_Point, Y_start_point)
-        Call AddDimok(-100, 0, -100, Hdam1, -250, 0, 90, X_Start_Point, Y_start_point)
-        Call AddDimok(100, Hdam1, -100, Hdam1 + L_cc1, -250, 0, 90, X_Start_Point, Y_start_point)
-        Call AddDimok(100, Hdam1 + L_cc1, -100, Hdam1 + L_cc1 + L_cc11, -250, 0, 90, X_Start_Point, Y_start_point)
+        Call AddDimSXC(500, -100, 500 + Xcc1, -100, 0, -250, 0, X_Start_Point, Y_start_point)
+        Call AddDimSXC(-100, 0, -100, Hdam1, -250, 0, 90, X_Start_Point, Y_start_point)
+        Call AddDimSXC(100, Hdam1, -100, Hdam1 + L_cc1, -250, 0, 90, X_Start_Point, Y_start_point)
+        Call AddDimSXC(100, Hdam1 + L_cc1, -100, Hdam1 + L_cc1 + L_cc11, -250, 0, 90, X_Start_Point, Y_start_point)
         ' The overall dimension to the neck top is pushed Cao_do_cm further out so it clears the
         ' chained dimensions.
-        Call AddDimok(-100, 0, -100, Hdam1 + L_cc1, -250 - Cao_do_cm, 0, 90, X_Start_Point, Y_start_point)
+        Call AddDimSXC(-100, 0, -100, Hdam1 + L_cc1, -250 - Cao_do_cm, 0, 90, X_Start_Point, Y_start_point)
         Dim Chieu_dai_ct_len As Decimal = 30
         Call ve_Thep_Doc_Co_Cot(500 + X_Start_Point + norlazo_ve1 - 250 + Chieu_dai_ct_len, Y_Start_Point + Chieu_dai_ct_len + norlazo_ve1, 500 + X_Start_Point + norlazo_ve1 - 250, Y_Start_Point + norlazo_ve1, 500 + X_Start_Point + norlazo_ve1 - 50, Y_Start_Point + norlazo_ve1, 500 + X_Start_Point + norlazo_ve1, Y_Start_Point + norlazo_ve1 + 50, 500 + X_Start_Point + norlazo_ve1, Y_Start_Point + Hdam1 + L_cc1 + L_cc11, 500 + X_Start_Point + norlazo_ve1 - Chieu_dai_ct_len, Y_Start_Point + Hdam1 + L_cc1 + L_cc11 - Chieu_dai_ct_len, "LA.TC", 0, 0.41421123542850447, 500 + X_Start_Point + Xcc1 / 2, Y_Start_Point, 500 + X_Start_Point + Xcc1 / 2, Y_Start_Point + 100)
         Dim X_Ngan As Decimal = Xcc1 - 2 * norlazo_ve1
@@ -95,18 +95,18 @@ Partial Public Class frm_MongBang
         Call KyHieuR(500 + Xcc1 - 150, norlazo_ve1 + 50, 500 + Xcc1 - 150, Hdam1 + 150, 500 + Xcc1 + 300, Hdam1 + 150, "LA.DIM", 70, "%%c" & DK_fa_dai1 & "a" & A_fa_dai1, "2", 70, 0.7, "LA.TEXT", X_Start_Point, Y_Start_Point)
         Call KyHieuL(500 + norlazo_ve1, Hdam1 + 400, 0 + 200, Hdam1 + 400, 200, Hdam1 + 400, "LA.DIM", 70, Tp & "%%c" & DK_fa11, "1", 70, 0.7, "LA.TEXT", X_Start_Point, Y_Start_Point)
         Call AddLeader(500 + Xcc1 - norlazo_ve1, Hdam1 + 400, 200, Hdam1 + 400, 200, Hdam1 + 400, "LA.DIM", X_Start_Point, Y_Start_Point)
-        Call AddTextok(200, -500, "%%uMẶT CẮT CỔ CỘT " & ten_cc1, 100, "LA.TEXT", 0.7, 0, X_Start_Point, Y_Start_Point)
-        Call AddTextok(400, -700, "%%u(Số lượng: " & So_luong_cc1 & ")", 100, "LA.TEXT", 0.7, 0, X_Start_Point, Y_Start_Point)
+        Call AddTextSXC(200, -500, "%%uMẶT CẮT CỔ CỘT " & ten_cc1, 100, "LA.TEXT", 0.7, 0, X_Start_Point, Y_Start_Point)
+        Call AddTextSXC(400, -700, "%%u(Số lượng: " & So_luong_cc1 & ")", 100, "LA.TEXT", 0.7, 0, X_Start_Point, Y_Start_Point)
         ' The CAODO block is named here before the Insert_Block1 calls that place it.
         Call NewProject("CAODO", "Data\Template.dwg")
         Call Insert_Block1(1000 + Xcc1, 0, "CAODO", X_Start_Point, Y_Start_Point)
         ' Level marks run bottom to top: beam bottom gets Cao_do_3, beam top gets Cao_do_2, and
         ' neck top gets Cao_do_1. %%p prints the plus-minus sign.
-        Call AddTextok(1000 + Xcc1 + 107, 62, Cao_do_3.Text, 70, "LA.TEXT", 0.7, 0, X_Start_Point, Y_Start_Point)
+        Call AddTextSXC(1000 + Xcc1 + 107, 62, Cao_do_3.Text, 70, "LA.TEXT", 0.7, 0, X_Start_Point, Y_Start_Point)
         Call Insert_Block1(1000 + Xcc1, Hdam1, "CAODO", X_Start_Point, Y_Start_Point)
-        Call AddTextok(1000 + Xcc1 + 107, Hdam1 + 62, Cao_do_2.Text, 70, "LA.TEXT", 0.7, 0, X_Start_Point, Y_Start_Point)
+        Call AddTextSXC(1000 + Xcc1 + 107, Hdam1 + 62, Cao_do_2.Text, 70, "LA.TEXT", 0.7, 0, X_Start_Point, Y_Start_Point)
         Call Insert_Block1(1000 + Xcc1, Hdam1 + L_cc1, "CAODO", X_Start_Point, Y_Start_Point)
-        Call AddTextok(1000 + Xcc1 + 107, Hdam1 + L_cc1 + 62, "%%p" & Cao_do_1.Text, 70, "LA.TEXT", 0.7, 0, X_Start_Point, Y_Start_Point)
+        Call AddTextSXC(1000 + Xcc1 + 107, Hdam1 + L_cc1 + 62, "%%p" & Cao_do_1.Text, 70, "LA.TEXT", 0.7, 0, X_Start_Point, Y_Start_Point)
         'Ve Tieu Chuan
         '----------------------------------
         Dim Xts As Decimal = pt.X - 440 + 150
@@ -130,7 +130,7 @@ Partial Public Class frm_MongBang
             Call Addline1(705, -90 * i, 1740, -90 * i, "LA.BT", Xts, Yts)
         Next
         Call Addline1(-150, -90, 1740, -90, "LA.BT", Xts, Yts)
-        Call AddTextok(-150 + 90, -160 + 90, ten_cc1 & " (SL: " & So_luong_cc1 & ")", 25, "LA.TEXT", 0.7, 90, Xts, Yts)
+        Call AddTextSXC(-150 + 90, -160 + 90, ten_cc1 & " (SL: " & So_luong_cc1 & ")", 25, "LA.TEXT", 0.7, 90, Xts, Yts)
         Dim So_luong_dam As Decimal = So_luong_cc1
         Dim Duong_Kinh_Ch As Decimal = 0.00000616537558266997D
         Dim KC_dai_thep_cc_dai As Decimal = Hdam1 + L_cc1 + L_cc11 - norlazo_ve1

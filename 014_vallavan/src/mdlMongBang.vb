@@ -4,14 +4,13 @@ Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Geometry
 Imports Application = Autodesk.AutoCAD.ApplicationServices.Core.Application
 
-Module mdlMongBang
+Partial Public Class frm_MongBang
     ''' <summary>
-    ''' Module fields are shared by every caller for as long as the add-in is loaded, so values set
-    ''' by one command remain for the next.
+    ''' The footing values frm_MongBang reads (its own h1, h2 serve as H1, H2); each form holds its own.
     ''' </summary>
     Public TenCauKien As String ' String of name
     Public SoLuong As Int32
-    Public Lm, Bm, B1, H1, H2, HD, BD, CDM As Decimal
+    Public Lm, Bm, B1, HD, BD, CDM As Decimal
 
     Public Fi_1, A_1, Fi_2, A_2, SL_3_1, Fi_3_1, SL_3_2, Fi_3_2, SL_4_1, Fi_4_1, SL_4_2, Fi_4_2, Fi_5, A_5, SL_6, Fi_6, Fi_7, A_7 As Decimal
 
@@ -269,7 +268,7 @@ Module mdlMongBang
                     acText.Position = New Point3d(x1, y1, 0)
                     ' The style table indexer throws when "S.STEXT" is missing. The Catch then
                     ' writes the message and no text is added.
-                    mdl2.SET_TEXT_STYLEc(acText, acTextstyletbl("S.STEXT"))
+                    Ve_Cot.mdl2.SET_TEXT_STYLE(acText, acTextstyletbl("S.STEXT"))
                     acText.Height = Height
                     acText.TextString = NameText
                     acText.Layer = LayerStyle
@@ -301,7 +300,7 @@ Module mdlMongBang
                     Dim acText As New DBText
                     acText.SetDatabaseDefaults()
                     acText.Position = New Point3d(x1 + X0, y1 + y0, 0)
-                    mdl2.SET_TEXT_STYLEc(acText, acTextstyletbl("S.STEXT"))
+                    Ve_Cot.mdl2.SET_TEXT_STYLE(acText, acTextstyletbl("S.STEXT"))
                     acText.Height = Height
                     acText.TextString = NameText
                     acText.Layer = LayerStyle
@@ -927,4 +926,4 @@ Module mdlMongBang
         End Using
     End Sub
 
-End Module
+End Class

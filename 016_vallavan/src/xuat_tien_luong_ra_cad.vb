@@ -3,7 +3,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 
 ''' <summary>
-''' Draws the quantity (tiên lượng) tables of XTL1_VALLAVAN's "Xuất ra AutoCAD" output: one row a
+''' Draws the quantity (tiên lượng) tables of XTL1_VALLAVAN's "Xuất ra AutoCAD" output and of TLMD_SXCAD: one row a
 ''' work item, with its explanation (the formula with its result) and its quantity, top-left corner
 ''' at the picked point, through the project's table drawing (GetInsertTables.CreateTable).
 ''' </summary>
@@ -27,6 +27,21 @@ Module xuat_tien_luong_ra_cad
         hang.Add({"3. Sản xuất và lắp dựng cốt thép móng băng (kg)", dgThep, klThep})
         Nhom(hang, "4. Bê tông móng băng đá 1x2 mác ...# (m3)", klBeTong, "- Bê tông ", {"đế móng", "cánh móng", "dầm móng", "cổ cột móng", "giằng móng"},
              {btDe, btCanh, btDam, btCo, btGiang})
+        VeBang(x, y, TIEU_DE & ten, hang)
+    End Sub
+
+    ''' <summary>
+    ''' Single footing (TLMD_SXCAD, one table a footing type): excavation, formwork of base and neck
+    ''' and their total, the steel mass, concrete of base, slope and neck and their total. loai is the
+    ''' caller's table kind (3).
+    ''' </summary>
+    Public Sub EX_DT_MDON(x As Double, y As Double, loai As Integer, ten As String, daoDat As String, klDaoDat As String,
+                          vkDe As String, vkCo As String, klVanKhuon As String, dgThep As String, klThep As String,
+                          btDe As String, btVat As String, btCo As String, klBeTong As String)
+        Dim hang As New List(Of String()) From {New String() {"1. Đào đất hố móng (m3)", daoDat, klDaoDat}}
+        Nhom(hang, "2. Ván khuôn móng (m2)", klVanKhuon, "- Ván khuôn ", {"đế móng", "cổ móng"}, {vkDe, vkCo})
+        hang.Add({"3. Sản xuất và lắp dựng cốt thép móng (kg)", dgThep, klThep})
+        Nhom(hang, "4. Bê tông móng đá 1x2 mác ...# (m3)", klBeTong, "- Bê tông ", {"đế móng", "vát móng", "cổ móng"}, {btDe, btVat, btCo})
         VeBang(x, y, TIEU_DE & ten, hang)
     End Sub
 

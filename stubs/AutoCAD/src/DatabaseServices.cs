@@ -884,7 +884,8 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public void Add(TypedValue v) => values.Add(v);
         public void Add(object v) => values.Add((TypedValue)v);
         public TypedValue[] AsArray() => values.ToArray();
-        public IEnumerator<TypedValue> GetEnumerator() => values.GetEnumerator();
+        public ResultBufferEnumerator GetEnumerator() => new ResultBufferEnumerator(values);
+        IEnumerator<TypedValue> IEnumerable<TypedValue>.GetEnumerator() => values.GetEnumerator();
         IEnumerator IEnumerable.GetEnumerator() => values.GetEnumerator();
         public ResultBufferEnumerator GetResultBufferEnumerator() => new ResultBufferEnumerator(values);
         public override string ToString() => "(" + string.Join(")(", values.Select(v => v.TypeCode + "," + v.Value)) + ")";

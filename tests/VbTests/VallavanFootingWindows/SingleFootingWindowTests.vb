@@ -1,0 +1,147 @@
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports AcStandIn
+Imports vallavan
+
+' 014's footing windows: the single footing (Main_mong_don: VMD_SXCAD1, XMD_SXCAD1, TLMD_SXCAD, CML) and
+' the strip footing (frm_MongBang: DRAWMONGBANG11), filled and clicked as a user does, on a drawing that
+' holds what the product's template and setup give it (layers, S.STEXT, S.DIM25, the setup's styles).
+<Collection("vallavan")>
+Public Class SingleFootingWindowTests
+    Inherits DrawingTests
+
+    Public Sub New()
+        Khoi_Tao_sxcad()
+        Draw("layer LA.BT", "layer LA.KHAC", "layer LA.TEXT", "layer LA.DIM", "layer LA.TC", "layer LA.TD", "layer LA.MC",
+             "layer LA.TRUC", "layer LA.DUT", "layer LA.TEXT.MC", "style S.STEXT", "dimstyle S.DIM25 textstyle=S.STEXT")
+    End Sub
+
+    ' "Vẽ MB 1 móng" of the VMD_SXCAD1 window: a centred 2000 x 1800 footing (lean concrete 100, heights 300,
+    ' 250 and 1200), 400 x 300 column, at 0,0.
+    Private Shared Sub DrawFooting()
+        Ui.OnShown(Of Main_mong_don)(
+            Sub(f)
+                For Each kv In {({"txt_Xmong", "2000"}), ({"txt_Ymong", "1800"}), ({"txt_Xcot1", "400"}), ({"txt_Ycot1", "300"}),
+                                ({"txt_Btl", "100"}), ({"txt_Hdm1", "300"}), ({"txt_Hcm", "250"}), ({"txt_Hcom", "1200"})}
+                    Ui.Ctl(f, kv(0)).Text = kv(1)
+                Next
+                CType(Ui.Ctl(f, "rdo_Dung_Tam"), Windows.Forms.RadioButton).Checked = True
+                Host.AddAnswers({"0,0"})
+                Ui.Click(Ui.Ctl(f, "btn_vemong"))
+            End Sub)
+        Call New Main_mong_don().Ve_Mong_Don()
+    End Sub
+
+    Private Shared Function Texts() As List(Of String)
+        Return Ents(Of DBText)().Select(Function(t) t.TextString).ToList()
+    End Function
+
+    ' TLMD_SXCAD: one take-off table a footing type, from the data line the window drew: excavation
+    ' widened by the lean concrete, formwork of base and neck, concrete of base, slope (a frustum) and neck.
+    <Fact>
+    Public Sub TLMD_tabulates_the_footing_drawn_by_the_window()
+        DrawFooting()
+        Host.AddAnswers({"all", "5000,0"})
+        Main_mong_don.xuat_tien_luong_mong_don()
+
+        Dim t = Texts()
+        Assert.Contains("BẢNG TIÊN LƯỢNG DỰ TOÁN MÓNG MĐ1", t)
+        Assert.Contains("1*2.2*2*0.1 = 0.44", t)
+        Assert.Equal("3.96", t(t.IndexOf("2. Ván khuôn móng (m2)") + 1))
+        Assert.Contains("1*(0.25/6)*(2*1.8+(2+0.5)*(1.8+0.4)+0.5*0.4) = 0.388", t)
+        Assert.Equal("1.612", t(t.IndexOf("4. Bê tông móng đá 1x2 mác ...# (m3)") + 1))
+    End Sub
+
+    ' XMD_SXCAD1 (the footing statement) writes the MONG_DON line, which XTL1_VALLAVAN's single-footing
+    ' Excel take-off reads: excavation, concrete and the steel mass the line carries.
+    <Fact>
+    Public Sub XMD_writes_the_MONG_DON_line_that_XTL1_exports()
+        DrawFooting()
+        Host.AddAnswers({"all", "0,-10000"})
+        Call New Main_mong_don().Xuat_Mong_Don()
+        Dim line = Ents(Of Line)().Single(Function(l) l.GetXDataForApplication("MONG_DON") IsNot Nothing)
+        Dim data = CStr(line.GetXDataForApplication("MONG_DON").AsArray()(1).Value).Split("^"c)
+        Assert.Equal({"100", "2000", "1800", "300", "250", "1200", "400", "300"}, data.Take(8))
+
+        Dim file = Path.Combine(Path.GetTempPath(), "md_" & Guid.NewGuid().ToString("N") & ".xls")
+        Assert.NotNull(GetType(Microsoft.Office.Interop.Excel.Application).Assembly)   ' the Excel stand-in, found by its ProgId
+        Host.StartDialogDriver()
+        Host.AddAnswers({"all", "file " & file})
+        Using f As New Xuat_Tien_luong_main()
+            f.rdo_mong_don.Checked = True
+            f.Xuat_excel.Checked = True
+            Ui.Click(f.btn_thuc_hien)
+        End Using
+        Using wb As New ClosedXML.Excel.XLWorkbook(IO.File.OpenRead(file))
+            Dim ws = wb.Worksheet(1)
+            Assert.Equal(0.44, ws.Cell("D5").GetDouble(), 6)
+            Assert.Equal(1.612, ws.Cell("D14").GetDouble(), 6)
+            Assert.Equal(CDbl(data(8)), ws.Cell("D22").GetDouble(), 6)
+        End Using
+        IO.File.Delete(file)
+    End Sub
+
+    ' An offset placement puts the column against the footing's edge: with "lệch X" its far side from
+    ' the axis is the axis position, so the plan's column ends at the footing's right edge (2000).
+    <Fact>
+    Public Sub Offset_in_X_puts_the_column_against_the_edge()
+        Ui.OnShown(Of Main_mong_don)(
+            Sub(f)
+                Ui.Ctl(f, "txt_Xmong").Text = "2000"
+                Ui.Ctl(f, "txt_Xcot1").Text = "400"
+                CType(Ui.Ctl(f, "rdo_Lech_X"), Windows.Forms.RadioButton).Checked = True
+                Assert.Equal("1000", Ui.Ctl(f, "txt_X11").Text)
+                CType(Ui.Ctl(f, "rdo_Dung_Tam"), Windows.Forms.RadioButton).Checked = True
+                Assert.Equal("200", Ui.Ctl(f, "txt_X11").Text)
+                f.Close()
+            End Sub)
+        Call New Main_mong_don().Ve_Mong_Don()
+    End Sub
+
+    ' CML: the LA.* layers take the colours kept under the window's key; "Mặc định" keeps the defaults.
+    <Fact>
+    Public Sub CML_colours_the_layers_as_kept()
+        Ui.OnShown(Of Main_mong_don)(
+            Sub(f)
+                Ui.Click(Ui.Ctl(f, "btn_mac_dinh_md"))
+                f.Close()
+            End Sub)
+        Call New Main_mong_don().Ve_Mong_Don()
+        Call New Main_mong_don().SetLayerColor_MD()
+
+        Dim lt = CType(Db().LayerTableId.GetObject(OpenMode.ForRead), LayerTable)
+        Dim rgb = Function(n As String) CType(lt(n).GetObject(OpenMode.ForRead), LayerTableRecord).Color.ColorValue
+        Assert.Equal(Drawing.Color.FromArgb(255, 0, 255).ToArgb(), rgb("LA.MC").ToArgb())
+        Assert.Equal(Drawing.Color.FromArgb(255, 127, 0).ToArgb(), rgb("LA.TD").ToArgb())
+        Assert.Equal(Drawing.Color.FromArgb(0, 255, 191).ToArgb(), rgb("LA.TEXT.MC").ToArgb())
+    End Sub
+
+    ' DRAWMONGBANG11: the strip footing's section (base 1600, web 400 on the axis 800 from the right
+    ' edge), its length from the axes (A at 0, B at 6000) and its bar schedule.
+    <Fact>
+    Public Sub DRAWMONGBANG11_draws_the_section_over_the_axes()
+        Blocks({"CAODO", "TIEUDE.BTKD"})
+        Blocks(BarShapes(20))
+        Ui.OnShown(Of frm_MongBang)(
+            Sub(f)
+                f.mc_thuong.Checked = True
+                f.Thong_thuong.Checked = True
+                For Each kv In {({"txtTenCauKien", "MB1"}), ({"txtB", "1600"}), ({"txtBD", "400"}), ({"txt_phu_mc_mb", "800"}), ({"txtH1", "300"}),
+                                ({"txtH2", "200"}), ({"txtHD", "900"}), ({"txt_TrucMB", "A"}), ({"txt_RongCotMB", "300"}), ({"txt_KhoangCach", "0"})}
+                    Ui.Ctl(f, kv(0)).Text = kv(1)
+                Next
+                Ui.Click(f.btn_ThemTrucMB)
+                f.txt_KhoangCach.Text = "6000"
+                Ui.Click(f.btn_ThemTrucMB)
+                Host.AddAnswers({"0,0"})
+                Ui.Click(f.btnVe)
+            End Sub)
+        Call New frm_MongBang().Ve_Mong_Bang()
+
+        Dim bt = Ents(Of Line)().Where(Function(l) l.Layer = "LA.BT").Select(Function(l) l.StartPoint.ToString() & " " & l.EndPoint.ToString()).ToList()
+        Assert.Contains("(1600,0,0) (0,0,0)", bt)
+        Assert.Contains("(600,500,0) (600,900,0)", bt)
+        Assert.Contains("%%uMÓNG MB1 (SL: 1)L= 6 m", Texts())
+        Dim bar1 = Ents(Of BlockReference)().Select(Function(b) Atts(b)).First(Function(a) a.ContainsKey("SH") AndAlso a("SH") = "1")
+        Assert.Equal("1550", bar1("L2"))
+    End Sub
+End Class
