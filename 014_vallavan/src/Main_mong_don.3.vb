@@ -279,7 +279,7 @@ Partial Public Class Main_mong_don
         End If
         ' Ground level is saved on every draw, so it overrides the default written just above.
         My.Computer.Registry.SetValue(REGEDIT_MD, "cao_do_tu_nhien", txt_cao_do_tu_nhien.Text)
-        Khoi_Tao_Moi_Truong_Do_Hoa()
+        Khoi_Tao_Moi_Truong_Do_Hoa_LT()
         VeMbMD()
     End Sub
 

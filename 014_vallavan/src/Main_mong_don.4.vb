@@ -136,7 +136,7 @@ Partial Public Class Main_mong_don
         Dim up As New Active_main
         Dim c1 As Boolean = up.Kiem_Tra_Ban_Quyen99
         If c1 = True Then
-            Call Khoi_Tao_Moi_Truong_Do_Hoa()
+            Call Khoi_Tao_Moi_Truong_Do_Hoa_LT()
             Call Create_Dim_Style_Sub()
             ' The form is closed after export, so this instance is not used again. The final
             ' layer-colour call still runs after Close.

@@ -20,7 +20,7 @@ Partial Public Class frm_MongBang
         ' check below exits.
         SaveAllSettings("sxCAD\mong_bang", Me)
         '--Phần vẽ chi tiết móng băng
-        Khoi_Tao_Moi_Truong_Do_Hoa()
+        Khoi_Tao_Moi_Truong_Do_Hoa_LT()
         ' The dimension style is created before the first AddDim call.
         Create_Dim_Style_Sub()
         '--Lấy giá trị của chiều dài móng

@@ -5,7 +5,7 @@ Partial Public Class frm_MongBang
     Inherits System.Windows.Forms.Form
 
     Private Sub VE_CO_COT_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles VE_CO_COT.Click
-        Call Khoi_Tao_Moi_Truong_Do_Hoa()
+        Call Khoi_Tao_Moi_Truong_Do_Hoa_LT()
         Call Create_Dim_Style_Sub()
         ' Every name in this list without its own As takes the type of the next As clause, so all
         ' but ten_cc1 are Decimal. Each Text converts implicitly, and a blank or non-numeric box

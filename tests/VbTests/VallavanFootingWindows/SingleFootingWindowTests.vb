@@ -119,8 +119,6 @@ Public Class SingleFootingWindowTests
     ' edge), its length from the axes (A at 0, B at 6000) and its bar schedule.
     <Fact>
     Public Sub DRAWMONGBANG11_draws_the_section_over_the_axes()
-        Blocks({"CAODO", "TIEUDE.BTKD"})
-        Blocks(BarShapes(20))
         Ui.OnShown(Of frm_MongBang)(
             Sub(f)
                 f.mc_thuong.Checked = True
