@@ -220,11 +220,8 @@ Namespace Global.Reinforced_Concrete_Beam.Tests
             Assert.Equal(160, Config_Bar_Capacity_List(1).A_B)
             Assert.Equal(Return_CONFIG_Bar_Capacity_ID_by_Name(Return_CONFIG_Bar_Capacity_Name_by_ID(3)), Config_Bar_Capacity_List(1).B_Bar_Capacity_Case)
             Assert.Equal(220, Config_Bar_Capacity_List(2).A_B)
-            VbTests.Ui.OnShown(Of frmBarCapacity)(Sub(f)
-                                                      f.butDefault.PerformClick()
-                                                      f.butOK.PerformClick()
-                                                  End Sub)
-            VbTests.Ui.Click(Main.Button2)
+            ' The stored setup goes, as on a new install (the beam drawings take the program's defaults then).
+            File.Delete(Path.Combine(Path.GetDirectoryName(GetType(frmMain).Assembly.Location), "Data", "cbd1.arx"))
         End Sub
         <Fact>
         Sub Copy_from_plan_needs_another_plan_and_a_chosen_beam()

@@ -78,14 +78,14 @@ Partial Public Class BeamsTests
 
     ' The copy (axis 1 at X 0) is cut right of axis 2 (3900): its bars, exploded into lines, end at the
     ' break line, the break length (6 x the drawing scale) past the support face (4010), beside which
-    ' the labels read the bars as drawn: 4Ø20 mark 1 (bottom) and 2Ø18 mark 2 (top).
+    ' the labels read the bars as drawn: 3Ø20 mark 1 (bottom) and 2Ø18 mark 2 (top).
     Private Shared Sub CutRightOfAxis2(copy As List(Of Entity))
         Dim cut = 4010 + SYS_Break_At_Lenght
         Dim bars = copy.OfType(Of Line)().Where(Function(l) l.Layer = LA_TC()).ToList()
         Assert.Equal(2, bars.Count)
         Assert.All(bars, Sub(l) Assert.Equal(cut, Math.Max(l.StartPoint.X, l.EndPoint.X), 3))
         Dim labels = copy.OfType(Of DBText)().Where(Function(t) t.Position.X > cut AndAlso (t.TextString.Contains("%%c") OrElse IsNumeric(t.TextString)))
-        Assert.Equal({"1", "2", "2%%c18", "4%%c20"}, labels.Select(Function(t) t.TextString).OrderBy(Function(t) t))
+        Assert.Equal({"1", "2", "2%%c18", "3%%c20"}, labels.Select(Function(t) t.TextString).OrderBy(Function(t) t))
     End Sub
 
     ' doitenmatcat_1 over the whole drawing: the beam's section marks ("1" at each cut) and the title
