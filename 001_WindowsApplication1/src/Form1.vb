@@ -366,18 +366,18 @@ Partial Public Class Form1
         txt_Dien_tich_cot.Text = Math.Round(Val(txt_Tong_tai_trong.Text) / (Rb * 1000) * 100 * 100, 0)
         ' Height comes from area / width, then width is rebuilt from that rounded height, so the
         ' width can drift. Example: area 166, width 20 gives height 8.3, shown as 8. Width then
-        ' becomes 166 / 8 = 20.75, shown as 21. A zero or empty width gives 0 for both (the two
-        ' boxes' handlers).
+        ' becomes 166 / 8 = 20.75, shown as 21. Val returns Double here, so a zero or empty width
+        ' gives a non-finite result instead of an exception.
         txt_H_cot.Text = Math.Round(Val(txt_Dien_tich_cot.Text) / Val(txt_B_cot.Text), 0)
         txt_B_cot.Text = Math.Round(Val(txt_Dien_tich_cot.Text) / Val(txt_H_cot.Text), 0)
     End Sub
 
     Private Sub txt_B_cot_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txt_B_cot.TextChanged
-        txt_H_cot.Text = If(Val(txt_B_cot.Text) = 0, 0, Math.Round(Val(txt_Dien_tich_cot.Text) / Val(txt_B_cot.Text), 0))
+        txt_H_cot.Text = Math.Round(Val(txt_Dien_tich_cot.Text) / Val(txt_B_cot.Text), 0)
     End Sub
 
     Private Sub txt_H_cot_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txt_H_cot.TextChanged
-        txt_B_cot.Text = If(Val(txt_H_cot.Text) = 0, 0, Math.Round(Val(txt_Dien_tich_cot.Text) / Val(txt_H_cot.Text), 0))
+        txt_B_cot.Text = Math.Round(Val(txt_Dien_tich_cot.Text) / Val(txt_H_cot.Text), 0)
     End Sub
 
     'Form overrides dispose to clean up the component list.

@@ -94,8 +94,8 @@ Module MDL
             ' The rounded values are summed so the ratio matches the areas shown.
             Dim tongAs_Asc As Decimal = Math.Round(STR_DIEN_TICH.A_As * 10000, 2) + Math.Round(STR_DIEN_TICH.B_Asc * 10000, 2)
             ' B 200, H 400 and a 40 give 20 × 36 = 720 cm², so 6 cm² of steel shows as 0.83 %. A B
-            ' of 0, or H equal to a, leaves no section: the ratio shows 0.
-            Dim AA As Decimal = If(M_B = 0 OrElse M_H = M_a, 0, tongAs_Asc / (M_B / 10 * ((M_H - M_a) / 10)))
+            ' of 0, or H equal to a, divides by zero and throws.
+            Dim AA As Decimal = tongAs_Asc / (M_B / 10 * ((M_H - M_a) / 10))
             Dim str_DanhGia_HL_Thep As Decimal = Math.Round(AA * 100, 2)
             Dim str_KQ_Danh_gia_HL_Thep As String = ""
 
@@ -247,7 +247,7 @@ Module MDL
             .txtBeam2_Asc.Text = Math.Round(STR_ReturnData.B_Asc * 10000, 2)
 
             Dim tongAs_Asc As Decimal = Math.Round(STR_ReturnData.A_As * 10000, 2) + Math.Round(STR_ReturnData.B_Asc * 10000, 2)
-            Dim AA As Decimal = If(B_LTT_B = 0 OrElse B_LTT_H = B_LTT_a, 0, tongAs_Asc / (B_LTT_B / 10 * ((B_LTT_H - B_LTT_a) / 10)))
+            Dim AA As Decimal = tongAs_Asc / (B_LTT_B / 10 * ((B_LTT_H - B_LTT_a) / 10))
             Dim str_DanhGia_HL_Thep As Decimal = Math.Round(AA * 100, 2)
             Dim str_KQ_Danh_gia_HL_Thep As String = ""
 

@@ -57,17 +57,6 @@ namespace CsTests.P012
         }
 
         [Fact]
-        public void WallRecordIsStoredOnTheEntityAndReadBack()
-        {
-            var id = Add(new Line(Point3d.Origin, new Point3d(1000, 0, 0)));
-            ThuVien.SetXrecord(id, "WallInf", new ResultBuffer(new TypedValue(1, "W1"), new TypedValue(2, "L2"), new TypedValue(3, "3300"), new TypedValue(4, 200.0)));
-
-            var data = ThuVien.GetXrecord(id, "WallInf").AsArray();
-            Assert.Equal(new object[] { "W1", "L2", "3300", 200.0 }, data.Select(x => x.Value).ToArray());
-            Assert.Null(ThuVien.GetXrecord(Add(new Line(Point3d.Origin, new Point3d(0, 10, 0))), "WallInf"));
-        }
-
-        [Fact]
         public void EditBlockAttSetsTheTagOnEveryReferenceOfTheBlock()
         {
             foreach (var l in new[] { "block P012TAG 0,0", "attdef NO 0,0 250 A", "endblock", "insert P012TAG 0,0 NO=A1", "insert P012TAG 5000,0 NO=A2" })

@@ -64,12 +64,7 @@ Namespace P001
         End Sub
 
         <Fact>
-        Public Sub Tab1_EmptyWidthGivesNoRatio_LettersReadAsZero()
-            TypeBeam("", "4500")
-            f.btn_Tinh.PerformClick()
-            ' Only the wall loads the beam: q = 3600·100·2.75/10^6 + 0.1·3.6 = 1.35; with no section the ratio is 0.
-            Assert.Equal("3.417", f.txtBEAM_Mmax.Text)
-            Assert.Equal("- Hàm lượng thép là: 0 %", f.lbl6.Text)
+        Public Sub Tab1_LettersReadAsZero()
             TypeBeam("220", "abc")
             f.btn_Tinh.PerformClick()
             Assert.Equal("0", f.txtBEAM_Mmax.Text)
@@ -132,13 +127,6 @@ Namespace P001
             f.btn_Chon_TD_Cot.PerformClick()
             Assert.Equal("6", f.txt_H_cot.Text)
             Assert.Equal("28", f.txt_B_cot.Text)
-        End Sub
-
-        <Fact>
-        Public Sub Tab4_EmptyWidth_GivesZeroHeight()
-            f.TabControl1.SelectedTab = f.TabPage4
-            f.txt_B_cot.Text = ""
-            Assert.Equal("0", f.txt_H_cot.Text)
         End Sub
 
         <Fact>

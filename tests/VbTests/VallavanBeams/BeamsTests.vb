@@ -69,8 +69,6 @@ Partial Public Class BeamsTests
         Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\sxcad_altarix.com", True)?.DeleteValue("Bdam", False)
         DrawBeam()
         Dim file = Path.Combine(Ui.TempFolder(), "dam.xls")
-        ' Excel runs beside AutoCAD: CreateObject finds the Excel stand-in among the loaded assemblies.
-        Dim excel = GetType(Microsoft.Office.Interop.Excel.Application).Assembly
         ' The save dialog opens while the form loads: the host's dialog driver answers it, as in the runner.
         Host.StartDialogDriver()
         Host.AddAnswers({"all", "file " & file, "close"})

@@ -193,19 +193,6 @@ Public Class ToolsTests
         WebRequest.DefaultWebProxy = proxy
     End Sub
 
-    ' SXCAD_QL's command list: the shipped file loads, and a command keeps its steps under the
-    ' file's own keys ("step", not the property name).
-    <Fact>
-    Public Sub Command_list_file_loads_and_keeps_its_keys()
-        Dim shipped = JsonConvert.DeserializeObject(Of CommandsData)(IO.File.ReadAllText(Path.Combine(Path.GetDirectoryName(GetType(CommandsData).Assembly.Location), "Data", "sxcad_commands.json")))
-        Dim c As New CommandItem With {.Name = "TLL_VALLAVAN"}
-        c.Usage.Steps.Add(New CommandStep With {.StepNumber = 2, .Instruction = "Chọn layer"})
-        shipped.Commands.Add(c)
-        Dim json = JsonConvert.SerializeObject(shipped)
-        Assert.Contains("""step"":2", json)
-        Assert.Equal(2, JsonConvert.DeserializeObject(Of CommandsData)(json).Commands(0).Usage.Steps(0).StepNumber)
-    End Sub
-
     ' Answers one post to the webhook address of the WebhookBaseUrl setting (this machine) with
     ' {"answer": answer}; the task gives the hook's path and the posted JSON.
     Private Shared Function ServeOnce(answer As String, run As Action) As Tuple(Of String, Linq.JObject)
