@@ -207,11 +207,11 @@ namespace lorlaVik.Controls
                 var res = Gets.GetLayerName(false);
                 if (res != "") TB.Text = res;
             }
-            else if (cpt == PickType.GetFile || cpt == PickType.OpenFilesDia)
+            else if (cpt == PickType.GetFile)
             {
-                var res = Files.GetPath(kpath, this.Name, cpt == PickType.OpenFilesDia, "", TB.Text, b.Name.Any("2") ? this.Filter2 : this.Filter1);
-                // GetFile keeps the first returned path; OpenFilesDia keeps every chosen file, joined by "|".
-                if (res.Any()) TB.Text = cpt == PickType.OpenFilesDia ? string.Join("|", res) : res.FirstOrDefault();
+                var res = Files.GetPath(kpath, this.Name, false, "", TB.Text, b.Name.Any("2") ? this.Filter2 : this.Filter1);
+                // Only the first returned path is used when several come back.
+                if (res.Any()) TB.Text = res.FirstOrDefault();
             }
             else if (cpt == PickType.Clear) TB.Text = "";
         }

@@ -25,7 +25,7 @@ namespace lorlaVik.Controls
             grid.Children.Add(CBList);
             Grid.SetColumn(BTN, 1);
             BTN.Visibility = Visibility.Collapsed;
-            BTN.MouseLeftButtonUp += (s, e) => PickText();
+            BTN.MouseLeftButtonUp += (s, e) => { if (pickType == PickType.Textstring) PickText(); };
             grid.Children.Add(BTN);
             Content = grid;
             var check = new FrameworkElementFactory(typeof(CheckBox));
@@ -63,7 +63,10 @@ namespace lorlaVik.Controls
             if (store) Store();
             else { Value = string.Join(Splitter, Values); CBList.Text = Value; }
         }
-        /// <summary>Shows the pick button beside the list; a pick of a text checks (or adds) its string.</summary>
+        /// <summary>
+        /// Shows the pick button beside the list. With Textstring a pick of a text checks (or adds) its
+        /// string; with other types (BaseLevel's Text) the caller's own handler picks.
+        /// </summary>
         public void ShowBDist(PickType pt, string label = "", string tooltip = "", string filter = "")
         {
             pickType = pt;

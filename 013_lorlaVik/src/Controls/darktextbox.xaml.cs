@@ -278,7 +278,7 @@ namespace lorlaVik.Controls
                 string t = AutoCad.Gets.GetLayerName();
                 if (t != "") TB.Text = t;
             }
-            else if (prop == PickType.GetFile || prop == PickType.OpenFileName || prop == PickType.DWG)
+            else if (prop == PickType.GetFile || prop == PickType.DWG)
             {
                 List<string> getFiles = IO.Files.GetPath(kpath, Name, false, "", TB.Text, (b.Name.Any("2") ? Filter2 : Filter1));
                 if (getFiles.Any()) TB.Text = getFiles.FirstOrDefault();
