@@ -109,6 +109,21 @@ Public Class Frame3dTests
                      Ents(Of Entity)().Select(Function(e) e.GetType().Name & " " & CStr(e.XData.AsArray()(0).Value)))
     End Sub
 
+    ' BIM4D_SXCAD (whose export opens WPF's save dialog first, which Mono lacks) takes a wall solid's
+    ' volume and area from its QTO data through ReadQtoXdata and QtoCalculator, as the wall 3D writes it
+    ' (length, height, thickness in metres): a wall 6000 long, 3300 high, 220 thick has 6 x 3.3 x 0.22 =
+    ' 4.356 m3 of masonry and 2 x 6 x 3.3 = 39.6 m2 of plaster.
+    <Fact>
+    Public Sub Bim4D_takes_a_wall_solids_masonry_and_plaster_from_its_QTO_data()
+        Dim wall As New Solid3d()
+        SaveQtoXdata3D.WriteQto_Wall(wall, 6000 * 0.001, 3300 * 0.001, 220 * 0.001, 0)
+        Add(wall)
+        Dim q = QtoXdataConsts.ReadQtoXdata(Ents(Of Solid3d)().Single())
+        Assert.Equal("wall", q.TypeKey)
+        Dim r = QtoCalculator.Calculate(q)
+        Assert.Equal({4.356, 39.6}, {Math.Round(r.Xay, 6), Math.Round(r.Trat, 6)})
+    End Sub
+
     ' MHE_VALLAVAN: the plan's axes go to ETABS as grid lines A, B... and 1, 2... measured from the
     ' first, the stories by their heights, and each column once per story, from the story's base to
     ' its level, measured from the batch's origin.

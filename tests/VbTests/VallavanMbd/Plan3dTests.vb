@@ -4,8 +4,8 @@ Imports AcStandIn
 Imports vallavan
 Imports vallavan.Mat_Bang_Dam
 
-' The plan's 3D command MBSMake3d reads what the slab naming wrote. Its class keeps WPF views, so the
-' test calls what it calls.
+' The plan's 3D commands MBSMake3d and MBCMake3d read what the plan wrote. Their class keeps WPF views, so the
+' tests call what they call.
 <Collection("vallavan")>
 Public Class Plan3dTests
     Inherits DrawingTests
@@ -25,5 +25,29 @@ Public Class Plan3dTests
         Assert.Equal(pts, back.Coordinates)
         Assert.Equal({120.0, 3600.0}, {back.Thickness, back.Level})
         Assert.True(back.HasWall)
+    End Sub
+
+    ' MBCMake3d: DrawMBC3d reads the palette's height box, which Mono cannot load, so the test gives
+    ' NewSolid3d the section (GetSection) and path DrawMBC3d gives it: the outline's centroid up by the
+    ' column's height. The 300 x 400 column at 1000,2000, 3000 high, becomes the box 1000,2000,0 -
+    ' 1300,2400,3000 on LA.BT, tagged as a column solid, with the take-off's data b|h|height|round|area
+    ' (300 x 400 = 120000).
+    <Fact>
+    Public Sub MBCMake3d_sweeps_the_column_outline_up_its_height()
+        Draw("pline 1000,2000 1300,2000 1300,2400 1000,2400 closed")
+        Dim cl As New ColumnInfor With {.Name = "C1", .B = 300, .H = 400, .Height = 3000, .Curve = Ents(Of Polyline)().Single()}
+        cl.ObjectId = cl.Curve.ObjectId
+        Dim sect = MBCve3D.GetSection(cl)
+        Dim pc = create3D.Centroid(sect)
+        Using tr = Db().TransactionManager.StartTransaction()
+            MBCve3D.NewSolid3d(New Line(pc, pc + New Vector3d(0, 0, cl.Height)), cl, sect, tr, CType(tr.GetObject(Db().CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord))
+            tr.Commit()
+        End Using
+        Dim s = Ents(Of Solid3d)().Single()
+        Assert.Equal({1000.0, 2000, 0, 1300, 2400, 3000}, {s.GeometricExtents.MinPoint.X, s.GeometricExtents.MinPoint.Y, s.GeometricExtents.MinPoint.Z,
+                     s.GeometricExtents.MaxPoint.X, s.GeometricExtents.MaxPoint.Y, s.GeometricExtents.MaxPoint.Z}.Select(Function(v) Math.Round(v, 6)))
+        Assert.Equal(mdl_setup_sxcad.LA_BT(), s.Layer)
+        Assert.NotNull(s.GetXDataForApplication(ColumnInfor.SOLID))
+        Assert.Equal("300|400|3000|0|120000", QtoXdataConsts.ReadQtoXdata(s).RawData)
     End Sub
 End Class
