@@ -46,8 +46,9 @@ Public Class frmMain
                 ' The registered .ccd file type passes the project file, in quotes.
                 Project_Clear()
                 SYS_FILE_PROJECT = Command().Trim().Trim(""""c)
-                Dim tOpen_Done As Boolean
-                Project_Open_Ex(SYS_FILE_PROJECT, tOpen_Done)
+                ' The reader would create a missing file and its folder, so a missing file is not read.
+                Dim tOpen_Done As Boolean = File.Exists(SYS_FILE_PROJECT)
+                If tOpen_Done Then Project_Open_Ex(SYS_FILE_PROJECT, tOpen_Done)
                 If tOpen_Done = False Then
                     MsgBox("Đọc file không thành công!", vbInformation, "Thông báo!")
                     Exit Sub

@@ -96,7 +96,7 @@ Public Class ctrMain
         End With
 
         Call Khoi_Tao_Moi_Truong_Do_Hoa_LT()
-        If SYS_GET_OUT_SAN = True Then
+        If SYS_GET_OUT_LT = True Then
         Else
             ' Focus moves to the AutoCAD main window so the drawing, not this panel, receives the
             ' command's input.
@@ -113,7 +113,7 @@ Public Class ctrMain
         Call Work_Log_Save()
         Dim acDoc As Document = Core.Application.DocumentManager.MdiActiveDocument
         ' The trailing space acts as Enter to run the command, and the command is queued, so it
-        ' starts only after this handler returns. This line runs whether or not SYS_GET_OUT_SAN is
+        ' starts only after this handler returns. This line runs whether or not SYS_GET_OUT_LT is
         ' set.
         acDoc.SendStringToExecute("vethepsan_sxcad ", True, False, False)
     End Sub

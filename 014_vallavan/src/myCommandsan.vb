@@ -35,7 +35,7 @@ Public Class myCommandsan
         SYS_GET_OUT_SAN = False
         Khoi_Tao_Moi_Truong_Do_Hoa_LT()
         'yeu cau chon cac doi tuong
-        If SYS_GET_OUT_SAN Then GoTo DONG_LENH
+        If SYS_GET_OUT_LT Then Exit Sub
         ed = Application.DocumentManager.MdiActiveDocument.Editor
         Dim P1 As Point3d, P2 As Point3d
         Get_Window_SAN(P1, P2)
@@ -44,7 +44,7 @@ Public Class myCommandsan
 
         Dim ss As SelectionSet = pr.Value
 
-        If ss.Count = 0 Then
+        If ss Is Nothing OrElse ss.Count = 0 Then
             ' No object selected
             Application.ShowAlertDialog("Không có đối tượng nào được chọn!")
             GoTo DONG_LENH

@@ -106,7 +106,7 @@ Public Class zCAD_main
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
-
+        Me.Close()
     End Sub
 
     ''' <summary>

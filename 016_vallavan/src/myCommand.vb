@@ -355,7 +355,7 @@ Public Class myCommand
 
             If PSR1.Status = PromptStatus.OK Then acSSet = PSR1.Value
 
-            If acSSet IsNot Nothing AndAlso acSSet.Count = 0 Then
+            If acSSet Is Nothing OrElse acSSet.Count = 0 Then
                 Application.ShowAlertDialog("Không có đối tượng nào được chọn!")
             Else
 

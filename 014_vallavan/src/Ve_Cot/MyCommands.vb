@@ -14,7 +14,7 @@ Namespace Ve_Cot
         Public Shared Sub TKC_New_VALLAVAN()
 
             ' frmMain is a single shared instance, reused by every run of these commands.
-            Dim kq As System.Windows.Forms.DialogResult = frmMain.ShowDialog()
+            Dim kq As System.Windows.Forms.DialogResult = FRMS.frmMain.ShowDialog()
             If (kq = Windows.Forms.DialogResult.OK) Then
 
                 ' Nothing is drawn when the dialog is cancelled or no columns are defined.
@@ -32,7 +32,7 @@ Namespace Ve_Cot
         <CommandMethod("CCD_VALLAVAN")>
         Public Shared Sub TKC_New_VALLAVAN1()
 
-            Dim kq As System.Windows.Forms.DialogResult = frmMain.ShowDialog()
+            Dim kq As System.Windows.Forms.DialogResult = FRMS.frmMain.ShowDialog()
             If (kq = Windows.Forms.DialogResult.OK) Then
 
                 If (Data_Column_Num > 0) Then
@@ -49,7 +49,7 @@ Namespace Ve_Cot
         <CommandMethod("VCOT_VALLAVAN")>
         Public Shared Sub TKC_New_VALLAVAN2()
 
-            Dim kq As System.Windows.Forms.DialogResult = frmMain.ShowDialog()
+            Dim kq As System.Windows.Forms.DialogResult = FRMS.frmMain.ShowDialog()
             If (kq = Windows.Forms.DialogResult.OK) Then
 
                 If (Data_Column_Num > 0) Then

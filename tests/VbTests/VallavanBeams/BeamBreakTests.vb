@@ -104,4 +104,12 @@ Partial Public Class BeamsTests
             End Sub)
         Assert.Equal({"%%uMC 7-7", "7", "7", "7", "7"}, after.OrderBy(Function(t) t))
     End Sub
+
+    ' doitenmatcat_1 on a window with nothing in it (AutoCAD gives no selection set) says so and asks for no number.
+    <Fact>
+    Public Sub Section_renumbering_of_an_empty_window_says_nothing_is_selected()
+        Host.AddAnswers({"5000,5000", "6000,6000", "7"})
+        Assert.Contains("[alert] Không có đối tượng nào được chọn!", Output(Sub() Call New myCommand().Doi_Ten_Mat_Cat()))
+        Assert.Equal(1, Host.AnswersLeft)
+    End Sub
 End Class

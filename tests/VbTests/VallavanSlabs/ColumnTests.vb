@@ -130,7 +130,7 @@ Public Class ColumnTests
     End Sub
 
     ' CCD_VALLAVAN's Open reads the project that ccd.exe saves from its windows, both writing one layout of records: the
-    ' column and its section, a rectangular one as ccd.exe designs.
+    ' command's window lists the column, with its section, a rectangular one as ccd.exe designs.
     <Fact>
     Public Sub CCD_opens_the_project_ccd_exe_saves()
         Dim File = IO.Path.Combine(VbTests.Ui.TempFolder(), "ccd.ccd")
@@ -139,10 +139,15 @@ Public Class ColumnTests
         VbTests.Ui.ChooseFile(File)
         VbTests.Ui.Click(Ccd.Button4)
         Concrete_Column_Design.My.MyProject.Forms.frmMain = Nothing
-        Using main As New Ve_Cot.frmMain
-            VbTests.Ui.ChooseFile(File)
-            VbTests.Ui.Click(main.bOpenProject)
-        End Using
+        Dim Listed As New List(Of String)
+        VbTests.Ui.OnShown(Of Ve_Cot.frmMain)(Sub(f)
+                                                 VbTests.Ui.ChooseFile(File)
+                                                 VbTests.Ui.Click(f.bOpenProject)
+                                                 Listed.AddRange(f.lstColumn.Items.Cast(Of String)())
+                                                 f.Close()
+                                             End Sub)
+        Ve_Cot.MyCommands.TKC_New_VALLAVAN1()
+        Assert.Equal({"Cột: C2 (HCN-Sl:2)"}, Listed)
         Assert.Equal(3, Ve_Cot.molSYS_VAR.Data_Story_Num)
         Dim C2 = Ve_Cot.molSYS_VAR.Data_Column_List(Assert.Single(Enumerable.Range(1, Ve_Cot.molSYS_VAR.Data_Column_Num)))
         Assert.Equal(("C2", 2, True), (C2.A_Label.Trim, C2.D_Quantity, C2.F_Rectangle))

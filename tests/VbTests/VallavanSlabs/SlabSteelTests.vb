@@ -40,6 +40,35 @@ Public Class SlabSteelTests
         Assert.Contains(Ents(Of BlockReference)(), Function(b) b.Name = "TIEUDE.BTKD" AndAlso b.Position = New Point3d(0, -3000, 0))
     End Sub
 
+    ' TKS1_SXCAD on a window with no bars says so and asks for no schedule point.
+    <Fact>
+    Public Sub TKS1_of_an_empty_window_says_nothing_is_selected()
+        Host.AddAnswers({"5000,5000", "6000,6000", "0,-3000"})
+        Assert.Contains("[alert] Không có đối tượng nào được chọn!", Output(Sub() Call New myCommandsan().VTS_Danh_So_Thep_San()))
+        Assert.Equal(1, Host.AnswersLeft)
+    End Sub
+
+    ' TKS1_SXCAD on a drawing its set-up cannot prepare (no Data\Template.dwg beside the plug-in): the set-up's message,
+    ' then nothing is asked or drawn.
+    <Fact>
+    Public Sub TKS1_stops_when_the_drawing_cannot_be_set_up()
+        Dim file = Path.Combine(Path.GetDirectoryName(GetType(myCommandsan).Assembly.Location), "Data", "Template.dwg")
+        IO.File.Move(file, file & ".off")
+        Try
+            SetUpDrawing()
+            Draw("pline 0,0 3000,0 layer=LA.TC xdata=ZENVONIX|1000:B1!10@200#16$3000|1070:2")
+            Dim said As New List(Of String)
+            VbTests.Ui.Answer("OK", said)
+            Host.AddAnswers({"-100,-100", "5000,2000", "0,-3000"})
+            Call New myCommandsan().VTS_Danh_So_Thep_San()
+            Assert.StartsWith("Không tìm thấy file 'Template.dwg'!", Assert.Single(said))
+            Assert.Equal(3, Host.AnswersLeft)
+            Assert.Single(Host.SpaceEntities(Db()))
+        Finally
+            IO.File.Move(file & ".off", file)
+        End Try
+    End Sub
+
     ' MCS_SXCAD: two 4000 spans taken as picked axes and beam edges in the section window, drawn at the picked point with
     ' their span dimensions and the bars it lays out by itself.
     <Fact>
