@@ -52,10 +52,14 @@ namespace WebhookStandIn
                         reply = new JObject { ["error"] = ex.Message }.ToString();
                     }
                     var bytes = Encoding.UTF8.GetBytes(reply);
-                    ctx.Response.StatusCode = status;
-                    ctx.Response.ContentType = "application/json";
-                    ctx.Response.OutputStream.Write(bytes, 0, bytes.Length);
-                    ctx.Response.Close();
+                    try
+                    {
+                        ctx.Response.StatusCode = status;
+                        ctx.Response.ContentType = "application/json";
+                        ctx.Response.OutputStream.Write(bytes, 0, bytes.Length);
+                        ctx.Response.Close();
+                    }
+                    catch (ObjectDisposedException) { } // Mono has answered it already (411 to a post with no length)
                 }
             }
         }

@@ -217,7 +217,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public ObjectId BlockTableRecord { get => blockTableRecord; set => blockTableRecord = value; }
         public ObjectId DynamicBlockTableRecord => blockTableRecord;
         public string Name => (blockTableRecord.obj as BlockTableRecord)?.Name ?? "";
-        public bool IsDynamicBlock => false;
+        public bool IsDynamicBlock => (blockTableRecord.obj as BlockTableRecord)?.IsDynamicBlock == true;
         private DynamicBlockReferencePropertyCollection dyn;
         /// <summary>The dynamic properties its block declares (drawing line dynprop), each reference with its own values.</summary>
         public DynamicBlockReferencePropertyCollection DynamicBlockReferencePropertyCollection => dyn ?? (dyn = Props((blockTableRecord.obj as BlockTableRecord)?.dynProps));
@@ -404,7 +404,11 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public Point3d XLine1Point { get; set; }
         public Point3d XLine2Point { get; set; }
         public Point3d ArcPoint { get; set; }
-        public override double Measurement => (XLine1Point - Center).GetAngleTo(XLine2Point - Center) * Center.DistanceTo(XLine1Point);
+        /// <summary>The length of the arc from XLine1Point to XLine2Point that holds ArcPoint's direction.</summary>
+        public override double Measurement
+        {
+            get { var a = XLine1Point - Center; var s = a.GetAngleTo(XLine2Point - Center, Normal); return (a.GetAngleTo(ArcPoint - Center, Normal) <= s ? s : 2 * Math.PI - s) * a.Length; }
+        }
         public override void TransformBy(Matrix3d m) { Center = Center.TransformBy(m); XLine1Point = XLine1Point.TransformBy(m); XLine2Point = XLine2Point.TransformBy(m); ArcPoint = ArcPoint.TransformBy(m); }
     }
 

@@ -902,7 +902,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public bool IsLayout => Name.StartsWith("*Model_Space", StringComparison.OrdinalIgnoreCase) || Name.StartsWith("*Paper_Space", StringComparison.OrdinalIgnoreCase);
         public bool IsAnonymous => Name.StartsWith("*") && !IsLayout;
         public bool IsFromExternalReference { get; set; }
-        public bool IsDynamicBlock => false;
+        public bool IsDynamicBlock => dynProps.Count > 0;
         public bool HasPreviewIcon => false;
         public System.Drawing.Bitmap PreviewIcon { get; set; }
         public ObjectId DrawOrderTableId

@@ -497,14 +497,17 @@ namespace Autodesk.AutoCAD.EditorInput
         // --- answers ---
         internal static PromptPointResult AskPoint(string prompt, KeywordCollection kws, Point3d? basePoint, bool allowNone)
         {
-            var a = Host.Ask(prompt);
-            if (a == null || Host.IsCancel(a)) return new PromptPointResult(PromptStatus.Cancel, lastPoint);
-            if (a.Length == 0 || Host.IsEnter(a)) return new PromptPointResult(PromptStatus.None, lastPoint);
-            var p = Host.ParsePoint(a, basePoint ?? lastPoint);
-            if (p.HasValue) { lastPoint = p.Value; return new PromptPointResult(PromptStatus.OK, p.Value); }
-            var k = kws?.Match(a);
-            if (k != null) return new PromptPointResult(PromptStatus.Keyword, lastPoint, k);
-            return new PromptPointResult(PromptStatus.Other, lastPoint, a);
+            while (true)
+            {
+                var a = Host.Ask(prompt);
+                if (a == null || Host.IsCancel(a)) return new PromptPointResult(PromptStatus.Cancel, lastPoint);
+                if (a.Length == 0 || Host.IsEnter(a)) return new PromptPointResult(PromptStatus.None, lastPoint);
+                var p = Host.ParsePoint(a, basePoint ?? lastPoint);
+                if (p.HasValue) { lastPoint = p.Value; return new PromptPointResult(PromptStatus.OK, p.Value); }
+                var k = kws?.Match(a);
+                if (k != null) return new PromptPointResult(PromptStatus.Keyword, lastPoint, k);
+                Host.Write("\nPoint or option keyword required.");
+            }
         }
         internal static PromptDoubleResult AskNumber(string prompt, KeywordCollection kws, Point3d? basePoint, bool angle, bool distance, bool allowNone)
         {
@@ -656,15 +659,17 @@ namespace Autodesk.AutoCAD.EditorInput
         public PromptSelectionResult GetSelection(PromptSelectionOptions o) => GetSelection(o, null);
         public PromptSelectionResult GetSelection(PromptSelectionOptions o, SelectionFilter filter)
         {
-            var msg = string.IsNullOrEmpty(o.MessageForAdding) ? "Select objects:" : o.MessageForAdding;
-            var a = Host.Ask(msg + (o.Keywords.Count > 0 ? " " + o.Keywords.GetDisplayString(true) : ""));
-            if (a == null || Host.IsCancel(a)) return new PromptSelectionResult(PromptStatus.Cancel, null);
-            if (a.Length == 0 || Host.IsEnter(a)) return new PromptSelectionResult(PromptStatus.Error, null);
-            var k = o.Keywords.Match(a);
-            if (k != null && Host.SelectionWords.All(w => !a.StartsWith(w, StringComparison.OrdinalIgnoreCase)))
+            string a;
+            while (true)
             {
-                if (o.RaiseKeyword(k)) return new PromptSelectionResult(PromptStatus.OK, new SelectionSet());
-                return new PromptSelectionResult(PromptStatus.Keyword, null) { StringResult = k };
+                var msg = string.IsNullOrEmpty(o.MessageForAdding) ? "Select objects:" : o.MessageForAdding;
+                a = Host.Ask(msg + (o.Keywords.Count > 0 ? " " + o.Keywords.GetDisplayString(true) : ""));
+                if (a == null || Host.IsCancel(a)) return new PromptSelectionResult(PromptStatus.Cancel, null);
+                if (a.Length == 0 || Host.IsEnter(a)) return new PromptSelectionResult(PromptStatus.Error, null);
+                var k = o.Keywords.Match(a);
+                if (k == null || Host.SelectionWords.Any(w => a.StartsWith(w, StringComparison.OrdinalIgnoreCase))) break;
+                // a KeywordInput handler runs and the same selection prompt goes on
+                if (!o.RaiseKeyword(k)) return new PromptSelectionResult(PromptStatus.Keyword, null) { StringResult = k };
             }
             var ids = Host.Select(doc, a);
             if (ids == null) { Host.Write("\n*Invalid selection*"); return new PromptSelectionResult(PromptStatus.Error, null); }

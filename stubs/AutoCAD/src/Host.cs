@@ -506,11 +506,12 @@ namespace AcStandIn
             }
             return null;
         }
-        /// <summary>Pumps messages while forms are open and dialog lines remain (for modeless forms and palettes), until a
-        /// click queues a command; true when one did.</summary>
+        /// <summary>Pumps messages while forms are open and dialog lines remain (for modeless forms and palettes) or a dialog
+        /// line's handler has still to run or return (it may take the prompt lines after it), until a click queues a command;
+        /// true when one did.</summary>
         public static bool PumpDialogs()
         {
-            while (queued.Count == 0 && AnyFormOpen && IsDialogLine(PeekAnswer()))
+            while (queued.Count == 0 && (busy.Any(f => !f.IsDisposed) || AnyFormOpen && IsDialogLine(PeekAnswer())))
             {
                 WinForms.Application.DoEvents();
                 System.Threading.Thread.Sleep(20);

@@ -62,23 +62,38 @@ Public Class BeamJobsTests
                                          f.butSave_Exit.PerformClick()
                                      End Sub)
         Call New myCommand().Get_Beam_Dimention()
-        Dim spans As New List(Of STR_BEAM_DIM_SPAN_INFO)
-        Dim n = FreeFile()
-        FileOpen(n, Path.Combine(folder, "cbd3.arx"), Microsoft.VisualBasic.OpenMode.Random, OpenAccess.Read, OpenShare.Default, Len(New STR_BEAM_DIM_SPAN_INFO))
-        For i = 1 To 2
-            Dim s As New STR_BEAM_DIM_SPAN_INFO
-            FileGet(n, s, i)
-            spans.Add(s)
-        Next
-        FileClose(n)
+        Dim spans = Records(Of STR_BEAM_DIM_SPAN_INFO)("cbd3.arx", 2)
         Assert.Equal({6000D, 7500D}, spans.Select(Function(s) CDec(s.A_L)))
         Assert.All(spans, Sub(s) Assert.Equal(400D, CDec(s.C_H)))
-        Dim sups As New STR_BEAM_DIM_SUP_INFO
-        n = FreeFile()
-        FileOpen(n, Path.Combine(folder, "cbd4.arx"), Microsoft.VisualBasic.OpenMode.Random, OpenAccess.Read, OpenShare.Default, Len(sups))
-        FileGet(n, sups, 2)
+        Assert.Equal(400D, CDec(Records(Of STR_BEAM_DIM_SUP_INFO)("cbd4.arx", 2)(1).A_B))
+    End Sub
+
+    ' The first Count records of File, which the beam dimension dialog writes beside the plug-in.
+    Private Shared Function Records(Of T As Structure)(file As String, count As Integer) As List(Of T)
+        Dim r As New List(Of T), n = FreeFile()
+        FileOpen(n, Path.Combine(Path.GetDirectoryName(GetType(myCommand).Assembly.Location), file), Microsoft.VisualBasic.OpenMode.Random, OpenAccess.Read, OpenShare.Default, Len(New T))
+        For i = 1 To count
+            Dim s As ValueType = New T
+            FileGet(n, s, i)
+            r.Add(CType(s, T))
+        Next
         FileClose(n)
-        Assert.Equal(400D, CDec(sups.A_B))
+        Return r
+    End Function
+
+    ' LKD1_SXCAD as the runner drives it: the dialog hides for each pick (its modal run ends at the first, and it shows
+    ' itself again, modeless), and "Lưu đóng", clicked after the column edges, writes the spans 5000 and 6000 of
+    ' 200 x 450 and three supports 300 wide, 150 each side of their axes.
+    <Fact>
+    Public Sub LKD1_writes_what_was_picked_with_its_dialog_hidden()
+        File.Delete(Path.Combine(Path.GetDirectoryName(GetType(myCommand).Assembly.Location), "cbd3.arx"))
+        Host.StartDialogDriver()
+        Host.AddAnswers({"type txtSPAN_B 200", "type txtSPAN_H 450", "click butAXIS_New", "0,0", "5000,0", "11000,0", "enter",
+                         "click butSUP_New", "-150,0", "150,0", "4850,0", "5150,0", "10850,0", "11150,0", "enter", "click butSave_Exit"})
+        Call New frmGetBeamDIM().Xuat_du_lieu()
+        Host.PumpDialogs()  ' the user goes on in the dialog left open, as the runner has it after the command
+        Assert.Equal({"5000 200 450", "6000 200 450"}, Records(Of STR_BEAM_DIM_SPAN_INFO)("cbd3.arx", 2).Select(Function(s) s.A_L & " " & s.B_B & " " & s.C_H))
+        Assert.All(Records(Of STR_BEAM_DIM_SUP_INFO)("cbd4.arx", 3), Sub(s) Assert.Equal({300, 150}, {s.A_B, s.B_Dx}))
     End Sub
 
     ' Fewer than two axis points are refused with a message, and the axis list stays as it was.

@@ -233,6 +233,24 @@ Public Class FootingWindowsTests
         Assert.Equal({-500.0, 9800.0}, {footing.MinPoint.X, footing.MaxPoint.X})
         Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString = "%%uMẶT CẮT DỌC MÓNG MB2 (SL: 1)L= 9 m")
     End Sub
+
+    ' VMB_VALLAVAN as the runner drives it: the window hides for the X axes (its modal run ends, and it shows
+    ' itself again, modeless) and again for the Y axes; its draw button then keeps the footing's name and
+    ' stops at the licence check, which refuses: nothing is queued.
+    <Fact>
+    Public Sub VMB_goes_on_after_both_axis_picks_to_the_licence_check()
+        Host.StartDialogDriver()
+        Host.AddAnswers({"click btn_Get_dataX", "0,0", "5000,0", "enter", "click btn_Get_dataY", "0,0", "0,4000", "enter",
+                         "type txtTenCauKien MB7", "click btnVe", "close"})
+        Call New Mong_bang_new().Ve_Mong_Bang1()
+        Host.PumpDialogs()  ' the user goes on in the window left open, as the runner has it after the command
+        For Each f In Windows.Forms.Application.OpenForms.OfType(Of Mong_bang_new)().ToList()
+            f.Dispose()
+        Next
+        Assert.Equal("MB7", mdl_MongBangNew.MBNew.TenCK)
+        Assert.Equal(0, Host.AnswersLeft)
+        Assert.Empty(Host.TakeQueued())
+    End Sub
     ' VEMONGDON_ALL_SXCAD (queued by the footing window's full drawing button past the licence check)
     ' draws the footing the window last kept: its plan at the picked point, and beside it its
     ' sections A-A (along X, 2000) and B-B (along Y, 1800) and its detailed plan.

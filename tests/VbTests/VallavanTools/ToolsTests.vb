@@ -65,15 +65,33 @@ Public Class ToolsTests
                      refs.Select(Function(r) Math.Round(r.Position.X, 6) & "," & Math.Round(r.Position.Y, 6)))
     End Sub
 
-    ' 4T_VALLAVAN: one aligned dimension per line and one arc dimension per arc segment, about the
-    ' segment's centre (a half circle of radius 500 measures 1570.80).
+    ' 4T_VALLAVAN: one aligned dimension per line and one arc dimension per arc or arc segment, about its
+    ' centre, measuring the arc itself, also past a half circle: a bulge of 2 (253.74° of radius 625,
+    ' 2767.87) and an arc of 270° of radius 500 (2356.19).
     <Fact>
     Public Sub Dim_4T_dimensions_lines_and_arcs()
-        Draw("line 0,0 1000,0", "pline 2000,0:1 3000,0")
+        Draw("line 0,0 1000,0", "pline 2000,0:2 3000,0", "arc 5000,0 500 0 270")
         Host.AddAnswers({"all"})
-        Call New Cmd2_DimDoanThang_Cung().GetType().GetMethods().Single(Function(m) m.GetCustomAttributes(GetType(Autodesk.AutoCAD.Runtime.CommandMethodAttribute), False).Any()).Invoke(New Cmd2_DimDoanThang_Cung(), Nothing)
+        Call New Cmd2_DimDoanThang_Cung().Cmd4T()
         Assert.Equal(1000, Assert.Single(Ents(Of AlignedDimension)()).Measurement, 6)
-        Assert.Equal(500 * Math.PI, Assert.Single(Ents(Of ArcDimension)()).Measurement, 6)
+        Assert.Equal({Math.Round(2500 * Math.Atan(2), 6), Math.Round(750 * Math.PI, 6)}, Ents(Of ArcDimension)().Select(Function(d) Math.Round(d.Measurement, 6)))
+    End Sub
+
+    ' 4T_VALLAVAN's keywords at its selection prompt: D switches to the full mode, K takes the offset (300),
+    ' and the same prompt goes on: each side of the polyline is dimensioned 300 out, away from the middle.
+    <Fact>
+    Public Sub Dim_4T_keywords_set_mode_and_offset_and_the_selection_goes_on()
+        Draw("pline 0,0 1000,0 1000,500")
+        Host.AddAnswers({"D", "K", "300", "all"})
+        Try
+            Call New Cmd2_DimDoanThang_Cung().Cmd4T()
+            Dim dims = Ents(Of AlignedDimension)()
+            Assert.Equal({New Point3d(500, -300, 0), New Point3d(1300, 250, 0)}, dims.Select(Function(d) d.DimLinePoint))
+            Assert.All(dims, Sub(d) Assert.False(d.Dimse1))
+        Finally
+            Host.AddAnswers({"D", "K", "200", "esc"})   ' the mode and offset carry over: back to text only, 200
+            Call New Cmd2_DimDoanThang_Cung().Cmd4T()
+        End Try
     End Sub
 
     ' R1_VALLAVAN writes "<>\X<count>%%c<diameter>a<spacing>" on each dimension; R2_VALLAVAN sums
