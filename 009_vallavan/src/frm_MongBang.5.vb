@@ -95,6 +95,7 @@ Partial Public Class frm_MongBang
                 Dim LIt As New ListViewItem(P)
                 Liv_MB.Items.Add(LIt)
             Next
+            i = Liv_MB.Items.Count
             MsgBox("Import success", MsgBoxStyle.Information, "Thông báo")
         Else
             MsgBox("Import not success", MsgBoxStyle.Exclamation, "Thông báo")

@@ -460,7 +460,7 @@ Partial Public Class Main_mong_don
                 ' Bars a take diameter FaX and spacing FaY. They run along Lx and are counted
                 ' across Ly.
                 Dim thepa_Duong_kinh As Decimal = FaX
-                Dim thepa_Dai As Decimal = Lx - norlazo_ve
+                Dim thepa_Dai As Decimal = Lx - 2 * norlazo_ve
                 ' Math.Round uses banker's rounding, so an exact half goes to the even count: 1250
                 ' / 500 = 2.5 gives 2 bars, and 1500 / 200 = 7.5 gives 8. Ly 2000 at spacing 150
                 ' gives 13.33, which rounds to 13. No end bar is added here, unlike the stirrups.
@@ -477,7 +477,7 @@ Partial Public Class Main_mong_don
                 ' Bars b take diameter A_Fa_X and spacing A_Fa_Y. They run along Ly and are
                 ' counted across Lx.
                 Dim thepb_Duong_kinh As Decimal = A_Fa_X
-                Dim thepb_Dai As Decimal = Ly - norlazo_ve
+                Dim thepb_Dai As Decimal = Ly - 2 * norlazo_ve
                 Dim thepb_So_thanh As Decimal = Math.Round(Lx / A_Fa_Y, 0)
                 Dim thepb_Total_So_thanh As Decimal = thepb_So_thanh * SoLuong
                 Dim thepb_Total_Dai As Decimal = thepb_Dai * thepb_Total_So_thanh

@@ -204,12 +204,12 @@ Partial Public Class Xuat_Tien_luong_main
         DGBM1_TL_ĐỔ_BÊTÔNG_MD_KL_ = (Math.Round(((L1_mongdon_C1 * L2_mongdon_C1) * N_mongdon_C1) * B_CO_MONGDON, 3))
         DGBM1_TL_ĐÓNG_VAN_KHUON_CƯA_XẺ_MD = H_CO_MONGDON & "*" & H_DAYMONG & "*" & B_THEP_MONG & " = " & (Math.Round((H_CO_MONGDON * H_DAYMONG) * B_THEP_MONG, 3))
         DGBM1_TL_ĐÓNG_VAN_KHUON_CƯA_XẺ_MD_KL_ = (Math.Round((H_CO_MONGDON * H_DAYMONG) * B_THEP_MONG, 3))
-        ' This total is the sum of four rounded quantities, converted to text with the current
-        ' culture.
-        Don_gia_tong_cong_KL = CType(CATXBM1000X20000__KL_ + COFFA_BETONG_SAN_MD_KL_ + BÊTÔNGM200_CO + CATXBM1000X20000_CO__KL_, String)
-        ' This second total uses four other rounded quantities, so no item is counted in both
-        ' sums.
-        THU_CONG_BANG_TAY = CType(COFFA_BETONG_CO_KL_ + DGBM1_TL_ĐAO_ĐAT_SAN_MONG_MD_KL_ + DGBM1_TL_ĐỔ_BÊTÔNG_MD_KL_ + DGBM1_TL_ĐÓNG_VAN_KHUON_CƯA_XẺ_MD_KL_, String)
+        ' This total is the sum of the five rounded formwork quantities, converted to text with the
+        ' current culture.
+        Don_gia_tong_cong_KL = CType(DAMLOT_SAN_MD_KL_ + CATXBM1000X20000__KL_ + COFFA_BETONG_SAN_MD_KL_ + BÊTÔNGM200_CO + CATXBM1000X20000_CO__KL_, String)
+        ' This second total uses the five rounded concrete quantities, so no item is counted in
+        ' both sums.
+        THU_CONG_BANG_TAY = CType(COFFA_BETONG_CO_KL_ + DGBM1_TL_ĐAO_ĐAT_SAN_MONG_MD_KL_ + DGBM1_TL_ĐẮP_ĐẤT_MD_KL_ + DGBM1_TL_ĐỔ_BÊTÔNG_MD_KL_ + DGBM1_TL_ĐÓNG_VAN_KHUON_CƯA_XẺ_MD_KL_, String)
         ' The table is placed at the X and Y of the point the user picks.
         ChonDiemChen(Point3d.Origin, pt, "Chọn vị trí đặt bảng dự toán móng băng")
         Call xuat_tien_luong_ra_cad.EX_DT_TL_MB1(pt.X, pt.Y, 11, "MÓNG BĂNG", DGBM1_TL_COTHEP_SANBETONG_MD, BÊTÔNGM200_SAN_MD, DAMLOT_SAN_MD, CATXBM1000X20000_, COFFA_BETONG_SAN_MD, DGBM1_TL_COTHEP_CONG_SUON_MD, CATXBM1000X20000_CO, Don_gia_tong_cong_KL, B_THEPMONGBANG, B_THEPMONGBANG, COFFA_BETONG_CO, DGBM1_TL_ĐAO_ĐAT_SAN_MONG_MD, DGBM1_TL_ĐẮP_ĐẤT_MD, DGBM1_TL_ĐỔ_BÊTÔNG_MD, DGBM1_TL_ĐÓNG_VAN_KHUON_CƯA_XẺ_MD, THU_CONG_BANG_TAY)

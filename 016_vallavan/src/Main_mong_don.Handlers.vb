@@ -53,10 +53,10 @@ Partial Public Class Main_mong_don
         If d.ShowDialog = DialogResult.OK Then ListVersions(d.FileName)
     End Sub
 
-    ''' <summary>Lists the versions a .sxc file holds for this form; PATH_FILE_USER_STORE becomes that file.</summary>
+    ''' <summary>Lists the versions a .sxc file holds for this form (none in an empty one); PATH_FILE_USER_STORE becomes that file.</summary>
     Private Sub ListVersions(file As String)
         PATH_FILE_USER_STORE = file
-        DATA_VERSION = OpenSettingAsVersion(file).Where(Function(v) v.FormName = Name).ToList()
+        DATA_VERSION = If(OpenSettingAsVersion(file), New List(Of VerisonState)).Where(Function(v) v.FormName = Name).ToList()
         lvVersion.Items.Clear()
         DATA_VERSION.ForEach(Sub(v) lvVersion.Items.Add(v.Name))
     End Sub
@@ -106,13 +106,16 @@ Partial Public Class Main_mong_don
     End Sub
 
     ''' <summary>
-    ''' The column's far side from the axis (txt_X11, txt_Y11): half the column when centred; on an
-    ''' offset side the axis position itself, which puts the column against the footing's edge (the
-    ''' case VeMbMD1 and XuatMongThongKe draw when X1 = Xcc).
+    ''' The column's far side from the axis (txt_X11, txt_Y11) is half the column; the axis (txt_Xcc1,
+    ''' txt_Ycc1) is the footing's middle when centred, and on an offset side half the column from the
+    ''' footing's edge, which puts the column against that edge (the case VeMbMD1 and XuatMongThongKe
+    ''' draw when X1 = Xcc).
     ''' </summary>
     Sub set_up_mong_lech()
-        txt_X11.Text = If(rdo_Lech_X.Checked Or rdo_Lech_X_Y.Checked, txt_Xcc1.Text, (Val(txt_Xcot1.Text) / 2).ToString)
-        txt_Y11.Text = If(rdo_Lech_Y.Checked Or rdo_Lech_X_Y.Checked, txt_Ycc1.Text, (Val(txt_Ycot1.Text) / 2).ToString)
+        txt_X11.Text = (Val(txt_Xcot1.Text) / 2).ToString
+        txt_Y11.Text = (Val(txt_Ycot1.Text) / 2).ToString
+        txt_Xcc1.Text = If(rdo_Lech_X.Checked Or rdo_Lech_X_Y.Checked, txt_X11.Text, (Val(txt_Xmong.Text) / 2).ToString)
+        txt_Ycc1.Text = If(rdo_Lech_Y.Checked Or rdo_Lech_X_Y.Checked, txt_Y11.Text, (Val(txt_Ymong.Text) / 2).ToString)
     End Sub
 
     ''' <summary>

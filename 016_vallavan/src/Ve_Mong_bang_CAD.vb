@@ -39,13 +39,14 @@ Partial Public Class Ve_Mong_bang_CAD
         ' picked Y.
         Dim pt_bl As New Point3d(pt.X + ztong + 2000, pt.Y, 0)
         TongHopBlockSteels.DrawTable(tableblc, pt_bl)
-        ' The take-off line XUATTLMONGBANG1 reads, in mm (field 9 the number of column necks, 16 the steel in kg): the
-        ' beam's core (its width less a neck's) and the base on each side of it, the length, lean concrete, base, slope
-        ' and total heights, the beam's length, a neck across, along and high, and no tie beam.
+        ' The take-off line XUATTLMONGBANG1 reads, in mm, for one footing (field 9 the number of column necks, 16 the
+        ' steel in kg: the schedule's, which counts SL footings, over SL): the beam's core (its width less a neck's) and
+        ' the base on each side of it, the length, lean concrete, base, slope and total heights, the beam's length, a
+        ' neck across, along and high, and no tie beam.
         Dim c0 = TrucHelper.DauTruc(MBNew.DanhSachListView), c1 = TrucHelper.MaxToaDo(MBNew.DanhSachListView), lc = MBNew.BD - c0.RongCCotY
         Add_Line_Xdata_MONGBANG(0, 0, 10, 0, String.Join("^", New Double() {lc, (MBNew.B - lc) / 2, (MBNew.B - lc) / 2, ztong, 100, MBNew.H1, MBNew.H2, MBNew.HD,
             If(MBNew.DamBangMep = 1, ztong, TrucHelper.TongLphu(MBNew.DanhSachListView) + c0.MepTraiDenTimX + c1.RongCCotX - c1.MepTraiDenTimX),
-            MBNew.DanhSachListView.Count, c0.RongCCotY, c0.RongCCotX, c0.CaoCCot, 0, 0, 0, blc.Steels.Sum(Function(s) CDbl(s.TL))}), pt.X, pt.Y)
+            MBNew.DanhSachListView.Count, c0.RongCCotY, c0.RongCCotX, c0.CaoCCot, 0, 0, 0, Math.Round(blc.Steels.Sum(Function(s) CDbl(s.TL)) / MBNew.SL, 2)}), pt.X, pt.Y)
     End Sub
     ''' <summary>
     ''' This is not registered as a command. It draws whatever is already in SYS_LIST_MB. If the

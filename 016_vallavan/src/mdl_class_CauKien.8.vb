@@ -123,7 +123,7 @@ Partial Public Module mdl_class_CauKien
             Bom_dd = sl * Tong_SL * (cdc - ctn) * 3.14 * (dk_coc / 2) * (dk_coc / 2)
             ' This value depends only on the counts, not on the pile length.
             ong_casing = sl * Tong_SL * 11.7 / 1000
-            Thep = tong_kl_thep / 1000
+            Thep = sl * tong_kl_thep / 1000
             ' VB Math.Round rounds halves to even, so a length of 27.75 gives 2.5 and rounds to 2.
             Coc_noi = sl * Tong_SL * 0.05 * 8 * Math.Round((cdc - ctn) / 11.1, 0)
             Be_tong = sl * Tong_SL * (cdc - ctn) * 3.14 * (dk_coc / 2) * (dk_coc / 2)
@@ -141,7 +141,7 @@ Partial Public Module mdl_class_CauKien
             Xuc_dats = "(" & Tong_SL * sl & "*" & cdc - ctn & "*" & 3.14 & "*" & dk_coc / 2 & "*" & dk_coc / 2 & ")/" & 100
             Bom_dds = Tong_SL * sl & "*" & cdc - ctn & "*" & 3.14 & "*" & dk_coc / 2 & "*" & dk_coc / 2
             ong_casings = "Tạm tính = " & sl * Tong_SL * 11.7 / 1000
-            Theps = tong_kl_thep & "/" & 1000
+            Theps = sl & "*" & tong_kl_thep & "/" & 1000
             Coc_nois = sl * Tong_SL & "*" & "50%" & "*" & 8 & "*" & Math.Round((cdc - ctn) / 11.1, 0)
             Be_tongs = Tong_SL * sl & "*" & cdc - ctn & "*" & 3.14 & "*" & dk_coc / 2 & "*" & dk_coc / 2
             Con_kes = sl * Tong_SL & "*" & 4 & "*" & Math.Round((cdc - ctn) / 2, 0)

@@ -49,6 +49,9 @@ Public Class SingleFootingWindowTests
         Assert.Equal("3.96", t(t.IndexOf("2. Ván khuôn móng (m2)") + 1))
         Assert.Contains("1*(0.25/6)*(2*1.8+(2+0.5)*(1.8+0.4)+0.5*0.4) = 0.388", t)
         Assert.Equal("1.612", t(t.IndexOf("4. Bê tông móng đá 1x2 mác ...# (m3)") + 1))
+        ' The steel is the window's, which its outline carries (bars less the cover at both ends).
+        Dim steel = Ents(Of Polyline)().Single(Function(p) p.GetXDataForApplication("MONGDON_VALLAVAN_MB") IsNot Nothing).GetXDataForApplication("MONGDON_VALLAVAN_MB").AsArray().Last().Value
+        Assert.Equal(CDbl(steel), CDbl(t(t.IndexOf("3. Sản xuất và lắp dựng cốt thép móng (kg)") + 2)), 6)
     End Sub
 
     ' XMD_SXCAD1 (the footing statement) writes the MONG_DON line, which XTL1_VALLAVAN's single-footing
@@ -61,9 +64,12 @@ Public Class SingleFootingWindowTests
         Dim line = Ents(Of Line)().Single(Function(l) l.GetXDataForApplication("MONG_DON") IsNot Nothing)
         Dim data = CStr(line.GetXDataForApplication("MONG_DON").AsArray()(1).Value).Split("^"c)
         Assert.Equal({"100", "2000", "1800", "300", "250", "1200", "400", "300"}, data.Take(8))
+        ' The level marks of both sections and the 2000 wide plan's bar marks, from the shipped template.
+        Dim marks = Ents(Of BlockReference)().Select(Function(b) b.Name).ToList()
+        Assert.Equal(6, marks.Where(Function(n) n = "CAODO").Count())
+        Assert.Contains("X2000", marks)
 
         Dim file = Path.Combine(Path.GetTempPath(), "md_" & Guid.NewGuid().ToString("N") & ".xls")
-        Assert.NotNull(GetType(Microsoft.Office.Interop.Excel.Application).Assembly)   ' the Excel stand-in, found by its ProgId
         Host.StartDialogDriver()
         Host.AddAnswers({"all", "file " & file})
         Using f As New Xuat_Tien_luong_main()
@@ -80,21 +86,29 @@ Public Class SingleFootingWindowTests
         IO.File.Delete(file)
     End Sub
 
-    ' An offset placement puts the column against the footing's edge: with "lệch X" its far side from
-    ' the axis is the axis position, so the plan's column ends at the footing's right edge (2000).
+    ' The placement radios, with the axis (the picked point) in the 400 x 300 column's middle: centred
+    ' the 2400 x 2000 footing stands on it by its middle; "lệch X", "lệch Y" and both put the column
+    ' against the footing's left, bottom or both edges.
     <Fact>
-    Public Sub Offset_in_X_puts_the_column_against_the_edge()
-        Ui.OnShown(Of Main_mong_don)(
-            Sub(f)
-                Ui.Ctl(f, "txt_Xmong").Text = "2000"
-                Ui.Ctl(f, "txt_Xcot1").Text = "400"
-                CType(Ui.Ctl(f, "rdo_Lech_X"), Windows.Forms.RadioButton).Checked = True
-                Assert.Equal("1000", Ui.Ctl(f, "txt_X11").Text)
-                CType(Ui.Ctl(f, "rdo_Dung_Tam"), Windows.Forms.RadioButton).Checked = True
-                Assert.Equal("200", Ui.Ctl(f, "txt_X11").Text)
-                f.Close()
-            End Sub)
-        Call New Main_mong_don().Ve_Mong_Don()
+    Public Sub Offset_radios_put_the_column_against_the_edge()
+        For Each kv In {({"rdo_Dung_Tam", "-1200,-1000 1200,1000"}), ({"rdo_Lech_X", "-200,-1000 2200,1000"}),
+                        ({"rdo_Lech_Y", "-1200,-150 1200,1850"}), ({"rdo_Lech_X_Y", "-200,-150 2200,1850"})}
+            Dim before = Host.SpaceEntities(Db()).Count()
+            Ui.OnShown(Of Main_mong_don)(
+                Sub(f)
+                    For Each t In {({"txt_Xmong", "2400"}), ({"txt_Ymong", "2000"}), ({"txt_Xcot1", "400"}), ({"txt_Ycot1", "300"})}
+                        Ui.Ctl(f, t(0)).Text = t(1)
+                    Next
+                    CType(Ui.Ctl(f, kv(0)), Windows.Forms.RadioButton).Checked = True
+                    Host.AddAnswers({"0,0"})
+                    Ui.Click(Ui.Ctl(f, "btn_vemong"))
+                End Sub)
+            Call New Main_mong_don().Ve_Mong_Don()
+            Dim drawn = Host.SpaceEntities(Db()).Skip(before).OfType(Of Polyline)().ToList()
+            Dim box = Function(p As Polyline) String.Format("{0},{1} {2},{3}", p.GeometricExtents.MinPoint.X, p.GeometricExtents.MinPoint.Y, p.GeometricExtents.MaxPoint.X, p.GeometricExtents.MaxPoint.Y)
+            Assert.Equal("-200,-150 200,150", box(drawn.Single(Function(p) p.Layer = "LA.BT")))
+            Assert.Equal(kv(1), box(drawn.Single(Function(p) p.GetXDataForApplication("MONGDON_VALLAVAN_MB") IsNot Nothing)))
+        Next
     End Sub
 
     ' CML: the LA.* layers take the colours kept under the window's key; "Mặc định" keeps the defaults.

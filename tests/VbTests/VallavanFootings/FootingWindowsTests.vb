@@ -118,13 +118,15 @@ Public Class FootingWindowsTests
         Assert.Contains("10%%c16", texts)
     End Sub
 
-    ' Its quantity button bills the drawn piles in the window's grid: the boring 2 x 30.9 m, the
-    ' concrete 2 x 30.9 x 3.14 x 0.5 x 0.5 m3, each with its formula below it.
+    ' Its quantity button bills the drawn piles in the window's grid, two markers of one type (2 piles
+    ' each): the boring 4 x 30.9 m, the concrete 4 x 30.9 x 3.14 x 0.5 x 0.5 m3 and the steel of both
+    ' markers (a marker's cage is 2200.84 kg), each with its formula below it.
     <Fact>
     Public Sub CKN_quantity_button_bills_the_drawn_piles()
         Dim rows As New List(Of String())
         Ui.OnShown(Of main_coc_khoan_nhoi)(
             Sub(f)
+                DrawPiles(f)
                 DrawPiles(f)
                 Host.AddAnswers({"all"})
                 Ui.Click(f.Button2)
@@ -133,9 +135,11 @@ Public Class FootingWindowsTests
             End Sub)
         Call New main_coc_khoan_nhoi().Ve_CKN()
 
-        Assert.Equal("61.80", rows(1)(3))
-        Assert.Equal("2*30.9*3.14*0.5*0.5 = 48.51", rows(6)(1))
-        Assert.Equal("48.51", rows(5)(3))
+        Assert.Equal("123.60", rows(1)(3))
+        Assert.Equal("4*30.9*3.14*0.5*0.5 = 97.03", rows(6)(1))
+        Assert.Equal("97.03", rows(5)(3))
+        Assert.Equal("2*2200.84/1000 = 4.40", rows(10)(1))
+        Assert.Equal("4.40", rows(9)(3))
     End Sub
     ' MOD_SXCAD: the double footing window draws the footing's plan (outline and its two columns,
     ' placed by the X and Y spans) at the picked point, and its section A-A, once the licence check
@@ -212,7 +216,7 @@ Public Class FootingWindowsTests
                 CType(Ctl(f, "btn_del_all"), Windows.Forms.Button).PerformClick()
                 Host.AddAnswers({"0,0", "4000,0", "9000,0", ""})
                 CType(Ctl(f, "btn_Get_dataX"), Windows.Forms.Button).PerformClick()
-                Fill(f, "txtTenCauKien", "MB2", "txt_Trai", "500", "txt_Phai", "800")
+                Fill(f, "txtTenCauKien", "MB2", "txtSoLuong", "1", "txt_Trai", "500", "txt_Phai", "800")
                 Ui.OnShown(Of Active_main)(Sub(a) a.Close())
                 CType(Ctl(f, "btnVe"), Windows.Forms.Button).PerformClick()
                 If f.Visible Then f.Close()
@@ -232,6 +236,39 @@ Public Class FootingWindowsTests
         Dim footing = Ents(Of Polyline)().First(Function(p) p.Layer = LA_BT()).GeometricExtents
         Assert.Equal({-500.0, 9800.0}, {footing.MinPoint.X, footing.MaxPoint.X})
         Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString = "%%uMẶT CẮT DỌC MÓNG MB2 (SL: 1)L= 9 m")
+    End Sub
+    ' Two strip footings of 2 each, MB1 then MB3, on axes at 0, 3600 and 7800 added with "Thêm" (which
+    ' gives each axis a neck named after the footing): each draws and schedules its own three necks, and
+    ' its take-off line holds one footing's steel, a quarter of both schedules.
+    <Fact>
+    Public Sub VMB_each_footing_has_its_own_necks_and_its_line_one_footing()
+        For Each name In {"MB1", "MB3"}
+            Dim window As Mong_bang_new = Nothing
+            Ui.OnShown(Of Mong_bang_new)(
+                Sub(f)
+                    window = f
+                    Fill(f, "txtTenCauKien", name, "txtSoLuong", "2")
+                    CType(Ctl(f, "btn_del_all"), Windows.Forms.Button).PerformClick()
+                    For Each span In {"0", "3600", "4200"}
+                        Fill(f, "txt_L_phu", span)
+                        CType(Ctl(f, "btnThem"), Windows.Forms.Button).PerformClick()
+                    Next
+                    Ui.OnShown(Of Active_main)(Sub(a) a.Close())
+                    CType(Ctl(f, "btnVe"), Windows.Forms.Button).PerformClick()
+                    If f.Visible Then f.Close()
+                End Sub)
+            Call New Mong_bang_new().Ve_Mong_Bang1()
+            window.Dispose()
+            Host.AddAnswers({"0,0"})
+            Call New Ve_Mong_bang_CAD().Ve_Mot_MongBang()
+        Next
+
+        Dim rows = Ents(Of BlockReference)().Select(Function(b) Atts(b)).Where(Function(a) a.ContainsKey("TL")).ToList()
+        Assert.Equal(2, rows.Where(Function(a) a("SH") = "1.CC1").Count())
+        Dim steel = Ents(Of Line)().Where(Function(l) l.GetXDataForApplication("MONG_BANG_TL") IsNot Nothing).
+            Select(Function(l) CDbl(CStr(l.GetXDataForApplication("MONG_BANG_TL").AsArray()(1).Value).Split("^"c).Last())).ToList()
+        Assert.Equal(rows.Sum(Function(a) CDbl(a("TL"))) / 4, steel(0), 2)
+        Assert.Equal(steel(0), steel(1))
     End Sub
     ' VEMONGDON_ALL_SXCAD (queued by the footing window's full drawing button past the licence check)
     ' draws the footing the window last kept: its plan at the picked point, and beside it its

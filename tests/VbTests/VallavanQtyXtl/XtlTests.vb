@@ -26,8 +26,8 @@ Public Class XtlTests
 
     ' Strip footing to AutoCAD, on the footing the strip footing window draws (10.3 m long, 1.4 wide,
     ' its beam 0.3 x 0.2 over 9.44 m, three necks 0.3 x 0.44 x 1): the table's top-left corner is the
-    ' picked point; each item holds its formula, each group its total, and the steel row the mass of
-    ' the footing's steel table.
+    ' picked point; each item holds its formula, each group the total of all its items (formwork with the
+    ' lean concrete's, concrete with the beam's), and the steel row the mass of the footing's steel table.
     <Fact>
     Public Sub Strip_footing_table_is_drawn_at_the_picked_point()
         FootingWindowsTests.DrawStripFooting()
@@ -40,7 +40,8 @@ Public Class XtlTests
         Assert.Equal("BẢNG TIÊN LƯỢNG DỰ TOÁN MÓNG BĂNG", t(0))
         Assert.Contains("(0.7+0+0.7)*10.3*0.1 = 1.442", t)
         Assert.Contains("3*2*(0.3+0.44)*1 = 4.44", t)
-        Assert.Equal("14.186", t(t.IndexOf("2. Ván khuôn móng băng (m2)") + 1))
+        Assert.Equal("16.526", t(t.IndexOf("2. Ván khuôn móng băng (m2)") + 1))
+        Assert.Equal("6.684", t(t.IndexOf("4. Bê tông móng băng đá 1x2 mác ...# (m3)") + 1))
         Assert.Equal(2, t.Where(Function(x) x = "448.52").Count())
         Dim grid = drawn.OfType(Of Line)().Where(Function(l) l.Layer = "LA.BT").ToList()
         Assert.Equal(50000, grid.Min(Function(l) Math.Min(l.StartPoint.X, l.EndPoint.X)))
