@@ -91,8 +91,8 @@ Public Class SingleFootingWindowTests
     ' against the footing's left, bottom or both edges.
     <Fact>
     Public Sub Offset_radios_put_the_column_against_the_edge()
-        For Each kv In {({"rdo_Dung_Tam", "-1200,-1000 1200,1000"}), ({"rdo_Lech_X", "-200,-1000 2200,1000"}),
-                        ({"rdo_Lech_Y", "-1200,-150 1200,1850"}), ({"rdo_Lech_X_Y", "-200,-150 2200,1850"})}
+        For Each kv In {({"rdo_Dung_Tam", "-1200,-1000-1200,1000"}), ({"rdo_Lech_X", "-200,-1000-2200,1000"}),
+                        ({"rdo_Lech_Y", "-1200,-150-1200,1850"}), ({"rdo_Lech_X_Y", "-200,-150-2200,1850"})}
             Dim before = Host.SpaceEntities(Db()).Count()
             Ui.OnShown(Of Main_mong_don)(
                 Sub(f)
@@ -105,9 +105,8 @@ Public Class SingleFootingWindowTests
                 End Sub)
             Call New Main_mong_don().Ve_Mong_Don()
             Dim drawn = Host.SpaceEntities(Db()).Skip(before).OfType(Of Polyline)().ToList()
-            Dim box = Function(p As Polyline) String.Format("{0},{1} {2},{3}", p.GeometricExtents.MinPoint.X, p.GeometricExtents.MinPoint.Y, p.GeometricExtents.MaxPoint.X, p.GeometricExtents.MaxPoint.Y)
-            Assert.Equal("-200,-150 200,150", box(drawn.Single(Function(p) p.Layer = "LA.BT")))
-            Assert.Equal(kv(1), box(drawn.Single(Function(p) p.GetXDataForApplication("MONGDON_VALLAVAN_MB") IsNot Nothing)))
+            Assert.Equal("-200,-150-200,150", FootingWindowsTests.Box(drawn.Single(Function(p) p.Layer = "LA.BT")))
+            Assert.Equal(kv(1), FootingWindowsTests.Box(drawn.Single(Function(p) p.GetXDataForApplication("MONGDON_VALLAVAN_MB") IsNot Nothing)))
         Next
     End Sub
 

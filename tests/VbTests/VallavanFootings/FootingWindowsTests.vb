@@ -14,7 +14,7 @@ Public Class FootingWindowsTests
         Next
     End Sub
 
-    Private Shared Function Box(e As Entity) As String
+    Friend Shared Function Box(e As Entity) As String
         Dim x = e.GeometricExtents
         Return String.Format("{0},{1}-{2},{3}", x.MinPoint.X, x.MinPoint.Y, x.MaxPoint.X, x.MaxPoint.Y)
     End Function
