@@ -250,6 +250,12 @@ Partial Public Class Main_mong_don
     End Sub
 
     Private Sub btn_vemong_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_vemong.Click
+        Chuan_Bi_Ve_MD()
+        VeMbMD()
+    End Sub
+
+    ' Before "Vẽ MB 1 móng" and "Vẽ nhiều móng" draw.
+    Sub Chuan_Bi_Ve_MD()
         ' An empty anchorage field is treated as first use. Defaults are filled into the form and
         ' written to both registry keys before drawing.
         If txt_Neo_thep_MD.Text = "" Then
@@ -280,7 +286,6 @@ Partial Public Class Main_mong_don
         ' Ground level is saved on every draw, so it overrides the default written just above.
         My.Computer.Registry.SetValue(REGEDIT_MD, "cao_do_tu_nhien", txt_cao_do_tu_nhien.Text)
         Khoi_Tao_Moi_Truong_Do_Hoa_LT()
-        VeMbMD()
     End Sub
 
 

@@ -96,6 +96,7 @@ Partial Public Class Main_mong_don
     End Sub
 
     Private Sub btn_ve_nhieu_mong_Click(sender As Object, e As EventArgs) Handles btn_ve_nhieu_mong.Click
+        Chuan_Bi_Ve_MD()
         VeMbMD1()
     End Sub
 

@@ -86,6 +86,32 @@ Public Class SingleFootingWindowTests
         IO.File.Delete(file)
     End Sub
 
+    ' "Vẽ nhiều móng" on first use (no drawing values kept) fills the defaults as "Vẽ MB 1 móng" does: in XMD_SXCAD1's
+    ' statement of a 950 and a 2500 footing the bars lose the 30 cover at both ends, the starter bars have their 300 leg
+    ' and the titles the default height.
+    <Fact>
+    Public Sub XMD_details_the_footings_of_Ve_nhieu_mong_with_the_first_use_defaults()
+        Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\sxcad_altarix.com", True)?.DeleteSubKeyTree("mong_don", False)
+        For Each kv In {({"950", "0,0"}), ({"2500", "5000,0"})}
+            Ui.OnShown(Of Main_mong_don)(
+                Sub(f)
+                    Ui.Ctl(f, "txt_Xmong").Text = kv(0)
+                    Ui.Ctl(f, "txt_Ymong").Text = kv(0)
+                    CType(Ui.Ctl(f, "rdo_Dung_Tam"), Windows.Forms.RadioButton).Checked = True
+                    Host.AddAnswers({kv(1)})
+                    Ui.Click(Ui.Ctl(f, "btn_ve_nhieu_mong"))
+                End Sub)
+            Call New Main_mong_don().Ve_Mong_Don()
+        Next
+        Host.AddAnswers({"all", "0,-10000"})
+        Call New Main_mong_don().Xuat_Mong_Don()
+
+        Dim att = Function(block As String, tag As String) Ents(Of BlockReference)().Where(Function(b) b.Name = block).Select(Function(b) Atts(b)(tag))
+        Assert.Equal({"890", "890", "2440", "2440"}, att("TH.2", "L2"))
+        Assert.Equal({"300", "300"}, att("TH.6", "L1"))
+        Assert.All(Ents(Of DBText)().Where(Function(t) t.TextString.StartsWith("%%uMẶT")), Sub(t) Assert.Equal(105, t.Height))
+    End Sub
+
     ' The placement radios, with the axis (the picked point) in the 400 x 300 column's middle: centred
     ' the 2400 x 2000 footing stands on it by its middle; "lệch X", "lệch Y" and both put the column
     ' against the footing's left, bottom or both edges.
