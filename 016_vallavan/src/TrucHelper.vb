@@ -651,8 +651,8 @@ Public Module TrucHelper
             newCC.Ten_MB = Ten_MB
             Dim mb As MongBangNew = mdl_MongBangNew.SYS_LIST_MB.FirstOrDefault(Function(x) x.TenCK = Ten_MB)
             If mb IsNot Nothing Then
-                ' The selected foundation gets a copy of the entire global stub list, not only
-                ' stubs with its own prefix.
+                ' The selected foundation gets a copy of the entire global stub list; its drawings
+                ' and schedule take only the stubs named after it (Ve_Mong_bang_CAD.Co_Cot_Cua).
                 mb.DanhSachCoCot = mdl_MongBangNew.SYS_LIST_CC.ToList()
             End If
         End If

@@ -229,7 +229,7 @@ Partial Public Class Ve_Mong_bang_CAD
                     ' count below still runs.
                     Dim TenCC As String = TenCK & "_CC" & lstDsInfo(i).STT.ToString
 
-                    Dim CotSuDung As TrucHelper.CoCot = mdl_MongBangNew.SYS_LIST_CC.FirstOrDefault(Function(eCot) eCot.Ten_CC = TenCC)
+                    Dim CotSuDung As TrucHelper.CoCot = Co_Cot_Cua(TenCK, mong).FirstOrDefault(Function(eCot) eCot.Ten_CC = TenCC)
 
                     If Not CotSuDung Is Nothing Then
 
@@ -1098,12 +1098,9 @@ Partial Public Class Ve_Mong_bang_CAD
 
                 Dim LuiBuom As Boolean = False
 
-                ' The listed column bars come from mong.DanhSachCoCot when mong is given with a
-                ' non-empty list, and otherwise from the necks of SYS_LIST_CC named after this
-                ' footing (TenCK & "_CC" & n), as Ve_1_Co_Cot draws them. The drawing in the first loop
-                ' always searches SYS_LIST_CC, so the drawn columns and the listed ones can
-                ' differ.
-                For Each Loai_Te As TrucHelper.CoCot In If(mong IsNot Nothing AndAlso mong.DanhSachCoCot IsNot Nothing AndAlso mong.DanhSachCoCot.Count <> 0, mong.DanhSachCoCot, mdl_MongBangNew.SYS_LIST_CC.Where(Function(c) c.Ten_CC.StartsWith(TenCK & "_CC")))
+                ' The listed column bars are this footing's necks (Co_Cot_Cua), the ones the first
+                ' loop and the drawings take.
+                For Each Loai_Te As TrucHelper.CoCot In Co_Cot_Cua(TenCK, mong)
 
                     ' This takes the text after the last underscore, so "MB1_CC2" gives "CC2".
                     ' With no underscore LastIndexOf returns -1 and the whole name is kept.

@@ -11,7 +11,7 @@ Partial Public Class Ve_Mong_bang_CAD
 , X1cc As Double, Ycc As Double, HCC As Double, Fi1 As Double, a1 As Double, Fi2 As Double, a2 As Double, sl3 As Double, Fi3 As Double, sl4 As Double _
 , Fi4 As Double, sl5 As Double, Fi5 As Double, sl6 As Double, Fi6 As Double, sl7 As Double, Fi7 As Double, Fi8 As Double, a8 As Double, FiDai As Double _
 , aDai As Double, Nhom5 As Double, Nhom6 As Double, Nhom78 As Double, DaiKep As Double, TietKiem3 As Double, TietKiem4 As Double, TietKiem5 As Double _
-, TietKiem6 As Double, LoaiMCN As Double, Loai_DamLatNguoc As Double, BoSungGoi As Double, BoSungNhip As Double, Moc_thep_de As Double, Kieu_bo_tri_dai As Double, DanhSachListView As List(Of DanhSachInfo), pt As Point3d)
+, TietKiem6 As Double, LoaiMCN As Double, Loai_DamLatNguoc As Double, BoSungGoi As Double, BoSungNhip As Double, Moc_thep_de As Double, Kieu_bo_tri_dai As Double, DanhSachListView As List(Of DanhSachInfo), pt As Point3d, Optional mong As TrucHelper.MongBangNew = Nothing)
         ' The lock covers the whole drawing, including the cross-section call at the end.
         Using docLock = EDs.DOC.LockDocument()
 #Region "Biến và số liệu"
@@ -146,7 +146,7 @@ Partial Public Class Ve_Mong_bang_CAD
                 Dim TenCC As String = TenCK & "_CC" & DanhSachListView(n).STT.ToString()
                 ' A pile is matched by the name TenCK_CC<STT>. A column with no match gets no pile
                 ' drawing.
-                Dim CocGoi As TrucHelper.CoCot = SYS_LIST_CC.FirstOrDefault(Function(x) x.Ten_CC = TenCC)
+                Dim CocGoi As TrucHelper.CoCot = Co_Cot_Cua(TenCK, mong).FirstOrDefault(Function(x) x.Ten_CC = TenCC)
                 If CocGoi IsNot Nothing Then
                     Ve_MD_Thep_CC(pt.X + XX8, pt.Y, CocGoi.Xcc, CocGoi.Ycc, CocGoi.DK_fa1, CocGoi.SL_fa1 + CocGoi.SL_fa2 * 2, CocGoi.SL_fa3 * 2, CocGoi.DK_dai, CocGoi.A_dai, YMep4, YMep1 + YMep2 + YMep3, bv_thep, CocGoi.Ten_CC, SLCK * CocGoi.SL_CC, False, MBNew.NoiSoLeCC, MepTrai, MepPhai)
                     ' The plan view is stacked above the section. Its height is the pedestal top

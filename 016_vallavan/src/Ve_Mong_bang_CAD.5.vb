@@ -14,7 +14,7 @@ Partial Public Class Ve_Mong_bang_CAD
 
     Sub Ve_1_Co_Cot(TenCK As String, SLCK As Double, MepTrai As Double, MepPhai As Double, LoaiMCD As Double, DamBangMep As Double, B As Double, B1 As Double, H1 As Double, H2 As Double, HD As Double, BD As Double, CDCC As Double, CDTN As Double, CDM As Double, LoaiMCN As Double, DanhSachListView As List(Of DanhSachInfo), pt As Point3d, NoiSoLeCC As Double)
         Dim pt_Cot As Point3d = pt
-        For Each cc In mdl_MongBangNew.SYS_LIST_CC.Where(Function(c) c.Ten_CC.StartsWith(TenCK & "_CC"))
+        For Each cc In Co_Cot_Cua(TenCK)
             Ve_Co_Cot(TenCK, SLCK, MepTrai, MepPhai, LoaiMCD, DamBangMep, B, B1, H1, H2, HD, BD, CDCC, CDTN, CDM, cc.Ten_CC, cc.SL_CC, cc.Xcc, cc.Ycc, cc.Hcc, cc.SL_fa1, cc.DK_fa1, cc.SL_fa2, cc.SL_fa3, cc.DK_dai, cc.A_dai, LoaiMCN, DanhSachListView, pt_Cot, NoiSoLeCC)
             ' Each further stub is placed a fixed 3000 to the left.
             pt_Cot = New Point3d(pt_Cot.X - 3000, pt_Cot.Y, pt_Cot.Z)
@@ -22,10 +22,16 @@ Partial Public Class Ve_Mong_bang_CAD
     End Sub
 
 
+    ' The necks of footing TenCK, those named TenCK & "_CC" & n: from mong's own list when mong is given with a
+    ' non-empty one, and otherwise from SYS_LIST_CC. Its long section, neck details and schedule all take these.
+    Function Co_Cot_Cua(TenCK As String, Optional mong As MongBangNew = Nothing) As IEnumerable(Of CoCot)
+        Return If(mong IsNot Nothing AndAlso mong.DanhSachCoCot IsNot Nothing AndAlso mong.DanhSachCoCot.Count <> 0, mong.DanhSachCoCot, mdl_MongBangNew.SYS_LIST_CC).Where(Function(c) c.Ten_CC.StartsWith(TenCK & "_CC"))
+    End Function
+
     Sub Ve_Nhieu_Co_Cot(mong As MongBangNew, pt As Point3d)
         Dim pt_Cot As Point3d = pt
         If mong.DanhSachCoCot IsNot Nothing Then
-            For Each cc In mong.DanhSachCoCot
+            For Each cc In Co_Cot_Cua(mong.TenCK, mong)
                 Ve_Co_Cot(mong.TenCK, mong.SL, mong.MepTrai, mong.MepPhai, mong.LoaiMCD, mong.DamBangMep, mong.B, mong.B1, mong.H1, mong.H2, mong.HD, mong.BD, mong.CDCC, mong.CDTN, mong.CDM, cc.Ten_CC, cc.SL_CC, cc.Xcc, cc.Ycc, cc.Hcc, cc.SL_fa1, cc.DK_fa1, cc.SL_fa2, cc.SL_fa3, cc.DK_dai, cc.A_dai, mong.LoaiMCN, mong.DanhSachTruc, pt_Cot, mong.NoiSoLeCC)
                 ' Each further stub is placed 2·B to the left, so the spacing grows with footing
                 ' width.

@@ -59,7 +59,7 @@ Partial Public Class Ve_Mong_bang_CAD
         Dim tableblc As New List(Of CauKienInfor)
         Dim pt_tb As Point3d
         For Each mb As TrucHelper.MongBangNew In SYS_LIST_MB
-            Call Ve_MongBang(mb.TenCK, mb.SL, mb.MepTrai, mb.MepPhai, mb.LoaiMCD, mb.DamBangMep, mb.B, mb.B1, mb.H1, mb.H2, mb.HD, mb.BD, mb.CDCC, mb.CDTN, mb.CDM, mb.Xcc, mb.X1cc, mb.Ycc, mb.HCC, mb.Fi1, mb.a1, mb.Fi2, mb.a2, mb.sl3, mb.Fi3, mb.sl4, mb.Fi4, mb.sl5, mb.Fi5, mb.sl6, mb.Fi6, mb.sl7, mb.Fi7, mb.Fi8, mb.a8, mb.FiDai, mb.aDai, mb.Nhom5, mb.Nhom6, mb.Nhom78, mb.DaiKep, mb.TietKiem3, mb.TietKiem4, mb.TietKiem5, mb.TietKiem6, mb.LoaiMCN, mb.Loai_DamLatNguoc, mb.BoSungGoi, mb.BoSungNhip, mb.Moc_thep_de, mb.Kieu_bo_tri_dai, mb.DanhSachTruc, pt_i)
+            Call Ve_MongBang(mb.TenCK, mb.SL, mb.MepTrai, mb.MepPhai, mb.LoaiMCD, mb.DamBangMep, mb.B, mb.B1, mb.H1, mb.H2, mb.HD, mb.BD, mb.CDCC, mb.CDTN, mb.CDM, mb.Xcc, mb.X1cc, mb.Ycc, mb.HCC, mb.Fi1, mb.a1, mb.Fi2, mb.a2, mb.sl3, mb.Fi3, mb.sl4, mb.Fi4, mb.sl5, mb.Fi5, mb.sl6, mb.Fi6, mb.sl7, mb.Fi7, mb.Fi8, mb.a8, mb.FiDai, mb.aDai, mb.Nhom5, mb.Nhom6, mb.Nhom78, mb.DaiKep, mb.TietKiem3, mb.TietKiem4, mb.TietKiem5, mb.TietKiem6, mb.LoaiMCN, mb.Loai_DamLatNguoc, mb.BoSungGoi, mb.BoSungNhip, mb.Moc_thep_de, mb.Kieu_bo_tri_dai, mb.DanhSachTruc, pt_i, mb)
             Call Ve_Nhieu_Co_Cot(mb, pt_i)
             ' Each next foundation goes 6000 units lower. The step is fixed and does not depend on
             ' the foundation's size.

@@ -289,6 +289,42 @@ Public Class FootingWindowsTests
         Assert.Equal(rows.Sum(Function(a) CDbl(a("TL"))) / 4, steel(0), 2)
         Assert.Equal(steel(0), steel(1))
     End Sub
+
+    ' "Vẽ toàn bộ móng" (Ve_Nhieu_MongBang, past the licence check) on MB1 (2, axes at 0, 3600 and 7800, necks 300 x
+    ' 300 x 800) and MB2 (1, axes 3000 apart, necks 400 x 350 x 900), kept in turn with "Thêm móng băng", MB1 picked
+    ' in the list before MB2's axes are added: each footing's long section, neck details and schedule take its own necks
+    ' only, MB1's as VEMONGBANG_VALLAVAN draws it alone (963.17 kg).
+    <Fact>
+    Public Sub VMB_draw_all_gives_each_footing_its_own_necks()
+        Ui.OnShown(Of Mong_bang_new)(
+            Sub(f)
+                Ui.Answer("Yes")
+                CType(Ctl(f, "XoaHetMB"), Windows.Forms.Button).PerformClick()
+                For Each mb In {({"MB1", "2", "300", "300", "800", "0", "3600", "4200"}), ({"MB2", "1", "400", "350", "900", "0", "3000", "3000", "3000"})}
+                    Fill(f, "txtTenCauKien", mb(0), "txtSoLuong", mb(1))
+                    CType(Ctl(f, "btn_del_all"), Windows.Forms.Button).PerformClick()
+                    Fill(f, "txt_RongXcc", mb(2), "txt_MepTraiDenTim", CStr(Val(mb(2)) / 2), "txt_RongYcc", mb(3), "txt_CaoHcc", mb(4))
+                    For Each span In mb.Skip(5)
+                        Fill(f, "txt_L_phu", span)
+                        CType(Ctl(f, "btnThem"), Windows.Forms.Button).PerformClick()
+                    Next
+                    CType(Ctl(f, "ThemMB"), Windows.Forms.Button).PerformClick()
+                    If mb(0) = "MB1" Then CType(Ctl(f, "lb_MB"), Windows.Forms.ListBox).SelectedIndex = 0
+                Next
+                f.Close()
+            End Sub)
+        Call New Mong_bang_new().Ve_Mong_Bang1()
+        Host.AddAnswers({"0,0", "30000,0"})
+        Call New Ve_Mong_bang_CAD().Ve_Nhieu_MongBang()
+
+        Assert.Equal(7, Ents(Of DBText)().Where(Function(t) t.TextString.StartsWith("%%uCỔ CỘT ")).Count())  ' the neck details
+        ' The neck bars' marks over each axis (plan and elevation) in the long sections, MB1's at 0,0 and MB2's below
+        Dim marks = Ents(Of DBText)().Where(Function(t) t.TextString = "1." AndAlso t.Position.X > -1000)
+        Assert.Equal({6, 8}, {marks.Count(Function(t) t.Position.Y > 0), marks.Count(Function(t) t.Position.Y < 0)})
+        Dim rows = Ents(Of BlockReference)().Select(Function(b) Atts(b)).Where(Function(a) a.ContainsKey("TL")).ToList()
+        Dim n1 = rows.FindLastIndex(Function(a) a("SH") = "1")  ' MB2's rows follow MB1's
+        Assert.Equal(963.17, Math.Round(rows.Take(n1).Sum(Function(a) CDbl(a("TL"))), 2))
+    End Sub
     ' VEMONGDON_ALL_SXCAD (queued by the footing window's full drawing button past the licence check)
     ' draws the footing the window last kept: its plan at the picked point, and beside it its
     ' sections A-A (along X, 2000) and B-B (along Y, 1800) and its detailed plan.
