@@ -325,6 +325,7 @@ Public Class FootingWindowsTests
         Dim n1 = rows.FindLastIndex(Function(a) a("SH") = "1")  ' MB2's rows follow MB1's
         Assert.Equal(963.17, Math.Round(rows.Take(n1).Sum(Function(a) CDbl(a("TL"))), 2))
     End Sub
+
     ' VEMONGDON_ALL_SXCAD (queued by the footing window's full drawing button past the licence check)
     ' draws the footing the window last kept: its plan at the picked point, and beside it its
     ' sections A-A (along X, 2000) and B-B (along Y, 1800) and its detailed plan.
