@@ -145,6 +145,7 @@ namespace AutoToc
                     reader.Read();
 
                     var propertyDict = new Extents3d();
+                    bool firstPoint = true;
 
                     #region this part if for propery's wichi are not JsonConvertable
                     while (reader.TokenType != JsonToken.EndObject)
@@ -156,7 +157,9 @@ namespace AutoToc
                         if (propertyName.Any("point"))
                         {
                             reader.Read();
-                            propertyDict.AddPoint(reader.ReadPoint3d());
+                            var pt = reader.ReadPoint3d();
+                            if (firstPoint) { propertyDict = new Extents3d(pt, pt); firstPoint = false; }
+                            else propertyDict.AddPoint(pt);
                         }
                         else { reader.Read(); reader.Skip(); }
                         reader.Read();

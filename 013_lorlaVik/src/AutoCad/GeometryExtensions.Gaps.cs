@@ -45,7 +45,7 @@ namespace lorlaVik.AutoCad
         {
             var n = (str ?? "").Split(new[] { '(', ')', ',', ' ' }, StringSplitOptions.RemoveEmptyEntries).Select(x => double.TryParse(x, out double d) ? d : double.NaN).ToList();
             var e = new Extents3d();
-            if (n.Count >= 6 && !n.Any(double.IsNaN)) { e.AddPoint(new Point3d(n[0], n[1], n[2])); e.AddPoint(new Point3d(n[3], n[4], n[5])); }
+            if (n.Count >= 6 && !n.Any(double.IsNaN)) { e = new Extents3d(new Point3d(n[0], n[1], n[2]), new Point3d(n[0], n[1], n[2])); e.AddPoint(new Point3d(n[3], n[4], n[5])); }
             return e;
         }
         static readonly string[] AciNames = { "ByBlock", "Red", "Yellow", "Green", "Cyan", "Blue", "Magenta", "White" };
@@ -68,7 +68,7 @@ namespace lorlaVik.AutoCad
         public static Point3d Cross(this Ln3d a, Ln3d b) => a.Cross(b, Intersect.ExtendBoth);
         public static Extents3d GetExtents3d(this IEnumerable<Point3d> pts)
         {
-            var e = new Extents3d();
+            var e = pts.Any() ? new Extents3d(pts.First(), pts.First()) : new Extents3d();
             foreach (var p in pts) e.AddPoint(p);
             return e;
         }
