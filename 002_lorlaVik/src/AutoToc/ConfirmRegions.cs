@@ -56,7 +56,7 @@ internal static class ConfirmRegions
                 var pt2 = rs2.Value.ToWCS();
                 // Extents3d orders the two corners itself, so the window can be dragged in any
                 // direction.
-                var ex3 = new Extents3d();
+                var ex3 = new Extents3d(pt, pt);
                 ex3.AddPoint(pt);
                 ex3.AddPoint(pt2);
                 // A frame is judged by its middle center only, so one lying partly outside the
@@ -113,7 +113,7 @@ internal static class ConfirmRegions
                 if (rs2.Status == PromptStatus.OK)
                 {
                     var pt2 = rs2.Value.ToWCS();
-                    var ex3 = new Extents3d();
+                    var ex3 = new Extents3d(pt1, pt1);
                     ex3.AddPoint(pt1);
                     ex3.AddPoint(pt2);
                     lstVp = lstVp.Where(x => x.Extents3d.MiddleCenter().Inside(ex3)).ToList();

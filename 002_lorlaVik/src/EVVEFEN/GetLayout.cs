@@ -150,7 +150,7 @@ internal static class ConfirmRegions
                 if (ppr2.Status == PromptStatus.OK)
                 {
                     var p3 = Point3dExtensions.ToWCS(ppr2.Value);
-                    Extents3d ext1 = new Extents3d();
+                    Extents3d ext1 = new Extents3d(p, p);
                     ext1.AddPoint(p);
                     ext1.AddPoint(p3);
                     // Removal builds on earlier windows, and the markup is redrawn each time so
@@ -211,7 +211,7 @@ internal static class ConfirmRegions
                 if (ppr2.Status == PromptStatus.OK)
                 {
                     var p3 = Point3dExtensions.ToWCS(ppr2.Value);
-                    Extents3d ext1 = new Extents3d();
+                    Extents3d ext1 = new Extents3d(p, p);
                     ext1.AddPoint(p);
                     ext1.AddPoint(p3);
                     outbls = outbls.Where(x => x.Extents3d.MiddleCenter().Inside(ext1)).ToList();
