@@ -191,9 +191,9 @@ namespace AutoToc {
 				// selection should be reused.
 				var objectId = Sel.Status != PromptStatus.OK ? ObjectId.Null : Sel.ObjectId;
 				if (objectId.Equals(ObjectId.Null)) {
-					// Stored names are reused only while ContinueSelect is set; either way the
-					// loop stops asking afterwards.
-					if (ContinueSelect) {
+					// Stored names are reused when the keyword is taken or while ContinueSelect is
+					// set; either way the loop stops asking afterwards.
+					if (ContinueSelect || Sel.Status == PromptStatus.Keyword) {
 						selectedNames = MyCommands._AutoTOC.LastBlock.Value.Split("|", StringSplitOptions.RemoveEmptyEntries).ToList();
 						selectedLayers = MyCommands._AutoTOC.LastLayer.Value.Split("|", StringSplitOptions.RemoveEmptyEntries).ToList();
 					}
@@ -218,7 +218,7 @@ namespace AutoToc {
 						// inserts and polylines on those layers are both fetched.
 						var keyValuePairs = new List<object> { 0, "INSERT", 410, z };
 						if (selectedLayers.Any()) {
-							keyValuePairs = [410, z, -4, "<OR", 0, "INSERT", -4, "OR>", -4, "<OR", 0, "*POLYLINE", 8, selectedLayers.Join(","), -4, "OR>"];
+							keyValuePairs = [410, z, -4, "<OR", 0, "INSERT", -4, "<AND", 0, "*POLYLINE", 8, selectedLayers.Join(","), -4, "AND>", -4, "OR>"];
 						}
 						var objs = acDocEd.SelectAll(keyValuePairs.ToArray());
 						var lblk = cmdAssignRegions.GetContentsInTab(acDocEd, z);
