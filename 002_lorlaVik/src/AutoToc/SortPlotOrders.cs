@@ -177,7 +177,7 @@ internal static class SortPlotOrders
                 {
                     // Row band: frames whose centre Y lies in the seed's span widened by a tenth
                     // of the average height, e.g. 29.7 each side for frames averaging 297 high.
-                    var ns = group.Except(brs_newOrder).Where(x => x.Extents3d.Center().Y.Inside(extents.MinPoint.Y - 0.1 * xExtents3dHeight, extents.MaxPoint.Y + 0.1 * xExtents3dHeight));
+                    var ns = group.Except(brs_newOrder).Where(x => x.Extents3d.Center().Y.Inside(extents.MinPoint.Y - 0.1 * xExtents3dHeight, extents.MaxPoint.Y + 0.1 * xExtents3dHeight)).ToList();
 
                     var nb = b1.ConvertToList();
 
@@ -188,7 +188,7 @@ internal static class SortPlotOrders
                         nb.Add(ns);
                         brs_newOrder.Add(ns);
                         foreach (var b2 in ns) extents.AddExtents(b2.Extents3d);
-                        ns = group.Except(brs_newOrder).Where(x => x.Extents3d.Center().Y.Inside(extents.MinPoint.Y - 0.1 * xExtents3dHeight, extents.MaxPoint.Y + 0.1 * xExtents3dHeight));
+                        ns = group.Except(brs_newOrder).Where(x => x.Extents3d.Center().Y.Inside(extents.MinPoint.Y - 0.1 * xExtents3dHeight, extents.MaxPoint.Y + 0.1 * xExtents3dHeight)).ToList();
                     }
                     // Left to right on a 5% of width step, then top first for equal left edges.
                     nb = [.. nb.OrderBy(x => x.Extents3d.MinPoint.X.RoundPercent(0.05 * xExtents3dWidth).Round(5))
@@ -204,7 +204,7 @@ internal static class SortPlotOrders
                 else
                 {
                     // Same band rule along X for columns, widened by a tenth of the average width.
-                    var ns = group.Except(brs_newOrder).Where(x => x.Extents3d.Center().X.Inside(extents.MinPoint.X - 0.1 * xExtents3dWidth, extents.MaxPoint.X + 0.1 * xExtents3dWidth));
+                    var ns = group.Except(brs_newOrder).Where(x => x.Extents3d.Center().X.Inside(extents.MinPoint.X - 0.1 * xExtents3dWidth, extents.MaxPoint.X + 0.1 * xExtents3dWidth)).ToList();
 
                     var nb = b1.ConvertToList();
 
@@ -213,7 +213,7 @@ internal static class SortPlotOrders
                         nb.Add(ns);
                         brs_newOrder.Add(ns);
                         foreach (var b2 in ns) extents.AddExtents(b2.Extents3d);
-                        ns = group.Except(brs_newOrder).Where(x => x.Extents3d.Center().X.Inside(extents.MinPoint.X - 0.1 * xExtents3dWidth, extents.MaxPoint.X + 0.1 * xExtents3dWidth));
+                        ns = group.Except(brs_newOrder).Where(x => x.Extents3d.Center().X.Inside(extents.MinPoint.X - 0.1 * xExtents3dWidth, extents.MaxPoint.X + 0.1 * xExtents3dWidth)).ToList();
                     }
                     // Top to bottom on a 5% of height step, then left first.
                     nb = [.. nb.OrderBy(x => -x.Extents3d.MinPoint.Y.RoundPercent(0.05 * xExtents3dHeight).Round(5))

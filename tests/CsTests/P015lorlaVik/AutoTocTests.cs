@@ -1,5 +1,7 @@
 using System;
 using System.Collections.Generic;
+using Autodesk.AutoCAD.DatabaseServices;
+using Autodesk.AutoCAD.Geometry;
 using AutoToc;
 using Xunit;
 
@@ -33,6 +35,21 @@ namespace CsTests.P015lorlaVik
             var back = WDSave.GetFromRegistry(name);
 
             Assert.NotEmpty(back.WDS);
+        }
+
+        static BlockToPlot Sheet(double x, double y)
+            => new BlockToPlot { Extents3d = new Extents3d(new Point3d(x, y, 0), new Point3d(x + 420, y + 297, 0)) };
+
+        [Fact]
+        public void ARowTakesInFramesReachedThroughItsWidenedBand()
+        {
+            lorlaVik.Regs.Set(Defs.kpath, "SortMode", Defs.SortPlotOrderName[Defs.SortPlotOrderType.Row]);
+            // The third frame is in the band only once the second one has widened it.
+            var a = Sheet(0, 0); var b = Sheet(500, 150); var c = Sheet(1000, 300);
+
+            var sorted = new List<BlockToPlot> { c, b, a }.SortPlotOrder("", true);
+
+            Assert.Equal(new[] { a, b, c }, sorted);
         }
     }
 }
