@@ -55,6 +55,8 @@ namespace AutoToc
         private static Extents3d GetRealBounds(this BlockReference br)
         {
             Extents3d ext = new Extents3d();
+            bool any = false;
+            void Add(Extents3d e) { if (any) ext.AddExtents(e); else ext = e; any = true; }
 
             bool openxref = Regs.Get<bool>(Defs.kpath, "OpenXref", false, RegTFType.YesNo);
             openxref = true;
@@ -96,9 +98,9 @@ namespace AutoToc
                                                 {
                                                     if (xrent is Hatch || xrent is Solid || xrent is DBText || xrent is MText) continue;
                                                     if (xrent is BlockReference xrbr)
-                                                        ext.AddExtents(xrbr.GetRealBounds());
+                                                        Add(xrbr.GetRealBounds());
                                                     else
-                                                        ext.AddExtents(xrent.Bounds.Value);
+                                                        Add(xrent.Bounds.Value);
 
                                                 }
                                             }
@@ -132,14 +134,14 @@ namespace AutoToc
                 foreach (Entity obj in br.Explode((x) => x.Visible && x.GetType() != typeof(MText) && x.GetType() != typeof(DBText)))
                 {
                     if (obj is BlockReference br2)
-                        ext.AddExtents(br2.GetRealBounds());
+                        Add(br2.GetRealBounds());
                     else
                     {
                         if (obj is Hatch || obj is Solid || obj is DBText || obj is MText) continue;
                         try
                         {
                             if ((obj is Curve && (obj.Bounds.HasValue && obj.Width() > 0.00001 || obj.Height() > 0.00001)))
-                                ext.AddExtents(obj.Bounds.Value);
+                                Add(obj.Bounds.Value);
                         }
                         catch { }
                     }

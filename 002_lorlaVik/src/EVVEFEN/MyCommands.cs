@@ -117,11 +117,11 @@ namespace EVVEFEN
                     List<string> blockRefNestingPathName = [];
                     // Block references are measured with RealBounds rather than Bounds.
                     qqqq = br.RealBounds(ref blockRefNestingPathName);
-                    ext3d.AddExtents(qqqq);
+                    if (kk == 0) ext3d = qqqq; else ext3d.AddExtents(qqqq);
                 }
                 else
                 {
-                    ext3d.AddExtents(ent.Bounds.Value);
+                    if (kk == 0) ext3d = ent.Bounds.Value; else ext3d.AddExtents(ent.Bounds.Value);
                 }
                 // Only the first entity that pushes the combined height past 3400 is reported. The
                 // first flag stops any further reports.
@@ -153,12 +153,12 @@ namespace EVVEFEN
                 if (ent is BlockReference br)
                 {
                     List<string> blockRefNestingPathName = [];
-                    ext3d.AddExtents(br.RealBounds(ref blockRefNestingPathName));
+                    if (kk == 0) ext3d = br.RealBounds(ref blockRefNestingPathName); else ext3d.AddExtents(br.RealBounds(ref blockRefNestingPathName));
                     AutoCad.EDs.Princ("RealBounds=" + ext3d.ToString(), "");
                 }
                 else
                 {
-                    ext3d.AddExtents(ent.Bounds.Value);
+                    if (kk == 0) ext3d = ent.Bounds.Value; else ext3d.AddExtents(ent.Bounds.Value);
                 }
                 // Unlike cmd_RealBounds, this reports every entity once the accumulated height
                 // exceeds 300.
