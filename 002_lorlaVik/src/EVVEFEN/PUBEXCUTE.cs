@@ -186,13 +186,20 @@ namespace EVVEFEN {
 			{
 				// The file is opened without a document and read with full share access, then made
 				// the working database while it plots. The original working database is restored
-				// after the using block ends.
+				// before the side database is disposed.
 				using (Database zdb = new Database(false, true))
 				{
 					zdb.ReadDwgFile(b.FilePath, FileOpenMode.OpenForReadAndAllShare, false, null);
 					HostApplicationServices.WorkingDatabase = zdb;
-					Plotters.Plot(b, zdb, b.FilePath, ppd, pe, ref numSheet, tofile, filesave, idsall, ref pr);
-					zdb.CloseInput(true);
+					try
+					{
+						Plotters.Plot(b, zdb, b.FilePath, ppd, pe, ref numSheet, tofile, filesave, idsall, ref pr);
+						zdb.CloseInput(true);
+					}
+					finally
+					{
+						HostApplicationServices.WorkingDatabase = wdb;
+					}
 				}
 			}
 			HostApplicationServices.WorkingDatabase = wdb;
