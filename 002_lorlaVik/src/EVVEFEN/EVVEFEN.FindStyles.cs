@@ -29,9 +29,9 @@ namespace EVVEFEN
 				{
 					if (text2.EndsWith("tb"))
 					{
-						if (!list.Contains(text2))
+						if (!list.Contains(Path.GetFileName(text2)))
 						{
-							list.Add(text2);
+							list.Add(Path.GetFileName(text2));
 						}
 					}
 				}

@@ -90,13 +90,14 @@ namespace EVVEFEN
 				dynamic acad = Autodesk.AutoCAD.ApplicationServices.Application.AcadApplication;
 				string[] s = acad.Preferences.Files.PrinterStyleSheetPath.Split(';');
 				// Only the first folder of the semicolon-separated path is scanned. The entries
-				// added are full file paths, not the bare names the manager lists.
+				// added are bare file names, like the names the manager lists.
 				foreach (var folder in System.IO.Directory.GetFiles(s[0]))
 				{
 					// Matches files ending in "tb", which covers both ctb and stb.
 					if (folder.EndsWith("tb"))
 					{
-						if (!res.Contains(folder))	res.Add(folder);
+						var name = System.IO.Path.GetFileName(folder);
+						if (!res.Contains(name))	res.Add(name);
 					}
 				}
 					return res;
