@@ -256,7 +256,7 @@ namespace EVVEFEN
 #pragma warning disable CA1416
           /// <summary>
           /// Previews a window area of the current layout using that layout's own settings. Only
-          /// the plot window is replaced.
+          /// the plot window and the plot type are replaced.
           /// </summary>
           public static PreviewEndPlotStatus PT_Preview(
    this Extents2d ext, string filename, ref string tofile,
@@ -315,6 +315,8 @@ namespace EVVEFEN
                                  new Extents2d(
                                      Math.Min(ll.X,ur.X),Math.Min(ll.Y,ur.Y),
                                      Math.Max(ll.X,ur.X),Math.Max(ll.Y,ur.Y)));
+                              psv.SetPlotType(plSet,
+                                 Autodesk.AutoCAD.DatabaseServices.PlotType.Window);
                               plInfo.OverrideSettings = plSet;
                               using(var piv = new PlotInfoValidator())
                               {
