@@ -100,7 +100,7 @@ public static class CanvasExtensions
                 Point = new System.Windows.Point(a.EndPoint.X, ckh - a.EndPoint.Y),
                 Size = new System.Windows.Size(a.Radius, a.Radius),
                 IsLargeArc = a.Length > Math.PI * a.Radius,
-                SweepDirection = SweepDirection.Counterclockwise
+                SweepDirection = SweepDirection.Clockwise
             };
             asg.RotationAngle = a.StartAngle - a.EndAngle;
 
