@@ -879,16 +879,15 @@ namespace lorlaVik.AutoCad
                     for (int i = ids.Count; i < pts.Count; i++)
                     {
                         Vertex2d last = new Vertex2d(pts[i], 0, 0, 0, 0);
-                        btr.AppendEntity(last);
-                        tr.AddNewlyCreatedDBObject(last, true);
                         pl.AppendVertex(last);
+                        tr.AddNewlyCreatedDBObject(last, true);
                     }
                 }
                 else
                 {
                     for (int i = pts.Count; i < ids.Count; i++)
                     {
-                        Vertex2d v = tr.GetObject(ids[pts.Count], OpenMode.ForWrite) as Vertex2d;
+                        Vertex2d v = tr.GetObject(ids[i], OpenMode.ForWrite) as Vertex2d;
                         v.Erase(true);
                     }
                 }
@@ -909,7 +908,7 @@ namespace lorlaVik.AutoCad
                 {
                     for (int i = pts.Count; i < ids.Count; i++)
                     {
-                        PolylineVertex3d v = (PolylineVertex3d)tr.GetObject(ids[pts.Count], OpenMode.ForWrite);
+                        PolylineVertex3d v = (PolylineVertex3d)tr.GetObject(ids[i], OpenMode.ForWrite);
                         v.Erase(true);
                     }
 
@@ -920,9 +919,8 @@ namespace lorlaVik.AutoCad
                     for (int i = ids.Count; i < pts.Count; i++)
                     {
                         PolylineVertex3d last = new PolylineVertex3d(pts[i]);
-                        btr.AppendEntity(last);
-                        tr.AddNewlyCreatedDBObject(last, true);
                         pl.AppendVertex(last);
+                        tr.AddNewlyCreatedDBObject(last, true);
                     }
                 }
                 return;
@@ -940,23 +938,12 @@ namespace lorlaVik.AutoCad
             if (obj is Circle)
             {
                 Circle c = obj as Circle;
-                pts.Add(c.Center);
+                c.Center = pts[0];
                 return;
             }
             Entity obj1 = obj as Entity;
             if (obj1 != null)
-            {
-                Extents3d e = obj1.GeometricExtents;
-                e.TransformBy(oc2wc);
-                Point3d min = e.MinPoint;
-                Point3d max = e.MaxPoint;
-
-                pts.Add(min);
-                pts.Add(new Point3d(min.X, max.Y, 0));
-                pts.Add(max);
-                pts.Add(new Point3d(max.X, min.Y, 0));
-                pts.Add(min);
-            }
+                obj1.TransformBy(Matrix3d.Displacement(pts[0] - Get(obj1)[0]));
         }
         #endregion
 
