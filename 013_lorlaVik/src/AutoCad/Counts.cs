@@ -232,6 +232,7 @@ namespace lorlaVik.AutoCad
 				// The keyword is handed back so the caller can act on it and show the jig again.
 				kw = result.StringResult;
 			}
+			if (status != PromptStatus.OK) tb.Dispose();
 			return status;
 		}
 
@@ -272,6 +273,7 @@ namespace lorlaVik.AutoCad
 			{
 				kw = result.StringResult;
 			}
+			if (status != PromptStatus.OK) tb.Dispose();
 			return status;
 		}
 

@@ -127,6 +127,7 @@ namespace lorlaVik.AutoCad
                 // The keyword is handed back so the caller can act on it and prompt again.
                 kw = pr.StringResult;
             }
+            if (ps != PromptStatus.OK) table.Dispose();
             return ps;
         }
         /// <summary>
