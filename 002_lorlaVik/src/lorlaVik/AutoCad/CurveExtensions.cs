@@ -136,9 +136,9 @@ namespace lorlaVik.AutoCad
                             {
                                 Point3d nextPt2 = Coords.Far(nextPt, cv.StartPoint, cv.EndPoint);
                                 EDs.Princ("mind2=" + MinDist(cv2, nextPt2, true).ToString() + " at p=" + nextPt2.ToString());
-                                // Unlike the first loop, this branch extends without checking that
-                                // the two pieces share a type.
-                                if (MinDist(cv2, nextPt2, true).Eq(0, 0.00001)) pl.TryExtend(nextPt2);
+                                // As in the first loop, this branch extends only when the two
+                                // pieces share a type.
+                                if (MinDist(cv2, nextPt2, true).Eq(0, 0.00001) && cv2.GetType() == cv.GetType()) pl.TryExtend(nextPt2);
                                 else
                                 {
                                     double bulge = Curves.BulgeFromCurve(cv, cv.EndPoint.Equal(nextPt, 0.000001));
@@ -234,9 +234,9 @@ namespace lorlaVik.AutoCad
                 dbs.Add(dbsToExplore);
                 foreach (Curve cv in dbsToExplore)
                 {
-                    // The recursive call uses the default tolerance, not exp, so deeper levels
-                    // always match at 0.00001.
-                    List<Curve> cvs1 = FindConnected(cv, cvs);
+                    // The recursive call passes exp on, so deeper levels match at the same
+                    // tolerance.
+                    List<Curve> cvs1 = FindConnected(cv, cvs, exp);
                     if (cvs1.Any())
                     {
                         cvs = cvs.Except(cvs1).ToList();
