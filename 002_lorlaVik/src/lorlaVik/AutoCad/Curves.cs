@@ -854,10 +854,10 @@ namespace lorlaVik.AutoCad
             DBObjectCollection res = new DBObjectCollection();
             if (reg == null || reg.Area == 0) return res;
             DBObjectCollection dbs = reg.Explode();
-            foreach (DBObject dbobj in dbs)
+            foreach (DBObject dbobj in dbs.Cast<DBObject>().ToList())
             {
                 Region reg1 = dbobj as Region;
-                if (reg1 != null) dbs.Add(reg1.GetPolylines());
+                if (reg1 != null) { dbs.Add(reg1.GetPolylines()); dbs.Remove(reg1); }
             }
 
             return dbs.TryCombine();
