@@ -232,9 +232,9 @@ namespace lorlaVik.AutoCad
 		{
 			if (predicate == null)
 			{
-				// With no predicate this returns the first element, whatever its type, and throws
-				// on an empty collection, not returning null.
-				return dbs[0];
+				// With no predicate this returns the first element, whatever its type, or null on
+				// an empty collection.
+				return dbs.Count > 0 ? dbs[0] : null;
 			}
 			// The predicate sees each element as object; a match that is not a DBObject comes back
 			// as null.

@@ -40,7 +40,7 @@ namespace lorlaVik.AutoCad
         public static IEnumerable<TSource> Where<TSource>(this DBObjectCollection dbs, Func<TSource, Int32, Boolean> predicate)
         {
             DBObject[] values = dbs.ToArray();
-            var q = values as IEnumerable<TSource>;
+            var q = values.OfType<TSource>();
             return q.Where(predicate);
         }
         public static List<T> Where<T>(this List<DBObject> dbs, Func<T, Boolean> predicate = null)
@@ -92,7 +92,7 @@ namespace lorlaVik.AutoCad
         public static DBObject FirstOrDefault(this DBObjectCollection dbs, Func<object, Boolean> predicate = null)
         {
             if (predicate == null)
-                return dbs[0];
+                return dbs.Count > 0 ? dbs[0] : null;
             return dbs.ToArray().FirstOrDefault(predicate) as DBObject;
         }
         public static T FirstOrDefault<T>(this DBObjectCollection dbs)
@@ -360,6 +360,7 @@ namespace lorlaVik.AutoCad
             if (ids.Count == 0 || ids[0].Database == null)
                 return new Extents3d();
             Extents3d rt = new Extents3d();
+            bool first = true;
             using (Transaction tr = ids[0].Database.TransactionManager.StartTransaction())
             {
                 foreach (var item in ids)
@@ -368,7 +369,8 @@ namespace lorlaVik.AutoCad
                     // Non-entities and entities without bounds are skipped rather than failing the
                     // whole extents.
                     if (ent == null || ent.Bounds.HasValue == false) continue;
-                    rt.AddExtents(ent.Bounds.Value);
+                    if (first) { rt = ent.Bounds.Value; first = false; }
+                    else rt.AddExtents(ent.Bounds.Value);
                 }
                 tr.Commit();
             }
@@ -383,6 +385,7 @@ namespace lorlaVik.AutoCad
         public static Extents3d GetExtents(this IEnumerable<Entity> dbs)
         {
             Extents3d rt = new Extents3d();
+            bool first = true;
             foreach (Entity item in dbs)
             {
                 if (item == null) continue;
@@ -395,7 +398,8 @@ namespace lorlaVik.AutoCad
 
                     if (item.Bounds.HasValue)
                     {
-                        rt.AddExtents(item.Bounds.Value);
+                        if (first) { rt = item.Bounds.Value; first = false; }
+                        else rt.AddExtents(item.Bounds.Value);
                     }
                     else
                     {
@@ -421,13 +425,15 @@ namespace lorlaVik.AutoCad
         public static Extents3d GetExtents(this DBObjectCollection dbs, params Type[] excepts)
         {
             Extents3d rt = new Extents3d();
+            bool first = true;
             foreach (DBObject item in dbs)
             {
                 try
                 {
                     if (item is Entity ent && ent.Bounds.HasValue && (excepts == null || excepts.Length == 0 || excepts.Contains(ent.GetType()) == false))
                     {
-                        rt.AddExtents(ent.Bounds.Value);
+                        if (first) { rt = ent.Bounds.Value; first = false; }
+                        else rt.AddExtents(ent.Bounds.Value);
                     }
 
                 }
@@ -590,12 +596,15 @@ namespace lorlaVik.AutoCad
         
 
         /// <summary>
-        /// Objects must be opened ForWrite to erase them; the ForRead default will make Erase fail.
+        /// Objects opened ForRead are upgraded to write before they are erased.
         /// </summary>
         public static void Erase<T>(this List<ObjectId> ids, Transaction tr, OpenMode om = OpenMode.ForRead, Func<T, Boolean> predicate = null) where T : DBObject
         {
             foreach (var item in ids.ToList<T>(tr, om, predicate))
+            {
+                if (!item.IsWriteEnabled) item.UpgradeOpen();
                 item.Erase(true);
+            }
         }
 
         public static List<T> ToDBS<T>(this ObjectIdCollection ids, Transaction tr, OpenMode om = OpenMode.ForRead, Func<T, Boolean> predicate = null) where T : DBObject
