@@ -141,9 +141,9 @@ namespace lorlaVik.AutoCad
             {
                 ed.WriteMessage("\n" + (name != "" ? name + ": " : "") + "ResultBuffer");
                 // Each entry is printed through WriteLine, so it appears even when not in
-                // developer mode. An entry with a null Value throws here.
+                // developer mode. An entry with a null Value prints an empty value.
                 foreach (var res in (o as ACD.ResultBuffer).AsArray())
-                    WriteLine("Type:" + res.TypeCode.ToString() + " - Value:" + res.Value.ToString());
+                    WriteLine("Type:" + res.TypeCode.ToString() + " - Value:" + res.Value?.ToString());
             }
             else
             {
