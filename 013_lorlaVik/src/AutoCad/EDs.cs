@@ -94,13 +94,10 @@ namespace lorlaVik.AutoCad
                                                vtr.Target) * map1;
 
                     Point2d newCentPt = new Point2d();
-                    // A target at the world origin skips the transform and centers the view on the
-                    // default 2D point, which is also the origin.
-                    if (newPt.DistanceTo(Point3d.Origin) != 0)
-                    {
-                        newPt = newPt.TransformBy(map);
-                        newCentPt = new Point2d(newPt.X, newPt.Y);
-                    }
+                    // The mapping is inverted, as in Zoom, so the point is taken into view
+                    // coordinates.
+                    newPt = newPt.TransformBy(map.Inverse());
+                    newCentPt = new Point2d(newPt.X, newPt.Y);
 
                     vtr.CenterPoint = newCentPt;
                     doc.Editor.SetCurrentView(vtr);
@@ -209,12 +206,9 @@ namespace lorlaVik.AutoCad
                         // Let's use the center point and scale factor 
                         dWidth = acView.Width;
                         dHeight = acView.Height;
-                        // With a center point, the center is moved into view coordinates only when
-                        // dFactor is 0; for any other factor it is used as given.
-                        if (dFactor == 0)
-                        {
-                            pCenter = pCenter.TransformBy(matWCS2DCS);
-                        }
+                        // With a center point, the center is moved into view coordinates whatever
+                        // dFactor is.
+                        pCenter = pCenter.TransformBy(matWCS2DCS);
                         NewCentPt = new Point2d(pCenter.X, pCenter.Y);
                     }
                     else // Let's calculate the min,max and center points

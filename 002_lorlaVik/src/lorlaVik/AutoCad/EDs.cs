@@ -81,15 +81,11 @@ namespace lorlaVik.AutoCad
 
                     ACSM.Point2d pNewCentPt = new ACSM.Point2d();
 
-                    // A point at exactly the origin leaves pNewCentPt at 0,0 without transforming
-                    // it.
-                    if (_clickPos.DistanceTo(ACSM.Point3d.Origin) != 0)
-                    {
-                        // Here the eye-to-world matrix is applied without inverting it, unlike
-                        // ZoomPanToCenter and Zoom.
-                        _clickPos = _clickPos.TransformBy(matWCS2DCS);
-                        pNewCentPt = new ACSM.Point2d(_clickPos.X, _clickPos.Y);
-                    }
+                    // The eye-to-world matrix is inverted, as in ZoomPanToCenter and Zoom, so the
+                    // point is taken into view coordinates.
+                    matWCS2DCS = matWCS2DCS.Inverse();
+                    _clickPos = _clickPos.TransformBy(matWCS2DCS);
+                    pNewCentPt = new ACSM.Point2d(_clickPos.X, _clickPos.Y);
 
                     view.CenterPoint = pNewCentPt;
 
@@ -184,12 +180,8 @@ namespace lorlaVik.AutoCad
                         width = view.Width;
                         height = view.Height;
                         // dFactor가 0이면 중앙만 바꿈
-                        if (dFactor == 0)
-                        {
-                            // Only the dFactor 0 path moves pCenter into view coordinates. With a
-                            // non-zero factor, the centre is used in its given coordinates.
-                            pCenter = pCenter.TransformBy(matWCS2DCS);
-                        }
+                        // pCenter is moved into view coordinates whatever the factor.
+                        pCenter = pCenter.TransformBy(matWCS2DCS);
                         tNewCentPt = new ACSM.Point2d(pCenter.X, pCenter.Y);
                     }
                     else
