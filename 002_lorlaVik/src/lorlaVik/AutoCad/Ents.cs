@@ -47,11 +47,20 @@ namespace lorlaVik.AutoCad
             // The default extents are not grown by anything, so an empty collection, or one with
             // no bounded entities, returns them unchanged.
             Extents3d box = new Extents3d();
+            bool first = true;
             foreach (DBObject db in dbs)
             {
                 Entity entity = db as Entity;
                 if (entity != null && entity.Bounds.HasValue)
-                    box.AddExtents(entity.Bounds.Value);
+                {
+                    if (first)
+                    {
+                        box = entity.Bounds.Value;
+                        first = false;
+                    }
+                    else
+                        box.AddExtents(entity.Bounds.Value);
+                }
             }
             return box;
         }
@@ -204,14 +213,16 @@ namespace lorlaVik.AutoCad
         #region MoveAndExtend
         /// <summary>
         /// Repeats the displacement and extension for as long as the line meets the boundary
-        /// exactly twice. Each pass records the new end points and counts one step. If the boundary
-        /// never stops yielding two points, the loop does not end.
+        /// exactly twice. Each pass records the new end points and counts one step. The loop also
+        /// stops once a pass leaves the end points where they were.
         /// </summary>
         public static int MoveAndExtend(this Line obj, Curve BoundaryObj, Vector3d v3d, ref Point3dCollection outpts) 
         {
             int count = 0;
             while (MoveAndExtend(obj, BoundaryObj, v3d, Intersect.ExtendThis))
             {
+                if (count > 0 && obj.StartPoint.IsEqualTo(outpts[outpts.Count - 2]) && obj.EndPoint.IsEqualTo(outpts[outpts.Count - 1]))
+                    break;
                 outpts.Add(obj.StartPoint);
                 outpts.Add(obj.EndPoint);
                 count++;
