@@ -478,7 +478,7 @@ namespace lorlaVik.AutoCad
                     Point3d p2 = pt;
                     t.VerticalMode = TextVerticalMode.TextVerticalMid;
                     double num = 0;
-                    if ((ir == 0 && header != "") || (ic == 0 && (stt || texts[0, ic].TextString.ToUpper() == "STT" || texts[0, ic].TextString.ToUpper() == "ORDER")))
+                    if ((ir == 0 && header != "") || (ic == 0 && (stt || texts[0, ic]?.TextString.ToUpper() == "STT" || texts[0, ic]?.TextString.ToUpper() == "ORDER")))
                     {
                         t.HorizontalMode = TextHorizontalMode.TextCenter;
                         p2 = new Point3d(pt.X + rowlength[ic] + 0.5 * columnlength[ic], pt.Y - rco[ir] - 0.5 * rcs[ir], 0);

@@ -24,7 +24,7 @@ namespace lorlaVik.AutoCad
             // beyond that count in a row are dropped.
             string[] titles = header != "" ? header.Split('\t') : rows2[0].Split('\t');
             int rows = rows2.Length;
-            int cols = titles.Length;
+            int cols = titles.Length + (stt ? 1 : 0);
             // Index of the header row: 0 with no title, 1 after a title, and -1 when no header was
             // passed so no row gets header styling.
             int headerrow = header != "" ? (title == "" ? 0 : 1) : -1;
@@ -41,9 +41,9 @@ namespace lorlaVik.AutoCad
             for (int i = 0; i < cols; i++) wd.Add(0.0);
             for (int r = 0; r < rows; r++)
             {
-                // When stt is set, row 0 gets an "STT" cell and every later row its index as two
-                // digits ("01", "02"…), shifting all values one column right.
-                if (stt) rows2[r] = (r == 0 ? "STT" + "\t" : r.ToString("00") + "\t") + rows2[r];
+                // When stt is set, the first row after any title gets an "STT" cell and every later
+                // row its index from there as two digits ("01", "02"…), shifting values one column right.
+                if (stt && (title == "" || r != 0)) rows2[r] = (r == (title != "" ? 1 : 0) ? "STT" + "\t" : (title != "" ? r - 1 : r).ToString("00") + "\t") + rows2[r];
                 string[] values = rows2[r].Split('\t');
                 if (r == headerrow) table.Rows[r].Height = 6 * height;
                 for (int c = 0; c < cols && c < values.Length; c++)
@@ -87,7 +87,7 @@ namespace lorlaVik.AutoCad
             string Layer = Regs.Get(keypath, "TextLayer", "0", RegTFType.YesNo);
             // Layer, style and height come from saved settings; the layer is created if it does
             // not exist, and a style that cannot be found leaves the text on its default style.
-            ObjectId layerid = Tbls.AddLayer(Layer,true,0,"CONTINUOUS");
+            ObjectId layerid = dtb.AddLayer(Layer,true,0,"CONTINUOUS");
             string Style = Regs.Get(keypath, "TextStyle", "Standard", RegTFType.YesNo);
             ObjectId styleid = Tbls.Search(dtb, Style, Tbls.TBType.TextStyle);
 
@@ -220,7 +220,7 @@ namespace lorlaVik.AutoCad
                         double wsize = 0.0;
                         // Header cells and the order column are centred; the first column is also
                         // centred when its header reads STT or ORDER, whatever its case.
-                        if ((r == 0 && header != "") || (c==0 && (stt || items[0, c].TextString.ToUpper()=="STT" || items[0, c].TextString.ToUpper() == "ORDER")))
+                        if ((r == 0 && header != "") || (c==0 && (stt || items[0, c]?.TextString.ToUpper()=="STT" || items[0, c]?.TextString.ToUpper() == "ORDER")))
                         {
                             // 標題
                             txt.HorizontalMode = TextHorizontalMode.TextCenter;
@@ -384,7 +384,7 @@ namespace lorlaVik.AutoCad
                         Point3d pt4 = new Point3d(pt.X, pt.Y, 0);
                         txt.VerticalMode = TextVerticalMode.TextVerticalMid;
                         double wsize = 0.0;
-                        if ((r == 0 && header != "") || (c == 0 && (stt || items[0, c].TextString.ToUpper() == "STT" || items[0, c].TextString.ToUpper() == "ORDER")))
+                        if ((r == 0 && header != "") || (c == 0 && (stt || items[0, c]?.TextString.ToUpper() == "STT" || items[0, c]?.TextString.ToUpper() == "ORDER")))
                         {
                             // 標題
                             txt.HorizontalMode = TextHorizontalMode.TextCenter;
@@ -441,7 +441,7 @@ namespace lorlaVik.AutoCad
 
             // The header line is always prepended, so an empty header still yields a blank row 0.
             string[] rows2 = ((header + "\n") + contents).Split('\n');
-            string[] titles = header != "" ? header.Split('\t') : rows2[0].Split('\t');
+            string[] titles = header != "" ? header.Split('\t') : rows2[1].Split('\t');
             int rows = rows2.Length;
             int cols = titles.Length + 1;
             DBText[,] items = new DBText[rows, cols];
