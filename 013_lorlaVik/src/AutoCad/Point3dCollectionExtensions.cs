@@ -63,7 +63,7 @@ namespace lorlaVik.AutoCad
 
         public static List<Point3d> Select(this Point3dCollection pts, Func<Point3d, Point3d> predicate = null)
         {
-            return pts.OfType<Point3d>().Select(predicate).ToList();
+            return pts.OfType<Point3d>().Select(predicate ?? (p => p)).ToList();
         }
 
         public static List<TResult> Select<TResult>(this Point3dCollection pts, Func<Point3d, TResult> selector)
@@ -73,12 +73,12 @@ namespace lorlaVik.AutoCad
 
         public static List<Point3d> Where(this Point3dCollection pts, Func<Point3d, bool> predicate = null)
         {
-            return pts.ToList().Where(predicate).ToList();
+            return pts.ToList().Where(predicate ?? (_ => true)).ToList();
         }
 
         public static int Count(this Point3dCollection pts, Func<Point3d, bool> predicate = null)
         {
-            return pts.ToList().Count(predicate);
+            return predicate == null ? pts.Count : pts.ToList().Count(predicate);
         }
 
         public static bool Any(this Point3dCollection pts, Func<Point3d, bool> predicate = null)

@@ -10,11 +10,11 @@ public static class Point3dCollectionExtensions
     public static Point3d FirstOrDefault(this Point3dCollection pts, Func<Point3d, bool>? predicate = null)
         => predicate == null ? pts[0] : pts.ToList().FirstOrDefault(predicate);
     public static List<Point3d> Select(this Point3dCollection pts, Func<Point3d, bool>? predicate = null)
-        => pts.ToList().Where(predicate).ToList();
+        => pts.ToList().Where(predicate ?? (_ => true)).ToList();
     public static List<Point3d> Where(this Point3dCollection pts, Func<Point3d, bool>? predicate = null)
-        => pts.ToList().Where(predicate).ToList();
+        => pts.ToList().Where(predicate ?? (_ => true)).ToList();
     public static int Count(this Point3dCollection pts, Func<Point3d, bool>? predicate = null)
-        => pts.ToList().Count(predicate);
+        => predicate == null ? pts.Count : pts.ToList().Count(predicate);
     public static bool Any(this Point3dCollection pts, Func<Point3d, bool>? predicate = null)
         => predicate == null ? pts.Count > 0 : pts.ToList().Any(predicate);
     public static bool Any(this Point3dCollection pts, Point3d pt, double tol) => pts.ToList().Any(pt, tol);
