@@ -1028,7 +1028,7 @@ namespace lorlaVik.AutoCad
                         IdMapping iM = new IdMapping();
                         // Ignore keeps the target's existing layers, styles and blocks when names
                         // collide. Copied entities use the target's versions of those records.
-                        sourceDb.WblockCloneObjects(rids, db.BlockTableId, iM, DuplicateRecordCloning.Ignore, false);
+                        sourceDb.WblockCloneObjects(rids, db.ModelSpaceId(), iM, DuplicateRecordCloning.Ignore, false);
                         // Each source id is looked up in the mapping to find its clone. Source
                         // entities are stored in rids in model space order.
                         foreach (ObjectId id in rids) ids.Add(iM[id].Value);
@@ -1064,7 +1064,7 @@ namespace lorlaVik.AutoCad
                         ObjectIdCollection rids = new ObjectIdCollection();
                         foreach (var id in rbs) rids.Add(id);
                         IdMapping iM = new IdMapping();
-                        sourceDb.WblockCloneObjects(rids, db.BlockTableId, iM, DuplicateRecordCloning.Ignore, false);
+                        sourceDb.WblockCloneObjects(rids, db.ModelSpaceId(), iM, DuplicateRecordCloning.Ignore, false);
                         foreach (ObjectId id in rids) ids.Add(iM[id].Value);
                         rtr.Commit();
                     }

@@ -849,7 +849,7 @@ namespace lorlaVik.AutoCad
             }
         }
         /// <summary>
-        /// Copies every model-space entity of dwgpath into db's block table owner space and returns
+        /// Copies every model-space entity of dwgpath into db's model space and returns
         /// the new ids in source order. Returns an empty collection when the file does not exist.
         /// </summary>
         public static ObjectIdCollection CloneDWG(this Database db, string dwgpath)
@@ -874,10 +874,10 @@ namespace lorlaVik.AutoCad
                         foreach (ObjectId e in tmpmodelSpace)
                             objids.Add(e);
                         IdMapping iMap  = new IdMapping();
-                        // The destination owner is db.BlockTableId, so the clones land in the
-                        // corresponding space of db. Ignore keeps db's existing symbol records,
+                        // The destination owner is db's model space record, so the clones land in
+                        // the model space of db. Ignore keeps db's existing symbol records,
                         // such as layers and styles of the same name.
-                        tmpdb.WblockCloneObjects(objids, db.BlockTableId, iMap, DuplicateRecordCloning.Ignore, false);
+                        tmpdb.WblockCloneObjects(objids, SymbolUtilityServices.GetBlockModelSpaceId(db), iMap, DuplicateRecordCloning.Ignore, false);
                         foreach (ObjectId id in objids)
                             ret.Add(iMap[id].Value);
                         tranbt.Commit();
@@ -913,7 +913,7 @@ namespace lorlaVik.AutoCad
                         foreach (ObjectId e in tmpmodelSpace)
                             tmpobjids.Add(e);
                         IdMapping iMap  = new IdMapping();
-                        tmpdb.WblockCloneObjects(tmpobjids, db.BlockTableId, iMap, DuplicateRecordCloning.Ignore, false);
+                        tmpdb.WblockCloneObjects(tmpobjids, SymbolUtilityServices.GetBlockModelSpaceId(db), iMap, DuplicateRecordCloning.Ignore, false);
                         foreach (ObjectId id in tmpobjids)
                             objids.Add(iMap[id].Value);
                         tranbt.Commit();
