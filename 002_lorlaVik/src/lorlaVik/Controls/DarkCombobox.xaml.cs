@@ -200,8 +200,8 @@ namespace lorlaVik.Controls
 				}
 				else
 				{
-					// Cast<string> requires every entry in ItemsSource to be a string.
-					List<string> ss = its.Cast<string>().ToList();
+					// Each entry in ItemsSource is stored by its text.
+					List<string> ss = its.Cast<object>().Select(x => x?.ToString()).ToList();
 					Regs.SetStrings(HistoryPath, ss, 10);
 				}
 				
@@ -301,7 +301,7 @@ namespace lorlaVik.Controls
 					}
 					else
 					{
-						var Lsts = its1.Cast<string>().ToList();
+						var Lsts = its1.Cast<object>().Select(x => x?.ToString()).ToList();
 						if (!Lsts.Contains(w))
 						{
 							Lsts.Add(w);
