@@ -31,9 +31,9 @@ namespace lorlaVik.Controls
 			d.CBList.IsEditable = true;
 			d.CBList.DisplayMemberPath = "Name";
 			Binding binding = new Binding();
-			binding.Source = "Layers";
-			if (tbt == AutoCad.Tbls.TBType.Block) binding.Source = "Blocks";
-			if (tbt == AutoCad.Tbls.TBType.TextStyle) binding.Source = "TextStyles";
+			binding.Source = lays;
+			if (tbt == AutoCad.Tbls.TBType.Block) binding.Source = blocks;
+			if (tbt == AutoCad.Tbls.TBType.TextStyle) binding.Source = styles;
 			binding.Mode = BindingMode.OneWay;
 			d.CBList.SetBinding(ItemsControl.ItemsSourceProperty, binding);
 			d.CBList.DataContext = source;
