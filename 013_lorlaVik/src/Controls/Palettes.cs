@@ -79,13 +79,13 @@ namespace lorlaVik.Controls
         {
             // An empty kpath means the row has no registry key, and the default is shown as given.
             object value = kpath==""?(def):Regs.Get<object>(kpath, kname, def , RegTFType.YesNo);
-            string svalue = value.ToString();
+            string svalue = value?.ToString() ?? "";
             // A double default may come back from the registry with a different text form than the
             // choice list, such as "0.50" against "0.5". Matching within 1e-7 swaps in the list's
             // own item, so the combobox shows an existing entry instead of adding a
             // near-duplicate.
             if (def is double && _values.Any(x => Maths.CDouble(x, 0).Eq(svalue.ToDouble(),1e-7))) value = _values.FirstOrDefault(x => Maths.CDouble(x, 0).Eq(svalue.ToDouble(), 1e-7));
-            T o = AddProperty<T>(gr, gr.GR.RowDefinitions.Count, title, tooltip, kname, value.ToString(), ronly, editable, _values);
+            T o = AddProperty<T>(gr, gr.GR.RowDefinitions.Count, title, tooltip, kname, value?.ToString() ?? "", ronly, editable, _values);
             // TextBoxWithGetDist keeps a second value stored under the key name plus "TB1"; it is
             // restored only when that entry exists.
             if (kpath != "" && o is TextBoxWithGetDist tbb && Regs.GetObject(kpath, kname + "TB1") != null)
@@ -150,9 +150,9 @@ namespace lorlaVik.Controls
         public static T AddProperty<T>(this Grid gr, string kpath, string kname, object def, string title, string tooltip = "", bool ronly = false, bool editable = true, params object[] _values) where T : DependencyObject
         {
             object value = kpath == "" ? (def) : Regs.Get<object>(kpath, kname, def, RegTFType.YesNo);
-            string svalue = value.ToString();
+            string svalue = value?.ToString() ?? "";
             if (def is double && _values.Any(x => Maths.CDouble(x, 0).Eq(svalue.ToDouble(), 1e-7))) value = _values.FirstOrDefault(x => Maths.CDouble(x, 0).Eq(svalue.ToDouble(), 1e-7));
-            T o = AddProperty<T>(gr, gr.RowDefinitions.Count, title, tooltip, kname, value.ToString(), ronly, editable, _values);
+            T o = AddProperty<T>(gr, gr.RowDefinitions.Count, title, tooltip, kname, value?.ToString() ?? "", ronly, editable, _values);
             ((object)o as selleMex).Maybe(x => { if (kpath != "") x.kpath = kpath; });
             return o;
         }
@@ -444,13 +444,13 @@ namespace lorlaVik.Controls
         }
         /// <summary>
         /// Writes each matching property into its control as text. A property whose value is null
-        /// throws here, unlike the UIElement overload, which skips nulls.
+        /// is skipped, as in the UIElement overload.
         /// </summary>
         public static void UpdateUI(this object obj, Dictionary<string, Control> Pros)
         {
             foreach (var prop in obj.GetType().GetProperties())
             {
-                if (Pros.ContainsKey(prop.Name) && Pros[prop.Name] is Control cn)
+                if (Pros.ContainsKey(prop.Name) && Pros[prop.Name] is Control cn && prop.GetValue(obj) is not null)
                 {
                     EDs.Princ("UpdateUI: " + prop.Name + " " + prop.GetValue(obj).ToString());
                     cn.SetValue(prop.GetValue(obj).ToString());

@@ -81,7 +81,7 @@ namespace lorlaVik.Controls
             // An empty kpath skips the registry and shows def as given; otherwise the stored value
             // wins and def is only the fallback.
             object f = kpath == "" ? def : Regs.Get<object>(kpath, kname, def);
-            string f0 = (f).ToString();
+            string f0 = (f)?.ToString() ?? "";
 
             // Only for a double default, the shown text is replaced by the list item equal within
             // 1e-7, so a stored 0.5 selects an item written "0.50" instead of adding a new text.
@@ -89,7 +89,7 @@ namespace lorlaVik.Controls
                 f = _values.FirstOrDefault(x => Maths.CDouble(x).Eq(Maths.ToDouble(f0), 1e-7));
             // Without a row argument the new property goes after the existing ones, at index
             // RowDefinitions.Count.
-            var ac = AddProperty<T>(gr, gr.GR.RowDefinitions.Count, title, tooltip, kname, f.ToString(), ronly, editable, _values);
+            var ac = AddProperty<T>(gr, gr.GR.RowDefinitions.Count, title, tooltip, kname, f?.ToString() ?? "", ronly, editable, _values);
             // kpath is set after the control is built and filled, so the initial value is not
             // written back under the key.
             if (ac is selleMex lh2 && kpath != "")
@@ -172,12 +172,12 @@ namespace lorlaVik.Controls
         {
 
             object f = kpath == "" ? def : Regs.Get<object>(kpath, kname, def);
-            string f0 = (f).ToString();
+            string f0 = (f)?.ToString() ?? "";
 
             if (def is double && _values.Any(x => Maths.CDouble(x).Eq(Maths.ToDouble(f0), 1e-7)))
                 f = _values.FirstOrDefault(x => Maths.CDouble(x).Eq(Maths.ToDouble(f0), 1e-7));
             // Appends after the last row when no row is given.
-            T ac = AddProperty<T>(gr, gr.RowDefinitions.Count, title, tooltip, kname, f.ToString(), ronly, editable, _values);
+            T ac = AddProperty<T>(gr, gr.RowDefinitions.Count, title, tooltip, kname, f?.ToString() ?? "", ronly, editable, _values);
             if (ac is selleMex lh2 && kpath != "")
                 lh2.kpath = kpath;
             return ac;
@@ -224,9 +224,9 @@ namespace lorlaVik.Controls
             Control Value;
             foreach (System.Reflection.PropertyInfo p in obj.GetType().GetProperties())
             {
-                if (Pros.ContainsKey(p.Name) && (Value = Pros[p.Name]) is not null)
+                if (Pros.ContainsKey(p.Name) && (Value = Pros[p.Name]) is not null && p.GetValue(obj) is not null)
                 {
-                    // Throws when a mapped property holds null, because ToString is called on it.
+                    // Mapped properties holding null are skipped, because ToString is called on them.
                     EDs.Princ("UpdateUI: " + p.Name + " " + p.GetValue(obj).ToString());
                     Value.SetValue(p.GetValue(obj).ToString());
                 }
