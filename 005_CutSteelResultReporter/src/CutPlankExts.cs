@@ -179,7 +179,7 @@ namespace CutSteelResultReporter
             {
                 // Rows with fewer than four fields or an empty mark or diameter are skipped; the
                 // count column is read at 3 + grIncStt and must also exist.
-                if (lines[i].Count > 3 && lines[i][grIncStt] != null && lines[i][grIncStt].ToString() != "" && lines[i][1 + grIncStt] != null && lines[i][1 + grIncStt].ToString() != "")
+                if (lines[i].Count > 3 + grIncStt && lines[i][grIncStt] != null && lines[i][grIncStt].ToString() != "" && lines[i][1 + grIncStt] != null && lines[i][1 + grIncStt].ToString() != "")
                 {
                     var ltime = (lines[i][2 + grIncStt]?.ToString()) ?? "";
                     var cavet = lines[i][3 + grIncStt].ToString();
@@ -455,17 +455,22 @@ namespace CutSteelResultReporter
         {
             if (PercentInc <= 0.001) return lengthRem;
             Plank lastcut = null;
+            var startLengths = plank.Cuts.Select(x => x.plankLength).ToList();
             while (lengthRem > 1.001)
             {
                 lastcut = plank.Cuts.LastOrDefault(x => x != lastcut);
-                // The condition holds for any positive length when PercentInc is positive, so the
-                // loop ends only when the leftover reaches 1 or the cuts run out. LastOrDefault
-                // skips only the cut just used, so two cuts can alternate.
-                if (lastcut != null && lastcut.plankLength < lastcut.plankLength * (1d + (PercentInc / 100)) - 0.001)
+                // A cut may grow only while it is shorter than its starting length increased by
+                // PercentInc. LastOrDefault skips only the cut just used, so two cuts can alternate.
+                var maxLength = lastcut == null ? 0d : startLengths[plank.Cuts.IndexOf(lastcut)] * (1d + (PercentInc / 100));
+                if (lastcut != null && lastcut.plankLength < maxLength - 0.001)
                 {
                     // Each cut can grow by up to PercentInc of its length for every piece.
                     // Example: a 2000 cut, count 2, PercentInc 5 can take 200 total, 100 each.
-                    var dr = Math.Round(Math.Min(lengthRem, (lastcut.plankLength * PercentInc / 100) * lastcut.count), 0);
+                    var dr = Math.Round(Math.Min(lengthRem, (maxLength - lastcut.plankLength) * lastcut.count), 0);
+                    if (dr < 1)
+                    {
+                        break;
+                    }
                     lastcut.plankLength += (Math.Round(dr / lastcut.count, 0));
                     lengthRem -= dr;
                 }

@@ -45,6 +45,19 @@ namespace CsTests.P005
         }
 
         [Fact]
+        public void EachCutGrowsByPercentIncAtMost()
+        {
+            Assert.Equal("[T1.x] 1 x 11700: [A] 1 x 5500 + [B] 1 x 3300 + [T1.LK] 1 x 2900",
+                Layout(Cut("1\tA\t20\t5000\t1\n2\tB\t20\t3000\t1", percentInc: 10)));
+        }
+
+        [Fact]
+        public void ARowWithoutItsCountIsSkipped()
+        {
+            Assert.Equal("[T1.x] 1 x 11700: [A] 2 x 5000 + [T1.LK] 1 x 1700", Layout(Cut("1\tA\t20\t5000\t2\n2\tB\t20\t3000")));
+        }
+
+        [Fact]
         public void TheSawWidthIsTakenFromEachCut()
         {
             Assert.Equal("[T1.x] 1 x 11700: [A] 2 x 4990 + [T1.LK] 1 x 1700", Layout(Cut("1\tA\t20\t5000\t2", saw: 10)));
