@@ -22,10 +22,10 @@ namespace CutSteelResultReporter
         public static T GetLogicalChild<T>(this DependencyObject parent, string childname) where T : DependencyObject
         {
             // Fills the whole list of direct logical children of type T, then returns the first
-            // whose Control.Name matches; null when none matches or the match is not a Control.
+            // whose FrameworkElement.Name matches; null when none matches or the match is not a FrameworkElement.
             var children = new List<T>();
             GetLogicalChildCollection(parent, children);
-            return children.FirstOrDefault(x => (x as Control)?.Name == childname);
+            return children.FirstOrDefault(x => (x as FrameworkElement)?.Name == childname);
         }
 
         /// <summary>

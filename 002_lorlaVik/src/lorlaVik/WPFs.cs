@@ -179,9 +179,9 @@ namespace lorlaVik
         {
             var children = new List<T>();
             GetLogicalChildCollection(parent, children);
-            // Only Control instances are matched by Name, so a named non-Control element such as a
-            // Grid or Panel is never found. A missing name returns null.
-            return children.FirstOrDefault(x => x is Control c && c.Name == childname);
+            // FrameworkElement instances are matched by Name, so a named Grid or Panel is found
+            // too. A missing name returns null.
+            return children.FirstOrDefault(x => x is FrameworkElement c && c.Name == childname);
         }
 
         public static List<T> GetLogicalChildCollection<T>(this DependencyObject parent) where T : DependencyObject

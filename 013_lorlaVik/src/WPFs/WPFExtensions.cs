@@ -224,9 +224,9 @@ namespace lorlaVik.WPFs
         {
             var logicalCollection = new List<T>();
             parent.GetLogicalChildCollection(logicalCollection);
-            // Only Control-derived children can match by name. Panels and other non-Control
-            // elements are never returned.
-            var child = logicalCollection.FirstOrDefault(x => (((x as Control)?.Name) == childname));
+            // Only FrameworkElement children can match by name, so panels and text blocks are
+            // found too.
+            var child = logicalCollection.FirstOrDefault(x => (((x as FrameworkElement)?.Name) == childname));
             return child;
         }
         public static List<T> GetLogicalChildCollection<T>(this DependencyObject parent) where T : DependencyObject
