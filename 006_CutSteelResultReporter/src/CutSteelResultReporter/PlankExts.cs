@@ -215,7 +215,7 @@ namespace CutSteelResultReporter
 
 
                     var actionList = new System.Windows.Controls.ListBox();
-                    actionList.DataContext = actionList;
+                    actionList.SetBinding(FrameworkElement.DataContextProperty, new System.Windows.Data.Binding());
                     actionList.SetBinding(System.Windows.Controls.ItemsControl.ItemsSourceProperty, "Cuts");
                     actionList.ItemTemplate = template1;
 
@@ -238,6 +238,7 @@ namespace CutSteelResultReporter
                         Setters = { new Setter(Control.ForegroundProperty, Brushes.Green) }
                     });
 
+            lb.ItemTemplate = template;
             lb.DataContext = lb;
         }
     }
