@@ -40,9 +40,9 @@ namespace AutoToc
         [JsonIgnore] public BlockReference BlockReference { get; set; }
         [JsonIgnore] public List<(Entity, ObjectId)> Atts { get; set; }
         /// <summary>
-        /// Has no JsonIgnore, so serialization calls it and throws when BlockReference is null.
+        /// Has no JsonIgnore, so serialization calls it; gives empty extents when BlockReference is null.
         /// </summary>
-        public Extents3d RealExtents3d => BlockReference.GetRealExtents3d();
+        public Extents3d RealExtents3d => BlockReference == null ? new Extents3d() : BlockReference.GetRealExtents3d();
 
 
 
