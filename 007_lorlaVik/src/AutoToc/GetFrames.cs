@@ -12,7 +12,7 @@ internal static class GetFrames
     {
         var extents3d = GetNullExtents3d;
         var isFrame = d is BlockReference blkref && frame_ext.ContainsKey(blkref.GetRealName());
-        if (isFrame) extents3d = frame_ext[d.GetVisibilityName()];
+        if (isFrame) extents3d = frame_ext[((BlockReference)d).GetRealName()];
         return extents3d;
     }
 }
