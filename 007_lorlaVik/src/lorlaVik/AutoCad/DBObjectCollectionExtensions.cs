@@ -705,13 +705,13 @@ public static class DBObjectCollectionExtensions
     }
 
     /// <summary>
-    /// The default mode is ForRead. Erase needs write access, so callers should pass
-    /// OpenMode.ForWrite unless the helpers upgrade the open.
+    /// The default mode is ForRead. Erase needs write access, so the objects are always opened
+    /// ForWrite here, whatever om is.
     /// </summary>
     public static void Erase<T>(this List<ObjectId> ids, Transaction tr,
         OpenMode om = OpenMode.ForRead, Func<T, bool> predicate = null) where T : DBObject
     {
-        var dbs = ids.ToDBS<T>(tr, om,predicate);
+        var dbs = ids.ToDBS<T>(tr, OpenMode.ForWrite, predicate);
         dbs.Erase();
     }
 
