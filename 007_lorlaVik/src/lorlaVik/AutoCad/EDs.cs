@@ -111,11 +111,11 @@ namespace lorlaVik.AutoCad
         public static void ClassPrinc(this object o, string name = "")
         {
             // Frame 0 is this method itself, so the file and method reported are those of this
-            // helper, not the caller. GetFileName is null without debug symbols, and Split then
-            // throws.
+            // helper, not the caller. GetFileName is null without debug symbols, and no file name
+            // is shown then.
             var st = new StackTrace(0, true);
             var sf = st.GetFrame(0);
-            var fileName = sf.GetFileName().Split("\\").LastOrDefault();
+            var fileName = sf.GetFileName()?.Split("\\").LastOrDefault();
             var methodInfo = sf.GetMethod() as MethodInfo;
 
             string msg = "";
@@ -132,7 +132,7 @@ namespace lorlaVik.AutoCad
         {
             var st = new StackTrace(0, true);
             var sf = st.GetFrame(0);
-            var fileName = sf.GetFileName().Split("\\").LastOrDefault();
+            var fileName = sf.GetFileName()?.Split("\\").LastOrDefault();
             var methodInfo = sf.GetMethod() as MethodInfo;
             string msg = "";
             msg += $"(File: {fileName}, Method: {methodInfo.Name}) - Place Debbuger here!";
