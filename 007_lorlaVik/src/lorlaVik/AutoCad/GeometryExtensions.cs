@@ -98,7 +98,7 @@ public static class GeometryExtensions
    public static Point3d Move(this Point3d p, Vector3d v3d) => new(p.X + v3d.X, p.Y + v3d.Y, p.Z + v3d.Z);
 
    /// <summary> 점을 해당 좌표만큼 옮기기 </summary>
-   public static Point3d Move(this Point3d p, Point3d p1) => p.Move(p1, p);
+   public static Point3d Move(this Point3d p, Point3d p1) => p.Move(p1.X, p1.Y, p1.Z);
 
    /// <summary> 점을 해당 좌표만큼 옮기기 </summary>
    public static Point3d Move(this Point3d p, Point3d p1, Point3d p2)=> new(p.X + (p2.X - p1.X), p.Y + (p2.Y - p1.Y), p.Z + (p2.Z - p1.Z));
