@@ -59,8 +59,9 @@ public class InsertTalbeJig : DrawJig
 
       DragPoint = res.Value;
 
-      // The preview list is rebuilt from JigTable on each change. DragPoint is not applied to the
-      // table here.
+      // The preview list is rebuilt from JigTable on each change, after the table is moved to
+      // DragPoint.
+      JigTable.Position = DragPoint;
       jigdbs.Clear();
       jigdbs.Add(JigTable.WToD());
 
@@ -337,7 +338,9 @@ public static class Jigs
       PromptStatus status;
       if (promptResult.Status == PromptStatus.OK)
       {
-         status = source.GetObjectIds().ToCollection().Move(originalGripPoints.Last(), jig.GripPointAt(jig.GripPointCount - 1));
+         status = originalGripPoints.Count == 0
+            ? source.GetObjectIds().ToCollection().Move(basePoint - offset, basePoint)
+            : source.GetObjectIds().ToCollection().Move(originalGripPoints.Last(), jig.GripPointAt(jig.GripPointCount - 1));
       }
       else
       {
@@ -377,7 +380,9 @@ public static class Jigs
       PromptStatus status;
       if (promptResult.Status == PromptStatus.OK)
       {
-         status = source.GetObjectIds().ToCollection().Move(originalGripPoints.Last(), jig.GripPointAt(jig.GripPointCount - 1));
+         status = originalGripPoints.Count == 0
+            ? source.GetObjectIds().ToCollection().Move(basePoint - offset, basePoint)
+            : source.GetObjectIds().ToCollection().Move(originalGripPoints.Last(), jig.GripPointAt(jig.GripPointCount - 1));
       }
       else
       {
