@@ -358,8 +358,8 @@ public static class ObjectIdExtensions
 
    public static void Delete(this ObjectId id)
    {
-      // The transaction is never disposed on this path.
-      Transaction transaction = c.TransactionManager.StartTransaction();
+      // The transaction is disposed when this method exits.
+      using Transaction transaction = c.TransactionManager.StartTransaction();
       DBObject forWrite = id.Go<DBObject>(transaction, OpenMode.ForWrite);
       if (!forWrite.IsErased) forWrite.Erase();
       transaction.Commit();
