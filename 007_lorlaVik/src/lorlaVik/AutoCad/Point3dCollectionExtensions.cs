@@ -223,14 +223,14 @@ public static class Point3dCollectionExtensions
 
         static bool IsCross(Point3d p, Point3d p2, Point3d p3, Point3d p4)
         {
-            double denominator = (p.Y - p2.Y) * (p3.X - p4.X) - (p.X - p2.X) * (p3.Y - p4.Y);
-            // A negative or near-zero denominator is treated as "no crossing", so the line
-            // orientation decides the outcome as well as parallelism.
-            if (denominator <= 0.00001) return false;
+            double denominator = (p.X - p2.X) * (p3.Y - p4.Y) - (p.Y - p2.Y) * (p3.X - p4.X);
+            // A near-zero denominator means the lines are parallel and is treated as
+            // "no crossing".
+            if (Math.Abs(denominator) <= 0.00001) return false;
             double pX = ((p.X * p2.Y - p2.X * p.Y) * (p3.X - p4.X) - (p.X - p2.X) * (p3.X * p4.Y - p4.X * p3.Y)) / denominator;
             double pY = ((p.X * p2.Y - p2.X * p.Y) * (p3.Y - p4.Y) - (p.Y - p2.Y) * (p3.X * p4.Y - p4.X * p3.Y)) / denominator;
-            return pX >= Math.Min(p.X, p3.X) && pX <= Math.Max(p.X, p3.X)
-                && pY >= Math.Min(p.Y, p3.Y) && pY <= Math.Max(p.Y, p3.Y);
+            return pX >= Math.Min(p3.X, p4.X) && pX <= Math.Max(p3.X, p4.X)
+                && pY >= Math.Min(p3.Y, p4.Y) && pY <= Math.Max(p3.Y, p4.Y);
         }
     }
 
