@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.Linq;
 using System.Text.RegularExpressions;
 using Autodesk.AutoCAD.ApplicationServices;
@@ -63,9 +64,12 @@ public static class Point3dExtensions
             for (int j = i + 1; j < ptss.Count; j++)
             {
                 if (ptss[i].Contains(ptss[j]))
-                    continue;
-                if (ptss[j].Contains(ptss[i]))
                     ptss.RemoveAt(j--);
+                else if (ptss[j].Contains(ptss[i]))
+                {
+                    ptss.RemoveAt(i--);
+                    break;
+                }
             }
         }
         return ptss;
@@ -104,18 +108,14 @@ public static class Point3dExtensions
     public static List<Point3d> CoordinatesFull(this Extents3d ext)
         => new List<Point3d>()
         {
-            new Point3d(ext.MinPoint.X, ext.MinPoint.Y, ext.MinPoint.Z),
-            new Point3d(ext.MaxPoint.X, ext.MaxPoint.Y, ext.MinPoint.Z),
-            new Point3d(ext.MaxPoint.X, ext.MaxPoint.Y, ext.MaxPoint.Z),
-            new Point3d(ext.MinPoint.X, ext.MinPoint.Y, ext.MaxPoint.Z)
+            ext.MinPoint, ext.TopLeft(), ext.MaxPoint, ext.BottomRight(), ext.MinPoint
         };
 
     /// <summary>
-    /// Compares raw Atan2 angles with no wrap to ±π, so the result flips for directions near the
-    /// negative X axis.
+    /// Uses the sign of the 2D cross product of a→b and a→check, so no angle wrap is involved.
     /// </summary>
     public static bool IsLeft(this Point3d check, Point3d a, Point3d b)
-        => a.GetAngleTo(check) - a.GetAngleTo(b) > 0;
+        => (b.X - a.X) * (check.Y - a.Y) - (b.Y - a.Y) * (check.X - a.X) > 0;
 
     public static void Add(this Point3dCollection pts, double x = 0, double y = 0, double z = 0)
         => pts.Add(new Point3d(x, y, z));
@@ -148,8 +148,8 @@ public static class Point3dExtensions
         for (int i = 0; i < n; i++)
         {
             Point3d p1 = pl.GetPointAtParameter(i);
-            // The last step uses the same parameter for both ends, so that edge has zero length.
-            Point3d p2 = pl.GetPointAtParameter(i == n - 1 ? i : i + 1);
+            // The last step ends at the final integer parameter.
+            Point3d p2 = pl.GetPointAtParameter(i + 1);
 
             if (p.IsLeft(p1, p2))
                 wn++;
@@ -165,9 +165,9 @@ public static class Point3dExtensions
     /// </summary>
     public static Point3d ToPoint3d(this string str0)
     {
-        var str = Regex.Replace(str0, @"[^a-zA-Z0-9\.,\- ]", "")
-            .Replace(" ", ",")
-            .Replace(",,", ",");
+        var str = Regex.Replace(Regex.Replace(str0, @"[^a-zA-Z0-9\.,\- ]", "")
+            .Replace(" ", ","),
+            ",+", ",");
         int i = 0;
         string xstr = "0", ystr = "0", zstr = "0";
         if (str.Split(",")[0].Trim() == "")
@@ -185,7 +185,7 @@ public static class Point3dExtensions
         if (zstr == "")
             zstr = "0";
 
-        return new Point3d(double.Parse(xstr), double.Parse(ystr), double.Parse(zstr));
+        return new Point3d(double.Parse(xstr, CultureInfo.InvariantCulture), double.Parse(ystr, CultureInfo.InvariantCulture), double.Parse(zstr, CultureInfo.InvariantCulture));
 
         static bool tryGet(string input, out string output)
         {
@@ -223,9 +223,9 @@ public static class Point3dExtensions
                 {
                     inc = -1;
                 }
-                // The forward walk stops before EndParam and the reverse walk stops before 0, so
-                // each direction leaves out one end vertex. A non-integer EndParam is truncated.
-                for (int i = inc > 0 ? 0 : (int)a.EndParam; inc > 0 ? i < a.EndParam : i > 0; i += inc)
+                // Both walks include the end vertices at 0 and EndParam. A non-integer EndParam
+                // is truncated.
+                for (int i = inc > 0 ? 0 : (int)a.EndParam; inc > 0 ? i <= a.EndParam : i >= 0; i += inc)
                 {
                     var p = c.GetPointAtParameter(i);
                     if (skipduplicate && pts.Contains(p, Sysvar.Double("FUZZ"))) continue;
