@@ -17,7 +17,7 @@ public static class SS
     /// </summary>
     public static ObjectId ToDatabase(this DBObject o, Transaction tr)
     {
-        BlockTable bt = tr.GetObject(o.Database.BlockTableId, OpenMode.ForWrite) as BlockTable;
+        BlockTable bt = tr.GetObject((o.Database ?? HostApplicationServices.WorkingDatabase).BlockTableId, OpenMode.ForWrite) as BlockTable;
         BlockTableRecord psr = tr.GetObject(bt[BlockTableRecord.ModelSpace], OpenMode.ForWrite) as BlockTableRecord;
 
         return psr.AppendEntity(o as Entity);
@@ -94,28 +94,32 @@ public static class SS
         where T : DBObject
     {
         var ids = new ObjectIdCollection();
+        using var own = tr == null ? HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction() : null;
         foreach (T ent in dbs)
         {
-            // A null transaction starts a new one for every item, and none of them is committed or
-            // disposed.
+            // A null transaction is replaced by a single local transaction for all items, committed
+            // at the end.
             ObjectId id = (btr ?? HostApplicationServices.WorkingDatabase.CurrentSpaceId.getobject() as BlockTableRecord).AppendEntity(ent as Entity);
-            (tr ?? HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction())
+            (tr ?? own)
                 .AddNewlyCreatedDBObject(ent, true);
             ids.Add(id);
         }
+        own?.Commit();
         return ids;
     }
     
     public static ObjectIdCollection ToDatabase(this DBObjectCollection dbs, Transaction tr, BlockTableRecord btr)
     {
         var ids = new ObjectIdCollection();
+        using var own = tr == null ? HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction() : null;
         foreach (DBObject ent in dbs)
         {
             ObjectId id = (btr ?? HostApplicationServices.WorkingDatabase.CurrentSpaceId.getobject() as BlockTableRecord).AppendEntity(ent as Entity);
-            (tr ?? HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction())
+            (tr ?? own)
                 .AddNewlyCreatedDBObject(ent, true);
             ids.Add(id);
         }
+        own?.Commit();
         return ids;
     }
     
@@ -209,13 +213,14 @@ public static class SS
 
     public static void Hightlight(this ObjectId id, Transaction? tr = null)
     {
-        // When tr is passed in, it is disposed here and then committed, so the caller's
-        // transaction ends inside this call.
-        using var tr1 = tr ?? id.Database.TransactionManager.StartOpenCloseTransaction();
+        // When tr is passed in, it is used as is and left open for the caller; otherwise a
+        // local transaction is started, committed and disposed here.
+        using var own = tr == null ? id.Database.TransactionManager.StartOpenCloseTransaction() : null;
+        var tr1 = tr ?? own;
         var ent = tr1.GetObject(id, OpenMode.ForRead);
         if (ent is Entity)
             ((Entity)ent).Highlight();
-        tr?.Commit();
+        own?.Commit();
     }
     public static void Hightlight(this List<ObjectId> ids) => new ObjectIdCollection(ids.ToArray()).Hightlight();
     public static void UnHighlight(this List<ObjectId> ids) => new ObjectIdCollection(ids.ToArray()).UnHighlight();
@@ -245,11 +250,12 @@ public static class SS
 
     public static void UnHightlight(this ObjectId id, Transaction? tr = null)
     {
-        using var tr1 = tr ?? id.Database.TransactionManager.StartOpenCloseTransaction();
+        using var own = tr == null ? id.Database.TransactionManager.StartOpenCloseTransaction() : null;
+        var tr1 = tr ?? own;
         var ent = tr1.GetObject(id, OpenMode.ForRead);
         if (ent is Entity)
             ((Entity)ent).Unhighlight();
-        tr?.Commit();
+        own?.Commit();
     }
 
     public static void Visible(this ObjectId id, bool visible = false)
