@@ -200,15 +200,17 @@ namespace lorlaVik.Controls
 
 
         /// <summary>
-        /// Every public property gets a value. When no control matches, the text is "", and
-        /// converting "" to int or double throws.
+        /// Every writable public property gets a value. When no control matches, the text is "",
+        /// and a property that is not a string is left as it is.
         /// </summary>
         public static void ReadUI(this object obj, UIElement ui, string prefix = "")
         {
             PropertyInfo[] properties = obj.GetType().GetProperties();
             foreach (var item in properties)
             {
+                if (!item.CanWrite) continue;
                 var ss = ui.ReadProperty(item.Name, prefix);
+                if (ss == "" && item.PropertyType != typeof(string)) continue;
                 item.SetValue(obj, Convert.ChangeType(ss, item.PropertyType));
             }
         }
