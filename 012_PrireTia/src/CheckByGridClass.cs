@@ -48,7 +48,7 @@ namespace PrireTia
                         if (cvs.Count < 3) EDs.Princ("d1/d2/dm=" + d1 + "/" + d2 + "/" + dm);
                         // Skew test: the start and end offsets from the grid may differ by at most
                         // d3. Larger gaps are only reported and the line is left unchanged.
-                        if (d1 - d2.Abs() > d3)//must check for parallel
+                        if ((d1 - d2).Abs() > d3)//must check for parallel
                         {
                             EDs.WriteLine("Line xéo: " + cv.ToXY());
                         }
