@@ -99,8 +99,7 @@ namespace PrireTia
             {
                 path = @"MIVELIA\BR".GetSavePath("XLSXPath", "Save as", @"D:\", "Excel file (*.xlsx)|*.xlsx");
                 if (path == "") return;
-                // A locked file breaks out without deleting when the user declines a new name, so
-                // the later write targets a file still open elsewhere.
+                // A locked file ends the export when the user declines a new name.
                 while (File.Exists(path))
                 {
                     if (Files.IsFileLocked(path) == false)
@@ -110,7 +109,7 @@ namespace PrireTia
                     }
                     else if (MSG.Show($"The file was currently open in another app. Do you want to specify a new file name?\n - {path}") == MessageBoxResult.Yes)
                         path = @"MIVELIA\BR".GetSavePath("XLSXPath", "Save as", @"D:\", "Excel file (*.xlsx)|*.xlsx");
-                    else break;
+                    else return;
                     if (path == "") return;
                 }
             }
@@ -127,7 +126,7 @@ namespace PrireTia
                     }
                     else if (MSG.Show($"The file was currently open in another app. Do you want to specify a new file name?\n - {path}") == MessageBoxResult.Yes)
                         path = @"MIVELIA\BR".GetSavePath("BRTPath", "Save as", @"D:\", "BR Tool file (*.brt)|*.brt");
-                    else break;
+                    else return;
                     if (path == "") return;
                 }
             }
@@ -181,6 +180,7 @@ namespace PrireTia
                                         {
                                             var ds = d.Start();
                                             var de = d.End();
+                                            var c = d.Clone();
 
                                             var Prj = ds.Project2d(start, end);
                                             // An opening end whose projection falls outside the
@@ -188,22 +188,22 @@ namespace PrireTia
                                             // to the wall's start point.
                                             if (Prj.Inside(start, end, 3) == false)
                                             {
-                                                d.X1 = item.X1;
-                                                d.Y1 = item.Y1;
+                                                c.X1 = item.X1;
+                                                c.Y1 = item.Y1;
                                             }
 
                                             Prj = de.Project2d(start, end);
 
                                             if (Prj.Inside(start, end, 3) == false)
                                             {
-                                                d.X2 = item.X2;
-                                                d.Y2 = item.Y2;
+                                                c.X2 = item.X2;
+                                                c.Y2 = item.Y2;
                                             }
 
                                             // Openings are cloned because one opening may touch
                                             // several walls and each wall gets its own clamped
                                             // copy; the shared instance is left in the list.
-                                            item.Friends.Add(d.Clone());
+                                            item.Friends.Add(c);
                                         }
                                         else
                                         {
