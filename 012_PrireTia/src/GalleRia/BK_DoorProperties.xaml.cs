@@ -232,7 +232,13 @@ namespace GalleRia
         {
             // Sheet1 supplies families and Sheet2 supplies levels, one name per row in the first
             // column.
-            filename = "F:\\abc.xlsx";
+            Microsoft.Win32.OpenFileDialog dlg = new Microsoft.Win32.OpenFileDialog();
+            dlg.Filter = "Excel files (*.xlsx;*.xls)|*.xlsx;*.xls|All files (*.*)|*.*";
+            if ( dlg.ShowDialog() != true )
+            {
+                return;
+            }
+            filename = dlg.FileName;
             List<string> str1 = new List<string>();
             List<string> str2 = new List<string>();
             DataRowCollection row1 = ThuVien.ReadExcel_API(filename, "Sheet1").Rows;
