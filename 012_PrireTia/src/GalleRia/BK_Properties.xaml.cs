@@ -177,7 +177,12 @@ namespace GalleRia
         {
             // Families come from the first column of Sheet1 and levels from the first column of
             // Sheet2.
-            filename = "F:\\abc.xlsx";
+            var dlg = new Microsoft.Win32.OpenFileDialog { Filter = "Excel files (*.xlsx;*.xls)|*.xlsx;*.xls" };
+            if ( dlg.ShowDialog() != true )
+            {
+                return;
+            }
+            filename = dlg.FileName;
             List<string> str1 = new List<string>();
             List<string> str2 = new List<string>();
             DataRowCollection row1 = ThuVien.ReadExcel_API(filename, "Sheet1").Rows;
