@@ -9,7 +9,7 @@ namespace GalleRia
     {
         /// <summary>
         /// For negative x the result is atan(y/x) minus PI, so x = -1, y = -1 gives -3PI/4. At x =
-        /// 0, the sign of y picks PI, -PI or 0.
+        /// 0, the sign of y picks PI/2, -PI/2 or 0.
         /// </summary>
         public static double Atan(double y, double x)
         {
@@ -20,9 +20,9 @@ namespace GalleRia
             else
             {
                 if (y > 0)
-                    return Math.PI;
+                    return Math.PI / 2;
                 else if (y < 0)
-                    return -Math.PI;
+                    return -Math.PI / 2;
                 else
                     return 0;
             }
