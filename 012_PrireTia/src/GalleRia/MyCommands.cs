@@ -58,6 +58,7 @@ namespace GalleRia
             PromptSelectionOptions opts = new PromptSelectionOptions();
             opts.MessageForAdding = "\nChọn đường polyline: ";
             PromptSelectionResult res = ed.GetSelection(opts, new SelectionFilter(typlist));
+            if (res.Status != PromptStatus.OK) return;
 
             #region So sánh vẽ
 
@@ -104,7 +105,7 @@ namespace GalleRia
                     else
                     {
                         Polyline polyline = obj as Polyline;
-
+                        if (polyline == null) { mline.Dispose(); continue; }
 
 
                         // Only vertex positions are copied into the mline.
@@ -181,6 +182,7 @@ namespace GalleRia
             Document doc = Application.DocumentManager.MdiActiveDocument;
             Database db = doc.Database;
             Editor ed = doc.Editor;
+            if (palette == null) { ed.WriteMessage("\nRun BKT first."); return; }
             // A null result means nothing was drawn, and the command does nothing.
             Entity ent = BulgePolyJig.RunBulgePolyJig();
             List<Point3d> lstPoint = new List<Point3d>();
@@ -216,7 +218,7 @@ namespace GalleRia
                                   new TypedValue((int)DxfCode.Text, familyname),
                                   new TypedValue(2, level),
                                   new TypedValue(3, h),
-                                  new TypedValue(4, w)
+                                  new TypedValue(4, w.ToString())
 
                                   );
                     ThuVien.SetXrecord(modelSpace.Id, "WallInf", rb);
@@ -250,8 +252,8 @@ namespace GalleRia
                 else
                 {
                     var data = rb.AsArray();
-                    // Expects at least four values in the order Ts3 writes them.
-                    ed.WriteMessage("{0} {1} {2} {3}", data[0].Value, data[1].Value, data[2].Value, data[3].Value);
+                    // Prints the stored values in the order they were written.
+                    ed.WriteMessage("{0}", string.Join(" ", data.Select(v => v.Value)));
                 }
 
             }
@@ -274,6 +276,7 @@ namespace GalleRia
                 {
                     acBlkTbl = acTrans.GetObject(db.BlockTableId, OpenMode.ForRead) as BlockTable;
                     BlockTableRecord acBlkTblRec;
+                    if (!acBlkTbl.Has(result.StringResult)) { ed.WriteMessage("\nBlock not found."); return; }
                     acBlkTblRec = acTrans.GetObject(acBlkTbl[result.StringResult], OpenMode.ForRead) as BlockTableRecord;
 
                     if (acBlkTblRec != null)
