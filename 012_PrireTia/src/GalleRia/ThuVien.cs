@@ -427,7 +427,7 @@ namespace GalleRia
             // Tính toán hashcode cho Point3d
             public int GetHashCode(Point3d pt)
             {
-                return pt.GetHashCode();
+                return 0;
             }
         }
         public static void SetDynamicPropertyValue(BlockReference block, string propName, object value)
