@@ -84,9 +84,10 @@ internal static class GetInputs
     ppr = ed.GetPoint(ppop);
     // With no direction point the axis is taken along +X, which gives a rotation angle of zero.
     p2 = ppr.Status == PromptStatus.OK ? (ppr.Value.ToWCS()) : (p1.Move(10000, 0, 0));
-    // This moves p1 to the origin and then rotates about the origin by the angle from p1 to p2.
+    // This moves p1 to the origin and then rotates about the origin back by the angle from p1 to
+    // p2, so the direction from p1 to p2 lies along +X.
     var ret = Matrix3d.Displacement(-p1.GetAsVector()).
-        PostMultiplyBy(Matrix3d.Rotation(p1.GetAngleTo(p2),
+        PreMultiplyBy(Matrix3d.Rotation(-p1.GetAngleTo(p2),
         Vector3d.ZAxis, Point3d.Origin));
     return ret;
   }

@@ -252,6 +252,7 @@ namespace Autodesk.AutoCAD.Geometry
             return new Matrix3d(r);
         }
         public Matrix3d PostMultiplyBy(Matrix3d right) => this * right;
+        public Matrix3d PreMultiplyBy(Matrix3d left) => left * this;
         public Vector3d Translation => new Vector3d(M[3], M[7], M[11]);
         public double GetScale() => Apply(Vector3d.XAxis).Length;
         public CoordinateSystem3d CoordinateSystem3d => new CoordinateSystem3d(Apply(Point3d.Origin), Apply(Vector3d.XAxis), Apply(Vector3d.YAxis));

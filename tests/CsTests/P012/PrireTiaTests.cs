@@ -57,6 +57,22 @@ namespace CsTests.P012
         }
 
         [Fact]
+        public void Pl2mlOverAnExistingWallSkipsTheWallAndConvertsThePolyline()
+        {
+            var pl = new Polyline();
+            pl.AddVertexAt(0, new Point2d(40000, 0), 0, 0, 0);
+            pl.AddVertexAt(1, new Point2d(45000, 0), 0, 0, 0);
+            Add(pl);
+            AcStandIn.Host.AddAnswers(new[] { "window 39990,-200 45010,200", "window 39990,-200 45010,200" });
+
+            GalleRia.MyCommands.AddMline();
+            GalleRia.MyCommands.AddMline();
+
+            using (var tr = Db.TransactionManager.StartTransaction())
+                Assert.Equal(2, ModelSpace<Mline>(tr).Count(x => x.VertexAt(0) == new Point3d(40000, 0, 0)));
+        }
+
+        [Fact]
         public void EditBlockAttSetsTheTagOnEveryReferenceOfTheBlock()
         {
             foreach (var l in new[] { "block P012TAG 0,0", "attdef NO 0,0 250 A", "endblock", "insert P012TAG 0,0 NO=A1", "insert P012TAG 5000,0 NO=A2" })
@@ -113,6 +129,28 @@ namespace CsTests.P012
 
             Assert.Single(moved);
             Assert.Equal(skew.StartPoint.Y, skew.EndPoint.Y, 6);
+        }
+
+        [Fact]
+        public void LineSkewedBeyondTheToleranceIsLeftAsDrawn()
+        {
+            var grids = new List<Line> { new Line(Point3d.Origin, new Point3d(10000, 0, 0)) };
+            var skew = new Line(new Point3d(1000, 1.2, 0), new Point3d(5000, 6, 0));
+
+            Assert.Empty(new List<Curve> { skew }.CheckByGrids(grids, true));
+            Assert.Equal(new Point3d(5000, 6, 0), skew.EndPoint);
+        }
+
+        [Fact]
+        public void RotateByAxisPutsTheBasePointAtTheOriginAndTheAxisAlongX()
+        {
+            AcStandIn.Host.AddAnswers(new[] { "1000,1000", "2000,2000" });
+            Point3d p1 = Point3d.Origin, p2 = Point3d.Origin;
+
+            var m = Application.DocumentManager.MdiActiveDocument.Editor.RotateByAxis(ref p1, ref p2);
+
+            Assert.True(p1.TransformBy(m).IsEqualTo(Point3d.Origin, new Tolerance(1e-6, 1e-6)));
+            Assert.True(p2.TransformBy(m).IsEqualTo(new Point3d(System.Math.Sqrt(2e6), 0, 0), new Tolerance(1e-6, 1e-6)));
         }
     }
 }
