@@ -159,13 +159,21 @@ namespace PrireTia
                 // The drawing is read into a side database without a document, so the open drawing
                 // is not changed.
                 Database db = new Database(false, true);
-                string doc0 = lorlaVik.AutoCad.Tbls.TryReadFile(db, path);
+                string doc0 = null;
+                try
+                {
+                    doc0 = lorlaVik.AutoCad.Tbls.TryReadFile(db, path);
 
-                ms = db.ReadFromDB();
-                db.CloseInput(true);
-                // TryReadFile may return a temporary copy of the drawing; it is deleted only after
-                // the database has released the file.
-                if (File.Exists(doc0)) File.Delete(doc0);
+                    ms = db.ReadFromDB();
+                    db.CloseInput(true);
+                }
+                finally
+                {
+                    db.Dispose();
+                    // TryReadFile may return a temporary copy of the drawing; it is deleted only after
+                    // the database has released the file.
+                    if (File.Exists(doc0)) File.Delete(doc0);
+                }
             }
             return ms;
 
