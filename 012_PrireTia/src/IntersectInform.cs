@@ -63,9 +63,9 @@ namespace PrireTia
                     if (pa2.Count == 0)
                     {
                         EDs.Princ("ds="+pa2.Count+" at "+bspt);
-                        // A point with no branches ends the whole scan and returns only the
-                        // junctions found up to here.
-                        return infs;
+                        // A point with no branches is reported and skipped; the scan goes on
+                        // with the next point.
+                        continue;
                     }
                     else if (pa2.Count == 1)
                     {
