@@ -120,6 +120,7 @@ namespace PrireTia
 					n.Y2 = EndPoint.Y;
 					n.HasValue = true;
 					n.ItemType = ItemType.Beam;
+					n.StartPoint = StartPoint; n.EndPoint = EndPoint;
 					// CopyPropertiesTo overwrites this record with n, which is why X1..Y2,
 					// HasValue and ItemType are set on n before the copy.
 					n.CopyPropertiesTo(this);
@@ -143,6 +144,7 @@ namespace PrireTia
 					n.Y2 = EndPoint.Y;
 					n.HasValue = true;
 					n.ItemType = ItemType.Wall;
+					n.StartPoint = StartPoint; n.EndPoint = EndPoint;
 					n.CopyPropertiesTo(this);
 				}
 				else if (cv.GetXDataForApplication(ItemType.Opening.XName()) != null)
@@ -164,6 +166,7 @@ namespace PrireTia
 					n.Y2 = EndPoint.Y;
 					n.HasValue = true;
 					n.ItemType = ItemType.Opening;
+					n.StartPoint = StartPoint; n.EndPoint = EndPoint;
 					n.CopyPropertiesTo(this);
 				}
 				else if (cv.GetXDataForApplication(ItemType.Door.XName()) != null)
@@ -185,6 +188,7 @@ namespace PrireTia
 					n.Y2 = EndPoint.Y;
 					n.HasValue = true;
 					n.ItemType = ItemType.Door;
+					n.StartPoint = StartPoint; n.EndPoint = EndPoint;
 					n.CopyPropertiesTo(this);
 				}
 			}
