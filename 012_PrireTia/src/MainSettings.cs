@@ -50,11 +50,12 @@ namespace PrireTia
                     }
                     try
                     {
-                        // The delete comes first because File.Copy without overwrite throws when
-                        // the target exists; if the copy then fails, the library file is gone
-                        // until it is copied in by hand.
-                        System.IO.File.Delete(Defs.DWG);
-                        System.IO.File.Copy(fileName, Defs.DWG);
+                        // The selected file is first copied to a temporary file, so the library
+                        // file is only overwritten once the source has been read successfully.
+                        string tmp = System.IO.Path.GetTempFileName();
+                        System.IO.File.Copy(fileName, tmp, true);
+                        System.IO.File.Copy(tmp, Defs.DWG, true);
+                        System.IO.File.Delete(tmp);
                     }
                     catch
                     {
