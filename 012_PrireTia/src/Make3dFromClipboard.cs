@@ -55,7 +55,7 @@ namespace PrireTia
             EDs.Princ($"sc={sc} cv={cv}");
             var sp = c.StartPoint;
             var fr = c.GetFirstDerivative(sp);
-            var b = new Circle(Point3d.Origin, Vector3d.ZAxis, sc);
+            var b = new Circle(sp, fr.GetNormal(), sc);
             try
             {
                 var so = new Solid3d();
