@@ -234,14 +234,15 @@ namespace PrireTia
         }
         public static void BRTImport(this Defs.ExportType xp, ItemType it = ItemType.Unknown)
         {
-            FileSave file = new FileSave("MIVELIA\\BR", "BRTPath", "D:\\",
+            FileSave file = xp == Defs.ExportType.XLSX ? new FileSave("MIVELIA\\BR", "XLSXPath", "D:\\", new BRSave(), "Excel file", "xlsx", false, "")
+                : new FileSave("MIVELIA\\BR", "BRTPath", "D:\\",
                 new BRSave(), "BR Tool file", "brt", false, "");
             var path = file.GetOpenPath();
             if (path != "")
             {
                 if (File.Exists(path))
                 {
-                    var ms = file.Read<BRSave>();
+                    var ms = xp == Defs.ExportType.XLSX ? it.ReadMasterFromFile(path) : file.Read<BRSave>();
                     if (ms != null)
                     {
                         // Lists are initialized before the checks so that missing sections count

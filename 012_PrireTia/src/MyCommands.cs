@@ -316,7 +316,7 @@ namespace PrireTia
         public void BRTImportMasterXLS()
         {
             EDs.WriteLine("Chương trình Nhập thông tin Master BRT ra tệp tin Excel *.xlsx");
-            ImportFromFiles.BRTImport(Defs.ExportType.BRT, ItemType.Master);
+            ImportFromFiles.BRTImport(Defs.ExportType.XLSX, ItemType.Master);
         }
 
         [CommandMethod("BR2", CommandFlags.UsePickSet | CommandFlags.Redraw)]
@@ -502,7 +502,8 @@ namespace PrireTia
                     var ent = tr.GetObject(item, OpenMode.ForWrite, false, true) as Entity;
                     if(ent==null) continue;
 
-                    ent.UpgradeOpen();
+                    if (!ent.IsWriteEnabled)
+                        ent.UpgradeOpen();
                     ent.Move(vtr);
                 }
                 tr.Commit();
