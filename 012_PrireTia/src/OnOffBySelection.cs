@@ -66,6 +66,7 @@ namespace PrireTia
                             {
                                 ent.RestoreLinestyle();
                                 ent.RemoveXdata(Defs.ISO);
+                                ent.Visible = true;
                             }
                         }
 
