@@ -50,8 +50,8 @@ namespace PrireTia
         #region Result dataGrid
         private void Result_AutoGeneratingColumn(object sender, DataGridAutoGeneratingColumnEventArgs e)
         {
-            // A star width of zero makes the generated columns share the spare width of the grid.
-            e.Column.Width = new DataGridLength(0, DataGridLengthUnitType.Star);
+            // A star width of one makes the generated columns share the spare width of the grid.
+            e.Column.Width = new DataGridLength(1, DataGridLengthUnitType.Star);
         }
 
         private List<FamilySymbolItem> GetAllFPT()
