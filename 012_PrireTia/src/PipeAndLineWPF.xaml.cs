@@ -196,9 +196,9 @@ namespace PrireTia
                         if (P != null)
                         {
                             P.PT.Elevation = oT.CDouble(0);
-                            // The whole chain is rebuilt from the first row of the reversed list
-                            // upward, not only from the edited row.
-                            for (int i = 1; i < MyCommands.bdi.PALW.Count; i++)
+                            // The chain is rebuilt upward from the edited row, which keeps the
+                            // typed elevation.
+                            for (int i = MyCommands.bdi.PALW.IndexOf(P) + 1; i < MyCommands.bdi.PALW.Count; i++)
                             {
                                 MyCommands.bdi.PALW[i].PT.Elevation = MyCommands.bdi.PALW[i - 1].PT.Elevation + MyCommands.bdi.PALW[i - 1].PT.H;
                                 MyCommands.bdi.PALW[i].lbElevation.Text = MyCommands.bdi.PALW[i].PT.Elevation.ToString("0.###");
