@@ -34,7 +34,9 @@ namespace PrireTia
                     var h0 = MyCommands.MS.Levels.FirstOrDefault(x => x.Name.Eq(lv)).Elevation;
                     // Top of the storey is the lowest level strictly above h0; the beam axis sits
                     // half its depth below that top, e.g. h1 = 3000, H = 600 gives axis z = 2700.
-                    var h1 = MyCommands.MS.Levels.OrderBy(x => x.Elevation).FirstOrDefault(x => x.Elevation > h0).Elevation;
+                    var top = MyCommands.MS.Levels.OrderBy(x => x.Elevation).FirstOrDefault(x => x.Elevation > h0);
+                    if (top == null) continue;
+                    var h1 = top.Elevation;
                     var pl = new Line(pp.Start().Move(0, 0, h1 - (0.5) * pp.H), pp.End().Move(0, 0, h1 - (0.5) * pp.H));
                     if (pl == null || pl.Length() < 10) continue;
                     if (test) ("Swept: " + pp.ItemType.ToString() + " draw pl: " + pl.StartPoint + "/" + pl.EndPoint).Princ();
