@@ -235,7 +235,7 @@ namespace PrireTia
                             lorlaVik.AutoCad.EDs.Princ("Found: " + t.TextString + " " + txtSize.TextString, "");
                             ItemSegment s = new ItemSegment()
                             {
-                                ItemType = ItemType.Beam,
+                                ItemType = DVT,
                                 Name = t.TextString,
                                 Note = txtSize.TextString
                             };
