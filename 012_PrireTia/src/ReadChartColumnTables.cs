@@ -22,7 +22,7 @@ namespace PrireTia
 			// The cell half-height comes from the Y gap of the first two level texts as sorted by
 			// X, so it is only meaningful when those texts are spaced vertically; otherwise ten
 			// text heights are used.
-			double num2 = (list2.Count > 1) ? (0.5 * (lorlaVik.AutoCad.CurveExtensions.MiddleCenter(list2[1]).Y - lorlaVik.AutoCad.CurveExtensions.MiddleCenter(list2[0]).Y)) : (10.0 * list2[0].Height);
+			double num2 = (list2.Count > 1) ? (0.5 * Math.Abs(lorlaVik.AutoCad.CurveExtensions.MiddleCenter(list2[1]).Y - lorlaVik.AutoCad.CurveExtensions.MiddleCenter(list2[0]).Y)) : (10.0 * list2[0].Height);
 			List<Curve> list3 = lorlaVik.AutoCad.DBObjectCollectionExtensions.Clone<Curve>(lvtxts, null).OrderBy((Curve x) => lorlaVik.AutoCad.CurveExtensions.MiddleCenter(x).Y).ToList<Curve>();
 			List<DBText> list4 = lorlaVik.AutoCad.DBObjectCollectionExtensions.Explode<Entity>(lorlaVik.AutoCad.DBObjectCollectionExtensions.Clone<Entity>(dmsxts, null)).Where((DBText x) => x.TextString != "" && x.Height > 0.001).OrderBy((DBText x) => lorlaVik.AutoCad.CurveExtensions.MiddleCenter(x).X).ThenBy((DBText x) => -lorlaVik.AutoCad.CurveExtensions.MiddleCenter(x).Y).ToList<DBText>();
 			List<ItemSegment> list5 = new List<ItemSegment>();
@@ -62,7 +62,7 @@ namespace PrireTia
 					// fallback.
 					if (dbtext == null || dbtext.TextString.Trim() == "同上")
 					{
-						dbtext = list4.Where((DBText x) => lorlaVik.DoubleExtensions.Eq(lorlaVik.AutoCad.CurveExtensions.MiddleCenter(x).X, X, dx) && lorlaVik.AutoCad.CurveExtensions.MiddleCenter(x).Y > Y).OrderBy((DBText x) => lorlaVik.DoubleExtensions.Abs(lorlaVik.AutoCad.CurveExtensions.MiddleCenter(x).Y - Y)).FirstOrDefault<DBText>();
+						dbtext = list4.Where((DBText x) => lorlaVik.DoubleExtensions.Eq(lorlaVik.AutoCad.CurveExtensions.MiddleCenter(x).X, X, dx) && lorlaVik.AutoCad.CurveExtensions.MiddleCenter(x).Y > Y && x.TextString.Trim() != "同上").OrderBy((DBText x) => lorlaVik.DoubleExtensions.Abs(lorlaVik.AutoCad.CurveExtensions.MiddleCenter(x).Y - Y)).FirstOrDefault<DBText>();
 						if (dbtext != null)
 						{
 							DBText dbtext2 = dbtext.Clone() as DBText;
