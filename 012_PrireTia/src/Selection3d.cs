@@ -3,7 +3,7 @@ namespace PrireTia;
 public static class Selection3d
 {
     /// <summary>
-    /// Cache per database, built on first use and never refreshed. Solids added later in a session
+    /// Cache per database, built on first use and cleared when tagged solids are deleted. Solids added later in a session
     /// are not found.
     /// </summary>
     public static Dictionary<Database, List<List<ObjectId>>> Items = new();
@@ -58,6 +58,7 @@ public static class Selection3d
         else ids = ids.Where<Entity>(x => x.GetXDataForApplication("MIVELIA.BRT.3DSOLID") != null);
         using (Curs.LockDocument())
             if (ids.Count > 0) ids.Delete();
+        Items.Remove(HostApplicationServices.WorkingDatabase);
     }
     public static void DelObjectsByFilters(this Editor ed, params object[] objs)
     {
