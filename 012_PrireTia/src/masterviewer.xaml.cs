@@ -265,7 +265,7 @@ namespace PrireTia
             Params.MissingMasters[DVT].RemoveAll(x => x.HasFullMaster(MyCommands.MS.Masters));
             EDs.Princ("btnSave_Click: Params.MissingMasters[DVT]=" + Params.MissingMasters[DVT].Count);
             bPasteMissingMasters.Visibility = Params.MissingMasters[DVT].Count > 0 ? Visibility.Visible : Visibility.Hidden;
-            Params.TTButtons[DVT].BT.Background = Params.MissingMasters[DVT].Count > 0 ? Brushes.Red : WPFExtensions.ColorBackground;
+            if (Params.TTButtons.ContainsKey(DVT)) Params.TTButtons[DVT].BT.Background = Params.MissingMasters[DVT].Count > 0 ? Brushes.Red : WPFExtensions.ColorBackground;
             NeedUpdate = false;
             Show("Data was saved to the database!" + "\n - Total data=" + PlotTypes.Count, "BR Tool 2023 | Công cụ CAD", MessageBoxButton.OK, MessageBoxImage.None);
         }
