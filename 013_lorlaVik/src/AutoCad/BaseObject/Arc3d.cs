@@ -24,8 +24,9 @@ namespace lorlaVik.AutoCad.BaseObject
             Radius = circle.Radius;
             StartAngle = circle.StartAngle;
             EndAngle = circle.EndAngle;
-            // Midpoint of p1 and p2, not a point on the arc.
-            MidPoint = p1.MidPointTo(p2);
+            // Point on the arc halfway along its parameter range.
+            Interval range = circle.GetInterval();
+            MidPoint = circle.EvaluatePoint((range.LowerBound + range.UpperBound) / 2.0);
             // Chord length between the end points, not the arc length.
             Length=StartPoint.DistanceTo(EndPoint);
         }

@@ -19,8 +19,9 @@ public class Arc3d : Cv3d
         Radius = arc.Radius;
         StartAngle = arc.StartAngle;
         EndAngle = arc.EndAngle;
-        // The midpoint is taken between p1 and p2, not halfway along the arc.
-        MidPoint = p1.MidPointTo(p2);
+        // The midpoint is the point halfway along the arc's parameter range.
+        var range = arc.GetInterval();
+        MidPoint = arc.EvaluatePoint((range.LowerBound + range.UpperBound) / 2.0);
         // Length is the straight chord from start to end, not the arc length.
         Length = StartPoint.DistanceTo(EndPoint);
     }
