@@ -113,12 +113,19 @@ namespace lorlaVik.AutoCad
                     // can still be read.
                     db.ReadDwgFile(b.FilePath, FileOpenMode.OpenForReadAndAllShare, false, null);
                     HostApplicationServices.WorkingDatabase = db;
-                    b.Plot(db, kpath, b.FilePath, ppd, pe, ref numSheet, tofile, filesave, idsall, plotobject, ref pr);
-                    db.CloseInput(true);
+                    try
+                    {
+                        b.Plot(db, kpath, b.FilePath, ppd, pe, ref numSheet, tofile, filesave, idsall, plotobject, ref pr);
+                        db.CloseInput(true);
+                    }
+                    finally
+                    {
+                        HostApplicationServices.WorkingDatabase = curDB;
+                    }
                 }
             }
-            // Restored outside the using blocks. If Plot throws, this line is skipped and the side
-            // database stays the working database.
+            // Restored again outside the using blocks. If Plot throws, the finally block above has
+            // already restored the working database.
             HostApplicationServices.WorkingDatabase = curDB;
         }
     }
