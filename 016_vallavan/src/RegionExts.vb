@@ -75,6 +75,7 @@ Module RegionExts
                             Dim byt As New DBText
                             byt.SetPropertiesFrom(ab_def)
                             byt.TextString = ab_def.TextString
+                            If Not flag Then byt.TransformBy(tol_t)
                             ret.Add(byt)
                         End If
                     End If

@@ -281,8 +281,8 @@ namespace lorlaVik.AutoCad
                 {
                     // The reference is moved back to the identity transform so the exploded parts
                     // and copied attribute texts are built in block space; the stored matrix is
-                    // reapplied to both afterwards. If the inverse fails, nothing is transformed
-                    // back and the parts stay where the explode put them.
+                    // reapplied to both afterwards. If the inverse fails, the parts stay where the
+                    // explode put them and only the constant attribute texts are placed by the matrix.
                     br.TransformBy(br.BlockTransform.Inverse());
                     invetred = true;
                 }
@@ -302,6 +302,8 @@ namespace lorlaVik.AutoCad
                             DBText txt = new();
                             ad.CopyPropertiesTo(txt);
                             txt.TextString = ad.TextString;
+                            if (!invetred)
+                                txt.TransformBy(mat);
                             dbsr.Add(txt);
                         }
                     }
