@@ -103,9 +103,9 @@ namespace lorlaVik.AutoCad
             // The arc is treated as more than half a circle when its length exceeds pi times the
             // radius. For radius 10, a length above 31.4 sets IsLargeArc.
             arcSegment.IsLargeArc = a.Length > Math.PI * a.Radius;
-            // Counterclockwise sweep is used as the direction from StartPoint to EndPoint, after
-            // the y flip below.
-            arcSegment.SweepDirection = System.Windows.Media.SweepDirection.Counterclockwise;
+            // Clockwise sweep is used as the direction from StartPoint to EndPoint, because the
+            // y flip turns the drawing's counterclockwise arc into a clockwise one.
+            arcSegment.SweepDirection = System.Windows.Media.SweepDirection.Clockwise;
             arcSegment.RotationAngle = a.StartAngle - a.EndAngle;
 
 
