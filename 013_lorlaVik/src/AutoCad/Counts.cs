@@ -306,6 +306,7 @@ namespace lorlaVik.AutoCad
 			var res = new List<List<string>>();
 			var fRL = new List<List<string>>();
 			BlockCounting(ids, kpath, ref res, ref fRL, orders);
+			if (res.Count == 0 && header == "") return;
 			Counts.GetRealTablePoint(kpath, res, fRL, header, title);
 		}
 
