@@ -85,7 +85,7 @@ namespace lorlaVik.AutoCad
                 || cv is Polyline3d)
             {
                 double minpr = cv.GetParameterAtPoint(cv.StartPoint);
-                double maxpr = cv.GetParameterAtPoint(cv.EndPoint);
+                double maxpr = cv.EndParam;
                 // Each whole parameter of a polyline is a vertex and each half-integer is the
                 // middle of a segment. For example, parameters 0 to 3 test 0, 0.5, 1, 1.5, 2 and
                 // 2.5. The end vertex was already checked above.
@@ -375,7 +375,8 @@ namespace lorlaVik.AutoCad
                                 curve.EndPoint.Equal(endPoint, tol))
                             {
                                 Point3d other = endPoint.Far(curve.StartPoint, curve.EndPoint);
-                                if (lastcv.MinDist(other, true).Eq(0, 1e-5))
+                                if (lastcv.MinDist(other, true).Eq(0, 1e-5)
+                                    && lastcv.GetType() == curve.GetType())
                                     pl.TryExtend(other);
                                 else
                                 {

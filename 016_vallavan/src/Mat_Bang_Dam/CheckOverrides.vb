@@ -139,7 +139,7 @@ Module CheckOverrides
         If cv.MidPoint.MinDist(othercv) > tol Then Return False
         If TypeOf cv Is Line Then Return True
         Dim ps = cv.GetParameterAtPoint(cv.StartPoint)
-        Dim pe = cv.GetParameterAtPoint(cv.EndPoint)
+        Dim pe = cv.EndParam
         For p As Integer = CInt(Math.Floor(ps)) To CInt(pe - 1)
             If cv.GetPointAtParameter(p).MinDist(othercv) > tol Then Return False
             If cv.GetPointAtParameter(0.5 + p).MinDist(othercv) > tol Then Return False

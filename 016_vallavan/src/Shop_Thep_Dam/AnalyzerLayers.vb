@@ -288,7 +288,7 @@ Partial Module AnalyzerLayers
         Else
             ' Get the start and end parameter of the curve 
             Dim startParam = cv.GetParameterAtPoint(cv.StartPoint)
-            Dim endParam = cv.GetParameterAtPoint(cv.EndPoint)
+            Dim endParam = cv.EndParam
             ' Loop through all parameter increments between the 
             ' start and end parameters 
             Dim sparam As Integer = CInt(Math.Floor(startParam))
