@@ -254,8 +254,7 @@ namespace AutoToc
                 p2 = p2.TransformBy(m3d);
             }
 
-            Extents3d e3dn = new();
-            e3dn.AddPoint(p1);
+            Extents3d e3dn = new(p1, p1);
             e3dn.AddPoint(p2);
             return e3dn;
         }

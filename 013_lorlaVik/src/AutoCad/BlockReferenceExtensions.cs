@@ -13,10 +13,15 @@ namespace lorlaVik.AutoCad
         public static Extents3d RealBounds(this BlockReference br)
         {
             Extents3d result = new Extents3d();
+            bool found = false;
             // Multiline text is skipped by default; only parts that report bounds contribute, so a
             // block with none gives an empty, default extents.
             foreach (Entity ent in br.Explode((x) => x.Bounds.HasValue && x.GetType() != typeof(MText)))
-                result.AddExtents(ent.Bounds.Value);
+            {
+                if (found) result.AddExtents(ent.Bounds.Value);
+                else result = ent.Bounds.Value;
+                found = true;
+            }
             return result;
         }
         /// <summary>
@@ -28,9 +33,14 @@ namespace lorlaVik.AutoCad
         public static Extents3d RealBounds(this BlockReference br, params Type[] tps)
         {
             Extents3d result = new Extents3d();
+            bool found = false;
             // Type match is exact, so subclasses of an excluded type still count.
             foreach (Entity ent in br.Explode((x) => x.Bounds.HasValue && !tps.Contains(x.GetType())))
-                result.AddExtents(ent.Bounds.Value);
+            {
+                if (found) result.AddExtents(ent.Bounds.Value);
+                else result = ent.Bounds.Value;
+                found = true;
+            }
             return result;
         }
         

@@ -663,10 +663,10 @@ namespace lorlaVik.AutoCad
 			{
 				return new global::Autodesk.AutoCAD.DatabaseServices.Extents3d();
 			}
-			// The starting default extents are included in AddExtents, so the result always
-			// contains the origin. For one box from (10,10) to (20,20), the result is (0,0) to
-			// (20,20).
+			// The first measured entity starts the extents, so the result does not take in the
+			// origin. For one box from (10,10) to (20,20), the result is (10,10) to (20,20).
 			global::Autodesk.AutoCAD.DatabaseServices.Extents3d result = default(global::Autodesk.AutoCAD.DatabaseServices.Extents3d);
+			bool found = false;
 			using (global::Autodesk.AutoCAD.DatabaseServices.Transaction transaction = ids[0].Database.TransactionManager.StartTransaction())
 			{
 				foreach (global::Autodesk.AutoCAD.DatabaseServices.ObjectId id in ids)
@@ -677,7 +677,15 @@ namespace lorlaVik.AutoCad
 					{
 						continue;
 					}
-					result.AddExtents(entity.Bounds.Value);
+					if (found)
+					{
+						result.AddExtents(entity.Bounds.Value);
+					}
+					else
+					{
+						result = entity.Bounds.Value;
+					}
+					found = true;
 				}
 				transaction.Commit();
 				return result;
@@ -687,13 +695,22 @@ namespace lorlaVik.AutoCad
 		public static global::Autodesk.AutoCAD.DatabaseServices.Extents3d GetExtents(this IEnumerable<global::Autodesk.AutoCAD.DatabaseServices.Entity> dbs)
 		{
 			global::Autodesk.AutoCAD.DatabaseServices.Extents3d result = default(global::Autodesk.AutoCAD.DatabaseServices.Extents3d);
+			bool found = false;
 			foreach (global::Autodesk.AutoCAD.DatabaseServices.Entity db in dbs)
 			{
 				try
 				{
 					if (!(db == null) && db.Bounds.HasValue)
 					{
-						result.AddExtents(db.Bounds.Value);
+						if (found)
+						{
+							result.AddExtents(db.Bounds.Value);
+						}
+						else
+						{
+							result = db.Bounds.Value;
+						}
+						found = true;
 					}
 					continue;
 				}
@@ -708,6 +725,7 @@ namespace lorlaVik.AutoCad
 		public static global::Autodesk.AutoCAD.DatabaseServices.Extents3d GetExtents(this global::Autodesk.AutoCAD.DatabaseServices.DBObjectCollection dbs, params Type[] excepts)
 		{
 			global::Autodesk.AutoCAD.DatabaseServices.Extents3d result = default(global::Autodesk.AutoCAD.DatabaseServices.Extents3d);
+			bool found = false;
 			foreach (global::Autodesk.AutoCAD.DatabaseServices.DBObject db in dbs)
 			{
 				try
@@ -717,7 +735,15 @@ namespace lorlaVik.AutoCad
 					// still measured.
 					if (entity != null && entity.Bounds.HasValue && (excepts == null || excepts.Length == 0 || !excepts.Contains(((object)entity).GetType())))
 					{
-						result.AddExtents(entity.Bounds.Value);
+						if (found)
+						{
+							result.AddExtents(entity.Bounds.Value);
+						}
+						else
+						{
+							result = entity.Bounds.Value;
+						}
+						found = true;
 					}
 					continue;
 				}
@@ -898,6 +924,10 @@ namespace lorlaVik.AutoCad
 		{
 			foreach (T item in ids.ToList(tr, om, predicate))
 			{
+				if (!item.IsWriteEnabled)
+				{
+					item.UpgradeOpen();
+				}
 				((global::Autodesk.AutoCAD.DatabaseServices.DBObject)item).Erase();
 			}
 		}
@@ -942,7 +972,12 @@ namespace lorlaVik.AutoCad
 
 		public static global::Autodesk.AutoCAD.DatabaseServices.DBObjectCollection Clone(this SelectionSet ss)
 		{
-			return ss.IDS().Clone();
+			global::Autodesk.AutoCAD.DatabaseServices.ObjectIdCollection ids = ss.IDS();
+			if (ids.Count == 0)
+			{
+				return new global::Autodesk.AutoCAD.DatabaseServices.DBObjectCollection();
+			}
+			return ids.Clone();
 		}
 
 		public static global::Autodesk.AutoCAD.DatabaseServices.DBObjectCollection Clone(this global::Autodesk.AutoCAD.DatabaseServices.ObjectIdCollection ids)

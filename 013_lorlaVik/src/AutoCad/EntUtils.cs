@@ -53,12 +53,18 @@ namespace lorlaVik.AutoCad
         public static Extents3d GeometricExtents(DBObjectCollection dbs)
         {
             Extents3d ext = new Extents3d();
+            bool found = false;
             foreach (DBObject db in dbs)
             {
                 Entity ent = db as Entity;
                 // Entities without bounds are skipped. If none have bounds, the default Extents3d
                 // is returned unchanged.
-                if (ent != null && ent.Bounds.HasValue) ext.AddExtents(ent.Bounds.Value);
+                if (ent != null && ent.Bounds.HasValue)
+                {
+                    if (found) ext.AddExtents(ent.Bounds.Value);
+                    else ext = ent.Bounds.Value;
+                    found = true;
+                }
             }
             return ext;
         }

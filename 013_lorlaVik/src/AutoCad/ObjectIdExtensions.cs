@@ -843,6 +843,7 @@ namespace lorlaVik.AutoCad
             // Entities without bounds add nothing; if none have bounds, the default extents are
             // returned and the zoom uses them.
             Extents3d ext = new Extents3d();
+            bool found = false;
             var db = HostApplicationServices.WorkingDatabase;
 
             using (Transaction tr = db.TransactionManager.StartTransaction())
@@ -854,7 +855,9 @@ namespace lorlaVik.AutoCad
                     if (ent == null) continue;
                     Entity e = ent as Entity;
                     if (e == null || e.Bounds == null) continue;
-                    ext.AddExtents(e.Bounds.Value);
+                    if (found) ext.AddExtents(e.Bounds.Value);
+                    else ext = e.Bounds.Value;
+                    found = true;
                 }
                 tr.Commit();
             }
@@ -872,7 +875,7 @@ namespace lorlaVik.AutoCad
                 if (ent != null)
                 {
                     Entity e = ent as Entity;
-                    if (e != null && e.Bounds != null) ext.AddExtents(e.Bounds.Value);
+                    if (e != null && e.Bounds != null) ext = e.Bounds.Value;
                 }
                 tr.Commit();
             }
