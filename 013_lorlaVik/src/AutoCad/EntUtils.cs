@@ -248,6 +248,7 @@ namespace lorlaVik.AutoCad
                 outpts.Add(obj.StartPoint);
                 outpts.Add(obj.EndPoint);
                 i++;
+                if (v3d.Length <= 1E-10) break;
             }
             return i;
         }
@@ -443,11 +444,11 @@ namespace lorlaVik.AutoCad
         public static bool CrossP(this Extents3d ext1, Extents3d ext2)
         {
             // Each outline runs corner to corner round the box, back to MaxPoint, then through
-            // Center to MinPoint. The diagonal lets CrossP catch the case where one box lies
-            // wholly inside the other, since those two diagonals then cross the inner box's edges.
+            // Center to MinPoint. A box lying wholly inside the other is caught by the corner
+            // test after CrossP.
             var p1 = new List<Point3d> { ext1.MaxPoint, ext1.TopLeft(), ext1.MinPoint, ext1.BottomRight(), ext1.MaxPoint, ext1.Center(), ext1.MinPoint };
             var p2 = new List<Point3d> { ext2.MaxPoint, ext2.TopLeft(), ext2.MinPoint, ext2.BottomRight(), ext2.MaxPoint, ext2.Center(), ext2.MinPoint };
-            return p1.CrossP(p2);
+            return p1.CrossP(p2) || ext1.MinPoint.InsideP(ext2) || ext2.MinPoint.InsideP(ext1);
         }
 
 #if false // repeats of 002's GeometryExtensions members (GeometryExtensions.cs), which the build takes
