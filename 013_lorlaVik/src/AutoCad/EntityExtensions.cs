@@ -267,7 +267,9 @@ namespace lorlaVik.AutoCad
                     ent.ColorIndex = color;
                 
                 obj = btr.AppendEntity(ent);
-                tr.AddNewlyCreatedDBObject(ent, true);
+                if (tr != null) tr.AddNewlyCreatedDBObject(ent, true);
+                else if (btr.Database.TransactionManager.TopTransaction != null)
+                    btr.Database.TransactionManager.AddNewlyCreatedDBObject(ent, true);
             }
 
             return obj;
