@@ -197,7 +197,7 @@ namespace AutoToc
                 if (ppr.Status != PromptStatus.OK) return extents;
                 p2 = ppr.Value.ToWCS();
 
-                extents.AddPoint(p1);
+                extents = new Extents3d(p1, p1);
                 extents.AddPoint(p2);
                 // The crossing selection is made only for a non-degenerate rectangle.
                 if (extents.HasValue())

@@ -87,7 +87,7 @@ namespace lorlaVik.AutoCad
             Point3d p2 = pr2.Value.ToWCS();
             // Adding both corners puts them in order, so MinPoint and MaxPoint are correct however
             // the user dragged.
-            ret.AddPoint(p1);
+            ret = new Extents3d(p1, p1);
             ret.AddPoint(p2);
             return ret;
         }
@@ -130,7 +130,7 @@ namespace lorlaVik.AutoCad
             GetResult = pr2.Status;
             if (pr2.Status != PromptStatus.OK) return ret;
             Point3d p2 = pr2.Value.ToWCS();
-            ret.AddPoint(p1);
+            ret = new Extents3d(p1, p1);
             ret.AddPoint(p2);
             return ret;
         }

@@ -105,8 +105,7 @@ namespace lorlaVik.AutoCad
 
         public static List<ObjectId> SelectCrossingPolygon(this Editor ed, Point3d p1, Point3d p2, params object[] pairs)
         {
-            Extents3d e3d = new Extents3d();
-            e3d.AddPoint(p1);
+            Extents3d e3d = new Extents3d(p1, p1);
             e3d.AddPoint(p2);
 
             // A box with no width or height cannot form a polygon, so no selection is made and the

@@ -91,7 +91,7 @@ Module InsertColumns
     GetResult = res.Status
     If res.Status <> PromptStatus.OK Then Return rect
     p2 = res.Value.ToWCS()
-    rect.AddPoint(p1)
+    rect = New Extents3d(p1, p1)
     rect.AddPoint(p2)
     Return rect
   End Function
