@@ -44,12 +44,18 @@ namespace lorlaVik.AutoCad
             if (grp.Bounds == null)
             {
                 var extents = new Extents3d();
+                var hasExtents = false;
                 foreach (ObjectId id in grp.GetAllEntityIds())
                 {
                     // Opens through the id with no transaction, so a transaction must already be
                     // running.
                     var ent = (Entity)id.GetObject(OpenMode.ForRead);
-                    if (ent.Bounds != null) extents.AddExtents(ent.GeometricExtents);
+                    if (ent.Bounds != null)
+                    {
+                        if (hasExtents) extents.AddExtents(ent.GeometricExtents);
+                        else extents = ent.GeometricExtents;
+                        hasExtents = true;
+                    }
                 }
                 return extents;
             }
