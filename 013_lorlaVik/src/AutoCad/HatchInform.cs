@@ -101,9 +101,11 @@ public class HatchInform
             {
                 EDs.Princ("NewHatchAssociative error : " + ex);
                 EDs.ClassPrinc(this);
+                tr.Abort();
+                return ObjectId.Null;
             }
-            // The transaction commits even after an error, so a hatch appended before the failure
-            // stays in the drawing.
+            // The transaction commits only when no error occurred; after an error it is aborted,
+            // so a hatch appended before the failure does not stay in the drawing.
             tr.Commit();
         }
         return hatchId;
