@@ -29,9 +29,9 @@ namespace lorlaVik.AutoCad {
 			// the segment ptt-ptt2 passes through pt and is long enough to reach line p1p2.
 			var ptt = pt.Polar(p1.GetAngleTo(p2) + Math.PI/2,a);
 			var ptt2 = pt.Polar(p1.GetAngleTo(p2) - Math.PI/2, a);
-			// Uses the default Intersect.OnBothOperands, so the result also depends on whether the
-			// foot point falls within p1p2.
-			var flag = ptt.CrossP(ptt2,p1,p2,out outpt);//p1p2の交点の座標を求める
+			// Uses Intersect.ExtendArgument, so line p1p2 is extended and the foot point may lie
+			// beyond either end of p1p2.
+			var flag = ptt.CrossP(ptt2,p1,p2,out outpt, Intersect.ExtendArgument);//p1p2の交点の座標を求める
 			//CrossPの引数は3次元の座標だが、全てZ=0にして渡すので2次元で座標を求めて返される。
 			return flag;
 			}
