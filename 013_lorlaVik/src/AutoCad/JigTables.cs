@@ -121,7 +121,7 @@ namespace lorlaVik.AutoCad
             string[] content = ((title != "" ? title + "\n" : "") + (header != "" ? header + "\n" : "") + contents).Split('\n');
             string[] headerr = header != "" ? header.Split('\t') : content[0].Split('\t');
             int r = content.Length;
-            int c = headerr.Length;
+            int c = headerr.Length + (stt ? 1 : 0);
             // Index of the row that gets the taller header treatment: 1 when both title and header
             // are given, 0 when only a header is given, and -1 when there is no header, so no row
             // matches.
@@ -139,10 +139,10 @@ namespace lorlaVik.AutoCad
 
             for (int ic = 0; ic < r; ic++)
             {
-                // The row number is prefixed before splitting, so every cell shifts one column
-                // right. Cells past column c are dropped because c comes from the unprefixed
-                // header.
-                if (stt) content[ic] = (ic == 0 ? "STT\t" : ic.ToString("00") + "\t") + content[ic];
+                // The row number is prefixed before splitting, so every cell below the title
+                // shifts one column right. c includes that extra column.
+                int first = title != "" ? 1 : 0;
+                if (stt && ic >= first) content[ic] = (ic == first ? "STT\t" : (ic - first).ToString("00") + "\t") + content[ic];
                 string[] contentt = content[ic].Split('\t');
                 if (ic == stitle) tb.Rows[ic].Height = (6 * textsize);
                 for (int iz = 0; (iz < c) && (iz < contentt.Length); iz++)
@@ -192,9 +192,9 @@ namespace lorlaVik.AutoCad
             if (dtb == null) dtb = HostApplicationServices.WorkingDatabase;
 
             double textsize = Regs.Get(keypath, "TextHeight", 1.0);
-            // The layer is created or fetched in the active document's database, while the text
-            // style is looked up in dtb.
-            ObjectId layerObject = doc.Database.AddLayer(Regs.Get(keypath, "TextLayer", "0"));
+            // The layer is created or fetched in dtb, and the text style is looked up in dtb as
+            // well.
+            ObjectId layerObject = dtb.AddLayer(Regs.Get(keypath, "TextLayer", "0"));
             ObjectId style = dtb.Search(Regs.Get(keypath, "TextStyle", "Standard"), TBType.TextStyle);
             DBObjectCollection col = new DBObjectCollection();
 
@@ -328,7 +328,7 @@ namespace lorlaVik.AutoCad
                     // when row numbers are on or the first row's cell reads STT or ORDER. Any
                     // other text that parses as a number is right-aligned, and the rest is
                     // left-aligned.
-                    if ((ir == 0 && header != "") || (ic == 0 && (stt || texts[0, ic].TextString.ToUpper() == "STT" || texts[0, ic].TextString.ToUpper() == "ORDER")))
+                    if ((ir == 0 && header != "") || (ic == 0 && (stt || (texts[0, ic] != null && (texts[0, ic].TextString.ToUpper() == "STT" || texts[0, ic].TextString.ToUpper() == "ORDER")))))
                     {
                         t.HorizontalMode = TextHorizontalMode.TextCenter;
                         p2 = new Point3d(pt.X + rowlength[ic] + 0.5 * columnlength[ic], pt.Y - rco[ir] - 0.5 * rcs[ir], 0);
@@ -530,9 +530,9 @@ namespace lorlaVik.AutoCad
             DBObjectCollection col = new DBObjectCollection();
 
             // The header is always prepended, even when empty. An empty header still takes the
-            // first row, and that row supplies the column count.
+            // first row, and the first content line then supplies the column count.
             string[] content = (header + "\n" + contents).Split('\n');
-            string[] headers = header != "" ? header.Split('\t') : content[0].Split('\t');
+            string[] headers = header != "" ? header.Split('\t') : content[1].Split('\t');
             int r = content.Length;
             int c = headers.Length + 1;
             DBText[,] texts = new DBText[r, c];
