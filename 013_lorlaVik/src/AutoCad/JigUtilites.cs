@@ -140,6 +140,7 @@ namespace lorlaVik.AutoCad
                 var vets = basePoint.GetVectorTo(dragPoint);
                 if (Ents.MoveAndExtend(le, BoundEnt, vets, Intersect.ExtendThis))
                 {
+                    geo.PushModelTransform(Matrix3d.Identity);
                     geo.Draw(le.Drawable);
 
                     geo.PopModelTransform();
