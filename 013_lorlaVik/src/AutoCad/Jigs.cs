@@ -244,7 +244,7 @@ namespace lorlaVik.AutoCad
         {
             Document doc = Application.DocumentManager.MdiActiveDocument;
             Editor ed = doc.Editor;
-            // Starts as None and is only set on OK, so a keyword or cancel is reported to the
+            // Starts as None and is only set on OK or Keyword, so a cancel is reported to the
             // caller as None, unlike the other overloads, which pass the Drag status through.
             PromptStatus status = PromptStatus.None;
             JigPromptPointOptions ppo = new JigPromptPointOptions("\n")
@@ -264,7 +264,10 @@ namespace lorlaVik.AutoCad
                 status = acPP.Status;
             }
             else if (acPP.Status == PromptStatus.Keyword)
+            {
                 retkword = acPP.StringResult;
+                status = acPP.Status;
+            }
             return status;
         }
         #endregion
