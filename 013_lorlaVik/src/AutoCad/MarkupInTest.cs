@@ -28,12 +28,12 @@ namespace lorlaVik.AutoCad {
 			// long by one wide, so scaling sets its size directly.
 			var pl = Curves.FromVertexs(new Point2d(0, 0), new Point2d(-2, -0.5), new Point2d(-2, 0.5), new Point2d(0, 0));
 			pl.Move(pt.GetAsVector());
-			pl.Rotate(Point3d.Origin, p.GetAngleTo(pt));
+			pl.Rotate(pt, p.GetAngleTo(pt));
 			double dis = p.DistanceTo(pt);
 			// Head size is 2% of the view height but never more than 15% of the length, so short
 			// segments are not swamped; for VIEWSIZE 100 and length 10 the factor is min(2, 1.5) =
 			// 1.5.
-			pl.Scale(Point3d.Origin, dis > 0 ? Min(Sysvar.Double("VIEWSIZE") * 0.02, 0.15 * dis) : (Sysvar.Double("VIEWSIZE") * 0.02));
+			pl.Scale(pt, dis > 0 ? Min(Sysvar.Double("VIEWSIZE") * 0.02, 0.15 * dis) : (Sysvar.Double("VIEWSIZE") * 0.02));
 			pl.ToDatabase();
 			p.DrawLine(pt);
 		}
