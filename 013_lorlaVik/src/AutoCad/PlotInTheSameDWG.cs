@@ -181,9 +181,9 @@ namespace lorlaVik.AutoCad
                     }
                     // Rows are ordered by MinPoint.Y rounded relative to 10% of the frame height,
                     // so frames of roughly equal Y group together, top row first. TabOrder is 0
-                    // for every entry, and the last key repeats the Y value with the opposite
-                    // sign, so neither key changes this order.
-                    idsDWRange = idsDWRange.OrderBy(x => x.TabOrder).ThenBy(x => -Maths.RoundPercent(x.Extents3d.MinPoint.Y, 0.1 * x.Extents3d.Height(), 0)).ThenBy(x => Maths.RoundPercent(x.Extents3d.MinPoint.Y, 0.1 * x.Extents3d.Height(), 0)).ToList();
+                    // for every entry, so it does not change this order. Within a row, frames
+                    // are ordered left to right by MinPoint.X.
+                    idsDWRange = idsDWRange.OrderBy(x => x.TabOrder).ThenBy(x => -Maths.RoundPercent(x.Extents3d.MinPoint.Y, 0.1 * x.Extents3d.Height(), 0)).ThenBy(x => x.Extents3d.MinPoint.X).ToList();
                 }
                 else
                 {
