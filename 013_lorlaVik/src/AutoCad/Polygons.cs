@@ -230,7 +230,7 @@ namespace lorlaVik.AutoCad
 
         public static IEnumerable<Ln3d> GetOutsideLines(this Polygon pol,double Tolerance = 1e-10)
         {
-            var coords = pol.Coordinates();
+            var coords = pol.OutsideCoordinates();
             
             // Ring coordinates repeat the first point at the end, so pairs (i, i+1) cover every
             // edge, including the closing one.
@@ -284,7 +284,7 @@ namespace lorlaVik.AutoCad
         /// </summary>
         /// <param name="pt"></param>
         /// <returns></returns>
-        public static Point3d ToPoint3d(this Coordinate pt)=> new Point3d(pt.X, pt.Y, pt.Z);
+        public static Point3d ToPoint3d(this Coordinate pt)=> new Point3d(pt.X, pt.Y, double.IsNaN(pt.Z) ? 0 : pt.Z);
         /// <summary>
         /// Convert from NetTopologySuite.Geometries.Point to Point3d
         /// </summary>
@@ -379,10 +379,11 @@ namespace lorlaVik.AutoCad
                 var polx = x.ToPolygon();
                 try
                 {
-                    // A union that does not stay one Polygon makes pol null, and the next loop
-                    // pass then throws a NullReferenceException. A TopologyException only logs,
-                    // and that extents box is left out.
-                    pol = pol.Union(polx) as Polygon;
+                    // A union that does not stay one Polygon is logged and that extents box is
+                    // left out. A TopologyException only logs, and that extents box is left out.
+                    var u = pol.Union(polx);
+                    if (u is Polygon up) pol = up;
+                    else EDs.Princ("CombinePolygon: union type=" + u.GeometryType + "\n" + x);
                 }
                 catch (NetTopologySuite.Geometries.TopologyException ex)
                 {
@@ -545,8 +546,8 @@ namespace lorlaVik.AutoCad
                         if (pl1 != null)
                         {
                             // The union is computed on a copy so a failure leaves pl as it was. A
-                            // result that is not a Polygon is logged and the input is skipped, and
-                            // it is not added to pls2.
+                            // result that is not a Polygon is logged and the input is added to
+                            // pls2 for the second pass.
                             var p1 = pl1.Union(x);
                             if (p1 is Polygon)
                             {
@@ -558,7 +559,7 @@ namespace lorlaVik.AutoCad
                                     EDs.Princ("pl1=null");
                                 }
                             }
-                            else EDs.Princ("p1type=" + p1.GeometryType);
+                            else { pls2.Add(x); EDs.Princ("p1type=" + p1.GeometryType); }
                         }
                         else
                         {
