@@ -82,7 +82,7 @@ namespace lorlaVik.AutoCad
             // A box that is flat in one direction is widened by the first arc length on both sides
             // so that the arc size below never becomes zero.
             if (e3d.Width().Eq(0.0, 0.1))
-                e3d = new Extents3d( e3d.BottomCenter().Move(-arcLen, 0.0, 0.0), e3d.BottomCenter().Move(arcLen, 0.0, 0.0));
+                e3d = new Extents3d(e3d.MinPoint.Move(-arcLen, 0.0, 0.0), e3d.MaxPoint.Move(arcLen, 0.0, 0.0));
             else if (e3d.Height().Eq(0.0, 0.1))
                 e3d = new Extents3d(e3d.MinPoint.Move(0.0, -arcLen, 0.0), e3d.MaxPoint.Move(0.0, arcLen, 0.0));
 
