@@ -1140,9 +1140,31 @@ namespace lorlaVik.AutoCad
                 BlockTable bt = (BlockTable)_nowdb.BlockTableId.GetObject(OpenMode.ForRead);
                 ObjectId btrId = ObjectId.Null;
 
-                // When the block already exists in the target, this branch adds nothing to dbs. In
-                // that case the result is empty.
-                if (bt.Has(blockName) && !bt[blockName].IsErased) btrId = bt[blockName];
+                // When the block already exists in the target, its definition there is exploded
+                // instead of the file's.
+                if (bt.Has(blockName) && !bt[blockName].IsErased)
+                {
+                    btrId = bt[blockName];
+                    br = new BlockReference(p, btrId);
+                    br.ScaleFactors = new Scale3d(scale, scale, scale);
+                    br.Rotation = angle;
+                    br.Explode(dbs);
+                    var tbtr = tr.GetObject(btrId, OpenMode.ForRead) as BlockTableRecord;
+                    if (tbtr != null)
+                    {
+                        foreach (var tid in tbtr)
+                        {
+                            DBObject tobj = tr.GetObject(tid, OpenMode.ForRead);
+                            if (tobj is AttributeDefinition tad && !tad.Constant)
+                            {
+                                //Create an attribute reference and extract its text value
+                                AttributeReference tarr = new AttributeReference();
+                                tarr.SetAttributeFromBlock(tad, br.BlockTransform);
+                                dbs.Add(tarr);
+                            }
+                        }
+                    }
+                }
                 else
                 {
                     string filepath = Regs.Get<string>(kpath, kname, @"C:\", RegTFType.YesNo);
@@ -1524,11 +1546,11 @@ namespace lorlaVik.AutoCad
             // ThumbnailBitmap comes from the file header read by ReadDwgFile. It can be null when
             // the drawing was saved without a preview.
             var bm = _sourceDb.ThumbnailBitmap;
-            bm.Save(bmpname);
+            if (bm != null) bm.Save(bmpname);
 
             _sourceDb.Dispose();
             if (File.Exists(fileoldpath)) File.Delete(fileoldpath);
-            return bmpname;
+            return bm != null ? bmpname : "";
         }
         /// <summary>
         /// Returns false for a missing or anonymous block. Also returns false on any exception,
@@ -1627,7 +1649,7 @@ namespace lorlaVik.AutoCad
         /// <summary>
         /// Encodes the WPF bitmap as BMP in memory and loads it into GDI+.
         /// </summary>
-        public static Image ImageSourceToGDI(BitmapSource src)
+        public static System.Drawing.Image ImageSourceToGDI(BitmapSource src)
         {
             // The stream is left open because GDI+ needs the stream for the whole life of an Image
             // created with FromStream. Closing it would break a later Save.
@@ -1635,10 +1657,11 @@ namespace lorlaVik.AutoCad
             BmpBitmapEncoder encoder = new BmpBitmapEncoder();
             encoder.Frames.Add(BitmapFrame.Create(src));
             encoder.Save(stream);
-            // The stream position is not rewound here. Image.FromStream reads the data the encoder
-            // wrote to the stream.
+            // The stream position is rewound here so that Image.FromStream reads the data the
+            // encoder wrote to the stream.
             stream.Flush();
-            return Image.FromStream(stream);
+            stream.Position = 0;
+            return System.Drawing.Image.FromStream(stream);
         }
         /// <summary>
         /// Uses the icon stored with the definition, not a rendered preview. Returns "" when there
