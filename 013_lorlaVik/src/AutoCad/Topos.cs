@@ -247,7 +247,7 @@ namespace lorlaVik.AutoCad
                 if (p1.DistanceTo(p2) == 0) continue;
                 string t = p1.X.ToString() + "," + p1.Y.ToString() + " " + p2.X.ToString() + "," + p2.Y.ToString();
                 string t2 = p2.X.ToString() + "," + p2.Y.ToString() + " " + p1.X.ToString() + "," + p1.Y.ToString();
-                if (tempstr.Contains(t) || tempstr.Contains(t2))
+                if (("\n" + tempstr).Contains("\n" + t + "\n") || ("\n" + tempstr).Contains("\n" + t2 + "\n"))
                     continue;
                 tempstr += t + "\n";
                 tempstr += t2 + "\n";
