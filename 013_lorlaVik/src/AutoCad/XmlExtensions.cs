@@ -159,10 +159,10 @@ namespace lorlaVik.AutoCad
             {
                 // A List<string> is joined with commas, while any other IList shows only its
                 // element count.
-                if (item.GetValue(Pt) is List<string> ss && ss != null)
+                if (TryGetValue(item, Pt) is List<string> ss && ss != null)
                     ChangedPro.Add(item.Name + ": " + string.Join(", ", ss.ToArray()));
                 else
-                     if (item.GetValue(Pt) is IList cs)
+                     if (TryGetValue(item, Pt) is IList cs)
                     ChangedPro.Add(item.Name + ": " + cs.Count.ToString());
                 else
                 {
@@ -211,10 +211,10 @@ namespace lorlaVik.AutoCad
             if (Pt == null) return ChangedPro;
             foreach (PropertyInfo item in Pt.GetType().GetProperties(BindingFlags.Instance | BindingFlags.Public))
             {
-                if (item.GetValue(Pt) is List<string> ss)
+                if (TryGetValue(item, Pt) is List<string> ss)
                     ChangedPro.Add(item.Name + ": " + string.Join(", ", ss.ToArray()));
                 else
-                     if (item.GetValue(Pt) is IList cs)
+                     if (TryGetValue(item, Pt) is IList cs)
                     ChangedPro.Add(item.Name + ": " + cs.Count.ToString());
                 else
                 {
@@ -241,6 +241,11 @@ namespace lorlaVik.AutoCad
                 }
             }
             return ChangedPro;
+        }
+        private static object TryGetValue(PropertyInfo item, object obj)
+        {
+            try { return item.GetValue(obj); }
+            catch { return null; }
         }
         /// <summary>
         /// Throws when Pt is null, because GetType is called on it without a check.
