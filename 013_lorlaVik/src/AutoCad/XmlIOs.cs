@@ -99,7 +99,9 @@ public static class XmlIOs {
             case Point3d a:
                 debug = true;
                 System.Diagnostics.Debug.Print("X=" + x.GetAttribute("X", 0.0));
-                obj = new Point3d(x.GetAttribute("X", 0.0), x.GetAttribute("Y", 0.0), x.GetAttribute("Z", 0.0));
+                var pt = new Point3d(x.GetAttribute("X", 0.0), x.GetAttribute("Y", 0.0), x.GetAttribute("Z", 0.0));
+                foreach (FieldInfo f in typeof(Point3d).GetFields(BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic))
+                    f.SetValue(obj, f.GetValue(pt));
                 System.Diagnostics.Debug.Print("return obj=" + obj);
                 break;
 
