@@ -28,7 +28,7 @@ namespace lorlaVik.AutoCad
         public static void SetXrecord(this Database db, string dictName, string key, params TypedValue[] values)
         {
             ResultBuffer rb = new ResultBuffer(values);
-            Document doc = Application.DocumentManager.MdiActiveDocument;
+            Document doc = Application.DocumentManager.GetDocument(db) ?? Application.DocumentManager.MdiActiveDocument;
             using (doc.LockDocument())
             {
                 using (Transaction tr = db.TransactionManager.StartTransaction())

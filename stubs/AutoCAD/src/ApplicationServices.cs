@@ -86,6 +86,7 @@ namespace Autodesk.AutoCAD.ApplicationServices
             set { if (value != null && value != active) { var old = active; active = value; DocumentToBeDeactivated?.Invoke(this, new DocumentCollectionEventArgs(old)); DocumentBecameCurrent?.Invoke(this, new DocumentCollectionEventArgs(value)); DocumentActivated?.Invoke(this, new DocumentCollectionEventArgs(value)); } }
         }
         public Document CurrentDocument => MdiActiveDocument;
+        public Document GetDocument(Database db) => docs.FirstOrDefault(d => d.Database == db);
         public int Count => docs.Count;
         internal Document NewDocument(string name, Database db)
         {
