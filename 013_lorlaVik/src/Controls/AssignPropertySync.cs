@@ -195,9 +195,9 @@ namespace lorlaVik.Controls
             if (SelectedSet.Count > 0 && SelectedSet.Count < MaxSyncCount)
             {
                 LastValues = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
-                // Handlers are attached only on the change from no selection to some, so repeated
-                // selection events do not subscribe twice.
-                if (count0 == 0)
+                // Every non-empty selection rebuilds the rows, so handlers are attached to the new
+                // rows each time and each row is subscribed once.
+                if (SyncPros.Count > 0)
                 {
                     foreach (var pros in SyncPros.Values)
                     {
