@@ -15,8 +15,8 @@ namespace lorlaVik.Controls
     {
         #region FoldersProperty
         /// <summary>
-        /// Edited in place, this list is the shared default instance created once in the metadata
-        /// below, so a control that has not set its own list sees changes made through another.
+        /// Edited in place, this list belongs to this control alone: the constructor gives each
+        /// control its own list, so changes made through another control are not seen here.
         /// </summary>
         public List<string> Folders
         {
@@ -69,6 +69,7 @@ namespace lorlaVik.Controls
         public DarkCombobox() : base()
         {
             InitializeComponent();
+            SetCurrentValue(FoldersProperty, new List<string>());
 
             bRemoveIn.Visibility = Visibility.Hidden;
             grMain.ColumnDefinitions[3].Width = new GridLength(0);
