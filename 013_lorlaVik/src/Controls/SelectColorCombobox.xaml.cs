@@ -120,9 +120,9 @@ namespace lorlaVik.Controls
                         if (colorDlg.Color.IsByAci)
                             layer = new AutoCad.lhColor(colorDlg.Color.ColorIndex, "");
                         else if (colorDlg.Color.IsByLayer)
-                            layer = ColorCombo.Layers.FirstOrDefault((x) => x.ColorIndex == 256);
+                            layer = ColorCombo.Layers.FirstOrDefault((x) => x.ColorIndex == 256) ?? new AutoCad.lhColor(256, "");
                         else if (colorDlg.Color.IsByBlock)
-                            layer = ColorCombo.Layers.FirstOrDefault((x) => x.ColorIndex == 0);
+                            layer = ColorCombo.Layers.FirstOrDefault((x) => x.ColorIndex == 0) ?? new AutoCad.lhColor(0, "");
                         else
                             layer = new AutoCad.lhColor(colorDlg.Color);
                         if (!ColorCombo.Layers.Any(x => x.Key == layer.Key)) ColorCombo.Layers.Add(layer);
