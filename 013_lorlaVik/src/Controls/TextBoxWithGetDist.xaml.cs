@@ -283,7 +283,7 @@ namespace lorlaVik.Controls
                 var st = Gets.GetLayerName();
                 // A layer already in the comma list is not added again, so repeated picks leave
                 // the value unchanged.
-                if (Value.Split(",").Any(st)) return;
+                if (st == "" || Value.Split(",").Any(st)) return;
                 Value = Value == "" ? st : Value + "," + st;
             }
             else if (t == PickType.GetFile)

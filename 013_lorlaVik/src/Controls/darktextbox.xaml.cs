@@ -311,15 +311,15 @@ namespace lorlaVik.Controls
 
                 }
             }
-            else if(CurrentPickType == PickType.MultipleLayername)
+            else if(prop == PickType.MultipleLayername)
             {
                 string t = AutoCad.Gets.GetLayerName();
                 // The picked name is appended only if it is not already in the comma-separated
                 // list.
-                if (Value.Split(",").Any(t)) return;
+                if (t == "" || Value.Split(",").Any(t)) return;
                 Value = Value == "" ? t : Value + "," + t;
             }
-            else if(CurrentPickType == PickType.Layernames)
+            else if(prop == PickType.Layernames)
             {
                 List<string> r = new List<string>();
 
