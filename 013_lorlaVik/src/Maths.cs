@@ -31,7 +31,7 @@ namespace lorlaVik
         public static double Random(double minNumber, double maxNumber)
         {
 
-            return new Random().NextDouble() * (maxNumber - minNumber) + minNumber;
+            return random.NextDouble() * (maxNumber - minNumber) + minNumber;
         }
         public static double PI(double scale = 0.5)
         {
@@ -149,7 +149,7 @@ namespace lorlaVik
             float n = def;
             try
             {
-                float.TryParse(obj.ToString(), out n);
+                if (!float.TryParse(obj.ToString(), out n)) n = def;
             }
             catch { }
 
@@ -161,7 +161,7 @@ namespace lorlaVik
             try
             {
                 if (obj != null)
-                    double.TryParse(obj.ToString(), out n);
+                    if (!double.TryParse(obj.ToString(), out n)) n = def;
             }
             catch { }
             return n;
@@ -172,7 +172,7 @@ namespace lorlaVik
             try
             {
                 if (obj != null)
-                    double.TryParse(obj.ToString(), out n);
+                    if (!double.TryParse(obj.ToString(), out n)) n = def;
             }
             catch { }
             return n;
@@ -189,13 +189,13 @@ namespace lorlaVik
         public static int ToInt(this string str, int def = 0)
         {
             int n = def;
-            int.TryParse(str, out n);
+            if (!int.TryParse(str, out n)) n = def;
             return n;
         }
         public static Guid CGuid(string str, Guid def)
         {
             Guid g = def;
-            Guid.TryParse(str, out g);
+            if (!Guid.TryParse(str, out g)) g = def;
             return g;
         }
         /// <summary>
@@ -348,13 +348,13 @@ namespace lorlaVik
             if (stth.Length + j < strrev.Length && strrev[stth.Length + j] == '-')
                 signreverse = -1;
             var stg = strrev.Substring(stth.Length + j + (signreverse == -1 ? 1 : 0));
-            double dd0 = double.Parse((v1 != 0 ? "0." : "") + stth);
+            double dd0 = double.Parse((j > 0 ? "0." : "") + stth);
             double rt = signreverse * v1 + signreverse * dd0 + (increment);
 
             var x = "0";
             // Keeps as many decimals as the input had, capped at dec, so "P1.5" is formatted with
             // "0.0".
-            if (v1 > 0 && (stth.Length > 0 || dec > 0))
+            if (j > 0 && (stth.Length > 0 || dec > 0))
             {
                 x = "0.";
                 for (int l = 0; l < Math.Min(dec, stth.Length); l++)
@@ -398,7 +398,7 @@ namespace lorlaVik
             // that run's leading zeros and stg everything ahead of it.
             var stth = new string(strrev.TakeWhile(n => !Char.IsNumber(n)).ToArray());
             var str = new string(strrev.Skip(stth.Length).TakeWhile(n => Char.IsNumber(n)).Reverse().ToArray());
-            var str2 = new string(str.TakeWhile(n => n.Equals('0')).ToArray());
+            var str2 = new string(str.Take(str.Length - 1).TakeWhile(n => n.Equals('0')).ToArray());
             var stg = strrev.Substring(stth.Length + str.Length);
             int v1 = int.Parse(str);
             int v2 = v1 + increment;
