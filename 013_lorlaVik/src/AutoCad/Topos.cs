@@ -223,7 +223,6 @@ namespace lorlaVik.AutoCad
                             double bulge = BulgeFromCurve(arc, Coords.IsClockwise(new Point3dCollection() { pts[i], pts[(int)(0.5 * (i + j + 3))], pts[j + 3] }));
 
                             pLine.AddVertexAt(pLine.NumberOfVertices, pts[i].To2d(), bulge, 0, 0);
-                            pLine.AddVertexAt(pLine.NumberOfVertices, pts[j + 3].To2d(), 0, 0, 0);
                             i = j + 2;
                             continue;
                         }

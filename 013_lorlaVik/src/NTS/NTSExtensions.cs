@@ -210,7 +210,6 @@ namespace lorlaVik.NTS
                             CircularArc3d arc = new CircularArc3d(pts[i], pts[(int)(0.5 * (i + j + 3))], pts[j + 3]);
                             double buldge = BulgeFromCurve(arc, (new Point3dCollection() { pts[i], pts[(int)(0.5 * (i + j + 3))], pts[j + 3] }).IsClockwise());
                             polyline.AddVertexAt(polyline.NumberOfVertices, pts[i].To2d(), buldge, 0, 0);
-                            polyline.AddVertexAt(polyline.NumberOfVertices, pts[j + 3].To2d(), 0, 0, 0);
                             // The loop's i++ moves on to j+3, the arc's end point.
                             i = j + 2;
                             continue;
