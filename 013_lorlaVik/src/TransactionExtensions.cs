@@ -11,6 +11,7 @@ namespace lorlaVik
             // A default Extents3d has no points yet, so if no id resolves to an entity with bounds
             // the box returned is still empty.
             Autodesk.AutoCAD.DatabaseServices.Extents3d extents = new Extents3d();
+            bool empty = true;
             foreach (ObjectId id in ids)
             {
                 DBObject obj = tr.GetObject(id, OpenMode.ForRead);
@@ -19,7 +20,8 @@ namespace lorlaVik
                 // not widen the box.
                 if (entity != null && entity.Bounds != null)
                 {
-                    extents.AddExtents((Extents3d)entity.Bounds);
+                    if (empty) { extents = (Extents3d)entity.Bounds; empty = false; }
+                    else extents.AddExtents((Extents3d)entity.Bounds);
                 }
             }
             return extents;
@@ -31,13 +33,15 @@ namespace lorlaVik
         public static Extents3d GetExtents(this ObjectIdCollection ids, Transaction tr)
         {
             Extents3d extents = new Extents3d();
+            bool empty = true;
             foreach (ObjectId id in ids)
             {
                 DBObject obj = tr.GetObject(id, OpenMode.ForRead);
                 Entity entity = obj as Entity;
                 if (entity != null && entity.Bounds != null)
                 {
-                    extents.AddExtents((Extents3d)entity.Bounds);
+                    if (empty) { extents = (Extents3d)entity.Bounds; empty = false; }
+                    else extents.AddExtents((Extents3d)entity.Bounds);
                 }
             }
             return extents;
