@@ -263,8 +263,8 @@ namespace lorlaVik.Triangulate
             double[] xc = new double[npts * 2 + 1];
             double[] yc = new double[npts * 2 + 1];
             double[] r = new double[npts * 2 + 1];
-            ed1 = new int[npts * 2 + 1];
-            ed2 = new int[npts * 2 + 1];
+            ed1 = new int[(npts * 2 + 1) * 3];
+            ed2 = new int[(npts * 2 + 1) * 3];
             k = 0;
             for (i = 0; i < npts; i++)
             {
