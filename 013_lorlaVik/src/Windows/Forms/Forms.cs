@@ -176,7 +176,7 @@ namespace lorlaVik.Windows.Forms
                 // is not in the list.
                 if (cb.Items.Contains(default_value) || cb.DropDownStyle == ComboBoxStyle.DropDown)
                     cb.Text = default_value;
-                else
+                else if (cb.Items.Count > 0)
                     cb.SelectedIndex = 0;
             }
             else if (lb != null)
@@ -184,7 +184,7 @@ namespace lorlaVik.Windows.Forms
                 lb.DataSource = _items;
                 if (lb.Items.Contains(default_value))
                     lb.Text = default_value;
-                else
+                else if (lb.Items.Count > 0)
                     lb.SelectedIndex = 0;
             }
         }
@@ -507,9 +507,10 @@ namespace lorlaVik.Windows.Forms
         }
         public static Bitmap MakeGrayscale(string fullbmp)
         {
-            // The Bitmap constructor keeps the file open while the returned Bitmap is alive.
-            Bitmap original = new Bitmap(fullbmp);
-            return MakeGrayscale(original);
+            // The Bitmap constructor keeps the file open, so the source is disposed once the grey
+            // copy is made.
+            using (Bitmap original = new Bitmap(fullbmp))
+                return MakeGrayscale(original);
         }
 
 
