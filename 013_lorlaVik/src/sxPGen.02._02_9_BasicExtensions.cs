@@ -104,11 +104,14 @@ namespace lorlaVik
 
         public static List<T> ReadRegistryProperties<T>(List<Dictionary<string, object>> vals)
         {
-            // The list only gets a capacity and has no items, so the loop below never runs and an
-            // empty list is returned.
+            // One new item is created for each stored dictionary and filled from it.
             List<T> items = new List<T>(vals.Count);
-            foreach (T item in items)
-                AutoCad.XmlExtensions.ReadProperties(item, vals);
+            foreach (Dictionary<string, object> val in vals)
+            {
+                object item = Activator.CreateInstance<T>();
+                AutoCad.XmlExtensions.ReadProperties(item, val);
+                items.Add((T)item);
+            }
             return items;
         }
 
