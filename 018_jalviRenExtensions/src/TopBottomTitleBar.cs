@@ -11,10 +11,10 @@ namespace jalviRen.Extensions
         public TopBottomTitleBar() { }
 
         /// <summary>
-        /// These three properties are registered with PaletteSet as owner type. Registering another
-        /// property of the same name for PaletteSet would throw.
+        /// These three properties are registered with TopBottomTitleBar as owner type. Registering another
+        /// property of the same name for TopBottomTitleBar would throw.
         /// </summary>
-        public static readonly DependencyProperty TitleProperty = DependencyProperty.Register("Title", typeof(string), typeof(PaletteSet));
+        public static readonly DependencyProperty TitleProperty = DependencyProperty.Register("Title", typeof(string), typeof(TopBottomTitleBar));
 
         public string Title
         {
@@ -22,7 +22,7 @@ namespace jalviRen.Extensions
             set { SetValue(TitleProperty, value); }
         }
 
-        public static readonly DependencyProperty LetterUpProperty = DependencyProperty.Register("LetterUp", typeof(string), typeof(PaletteSet));
+        public static readonly DependencyProperty LetterUpProperty = DependencyProperty.Register("LetterUp", typeof(string), typeof(TopBottomTitleBar));
 
         public string LetterUp
         {
@@ -30,7 +30,7 @@ namespace jalviRen.Extensions
             set { SetValue(LetterUpProperty, value); }
         }
 
-        public static readonly DependencyProperty LetterBottomProperty = DependencyProperty.Register("LetterBottom", typeof(string), typeof(PaletteSet));
+        public static readonly DependencyProperty LetterBottomProperty = DependencyProperty.Register("LetterBottom", typeof(string), typeof(TopBottomTitleBar));
 
         public string LetterBottom
         {
