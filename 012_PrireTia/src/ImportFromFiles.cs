@@ -159,13 +159,21 @@ namespace PrireTia
                 // The drawing is read into a side database without a document, so the open drawing
                 // is not changed.
                 Database db = new Database(false, true);
-                string doc0 = lorlaVik.AutoCad.Tbls.TryReadFile(db, path);
+                string doc0 = null;
+                try
+                {
+                    doc0 = lorlaVik.AutoCad.Tbls.TryReadFile(db, path);
 
-                ms = db.ReadFromDB();
-                db.CloseInput(true);
-                // TryReadFile may return a temporary copy of the drawing; it is deleted only after
-                // the database has released the file.
-                if (File.Exists(doc0)) File.Delete(doc0);
+                    ms = db.ReadFromDB();
+                    db.CloseInput(true);
+                }
+                finally
+                {
+                    db.Dispose();
+                    // TryReadFile may return a temporary copy of the drawing; it is deleted only after
+                    // the database has released the file.
+                    if (File.Exists(doc0)) File.Delete(doc0);
+                }
             }
             return ms;
 
@@ -226,14 +234,15 @@ namespace PrireTia
         }
         public static void BRTImport(this Defs.ExportType xp, ItemType it = ItemType.Unknown)
         {
-            FileSave file = new FileSave("MIVELIA\\BR", "BRTPath", "D:\\",
+            FileSave file = xp == Defs.ExportType.XLSX ? new FileSave("MIVELIA\\BR", "XLSXPath", "D:\\", new BRSave(), "Excel file", "xlsx", false, "")
+                : new FileSave("MIVELIA\\BR", "BRTPath", "D:\\",
                 new BRSave(), "BR Tool file", "brt", false, "");
             var path = file.GetOpenPath();
             if (path != "")
             {
                 if (File.Exists(path))
                 {
-                    var ms = file.Read<BRSave>();
+                    var ms = xp == Defs.ExportType.XLSX ? it.ReadMasterFromFile(path) : file.Read<BRSave>();
                     if (ms != null)
                     {
                         // Lists are initialized before the checks so that missing sections count

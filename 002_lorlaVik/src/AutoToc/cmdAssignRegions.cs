@@ -197,7 +197,7 @@ namespace AutoToc
                 if (ppr.Status != PromptStatus.OK) return extents;
                 p2 = ppr.Value.ToWCS();
 
-                extents.AddPoint(p1);
+                extents = new Extents3d(p1, p1);
                 extents.AddPoint(p2);
                 // The crossing selection is made only for a non-degenerate rectangle.
                 if (extents.HasValue())
@@ -254,8 +254,7 @@ namespace AutoToc
                 p2 = p2.TransformBy(m3d);
             }
 
-            Extents3d e3dn = new();
-            e3dn.AddPoint(p1);
+            Extents3d e3dn = new(p1, p1);
             e3dn.AddPoint(p2);
             return e3dn;
         }

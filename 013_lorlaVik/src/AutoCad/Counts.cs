@@ -232,6 +232,7 @@ namespace lorlaVik.AutoCad
 				// The keyword is handed back so the caller can act on it and show the jig again.
 				kw = result.StringResult;
 			}
+			if (status != PromptStatus.OK) tb.Dispose();
 			return status;
 		}
 
@@ -272,6 +273,7 @@ namespace lorlaVik.AutoCad
 			{
 				kw = result.StringResult;
 			}
+			if (status != PromptStatus.OK) tb.Dispose();
 			return status;
 		}
 
@@ -304,6 +306,7 @@ namespace lorlaVik.AutoCad
 			var res = new List<List<string>>();
 			var fRL = new List<List<string>>();
 			BlockCounting(ids, kpath, ref res, ref fRL, orders);
+			if (res.Count == 0 && header == "") return;
 			Counts.GetRealTablePoint(kpath, res, fRL, header, title);
 		}
 

@@ -53,12 +53,18 @@ namespace lorlaVik.AutoCad
         public static Extents3d GeometricExtents(DBObjectCollection dbs)
         {
             Extents3d ext = new Extents3d();
+            bool found = false;
             foreach (DBObject db in dbs)
             {
                 Entity ent = db as Entity;
                 // Entities without bounds are skipped. If none have bounds, the default Extents3d
                 // is returned unchanged.
-                if (ent != null && ent.Bounds.HasValue) ext.AddExtents(ent.Bounds.Value);
+                if (ent != null && ent.Bounds.HasValue)
+                {
+                    if (found) ext.AddExtents(ent.Bounds.Value);
+                    else ext = ent.Bounds.Value;
+                    found = true;
+                }
             }
             return ext;
         }
@@ -242,6 +248,7 @@ namespace lorlaVik.AutoCad
                 outpts.Add(obj.StartPoint);
                 outpts.Add(obj.EndPoint);
                 i++;
+                if (v3d.Length <= 1E-10) break;
             }
             return i;
         }
@@ -437,11 +444,11 @@ namespace lorlaVik.AutoCad
         public static bool CrossP(this Extents3d ext1, Extents3d ext2)
         {
             // Each outline runs corner to corner round the box, back to MaxPoint, then through
-            // Center to MinPoint. The diagonal lets CrossP catch the case where one box lies
-            // wholly inside the other, since those two diagonals then cross the inner box's edges.
+            // Center to MinPoint. A box lying wholly inside the other is caught by the corner
+            // test after CrossP.
             var p1 = new List<Point3d> { ext1.MaxPoint, ext1.TopLeft(), ext1.MinPoint, ext1.BottomRight(), ext1.MaxPoint, ext1.Center(), ext1.MinPoint };
             var p2 = new List<Point3d> { ext2.MaxPoint, ext2.TopLeft(), ext2.MinPoint, ext2.BottomRight(), ext2.MaxPoint, ext2.Center(), ext2.MinPoint };
-            return p1.CrossP(p2);
+            return p1.CrossP(p2) || ext1.MinPoint.InsideP(ext2) || ext2.MinPoint.InsideP(ext1);
         }
 
 #if false // repeats of 002's GeometryExtensions members (GeometryExtensions.cs), which the build takes

@@ -223,7 +223,6 @@ namespace lorlaVik.AutoCad
                             double bulge = BulgeFromCurve(arc, Coords.IsClockwise(new Point3dCollection() { pts[i], pts[(int)(0.5 * (i + j + 3))], pts[j + 3] }));
 
                             pLine.AddVertexAt(pLine.NumberOfVertices, pts[i].To2d(), bulge, 0, 0);
-                            pLine.AddVertexAt(pLine.NumberOfVertices, pts[j + 3].To2d(), 0, 0, 0);
                             i = j + 2;
                             continue;
                         }
@@ -247,7 +246,7 @@ namespace lorlaVik.AutoCad
                 if (p1.DistanceTo(p2) == 0) continue;
                 string t = p1.X.ToString() + "," + p1.Y.ToString() + " " + p2.X.ToString() + "," + p2.Y.ToString();
                 string t2 = p2.X.ToString() + "," + p2.Y.ToString() + " " + p1.X.ToString() + "," + p1.Y.ToString();
-                if (tempstr.Contains(t) || tempstr.Contains(t2))
+                if (("\n" + tempstr).Contains("\n" + t + "\n") || ("\n" + tempstr).Contains("\n" + t2 + "\n"))
                     continue;
                 tempstr += t + "\n";
                 tempstr += t2 + "\n";
