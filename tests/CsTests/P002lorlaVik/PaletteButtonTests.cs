@@ -2,7 +2,7 @@ using System.Reflection;
 using cmdUtils = lorlaVik.AutoCad.cmdUtils;
 using Xunit;
 
-namespace CsTests.P015lorlaVik
+namespace CsTests.P002lorlaVik
 {
     /// <summary>
     /// What a palette button queues when AssignCMDAsync has joined it by its name (the click itself is WPF, which

@@ -5,12 +5,12 @@ using Autodesk.AutoCAD.Geometry;
 using AutoToc;
 using Xunit;
 
-namespace CsTests.P015lorlaVik
+namespace CsTests.P002lorlaVik
 {
     /// <summary>The drawing list (AutoToc): its definitions kept in the registry (ATSV, ATRS, GKMARKUP).</summary>
     public class AutoTocTests
     {
-        static string NewProfile() => "P015 " + Guid.NewGuid().ToString("N");
+        static string NewProfile() => "P002 " + Guid.NewGuid().ToString("N");
 
         [Fact]
         public void AResetProfileGivesTheSampleDefinitions()
