@@ -144,7 +144,7 @@ namespace AutoToc
                 {
                     reader.Read();
 
-                    var propertyDict = new Extents3d();
+                    var extents = new Extents3d();
                     bool firstPoint = true;
 
                     #region this part if for propery's wichi are not JsonConvertable
@@ -158,15 +158,15 @@ namespace AutoToc
                         {
                             reader.Read();
                             var pt = reader.ReadPoint3d();
-                            if (firstPoint) { propertyDict = new Extents3d(pt, pt); firstPoint = false; }
-                            else propertyDict.AddPoint(pt);
+                            if (firstPoint) { extents = new Extents3d(pt, pt); firstPoint = false; }
+                            else extents.AddPoint(pt);
                         }
                         else { reader.Read(); reader.Skip(); }
                         reader.Read();
                     }
                     #endregion
 
-                    return propertyDict;
+                    return extents;
                 }
             }
             else if (objectType == typeof(ObjectId))
