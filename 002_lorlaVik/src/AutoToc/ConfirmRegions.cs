@@ -57,7 +57,6 @@ internal static class ConfirmRegions
                 // Extents3d orders the two corners itself, so the window can be dragged in any
                 // direction.
                 var ex3 = new Extents3d(pt, pt);
-                ex3.AddPoint(pt);
                 ex3.AddPoint(pt2);
                 // A frame is judged by its middle center only, so one lying partly outside the
                 // window is still removed.
@@ -114,7 +113,6 @@ internal static class ConfirmRegions
                 {
                     var pt2 = rs2.Value.ToWCS();
                     var ex3 = new Extents3d(pt1, pt1);
-                    ex3.AddPoint(pt1);
                     ex3.AddPoint(pt2);
                     lstVp = lstVp.Where(x => x.Extents3d.MiddleCenter().Inside(ex3)).ToList();
                     MarkupItem.ClearMarkup();

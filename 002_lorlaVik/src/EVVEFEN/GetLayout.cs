@@ -151,7 +151,6 @@ internal static class ConfirmRegions
                 {
                     var p3 = Point3dExtensions.ToWCS(ppr2.Value);
                     Extents3d ext1 = new Extents3d(p, p);
-                    ext1.AddPoint(p);
                     ext1.AddPoint(p3);
                     // Removal builds on earlier windows, and the markup is redrawn each time so
                     // the remaining sheets stay visible.
@@ -212,7 +211,6 @@ internal static class ConfirmRegions
                 {
                     var p3 = Point3dExtensions.ToWCS(ppr2.Value);
                     Extents3d ext1 = new Extents3d(p, p);
-                    ext1.AddPoint(p);
                     ext1.AddPoint(p3);
                     outbls = outbls.Where(x => x.Extents3d.MiddleCenter().Inside(ext1)).ToList();
                     MarkupItem.ClearMarkup();
