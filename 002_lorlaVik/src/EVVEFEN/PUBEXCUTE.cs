@@ -202,7 +202,6 @@ namespace EVVEFEN {
 					}
 				}
 			}
-			HostApplicationServices.WorkingDatabase = wdb;
 		}
 	}
 }

@@ -124,9 +124,6 @@ namespace lorlaVik.AutoCad
                     }
                 }
             }
-            // Restored again outside the using blocks. If Plot throws, the finally block above has
-            // already restored the working database.
-            HostApplicationServices.WorkingDatabase = curDB;
         }
     }
 
