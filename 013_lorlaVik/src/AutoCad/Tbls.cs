@@ -1145,25 +1145,7 @@ namespace lorlaVik.AutoCad
                 if (bt.Has(blockName) && !bt[blockName].IsErased)
                 {
                     btrId = bt[blockName];
-                    br = new BlockReference(p, btrId);
-                    br.ScaleFactors = new Scale3d(scale, scale, scale);
-                    br.Rotation = angle;
-                    br.Explode(dbs);
-                    var tbtr = tr.GetObject(btrId, OpenMode.ForRead) as BlockTableRecord;
-                    if (tbtr != null)
-                    {
-                        foreach (var tid in tbtr)
-                        {
-                            DBObject tobj = tr.GetObject(tid, OpenMode.ForRead);
-                            if (tobj is AttributeDefinition tad && !tad.Constant)
-                            {
-                                //Create an attribute reference and extract its text value
-                                AttributeReference tarr = new AttributeReference();
-                                tarr.SetAttributeFromBlock(tad, br.BlockTransform);
-                                dbs.Add(tarr);
-                            }
-                        }
-                    }
+                    ExplodeWithAttributes(btrId);
                 }
                 else
                 {
@@ -1189,28 +1171,7 @@ namespace lorlaVik.AutoCad
                             bcs.Add(btrId);//Clone tất cả BTR lẫn nhánh
                             // The reference is built on the source database's definition and
                             // exploded there. Its pieces do not belong to any database.
-                            br = new BlockReference(p, btrId);
-                            br.ScaleFactors = new Scale3d(scale, scale, scale);
-                            br.Rotation = angle;
-                            // Explode applies the scale and rotation set above to the resulting
-                            // pieces. Constant attributes appear among them; the loop below adds
-                            // only the non-constant ones.
-                            br.Explode(dbs);
-                            var btr = btrId.GetObject(OpenMode.ForRead) as BlockTableRecord;
-                            if (btr != null)
-                            {
-                                foreach (var id in btr)
-                                {
-                                    DBObject obj = id.GetObject(OpenMode.ForRead);
-                                    if (obj is AttributeDefinition ad && !ad.Constant)
-                                    {
-                                        //Create an attribute reference and extract its text value
-                                        AttributeReference arr = new AttributeReference();
-                                        arr.SetAttributeFromBlock(ad, br.BlockTransform);
-                                        dbs.Add(arr);
-                                    }
-                                }
-                            }
+                            ExplodeWithAttributes(btrId);
                         }
                     }
                     _sourceDb.CloseInput(true);
@@ -1220,6 +1181,33 @@ namespace lorlaVik.AutoCad
                 tr.Commit();
             }
             return dbs;
+
+            // The definition is opened in the transaction of its own database.
+            void ExplodeWithAttributes(ObjectId defId)
+            {
+                br = new BlockReference(p, defId);
+                br.ScaleFactors = new Scale3d(scale, scale, scale);
+                br.Rotation = angle;
+                // Explode applies the scale and rotation set above to the resulting
+                // pieces. Constant attributes appear among them; the loop below adds
+                // only the non-constant ones.
+                br.Explode(dbs);
+                var btr = defId.GetObject(OpenMode.ForRead) as BlockTableRecord;
+                if (btr != null)
+                {
+                    foreach (var id in btr)
+                    {
+                        DBObject obj = id.GetObject(OpenMode.ForRead);
+                        if (obj is AttributeDefinition ad && !ad.Constant)
+                        {
+                            //Create an attribute reference and extract its text value
+                            AttributeReference arr = new AttributeReference();
+                            arr.SetAttributeFromBlock(ad, br.BlockTransform);
+                            dbs.Add(arr);
+                        }
+                    }
+                }
+            }
         }
         /// <summary>
         /// Works only with a definition already in the working drawing. A missing or erased block
