@@ -45,7 +45,7 @@ namespace lorlaVik.AutoCad
         {
             var n = (str ?? "").Split(new[] { '(', ')', ',', ' ' }, StringSplitOptions.RemoveEmptyEntries).Select(x => double.TryParse(x, out double d) ? d : double.NaN).ToList();
             var e = new Extents3d();
-            if (n.Count >= 6 && !n.Any(double.IsNaN)) { e = new Extents3d(new Point3d(n[0], n[1], n[2]), new Point3d(n[0], n[1], n[2])); e.AddPoint(new Point3d(n[3], n[4], n[5])); }
+            if (n.Count >= 6 && !n.Any(double.IsNaN)) e = new[] { new Point3d(n[0], n[1], n[2]), new Point3d(n[3], n[4], n[5]) }.GetExtents3d();
             return e;
         }
         static readonly string[] AciNames = { "ByBlock", "Red", "Yellow", "Green", "Cyan", "Blue", "Magenta", "White" };
