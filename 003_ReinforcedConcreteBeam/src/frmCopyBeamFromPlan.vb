@@ -72,6 +72,7 @@ Public Class frmCopyBeamFromPlan
 
             Select Case SYS_Beam_Copy_Status
                 Case 1
+                    Dim NameExists As Boolean = Return_Beam_ID_from_Name(SYS_Current_Plan_ID, Plan_Beam_List(a, k).A_Label) > 0
                     ' The count grows before the write so the copy lands in the next slot after
                     ' the plan's existing beams.
                     Plan_List(SYS_Current_Plan_ID).D_Beam_Num += 1
@@ -83,7 +84,7 @@ Public Class frmCopyBeamFromPlan
                     ' When unchecked, the copy keeps the source beam's D_EL.
                     If chkUpdateEL.Checked = True Then Plan_Beam_List(SYS_Current_Plan_ID, Plan_List(SYS_Current_Plan_ID).D_Beam_Num).D_EL = Plan_List(SYS_Current_Plan_ID).C_Level
 
-                    If Return_Beam_ID_from_Name(SYS_Current_Plan_ID, Plan_Beam_List(SYS_Current_Plan_ID, Plan_List(SYS_Current_Plan_ID).D_Beam_Num).A_Label) > 0 Then
+                    If NameExists Then
                         ' A clashing name gets the source plan's name appended, e.g. "B1" from
                         ' plan "L2" becomes "B1 (L2)".
                         Dim str As String = " (" & Plan_List(a).A_Label.Trim & ")"
@@ -91,13 +92,14 @@ Public Class frmCopyBeamFromPlan
                     End If
 
                 Case 2
+                    Dim NameExists As Boolean = Return_Beam_ID_from_Name(SYS_Current_Plan_ID, Import_Plan_Beam_List(a, k).A_Label) > 0
                     Plan_List(SYS_Current_Plan_ID).D_Beam_Num += 1
                     Plan_Beam_List(SYS_Current_Plan_ID, Plan_List(SYS_Current_Plan_ID).D_Beam_Num) = Import_Plan_Beam_List(a, k)
 
                     If chkUpdateEL.Checked = True Then Plan_Beam_List(SYS_Current_Plan_ID, Plan_List(SYS_Current_Plan_ID).D_Beam_Num).D_EL = Plan_List(SYS_Current_Plan_ID).C_Level
                     Plan_Beam_List(SYS_Current_Plan_ID, Plan_List(SYS_Current_Plan_ID).D_Beam_Num).B_CODE = OutSourceBeamCode
 
-                    If Return_Beam_ID_from_Name(SYS_Current_Plan_ID, Plan_Beam_List(SYS_Current_Plan_ID, Plan_List(SYS_Current_Plan_ID).D_Beam_Num).A_Label) > 0 Then
+                    If NameExists Then
                         ' Here the suffix is the import file name without its extension, e.g. "B1"
                         ' from "Other.prj" becomes "B1 (Other)".
                         Dim str As String = " (" & IO.Path.GetFileNameWithoutExtension(SYS_File_Import) & ")"
@@ -149,25 +151,27 @@ Public Class frmCopyBeamFromPlan
 
             Select Case SYS_Beam_Copy_Status
                 Case 1
+                    Dim NameExists As Boolean = Return_Beam_ID_from_Name(SYS_Current_Plan_ID, Plan_Beam_List(a, k).A_Label) > 0
                     Plan_List(SYS_Current_Plan_ID).D_Beam_Num += 1
                     Plan_Beam_List(SYS_Current_Plan_ID, Plan_List(SYS_Current_Plan_ID).D_Beam_Num) = Plan_Beam_List(a, k)
 
                     Plan_Beam_List(SYS_Current_Plan_ID, Plan_List(SYS_Current_Plan_ID).D_Beam_Num).B_CODE = OutSourceBeamCode
                     If chkUpdateEL.Checked = True Then Plan_Beam_List(SYS_Current_Plan_ID, Plan_List(SYS_Current_Plan_ID).D_Beam_Num).D_EL = Plan_List(SYS_Current_Plan_ID).C_Level
 
-                    If Return_Beam_ID_from_Name(SYS_Current_Plan_ID, Plan_Beam_List(SYS_Current_Plan_ID, Plan_List(SYS_Current_Plan_ID).D_Beam_Num).A_Label) > 0 Then
+                    If NameExists Then
                         Dim str As String = " (" & Plan_List(a).A_Label.Trim & ")"
                         Plan_Beam_List(SYS_Current_Plan_ID, Plan_List(SYS_Current_Plan_ID).D_Beam_Num).A_Label = Plan_Beam_List(SYS_Current_Plan_ID, Plan_List(SYS_Current_Plan_ID).D_Beam_Num).A_Label.Trim & str
                     End If
 
                 Case 2
+                    Dim NameExists As Boolean = Return_Beam_ID_from_Name(SYS_Current_Plan_ID, Import_Plan_Beam_List(a, k).A_Label) > 0
                     Plan_List(SYS_Current_Plan_ID).D_Beam_Num += 1
                     Plan_Beam_List(SYS_Current_Plan_ID, Plan_List(SYS_Current_Plan_ID).D_Beam_Num) = Import_Plan_Beam_List(a, k)
 
                     If chkUpdateEL.Checked = True Then Plan_Beam_List(SYS_Current_Plan_ID, Plan_List(SYS_Current_Plan_ID).D_Beam_Num).D_EL = Plan_List(SYS_Current_Plan_ID).C_Level
                     Plan_Beam_List(SYS_Current_Plan_ID, Plan_List(SYS_Current_Plan_ID).D_Beam_Num).B_CODE = OutSourceBeamCode
 
-                    If Return_Beam_ID_from_Name(SYS_Current_Plan_ID, Plan_Beam_List(SYS_Current_Plan_ID, Plan_List(SYS_Current_Plan_ID).D_Beam_Num).A_Label) > 0 Then
+                    If NameExists Then
                         Dim str As String = " (" & IO.Path.GetFileNameWithoutExtension(SYS_File_Import) & ")"
                         Plan_Beam_List(SYS_Current_Plan_ID, Plan_List(SYS_Current_Plan_ID).D_Beam_Num).A_Label = Plan_Beam_List(SYS_Current_Plan_ID, Plan_List(SYS_Current_Plan_ID).D_Beam_Num).A_Label.Trim & str
                     End If
