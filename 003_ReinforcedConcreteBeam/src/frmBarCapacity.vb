@@ -177,7 +177,7 @@ Public Class frmBarCapacity
     Private initialSize As Size
     Private Sub pic_vallaVan_MouseEnter(sender As Object, e As EventArgs) Handles pic_vallaVan.MouseEnter
         ' Store the initial size of the PictureBox
-        initialSize = Pic_facebook.Size
+        initialSize = pic_vallaVan.Size
         ' Increase the size of the PictureBox
         pic_vallaVan.Size += New Size((pic_vallaVan.Width * 0.1), (pic_vallaVan.Height * 0.1))
     End Sub

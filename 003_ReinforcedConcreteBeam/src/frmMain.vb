@@ -27,15 +27,18 @@ Public Class frmMain
             ' empty Catch hides that.
             subkey = My.Computer.Registry.ClassesRoot.CreateSubKey(DuoiFile)
             subkey.SetValue("", FileDescription, RegistryValueKind.String)
+            subkey.Close()
 
             subkey = My.Computer.Registry.ClassesRoot.CreateSubKey(FileDescription & "\shell\open\command")
             ' %l is replaced by the full path of the opened file. The quotes keep paths with
             ' spaces as a single argument.
-            subkey.SetValue("", MyStartPath & " " & """%l""" & " ", RegistryValueKind.String)
+            subkey.SetValue("", """" & MyStartPath & """" & " " & """%l""" & " ", RegistryValueKind.String)
+            subkey.Close()
 
             subkey = My.Computer.Registry.ClassesRoot.CreateSubKey(FileDescription & "\DefaultIcon")
             ' ",0" selects the first icon resource in the exe.
             subkey.SetValue("", MyStartPath & ",0", RegistryValueKind.String)
+            subkey.Close()
         Catch Ex As Exception
         End Try
     End Sub
@@ -722,7 +725,7 @@ Public Class frmMain
 
     Private Sub pic_vallaVan_MouseEnter(sender As Object, e As EventArgs) Handles pic_vallaVan.MouseEnter
         ' Lưu kích thước ban đầu của PictureBox
-        initialSize = Pic_facebook.Size
+        initialSize = pic_vallaVan.Size
 
         ' Tăng kích thước lên 10% (tương đương với 1.1 lần kích thước ban đầu)
         pic_vallaVan.Size += New System.Drawing.Size(CInt(pic_vallaVan.Width * 0.1), CInt(pic_vallaVan.Height * 0.1))
