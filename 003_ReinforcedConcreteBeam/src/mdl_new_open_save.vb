@@ -14,9 +14,12 @@ Public Function DeleteVerisonStateByName(ByVal filePath As String, ByVal Name As
     Dim result As Boolean = False
     Dim xmlDoc As New Xml.XmlDocument()
     Dim fs As New System.IO.StreamReader(filePath)
-    xmlDoc.Load(fs)
-    ' The reader is closed before Save so the same path can be written.
-    fs.Close()
+    Try
+        xmlDoc.Load(fs)
+    Finally
+        ' The reader is closed before Save so the same path can be written.
+        fs.Close()
+    End Try
 
     Dim rootNode As Xml.XmlNode = xmlDoc.DocumentElement
     Dim verisonStateNodes As Xml.XmlNodeList = rootNode.SelectNodes("VerisonState")
@@ -58,10 +61,11 @@ Public Function UpdateSettingAsVersion(ByVal MyForm As System.Windows.Forms.Form
     Dim result As Integer = 1
     Dim RESERVED_DATA As New List(Of VerisonState)
     Dim OLD_RESERVED_DATA = DeserializeXmlStringToObject(Of List(Of VerisonState))(System.IO.File.ReadAllText(Path_File))
+    If OLD_RESERVED_DATA Is Nothing Then Return "Không đọc được dữ liệu version trong file: " & Path_File
     If OLD_RESERVED_DATA.Any(Function(x) x.Name.Trim.ToLower.Equals(r_TenVersion.ToLower.Trim)) Then
         Dim a = GetStringFromControlState(MyForm)
         For Each item In OLD_RESERVED_DATA
-            If item.Name = r_TenVersion Then
+            If item.Name.Trim.ToLower.Equals(r_TenVersion.ToLower.Trim) Then
                 item.ListVerison = a ' Thay đổi giá trị ở đây
                 Exit For
             End If
@@ -91,7 +95,9 @@ Public Function SaveSettingAsVersion(ByVal MyForm As System.Windows.Forms.Form, 
     If Not IO.File.Exists(Path_File) Then Return "Đường dẫn file: " & Path_File & " chưa được tạo, vui lòng ấn SAVE trước"
     Dim result As Integer = 1
     Dim RESERVED_DATA As New List(Of VerisonState)
-    Dim OLD_RESERVED_DATA = DeserializeXmlStringToObject(Of List(Of VerisonState))(System.IO.File.ReadAllText(Path_File))
+    Dim oldXml As String = System.IO.File.ReadAllText(Path_File)
+    Dim OLD_RESERVED_DATA = DeserializeXmlStringToObject(Of List(Of VerisonState))(oldXml)
+    If OLD_RESERVED_DATA Is Nothing AndAlso oldXml.Trim.Length > 0 Then Return "Không đọc được dữ liệu version trong file: " & Path_File
     If OLD_RESERVED_DATA IsNot Nothing Then
         ' Names count as duplicates regardless of case and surrounding spaces.
         If OLD_RESERVED_DATA.Any(Function(x) x.Name.Trim.ToLower.Equals(r_TenVersion.ToLower.Trim)) Then
@@ -127,9 +133,9 @@ Public Function SaveSettingAsVersion(ByVal MyForm As System.Windows.Forms.Form, 
         Dim indexEnd As Integer = versionName.Length - KYHIEU.Length
 
         ' StartsWith runs first so that names shorter than KYHIEU never reach Substring with a
-        ' negative length. IsNumeric guards Integer.Parse.
-        If versionName.StartsWith(KYHIEU) AndAlso IsNumeric(versionName.Substring(indexStart, indexEnd)) Then
-            Dim currentNumber As Integer = Integer.Parse(versionName.Substring(indexStart, indexEnd))
+        ' negative length. Suffixes that are not a valid Integer are skipped.
+        Dim currentNumber As Integer = 0
+        If versionName.StartsWith(KYHIEU) AndAlso Integer.TryParse(versionName.Substring(indexStart, indexEnd), currentNumber) Then
             If currentNumber > maxNumber Then
                 maxNumber = currentNumber
             End If
@@ -180,7 +186,7 @@ Public Sub RestoreFormSetting(ByVal MyForm As System.Windows.Forms.Form)
     If (IO.File.Exists(PathFormCOnfig)) Then
         data = mdl_new_open_save.DeserializeXmlStringToObject(Of List(Of VerisonState))(IO.File.ReadAllText(PathFormCOnfig))
         ' Only the first stored version is restored.
-        mdl_new_open_save.RestoreSettingsToForm(MyForm, data.FirstOrDefault().ListVerison)
+        If data IsNot Nothing AndAlso data.FirstOrDefault() IsNot Nothing Then mdl_new_open_save.RestoreSettingsToForm(MyForm, data.FirstOrDefault().ListVerison)
     End If
 
 End Sub
@@ -310,7 +316,7 @@ Public Sub RestoreSettingsToForm(ByVal form As Control, ByVal data As List(Of St
 
                 For Each st In arr
 
-                    Dim t As String() = st.Split(vbTab)
+                    Dim t As String() = If(st.EndsWith(vbTab), st.Substring(0, st.Length - 1), st).Split(vbTab)
                     ' The first field becomes the item text and the rest become sub-items, in the
                     ' order they were saved.
                     Dim lvi As New ListViewItem(t(0))

@@ -14,11 +14,13 @@ Partial Module mdl_new_open_save
         Dim doc As New Xml.XmlDocument()
 
         Dim reader As New StreamReader(filePath)
-        ' Load dữ liệu XML từ file vào đối tượng XmlDocument
-        doc.Load(reader)
-
-        ' Đóng file XML
-        reader.Close()
+        Try
+            ' Load dữ liệu XML từ file vào đối tượng XmlDocument
+            doc.Load(reader)
+        Finally
+            ' Đóng file XML
+            reader.Close()
+        End Try
 
         ' Lấy thẻ gốc (root node)
         Dim rootNode As Xml.XmlNode = doc.DocumentElement
@@ -65,12 +67,13 @@ Partial Module mdl_new_open_save
         Dim lisVerLoad As List(Of VerisonState) = DeserializeXmlStringToObject(Of List(Of VerisonState))(verLoad)
 
         Dim NewID As Integer = 1
+        If lisVerLoad Is Nothing Then Return "Không đọc được dữ liệu version trong file: " & Path_File
         Dim ktraTontai = lisVerLoad.Any(Function(x) x.Name.Trim.ToLower.Equals(TenVersion.ToLower.Trim)) 'kiểm tra tên version đã tồn tại
         Dim resStr As String
         If ktraTontai Then
             Dim lisCtrl As List(Of StateControl) = GetStringFromControlState(MyForm)
             For Each v In lisVerLoad
-                If v.Name = TenVersion Then
+                If v.Name.Trim.ToLower.Equals(TenVersion.ToLower.Trim) Then
                     v.ListVerison = lisCtrl
                     Exit For
                 End If
@@ -103,6 +106,7 @@ Partial Module mdl_new_open_save
         Dim lisVerLoad As List(Of VerisonState) = DeserializeXmlStringToObject(Of List(Of VerisonState))(verLoad)
 
         Dim NewID As Integer = 1
+        If lisVerLoad Is Nothing AndAlso verLoad.Trim.Length > 0 Then Return "Không đọc được dữ liệu version trong file: " & Path_File
         If lisVerLoad IsNot Nothing Then
             Dim ktraTontai = lisVerLoad.Any(Function(x) x.Name.Trim.ToLower.Equals(TenVersion.ToLower.Trim)) 'kiểm tra tên version đã tồn tại
             If ktraTontai Then
@@ -132,9 +136,8 @@ Partial Module mdl_new_open_save
             Dim ss = s.Name
             Dim indexKYHIEU As Integer = KYHIEU.Length
             Dim indexSubK As Integer = s.Name.Length - KYHIEU.Length
-            If s.Name.StartsWith(KYHIEU) AndAlso IsNumeric(ss.Substring(indexKYHIEU, indexSubK)) Then
-                Dim SS2 = ss.Substring(indexKYHIEU, indexSubK)
-                Dim SS3 As Integer = Int32.Parse(SS2)
+            Dim SS3 As Integer
+            If s.Name.StartsWith(KYHIEU) AndAlso Integer.TryParse(ss.Substring(indexKYHIEU, indexSubK), SS3) Then
                 If SS3 > SUBNAME Then
                     SUBNAME = SS3
                 End If
@@ -164,7 +167,7 @@ Partial Module mdl_new_open_save
         If File.Exists(filePath) Then
             Dim xmlString = File.ReadAllText(filePath)
             Dim result As List(Of VerisonState) = DeserializeXmlStringToObject(Of List(Of VerisonState))(xmlString)
-            RestoreSettingsToForm(MyForm, result.FirstOrDefault.ListVerison)
+            If result IsNot Nothing AndAlso result.FirstOrDefault IsNot Nothing Then RestoreSettingsToForm(MyForm, result.FirstOrDefault.ListVerison)
         End If
     End Sub
 
@@ -192,7 +195,7 @@ Partial Module mdl_new_open_save
         If File.Exists(filePath) Then
             Dim xmlString = File.ReadAllText(filePath)
             Dim result As List(Of VerisonState) = DeserializeXmlStringToObject(Of List(Of VerisonState))(xmlString)
-            RestoreSettingsToForm(MyForm, result.FirstOrDefault.ListVerison)
+            If result IsNot Nothing AndAlso result.FirstOrDefault IsNot Nothing Then RestoreSettingsToForm(MyForm, result.FirstOrDefault.ListVerison)
         End If
     End Sub
 
@@ -367,9 +370,9 @@ Partial Module mdl_new_open_save
                     Dim listView1 As ListView = form.Controls.Find(s.Name, True).FirstOrDefault
                     listView1.Items.Clear()
 
-                    Dim lines As String() = s.Data.Split(New String() {vbLf}, StringSplitOptions.RemoveEmptyEntries)
+                    Dim lines As String() = s.Data.Split(New String() {vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
                     For Each line As String In lines
-                        Dim column As String() = line.Split(vbTab)
+                        Dim column As String() = If(line.EndsWith(vbTab), line.Substring(0, line.Length - 1), line).Split(vbTab)
                         Dim item As New ListViewItem(column(0))
                         For i As Integer = 1 To column.Length - 1
                             item.SubItems.Add(column(i))
