@@ -107,6 +107,7 @@ Module molDraw
                         ByVal X2 As Decimal, ByVal Y2 As Decimal, ByVal tPen As Pen)
         Dim grFX As Graphics = Graphics.FromImage(bm)
         grFX.DrawLine(tPen, X1, Y1, X2, Y2)
+        grFX.Dispose()
     End Sub
     Public Sub Add_Rectangule(ByRef bm As Bitmap, ByVal X1 As Decimal, ByVal Y1 As Decimal, _
                         ByVal X2 As Decimal, ByVal Y2 As Decimal, ByVal tPen As Pen)
@@ -114,11 +115,14 @@ Module molDraw
         ' DrawRectangle takes a top-left corner and a positive size, so the corners are normalised
         ' and can be passed in either order.
         grFX.DrawRectangle(tPen, Math.Min(X1, X2), Math.Min(Y1, Y2), Math.Abs(X1 - X2), Math.Abs(Y1 - Y2))
+        grFX.Dispose()
     End Sub
     Public Sub Add_Text(ByRef bm As Bitmap, ByVal tText As String, ByVal X As Decimal, ByVal Y As Decimal)
         Dim ftxt As New Font("Arial", 12, FontStyle.Regular)
         Dim grFX As Graphics = Graphics.FromImage(bm)
         grFX.DrawString(tText, ftxt, Brushes.White, X, Y)
+        grFX.Dispose()
+        ftxt.Dispose()
     End Sub
     Public Sub Add_Axis_Label(ByRef bm As Bitmap, ByVal X As Decimal, ByVal Y As Decimal, ByVal tLabel As String)
         Dim grFX As Graphics = Graphics.FromImage(bm)
@@ -126,6 +130,7 @@ Module molDraw
         ' because DrawString places its top-left corner at the given point.
         grFX.FillEllipse(Brushes.Black, X - 15, Y - 15, 30, 30)
         grFX.DrawEllipse(Pens.Blue, X - 15, Y - 15, 30, 30)
+        grFX.Dispose()
         Add_Text(bm, tLabel, X - 7, Y - 10)
     End Sub
     ''' <summary>
@@ -156,7 +161,9 @@ Module molDraw
             If SYS_Tab_Section = 7 Then
                 Draw_Bar_Add_Top(bm)
             End If
+            Dim oldImage As Image = frmBeam_Full.picModel.Image
             frmBeam_Full.picModel.Image = bm
+            If oldImage IsNot Nothing Then oldImage.Dispose()
         Catch ex As Exception
         End Try
     End Sub
@@ -212,6 +219,7 @@ Module molDraw
             Dim grFX As Graphics = Graphics.FromImage(bm)
             grFX.FillEllipse(Brushes.DimGray, X_Node_Cur - 10, 5, 20, 20)
             grFX.DrawEllipse(Pens.YellowGreen, X_Node_Cur - 10, 5, 20, 20)
+            grFX.Dispose()
 
             Add_Text(bm, CStr(j), X_Node_Cur - 7, 6)
             If Support_List(j).C_Axis_Label.B_Enable = True Then
@@ -536,8 +544,8 @@ Module molDraw
         Dim SType As Integer = frmBeam_Full.cboATB_SType.SelectedItem
         Dim ENode As Integer = frmBeam_Full.cboATB_ENode.SelectedItem
         Dim EType As Integer = frmBeam_Full.cboATB_EType.SelectedItem
-        Dim XS As Decimal = X_Node(SNode)
-        Dim XE As Decimal = X_Node(ENode)
+        Dim XS As Decimal = XL_Node(SNode)
+        Dim XE As Decimal = XR_Node(ENode)
         Dim Lo_Start As Decimal = X_ClearSpan(SNode)
         Dim Lo_End As Decimal = X_ClearSpan(ENode + 1)
         Dim DivStart As Integer = 3
