@@ -25,6 +25,7 @@ Module molFile
                     FileGet(I_FN, Config_Bar_Capacity_List(i))
                 Next
             Catch ex As Exception
+                FileClose(I_FN)
                 'Delete file
                 System.IO.File.Delete(File_Name)
                 'default Bar capacity
@@ -53,14 +54,14 @@ Module molFile
 
         Try
             ' The old file is deleted first because random-access writes do not truncate. Any
-            ' exception here is swallowed, so a failed save leaves no error shown.
+            ' exception here is shown to the user in a message box.
             System.IO.File.Delete(File_Name)
             FileOpen(I_FN, File_Name, OpenMode.Random, OpenAccess.Write, , Len(Config_Bar_Capacity_List(1)))
             For i = 1 To 7
                 FilePut(I_FN, Config_Bar_Capacity_List(i), i)
             Next
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "Thông báo!")
         End Try
         FileClose(I_FN)
 
@@ -88,7 +89,7 @@ Module molFile
                     SYS_Bar_Loc_Top = .A_Config_Lo.C_Loc_Top
                     SYS_Bar_Loc_Bottom = .A_Config_Lo.D_Loc_Bottom
                     SYS_Bar_Lod_Top = .A_Config_Lo.E_Lod_Top
-                    SYS_Bar_Lov_Bottom = .A_Config_Lo.F_Lod_Bottom
+                    SYS_Bar_Lod_Bottom = .A_Config_Lo.F_Lod_Bottom
                     SYS_Bar_Lo_Add = .A_Config_Lo.G_Lo_Add
                 End With
                 ' Returning here skips the defaults below. They apply only when the file is
@@ -107,7 +108,7 @@ Module molFile
         SYS_Bar_Loc_Top = 30
         SYS_Bar_Loc_Bottom = 20
         SYS_Bar_Lod_Top = 30
-        SYS_Bar_Lov_Bottom = 20
+        SYS_Bar_Lod_Bottom = 20
         SYS_Bar_Lo_Add = 10
 
     End Sub
@@ -163,7 +164,7 @@ Module molFile
 
         Try
             ' The file is deleted before writing because random-access output does not truncate.
-            ' Errors are swallowed, and the handle is closed in both paths.
+            ' Errors are shown to the user, and the handle is closed in both paths.
             System.IO.File.Delete(File_Name)
             FileOpen(I_FN, File_Name, OpenMode.Random, OpenAccess.Write, , Len(SYS_Config_Parameter))
             FilePut(I_FN, SYS_Config_Parameter, 1)
@@ -171,6 +172,7 @@ Module molFile
 
         Catch ex As Exception
             FileClose(I_FN)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "Thông báo!")
         End Try
         
 
@@ -393,7 +395,7 @@ Module molFile
             Dim File_Name As String
             File_Name = dlg.FileName
             ' Lists are cleared only after a file has been chosen. If reading then fails, the
-            ' lists stay empty and SYS_File_Name keeps its previous value.
+            ' plan count and SYS_File_Name are cleared, leaving an empty project with no file name.
             frmMain.cboPlan.Items.Clear()
             frmMain.lstBeam.Items.Clear()
             Plan_Num = 0
@@ -401,6 +403,8 @@ Module molFile
             SYS_Current_Beam_ID = 0
             Project_Open_Ex(File_Name, Open_Done)
             If Open_Done = False Then
+                Plan_Num = 0
+                SYS_File_Name = ""
                 MsgBox("Đọc file không thành công!", MsgBoxStyle.Critical, "Thông báo!")
                 Exit Sub
 

@@ -43,7 +43,7 @@ Module molFile
                     SYS_Bar_Loc_Bottom = .A_Config_Lo.D_Loc_Bottom
 
                     SYS_Bar_Lod_Top = .A_Config_Lo.E_Lod_Top
-                    SYS_Bar_Lov_Bottom = .A_Config_Lo.F_Lod_Bottom
+                    SYS_Bar_Lod_Bottom = .A_Config_Lo.F_Lod_Bottom
 
                     SYS_Bar_Lo_Add = .A_Config_Lo.G_Lo_Add
 
@@ -104,7 +104,7 @@ Default_Load:
         SYS_Bar_Loc_Bottom = 20
 
         SYS_Bar_Lod_Top = 30
-        SYS_Bar_Lov_Bottom = 20
+        SYS_Bar_Lod_Bottom = 20
 
         SYS_Bar_Lo_Add = 10
 
@@ -150,7 +150,7 @@ Default_Load:
             .A_Config_Lo.D_Loc_Bottom = SYS_Bar_Loc_Bottom
 
             .A_Config_Lo.E_Lod_Top = SYS_Bar_Lod_Top
-            .A_Config_Lo.F_Lod_Bottom = SYS_Bar_Lov_Bottom
+            .A_Config_Lo.F_Lod_Bottom = SYS_Bar_Lod_Bottom
 
             .A_Config_Lo.G_Lo_Add = SYS_Bar_Lo_Add
 

@@ -30,7 +30,7 @@ Module molFile
                     SYS_Bar_Loc_Top = .A_Config_Lo.C_Loc_Top
                     SYS_Bar_Loc_Bottom = .A_Config_Lo.D_Loc_Bottom
                     SYS_Bar_Lod_Top = .A_Config_Lo.E_Lod_Top
-                    SYS_Bar_Lov_Bottom = .A_Config_Lo.F_Lod_Bottom
+                    SYS_Bar_Lod_Bottom = .A_Config_Lo.F_Lod_Bottom
                     SYS_Bar_Lo_Add = .A_Config_Lo.G_Lo_Add
                     SYS_CACH_TINH_NEO = .A_Config_Lo.H_Cach_tinh_neo
 
@@ -83,7 +83,7 @@ Module molFile
         SYS_Bar_Loc_Top = 30
         SYS_Bar_Loc_Bottom = 20
         SYS_Bar_Lod_Top = 30
-        SYS_Bar_Lov_Bottom = 20
+        SYS_Bar_Lod_Bottom = 20
         SYS_Bar_Lo_Add = 10
         SYS_CACH_TINH_NEO = 2
 
@@ -131,7 +131,7 @@ Module molFile
             .A_Config_Lo.C_Loc_Top = SYS_Bar_Loc_Top
             .A_Config_Lo.D_Loc_Bottom = SYS_Bar_Loc_Bottom
             .A_Config_Lo.E_Lod_Top = SYS_Bar_Lod_Top
-            .A_Config_Lo.F_Lod_Bottom = SYS_Bar_Lov_Bottom
+            .A_Config_Lo.F_Lod_Bottom = SYS_Bar_Lod_Bottom
             .A_Config_Lo.G_Lo_Add = SYS_Bar_Lo_Add
             .A_Config_Lo.H_Cach_tinh_neo = SYS_CACH_TINH_NEO
 

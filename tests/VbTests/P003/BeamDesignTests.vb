@@ -243,5 +243,28 @@ Namespace Global.Reinforced_Concrete_Beam.Tests
             Assert.Equal({"Chức năng chỉ thực hiện được khi có các tầng khác!", "Chưa chọn dầm để copy!"}, Said.ToArray())
             Assert.Equal(0, Plan_List(1).D_Beam_Num)
         End Sub
+
+        ' Open (Button4) of a project whose beam list is gone fails; a Save after it asks for a file
+        ' instead of writing that project's plans over the one that was open.
+        <Fact>
+        Sub Failed_open_does_not_save_over_the_open_project()
+            Dim Main = NewProject()
+            Dim Other = SYS_File_Name
+            Directory.Delete(Return_Project_Data_Folder_Name(Other), True)
+            VbTests.Ui.ChooseFile(Path.Combine(VbTests.Ui.TempFolder(), "job.cbd"))
+            VbTests.Ui.Click(Main.Button3)
+            AddFullBeam(Main, "1", "D1")
+            Dim Job = SYS_File_Name
+            VbTests.Ui.ChooseFile(Other)
+            VbTests.Ui.Answer("OK")
+            VbTests.Ui.Click(Main.Button4)
+            VbTests.Ui.OnForm(Function(f) f.GetType().Name = "DialogForm", Sub(f) VbTests.Ui.Find(Of Windows.Forms.Button)(f, "Cancel").PerformClick())
+            VbTests.Ui.Click(Main.Button5)
+            Plan_Num = 0
+            Dim Done As Boolean
+            Project_Open_Ex(Job, Done)
+            Assert.True(Done)
+            Assert.Equal(1, Plan_List(1).D_Beam_Num)
+        End Sub
     End Class
 End Namespace

@@ -167,4 +167,24 @@ Public Class CoreTests
             Assert.Equal(CShort(mdl_setup_sxcad.LA_COLOR_TRUC()), la.Color.ColorIndex)
         End Using
     End Sub
+
+    ' SDAM_VALLAVAN: the bottom anchorage and lap lengths typed in the beam setup come back from
+    ' Data\cbd5.arx in a new session, each into its own setting; with no file the defaults are those
+    ' of the setup's Mặc định button (bottom anchorage 30, bottom lap 20).
+    <Fact>
+    Public Sub Beam_setup_lengths_are_stored_and_read_back()
+        Dim file = Path.Combine(PluginDir, "Data", "cbd5.arx")
+        Ui.OnShown(Of frmConfig_san)(Sub(f)
+                                         f.txtLov_Bottom.Text = "35"
+                                         f.txtLod_bottom.Text = "25"
+                                         f.butOK.PerformClick()
+                                     End Sub)
+        Call New myCommand().rcb_config()
+        SYS_Bar_Lov_Bottom = 20 : SYS_Bar_Lod_Bottom = 20
+        Load_Config_Info()
+        Assert.Equal({35, 25}, {SYS_Bar_Lov_Bottom, SYS_Bar_Lod_Bottom})
+        IO.File.Delete(file)
+        Load_Config_Info()
+        Assert.Equal({30, 20}, {SYS_Bar_Lov_Bottom, SYS_Bar_Lod_Bottom})
+    End Sub
 End Class
