@@ -291,7 +291,7 @@ Module molMain
             For j = i To Span_Num
                 If j < Span_Num Then 'Span+1 <= Span_Num
                     If Span_List(j).E_BarCapacity_ID <> Span_List(j + 1).E_BarCapacity_ID _
-                        Or Math.Abs(Span_List(j).B_Section.C_Dx - Span_List(j).B_Section.C_Dx) > SYS_Lech_Mep_Dam_Cho_Phep _
+                        Or Math.Abs(Span_List(j).B_Section.C_Dx - Span_List(j + 1).B_Section.C_Dx) > SYS_Lech_Mep_Dam_Cho_Phep _
                         Then
                         tEnd = j
                         Exit For
@@ -377,7 +377,7 @@ Next_Loop:
             For j = i To Span_Num
                 If j < Span_Num Then
                     If Span_List(j).E_BarCapacity_ID <> Span_List(j + 1).E_BarCapacity_ID _
-                        Or Math.Abs(Span_List(j).B_Section.C_Dx - Span_List(j).B_Section.C_Dx) > SYS_Lech_Mep_Dam_Cho_Phep _
+                        Or Math.Abs(Span_List(j).B_Section.C_Dx - Span_List(j + 1).B_Section.C_Dx) > SYS_Lech_Mep_Dam_Cho_Phep _
                         Then
                         tEnd = j
                         Exit For
@@ -450,7 +450,7 @@ Next_Loop:
             tEnd = Span_Num
             For j = i To Span_Num
                 If j < Span_Num Then 'Span+1 <= Span_Num
-                    If Span_List(j).B_Section.A_B <> Span_List(j + 1).B_Section.A_B Or Math.Abs(Span_List(j).B_Section.C_Dx - Span_List(j).B_Section.C_Dx) > SYS_Lech_Mep_Dam_Cho_Phep _
+                    If Span_List(j).B_Section.A_B <> Span_List(j + 1).B_Section.A_B Or Math.Abs(Span_List(j).B_Section.C_Dx - Span_List(j + 1).B_Section.C_Dx) > SYS_Lech_Mep_Dam_Cho_Phep _
                     Then
                         tEnd = j
                         Exit For
@@ -497,7 +497,7 @@ Next_Loop:
                 Next
 
                 If i = sID - 1 And Loop_B = False Then
-                    Exit Sub
+                    Exit Do
                 End If
                 ' On the first pass the bar starts at the group's first node, so it can only begin
                 ' in span sID and always gets SType 2.
@@ -710,7 +710,7 @@ Next_Loop2:
             tEnd = Span_Num
             For j = i To Span_Num
                 If j < Span_Num Then 'Span+1 <= Span_Num
-                    If Span_List(j).B_Section.A_B <> Span_List(j + 1).B_Section.A_B Or Math.Abs(Span_List(j).B_Section.C_Dx - Span_List(j).B_Section.C_Dx) > SYS_Lech_Mep_Dam_Cho_Phep _
+                    If Span_List(j).B_Section.A_B <> Span_List(j + 1).B_Section.A_B Or Math.Abs(Span_List(j).B_Section.C_Dx - Span_List(j + 1).B_Section.C_Dx) > SYS_Lech_Mep_Dam_Cho_Phep _
                     Then
                         tEnd = j
                         Exit For
