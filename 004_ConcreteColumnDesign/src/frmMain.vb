@@ -29,11 +29,17 @@ Public Class frmMain
             ' name.
             Tenphanmo = DuoiFile.Substring(1, DuoiFile.Length - 1)
             tuychon = ""
-            My.Computer.Registry.ClassesRoot.CreateSubKey(DuoiFile).SetValue("", Tenphanmo, RegistryValueKind.String)
+            Using k As RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey(DuoiFile)
+                k.SetValue("", Tenphanmo, RegistryValueKind.String)
+            End Using
             ' The shell replaces %l with the opened file's full path. The quotes keep paths with
             ' spaces as one argument.
-            My.Computer.Registry.ClassesRoot.CreateSubKey(Tenphanmo & "\shell\open\command").SetValue("", Tenfile & " " & """" & "%l" & """" & " " & tuychon, RegistryValueKind.String)
-            My.Computer.Registry.ClassesRoot.CreateSubKey(Tenphanmo & "\DefaultIcon").SetValue("", Tenfile & ",0", RegistryValueKind.String)
+            Using k As RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey(Tenphanmo & "\shell\open\command")
+                k.SetValue("", """" & Tenfile & """" & " " & """" & "%l" & """" & " " & tuychon, RegistryValueKind.String)
+            End Using
+            Using k As RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey(Tenphanmo & "\DefaultIcon")
+                k.SetValue("", Tenfile & ",0", RegistryValueKind.String)
+            End Using
         Catch ex As Exception
         End Try
     End Sub

@@ -288,13 +288,19 @@ Public Class Command
             Dim ftype As String = DuoiFile1.Substring(1, DuoiFile1.Length - 1)
 
             ' Insert the file type key
-            My.Computer.Registry.ClassesRoot.CreateSubKey(DuoiFile1).SetValue("", ftype, Microsoft.Win32.RegistryValueKind.String)
+            Using k As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey(DuoiFile1)
+                k.SetValue("", ftype, Microsoft.Win32.RegistryValueKind.String)
+            End Using
 
             ' Insert open command for our filetype
-            My.Computer.Registry.ClassesRoot.CreateSubKey(ftype & "\shell\open\command").SetValue("", ppath & " " & Chr(34) & "%l" & Chr(34) & " ", Microsoft.Win32.RegistryValueKind.String)
+            Using k As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey(ftype & "\shell\open\command")
+                k.SetValue("", Chr(34) & ppath & Chr(34) & " " & Chr(34) & "%l" & Chr(34) & " ", Microsoft.Win32.RegistryValueKind.String)
+            End Using
 
             ' Set the default icon
-            My.Computer.Registry.ClassesRoot.CreateSubKey(ftype & "\DefaultIcon").SetValue("", ppath & ",0", Microsoft.Win32.RegistryValueKind.String)
+            Using k As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey(ftype & "\DefaultIcon")
+                k.SetValue("", ppath & ",0", Microsoft.Win32.RegistryValueKind.String)
+            End Using
             'BMH
             Dim cpath As String = Return_App_Path() & "ccd.exe"
 
@@ -306,13 +312,19 @@ Public Class Command
             Dim [ctype] As String = DuoiFile2.Substring(1, DuoiFile2.Length - 1)
 
             ' Insert the file type key
-            My.Computer.Registry.ClassesRoot.CreateSubKey(DuoiFile2).SetValue("", [ctype], Microsoft.Win32.RegistryValueKind.String)
+            Using k As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey(DuoiFile2)
+                k.SetValue("", [ctype], Microsoft.Win32.RegistryValueKind.String)
+            End Using
 
             ' Insert open command for our filetype
-            My.Computer.Registry.ClassesRoot.CreateSubKey([ctype] & "\shell\open\command").SetValue("", cpath & " " & Chr(34) & "%l" & Chr(34) & " ", Microsoft.Win32.RegistryValueKind.String)
+            Using k As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey([ctype] & "\shell\open\command")
+                k.SetValue("", Chr(34) & cpath & Chr(34) & " " & Chr(34) & "%l" & Chr(34) & " ", Microsoft.Win32.RegistryValueKind.String)
+            End Using
 
             ' Set the default icon
-            My.Computer.Registry.ClassesRoot.CreateSubKey([ctype] & "\DefaultIcon").SetValue("", cpath & ",0", Microsoft.Win32.RegistryValueKind.String)
+            Using k As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey([ctype] & "\DefaultIcon")
+                k.SetValue("", cpath & ",0", Microsoft.Win32.RegistryValueKind.String)
+            End Using
             'Cot Be Tong
             Dim bpath As String = Return_App_Path() & "cbd.exe"
 
@@ -324,13 +336,19 @@ Public Class Command
             Dim btype As String = DuoiFile3.Substring(1, DuoiFile3.Length - 1)
 
             ' Insert the file type key
-            My.Computer.Registry.ClassesRoot.CreateSubKey(DuoiFile3).SetValue("", btype, Microsoft.Win32.RegistryValueKind.String)
+            Using k As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey(DuoiFile3)
+                k.SetValue("", btype, Microsoft.Win32.RegistryValueKind.String)
+            End Using
 
             ' Insert open command for our filetype
-            My.Computer.Registry.ClassesRoot.CreateSubKey(btype & "\shell\open\command").SetValue("", bpath & " " & Chr(34) & "%l" & Chr(34) & " ", Microsoft.Win32.RegistryValueKind.String)
+            Using k As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey(btype & "\shell\open\command")
+                k.SetValue("", Chr(34) & bpath & Chr(34) & " " & Chr(34) & "%l" & Chr(34) & " ", Microsoft.Win32.RegistryValueKind.String)
+            End Using
 
             ' Set the default icon
-            My.Computer.Registry.ClassesRoot.CreateSubKey(btype & "\DefaultIcon").SetValue("", bpath & ",0", Microsoft.Win32.RegistryValueKind.String)
+            Using k As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey(btype & "\DefaultIcon")
+                k.SetValue("", bpath & ",0", Microsoft.Win32.RegistryValueKind.String)
+            End Using
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
         End Try
     End Sub

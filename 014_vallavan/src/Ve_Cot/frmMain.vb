@@ -28,10 +28,16 @@ Public Class frmMain
 
             ' This registers the extension under HKEY_CLASSES_ROOT to open with ccd.exe, passing
             ' the file as "%l". Any exception, such as having no write access there, is ignored.
-            My.Computer.Registry.ClassesRoot.CreateSubKey(DuoiFile).SetValue("", Ext, Microsoft.Win32.RegistryValueKind.String)
+            Using k As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey(DuoiFile)
+                k.SetValue("", Ext, Microsoft.Win32.RegistryValueKind.String)
+            End Using
 
-            My.Computer.Registry.ClassesRoot.CreateSubKey(Ext & "\shell\open\command").SetValue("", _AppPath & " ""%l"" ", Microsoft.Win32.RegistryValueKind.String)
-            My.Computer.Registry.ClassesRoot.CreateSubKey(Ext & "\DefaultIcon").SetValue("", _AppPath & ",0", Microsoft.Win32.RegistryValueKind.String)
+            Using k As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey(Ext & "\shell\open\command")
+                k.SetValue("", """" & _AppPath & """" & " ""%l"" ", Microsoft.Win32.RegistryValueKind.String)
+            End Using
+            Using k As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey(Ext & "\DefaultIcon")
+                k.SetValue("", _AppPath & ",0", Microsoft.Win32.RegistryValueKind.String)
+            End Using
         Catch ex As Exception
 
         End Try
