@@ -1,6 +1,7 @@
 Public Class frmStory_Group
 
     Private Sub Button5_Click(sender As System.Object, e As System.EventArgs) Handles Button5.Click
+        If lstStory.CheckedItems.Count = 0 Then Exit Sub
         Data_Story_Group_Num = lstStory.CheckedItems.Count
         For i = 1 To lstStory.CheckedItems.Count
             ' CheckedIndices are zero-based and in list order, so adding 1 gives the storey number

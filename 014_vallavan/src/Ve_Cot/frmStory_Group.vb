@@ -5,6 +5,7 @@ Public Class frmStory_Group
 
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         'Xac dinh so luong nhom tang
+        If lstStory.CheckedItems.Count = 0 Then Exit Sub
         Data_Story_Group_Num = lstStory.CheckedItems.Count
         For I = 1 To lstStory.CheckedItems.Count
             ' CheckedIndices are zero-based and ascending, so index 0 becomes storey 1 and group

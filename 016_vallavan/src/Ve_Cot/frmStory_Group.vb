@@ -4,6 +4,7 @@ Public Class frmStory_Group
     Private dragCursor As Point
     Private dragForm As Point
     Private Sub Button5_Click(sender As Object, e As EventArgs) Handles Button5.Click
+        If lstStory.CheckedItems.Count = 0 Then Exit Sub
         Data_Story_Group_Num = lstStory.CheckedItems.Count
         Dim i As Integer
         Dim Num_Story As Integer = lstStory.CheckedItems.Count

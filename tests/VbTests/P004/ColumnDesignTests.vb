@@ -101,6 +101,27 @@ Namespace Global.Concrete_Column_Design.Tests
         End Sub
 
         <Fact>
+        Sub Story_groups_stay_when_done_is_clicked_with_no_story_checked()
+            Dim Main = NewProject("3", "3900")
+            Dim Err As Exception = Nothing
+            VbTests.Ui.OnShown(Of frmStory_Group)(Sub(f)
+                                              For i = 0 To f.lstStory.Items.Count - 1
+                                                  f.lstStory.SetItemChecked(i, False)
+                                              Next
+                                              Try
+                                                  f.Button5.PerformClick()
+                                              Catch ex As Exception
+                                                  Err = ex
+                                              End Try
+                                              f.Button1.PerformClick()
+                                          End Sub)
+            VbTests.Ui.Click(Main.btnSetting)
+            Assert.Null(Err)
+            Assert.Equal(3, Data_Story_Group_Num)
+            Assert.Equal(3, Data_Story_Group_List(3).B_Story_End)
+        End Sub
+
+        <Fact>
         Sub Save_and_open_give_back_the_project()
             Dim Main = NewProject("3", "3300")
             AddColumn(Main, "C1", "300", "300")
