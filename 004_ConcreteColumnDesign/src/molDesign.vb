@@ -24,7 +24,7 @@ Module molDesign
     End Sub
     Public Sub Column_AutoDesign_Bar_Ex(ByVal Col_ID As Integer, ByVal GStory_ID As Integer)
         '1. Design Longitudinial space bar
-        For GStory_ID2 = 1 To Data_Story_Group_Num
+        For GStory_ID2 = GStory_ID To GStory_ID
             With Data_Column_Properties_List(Col_ID, GStory_ID2)
                 Dim Cx As Decimal = .B_Section.A_Cx
                 Dim Cy As Decimal = .B_Section.B_Cy
