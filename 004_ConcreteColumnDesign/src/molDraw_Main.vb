@@ -41,7 +41,9 @@ Module molDraw_Main
         Draw_General_Column(bm)
         Draw_General_Focus(bm)
         ' ----------------------------------------------------------------------
+        Dim tOld_Image As Image = frmMain.picModel.Image
         frmMain.picModel.Image = bm
+        If tOld_Image IsNot Nothing Then tOld_Image.Dispose()
     End Sub
     ''' <summary>
     ''' Draws the dashed outer frame, the lines bounding the name strip and the label strip, and one
@@ -83,6 +85,7 @@ Module molDraw_Main
             tText = Return_Story_Group_Name_by_ID(i)
             Add_Text_with_Size(bm, tText, Left_X + 10, tY, Brushes.Yellow, 10)
         Next
+        tPen.Dispose()
     End Sub
     ''' <summary>
     ''' Exits when there are no columns. The band height still divides by the group count.
@@ -110,6 +113,7 @@ Module molDraw_Main
             Dim tPen As New Pen(Color.Black)
             tPen.DashStyle = Drawing2D.DashStyle.DashDotDot
             Add_Line(bm, Dim_X, Top_Y, Dim_X, Bottom_Y, tPen)
+            tPen.Dispose()
         Next
         ' ----------------------------------------------------------------------
         Dim Start_Y, End_Y As Decimal
@@ -194,7 +198,9 @@ Module molDraw_Main
         ' ----------------------------------------------------------------------
         Draw_Detail_Section_Ex(bm, Col_ID, GStory_ID)
         ' ----------------------------------------------------------------------
+        Dim tOld_Image As Image = frmColumn_Detail.picDetail.Image
         frmColumn_Detail.picDetail.Image = bm
+        If tOld_Image IsNot Nothing Then tOld_Image.Dispose()
     End Sub
     ''' <summary>
     ''' Draws on the given bitmap in this order: section outline, perimeter stirrup, bars,
@@ -203,6 +209,7 @@ Module molDraw_Main
     Public Sub Draw_Detail_Section_Ex(ByVal bm As Bitmap, ByVal Col_ID As Integer, ByVal GStory_ID As Integer)
         '
         Dim SYS_COLOR_STIRRUP_COLOR As Color = Color.Cyan
+        Dim tPen_Tie As New Pen(SYS_COLOR_STIRRUP_COLOR, 4)
         Dim tData As DATA_COLUMN_PROPERTIES_INFO = Data_Column_Properties_List(Col_ID, GStory_ID)
         Dim A_X, B_Y As Decimal
         Dim r_Stirrup_Bar, tPadding As Decimal
@@ -241,27 +248,29 @@ Module molDraw_Main
         ' ------------------------------- Vẽ tiết diện norlazo gồm: Viền của tiết diện, Đai tiết diện, hiển thị thông tin thép -----------------------------
         ' ------------------------------------------ Vẽ viền của tiết diện --------------------------------------
         Dim tColor As Color : tColor = Color.White
-        Add_Line(bm, tSTC_X, tSTC_Y, tEND_X, tSTC_Y, New Pen(tColor, 2))
-        Add_Line(bm, tSTC_X, tEND_Y, tEND_X, tEND_Y, New Pen(tColor, 2))
-        Add_Line(bm, tSTC_X, tSTC_Y, tSTC_X, tEND_Y, New Pen(tColor, 2))
-        Add_Line(bm, tEND_X, tSTC_Y, tEND_X, tEND_Y, New Pen(tColor, 2))
+        Dim tPen_Border As New Pen(tColor, 2)
+        Add_Line(bm, tSTC_X, tSTC_Y, tEND_X, tSTC_Y, tPen_Border)
+        Add_Line(bm, tSTC_X, tEND_Y, tEND_X, tEND_Y, tPen_Border)
+        Add_Line(bm, tSTC_X, tSTC_Y, tSTC_X, tEND_Y, tPen_Border)
+        Add_Line(bm, tEND_X, tSTC_Y, tEND_X, tEND_Y, tPen_Border)
         ' ----------------------------------------- Vẽ đai của tiết diện ---------------------------------------
         Dim tColor_Stirrup As Color = Color.YellowGreen
+        Dim tPen_Stirrup As New Pen(tColor_Stirrup, 4)
         Dim tSTART_X, tSTART_Y, tSTOP_X, tSTOP_Y As Decimal
         tSTART_X = tSTC_X + (2 * r_Stirrup_Bar) : tSTART_Y = tSTC_Y + r_Stirrup_Bar : tSTOP_X = tEND_X - (2 * r_Stirrup_Bar) : tSTOP_Y = tSTC_Y + r_Stirrup_Bar
-        Add_Line(bm, tSTART_X, tSTART_Y, tSTOP_X, tSTOP_Y, New Pen(tColor_Stirrup, 4))
+        Add_Line(bm, tSTART_X, tSTART_Y, tSTOP_X, tSTOP_Y, tPen_Stirrup)
         tSTART_X = tSTC_X + (2 * r_Stirrup_Bar) : tSTART_Y = tEND_Y - r_Stirrup_Bar : tSTOP_X = tEND_X - (2 * r_Stirrup_Bar) : tSTOP_Y = tEND_Y - r_Stirrup_Bar
-        Add_Line(bm, tSTART_X, tSTART_Y, tSTOP_X, tSTOP_Y, New Pen(tColor_Stirrup, 4))
+        Add_Line(bm, tSTART_X, tSTART_Y, tSTOP_X, tSTOP_Y, tPen_Stirrup)
 
         tSTART_X = tSTC_X + r_Stirrup_Bar : tSTART_Y = tSTC_Y + (2 * r_Stirrup_Bar) : tSTOP_X = tSTC_X + r_Stirrup_Bar : tSTOP_Y = tEND_Y - (2 * r_Stirrup_Bar)
-        Add_Line(bm, tSTART_X, tSTART_Y, tSTOP_X, tSTOP_Y, New Pen(tColor_Stirrup, 4))
+        Add_Line(bm, tSTART_X, tSTART_Y, tSTOP_X, tSTOP_Y, tPen_Stirrup)
         tSTART_X = tEND_X - r_Stirrup_Bar : tSTART_Y = tSTC_Y + (2 * r_Stirrup_Bar) : tSTOP_X = tEND_X - r_Stirrup_Bar : tSTOP_Y = tEND_Y - (2 * r_Stirrup_Bar)
-        Add_Line(bm, tSTART_X, tSTART_Y, tSTOP_X, tSTOP_Y, New Pen(tColor_Stirrup, 4))
+        Add_Line(bm, tSTART_X, tSTART_Y, tSTOP_X, tSTOP_Y, tPen_Stirrup)
         'Arc_Start_Angles
-        Add_Arc(bm, tSTC_X + (2 * r_Stirrup_Bar), tSTC_Y + (2 * r_Stirrup_Bar), r_Stirrup_Bar, 180, 90, New Pen(tColor_Stirrup, 4))
-        Add_Arc(bm, tEND_X - (2 * r_Stirrup_Bar), tSTC_Y + (2 * r_Stirrup_Bar), r_Stirrup_Bar, 270, 90, New Pen(tColor_Stirrup, 4))
-        Add_Arc(bm, tEND_X - (2 * r_Stirrup_Bar), tEND_Y - (2 * r_Stirrup_Bar), r_Stirrup_Bar, 0, 90, New Pen(tColor_Stirrup, 4))
-        Add_Arc(bm, tSTC_X + (2 * r_Stirrup_Bar), tEND_Y - (2 * r_Stirrup_Bar), r_Stirrup_Bar, 90, 90, New Pen(tColor_Stirrup, 4))
+        Add_Arc(bm, tSTC_X + (2 * r_Stirrup_Bar), tSTC_Y + (2 * r_Stirrup_Bar), r_Stirrup_Bar, 180, 90, tPen_Stirrup)
+        Add_Arc(bm, tEND_X - (2 * r_Stirrup_Bar), tSTC_Y + (2 * r_Stirrup_Bar), r_Stirrup_Bar, 270, 90, tPen_Stirrup)
+        Add_Arc(bm, tEND_X - (2 * r_Stirrup_Bar), tEND_Y - (2 * r_Stirrup_Bar), r_Stirrup_Bar, 0, 90, tPen_Stirrup)
+        Add_Arc(bm, tSTC_X + (2 * r_Stirrup_Bar), tEND_Y - (2 * r_Stirrup_Bar), r_Stirrup_Bar, 90, 90, tPen_Stirrup)
         '  -------------------------------------------------- Vẽ node của cột ------------------------------------------------------
         Dim tD_X, tD_Y As Decimal
         Dim tStirrup_As As COLUMN_STIRRUP_INFO = tData.D_Stirrup
@@ -301,19 +310,19 @@ Module molDraw_Main
             tSTC_Y = Return_SNode_Position_by_ID(Col_ID, GStory_ID, tBarI).B_Y * Scale_Dimension * (-1) + tCenter_Y
             tEND_Y = Return_SNode_Position_by_ID(Col_ID, GStory_ID, tB_Top).B_Y * Scale_Dimension * (-1) + tCenter_Y
             If tCol_Stirrup_X.B_Type = 1 Then
-                Add_Line(bm, A_X - tPadding, tSTC_Y, A_X - tPadding, tEND_Y, New Pen(SYS_COLOR_STIRRUP_COLOR, 4))
-                Add_Line(bm, tEND_X + tPadding, tSTC_Y, tEND_X + tPadding, tEND_Y, New Pen(SYS_COLOR_STIRRUP_COLOR, 4))
-                Add_Arc(bm, A_X, tSTC_Y, tPadding, 180, 90, New Pen(SYS_COLOR_STIRRUP_COLOR, 4))
-                Add_Arc(bm, A_X, tEND_Y, tPadding, 90, 90, New Pen(SYS_COLOR_STIRRUP_COLOR, 4))
-                Add_Arc(bm, tEND_X, tSTC_Y, tPadding, 270, 90, New Pen(SYS_COLOR_STIRRUP_COLOR, 4))
-                Add_Arc(bm, tEND_X, tEND_Y, tPadding, 0, 90, New Pen(SYS_COLOR_STIRRUP_COLOR, 4))
+                Add_Line(bm, A_X - tPadding, tSTC_Y, A_X - tPadding, tEND_Y, tPen_Tie)
+                Add_Line(bm, tEND_X + tPadding, tSTC_Y, tEND_X + tPadding, tEND_Y, tPen_Tie)
+                Add_Arc(bm, A_X, tSTC_Y, tPadding, 180, 90, tPen_Tie)
+                Add_Arc(bm, A_X, tEND_Y, tPadding, 90, 90, tPen_Tie)
+                Add_Arc(bm, tEND_X, tSTC_Y, tPadding, 270, 90, tPen_Tie)
+                Add_Arc(bm, tEND_X, tEND_Y, tPadding, 0, 90, tPen_Tie)
                 '
             ElseIf tCol_Stirrup_X.B_Type = 2 Then
-                Add_Line(bm, A_X + tPadding, tSTC_Y, A_X + tPadding, tEND_Y, New Pen(SYS_COLOR_STIRRUP_COLOR, 4))
-                Add_Arc(bm, A_X, tSTC_Y, tPadding, 180, 180, New Pen(SYS_COLOR_STIRRUP_COLOR, 4))
-                Add_Arc(bm, A_X, tEND_Y, tPadding, 0, 180, New Pen(SYS_COLOR_STIRRUP_COLOR, 4))
-                Add_Line(bm, A_X - tPadding, tSTC_Y, A_X - tPadding, tSTC_Y + 15, New Pen(SYS_COLOR_STIRRUP_COLOR, 4))
-                Add_Line(bm, A_X - tPadding, tEND_Y, A_X - tPadding, tEND_Y - 15, New Pen(SYS_COLOR_STIRRUP_COLOR, 4))
+                Add_Line(bm, A_X + tPadding, tSTC_Y, A_X + tPadding, tEND_Y, tPen_Tie)
+                Add_Arc(bm, A_X, tSTC_Y, tPadding, 180, 180, tPen_Tie)
+                Add_Arc(bm, A_X, tEND_Y, tPadding, 0, 180, tPen_Tie)
+                Add_Line(bm, A_X - tPadding, tSTC_Y, A_X - tPadding, tSTC_Y + 15, tPen_Tie)
+                Add_Line(bm, A_X - tPadding, tEND_Y, A_X - tPadding, tEND_Y - 15, tPen_Tie)
             End If
         Next
         ' --------------------------------- Vẽ chuỗi đai của cột theo phương y -------------------------------------------------
@@ -338,22 +347,25 @@ Module molDraw_Main
             ' Same shapes as the X ties, turned so the legs run horizontally above and below the
             ' bars.
             If tCol_Stirrup_Y.B_Type = 1 Then
-                Add_Line(bm, A_X, tSTC_Y - tPadding, tEND_X, tSTC_Y - tPadding, New Pen(SYS_COLOR_STIRRUP_COLOR, 4))
-                Add_Line(bm, A_X, tEND_Y + tPadding, tEND_X, tEND_Y + tPadding, New Pen(SYS_COLOR_STIRRUP_COLOR, 4))
+                Add_Line(bm, A_X, tSTC_Y - tPadding, tEND_X, tSTC_Y - tPadding, tPen_Tie)
+                Add_Line(bm, A_X, tEND_Y + tPadding, tEND_X, tEND_Y + tPadding, tPen_Tie)
                 '
-                Add_Arc(bm, A_X, tSTC_Y, tPadding, 180, 90, New Pen(SYS_COLOR_STIRRUP_COLOR, 4))
-                Add_Arc(bm, A_X, tEND_Y, tPadding, 90, 90, New Pen(SYS_COLOR_STIRRUP_COLOR, 4))
-                Add_Arc(bm, tEND_X, tSTC_Y, tPadding, 270, 90, New Pen(SYS_COLOR_STIRRUP_COLOR, 4))
-                Add_Arc(bm, tEND_X, tEND_Y, tPadding, 0, 90, New Pen(SYS_COLOR_STIRRUP_COLOR, 4))
+                Add_Arc(bm, A_X, tSTC_Y, tPadding, 180, 90, tPen_Tie)
+                Add_Arc(bm, A_X, tEND_Y, tPadding, 90, 90, tPen_Tie)
+                Add_Arc(bm, tEND_X, tSTC_Y, tPadding, 270, 90, tPen_Tie)
+                Add_Arc(bm, tEND_X, tEND_Y, tPadding, 0, 90, tPen_Tie)
                 '
             ElseIf tCol_Stirrup_Y.B_Type = 2 Then
-                Add_Line(bm, A_X, tSTC_Y + tPadding, tEND_X, tSTC_Y + tPadding, New Pen(SYS_COLOR_STIRRUP_COLOR, 4))
-                Add_Arc(bm, A_X, tSTC_Y, tPadding, 90, 180, New Pen(SYS_COLOR_STIRRUP_COLOR, 4))
-                Add_Arc(bm, tEND_X, tSTC_Y, tPadding, 270, 180, New Pen(SYS_COLOR_STIRRUP_COLOR, 4))
-                Add_Line(bm, A_X, tSTC_Y - tPadding, A_X + 15, tSTC_Y - tPadding, New Pen(SYS_COLOR_STIRRUP_COLOR, 4))
-                Add_Line(bm, tEND_X, tSTC_Y - tPadding, tEND_X - 15, tSTC_Y - tPadding, New Pen(SYS_COLOR_STIRRUP_COLOR, 4))
+                Add_Line(bm, A_X, tSTC_Y + tPadding, tEND_X, tSTC_Y + tPadding, tPen_Tie)
+                Add_Arc(bm, A_X, tSTC_Y, tPadding, 90, 180, tPen_Tie)
+                Add_Arc(bm, tEND_X, tSTC_Y, tPadding, 270, 180, tPen_Tie)
+                Add_Line(bm, A_X, tSTC_Y - tPadding, A_X + 15, tSTC_Y - tPadding, tPen_Tie)
+                Add_Line(bm, tEND_X, tSTC_Y - tPadding, tEND_X - 15, tSTC_Y - tPadding, tPen_Tie)
             End If
         Next
+        tPen_Border.Dispose()
+        tPen_Stirrup.Dispose()
+        tPen_Tie.Dispose()
     End Sub
 
 End Module

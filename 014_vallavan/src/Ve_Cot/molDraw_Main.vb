@@ -180,7 +180,9 @@ Module molDraw_Main
         Dim Prog_Height As Integer = frmColumn_Detail.picDetail.Height
         Dim Prog_Bitmap As New Bitmap(Prog_Width, Prog_Height)
         Draw_Detail_Section_Ex(Prog_Bitmap, Col_ID, GStory_ID)
+        Dim Old_Image As Image = frmColumn_Detail.picDetail.Image
         frmColumn_Detail.picDetail.Image = Prog_Bitmap
+        If Old_Image IsNot Nothing Then Old_Image.Dispose()
     End Sub
 
     ''' <summary>
