@@ -10,12 +10,15 @@ Module molDraw_ORG
     Public Sub Add_Line(ByVal bm As Bitmap, ByVal X1 As Decimal, ByVal Y1 As Decimal, ByVal X2 As Decimal, ByVal Y2 As Decimal, ByVal tPen As Pen)
         Dim gr As Graphics = Graphics.FromImage(bm)
         gr.DrawLine(tPen, X1, Y1, X2, Y2)
+        gr.Dispose()
     End Sub
 
     Public Sub Add_Line_with_Width(ByVal bm As Bitmap, ByVal X1 As Decimal, ByVal Y1 As Decimal, ByVal X2 As Decimal, ByVal Y2 As Decimal, ByVal tColor As Color, ByVal tWidth As Single)
         Dim gr As Graphics = Graphics.FromImage(bm)
         Dim tPen As New Pen(tColor, tWidth)
         gr.DrawLine(tPen, X1, Y1, X2, Y2)
+        gr.Dispose()
+        tPen.Dispose()
     End Sub
 
 
@@ -36,7 +39,7 @@ Module molDraw_ORG
         ' example, centre (100, 50) and R 20 give a box at (80, 30) sized 40 by 40. Angles are in
         ' degrees, measured clockwise from the x-axis.
         gr.DrawArc(tPen, CSng(Center_X - R), CSng(Center_Y - R), CSng(2 * R), CSng(2 * R), Start_Angle, tAngle)
-
+        gr.Dispose()
     End Sub
 
     'ham them noi dung
@@ -44,17 +47,22 @@ Module molDraw_ORG
         Dim tFont As New Font("Arial", 9, FontStyle.Regular)
         Dim gr As Graphics = Graphics.FromImage(bm)
         gr.DrawString(tText, tFont, tBrush, X, Y)
+        gr.Dispose()
+        tFont.Dispose()
     End Sub
     Public Sub Add_Text_with_Size(ByRef bm As Bitmap, ByVal tText As String, ByVal X As Decimal, ByVal Y As Decimal, ByVal tBrush As Brush, ByVal Text_Size As Integer)
         Dim tFont As New Font("Arial", Text_Size, FontStyle.Regular)
         Dim gr As Graphics = Graphics.FromImage(bm)
         gr.DrawString(tText, tFont, tBrush, X, Y)
+        gr.Dispose()
+        tFont.Dispose()
     End Sub
 
     Public Sub Add_RText(ByVal bm As Bitmap, ByVal Text As String, ByVal X As Decimal, ByVal Y As Decimal, ByVal A As Decimal)
         Dim path As New GraphicsPath
+        Dim tFamily As New FontFamily("Arial")
         ' Size 16 is in bitmap pixels for the path. It does not scale with screen DPI.
-        path.AddString(Text, New FontFamily("Arial"), FontStyle.Regular, 16,
+        path.AddString(Text, tFamily, FontStyle.Regular, 16,
             New Point(CInt(X), CInt(Y)), StringFormat.GenericDefault)
 
         ' transform the path
@@ -68,18 +76,24 @@ Module molDraw_ORG
         Dim gr As Graphics = Graphics.FromImage(bm)
         ' The fill is always white, whatever the caller's colours are.
         gr.FillPath(Brushes.White, path)
+        gr.Dispose()
+        trans.Dispose()
+        tFamily.Dispose()
+        path.Dispose()
     End Sub
 
     Public Sub Add_Text_Column_Label(ByRef bm As Bitmap, ByVal tText As String, ByVal X As Decimal, ByVal Y As Decimal, ByVal tBrush As Brush)
         Dim tFont As New Font("Arial", 10, FontStyle.Regular)
         Dim gr As Graphics = Graphics.FromImage(bm)
         gr.DrawString(tText, tFont, tBrush, X, Y)
+        gr.Dispose()
+        tFont.Dispose()
     End Sub
 
 
     'ham ve mot noi
     Public Sub Add_SNode(ByRef bm As Bitmap, ByVal X As Decimal, ByVal Y As Decimal, ByVal D As Decimal, ByVal fill As Boolean, ByVal cl As Color)
-        Dim tPen As New Pen(New SolidBrush(cl), 3)
+        Dim tPen As New Pen(cl, 3)
         Dim tbr As New SolidBrush(Color.Red)
         Dim gr As Graphics = Graphics.FromImage(bm)
         ' X, Y is the centre and D the diameter. For example, X = 50 and D = 10 put the box's left
@@ -88,11 +102,16 @@ Module molDraw_ORG
         ' The fill is always red, whatever cl is. It is drawn after the outline, so it covers the
         ' inner half of the 3-px ring.
         If fill Then gr.FillEllipse(tbr, CSng(X - D / 2), CSng(Y - D / 2), CSng(D), CSng(D))
+        gr.Dispose()
+        tbr.Dispose()
+        tPen.Dispose()
     End Sub
     Public Sub Add_SNode_Hollow(ByRef bm As Bitmap, ByVal X As Decimal, ByVal Y As Decimal, ByVal D As Decimal)
         Dim tPen As New Pen(Color.Yellow, 3)
         Dim gr As Graphics = Graphics.FromImage(bm)
         gr.DrawEllipse(tPen, CSng(X - D / 2), CSng(Y - D / 2), CSng(D), CSng(D))
+        gr.Dispose()
+        tPen.Dispose()
     End Sub
 
 End Module
