@@ -5,6 +5,7 @@ Module molFile
         frmMain.Text = "Concrete Column Design"
         SYS_FILE_PROJECT = ""
         Data_Story_Num = 0
+        Data_Story_Group_Num = 0
         Data_Column_Num = 0
         ReDim Data_Story_List(0)
         ReDim Data_Story_Group_List(0)
