@@ -109,7 +109,7 @@ Public Class Active
     Dim initialSize As Size
 
     Private Sub pic_sxCAD_MouseEnter(sender As Object, e As EventArgs) Handles pic_sxCAD.MouseEnter
-        initialSize = Pic_facebook.Size
+        initialSize = pic_sxCAD.Size
         Me.pic_sxCAD.Size += New Size(pic_sxCAD.Width * 0.1, pic_sxCAD.Height * 0.1)
     End Sub
 
