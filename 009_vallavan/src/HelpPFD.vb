@@ -248,7 +248,7 @@ Module HelpPFD
 
         '-------------------------------------------------------------------------
         'Mid Bar
-        If is_have_mid_bar Then
+        If is_have_mid_bar AndAlso Math.Round((h - 100 - basement_floor_thick) / am) - 1 > 0 Then
             TK_Num2 += 1
             With TK_List2(TK_Num2)
                 .A_Symbol = 2
@@ -257,7 +257,7 @@ Module HelpPFD
                 .D_Fi = fm
                 ' Mid bars are counted over the depth below the basement floor. With h 1200, no
                 ' floor and am 300: 1100 / 300 = 3.67 rounds to 4, minus 1 gives 3 layers. For a
-                ' shallow cap this reaches 0 or less, and the entry is still added.
+                ' shallow cap this reaches 0 or less, and then no entry is added.
                 ' Draw_Section_Rebar_Mid_Ex uses the same count.
                 .E_SL = Math.Round((h - 100 - basement_floor_thick) / am) - 1
                 .F_L1 = lx - 50
@@ -1403,6 +1403,7 @@ Module HelpPFD
         Dim x2 As Integer = Xo + lx / 2 - SYS_Rebar_Ao
         ' Same count as the schedule entry for shm.
         Dim count As Integer = Math.Round((h - 100 - basement_floor_thick) / am) - 1
+        If count <= 0 Then Exit Sub
         ' Topmost dot: the centre of the zone from the floor underside down to 100 above the cap
         ' bottom, raised by half the spread. With Yo 0, h 1200, no floor, am 300 and 3 bars, this
         ' gives -550 + 300 = -250, plus SYS_Rebar_Ao_2.

@@ -208,7 +208,7 @@ Module HelpPFD
             ShowDim(2, fyt, ayt, ly - vunglap, h - 100 - vunglap, shyt_Acc, "shyt")
         End If
 
-        If dr_is_have_mid_bar Then
+        If dr_is_have_mid_bar AndAlso Math.Round((h - 100 - basement_floor_thick) / am) - 1 > 0 Then
             TK_Num2 += 1
             With TK_List2(TK_Num2)
                 .A_Symbol = 2
@@ -1216,6 +1216,7 @@ Module HelpPFD
         Dim rBorder2 As Double = Xo + lx / 2 - bv_thep_mong()
         ' The same count as the schedule entry for shm. A count of 0 or less draws no layers.
         Dim sl As Double = Math.Round((dh - 100 - basement_floor_thick) / am) - 1
+        If sl <= 0 Then Exit Sub
 
         ' Centres the layers between the slab underside and the level 100 above the cap bottom,
         ' then adds molSYS_VAR2.baove_2. Example: dh = 1200, no slab and am = 300 give sl = 3,
