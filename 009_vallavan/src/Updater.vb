@@ -17,6 +17,7 @@ Public Class Updater
     End Sub
     Private Sub Star_Update()
         Dim FileName As String = ""
+        Dim updateFailed As Boolean = False
         If System.IO.File.Exists(My.Application.Info.DirectoryPath & "\Update.xml") = True Then
             Try
 
@@ -49,15 +50,14 @@ Public Class Updater
                                             If FileName <> "" AndAlso IsInsideAppFolder(FileName) Then  ' Kiem tra ten file
                                                 If System.IO.File.Exists(My.Application.Info.DirectoryPath & "\" & FileName) Then ' Kiem tra file co ton tai
                                                     If MD5CalcFile(My.Application.Info.DirectoryPath & "\" & FileName) <> reader.Value Then 'Kiem tra MD5
-                                                        If System.IO.File.Exists(My.Application.Info.DirectoryPath & "\" & FileName) Then
-                                                            System.IO.File.Delete(My.Application.Info.DirectoryPath & "\" & FileName) ' Xoa file
-                                                        End If
                                                         Try
                                                             'Download file moi
                                                             LabelStatus.Text = "Downloading file: " & FileName
-                                                            _Downloader.DownloadFileWithProgress(UpdateFolderLink & FileName, My.Application.Info.DirectoryPath & "\" & FileName)
+                                                            _Downloader.DownloadFileWithProgress(UpdateFolderLink & FileName, My.Application.Info.DirectoryPath & "\" & FileName & ".new")
+                                                            System.IO.File.Replace(My.Application.Info.DirectoryPath & "\" & FileName & ".new", My.Application.Info.DirectoryPath & "\" & FileName, Nothing) ' Thay file
                                                             FileName = ""
                                                         Catch ex As Exception
+                                                            updateFailed = True
                                                             LabelStatus.Text = "Error when download file: " & FileName
                                                         End Try
 
@@ -69,6 +69,7 @@ Public Class Updater
                                                         _Downloader.DownloadFileWithProgress(UpdateFolderLink & FileName, My.Application.Info.DirectoryPath & "\" & FileName)
                                                         FileName = ""
                                                     Catch ex As Exception
+                                                        updateFailed = True
                                                         LabelStatus.Text = "Error when download file: " & FileName
                                                     End Try
                                                 End If
@@ -82,11 +83,13 @@ Public Class Updater
 
                     End Select
                 End While
-                reader.Close()
             Catch ex As Exception
+                updateFailed = True
                 LabelStatus.Text = "Error: " & ex.Message
+            Finally
+                If reader IsNot Nothing Then reader.Close()
             End Try
-            LabelStatus.Text = "Update Complete"
+            If Not updateFailed Then LabelStatus.Text = "Update Complete"
         End If
 
     End Sub
