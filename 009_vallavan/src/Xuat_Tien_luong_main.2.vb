@@ -8,9 +8,10 @@ Partial Public Class Xuat_Tien_luong_main
     ''' instance of this class per document, separate from the dialog built below.
     ''' </summary>
     <Autodesk.AutoCAD.Runtime.CommandMethod("XTL_VALLAVAN")> Public Sub Xuat_tien_luong()
-        Dim the_Form As New Xuat_Tien_luong_main
-        ' Shows the dialog modally over AutoCAD, blocking the command until it closes.
-        Application.ShowModalDialog(the_Form)
+        Using the_Form As New Xuat_Tien_luong_main
+            ' Shows the dialog modally over AutoCAD, blocking the command until it closes.
+            Application.ShowModalDialog(the_Form)
+        End Using
     End Sub
 
 End Class

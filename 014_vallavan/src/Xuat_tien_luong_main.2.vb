@@ -11,9 +11,10 @@ Partial Public Class Xuat_Tien_luong_main
     <CommandMethod("XTL1_VALLAVAN")>
     Public Sub Xuat_tien_luong()
         ' A new form is built on every run, so dialog choices are not kept between commands.
-        Dim form As New Xuat_Tien_luong_main()
-        ' AutoCAD's ShowModalDialog parents the form to the AutoCAD window and holds the command
-        ' until the dialog closes.
-        Application.ShowModalDialog(form)
+        Using form As New Xuat_Tien_luong_main()
+            ' AutoCAD's ShowModalDialog parents the form to the AutoCAD window and holds the command
+            ' until the dialog closes.
+            Application.ShowModalDialog(form)
+        End Using
     End Sub
 End Class
