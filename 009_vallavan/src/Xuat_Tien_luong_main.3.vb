@@ -51,6 +51,7 @@ Partial Public Class Xuat_Tien_luong_main
                                 Dim rb As ResultBuffer
                                 rb = objPoly.GetXDataForApplication(XData_mongdon)
                                 If Not (rb Is Nothing) Then
+                                    Err.Clear()
                                     Dim strData As String = ""
                                     ' Code 1000 is the xdata string type. When several strings are
                                     ' attached, the last one wins.
@@ -137,6 +138,7 @@ Partial Public Class Xuat_Tien_luong_main
                                     ' dialog returns before the culture was changed, so it needs
                                     ' no restore.
                                     System.Threading.Thread.CurrentThread.CurrentCulture = oldCI
+                                    If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical, "Thông báo!") : Exit Sub
                                     ' This call sits inside the selection loop. Each further line
                                     ' carrying the xdata still asks for its own file and builds
                                     ' its own workbook.
@@ -200,6 +202,7 @@ Partial Public Class Xuat_Tien_luong_main
                                     ' '^'-separated fields.
                                     rb = objPoly.GetXDataForApplication(XData_TL_MONGBANG)
                                     If Not (rb Is Nothing) Then
+                                        Err.Clear()
 
                                         Dim strData As String = ""
                                         For Each tv As TypedValue In rb
@@ -259,8 +262,8 @@ Partial Public Class Xuat_Tien_luong_main
                                         ss12 = System.Math.Round(2 * (Wn_dem + Hd_dau) * Hp_dau, 3)
                                         ss13 = "(" & Wn_block & "+" & Ln_block & "+" & Hgl_block & ")*" & Ln_cotthep & "*" & So_Thep_c_dai & " = " & System.Math.Round((Wn_block + Ln_block + Hgl_block) * Ln_cotthep * So_Thep_c_dai, 3)
                                         ss14 = System.Math.Round((Wn_block + Ln_block + Hgl_block) * Ln_cotthep * So_Thep_c_dai, 3)
-                                        ss15 = Dk_Thep_c_dai & "/" & 6 & "*(" & Ln_cotthep & "*(" & Wn_block & "+" & Ln_block & "+" & Hgl_block & ")+(" & Ln_cotthep & "+" & Dk_thep_ngang & ")*(" & Wn_block & "+" & Ln_block & "+" & Hgl_block & "+" & Lp_dau & "+" & Ln_block & ")+" & Dk_thep_ngang & "+" & (Lp_dau + Ln_block) & ") = " & System.Math.Round((Dk_Thep_c_dai / 6) * (Ln_cotthep * (Wn_block + Ln_block + Hgl_block) + (Ln_cotthep + Dk_thep_ngang) * (Wn_block + Ln_block + Hgl_block + Lp_dau + Ln_block) + Dk_thep_ngang + (Lp_dau + Ln_block)), 3)
-                                        ss16 = System.Math.Round((Dk_Thep_c_dai / 6) * (Ln_cotthep * (Wn_block + Ln_block + Hgl_block) + (Ln_cotthep + Dk_thep_ngang) * (Wn_block + Ln_block + Hgl_block + Lp_dau + Ln_block) + Dk_thep_ngang + (Lp_dau + Ln_block)), 3)
+                                        ss15 = Dk_Thep_c_dai & "/" & 6 & "*(" & Ln_cotthep & "*(" & Wn_block & "+" & Ln_block & "+" & Hgl_block & ")+(" & Ln_cotthep & "+" & Dk_thep_ngang & ")*(" & Wn_block & "+" & Ln_block & "+" & Hgl_block & "+" & Lp_dau & "+" & Ln_block & ")+" & Dk_thep_ngang & "*" & (Lp_dau + Ln_block) & ") = " & System.Math.Round((Dk_Thep_c_dai / 6) * (Ln_cotthep * (Wn_block + Ln_block + Hgl_block) + (Ln_cotthep + Dk_thep_ngang) * (Wn_block + Ln_block + Hgl_block + Lp_dau + Ln_block) + Dk_thep_ngang * (Lp_dau + Ln_block)), 3)
+                                        ss16 = System.Math.Round((Dk_Thep_c_dai / 6) * (Ln_cotthep * (Wn_block + Ln_block + Hgl_block) + (Ln_cotthep + Dk_thep_ngang) * (Wn_block + Ln_block + Hgl_block + Lp_dau + Ln_block) + Dk_thep_ngang * (Lp_dau + Ln_block)), 3)
                                         ss17 = "(" & Lp_dau / 2 & "+" & Ln_block & "+" & Lp_dau / 2 & ")*" & Dk_thep_ngang & "*" & (So_thep_ngang - So_Thep_c_dai - Dk_Thep_c_dai) & " = " & System.Math.Round((Lp_dau / 2 + Ln_block + Lp_dau / 2) * Dk_thep_ngang * (So_thep_ngang - So_Thep_c_dai - Dk_Thep_c_dai), 3)
                                         ss18 = System.Math.Round((Lp_dau / 2 + Ln_block + Lp_dau / 2) * Dk_thep_ngang * (So_thep_ngang - So_Thep_c_dai - Dk_Thep_c_dai), 3)
                                         ss19 = Lm_tt & "*" & Lp_dau & "*" & Hbt_dem & "*" & Hc_dem & " = " & System.Math.Round(Lm_tt * Lp_dau * Hbt_dem * Hc_dem, 3)
@@ -293,6 +296,7 @@ Partial Public Class Xuat_Tien_luong_main
                                         wBook.Close()
                                         excel.Quit()
                                         System.Threading.Thread.CurrentThread.CurrentCulture = oldCI
+                                        If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical, "Thông báo!") : Exit Sub
                                         Me.Close()
                                     End If
                             End Select
@@ -345,6 +349,7 @@ Partial Public Class Xuat_Tien_luong_main
                                         Dim rb As ResultBuffer
                                         rb = objPoly.GetXDataForApplication(XData_mongdon)
                                         If Not (rb Is Nothing) Then
+                                            Err.Clear()
                                             Dim strData As String = ""
                                             For Each tv As TypedValue In rb
                                                 If tv.TypeCode = 1000 Then
@@ -405,6 +410,7 @@ Partial Public Class Xuat_Tien_luong_main
                                             wBook.Close()
                                             excel.Quit()
                                             System.Threading.Thread.CurrentThread.CurrentCulture = oldCI
+                                            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical, "Thông báo!") : Exit Sub
                                             Me.Close()
                                         End If
                                 End Select
@@ -517,6 +523,7 @@ Partial Public Class Xuat_Tien_luong_main
                                                     Dim rb As ResultBuffer
                                                     rb = objPoly.GetXDataForApplication(XData_MAT_BANG_KET_CAU)
                                                     If Not (rb Is Nothing) Then
+                                                        Err.Clear()
                                                         Dim strData As String = ""
                                                         For Each tv As TypedValue In rb
                                                             If tv.TypeCode = 1000 Then
@@ -624,6 +631,7 @@ Partial Public Class Xuat_Tien_luong_main
                                                         wBook.Close()
                                                         excel.Quit()
                                                         System.Threading.Thread.CurrentThread.CurrentCulture = oldCI
+                                                        If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical, "Thông báo!") : Exit Sub
                                                         Me.Close()
                                                     End If
                                             End Select

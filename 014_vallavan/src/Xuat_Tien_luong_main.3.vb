@@ -44,6 +44,7 @@ Partial Public Class Xuat_Tien_luong_main
                             ' without it return Nothing and are skipped.
                             Dim rb As Autodesk.AutoCAD.DatabaseServices.ResultBuffer = objs.GetXDataForApplication(mdl_mongdon.XData_mongdon)
                             If rb IsNot Nothing Then
+                                Err.Clear()
                                 Dim the As String = ""
                                 ' If the buffer holds several ASCII strings, only the last one is
                                 ' kept. If it holds none, the stays empty and Split returns one
@@ -132,6 +133,7 @@ Partial Public Class Xuat_Tien_luong_main
                                 app.Quit()
                                 ' The culture captured before the Excel work is put back here.
                                 System.Threading.Thread.CurrentThread.CurrentCulture = importText
+                                If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical, "Thông báo!") : Exit Sub
                                 Me.Close()
                             End If
                         End If
@@ -176,6 +178,7 @@ Partial Public Class Xuat_Tien_luong_main
                             Dim objs As DBObject = tr.GetObject(mline.ObjectId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
                             Dim rb As Autodesk.AutoCAD.DatabaseServices.ResultBuffer = objs.GetXDataForApplication(mdl_mongdon.XData_TL_MONGBANG)
                             If rb IsNot Nothing Then
+                                Err.Clear()
                                 Dim the As String = ""
                                 For Each ix As Autodesk.AutoCAD.DatabaseServices.TypedValue In rb
                                     If ix.TypeCode = Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataAsciiString Then
@@ -278,6 +281,7 @@ Partial Public Class Xuat_Tien_luong_main
                                 xlWorkBook.Close()
                                 app.Quit()
                                 System.Threading.Thread.CurrentThread.CurrentCulture = importText
+                                If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical, "Thông báo!") : Exit Sub
                                 Me.Close()
                             End If
                         End If
@@ -325,6 +329,7 @@ Partial Public Class Xuat_Tien_luong_main
                             ' rdo_mong_coc branch, but with its own field order.
                             Dim rb As Autodesk.AutoCAD.DatabaseServices.ResultBuffer = objs.GetXDataForApplication(mdl_mongdon.XData_mongdon)
                             If rb IsNot Nothing Then
+                                Err.Clear()
                                 Dim the As String = ""
                                 For Each ix As Autodesk.AutoCAD.DatabaseServices.TypedValue In rb
                                     If ix.TypeCode = Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataAsciiString Then
@@ -394,6 +399,7 @@ Partial Public Class Xuat_Tien_luong_main
                                 xlWorkBook.Close()
                                 app.Quit()
                                 System.Threading.Thread.CurrentThread.CurrentCulture = importText
+                                If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical, "Thông báo!") : Exit Sub
                                 Me.Close()
                             End If
                         End If
@@ -485,6 +491,7 @@ Partial Public Class Xuat_Tien_luong_main
                             ' least sixteen "^"-separated fields must follow in this order.
                             Dim rb As Autodesk.AutoCAD.DatabaseServices.ResultBuffer = objs.GetXDataForApplication(mdl_mongdon.XData_MAT_BANG_KET_CAU)
                             If rb IsNot Nothing Then
+                                Err.Clear()
                                 Dim the As String = ""
                                 For Each ix As Autodesk.AutoCAD.DatabaseServices.TypedValue In rb
                                     If ix.TypeCode = Autodesk.AutoCAD.DatabaseServices.DxfCode.ExtendedDataAsciiString Then
@@ -583,6 +590,7 @@ Partial Public Class Xuat_Tien_luong_main
                                 xlWorkBook.Close()
                                 app.Quit()
                                 System.Threading.Thread.CurrentThread.CurrentCulture = importText
+                                If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical, "Thông báo!") : Exit Sub
                                 Me.Close()
                             End If
                         End If
