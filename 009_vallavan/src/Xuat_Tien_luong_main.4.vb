@@ -23,7 +23,7 @@ Partial Public Class Xuat_Tien_luong_main
 #Region "CÔNG TÁC CẢI TẠO DẦM, CỘT, SÀN "
     Private Function Create_Data_MBKC_OK(ByVal originData As String) As DataTable
         ' Any failing statement is skipped and execution carries on. A missing or non-numeric
-        ' field, or a zero line width used as a divisor, therefore does not stop the run. If
+        ' field, or a zero line width used as a divisor, makes the function return Nothing. If
         ' Return is never reached, the caller gets Nothing.
         On Error Resume Next
 
@@ -63,6 +63,12 @@ Partial Public Class Xuat_Tien_luong_main
 
                         'Tach data do vao mang data
                         Dim Data_Array() As String = strContent.Split("^")
+                        Dim Field_Value As Double
+                        If Data_Array.Length < 16 Then Return Nothing
+                        For Field_Index As Integer = 0 To 15
+                            If Not Double.TryParse(Data_Array(Field_Index), Field_Value) Then Return Nothing
+                        Next
+                        If Double.Parse(Data_Array(0)) = 0 Then Return Nothing
 
                         'Lan luot phan tich data
                         Dim LineWidth_By_Num = CDec(CDbl(Data_Array(0)))
