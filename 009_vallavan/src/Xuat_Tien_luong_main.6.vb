@@ -32,9 +32,11 @@ Partial Public Class Xuat_Tien_luong_main
                             ' expected to hold one "^"-joined string.
                             If (rb.TypeCode = 1000) Then data = rb.Value
                         End While
+                        rb_mn.Dispose()
                         ' Field order: d1, a, b, d3, d2, h_c, B_c, A_c, steel mass; sizes are in
                         ' mm and divided by 1000 for metres.
                         Dim datas() As String = data.Split("^")
+                        If Not AllNumeric(datas, 9) Then Continue For
                         Dim d1 As Decimal = CDec(CDbl(datas(0)))
                         Dim a As Decimal = CDec(CDbl(datas(1)))
                         Dim b As Decimal = CDec(CDbl(datas(2)))
@@ -80,6 +82,14 @@ Partial Public Class Xuat_Tien_luong_main
             Next
         End Using
 
+    End Function
+
+    Private Shared Function AllNumeric(values() As String, count As Integer) As Boolean
+        If values Is Nothing OrElse values.Length < count Then Return False
+        For i As Integer = 0 To count - 1
+            If Not IsNumeric(values(i)) Then Return False
+        Next
+        Return True
     End Function
 
 End Class

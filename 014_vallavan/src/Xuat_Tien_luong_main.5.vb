@@ -43,9 +43,11 @@ Partial Public Class Xuat_Tien_luong_main
                                     xdataString = rbItem.Value
                                 End If
                             Next
+                            rb.Dispose()
                             ' Fields are split on "^" and read in fixed order, index 0 to 8;
                             ' lengths are in mm and divided by 1000 below to give metres.
                             Dim data_giatri() As String = xdataString.Split("^")
+                            If Not AllNumeric(data_giatri, 9) Then Continue For
                             Dim S_LotMong As Decimal = CDbl(data_giatri(0))
                             Dim L_LotMong As Decimal = CDbl(data_giatri(1))
                             Dim B_LotMong As Decimal = CDbl(data_giatri(2))
@@ -94,5 +96,13 @@ Partial Public Class Xuat_Tien_luong_main
                 End Select
             Next
         End Using
+    End Function
+
+    Private Shared Function AllNumeric(values() As String, count As Integer) As Boolean
+        If values Is Nothing OrElse values.Length < count Then Return False
+        For i As Integer = 0 To count - 1
+            If Not IsNumeric(values(i)) Then Return False
+        Next
+        Return True
     End Function
 End Class
