@@ -390,7 +390,7 @@ Partial Public Class Xuat_Tien_luong_main
                         Dim dtgiaiphapdambetong As New DataTable
                         dtgiaiphapdambetong.Columns.Add("column1")
 
-                        dtgiaiphapdambetong.Rows.Add("BẢNG TIÊN LƯỢNG DỰ TOÁN CỘT")
+                        dtgiaiphapdambetong.Rows.Add("BẢNG TIÊN LƯỢNG DỰ TOÁN DẦM")
                         dtgiaiphapdambetong.Rows.Add(" ")
                         dtgiaiphapdambetong.Rows.Add(" ")
                         dtgiaiphapdambetong.Rows.Add("1. Khối lượng bê tông dầm (đã trừ cột) (m3)")

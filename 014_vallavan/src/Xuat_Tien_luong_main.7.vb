@@ -349,7 +349,7 @@ Partial Public Class Xuat_Tien_luong_main
                         ' that carries its formula, not as a number.
                         dtSource.Columns.Add("column1")
                         '0
-                        dtSource.Rows.Add("BẢNG TIÊN LƯỢNG DỰ TOÁN CỘT")
+                        dtSource.Rows.Add("BẢNG TIÊN LƯỢNG DỰ TOÁN DẦM")
                         ' Rows 0 to 2 hold the title and two blank rows. The rows after them
                         ' always come in the same order, 17 rows in all, so each quantity sits at
                         ' the same position for every beam.
