@@ -200,8 +200,8 @@ Partial Public Class Xuat_Tien_luong_main
         Sm3x1 = Math.Round(2 * (Hh3 + Hh4) * Kb3, 3)
         Sm5x0_formula = "(" & Kc2 & "+" & Kc1 & "+" & Kc3 & ")*" & Kc4 & "*" & Kb1 & " = " & Math.Round(((Kc2 + Kc1 + Kc3) * Kc4) * Kb1, 3)
         Sm5x0 = Math.Round(((Kc2 + Kc1 + Kc3) * Kc4) * Kb1, 3)
-        Sm8x1_formula = Kc11 & "/" & 6 & "*(" & Kc4 & "*(" & Kc2 & "+" & Kc1 & "+" & Kc3 & ")+(" & Kc4 & "+" & h & ")*(" & Kc2 & "+" & Kc1 & "+" & Kc3 & "+" & Ht & "+" & Kc1 & ")+" & h & "+" & (Ht + Kc1) & ") = " & Math.Round((Kc11 / 6) * ((Kc4 * (Kc2 + Kc1 + Kc3)) + ((Kc4 + h) * (Kc2 + Kc1 + Kc3 + Ht + Kc1)) + h + (Ht + Kc1)), 3)
-        Sm8x1 = Math.Round((Kc11 / 6) * ((Kc4 * (Kc2 + Kc1 + Kc3)) + ((Kc4 + h) * (Kc2 + Kc1 + Kc3 + Ht + Kc1)) + h + (Ht + Kc1)), 3)
+        Sm8x1_formula = Kc11 & "/" & 6 & "*(" & Kc4 & "*(" & Kc2 & "+" & Kc1 & "+" & Kc3 & ")+(" & Kc4 & "+" & h & ")*(" & Kc2 & "+" & Kc1 & "+" & Kc3 & "+" & Ht & "+" & Kc1 & ")+" & h & "*" & (Ht + Kc1) & ") = " & Math.Round((Kc11 / 6) * ((Kc4 * (Kc2 + Kc1 + Kc3)) + ((Kc4 + h) * (Kc2 + Kc1 + Kc3 + Ht + Kc1)) + (h * (Ht + Kc1))), 3)
+        Sm8x1 = Math.Round((Kc11 / 6) * ((Kc4 * (Kc2 + Kc1 + Kc3)) + ((Kc4 + h) * (Kc2 + Kc1 + Kc3 + Ht + Kc1)) + (h * (Ht + Kc1))), 3)
         Sm9x1_formula = "(" & Ht / 2 & "+" & Kc1 & "+" & Ht / 2 & ")*" & h & "*" & (Kb - Kb1 - Kc11) & " = " & Math.Round(((Ht / 2 + Kc1 + Ht / 2) * h) * (Kb - Kb1 - Kc11), 3)
         Sm9x1 = Math.Round(((Ht / 2 + Kc1 + Ht / 2) * h) * (Kb - Kb1 - Kc11), 3)
         Sm16x1_formula = Kb2 & "*" & Ht & "*" & Hh1 & "*" & Hh2 & " = " & Math.Round(Kb2 * Ht * Hh1 * Hh2, 3)
@@ -209,8 +209,8 @@ Partial Public Class Xuat_Tien_luong_main
         Sm13x1_formula = Hh3 & "*" & Hh4 & "*" & Kb3 & " = " & Math.Round(Hh3 * Hh4 * Kb3, 3)
         Sm13x1 = Math.Round(Hh3 * Hh4 * Kb3, 3)
         ' The totals add the already rounded parts and are converted to strings for the table.
-        Ttc_coc = Tm1 + Sm1x12 + Sm2x1 + Sm3x1
-        Tm1_coc = Sm5x0 + Sm8x1 + Sm16x1 + Sm13x1
+        Ttc_coc = Ttc + Tm1 + Sm1x12 + Sm2x1 + Sm3x1
+        Tm1_coc = Sm5x0 + Sm8x1 + Sm9x1 + Sm16x1 + Sm13x1
 
         ' The insertion point is read back from mdl_mongdon.pt after this call.
         mdl_mongdon.ChonDiemChen(Point3d.Origin, mdl_mongdon.pt, {"Chọn vị trí đặt bảng dự toán móng băng"})
