@@ -11,9 +11,9 @@ Partial Public Class Xuat_Tien_luong_main
 
     <CommandMethod("XUATTLMBKC")> _
     Sub xuat_tien_luong_MBKC()
-        ' Any runtime error, such as a short field list or a non-numeric field, skips only the
-        ' failing statement, and the code goes on with whatever values the variables already hold.
-        On Error Resume Next
+        ' Any runtime error, such as a short field list or a non-numeric field, stops the command
+        ' and writes the error to the command line without producing the table.
+        On Error GoTo Loi_xuat_tien_luong
         Dim ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor()
         Dim prSelSet4 As PromptSelectionResult = ed.GetSelection()
 
@@ -22,7 +22,7 @@ Partial Public Class Xuat_Tien_luong_main
         ' they hold the last line read that carried the app's xdata.
         Dim b, c, d, e, g, i, j, k, l, n, o, p, r, s, u, x As Decimal
         Dim ss As SelectionSet = prSelSet4.Value
-        If ss.Count = 0 Then
+        If ss Is Nothing OrElse ss.Count = 0 Then
             Exit Sub
         End If
         Dim acCurDb As Database = Application.DocumentManager.MdiActiveDocument.Database
@@ -80,7 +80,7 @@ Partial Public Class Xuat_Tien_luong_main
         End Using
         Dim phuong_phap_xac_dinh_KL_vua_mong_M1, kq_phuong_phap_xac_dinh_KL_vua_mong_M1 As Decimal
         Dim dat_tinh_phuong_phap_xac_dinh_KL_vua_mong_M1, dat_tinh_kq_phuong_phap_xac_dinh_KL_vua_mong_M1 As String
-        ' A b of zero makes r / b throw, so the assignment is skipped and the result stays 0.
+        ' A b of zero makes r / b throw, so the command stops with a message.
         ' Example: r=2, b=1, s=0.5, u=0.3, x=0.1, e=0.2 gives 2*0.5*2*0.4 - 1*0.2*2*0.4 = 0.8 -
         ' 0.16 = 0.64.
         phuong_phap_xac_dinh_KL_vua_mong_M1 = Math.Round(r / b * s * 2 * (u + x) - b * e * 2 * (u + x), 3)
@@ -129,6 +129,10 @@ Partial Public Class Xuat_Tien_luong_main
         ' insertion point.
         ChonDiemChen(Point3d.Origin, pt, "Chọn vị trí đặt bảng dự toán móng băng")
         Call xuat_tien_luong_ra_cad.EX_DT_TL_MBKC(pt.X, pt.Y, "KL_MAT_BANG_KET_CAU", dat_tinh_phuong_phap_xac_dinh_KL_vua_mong_M1)
+        Exit Sub
+
+Loi_xuat_tien_luong:
+        Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(vbLf & "Không xuất được bảng dự toán: " & Err.Description)
 
     End Sub
 #End Region

@@ -12,10 +12,9 @@ Partial Public Class Xuat_Tien_luong_main
     <CommandMethod("XUATTLMBKC")>
     Public Sub xuat_tien_luong_MBKC()
 
-        ' With On Error Resume Next, any failing statement is skipped and execution continues, so
-        ' a failed parse or calculation leaves that variable at its previous value, which starts
-        ' at 0.
-        On Error Resume Next
+        ' Any runtime error, such as a short field list, a non-numeric field or a zero coefficient,
+        ' stops the command and writes the error to the command line without producing the table.
+        On Error GoTo Loi_xuat_tien_luong
         ' All sixteen values are Decimal and start at 0, so they stay 0 when no selected line
         ' carries the data.
         Dim Rong_Mong, Day_CD1, Cao_CD1, rong_CD1, Rong_Mong2, Day_CD2, Cao_CD2, rong_CD2, Rong_Mong3, Day_CD3, Cao_CD3, rong_CD3, Rong_MB_SND, rong_sanbt1, H_SB_RANH1, H_SB_RANH2 As Decimal
@@ -25,7 +24,7 @@ Partial Public Class Xuat_Tien_luong_main
         Dim sSet As SelectionSet = selRes.Value
 
         ' An empty selection ends the command before any transaction starts.
-        If sSet.Count = 0 Then
+        If sSet Is Nothing OrElse sSet.Count = 0 Then
             Exit Sub
         End If
 
@@ -90,8 +89,7 @@ Partial Public Class Xuat_Tien_luong_main
 
 '----------------------------Thể tích bê tông giằng móng-----------------------------------------------------
         Dim TTBTGM As Decimal = Math.Round(Rong_Mong * (Day_CD1 * Cao_CD1 + 2 * rong_CD1 * (Day_CD1 + Cao_CD1) - Rong_MB_SND / Rong_Mong * H_SB_RANH1 * H_SB_RANH2 - Rong_Mong3 * Day_CD3 * Cao_CD3 - Rong_Mong2 * Day_CD2 * Cao_CD2), 3)
-        ' If Rong_Mong is 0, the Decimal division throws, the statement is skipped, and this
-        ' volume stays 0.
+        ' If Rong_Mong is 0, the Decimal division throws and the command stops with a message.
         Dim CTTTBTGM As String = Rong_Mong & "*(" & Day_CD1 & "*" & Cao_CD1 & "+" & 2 & "*" & rong_CD1 & "*(" & Day_CD1 & "+" & Cao_CD1 & ")-" & Rong_MB_SND / Rong_Mong & "*" & H_SB_RANH1 & "*" & H_SB_RANH2 & "-" & Rong_Mong3 & "*" & Day_CD3 & "*" & Cao_CD3 & "-" & Rong_Mong2 & "*" & Day_CD2 & "*" & Cao_CD2 & ") = " & TTBTGM
 
 '--------------------------------------------------------------------------------
@@ -116,6 +114,10 @@ Partial Public Class Xuat_Tien_luong_main
         ' Only the X and Y of the picked point are passed, so the table is placed by plan
         ' position.
         Call EX_DT_TL_MBKC(pt.X, pt.Y, "KL_MAT_BANG_KET_CAU", ctTTBTLR)
+        Exit Sub
+
+Loi_xuat_tien_luong:
+        Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(vbLf & "Không xuất được bảng dự toán: " & Err.Description)
     End Sub
 
 #End Region
