@@ -74,7 +74,7 @@ Partial Public Class Xuat_Tien_luong_main
                         ' The bracketed text is built piece by piece. Any change to the value
                         ' formula must be mirrored here, or the shown formula and the result will
                         ' disagree.
-                        Dim row_8 As String = A7 & "/" & 6 & "*(" & A4 & "*(" & A2 & "+" & A1 & "+" & A3 & ")+(" & A4 & "+" & A9 & ")*(" & A2 & "+" & A1 & "+" & A3 & "+" & A11 & "+" & A1 & ")+" & A9 & "+" & A11 + A1 & ") = " & Math.Round(A7 / 6 * (A4 * (A2 + A1 + A3) + (A4 + A9) * (A2 + A1 + A3 + A11 + A1) + A9 + (A11 + A1)), 3)
+                        Dim row_8 As String = A7 & "/" & 6 & "*(" & A4 & "*(" & A2 & "+" & A1 & "+" & A3 & ")+(" & A4 & "+" & A9 & ")*(" & A2 & "+" & A1 & "+" & A3 & "+" & A11 & "+" & A1 & ")+" & A9 & "*" & (A11 + A1) & ") = " & Math.Round(A7 / 6 * (A4 * (A2 + A1 + A3) + (A4 + A9) * (A2 + A1 + A3 + A11 + A1) + A9 * (A11 + A1)), 3)
                         Dim row_9 As String = "(" & (A11 / 2) & "+" & A1 & "+" & (A11 / 2) & ")*" & A9 & "*" & (A8 - A6 - A7) & " = " & Math.Round((A11 / 2 + A1 + A11 / 2) * A9 * (A8 - A6 - A7), 3)
                         Dim row_10 As String = A10 & "*" & A11 & "*" & A12 & "*" & A13 & " = " & Math.Round(A10 * A11 * A12 * A13, 3)
                         Dim row_11 As String = A14 & "*" & A15 & "*" & A16 & " = " & Math.Round(A14 * A15 * A16, 3)
