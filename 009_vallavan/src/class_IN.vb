@@ -42,6 +42,7 @@ Public Class Class_IN
                     .radORIEN_90.Checked = True
             End Select
             .ShowDialog()
+            .Dispose()
         End With
         ed = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor
         ed.WriteMessage(vbLf & "sxCAD - Thanks for using!")
@@ -50,7 +51,6 @@ Public Class Class_IN
     <CommandMethod("VVI_SXCAD")> _
     Public Sub Ve_Vung_In()
         Dim ada As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument
-        ada.SendStringToExecute(".line ", True, False, False)
         Dim P1 As Autodesk.AutoCAD.Geometry.Point3d = Get_Point_In(vbLf & "Chọn điểm đầu: ")
         ' Stops before any layer or line is created.
         If SYS_GET_OUT_in Then Exit Sub

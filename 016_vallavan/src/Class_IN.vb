@@ -56,6 +56,7 @@ Public Class Class_IN
 
             ' Modal, so the closing message appears only after the dialog is closed.
             .ShowDialog()
+            .Dispose()
         End With
         ' Thanks for using
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
@@ -67,7 +68,6 @@ Public Class Class_IN
     <Autodesk.AutoCAD.Runtime.CommandMethod("VVI_SXCAD")>
     Public Sub Ve_Vung_In()
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
-        doc.SendStringToExecute(".line ", True, False, False)
 
         Dim pt0 As Point3d = vallavan.Get_Point_In(vbLf & "Chọn điểm đầu: ")
         ' Checked after each pick so a cancelled pick stops before the layer and line are created.
