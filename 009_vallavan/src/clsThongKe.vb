@@ -226,7 +226,7 @@ Public Class clsThongKe
                                 thongke_edit.txtL4.Text = L_4
                                 thongke_edit.txtL5.Text = L_5
                                 thongke_edit.txtL6.Text = L_6
-                                thongke_edit.txtL6.Text = L_7
+                                thongke_edit.txtL7.Text = L_7
                             Case 30
                                 Call Control_Enable(thongke_edit, True, False, False, False, False, False, False, True, , , True)
                                 thongke_edit.txtL1.Text = L_1
@@ -243,7 +243,7 @@ Public Class clsThongKe
                                 thongke_edit.txtSL1.Text = SL_1
                                 thongke_edit.txtL1.Text = L_1
                                 thongke_edit.txtD.Text = D
-                                thongke_edit.txtSLCK.Text = 1
+                                thongke_edit.txtSLCK.Text = SLA
                         End Select
                         ' The dialog leaves its results in the SYS_* globals. An empty
                         ' SYS_Dialog_Reponse skips every write.
@@ -428,6 +428,8 @@ Public Class clsThongKe
                             Dim Temp_A As Int32
                             Dim Temp_A1 As Int32
                             Dim Temp_A2 As Int32
+                            Dim Temp_BUOC As Int32
+                            Dim Temp_SV As Int32
                             For Each idAtt As ObjectId In attColl
                                 Dim attTk As AttributeReference = acTrans.GetObject(idAtt, OpenMode.ForRead)
                                 Dim tag As String = attTk.Tag
@@ -449,9 +451,11 @@ Public Class clsThongKe
                                 If tag = "A" Then Temp_A = Val(valueTag)
                                 If tag = "A1" Then Temp_A1 = Val(valueTag)
                                 If tag = "A2" Then Temp_A2 = Val(valueTag)
+                                If tag = "BUOC" Then Temp_BUOC = Val(valueTag)
+                                If tag = "SV" Then Temp_SV = Val(valueTag)
                             Next
                             ' This is the same table as the single-block path, plus id 0 (a "TH."
-                            ' name with no digits). Shape 67 has no case here.
+                            ' name with no digits). Shape 67 takes its pitch and turns from BUOC and SV.
                             Select Case SYS_TkID
                                 Case 0, 1, 2
                                     Dai = Temp_L2
@@ -505,6 +509,8 @@ Public Class clsThongKe
                                     Dai = 4 * Temp_L1 + 2 * Temp_M
                                 Case 36
                                     Dai = Temp_L1 + 2 * Temp_L2 + 2 * Temp_M
+                                Case 67
+                                    Dai = Math.Pow(Math.Pow(Temp_D, 2) * Math.PI ^ 2 + Math.Pow(Temp_BUOC, 2), 0.5) * Temp_SV
                             End Select
                             ' Turns the stored total back into a member count. For example, 24
                             ' bars at 4 per member gives 6, and Int drops any remainder.
@@ -770,9 +776,10 @@ L_1000:
                         '''Số lượng thép 11.7m
                         Dim Temp_Chieu_dai_11 As Decimal = Math.Ceiling(Temp_Chieu_dai / 11.7)
                         Add_Text_L_SMText2_32(Insert_X, Insert_Y - 300, "Số lượng thép 11.7m (cây):", 25, "LA.TEXT")
-                        ' No stock-bar count is drawn for 6 and 8.
+                        ' No stock-bar count is drawn for 6 and 8, or for a diameter with no length.
                         If Array_Steel_Info(Iad) = 6 Then
                         ElseIf Array_Steel_Info(Iad) = 8 Then
+                        ElseIf Temp_Chieu_dai = "" Then
                         Else
                             Add_Text_L_SMText2_32(Insert_X + 500 + (Iad - 1) * 200, Insert_Y - 300, Temp_Chieu_dai_11, 25, "LA.TEXT")
                         End If

@@ -196,7 +196,7 @@ Public Class clsThongKe
                         fr.txtL4.Text = L4 'L4
                         fr.txtL5.Text = L5 'L5
                         fr.txtL6.Text = L6 'L6
-                        fr.txtL6.Text = L7 'L7
+                        fr.txtL7.Text = L7 'L7
                     Case 30
                         Control_Enable(fr, True, False, False, False, False, False, False, True, False, False, True, False, False, False)
                         fr.txtL1.Text = L1 'L1
@@ -213,8 +213,8 @@ Public Class clsThongKe
                         fr.txtSL1.Text = SL1 'SL1
                         fr.txtL1.Text = L1 'L1
                         fr.txtD.Text = D 'D
-                        ' Shape 67 always shows 1 in the member-count box.
-                        fr.txtSLCK.Text = 1 'SLCK
+                        ' Shape 67 stores SL1 as 1, so SLA is the member count.
+                        fr.txtSLCK.Text = SLA 'SLCK
                 End Select
                 ' The form passes its results back through the SYS_* globals read below, not
                 ' through properties of fr.
@@ -417,6 +417,8 @@ Public Class clsThongKe
                     Dim A_1 As Integer
                     Dim A1_1 As Integer
                     Dim A2_1 As Integer
+                    Dim BUOC_1 As Integer
+                    Dim SV_1 As Integer
                     Dim DK_1 As Integer
                     Dim SL1_1 As Integer
                     Dim SLA_1 As Integer
@@ -445,6 +447,8 @@ Public Class clsThongKe
                         If Tag1 = "A" Then A_1 = Val(DT1)
                         If Tag1 = "A1" Then A1_1 = Val(DT1)
                         If Tag1 = "A2" Then A2_1 = Val(DT1)
+                        If Tag1 = "BUOC" Then BUOC_1 = Val(DT1)
+                        If Tag1 = "SV" Then SV_1 = Val(DT1)
                     Next
 
                     ' Same length table as the single-block path, with shape 0 also taking L2.
@@ -501,6 +505,8 @@ Public Class clsThongKe
                             L_11 = 4 * L_1 + 2 * M_1
                         Case 36
                             L_11 = L_1 + 2 * L_2 + 2 * M_1
+                        Case 67
+                            L_11 = ((D_1 ^ 2) * 9.869604401089358 + BUOC_1 ^ 2) ^ 0.5 * SV_1
 
                     End Select
 
@@ -824,6 +830,8 @@ Thoat:
                         End If
                     End If
 
+                    ' A diameter with no length gets no stock-bar count.
+                    If Dai_thep = "" Then GoTo Thoat1
                     Add_Text_L_SMText2_32(XT + 500 + 200 * (ct1 - 1), YT - 300, SO_TEP_12, 25, "LA.TEXT")
 Thoat1:
                     '------------------------------------------------------------------------

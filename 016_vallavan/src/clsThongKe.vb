@@ -206,9 +206,8 @@ Public Class clsThongKe
                             frm_edti.txtSL1.Text = s1
                             frm_edti.txtL1.Text = Buoc
                             frm_edti.txtD.Text = D
-                            ' Type 67 always has one member, and the count used later is SLCK
-                            ' alone.
-                            frm_edti.txtSLCK.Text = 1
+                            ' Type 67 stores SL1 as 1, so SLA is the member count (SLA = 1 x SLCK).
+                            frm_edti.txtSLCK.Text = SLA
                     End Select
                     Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(frm_edti)
                     ' An empty dialog response ends the command before anything is written.
@@ -347,7 +346,7 @@ Public Class clsThongKe
                         ' These are declared in the loop without an initialiser. In VB they keep
                         ' the previous block's value when a tag is missing. They are Int32, so
                         ' values like "12.5" are rounded.
-                        Dim dk_tk, Slact, SLA_tk, L1_tk, L2_tk, L3_tk, L4_tk, L5_tk, L6_tk, L7_tk, W_tk, R_tk, D_tk, H_tk, A_tk, A1_tk, A2_tk As Int32
+                        Dim dk_tk, Slact, SLA_tk, L1_tk, L2_tk, L3_tk, L4_tk, L5_tk, L6_tk, L7_tk, W_tk, R_tk, D_tk, H_tk, A_tk, A1_tk, A2_tk, BUOC_tk, SV_tk As Int32
                         For Each id As ObjectId In Col1
                             Dim acAttRef As AttributeReference = TryCast(Trans.GetObject(id, OpenMode.ForRead), AttributeReference)
                             Dim Ten1, Ten2 As String
@@ -370,6 +369,8 @@ Public Class clsThongKe
                             If Ten1 = "A" Then A_tk = Val(Ten2)
                             If Ten1 = "A1" Then A1_tk = Val(Ten2)
                             If Ten1 = "A2" Then A2_tk = Val(Ten2)
+                            If Ten1 = "BUOC" Then BUOC_tk = Val(Ten2)
+                            If Ten1 = "SV" Then SV_tk = Val(Ten2)
                         Next
                         ' Not reset per block either, so a shape number with no case here keeps
                         ' the previous block's length.
@@ -429,6 +430,8 @@ Public Class clsThongKe
                                 Daitt_tk = CDbl(4 * L1_tk + 2 * W_tk)
                             Case 36
                                 Daitt_tk = CDbl(L1_tk + 2 * L2_tk + 2 * W_tk)
+                            Case 67
+                                Daitt_tk = CDbl(Pow(D_tk ^ 2 * PI ^ 2 + BUOC_tk ^ 2, 0.5) * SV_tk)
                         End Select
                         ' Member count comes from the block's stored values before any override,
                         ' e.g. SLA 24 and SL1 4 give 6.
