@@ -11,15 +11,17 @@ Module emailapp
                             ByVal subject As String, _
                             ByVal body As String) As Boolean
         Try
-            Dim smtpClient As New SmtpClient()
+            Using smtpClient As New SmtpClient()
             smtpClient.Host = "smtp.gmail.com"
             smtpClient.Port = 587
             smtpClient.EnableSsl = True
             smtpClient.UseDefaultCredentials = False
             smtpClient.Credentials = New NetworkCredential(senderEmail, senderPassword)
-            Dim message As New MailMessage(senderEmail, recipientEmail, subject, body)
+            Using message As New MailMessage(senderEmail, recipientEmail, subject, body)
             message.IsBodyHtml = True
             smtpClient.Send(message)
+            End Using
+            End Using
             Return True
         Catch ex As Exception
             Return False

@@ -6,17 +6,19 @@ Module emailapp
 
     Public Function SendEmail(ByVal senderEmail As String, ByVal senderPassword As String, ByVal recipientEmail As String, ByVal subject As String, ByVal body As String) As Boolean
         Try
-            Dim smtpClient As New SmtpClient
+            Using smtpClient As New SmtpClient
             smtpClient.Host = "smtp.gmail.com"
             smtpClient.Port = 587
             smtpClient.EnableSsl = True
             smtpClient.UseDefaultCredentials = False
             smtpClient.Credentials = New System.Net.NetworkCredential(senderEmail, senderPassword)
 
-            Dim message = New MailMessage(senderEmail, recipientEmail, subject, body)
+            Using message As New MailMessage(senderEmail, recipientEmail, subject, body)
             message.IsBodyHtml = True
 
             smtpClient.Send(message)
+            End Using
+            End Using
             Return True
         Catch ex As Exception
             Return False
