@@ -16,6 +16,9 @@ Public Class excel_coc
         On Error Resume Next
         Dim Editor As Editor = Application.DocumentManager.MdiActiveDocument.Editor
         Dim pr As PromptSelectionResult = Editor.GetSelection()
+        If pr.Status <> PromptStatus.OK Then
+            Exit Sub
+        End If
 
         Dim sss As SelectionSet = pr.Value
         ' With nothing selected, the form stays open and shows the notice.
@@ -49,6 +52,9 @@ Public Class excel_coc
                                 ' Fields are separated by "^", and nine are read. The ninth (smdt)
                                 ' is used without scaling.
                                 Dim all_xd As String() = makeBlock1.Split("^")
+                                If all_xd.Length < 9 Then
+                                    Continue For
+                                End If
 
                                 ' Phục hồi dữ liệu
                                 Dim dcs As Decimal = CDbl(all_xd(0)) / 1000
@@ -162,7 +168,7 @@ Public Class excel_coc
     Private initialSize As System.Drawing.Size
 
     Private Sub pic_vallaVan_MouseEnter(sender As Object, e As EventArgs) Handles pic_vallaVan.MouseEnter
-        initialSize = Pic_facebook.Size
+        initialSize = pic_vallaVan.Size
         ' Grows the picture by 10% of its size. For 75x81 it adds 8x8, giving 83x89.
         pic_vallaVan.Size += New Size(pic_vallaVan.Width * 0.1, pic_vallaVan.Height * 0.1)
     End Sub
