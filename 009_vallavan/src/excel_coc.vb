@@ -88,7 +88,12 @@ Public Class excel_coc
 
                                 ' The template is copied over any existing file at the chosen
                                 ' path.
+                                Err.Clear()
                                 System.IO.File.Copy(path2, fDialog.FileName, True)
+                                If Err.Number <> 0 Then
+                                    MsgBox(Err.Description, MsgBoxStyle.Critical)
+                                    Exit Sub
+                                End If
                                 ' Save the current culture info object.
                                 Dim ci As Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
 

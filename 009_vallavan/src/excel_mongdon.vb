@@ -78,7 +78,12 @@ Public Class excel_mongdon
                                 Exit Sub
                             End If
                         End With
+                        Err.Clear()
                         File.Copy(fileCopy, saveDialog.FileName, True)
+                        If Err.Number <> 0 Then
+                            MsgBox(Err.Description, MsgBoxStyle.Critical)
+                            Exit Sub
+                        End If
 
                         'Tạo đối điều khiển với file excel
                         Dim oldCI As CultureInfo = Thread.CurrentThread.CurrentCulture
