@@ -86,7 +86,7 @@ Partial Public Class frm_MBKC
     Private Sub btn_Get_data_y_Click(sender As Object, e As EventArgs) Handles btn_Get_data_y.Click
         ' On an empty list this adds the origin row (spacing 0, distance 0), so the list is never
         ' empty when Relist_Axis_Y runs and its append branch is always taken.
-        THEM_TRUC_Y()
+        If Liv_Y.Items.Count = 0 Then THEM_TRUC_Y()
         Dim arrPoints_span_beam_DIM As New ArrayList
         Dim ptStart_span_beam_DIM As Point3d
         Dim ptEnd3_span_beam_DIM As Point3d
@@ -140,7 +140,7 @@ Partial Public Class frm_MBKC
     End Sub
 
     Private Sub btn_Get_data_x_Click(sender As Object, e As EventArgs) Handles btn_Get_data_x.Click
-        THEM_TRUC_X()
+        If Liv_X.Items.Count = 0 Then THEM_TRUC_X()
         Dim arrPoints_span_beam_DIM As New ArrayList
         Dim ptStart_span_beam_DIM As Point3d
         Dim ptEnd3_span_beam_DIM As Point3d
@@ -237,7 +237,7 @@ Partial Public Class frm_MBKC
                     Dim xInfo As Decimal = Int(xInfo2 - xInfo1)
                     Dim lvi As New ListViewItem((Liv_X.Items.Count + 1).ToString)
                     lvi.SubItems.Add(xInfo.ToString)
-                    Dim khoangcach As Integer = 0
+                    Dim khoangcach As Decimal = 0
                     Dim ix As Integer = 0
                     ' The running distance is rebuilt by summing column 1 of every existing row,
                     ' then adding the new span; spans 0, 3000 and a new 4500 give 7500. Text in
@@ -288,7 +288,7 @@ Partial Public Class frm_MBKC
 
                     lvi.SubItems.Add(xInfo.ToString)
 
-                    Dim khoangcach As Integer = 0
+                    Dim khoangcach As Decimal = 0
                     Dim ix As Integer = 0
                     For ix = 0 To Liv_Y.Items.Count - 1
                         khoangcach = khoangcach + Liv_Y.Items(ix).SubItems(1).Text
@@ -374,6 +374,7 @@ Partial Public Class frm_MBKC
     End Sub
 
     Private Sub btnSuaX_Click(sender As Object, e As EventArgs) Handles btnSuaX.Click
+        If Liv_X.FocusedItem Is Nothing OrElse Liv_X.FocusedItem.SubItems.Count < 6 Then Exit Sub
         Dim i As Integer = Liv_X.FocusedItem.Index
 
         Liv_X.Items(i).SubItems(1).Text = txt_kcX.Text.Trim()
@@ -423,9 +424,8 @@ Partial Public Class frm_MBKC
             If IsNumeric(txt_kcX.Text) Then
                 Dim lvi As New ListViewItem((Liv_X.Items.Count + 1).ToString)
                 lvi.SubItems.Add(txt_kcX.Text)
-                ' Stored as Integer, so fractional spacings are rounded in the distance column,
-                ' and totals beyond the Integer range overflow.
-                Dim khoangcach As Integer = 0
+                ' The distance is the sum of all spacings, fractions kept, as UpdateRowIndex gives it.
+                Dim khoangcach As Decimal = 0
                 Dim ix As Integer = 0
                 For ix = 0 To Liv_X.Items.Count - 1
                     khoangcach = khoangcach + Liv_X.Items(ix).SubItems(1).Text
@@ -460,10 +460,10 @@ Partial Public Class frm_MBKC
 
     Private Sub Liv_X_SelectedIndexChanged(sender As Object, e As EventArgs) Handles Liv_X.SelectedIndexChanged
         Dim lv = CType(sender, ListView)
-        Dim i As Integer = lv.FocusedItem.Index
+        Dim i As Integer = If(lv.FocusedItem Is Nothing, -1, lv.FocusedItem.Index)
         ' Fills the edit boxes from the focused row so that Sửa can write them back to the same
         ' index.
-        If (i >= 0) Then
+        If (i >= 0) AndAlso lv.Items(i).SubItems.Count > 5 Then
             txt_kcX.Text = lv.Items(i).SubItems(1).Text
             txt_BX.Text = lv.Items(i).SubItems(3).Text
             txt_HX.Text = lv.Items(i).SubItems(4).Text
@@ -475,6 +475,7 @@ Partial Public Class frm_MBKC
         Main()
     End Sub
     Private Sub btnSuaY_Click(sender As Object, e As EventArgs) Handles btnSuaY.Click
+        If Liv_Y.FocusedItem Is Nothing OrElse Liv_Y.FocusedItem.SubItems.Count < 6 Then Exit Sub
         Dim i As Integer = Liv_Y.FocusedItem.Index
         Liv_Y.Items(i).SubItems(1).Text = txt_kcY.Text.Trim()
         Liv_Y.Items(i).SubItems(3).Text = txt_BY.Text.Trim()
@@ -516,7 +517,7 @@ Partial Public Class frm_MBKC
             If IsNumeric(txt_kcY.Text) Then
                 Dim lvi As New ListViewItem((Liv_Y.Items.Count + 1).ToString)
                 lvi.SubItems.Add(txt_kcY.Text)
-                Dim khoangcach As Integer = 0
+                Dim khoangcach As Decimal = 0
                 Dim ix As Integer = 0
                 For ix = 0 To Liv_Y.Items.Count - 1
                     khoangcach = khoangcach + Liv_Y.Items(ix).SubItems(1).Text
@@ -534,8 +535,8 @@ Partial Public Class frm_MBKC
 
     Private Sub Liv_y_SelectedIndexChanged(sender As Object, e As EventArgs) Handles Liv_Y.SelectedIndexChanged
         Dim lv = CType(sender, ListView)
-        Dim i As Integer = lv.FocusedItem.Index
-        If (i >= 0) Then
+        Dim i As Integer = If(lv.FocusedItem Is Nothing, -1, lv.FocusedItem.Index)
+        If (i >= 0) AndAlso lv.Items(i).SubItems.Count > 5 Then
             txt_kcY.Text = lv.Items(i).SubItems(1).Text
             txt_BY.Text = lv.Items(i).SubItems(3).Text
             txt_HY.Text = lv.Items(i).SubItems(4).Text

@@ -78,4 +78,19 @@ Public Class GridPlanTests
         Assert.Equal(2, Ents(Of Hatch)().Where(Function(h) h.Layer = "LA.KHAC").Count())
     End Sub
 
+    ' Clicking the first row of the X axes (the origin, which holds no sizes) leaves the edit boxes as they
+    ' are, where reading its sizes failed.
+    <Fact>
+    Public Sub Clicking_the_origin_axis_row_leaves_the_edit_boxes()
+        Using frm As New frm_MBKC
+            frm.Show()
+            frm.Liv_X.Items.Clear()
+            frm.THEM_TRUC_X()
+            frm.txt_kcX.Text = "6000" : frm.THEM_TRUC_X()
+            frm.Liv_X.Items(0).Focused = True
+            frm.Liv_X.Items(0).Selected = True
+            Assert.Equal("6000", frm.txt_kcX.Text)
+        End Using
+    End Sub
+
 End Class
