@@ -16,10 +16,13 @@ Partial Public Class frm_MBKC
 
         ' A new bitmap is created on every redraw, sized to the control's current size, and the
         ' black fill in Main covers it fully before drawing.
+        If g IsNot Nothing Then g.Dispose()
+        Dim oldBmp As Image = pic.Image
         bmp = New Bitmap(pic.Width, pic.Height)
         g = Graphics.FromImage(bmp)
         g.SmoothingMode = SmoothingMode.AntiAlias
         pic.Image = bmp
+        If oldBmp IsNot Nothing Then oldBmp.Dispose()
 
     End Sub
 
@@ -130,7 +133,10 @@ Partial Public Class frm_MBKC
             Topalg = (PictureBox1.Height - sizeKhungY) / 2
             ' Ve khung mat bang
 
-            g.DrawRectangle(New Pen(Color.YellowGreen, 1), Leftalg + mox, Topalg + moy, sizeKhungX, sizeKhungY)
+            Dim penKhung As New Pen(Color.YellowGreen, 1)
+            Dim penTruc As New Pen(Color.YellowGreen, 2)
+            Dim penDuoi As New Pen(Color.CadetBlue, 1)
+            g.DrawRectangle(penKhung, Leftalg + mox, Topalg + moy, sizeKhungX, sizeKhungY)
 
 
             '==Ve cac duong duoi he truc X va vẽ he truc X
@@ -141,9 +147,9 @@ Partial Public Class frm_MBKC
                 For i = 0 To Liv_X.Items.Count - 1
                     ' duong duoi
 
-                    g.DrawLine(New Pen(Color.CadetBlue, 1), CInt(Leftalg + CDbl(Liv_X.Items(i).SubItems(2).Text) * u) + mox, CInt(PictureBox1.Height - Topalg) + moy, CInt(Leftalg + CDbl(Liv_X.Items(i).SubItems(2).Text) * u) + mox, CInt(PictureBox1.Height - Topalg + 50) + moy)
+                    g.DrawLine(penDuoi, CInt(Leftalg + CDbl(Liv_X.Items(i).SubItems(2).Text) * u) + mox, CInt(PictureBox1.Height - Topalg) + moy, CInt(Leftalg + CDbl(Liv_X.Items(i).SubItems(2).Text) * u) + mox, CInt(PictureBox1.Height - Topalg + 50) + moy)
                     '==Ve cac duong tu khung len X
-                    g.DrawLine(New Pen(Color.YellowGreen, 2), CInt(Leftalg + CDbl(Liv_X.Items(i).SubItems(2).Text) * u) + mox, CInt(Topalg) + moy, CInt(Leftalg + CDbl(Liv_X.Items(i).SubItems(2).Text) * u) + mox, CInt(PictureBox1.Height - Topalg) + moy)
+                    g.DrawLine(penTruc, CInt(Leftalg + CDbl(Liv_X.Items(i).SubItems(2).Text) * u) + mox, CInt(Topalg) + moy, CInt(Leftalg + CDbl(Liv_X.Items(i).SubItems(2).Text) * u) + mox, CInt(PictureBox1.Height - Topalg) + moy)
 
 
                     If i < Liv_X.Items.Count - 1 Then
@@ -166,7 +172,7 @@ Partial Public Class frm_MBKC
                     ' The circle's diameter is the larger text dimension plus 4 px, so the axis
                     ' name fits inside; the circle is centred on the axis line, 53 px below the
                     ' frame.
-                    g.DrawEllipse(New Pen(Color.YellowGreen, 1), CInt(Leftalg + CDbl(Liv_X.Items(i).SubItems(2).Text) * u - (Math.Max(Databim, Databi) + 4) / 2) + mox, CInt(PictureBox1.Height - Topalg + 53) + moy, Math.Max(Databim, Databi) + 4, Math.Max(Databim, Databi) + 4)
+                    g.DrawEllipse(penKhung, CInt(Leftalg + CDbl(Liv_X.Items(i).SubItems(2).Text) * u - (Math.Max(Databim, Databi) + 4) / 2) + mox, CInt(PictureBox1.Height - Topalg + 53) + moy, Math.Max(Databim, Databi) + 4, Math.Max(Databim, Databi) + 4)
                     g.DrawString(Liv_X.Items(i).Text, Liv_X.Font, System.Drawing.Brushes.Cyan, CSng(CInt(Leftalg + CDbl(Liv_X.Items(i).SubItems(2).Text) * u - Databim / 2) + mox), CSng(PictureBox1.Height - Topalg + 53 + (Math.Max(Databim, Databi) + 4 - Databi) / 2 + moy))
 
                 Next
@@ -175,8 +181,8 @@ Partial Public Class frm_MBKC
                 For i = 0 To Liv_Y.Items.Count - 1
                     ' Y coordinates are measured upward from the frame's bottom edge, so they are
                     ' subtracted from PictureBox1.Height - Topalg.
-                    g.DrawLine(New Pen(Color.CadetBlue, 1), CInt(Leftalg - 50) + mox, CInt(PictureBox1.Height - Topalg - CDbl(Liv_Y.Items(i).SubItems(2).Text) * u) + moy, CInt(Leftalg) + mox, CInt(PictureBox1.Height - Topalg - CDbl(Liv_Y.Items(i).SubItems(2).Text) * u) + moy)
-                    g.DrawLine(New Pen(Color.YellowGreen, 2), CInt(Leftalg) + mox, CInt(PictureBox1.Height - Topalg - CDbl(Liv_Y.Items(i).SubItems(2).Text) * u) + moy, CInt(PictureBox1.Width - Leftalg) + mox, CInt(PictureBox1.Height - Topalg - CDbl(Liv_Y.Items(i).SubItems(2).Text) * u) + moy)
+                    g.DrawLine(penDuoi, CInt(Leftalg - 50) + mox, CInt(PictureBox1.Height - Topalg - CDbl(Liv_Y.Items(i).SubItems(2).Text) * u) + moy, CInt(Leftalg) + mox, CInt(PictureBox1.Height - Topalg - CDbl(Liv_Y.Items(i).SubItems(2).Text) * u) + moy)
+                    g.DrawLine(penTruc, CInt(Leftalg) + mox, CInt(PictureBox1.Height - Topalg - CDbl(Liv_Y.Items(i).SubItems(2).Text) * u) + moy, CInt(PictureBox1.Width - Leftalg) + mox, CInt(PictureBox1.Height - Topalg - CDbl(Liv_Y.Items(i).SubItems(2).Text) * u) + moy)
 
                     If i < Liv_Y.Items.Count - 1 Then
                         g.DrawLine(pen, CInt(Leftalg - 40) + mox, CInt(PictureBox1.Height - Topalg - CDbl(Liv_Y.Items(i).SubItems(2).Text) * u) + moy, CInt(Leftalg - 40) + mox, CInt(PictureBox1.Height - Topalg - CDbl(Liv_Y.Items(i + 1).SubItems(2).Text) * u) + moy)
@@ -189,6 +195,7 @@ Partial Public Class frm_MBKC
                         strFormat.FormatFlags = StringFormatFlags.DirectionVertical
                         g.DrawString(Liv_Y.Items(i + 1).SubItems(1).Text, Liv_X.Font, System.Drawing.Brushes.Cyan, CSng(Leftalg - 40) + mox, CInt(PictureBox1.Height - Topalg - CDbl(Liv_Y.Items(i).SubItems(2).Text) * u) + _
                                         ((CInt(PictureBox1.Height - Topalg - CDbl(Liv_Y.Items(i + 1).SubItems(2).Text) * u) - CInt(PictureBox1.Height - Topalg - CDbl(Liv_Y.Items(i).SubItems(2).Text) * u)) - g.MeasureString(Liv_Y.Items(i + 1).SubItems(1).Text, Liv_Y.Font).Width) / 2 + moy, strFormat)
+                        strFormat.Dispose()
 
                     End If
 
@@ -201,12 +208,16 @@ Partial Public Class frm_MBKC
 
                     ' The Y axis circle sits 3 px left of the extension line that starts at
                     ' Leftalg - 50.
-                    g.DrawEllipse(New Pen(Color.YellowGreen, 1), CInt(Leftalg - 50) - 3 - CInt(Math.Max(Databim, Databi) + 4) + mox, CInt(PictureBox1.Height - Topalg - CDbl(Liv_Y.Items(i).SubItems(2).Text) * u - (Math.Max(Databim, Databi) + 4) / 2) + moy, Math.Max(Databim, Databi) + 4, Math.Max(Databim, Databi) + 4)
+                    g.DrawEllipse(penKhung, CInt(Leftalg - 50) - 3 - CInt(Math.Max(Databim, Databi) + 4) + mox, CInt(PictureBox1.Height - Topalg - CDbl(Liv_Y.Items(i).SubItems(2).Text) * u - (Math.Max(Databim, Databi) + 4) / 2) + moy, Math.Max(Databim, Databi) + 4, Math.Max(Databim, Databi) + 4)
                     g.DrawString(Liv_Y.Items(i).Text, Liv_Y.Font, System.Drawing.Brushes.Cyan, CSng(Leftalg - 50 - 3 - (Math.Max(Databim, Databi) + 4) + (Math.Max(Databim, Databi) + 4 - Databim) / 2 + mox), CSng(CInt(PictureBox1.Height - Topalg - CDbl(Liv_Y.Items(i).SubItems(2).Text) * u - (Math.Max(Databim, Databi) + 4) / 2) + ((Math.Max(Databim, Databi) + 4 - Databi) / 2 + moy)))
 
 
                 Next
             End If
+            pen.Dispose()
+            penKhung.Dispose()
+            penTruc.Dispose()
+            penDuoi.Dispose()
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
 
         End Try
@@ -294,8 +305,10 @@ Partial Public Class frm_MBKC
         Try
             If Liv_Y.Items.Count = 0 Then
                 MsgBox("Chưa nhập hệ trục theo phương Y!", MsgBoxStyle.Exclamation, "Thông báo")
+                Exit Sub
             ElseIf Liv_X.Items.Count = 0 Then
                 MsgBox("Chưa nhập hệ trục theo phương X!", MsgBoxStyle.Exclamation, "Thông báo")
+                Exit Sub
 
             Else
                 ' The form is hidden before GetPoint so the user can pick the insertion point in
@@ -316,9 +329,9 @@ Partial Public Class frm_MBKC
             End If
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             ' Only AutoCAD runtime exceptions are shown here; other exception types propagate.
-            MsgBox(ex, MsgBoxStyle.Exclamation, "Thông báo !")
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Thông báo !")
         End Try
-        ' This runs on every path, including after either validation message.
+        ' This runs after the drawing steps or an AutoCAD error, but not after a validation message.
         Me.Close()
     End Sub
 
