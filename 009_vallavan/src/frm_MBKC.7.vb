@@ -98,7 +98,7 @@ Partial Public Class frm_MBKC
                     Dim Delta_Z As Decimal = Int(z_Right - z_Left)
                     Dim Lvi1 As New ListViewItem(CStr(Liv_H.Items.Count + 1))
                     Lvi1.SubItems.Add(CStr(Delta_Z))
-                    Dim toadosan As Integer
+                    Dim toadosan As Decimal
                     toadosan = 0
                     For iRow As Integer = 0 To Liv_H.Items.Count - 1
                         toadosan = toadosan + CDbl(Liv_H.Items(iRow).SubItems(1).Text)
@@ -122,13 +122,18 @@ Partial Public Class frm_MBKC
         Dim vitri As Integer
         ' The focused row is edited, then levels are recalculated from it downward, since its
         ' height may have changed.
+        If Liv_H.FocusedItem Is Nothing Then Exit Sub
+        Dim cao As Decimal
+        If Not Decimal.TryParse(txt_Cao_Cot.Text.Trim, cao) Then Exit Sub
         vitri = Liv_H.FocusedItem.Index
 
         Liv_H.Items(vitri).SubItems(1).Text = txt_Cao_Cot.Text.Trim
-        Liv_H.Items(vitri).SubItems(3).Text = txt_X_Cot.Text.Trim
-        Liv_H.Items(vitri).SubItems(4).Text = txt_Y_Cot.Text.Trim
-        Liv_H.Items(vitri).SubItems(5).Text = txt_X1_Cot.Text.Trim
-        Liv_H.Items(vitri).SubItems(6).Text = txt_Y1_Cot.Text.Trim
+        If Liv_H.Items(vitri).SubItems.Count > 6 Then
+            Liv_H.Items(vitri).SubItems(3).Text = txt_X_Cot.Text.Trim
+            Liv_H.Items(vitri).SubItems(4).Text = txt_Y_Cot.Text.Trim
+            Liv_H.Items(vitri).SubItems(5).Text = txt_X1_Cot.Text.Trim
+            Liv_H.Items(vitri).SubItems(6).Text = txt_Y1_Cot.Text.Trim
+        End If
 
         Call UpdateRowIndex_H(vitri)
         Call Main1()
@@ -168,9 +173,9 @@ Partial Public Class frm_MBKC
             If IsNumeric(txt_Cao_Cot.Text) Then
                 Dim Lvi1 As New ListViewItem(CStr(Liv_H.Items.Count + 1))
                 Lvi1.SubItems.Add(txt_Cao_Cot.Text)
-                ' The level is summed in an Integer, so every partial sum is rounded to even.
-                ' Existing heights 0 and 1.5 plus a new 1.5 give 0, then 2, then 4 rather than 3.
-                Dim toadosan As Integer
+                ' The level is the sum of all existing heights plus the new one.
+                ' Existing heights 0 and 1.5 plus a new 1.5 give 3.
+                Dim toadosan As Decimal
                 toadosan = 0
                 For iRow As Integer = 0 To Liv_H.Items.Count - 1
                     toadosan = toadosan + CDbl(Liv_H.Items(iRow).SubItems(1).Text)
@@ -188,14 +193,17 @@ Partial Public Class frm_MBKC
     Private Sub Liv_H_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Liv_H.SelectedIndexChanged
         Dim lst As ListView = CType(sender, ListView)
         ' Column 2, the level, is not copied because it is derived from the heights.
+        If lst.FocusedItem Is Nothing Then Exit Sub
         Dim STT1 As Integer = lst.FocusedItem.Index
 
         If STT1 >= 0 Then
             txt_Cao_Cot.Text = lst.Items(STT1).SubItems(1).Text
-            txt_X_Cot.Text = lst.Items(STT1).SubItems(3).Text
-            txt_Y_Cot.Text = lst.Items(STT1).SubItems(4).Text
-            txt_X1_Cot.Text = lst.Items(STT1).SubItems(5).Text
-            txt_Y1_Cot.Text = lst.Items(STT1).SubItems(6).Text
+            If lst.Items(STT1).SubItems.Count > 6 Then
+                txt_X_Cot.Text = lst.Items(STT1).SubItems(3).Text
+                txt_Y_Cot.Text = lst.Items(STT1).SubItems(4).Text
+                txt_X1_Cot.Text = lst.Items(STT1).SubItems(5).Text
+                txt_Y1_Cot.Text = lst.Items(STT1).SubItems(6).Text
+            End If
         End If
     End Sub
     ''' <summary>
