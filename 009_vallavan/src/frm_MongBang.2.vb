@@ -217,7 +217,7 @@ Partial Public Class frm_MongBang
         Addtext(pt.X + Bm - B1 - BD / 2 - 230 - 80, pt.Y + HD + 115 + 15 - 50, 70, "3", "LA.TEXT", 0.7)
         AddCircle(pt.X + Bm - B1 - BD / 2 - 230 - 70, pt.Y + HD + 115, 70, "LA.KHAC")
         '---------------------------------------------------------------------------------------
-        If SL_3_1 = 4 Or SL_3_1 = 5 And SL_4_1 = 4 Or SL_4_1 = 5 Then
+        If (SL_3_1 = 4 Or SL_3_1 = 5) And (SL_4_1 = 4 Or SL_4_1 = 5) Then
             Dim TGD3 As Double = 30
             Dim P1_1 As Double = Bm - B1 - BD / 2 + TGD2
             Dim P1_2 As Double = 2 * TGD2
@@ -259,7 +259,7 @@ Partial Public Class frm_MongBang
             AddPolylinedai(pt.X + P2_1, pt.Y + P2_2, pt.X + P2_3, pt.Y + P2_4, pt.X + P2_5, pt.Y + P2_6, pt.X + P2_7, pt.Y + P2_8, pt.X + P2_9, pt.Y + P2_10, pt.X + P2_11, pt.Y + P2_12, pt.X + P2_13, pt.Y + P2_14, pt.X + P2_15, pt.Y + P2_16, "LA.TD", 2, -(TGD4 / 3.4142) / (TGD4 / 1.4142))
             AddLeader3(pt.X + Bm - B1 + BD / 2 - TGD2 - Ltang, pt.Y + HD - 200, pt.X + Bm - B1 + BD / 2 - TGD2, pt.Y + HD - 200, pt.X + Bm - B1 + BD / 2 + 270, pt.Y + HD - 200, "LA.DIM")
         End If
-        If SL_3_1 = 6 Or SL_3_1 = 7 And SL_4_1 = 6 Or SL_4_1 = 7 Then
+        If (SL_3_1 = 6 Or SL_3_1 = 7) And (SL_4_1 = 6 Or SL_4_1 = 7) Then
             Dim TGD5 As Double = 30
             Dim P3_1 As Double = Bm - B1 - BD / 2 + TGD2
             Dim P3_2 As Double = 2 * TGD2
@@ -566,14 +566,14 @@ Partial Public Class frm_MongBang
 
         ' This must stay the same expression as the drawing test above. It narrows the stirrup by
         ' one bar spacing and doubles the count, because each spacing A_5 then holds two stirrups.
-        If SL_3_1 = 4 Or SL_3_1 = 5 And SL_4_1 = 4 Or SL_4_1 = 5 Then
+        If (SL_3_1 = 4 Or SL_3_1 = 5) And (SL_4_1 = 4 Or SL_4_1 = 5) Then
             MOP3 = BD - 50 - Ltang
             RR = Math.Round(Lm / (A_5), 0) * 2
         End If
 
         ' Same as above, but with a two-spacing overlap. Keep this test in line with the matching
         ' drawing test.
-        If SL_3_1 = 6 Or SL_3_1 = 7 And SL_4_1 = 6 Or SL_4_1 = 7 Then
+        If (SL_3_1 = 6 Or SL_3_1 = 7) And (SL_4_1 = 6 Or SL_4_1 = 7) Then
             MOP3 = BD - 50 - (2 * Ltang)
             RR = Math.Round(Lm / (A_5), 0) * 2
         End If
@@ -934,7 +934,7 @@ Partial Public Class frm_MongBang
             End If
             '__________________________________________________________________
             'thep doc giua
-            If y <> chieudai_MB And x >= 1800 Then
+            If y <> chieudai_MB AndAlso CInt(Liv_MB.Items(k + 1).SubItems(1).Text) >= 1800 Then
                 For j As Integer = -1 To 1
                     VeDoanThang(Liv_MB.Items(k + 1).SubItems(1).Text / 2 + 200 * j, 55, Liv_MB.Items(k + 1).SubItems(1).Text / 2 + 200 * j, HD - 55, "LA.TD", TTCOLD_X + iX, TTCOLD_Y)
                 Next j

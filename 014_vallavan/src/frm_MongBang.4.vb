@@ -175,7 +175,7 @@ Partial Public Class frm_MongBang
         AddCircle(pt.X + Bm - B1 - BD / 2 - 230 - 70, pt.Y + HD + 115, 70, "LA.KHAC")
 
         'Đai trong khi có 4 hoặc 5 thanh
-        If SL_3_1 = 4 Or SL_3_1 = 5 And SL_4_1 = 4 Or SL_4_1 = 5 Then
+        If (SL_3_1 = 4 Or SL_3_1 = 5) And (SL_4_1 = 4 Or SL_4_1 = 5) Then
             Dim hs1 As Double = 30
             Dim x11 As Double = Bm - B1 - BD / 2 + b
             Dim y11 As Double = 2 * b
@@ -222,7 +222,7 @@ Partial Public Class frm_MongBang
         End If
 
         'Đai trong khi có 6 hoặc 7 thanh
-        If SL_3_1 = 6 Or SL_3_1 = 7 And SL_4_1 = 6 Or SL_4_1 = 7 Then
+        If (SL_3_1 = 6 Or SL_3_1 = 7) And (SL_4_1 = 6 Or SL_4_1 = 7) Then
             Dim hs3 As Double = 30
             Dim x1111 As Double = Bm - B1 - BD / 2 + b
             Dim y1111 As Double = 2 * b
@@ -465,11 +465,11 @@ Partial Public Class frm_MongBang
         ' Keep these tests identical to the ones that guard the inner stirrups in the section. The
         ' schedule then narrows the stirrup by the same kc and doubles the count to match what is
         ' drawn.
-        If SL_3_1 = 4 Or SL_3_1 = 5 And SL_4_1 = 4 Or SL_4_1 = 5 Then
+        If (SL_3_1 = 4 Or SL_3_1 = 5) And (SL_4_1 = 4 Or SL_4_1 = 5) Then
             GT_to_mong_5_dai = BD - 50 - kc
             S_to_mong_5 = Math.Round(Lm / A_5, 0) * 2  'Trường hợp dùng hai đai cho móng
         End If
-        If SL_3_1 = 6 Or SL_3_1 = 7 And SL_4_1 = 6 Or SL_4_1 = 7 Then
+        If (SL_3_1 = 6 Or SL_3_1 = 7) And (SL_4_1 = 6 Or SL_4_1 = 7) Then
             GT_to_mong_5_dai = BD - 50 - 2 * kc
             S_to_mong_5 = Math.Round(Lm / A_5, 0) * 2
         End If
@@ -761,7 +761,7 @@ Partial Public Class frm_MongBang
             End If
             'Vẽ gạch phía bên trên móng
 
-            If Chieu_Rong <> LmDai And CDhienco >= 1800 Then
+            If Chieu_Rong <> LmDai AndAlso CInt(Liv_MB.Items(ii + 1).SubItems.Item(1).Text) >= 1800 Then
                 For xx As Integer = -1 To 1
                     VeDoanThang(Liv_MB.Items(ii + 1).SubItems.Item(1).Text / 2 + 200 * xx, 55, Liv_MB.Items(ii + 1).SubItems.Item(1).Text / 2 + 200 * xx, HD - 55, "LA.TD", pX_BangNK + CCuoiMong, pY_BangNK)
                 Next

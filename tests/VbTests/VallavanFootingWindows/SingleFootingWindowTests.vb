@@ -181,4 +181,49 @@ Public Class SingleFootingWindowTests
         Dim bar1 = Ents(Of BlockReference)().Select(Function(b) Atts(b)).First(Function(a) a.ContainsKey("SH") AndAlso a("SH") = "1")
         Assert.Equal("1550", bar1("L2"))
     End Sub
+
+    ' DRAWMONGBANG11 on axes A, B and C at 0, 1000 and 7000: the long span B-C after the short one gets its
+    ' three middle stirrups in the long section, at its middle 200 apart (the test is on the span they go in).
+    <Fact>
+    Public Sub DRAWMONGBANG11_puts_the_middle_stirrups_in_a_long_span_after_a_short_one()
+        Ui.OnShown(Of frm_MongBang)(
+            Sub(f)
+                f.mc_thuong.Checked = True
+                f.Thong_thuong.Checked = True
+                For Each kv In {({"txtTenCauKien", "MB2"}), ({"txtB", "1600"}), ({"txtBD", "400"}), ({"txt_phu_mc_mb", "800"}), ({"txtH1", "300"}),
+                                ({"txtH2", "200"}), ({"txtHD", "900"}), ({"txt_TrucMB", "A"}), ({"txt_RongCotMB", "300"})}
+                    Ui.Ctl(f, kv(0)).Text = kv(1)
+                Next
+                For Each span In {"0", "1000", "6000"}
+                    f.txt_KhoangCach.Text = span
+                    Ui.Click(f.btn_ThemTrucMB)
+                Next
+                Host.AddAnswers({"0,0"})
+                Ui.Click(f.btnVe)
+            End Sub)
+        Call New frm_MongBang().Ve_Mong_Bang()
+
+        ' The long section stands left of the picked point; its axes are the dash-dot verticals there.
+        Dim axes = Ents(Of Line)().Where(Function(l) l.Layer = "LA.DUT" AndAlso l.StartPoint.X = l.EndPoint.X AndAlso l.StartPoint.X < 0).
+            Select(Function(l) l.StartPoint.X).Distinct().OrderBy(Function(x) x).ToList()
+        Assert.Equal(3, axes.Count)
+        Dim middle = (axes(1) + axes(2)) / 2
+        Dim stirrups = Ents(Of Line)().Where(Function(l) l.Layer = "LA.TD" AndAlso l.StartPoint.X = l.EndPoint.X AndAlso l.StartPoint.Y = 55 AndAlso
+                                                 Math.Abs(l.StartPoint.X - middle) <= 200).Select(Function(l) l.StartPoint.X - middle).OrderBy(Function(x) x)
+        Assert.Equal({-200.0, 0.0, 200.0}, stirrups)
+    End Sub
+
+    ' The strip footing window's preview, with both overhangs 0: adding the first axis (at 0) draws an empty
+    ' sketch rather than failing on a zero length.
+    <Fact>
+    Public Sub Strip_footing_window_adds_a_first_axis_with_no_overhangs()
+        Using f As New frm_MongBang()
+            f.txt_Trai.Text = "0"
+            f.txt_Phai.Text = "0"
+            f.txt_TrucMB.Text = "A"
+            f.txt_KhoangCach.Text = "0"
+            Ui.Click(f.btn_ThemTrucMB)
+            Assert.Equal(1, f.Liv_MB.Items.Count)
+        End Using
+    End Sub
 End Class
