@@ -304,7 +304,7 @@ Partial Public Class frm_MongBang
         ptOptions.Message = ("" & vbLf & "Chọn điểm đầu(Pick the start point): ")
         res = doc.Editor.GetPoint(ptOptions)
         Dim ptStart As Point3d = res.Value
-        If res.Status = PromptStatus.Cancel Then Exit Sub
+        If res.Status <> PromptStatus.OK Then Me.Show() : Exit Sub
         ' Yêu cầu nhập điểm thứ hai từ người dùng
         ptOptions.Message = ("" & vbLf & "Chọn điểm kết thúc(Pick the end point): ")
         ' With the first point as base point, a rubber-band line follows the cursor while the
@@ -313,7 +313,7 @@ Partial Public Class frm_MongBang
         ptOptions.BasePoint = ptStart
         res = doc.Editor.GetPoint(ptOptions)
         Dim ptEnd As Point3d = res.Value
-        If res.Status = PromptStatus.Cancel Then Exit Sub
+        If res.Status <> PromptStatus.OK Then Me.Show() : Exit Sub
         Using acTrans As Transaction = db.TransactionManager.StartTransaction()
             Dim bt As BlockTable
             Dim btr As BlockTableRecord
