@@ -74,10 +74,11 @@ Partial Public Class frm_MongBang
                 l = Val(txt_Trai.Text) + Val(txt_Phai.Text) + Val(Liv_MB.Items(Liv_MB.Items.Count - 1).SubItems.Item(2).Text)
                 ' Pixels per drawing unit. With a 600 px picture, overhangs of 1000 and a last
                 ' offset of 6000: 500 / 8000 = 0.0625.
+                If l = 0 Then Exit Sub
                 nhom = widthPic / l * k
-                ' Heights use the same scale, so the sketch is not distorted. With the numbers
-                ' above, the full height of 1200 units becomes 75 px.
-                ti_le_nhom = nhom
+                ' Heights use the same scale, so the sketch is not distorted, unless that would not
+                ' fit heightPic. With the numbers above, the full height of 1200 units becomes 75 px.
+                ti_le_nhom = Math.Min(nhom, heightPic / (h0 + h1 + h2 + h3))
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
             End Try
             ''**************duong ke nam ngang ben duoi men dam
