@@ -19,6 +19,7 @@ Partial Public Class main_thang
         ' ShowModalDialog blocks the command until the dialog closes, and btnVe_Click runs while
         ' it is open.
         Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(myform)
+        myform.Dispose()
     End Sub
     Private Sub btnVe_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnVe.Click
         ' The two setup calls run before Ve_Thang_Bo on every click, including repeated draws from

@@ -21,6 +21,7 @@ Partial Public Class main_thang
         ' This blocks until the dialog closes and parents it to the AutoCAD main window, which
         ' keeps it modal to the editor.
         Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(frm)
+        frm.Dispose()
 
     End Sub
 End Class

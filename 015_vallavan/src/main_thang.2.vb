@@ -31,6 +31,7 @@ Partial Public Class main_thang
     <CommandMethod("VCT_SXCAD")> Public Sub VeThang()
         Dim frm As New main_thang
         Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(frm)
+        frm.Dispose()
 
     End Sub
 

@@ -13,6 +13,7 @@ Partial Public Class main_thang
     <CommandMethod("VCT_VALLAVAN")> Public Sub VeThang()
         Dim frm As New main_thang
         Application.ShowModalDialog(frm)
+        frm.Dispose()
     End Sub
 
     Private Sub btnVe_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnVe.Click
