@@ -402,16 +402,16 @@ Partial Module mdl1
         For i = 1 To Stirrup_Info.G_Sub_Nx
             Dim tmp As STIRRUP_INFOc = Data_Column_Stirrup_X_List(Col_ID, Story_ID, i)
             If tmp.B_Type = 2 Then
-                If doingSquare And has_StirrupY_02 Then MyLavel -= 2
+                If doingSquare And has_StirrupY_02 And Not has_StirrupX_02 Then MyLavel -= 2
                 Data_Column_Stirrup_X_List(Col_ID, Story_ID, i).A_Label = MyLavel
                 has_StirrupX_02 = True
             End If
         Next
         If has_StirrupX_02 Then MyLavel += 1
+        If doingSquare And Not has_StirrupX_02 Then MyLavel -= 1
         For i = 1 To Stirrup_Info.G_Sub_Nx
             Dim tmp As STIRRUP_INFOc = Data_Column_Stirrup_X_List(Col_ID, Story_ID, i)
             If tmp.B_Type = 1 Then
-                If doingSquare And Not has_StirrupX_02 Then MyLavel -= 1
                 Data_Column_Stirrup_X_List(Col_ID, Story_ID, i).A_Label = MyLavel
             End If
         Next
@@ -1220,7 +1220,7 @@ Partial Module mdl1
                     If TK_story_ID = Data_Story_Num Then
                         NewCuoi = True
                     Else
-                        If Not Data_Column_Properties_List(Col_ID, Gs_id + 1).A_Exist Then NewCuoi = True
+                        If Return_Story_Group_ID_by_Story_ID(TK_story_ID + 1) <> Gs_id AndAlso Not Data_Column_Properties_List(Col_ID, Gs_id + 1).A_Exist Then NewCuoi = True
                     End If
                     Dim H1, H2, H3 As Decimal
                     Dim sF1 As Decimal

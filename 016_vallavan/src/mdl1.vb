@@ -543,7 +543,7 @@ Thoat_Tang_De_Ve_Cuoi:
                 ' In a square section, X stirrups reuse the Y labels. With one tie and one closed
                 ' stirrup per direction, a non-square section gives 4, 5, 6, 7, while a square one
                 ' gives 4, 5, 4, 5.
-                If Chk_Stt_Cx_Equal_Cy Then
+                If Chk_Stt_Cx_Equal_Cy And Not Chk_Stt_XR Then
                     If Chk_Stt_R Then A_label -= 2
                 End If
                 Data_Column_Stirrup_X_List(Col_ID, Story_ID, i).A_Label = A_label
@@ -551,12 +551,10 @@ Thoat_Tang_De_Ve_Cuoi:
             End If
         Next i
         If (Chk_Stt_XR) Then A_label += 1
+        If Chk_Stt_Cx_Equal_Cy And Not Chk_Stt_XR Then A_label -= 1
         For i = 1 To StrInfo.G_Sub_Nx
             Dim Str_Info_X As STIRRUP_INFOc = Data_Column_Stirrup_X_List(Col_ID, Story_ID, i)
             If Str_Info_X.B_Type = 1 Then
-                If Chk_Stt_Cx_Equal_Cy Then
-                    If Not Chk_Stt_XR Then A_label -= 1
-                End If
                 Data_Column_Stirrup_X_List(Col_ID, Story_ID, i).A_Label = A_label
             End If
         Next i
@@ -1299,7 +1297,7 @@ Thoat_Tang_De_Ve_Cuoi:
                     If Return_Story_Group_ID_by_Story_ID(j) <> Return_Story_Group_ID_by_Story_ID(j - 1) Then GiF = True
                     ' GeF marks the last story of this column run. Either the building ends, or
                     ' the column does not exist in the next group.
-                    If j = Data_Story_Num Then GeF = True Else If Not Data_Column_Properties_List(i, Gi_index + 1).A_Exist Then GeF = True
+                    If j = Data_Story_Num Then GeF = True Else If Return_Story_Group_ID_by_Story_ID(j + 1) <> Gi_index AndAlso Not Data_Column_Properties_List(i, Gi_index + 1).A_Exist Then GeF = True
 
                     Dim Height_GT As Decimal = Data_Story_List(j - 1).B_Height, Height_Gi As Decimal = Data_Story_List(j).B_Height
                     If j < Data_Story_Num Then

@@ -592,9 +592,8 @@ Find_End_Story_GroupID:
             If Stirrup.B_Type = 2 Then
                 ' On a square section the X ties reuse the Y numbers. With all four kinds present
                 ' the marks are: Y edge 4, Y middle 5, X edge 4 (after the minus 2), X middle 5. A
-                ' non-square section gets 4, 5, 6, 7. The decrement sits inside the loop, so it
-                ' applies once per matching X entry.
-                If Cot_Vuong_Goc And DateSub_Ny_Exist Then
+                ' non-square section gets 4, 5, 6, 7. The decrement applies to the first X edge tie only.
+                If Cot_Vuong_Goc And DateSub_Ny_Exist And Not Stirrup_Main_NoDoc_Exist Then
                     Bat_Dau_Danh_So_ID = Bat_Dau_Danh_So_ID - 2
                 End If
 
@@ -605,17 +604,17 @@ Find_End_Story_GroupID:
         If Stirrup_Main_NoDoc_Exist Then
             Bat_Dau_Danh_So_ID = Bat_Dau_Danh_So_ID + 1
         End If
+        ' On a square section with no X edge tie, the X middle ties step back one so they
+        ' share the number of the last Y kind.
+        If Cot_Vuong_Goc And Not Stirrup_Main_NoDoc_Exist Then
+            Bat_Dau_Danh_So_ID = Bat_Dau_Danh_So_ID - 1
+        End If
 
         For Sub_Nx_ID = 1 To Stirrup_Com.G_Sub_Nx
 
             Stirrup = Data_Column_Stirrup_X_List(Col_ID, Story_ID, Sub_Nx_ID)
 
             If Stirrup.B_Type = 1 Then
-                ' On a square section with no X edge tie, the X middle tie steps back one so it
-                ' shares the number of the last Y kind.
-                If Cot_Vuong_Goc And Not Stirrup_Main_NoDoc_Exist Then
-                    Bat_Dau_Danh_So_ID = Bat_Dau_Danh_So_ID - 1
-                End If
                 Data_Column_Stirrup_X_List(Col_ID, Story_ID, Sub_Nx_ID).A_Label = Bat_Dau_Danh_So_ID
 
             End If

@@ -39,7 +39,7 @@ Module mdlThongKe
                 If i2 = Data_Story_Num Then
                     End_Story = True
                 Else
-                    If Data_Column_Properties_List(i1, GStory_ID + 1).A_Exist = False Then End_Story = True
+                    If Return_Story_Group_ID_by_Story_ID(i2 + 1) <> GStory_ID AndAlso Data_Column_Properties_List(i1, GStory_ID + 1).A_Exist = False Then End_Story = True
                 End If
                 Dim H_Storya As Decimal
                 Dim H_Story1 As Decimal

@@ -403,17 +403,17 @@ LBD:
         For I = 1 To STirrup.G_Sub_Nx
             Dim Data_S As STIRRUP_INFO = Data_Column_Stirrup_X_List(Col_ID, Story_ID, I)
             If (Data_S.B_Type = 2) Then
-                If (ChecknB_SquareSection And ChecknA_Mai) Then Label = Label - 2
+                If (ChecknB_SquareSection And ChecknA_Mai And Not ChecknA_Phu) Then Label = Label - 2
                 Data_Column_Stirrup_X_List(Col_ID, Story_ID, I).A_Label = Label
                 ChecknA_Phu = True
             End If
         Next
         If (ChecknA_Phu) Then Label = Label + 1
+        If (ChecknB_SquareSection And ChecknA_Phu = False) Then Label = Label - 1
         '----GAN NHAN X LE
         For I = 1 To STirrup.G_Sub_Nx
             Dim Data_S As STIRRUP_INFO = Data_Column_Stirrup_X_List(Col_ID, Story_ID, I)
             If (Data_S.B_Type = 1) Then
-                If (ChecknB_SquareSection And ChecknA_Phu = False) Then Label = Label - 1
                 Data_Column_Stirrup_X_List(Col_ID, Story_ID, I).A_Label = Label
             End If
         Next

@@ -29,7 +29,7 @@ Namespace Ve_Cot
 
 						' Group neighbours are read at i - 1 and i + 1, and story height at j - 1,
 						' so Data_Column_Properties_List and Data_Story_List need a slot 0. The
-						' end check below looks at the next group, not the next story.
+						' end check below ends the run only where the next story starts a group without this column.
 						If Not (Data_Column_Properties_List(c, i - 1).A_Exist) Then
 							CO_THEM_MOI_NUT_TOI_DAU_CA_NHOM = True
 						End If
@@ -42,7 +42,7 @@ Namespace Ve_Cot
 							CO_THEM_MOI_NUT_TOI_CUOI_CA_NHOM = True
 						Else
 							' khong phai la nut tren cung
-							If Not (Data_Column_Properties_List(c, i + 1).A_Exist) Then CO_THEM_MOI_NUT_TOI_CUOI_CA_NHOM = True
+							If Return_Story_Group_ID_by_Story_ID(j + 1) <> i AndAlso Not (Data_Column_Properties_List(c, i + 1).A_Exist) Then CO_THEM_MOI_NUT_TOI_CUOI_CA_NHOM = True
 						End If
 
 						Dim HSUP_THIS_STORY, HSUP_NEXT_STORY, HSUP_PREV_STORY As Decimal
@@ -416,7 +416,7 @@ Namespace Ve_Cot
 							CO_THEM_MOI_NUT_TOI_CUOI_CA_NHOM = True
 						Else
 							' khong phai la nut tren cung
-							If Not (Data_Column_Properties_List(c, i + 1).A_Exist) Then CO_THEM_MOI_NUT_TOI_CUOI_CA_NHOM = True
+							If Return_Story_Group_ID_by_Story_ID(j + 1) <> i AndAlso Not (Data_Column_Properties_List(c, i + 1).A_Exist) Then CO_THEM_MOI_NUT_TOI_CUOI_CA_NHOM = True
 						End If
 
 						Dim HSUP_THIS_STORY, HSUP_NEXT_STORY, HSUP_PREV_STORY As Decimal
