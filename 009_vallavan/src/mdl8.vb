@@ -76,7 +76,9 @@ Public Sub rcc_draw()
         End With
 
         ' Only Cancel stops here; any other dialog result goes on to the drawing step.
-        If frmMainc.ShowDialog = System.Windows.Forms.DialogResult.Cancel Then GoTo LBL_NEXT_LINE
+        Dim dlgResult As System.Windows.Forms.DialogResult = frmMainc.ShowDialog
+        frmMainc.Dispose()
+        If dlgResult = System.Windows.Forms.DialogResult.Cancel Then GoTo LBL_NEXT_LINE
         ' tinh bat vao
         Select Case mdl6.SYS_Kieu_The_Hien_Mat_Dung
             ' Only the splice length is set for this style. SYS_Vi_Tri_Noi_Thep and
@@ -256,7 +258,6 @@ Public Shared Sub EX_ccb()
                             str_L1 = 2 & "*(" & L15_m & "*(" & L16_m & "+" & L17_m & ")+" & L18_m & "*(" & L19_m & "+" & L20_m & ")+" & L21_m & "*(" & L22_m & "+" & L23_m & ")) = " & Round(2 * (L15_m * (L16_m + L17_m) + L18_m * (L19_m + L20_m) + L21_m * (L22_m + L23_m)), 3)
                             str_L2 = Round(2 * (L15_m * (L16_m + L17_m) + L18_m * (L19_m + L20_m) + L21_m * (L22_m + L23_m)), 3)
 
-                            MsgBox(L15_m & "^" & L18_m & "^" & L21_m)
                         ElseIf n_cot = 4 Then
                             Dim L24_m As Decimal = CDbl(str_arr(2)) / 1000
                             Dim L25_m As Decimal = CDbl(str_arr(3)) / 1000

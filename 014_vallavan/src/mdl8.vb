@@ -53,7 +53,9 @@ Public Class mdl8
         End With
 
         '2) Interface active
-        If frmM.ShowDialog() = Windows.Forms.DialogResult.Cancel Then GoTo L0
+        Dim dlgResult As Windows.Forms.DialogResult = frmM.ShowDialog()
+        frmM.Dispose()
+        If dlgResult = Windows.Forms.DialogResult.Cancel Then GoTo L0
         ' Only types 1 and 2 draw. Any other value draws nothing but still resets CECOLOR.
         Select Case SYS_Kieu_The_Hien_Mat_Dung
             Case 1

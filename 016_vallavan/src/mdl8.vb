@@ -63,6 +63,7 @@ Public Class mdl8
                 If .Items.Count > 0 Then .SelectedIndex = 0
             End With
             Dim Main_Form_Result As DialogResult = frmMain.ShowDialog
+            frmMain.Dispose()
             If Main_Form_Result = DialogResult.Cancel Then GoTo Buoc_Ket_Thuc
 
             ' Any other style value draws nothing.
