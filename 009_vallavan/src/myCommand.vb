@@ -248,6 +248,7 @@ GET_OUT:
         ' picked next. The copied beams therefore keep their position relative to axis 1.
         Dim Pmr As New Point3d(BB_Axis_Line_List(1).A_X, BB_Axis_Line_List(1).C_Ymax, 0)
         Dim Pic As Point3d = Get_Point("Chọn điểm chèn: ")
+        If SYS_GET_OUT Then GoTo GET_OUT
         Dim DAM_Copied As New ArrayList
         ' The mirror step works on the copies collected in DAM_Copied and leaves the original
         ' selection unchanged.
@@ -282,6 +283,8 @@ GET_OUT:
                 acApp.ShowAlertDialog("Không có đối tượng nào được chọn!")
                 GoTo GET_OUT
             End If
+        Else
+            GoTo GET_OUT
         End If
         ' Section names are renumbered starting from this integer.
         _Start_Text = Get_Integer("Nhập tên mặt cắt bắt đầu: ")

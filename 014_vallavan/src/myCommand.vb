@@ -235,6 +235,7 @@ Public Sub Break_Neam_Mirror()
                         ' then runs from this point to the picked insertion point.
                         Dim Line_Org As Point3d = New Point3d(CDbl(molBreakBeam.BB_Axis_Line_List(1).A_X), CDbl(molBreakBeam.BB_Axis_Line_List(1).C_Ymax), 0)
                         Dim Line_Dest As Point3d = molDraw_ORG.Get_Point("Chọn điểm chèn: ")
+                        If molSYS_VAR.SYS_GET_OUT Then Exit Sub
                         Dim Copyed_ObjectIDs As New ArrayList
                         molBreakBeam.BB_Copy_Objects(molBreakBeam.BB_acSSet, Copyed_ObjectIDs, Line_Org, Line_Dest)
 
@@ -268,6 +269,8 @@ Public Sub Break_Neam_Mirror()
                     Core.Application.ShowAlertDialog("Không có đối tượng nào được chọn!")
                     vKhong_Co_Doi_Tuong = True
                 End If
+            Else
+                vKhong_Co_Doi_Tuong = True
             End If
             ' Only an OK selection with zero objects sets the flag. Otherwise the start number is
             ' asked for.

@@ -325,6 +325,7 @@ Public Class myCommand
                         ' its C_Ymax, to the picked point.
                         PT1 = New Point3d(BB_Axis_Line_List(1).A_X, BB_Axis_Line_List(1).C_Ymax, 0)
                         PT2 = Get_Point("Chọn điểm chèn: ")
+                        If SYS_GET_OUT Then Exit Sub
 
                         '2.4. Chép đổi tượng sang bên phải
                         Dim BM_acSSet As New ArrayList

@@ -76,6 +76,17 @@ Partial Public Class BeamsTests
         CutRightOfAxis2(added)
     End Sub
 
+    ' BreakBeamMirror_1 cancelled at the insertion point: nothing is copied or cut.
+    <Fact>
+    Public Sub Beam_mirror_cancelled_at_the_insertion_point_adds_nothing()
+        Dim added = OnDrawnBeam(
+            Sub(drawn)
+                Host.AddAnswers(Window(drawn).Concat({"esc"}))
+                Call New myCommand().Break_Neam_Mirror()
+            End Sub)
+        Assert.Empty(added)
+    End Sub
+
     ' The copy (axis 1 at X 0) is cut right of axis 2 (3900): its bars, exploded into lines, end at the
     ' break line, the break length (6 x the drawing scale) past the support face (4010), beside which
     ' the labels read the bars as drawn: 3Ø20 mark 1 (bottom) and 2Ø18 mark 2 (top).
