@@ -204,7 +204,11 @@ Partial Public Class Frm_UpdateWPF
                                   Label1.Foreground = New SolidColorBrush(Color.FromRgb(&H32, &HCD, &H32)) ' LimeGreen
 
                                   ' Cập nhật file version.sxc
-                                  File.WriteAllText(LOCAL_VERSION_PATH, _updateInfo.OnlineVersion)
+                                  If _updateInfo.DownloadUrl Is Nothing OrElse _updateInfo.DownloadUrl.EndsWith("/sxcad.zip", StringComparison.OrdinalIgnoreCase) Then
+                                      File.WriteAllText(LOCAL_VERSION_PATH, _updateInfo.OnlineVersion)
+                                  Else
+                                      File.Delete(LOCAL_VERSION_PATH)
+                                  End If
 
                                   btnUpdate.Content = "Hoàn tất"
                                   btnUpdate.IsEnabled = True
