@@ -1,3 +1,4 @@
+Imports System.Collections.Generic
 Imports System.IO
 Imports System.IO.Compression
 Imports System.Net
@@ -156,7 +157,9 @@ Public Class UpdateManager
                 Return New UpdateInfo(True, onlineVersion, downloadUrl, infoUrl)
             End If
 
-            Dim localData As String = File.ReadAllLines(localVersionPath)(0).Trim()
+            Dim localLines() As String = File.ReadAllLines(localVersionPath)
+            If localLines.Length = 0 Then Return New UpdateInfo(True, onlineVersion, downloadUrl, infoUrl)
+            Dim localData As String = localLines(0).Trim()
 
             ' So sánh phiên bản theo từng phần số
             Dim cmp As Integer = CompareVersions(localData, onlineVersion)
@@ -173,6 +176,7 @@ Public Class UpdateManager
     Public Async Function DownloadAndExtractAsync(downloadUrl As String, destinationPath As String, extractPath As String) As Task
         Try
             ' Đăng ký progress
+            RemoveHandler _client.DownloadProgressChanged, AddressOf OnDownloadProgressChanged
             AddHandler _client.DownloadProgressChanged, AddressOf OnDownloadProgressChanged
             ' Thực hiện
             Await _client.DownloadFileTaskAsync(New Uri(downloadUrl), destinationPath)
@@ -215,17 +219,23 @@ Public Class UpdateManager
 
     Public Async Function RestoreVersionAsync(backupPath As String, restorePath As String) As Task
         Await Task.Run(Sub()
+                           Dim failed As New List(Of String)()
                            Using archive As ZipArchive = ZipFile.OpenRead(backupPath)
                                For Each entry As ZipArchiveEntry In archive.Entries
                                    Dim destinationPath As String = Path.Combine(restorePath, entry.FullName)
                                    If Not IsInsideFolder(restorePath, destinationPath) Then Continue For
                                    Try
+                                       Dim dir As String = Path.GetDirectoryName(destinationPath)
+                                       If Not Directory.Exists(dir) Then Directory.CreateDirectory(dir)
+                                       If String.IsNullOrEmpty(entry.Name) Then Continue For
                                        entry.ExtractToFile(destinationPath, True)
                                    Catch ex As Exception
                                        ' Có thể lỗi nếu file đang bị lock trong lúc khôi phục
+                                       failed.Add(entry.FullName)
                                    End Try
                                Next
                            End Using
+                           If failed.Count > 0 Then Throw New IOException("Không thể khôi phục các file: " & String.Join(", ", failed))
                        End Sub)
     End Function
 

@@ -133,6 +133,14 @@ Namespace P011
         End Function
 
         <Fact>
+        Public Async Function Restore_FileThatCannotBeWritten_ReportsFailure() As Task
+            Directory.CreateDirectory(Path.Combine(app, "a.dll"))
+            Dim zip = MakeZip("Backup_20240101_000000.zip", "a.dll", "c.txt")
+            Await Assert.ThrowsAsync(Of IOException)(Function() um.RestoreVersionAsync(zip, app))
+            Assert.Equal("new c.txt", File.ReadAllText(Path.Combine(app, "c.txt")))
+        End Function
+
+        <Fact>
         Public Async Function ReleaseNotes_ReadsUrl_OrSaysUnavailable() As Task
             Assert.Equal("{\rtf1 notes}", Await um.GetReleaseNotesAsync(FileUrl("info.rtf", "{\rtf1 notes}")))
             Assert.Equal("Không thể tải thông tin phiên bản.", Await um.GetReleaseNotesAsync(FileUrl("none.rtf")))
