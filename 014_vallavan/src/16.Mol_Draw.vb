@@ -242,6 +242,7 @@ Partial Module molDraw
                                 End If
                             End If
                             'Kiem tra thep co bi bo duoi dau cot?
+                            Bar_L1 = 0
                             If P1.G_ENode < Span_Num Then
                                 If P1.H_EType = 1 Then '*** Kiem tra thep co bi bo bot duoi cot ngay canh khong
                                     ' G_ENode + 1 is indexed here, and the enclosing G_ENode <
@@ -370,6 +371,7 @@ Partial Module molDraw
                                     Add_Line(B_X1, D_Y1, B_X1 - 0.8 * CDec(molSYS_VAR.SYS_D_TextH_SM), D_Y1 - 1.6 * CDec(molSYS_VAR.SYS_D_TextH_SM), "LA.KHAC")
                                 End If
                             End If
+                            Bar_L1 = 0
                             If P1.G_ENode < Span_Num Then
                                 If P1.H_EType = 1 Then
                                     If Bar_Typical_Top_List(P1.G_ENode + 1).B_Status Then

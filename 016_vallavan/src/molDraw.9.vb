@@ -219,6 +219,7 @@ Partial Module molDraw
 
                             ' With G_ENode equal to Span_Num, no right-end label is drawn and the
                             ' next-span lookup is skipped.
+                            Text_Length = 0
                             If Bar.G_ENode < Span_Num Then
                                 If Bar.H_EType = 1 Then
                                     ' G_ENode < Span_Num is checked above, so G_ENode + 1 never
@@ -332,6 +333,7 @@ Partial Module molDraw
                                 End If
                             End If
 
+                            Text_Length = 0
                             If Bar.G_ENode < Span_Num Then
                                 If Bar.H_EType = 1 Then
                                     If Bar_Typical_Top_List(Bar.G_ENode + 1).B_Status Then
