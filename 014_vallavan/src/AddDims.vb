@@ -171,7 +171,7 @@ Module AddDims
             Dim xl1 = dm.XLine1Point
             Dim xl2 = Coords.Near(dm.XLine2Point, Coords.Polar(dm.XLine1Point, dm.Rotation, dm.Measurement), Coords.Polar(dm.XLine1Point, dm.Rotation, -dm.Measurement))
             Dim l = New Line(xl1, xl2)
-            l.TransformBy(Matrix3d.Displacement(dm.DimLinePoint.GetAsVector))
+            Move(l, dm.DimLinePoint)
             xl1 = l.StartPoint
             xl2 = l.EndPoint
             Dim mes = xl1.DistanceTo(xl2)

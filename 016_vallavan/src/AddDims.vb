@@ -150,7 +150,7 @@ Module AddDims
             Dim p1 As Point3d = dm.XLine1Point
             Dim p2 As Point3d = dm.XLine2Point.Near(dm.XLine1Point.Polar(dm.Rotation, dm.Measurement), dm.XLine1Point.Polar(dm.Rotation, -dm.Measurement))
             Dim ln As Line = New Line(p1, p2)
-            ln.TransformBy(Matrix3d.Displacement(dm.DimLinePoint.GetAsVector()))
+            Move(ln, dm.DimLinePoint)
             p1 = ln.StartPoint
             p2 = ln.EndPoint
             Dim dist As Double = p1.DistanceTo(p2)
