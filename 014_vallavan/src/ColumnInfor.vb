@@ -150,7 +150,7 @@ Module ColumnInforExtensions
             .Height = 0.05 * (cl.B + cl.H),
             .TextString = cl.B.ToString("B0.00")
         }
-        dbt.Position = New Point3d(0.5 * (cl.B - 0.5 * dbt.GeometricExtents.MaxPoint.X - dbt.GeometricExtents.MinPoint.X), 0.025 * (cl.B), 0).TransformBy(moveColumn)
+        dbt.Position = New Point3d(0.5 * (cl.B - (dbt.GeometricExtents.MaxPoint.X - dbt.GeometricExtents.MinPoint.X)), 0.025 * (cl.B), 0).TransformBy(moveColumn)
         objs.Add(dbt)
 
         dbt = New DBText With {
@@ -219,6 +219,7 @@ Module ColumnInforExtensions
                     idsHatch.Add(htColumn.ObjectId)
                 Else
                     Debug.Print(" plid.ContainsKey(pt)" & Mat_bang_dam.EDs.ToXY(mdl_mongdon.pt))
+                    plCol.Dispose()
                 End If
             Next
             tr.Commit()

@@ -201,6 +201,7 @@ Module ColumnInforExtensions
                     hatchcollection.Add(h.ObjectId)
                 Else
                     Debug.Print(" plid.ContainsKey(pt)" & Mat_Bang_Dam.EDs.ToXY(pt))
+                    If cv Is Nothing Then o.Dispose()
                 End If
 
             Next
