@@ -56,7 +56,13 @@ Public Class Command
     Public Sub Update_moi()
         Dim newline = Chr(10)
         Dim webpingclient As New WebClient
-        Dim versionFromWeb = webpingclient.DownloadString(URL_VERSION)
+        Dim versionFromWeb As String
+        Try
+            versionFromWeb = webpingclient.DownloadString(URL_VERSION)
+        Catch ex As WebException
+            MessageBox.Show("Không thể kết nối đến máy chủ cập nhật.", "Thông báo!", MessageBoxButtons.OK)
+            Return
+        End Try
         ' The file may use CRLF or bare LF line endings, and empty entries are dropped, so the
         ' first non-blank line is taken as the version.
         Dim arr1() As String = versionFromWeb.Split(New String() {Environment.NewLine, newline}, StringSplitOptions.RemoveEmptyEntries)
@@ -89,15 +95,15 @@ Public Class Command
     ''' <summary>
     ''' Returns 1 when v1 is older than v2, -1 when newer and 0 when equal, which is the reverse of
     ''' the usual Compare order. Each dotted part is compared as an integer, so "1.10" is newer than
-    ''' "1.9". Only v1's parts are walked: "1.2" against "1.2.1" gives 0, and v2 needs at least as
-    ''' many parts as v1 or the index fails. A part that is not a number makes Integer.Parse throw.
+    ''' "1.9". Only v1's parts are walked: "1.2" against "1.2.1" gives 0, and a part missing from
+    ''' v2 counts as 0. A part that is not a number makes Integer.Parse throw.
     ''' </summary>
     Private Function CompareVersions(v1 As String, v2 As String) As Integer
         Dim b1 = v1.Split("."c)
         Dim b2 = v2.Split("."c)
         For i As Integer = 0 To b1.Length - 1
             Dim a = Integer.Parse(b1(i))
-            Dim b = Integer.Parse(b2(i))
+            Dim b = If(i < b2.Length, Integer.Parse(b2(i)), 0)
             If a < b Then Return 1
             If a > b Then Return -1
         Next

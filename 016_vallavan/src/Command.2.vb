@@ -85,9 +85,15 @@ Public Class Command
     Public Sub Update_moi()
         Dim enter As String = vbLf
         Dim mWeb As New System.Net.WebClient()
-        ' The remote file is downloaded before the local check, so a network failure throws even
-        ' when no local version file exists.
-        Dim data_version As String = mWeb.DownloadString(URL_VERSION)
+        ' The remote file is downloaded before the local check. When the server cannot be
+        ' reached, the user is told so and nothing else is done.
+        Dim data_version As String
+        Try
+            data_version = mWeb.DownloadString(URL_VERSION)
+        Catch ex As WebException
+            MessageBox.Show("Không thể kết nối đến máy chủ cập nhật.", "Thông báo!")
+            Exit Sub
+        End Try
         ' Tách nội dung thành các dòng
         Dim lines As String() = data_version.Split(New String() {Environment.NewLine, enter}, StringSplitOptions.RemoveEmptyEntries)
         Dim item1 As String = lines(0) ' Lấy giá trị từ lines(0)

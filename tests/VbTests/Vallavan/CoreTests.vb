@@ -142,8 +142,11 @@ Public Class CoreTests
     End Sub
 
     <Fact>
-    Public Sub VERSION_SXCAD_fails_when_the_update_server_is_unreachable()
-        Assert.Throws(Of Net.WebException)(Sub() Call New Command().Update_moi())
+    Public Sub VERSION_SXCAD_says_so_when_the_update_server_is_unreachable()
+        Dim said As New List(Of String)
+        Ui.Answer("OK", said)
+        Call New Command().Update_moi()
+        Assert.Equal({"Không thể kết nối đến máy chủ cập nhật."}, said)
     End Sub
 
     ' The licence stays in force: no guard DLL, no key and no server here.
