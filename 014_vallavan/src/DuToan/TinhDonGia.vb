@@ -27,11 +27,11 @@ Module TinhDonGia
                 Dim CoVL = (From x In _DGT
                             Where Strs.Eq(x.MaHieu, VL.MaHieu)).ToList
                 If CoVL.Count > 1 Then
-                    'Se lam thu cong
+                    v = CoVL(0)
                 ElseIf CoVL.Count = 1 Then
                     v = CoVL(0)
                 End If
-                ' A code with no single price entry gets a copy of the norm line appended. This
+                ' A code with no price entry gets a copy of the norm line appended. This
                 ' means every resource code has at least one price-list entry before the second
                 ' loop.
                 If v Is Nothing Then

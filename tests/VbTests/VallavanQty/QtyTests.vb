@@ -136,6 +136,19 @@ Public Class QtyTests
         Assert.Equal(600, dkl(0).ThanhTien, 6)
     End Sub
 
+    ' A price list that holds one code twice prices the norm from the code's first entry, and grows no
+    ' further entry for it.
+    <Fact>
+    Public Sub Estimate_prices_a_code_listed_twice_from_its_first_entry()
+        Dim dms As New List(Of DinhMuc) From {
+            New DinhMuc With {.MaHieu = "AF.1", .TenCongViec = "Bê tông móng", .VLNCM = New List(Of DinhMuc) From {New DinhMuc With {.MaHieu = "NC", .DM = 2, .HeSo = 1}}}}
+        Dim dgt As New List(Of DinhMuc) From {New DinhMuc With {.MaHieu = "NC", .GiaThang = 100}, New DinhMuc With {.MaHieu = "NC", .GiaThang = 300}}
+        Dim dkl As New List(Of DinhMuc) From {New DinhMuc With {.MaHieu = "AF.1", .TenCongViec = "Bê tông móng", .KhoiLuong = 3}}
+        TinhDonGia.Calculate(dkl, dms, dgt, 0, 0, 0)
+        Assert.Equal(200, dkl(0).DonGia, 6)
+        Assert.Equal(2, dgt.Count)
+    End Sub
+
     ' Quantities given in order are paired with the norms by position, on copies of the norms.
     <Fact>
     Public Sub Quantities_pair_with_copies_of_the_norms_by_position()
