@@ -1,6 +1,7 @@
 Imports System.IO
 Imports System.Threading
 Imports System.Globalization
+Imports System.Runtime.InteropServices
 Imports Autodesk.AutoCAD.Runtime
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.EditorInput
@@ -48,6 +49,7 @@ Public Class Excel_Dam
                         ' XData_DAM. Such lines are skipped.
                         Dim tData As ResultBuffer = acObj.GetXDataForApplication(XData_DAM)
                         If tData IsNot Nothing Then
+                            Err.Clear()
                             Dim tstr As String = ""
                             For Each item In tData
                                 ' Only ASCII string entries (group code 1000) are read. If there
@@ -400,12 +402,20 @@ Public Class Excel_Dam
                                         Set_Range_Value(oSheet, "D", 14, Math.Round((b1 + hn1 + hn2 + hn3 + hn4 + hn5 + hn6 + hn7 + hn8 + hn9) * L, 3) + Math.Round(2 * (b1 * h1 + hn1 * bn1 + hn2 * bn2 + hn3 * bn3 + hn4 * bn4 + hn5 * bn5 + hn6 * bn6 + hn7 * bn7 + hn8 * bn8 + hn9 * bn9), 3))
 
                                     End If
-                                    ' The workbook is saved before it is closed so the filled
-                                    ' cells persist in the chosen file. Quit then ends the
-                                    ' instance started above.
-                                    oWb.Save()
-                                    oWb.Close()
+                                    ' When no error was raised, the workbook is saved before it
+                                    ' is closed so the filled cells persist in the chosen file.
+                                    ' Quit then ends the instance started above.
+                                    If Err.Number = 0 Then
+                                        oWb.Save()
+                                        oWb.Close()
+                                    Else
+                                        MsgBox(Err.Description)
+                                        oWb.Close(False)
+                                    End If
                                     oXL.Quit()
+                                    Marshal.ReleaseComObject(oSheet)
+                                    Marshal.ReleaseComObject(oWb)
+                                    Marshal.ReleaseComObject(oXL)
 
                                     ' The culture is restored only on this path, after the Excel
                                     ' work.
@@ -447,7 +457,7 @@ Public Class Excel_Dam
     End Sub
 
     Private Sub pic_vallaVan_MouseEnter(sender As Object, e As EventArgs) Handles pic_vallaVan.MouseEnter
-        initialSize = Pic_facebook.Size
+        initialSize = pic_vallaVan.Size
         ' Each side grows by 10 percent, rounded by CInt. A 75x81 picture gets +8 and +8
         ' (CInt(7.5) rounds to even) and becomes 83x89.
         pic_vallaVan.Size += New Size(CInt(pic_vallaVan.Width * 0.1), CInt(pic_vallaVan.Height * 0.1))
