@@ -163,12 +163,15 @@ L0:
         ' Two polylines are created over the same two points. This one goes to model space, with
         ' every input stored as xdata. The second goes to the current space, which can be paper
         ' space, and carries the weight.
-        Add_PLine_LT_with_XData_LT(PArray, "LA.KHAC", CDec(LTo_Full), CDec(NgamTuong), CDec(b1), CDec(b2), CDec(h1), CDec(h2), CDec(CDo), CDec(Sl1), CDec(Fi11), CDec(Fi2), CDec(A2), CDec(Fi3), CDec(A3), CDec(Fi4), CDec(A4), CDec(Loai_LT))
+        Using outerTrans As Transaction = HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
+            Add_PLine_LT_with_XData_LT(PArray, "LA.KHAC", CDec(LTo_Full), CDec(NgamTuong), CDec(b1), CDec(b2), CDec(h1), CDec(h2), CDec(CDo), CDec(Sl1), CDec(Fi11), CDec(Fi2), CDec(A2), CDec(Fi3), CDec(A3), CDec(Fi4), CDec(A4), CDec(Loai_LT))
 
-        Dim hOffset As Double
-        hOffset = 0
-        ' LTopLine excludes the embedment, because Add_PL_Xdata_LTOV adds 2 × NgamTuong itself.
-        Add_PL_Xdata_LTOV(PArray, LTopLine, NgamTuong, b1, b2, h1, h2, CDo, Sl1, Fi11, Fi2, A2, Fi3, A3, Fi4, A4, Loai_LT)
+            Dim hOffset As Double
+            hOffset = 0
+            ' LTopLine excludes the embedment, because Add_PL_Xdata_LTOV adds 2 × NgamTuong itself.
+            Add_PL_Xdata_LTOV(PArray, LTopLine, NgamTuong, b1, b2, h1, h2, CDo, Sl1, Fi11, Fi2, A2, Fi3, A3, Fi4, A4, Loai_LT)
+            outerTrans.Commit()
+        End Using
     End Sub
 
     Public Sub Add_PL_Xdata_LTOV(ByVal pArray As ArrayList, ByVal Ltuong As Double, ByVal NgamTuong As Double, ByVal b1 As Double, ByVal b2 As Double, ByVal h1 As Double, ByVal h2 As Double, ByVal CDo As Double, ByVal Sl1 As Double, ByVal Fi11 As Double, ByVal Fi2 As Double, ByVal A2 As Double, ByVal Fi3 As Double, ByVal A3 As Double, ByVal Fi4 As Double, ByVal A4 As Double, ByVal Loai_LT As Double)

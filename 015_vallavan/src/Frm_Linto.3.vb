@@ -147,9 +147,13 @@ Partial Public Class Frm_Linto
         PtArray.Add(New Point2d(x1, y1))
         PtArray.Add(New Point2d(x2, y2))
 
-        Add_PLine_LT_with_XData_LT(PtArray, LA_KHAC(), DinhMai_LT, NgamTuong, b1, b2, h1, h2, CDo, Sl1, Fi11, Fi2, A2, Fi3, A3, Fi4, A4, Loai_LT)
+        ' Both polylines are kept together: a failure in the second drops the first as well.
+        Using outerTrans As Transaction = HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
+            Add_PLine_LT_with_XData_LT(PtArray, LA_KHAC(), DinhMai_LT, NgamTuong, b1, b2, h1, h2, CDo, Sl1, Fi11, Fi2, A2, Fi3, A3, Fi4, A4, Loai_LT)
 
-        Add_PL_Xdata_LTOV(PtArray, pDc, NgamTuong, b1, b2, h1, h2, CDo, Sl1, Fi11, Fi2, A2, Fi3, A3, Fi4, A4, Loai_LT)
+            Add_PL_Xdata_LTOV(PtArray, pDc, NgamTuong, b1, b2, h1, h2, CDo, Sl1, Fi11, Fi2, A2, Fi3, A3, Fi4, A4, Loai_LT)
+            outerTrans.Commit()
+        End Using
     End Sub
     Public Sub Add_PL_Xdata_LTOV(ByVal pArray As ArrayList, ByVal Ltuong As Double, ByVal NgamTuong As Double, ByVal b1 As Double, ByVal b2 As Double, ByVal h1 As Double, ByVal h2 As Double, ByVal CDo As Double, ByVal Sl1 As Double, ByVal Fi11 As Double, ByVal Fi2 As Double, ByVal A2 As Double, ByVal Fi3 As Double, ByVal A3 As Double, ByVal Fi4 As Double, ByVal A4 As Double, ByVal Loai_LT As Double)
         'Ve lob  giong cac doan Dcop* co dinh y y nhu vay
