@@ -21,7 +21,7 @@ Partial Public Class Frm_Linto
 
         ' Continue only if the user properly selected.
         If acSSPrompt.Status = PromptStatus.OK Then
-        ElseIf acSSPrompt.Status = PromptStatus.Cancel Then
+        Else
             Exit Sub
         End If
 
@@ -919,8 +919,8 @@ Partial Public Class Frm_Linto
 
                     mdl_steel.KhoiTao("CAODO")
                     Insert_Blog(New Point3d(XX + B1 + B2 + 320, YY + H1, 0), "CAODO")
-                    ' Unlike types 1 and 2, CDo is printed as stored, without dividing by 1000.
-                    Addtext(XX + B1 + B2 + 320 + 150, YY + H1 + 65, 62, "+" & CDo, "LA.TEXT", 0.7)
+                    ' As in types 1 and 2, CDo is printed divided by 1000.
+                    Addtext(XX + B1 + B2 + 320 + 150, YY + H1 + 65, 62, "+" & CDo / 1000, "LA.TEXT", 0.7)
                     Addtext(XX + 200, YY - 420, 62, "%%uÔ VĂNG LOV-" & k, "LA.TEXT", 0.7)
 
                     Dim TagX As Decimal = New Decimal(pt.X + 250 + 600 + 1500)
