@@ -4,9 +4,8 @@ Partial Public Class Frm_Linto
     Inherits System.Windows.Forms.Form
 
     Sub Draw_LinTo()
-        ' Every error after this point is skipped and drawing carries on, so a failing call leaves
-        ' a partial drawing rather than stopping the command.
-        On Error Resume Next
+        ' Any error after this point stops the drawing and shows its message.
+        On Error GoTo Loi
         ChonDiemChen(Point3d.Origin, pt, "Chọn vị trí đặt mặt bằng móng")
         Dim c5 As Decimal = 25
         Dim c9 As String = "LOV-1"
@@ -57,7 +56,7 @@ Partial Public Class Frm_Linto
         ' Math.Round on Decimal rounds halves to even; e.g. c20 = 600, c32 = 150 gives 520 / 150 +
         ' 1 = 4.47, so 4 bars spaced 520 / 3 ≈ 173.3.
         Dim a1 As Decimal = Math.Round((c20 - 80) / c32 + 1, 0)
-        Dim as37 As Decimal = (c20 - 80) / (a1 - 1)
+        Dim as37 As Decimal = If(a1 = 1, 0D, (c20 - 80) / (a1 - 1))
         Dim as39 As Decimal = (c20 - 80)
         Hacth_Array2(40 + c19, c21 - 42, 11, "LA.TC", "LA.TC", a1, 0, as39, 0, x, y)
         '-------------------------------------------------------------------------------------------------------
@@ -128,7 +127,7 @@ Partial Public Class Frm_Linto
         ElseIf c23 = 2 Then
             Dim a12 As Integer = (c21 - 84)
             ' Both bars lie on the centre line, one 42 below the top and one 42 above the bottom.
-            Hacth_Array2(c19 / 2, (c21 - 42), 11, "LA.TC", "LA.TC", c23, a12, 0, 0, x, y)
+            Hacth_Array2(c19 / 2, (c21 - 42), 11, "LA.TC", "LA.TC", 0, c23, 0, -a12, x, y)
             Addline1(c19 / 2, c21 - 42, c19 + 80, 0, "LA.KHAC", x, y)
             Addline1(c19 / 2, 0 + 42, c19 + 80, 0, "LA.KHAC", x, y)
             AddLeader3((x + c19 + 80), y, (x + c19 + 80), (y), (x + c19 + 80 + 170), (y), "LA.DIM")
@@ -274,5 +273,8 @@ Partial Public Class Frm_Linto
         Dim t54 As Decimal = Math.Round(s54 * heSoTL * p54 ^ 2, 2)
 
         Add_TK_Type1_Ex_MD(x1, y1 - 90 - 90 - 90, 4, n54, p54, q54, a5)
+        Exit Sub
+Loi:
+        MsgBox(Err.Description)
     End Sub
 End Class
