@@ -324,7 +324,7 @@ Partial Class Frm_Linto
 
                     Dim txt As New DBText
                     txt.Height = 150
-                    txt.Layer = "LA.TEXT"
+                    If CType(t.GetObject(db.LayerTableId, OpenMode.ForRead), LayerTable).Has("LA.TEXT") Then txt.Layer = "LA.TEXT"
                     If melronia.lt_Loai_LT = 3 Then
                         txt.TextString = "LOV-" & DT_chuan.IndexOf(melronia) + 1
                     Else
