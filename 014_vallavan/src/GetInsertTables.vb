@@ -19,6 +19,9 @@ Module GetInsertTables
         Dim jig As InsertTalbeJig = New InsertTalbeJig(pio, dbs)
         Dim res As PromptResult = ed.Drag(jig)
         Dim rets As PromptStatus = res.Status
+        For Each obj As DBObject In dbs
+            obj.Dispose()
+        Next
 
         If rets = PromptStatus.OK Then
             Using trans As Transaction = db.TransactionManager.StartTransaction
@@ -62,8 +65,8 @@ Module GetInsertTables
         Dim hath As String() = If(header <> "", header.Split(vbTab), conts(0).Split(vbTab))
 
         Dim row As Integer = conts.Length 'số hàng =cột số dòng dữ liệu (không tính ô tiêu đề)
-        ' One extra column leaves room for the numbering column added below.
-        Dim col As Integer = hath.Length + 1 'số cột
+        ' With numbering on, one extra column leaves room for the numbering column added below.
+        Dim col As Integer = hath.Length + If(stt, 1, 0) 'số cột
         Dim tbob(row - 1, col - 1) As DBText 'mảng đối tượng text lưu trữ thông tin nội dung
         Dim llim As New DoubleCollection 'mảng độ rộng các cột
         Dim wlim As New DoubleCollection 'mảng tương ứng chiều cao các dòng và chiều rộng các cột
@@ -175,7 +178,7 @@ Module GetInsertTables
                     ' reads STT or ORDER in any case. Numbers are right-aligned at 90% of the
                     ' column width, other text left-aligned at 10%, all centred vertically in the
                     ' row.
-                    If (i = 0 AndAlso header <> "") OrElse (j = 0 AndAlso ((Not (Not stt AndAlso tbob(0, j).TextString.ToUpper <> "STT")) OrElse tbob(0, j).TextString.ToUpper = "ORDER")) Then
+                    If (i = 0 AndAlso header <> "") OrElse (j = 0 AndAlso (stt OrElse tbob(0, j) IsNot Nothing) AndAlso ((Not (Not stt AndAlso tbob(0, j).TextString.ToUpper <> "STT")) OrElse tbob(0, j).TextString.ToUpper = "ORDER")) Then
                         tb.HorizontalMode = TextHorizontalMode.TextCenter
                         p1 = New Point3d(pt.X + wlim(j) + 0.5 * llim(j), pt.Y - wwid(i) - 0.5 * hlim(i), 0)
                         p0 = New Point3d(p1.X - 0.5 * w, p1.Y - 0.5 * h, 0)

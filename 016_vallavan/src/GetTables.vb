@@ -28,6 +28,9 @@ Module GetInsertTables
         Dim tbljig As New InsertTalbeJig(jigopts, dbs)
         Dim rezz As PromptResult = ed.Drag(tbljig)
         InsertTableGetPoint = rezz.Status
+        For Each dbo As DBObject In dbs
+            dbo.Dispose()
+        Next
         If rezz.Status = PromptStatus.OK Then
             Using trans As Transaction = db.TransactionManager.StartTransaction
                 Dim btr As BlockTableRecord = TryCast(trans.GetObject(db.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
@@ -74,8 +77,8 @@ Module GetInsertTables
                                  lines(0).Split(vbTab))
 
         Dim tblRows As Integer = lines.Length
-        ' The extra column holds the STT numbering.
-        Dim tblCols As Integer = hds.Length + 1
+        ' With stt, one extra column holds the STT numbering.
+        Dim tblCols As Integer = hds.Length + If(stt, 1, 0)
         Dim tbls = (New DBText(tblRows - 1, tblCols - 1) {})
         Dim dbx As New DoubleCollection
         Dim dby As New DoubleCollection
@@ -214,8 +217,8 @@ Module GetInsertTables
                 ' numbering when stt is set, or when its row-0 text reads STT or ORDER in any
                 ' case.
                 If (i = 0 AndAlso header <> "") OrElse
-                    (j = 0 AndAlso (stt OrElse tbls(0, j).TextString.ToUpper() = "STT" OrElse
-                                    tbls(0, j).TextString.ToUpper() = "ORDER")) Then
+                    (j = 0 AndAlso (stt OrElse tbls(0, j) IsNot Nothing AndAlso (tbls(0, j).TextString.ToUpper() = "STT" OrElse
+                                    tbls(0, j).TextString.ToUpper() = "ORDER"))) Then
                     tx.HorizontalMode = TextHorizontalMode.TextCenter
                     p2 = New Point3d(pt.X + dby(j) + 0.5 * dbx(j), pt.Y - doh(i) - 0.5 * roh(i), 0)
                     p1 = New Point3d(p2.X - 0.5 * w, p2.Y - 0.5 * h, 0)
