@@ -1627,8 +1627,8 @@ Module HelpPFD
             Dim LEADER_Xstart1, LEADER_Xmid1, LEADER_Xend1 As Integer
             Dim LEADER_Y1_1 As Integer
             LEADER_Xstart1 = Xo - LX / 2 - 450
-            LEADER_Xmid1 = Xo - ((SL1 - 1) * AYB) / 2 + AYB
-            LEADER_Xend1 = LEADER_Xmid1 + AYB
+            LEADER_Xmid1 = Xo - ((SL1 - 1) * AYT) / 2 + AYT
+            LEADER_Xend1 = LEADER_Xmid1 + AYT
             LEADER_Y1_1 = Yo + kc_duongtron
             Dim LEADER_Y1_2 As Integer
             LEADER_Y1_2 = LEADER_Y1_1 + 125
