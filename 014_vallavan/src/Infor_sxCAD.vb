@@ -47,10 +47,9 @@ Public Class Infor_sxCAD
             Using reader As New System.IO.StreamReader(filePath)
                 While Not reader.EndOfStream
                     Dim line As String = reader.ReadLine()
-                    Dim parts As String() = line.Split("^"c)
-                    ' Only lines with exactly one "^" are loaded. An answer that contains "^"
-                    ' splits into three parts and is skipped, even though WriteToFile writes it
-                    ' out unchanged.
+                    Dim parts As String() = line.Split(New Char() {"^"c}, 2)
+                    ' Only the first "^" separates the question from the answer, so an answer
+                    ' that contains "^" is loaded whole.
                     If parts.Length = 2 Then
                         Dim q As String = RemoveDiacritics(parts(0).ToLower().Replace("?", "").Replace(".", "").Replace("!", "").Trim())
                         ' When two lines normalise to the same key, the first line in the file
@@ -63,7 +62,7 @@ Public Class Infor_sxCAD
             End Using
         End If
         ' Get the question from the text box
-        Dim question As String = RemoveDiacritics(txtQuestion.Text.ToLower().Replace("?", "").Replace(".", "").Replace("!", "").Trim())
+        Dim question As String = RemoveDiacritics(txtQuestion.Text.ToLower().Replace("?", "").Replace(".", "").Replace("!", "").Replace("^", "").Trim())
         ' Check if the knowledge already has an answer
         Dim answer As String = ""
         ' On a miss, GetResponse also checks the session dictionary, which holds only answers
@@ -140,7 +139,7 @@ Public Class Infor_sxCAD
             ' If the current line is longer than the list box width, start a new line
             If currentLine.Length * lstChat.Font.Size >= lstChat.Width Then
                 lstChat.Items.Add("")
-                currentLine = ""
+                currentLine = text(i)
             End If
 
             ' Update the text of the list item
