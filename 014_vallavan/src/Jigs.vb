@@ -18,6 +18,11 @@ Module Jigs
         options = New JigPromptPointOptions(If(mes = "", vbLf & "Specify a point", mes))
         options.UseBasePoint = True
         options.BasePoint = basePoint
+        If Not String.IsNullOrEmpty(kword) Then
+            For Each kw As String In kword.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
+                options.Keywords.Add(kw)
+            Next
+        End If
         Dim jig As CopyJig = New CopyJig(source, options)
         Dim res As PromptResult = ed.Drag(jig)
         If res.Status = PromptStatus.OK Then
@@ -40,6 +45,11 @@ Module Jigs
         Dim options As JigPromptPointOptions
         options = New JigPromptPointOptions(If(mes = "", vbLf & "Specify a point", mes))
         options.UseBasePoint = False
+        If Not String.IsNullOrEmpty(kword) Then
+            For Each kw As String In kword.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
+                options.Keywords.Add(kw)
+            Next
+        End If
         Dim jig As CopyJig = New CopyJig(source, options)
         Dim res As PromptResult = ed.Drag(jig)
         If res.Status = PromptStatus.OK Then
