@@ -280,10 +280,10 @@ Partial Public Class Main_Dam_Mat_Cat
             fa3.Visible = True
             fa33.Visible = True
             ' This block runs on every change of either layer checkbox or any slab radio button.
-            ' While layer 3 is ticked, any value the user typed into fa3 or fa33 is therefore
-            ' reset to 2 and 18. The same holds for fa4 and fa44 below.
-            fa3.Text = 2
-            fa33.Text = 18
+            ' The defaults 2 and 18 are filled in only where a box is empty, so values the user
+            ' typed into fa3 or fa33 are kept. The same holds for fa4 and fa44 below.
+            If fa3.Text = "" Then fa3.Text = 2
+            If fa33.Text = "" Then fa33.Text = 18
         End If
         'check_thep4
         If Check_thep4.Checked = False Then
@@ -296,8 +296,8 @@ Partial Public Class Main_Dam_Mat_Cat
             La44.Visible = True
             fa4.Visible = True
             fa44.Visible = True
-            fa4.Text = 2
-            fa44.Text = 18
+            If fa4.Text = "" Then fa4.Text = 2
+            If fa44.Text = "" Then fa44.Text = 18
         End If
         'check_thep6
         If Check_thep6.Checked = False Then
@@ -395,6 +395,7 @@ Partial Public Class Main_Dam_Mat_Cat
         Dim giaodien As Main_Dam_Mat_Cat
         giaodien = New Main_Dam_Mat_Cat
         Application.ShowModalDialog(giaodien)
+        giaodien.Dispose()
     End Sub
 
     Private Sub btnVe_Click(sender As Object, e As EventArgs) Handles btnVe.Click

@@ -140,8 +140,8 @@ Partial Public Class Main_Dam_Mat_Cat
             la33.Visible = True
             fa3.Visible = True
             fa33.Visible = True
-            fa3.Text = 2
-            fa33.Text = 18
+            If fa3.Text = "" Then fa3.Text = 2
+            If fa33.Text = "" Then fa33.Text = 18
         End If
 
         If Check_thep4.Checked = False Then
@@ -156,8 +156,8 @@ Partial Public Class Main_Dam_Mat_Cat
             La44.Visible = True
             fa4.Visible = True
             fa44.Visible = True
-            fa4.Text = 2
-            fa44.Text = 18
+            If fa4.Text = "" Then fa4.Text = 2
+            If fa44.Text = "" Then fa44.Text = 18
 
         End If
         If Check_thep6.Checked = False Then
@@ -258,6 +258,7 @@ Partial Public Class Main_Dam_Mat_Cat
     Public Sub VeDMCThang()
         Dim th As New Main_Dam_Mat_Cat()
         Application.ShowModalDialog(th)
+        th.Dispose()
     End Sub
     Private Sub btnVe_Click(sender As Object, e As EventArgs) Handles btnVe.Click
         Dim active As New Active_main()
@@ -794,6 +795,7 @@ Partial Public Class Main_Dam_Mat_Cat
 
             Dim pPtOpts As New PromptPointOptions(vbLf & "Chọn điểm thứ hai:")
             pPtOpts.BasePoint = prPtres1.Value
+            pPtOpts.UseBasePoint = True
             Dim pPtRes2 As PromptPointResult = ed.GetPoint(pPtOpts)
             If pPtRes2.Status = PromptStatus.OK Then
                 Dim Pt2 As Point3d = pPtRes2.Value.TransformBy(userCs)
