@@ -101,6 +101,7 @@ Partial Public Class Main_Dam_Mat_Cat
             options = New PromptPointOptions("" & vbLf & "Chọn điểm thứ hai:")
             ' BasePoint takes the raw UCS pick, so the rubber band starts from the first point.
             options.BasePoint = resu.Value
+            options.UseBasePoint = True
             resu = ed.GetPoint(options)
             If resu.Status = PromptStatus.OK Then
                 Dim P2 As Point3d = resu.Value.TransformBy(Trans)
