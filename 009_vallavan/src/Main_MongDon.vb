@@ -345,9 +345,9 @@ Partial Public Class Main_MongDon
                     ' the units of the stored parameters. A bar 1000 long at diameter 12 gives
                     ' 1000 × 144 × Q_Thep ≈ 0.89.
                     Dim Q_Thep As Decimal = 0.00000616537558266997D
-                    Dim x_1c_Xq = Lx - baove_thep_MD
+                    Dim x_1c_Xq = Lx - 2 * baove_thep_MD
                     Dim d_20_Xx = FaX
-                    Dim h_1_Xx = Lx - baove_thep_MD
+                    Dim h_1_Xx = Lx - 2 * baove_thep_MD
                     ' The bar count per footing is the cross dimension over the spacing, rounded
                     ' to even at midpoints (7.5 → 8, 6.5 → 6). A zero spacing throws, and under
                     ' Resume Next the count stays at zero.
@@ -356,12 +356,12 @@ Partial Public Class Main_MongDon
                     Dim V_20_Xx = h_1_Xx * Ld_20_Xx
                     ' The ^ operator works in Double, so this product is Double and rounded to 2
                     ' places before going back to Decimal. Take Lx 2000, Ly 1500, FaY 150,
-                    ' baove_thep_MD 50, FaX 12 and two footings: 20 bars of 1950 weigh 34.62.
+                    ' baove_thep_MD 50, FaX 12 and two footings: 20 bars of 1900 weigh 33.74.
                     Dim W_20_Xx As Decimal = Math.Round(V_20_Xx * Q_Thep * FaX ^ 2, 2)
-                    Dim y_2c_Yq = Ly - baove_thep_MD
+                    Dim y_2c_Yq = Ly - 2 * baove_thep_MD
                     Dim d_20_Yy = A_Fa_X
-                    Dim h_2_Yy = Ly - baove_thep_MD
-                    ' In the other direction the length is Ly less baove_thep_MD, the count is Lx
+                    Dim h_2_Yy = Ly - 2 * baove_thep_MD
+                    ' In the other direction the length is Ly less twice baove_thep_MD, the count is Lx
                     ' over A_Fa_Y, and the diameter is A_Fa_X.
                     Dim n_20_Yy = Math.Round(Lx / A_Fa_Y, 0)
                     Dim Ld_20_Yy = n_20_Yy * kc_2_cot

@@ -609,9 +609,9 @@ Partial Public Class Main_MongDon
                     Dim HS_TL_Thep As Decimal = 0.00000616537558266997D
 
                     ' Thep phuong X
-                    Dim Dai_Thep_X As Decimal = Lx - baove_thep_MD
+                    Dim Dai_Thep_X As Decimal = Lx - 2 * baove_thep_MD
                     Dim D_Thep_X As Decimal = FaX
-                    Dim Dai_1_Thanh_X As Decimal = Lx - baove_thep_MD
+                    Dim Dai_1_Thanh_X As Decimal = Lx - 2 * baove_thep_MD
                     ' X-direction bars use FaX as their diameter and FaY as their spacing, so the
                     ' count comes from Ly. For example, Ly 1800 and FaY 200 give 9 bars.
                     ' Math.Round on Decimal rounds half to even, so 2.5 gives 2 and 3.5 gives 4.
@@ -623,9 +623,9 @@ Partial Public Class Main_MongDon
                     Dim KL_Thep_X As Decimal = Math.Round(Tong_Dai_X * HS_TL_Thep * FaX ^ 2, 2)
 
                     ' Thep phuong Y
-                    Dim Dai_Thep_Y As Decimal = Ly - baove_thep_MD
+                    Dim Dai_Thep_Y As Decimal = Ly - 2 * baove_thep_MD
                     Dim D_Thep_Y As Decimal = A_Fa_X
-                    Dim Dai_1_Thanh_Y As Decimal = Ly - baove_thep_MD
+                    Dim Dai_1_Thanh_Y As Decimal = Ly - 2 * baove_thep_MD
                     ' Y-direction bars use A_Fa_X as their diameter and A_Fa_Y as their spacing,
                     ' so the count comes from Lx.
                     Dim SL_Thanh_Y As Decimal = Math.Round(Lx / A_Fa_Y, 0)
