@@ -120,6 +120,14 @@ Public Class Main_san
     Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button10.Click
         ' Val parses only a leading number, so empty or non-numeric text gives 0 and is rejected
         ' here like a negative value.
+        If Val(txtTyLeBanVe.Text) <= 0 Then
+            MsgBox("Giá trị nhập không hợp lệ!", vbInformation, "Thông báo !")
+            With txtTyLeBanVe
+                .SelectAll()
+                .Focus()
+            End With
+            Return
+        End If
         If Val(txtBar_Fi.Text) <= 0 Then
             MsgBox("Giá trị nhập không hợp lệ!", vbInformation, "Thông báo !")
             With txtBar_Fi
@@ -282,11 +290,11 @@ Public Class Main_san
     End Sub
 
     ''' <summary>
-    ''' A, C, E and F use CInt on the raw text, which throws on empty or non-numeric text. B uses
+    ''' C, E and F use CInt on the raw text, which throws on empty or non-numeric text. A and B use
     ''' Val, which yields 0 instead. CInt also rounds halves to even, so "8.5" becomes 8.
     ''' </summary>
     Public Sub Work_Log_Save1()
-        SYS_Work_Log.A_Draw_Scale_SAN = CInt(txtTyLeBanVe.Text)
+        SYS_Work_Log.A_Draw_Scale_SAN = CInt(Val(txtTyLeBanVe.Text))
         SYS_Work_Log.B_FI = CInt(Val(txtBar_Fi.Text))
         SYS_Work_Log.C_A = CInt(txtBar_A.Text)
         SYS_Work_Log.D_BarType = SYS_BAR_TYPE
@@ -395,6 +403,7 @@ Public Class Main_san
             If Math.Abs(P1.X - P2.X) < Math.Abs(P1.Y - P2.Y) Then
                 If MsgBox("Bạn có muốn chuyển sang phương Y?", vbYesNo + vbQuestion, "Thông báo") = vbYes Then
                     myPalette.optPhuongY.Checked = True
+                    optPhuongY.Checked = True
                     SYS_Work_Log.G_PHUONG = 2
                 End If
             End If
@@ -406,6 +415,7 @@ Public Class Main_san
             If Math.Abs(P1.X - P2.X) > Math.Abs(P1.Y - P2.Y) Then
                 If MsgBox("Bạn có muốn chuyển sang phương X?", vbYesNo + vbQuestion, "Thông báo") = vbYes Then
                     myPalette.optPhuongX.Checked = True
+                    optPhuongX.Checked = True
                     SYS_Work_Log.G_PHUONG = 1
                 End If
             End If
@@ -712,7 +722,7 @@ Thoat:
     Private initialSize As System.Drawing.Size
 
     Private Sub pic_vallaVan_MouseEnter(sender As Object, e As EventArgs) Handles pic_vallaVan.MouseEnter
-        initialSize = Pic_facebook.Size
+        initialSize = pic_vallaVan.Size
         pic_vallaVan.Size += New Size(pic_vallaVan.Width * 0.1, pic_vallaVan.Height * 0.1)
 
     End Sub

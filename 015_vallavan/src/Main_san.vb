@@ -106,6 +106,14 @@ Public Class Main_san
             Call Khoi_Tao_sxcad()
             Tbls.InitContents()
             Me.Hide()
+            With txtTyLeBanVe
+                If Val(.Text) <= 0 Then
+                    MsgBox("Giá trị nhập không hợp lệ!", MsgBoxStyle.Information, "Thông báo !")
+                    .SelectAll()
+                    .Focus()
+                    Return
+                End If
+            End With
             With txtBar_Fi
                 If Val(.Text) <= 0 Then
                     MsgBox("Giá trị nhập không hợp lệ!", MsgBoxStyle.Information, "Thông báo !")
@@ -753,6 +761,14 @@ ketthuc:
             Call Khoi_Tao_sxcad()
             Tbls.InitContents()
             Me.Hide()
+            With txtTyLeBanVe
+                If Val(.Text) <= 0 Then
+                    MsgBox("Giá trị nhập không hợp lệ!", MsgBoxStyle.Information, "Thông báo !")
+                    .SelectAll()
+                    .Focus()
+                    Return
+                End If
+            End With
             With txtBar_Fi
                 If Val(.Text) <= 0 Then
                     MsgBox("Giá trị nhập không hợp lệ!", MsgBoxStyle.Information, "Thông báo !")
