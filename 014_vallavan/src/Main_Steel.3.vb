@@ -17,8 +17,9 @@ Partial Public Class Main_Steel
     ''' </summary>
     <CommandMethod("TKTH_VALLAVAN")>
     Public Sub VeThang()
-        Dim Module2 As New Main_Steel
-        Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(Module2)
+        Using Module2 As New Main_Steel
+            Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(Module2)
+        End Using
     End Sub
 
 #End Region
