@@ -18,8 +18,10 @@ Partial Public Class Main_Steel
 
     'TinhTrongLuongM
     Public Sub TinhTrongLuongCK()
-        TrongLuongMM = Val(txtTrongLuongM.Text)
-        TongChieuDaiI = Val(txtTongChieuDai.Text)
+        ' Both boxes hold numbers written in the current culture, so a decimal comma is read as
+        ' the point Val expects.
+        TrongLuongMM = Val(txtTrongLuongM.Text.Replace(",", "."))
+        TongChieuDaiI = Val(txtTongChieuDai.Text.Replace(",", "."))
         ' Member weight is kg/m times total length in m. Example: 10.5 kg/m times 36 m gives 378
         ' kg. This reads the total from txtTongChieuDai, so the total length must be computed
         ' first.
@@ -124,9 +126,9 @@ Partial Public Class Main_Steel
     Public Sub TangTextbox()
         Dim sothutu As Single
         Dim a As Integer
-        ' txtSoHieu must hold a number, because the implicit conversion to Single throws on other
-        ' text. Example: "5" becomes "6".
-        sothutu = txtSoHieu.Text
+        ' Val reads the number in txtSoHieu, and empty or non-numeric text counts as 0.
+        ' Example: "5" becomes "6".
+        sothutu = Val(txtSoHieu.Text)
         a = 1
         sothutu = sothutu + a
         txtSoHieu.Text = sothutu
@@ -143,7 +145,7 @@ Partial Public Class Main_Steel
     End Sub
 
     ''' <summary>
-    ''' This hides the composite pictures and shows only the picture for the checked section. If no
+    ''' This hides the composite and other-steel pictures and shows only the picture for the checked section. If no
     ''' section is checked, the rolled pictures keep their current visibility.
     ''' </summary>
     Public Sub HienImg()
@@ -152,6 +154,9 @@ Partial Public Class Main_Steel
         Picth_T.Visible = False
         Picth_CU.Visible = False
         Picth_Hop.Visible = False
+        PicThepOng.Visible = False
+        PicThepBan.Visible = False
+        PicThepTron.Visible = False
         If L.Checked = True Then
             PicL.Visible = True
             PicU.Visible = False
@@ -368,7 +373,7 @@ Partial Public Class Main_Steel
             Dim trongluongM As Decimal = Math.Round(v * 7850, 2)
             txtTrongLuongM.Text = trongluongM
         ElseIf Cob_ThepKhac.Text = "Thép bản" Then
-            Dim v = (Rongban * Daiban * Dayban)
+            Dim v = (Rongban * Dayban)
             Dim trongluongM As Decimal = Math.Round(v * 7850, 2)
             ' Writing the bar length fires its TextChanged handler, which recomputes the totals.
             ' Writing txtTrongLuongM next recomputes the member weight again with the new value.
@@ -418,6 +423,7 @@ Partial Public Class Main_Steel
         If saveFile.ShowDialog() = Windows.Forms.DialogResult.OK Then
             ' False means the file is overwritten, not appended to.
             Dim sw As New IO.StreamWriter(saveFile.FileName, False)
+            Try
 
             ' Every row must carry at least nine subitems, because indexes 7 and 8 are read here.
             For Each itm As ListViewItem In ListView1.Items
@@ -438,7 +444,9 @@ Partial Public Class Main_Steel
             Next
             MsgBox("Export success", MsgBoxStyle.Information, "Thông báo")
 
-            sw.Close()
+            Finally
+                sw.Close()
+            End Try
         Else
             MsgBox("Export not success", MsgBoxStyle.Exclamation, "Thông báo")
 

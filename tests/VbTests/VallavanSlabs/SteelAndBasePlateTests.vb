@@ -54,4 +54,38 @@ Public Class SteelAndBasePlateTests
         Assert.Contains(Ents(Of Line)(), Function(l) l.StartPoint = New Point3d(0, -140, 0) AndAlso l.EndPoint = New Point3d(2760, -140, 0))
     End Sub
 
+    ' A plate of 200 x 10 weighs 0.2 x 0.01 x 7850 = 15.7 kg a metre; one 6 m plate weighs 94.2 kg.
+    <Fact>
+    Public Sub TKTH_weighs_a_plate_by_its_width_and_thickness_a_metre()
+        Using frm As New Main_Steel
+            frm.txtSoLuongThanh.Text = "1"
+            frm.txtSoLuongCauKien.Text = "1"
+            frm.Cob_ThepKhac.Text = "Thép bản"
+            frm.txt_RongBan.Text = "200"
+            frm.txt_daiBan.Text = "6000"
+            frm.txt_DayBan.Text = "10"
+            Assert.Equal(15.7, Val(frm.txtTrongLuongM.Text))
+            Assert.Equal(94.2, Val(frm.txtTrongLuongCK.Text))
+        End Using
+    End Sub
+
+    ' Where a decimal comma is the custom (vi-VN), 7,85 kg a metre over 6,25 m weighs 49,06 kg.
+    <Fact>
+    Public Sub TKTH_reads_decimal_commas_back_in_the_member_weight()
+        Dim old = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("vi-VN")
+        Try
+            Using frm As New Main_Steel
+                frm.txtChieuDaiThanh.Text = "6250"
+                frm.txtSoLuongThanh.Text = "1"
+                frm.txtSoLuongCauKien.Text = "1"
+                frm.txtTrongLuongM.Text = "7,85"
+                Assert.Equal("6,25", frm.txtTongChieuDai.Text)
+                Assert.Equal("49,06", frm.txtTrongLuongCK.Text)
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = old
+        End Try
+    End Sub
+
 End Class
