@@ -114,7 +114,7 @@ Partial Public Class Main_coc
     Dim xm3 As Decimal = 0
     Dim ym3 As Decimal = 0
     Dim xm4 As Decimal = 0
-    Dim ym4 As Decimal = -tieu_chuan_cau_cong_mui
+    Dim ym4 As Decimal = -delta_z2
     Dim xm5 As Decimal = Lc_mui - rong_ma
     Dim ym5 As Decimal = ym4
     Dim xm6 As Decimal = Lc_mui - rong_ma
@@ -696,10 +696,10 @@ Partial Public Class Main_coc
     Dim KL_than3 As Decimal = Math.Round(dai_than4 * he_so_kl * D_than2 ^ 2, 2)
     Add_TK_MOCCAU_COC(kc1, kc2 - 270, 4, dai_ts2, D_than2, soluong_than3, so_coc1)
 
-    Dim duong_kinh_coc1 As Decimal = "-" & rong_ma & "x" & cao_ma & "x" & day_ma
+    Dim duong_kinh_coc1 As String = "-" & rong_ma & "x" & cao_ma & "x" & day_ma
     Dim Ma2 As Decimal = ""
     Dim Ma3 As Decimal = ""
-    Dim dai_ban_the4 As Decimal = 3
+    Dim dai_ban_the4 As Decimal = ((2 * so_coc1) + (1 * so_coc2)) / so_coc1
     Dim dai_ban_the5 As Decimal = (2 * so_coc1) + (1 * so_coc2)
     Dim Ma6 As Decimal = ""
     Dim Ma7 As Decimal = ""
@@ -719,17 +719,17 @@ Partial Public Class Main_coc
     Dim DK2 As Decimal = 60
     Dim D_thai2 As Decimal = dai_fe_mui
     Dim chu_vi_thai2 As Decimal = ((dai_ts3 + rong_ts3) * 2) + (2 * DK2)
-    ' The tip stirrup count is built from the body zone counts soledai to soledai3, halving the
-    ' mesh count instead of the tip zones 7 to 12.
-    Dim dai_theo_m3 As Decimal = Math.Round(((soledai + soledai2 + soledai3) - sl_luoi_thep / 2) * 2, 0)
+    ' The tip stirrup count is built from the tip zone counts soledai7 to soledai9, halving the
+    ' mesh count because the tip has meshes at one end only.
+    Dim dai_theo_m3 As Decimal = Math.Round(((soledai7 + soledai8 + soledai9) - sl_luoi_thep / 2) * 2, 0)
     Dim dai_theo_m4 As Decimal = dai_theo_m3 * so_coc2
     Dim dai_theo_m5 As Decimal = chu_vi_thai2 * dai_theo_m4
     Dim KL_mui1 As Decimal = Math.Round(dai_theo_m5 * he_so_kl * D_thai2 ^ 2, 2)
     Add_TK_Type13_Ex_MD(kc1, kc2 - 540, 7, dai_ts3, rong_ts3, DK2, D_thai2, dai_theo_m3, so_coc2)
 
-    ' Tip mesh length uses a fixed factor of 10 on the inner side rather than the so_duc1 count.
-    ' For example 250 * 10 = 2500.
-    Dim dai_luoi_mui As Decimal = (hc_mui - 2 * tieu_chuan_cau_cong_mui) * 10
+    ' Tip mesh length uses the bar count per direction at roughly 60 spacing, as for the body.
+    ' For example 250 * 5 * 2 = 2500.
+    Dim dai_luoi_mui As Decimal = (hc_mui - 2 * tieu_chuan_cau_cong_mui) * Math.Round(((hc_mui - 2 * tieu_chuan_cau_cong_mui) / 60) + 1, 0) * 2
     Dim D_luoi_mui As Decimal = dai_fe_mui
     Dim dai_luoi_mui2 As Decimal = dai_luoi_mui
     Dim soluong_luoi_mui As Decimal = sl_luoi_thep * 1
@@ -769,7 +769,7 @@ Partial Public Class Main_coc
     ' With no tip piles this division fails and ty_le_coc stays 0. For example 20 body piles and
     ' 10 tip piles give 2, so sl_ban_noi2 is 8.
     Dim ty_le_coc As Decimal = so_coc1 / so_coc2
-    Dim duong_kinh_coc0 As Decimal = "-" & rong_ma & "x" & cao_ma & "x" & day_ma
+    Dim duong_kinh_coc0 As String = "-" & rong_ma & "x" & cao_ma & "x" & day_ma
     Dim Ma8 As Decimal = ""
     Dim Ma9 As Decimal = ""
     Dim sl_ban_noi As Decimal = 4

@@ -123,7 +123,7 @@ Partial Public Class Main_coc
         Dim x3_mui As Decimal = 0
         Dim y3_mui As Decimal = 0
         Dim x4_mui As Decimal = 0
-        Dim y4_mui As Decimal = CDec(-ban_thep)
+        Dim y4_mui As Decimal = -B
         ' The tip segment has a plate only at its far end. At x = 0 the outline narrows into the
         ' point drawn to the left.
         Dim x5_mui As Decimal = Lc_mui - rong_ma

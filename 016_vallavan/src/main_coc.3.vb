@@ -146,7 +146,7 @@ Partial Public Class Main_coc
         Dim pt_mui_3_x As Decimal = 0
         Dim pt_mui_3_y As Decimal = 0
         Dim pt_mui_4_x As Decimal = 0
-        Dim pt_mui_4_y As Decimal = -t_cao_thep
+        Dim pt_mui_4_y As Decimal = -t_pt_than_2
         Dim pt_mui_5_x As Decimal = f_Lc_mui - f_rong_ma
         Dim pt_mui_5_y As Decimal = pt_mui_4_y
         Dim pt_mui_6_x As Decimal = f_Lc_mui - f_rong_ma

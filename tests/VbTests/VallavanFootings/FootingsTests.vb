@@ -39,5 +39,9 @@ Public Class FootingsTests
         Assert.Contains("1100,1950-6900,1950", body)
         Assert.Contains("6900,2250-1100,2250", body)
         Assert.Contains("7000,2000-7000,2200", body)
+        ' The 5 m tip, drawn 1500 below the picked point, has the full 300 deep section too: 50 below and
+        ' above its 200 high end plate, whatever the steel cover (25 by default).
+        Assert.Contains("1000,450-5900,450", body)
+        Assert.Contains("5900,750-1000,750", body)
     End Sub
 End Class
