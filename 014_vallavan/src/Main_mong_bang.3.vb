@@ -18,8 +18,9 @@ Partial Public Class Main_mong_bang
     ''' </summary>
     <CommandMethod("VMB_VALLAVAN")> _
     Public Sub Ve_Mong_Bang1()
-        Dim oForm As New Main_mong_bang
-        Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(oForm)
+        Using oForm As New Main_mong_bang
+            Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(oForm)
+        End Using
     End Sub
     Private Sub Main_mong_bang_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Saved settings are restored first, so Checkbox_ok runs against the restored control
