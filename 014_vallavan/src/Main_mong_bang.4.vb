@@ -190,6 +190,7 @@ Partial Public Class Main_mong_bang
         algleft = 5
         Try
             Dim bmp As New Bitmap(pic.Width, pic.Height)
+            If g IsNot Nothing Then g.Dispose()
             g = Graphics.FromImage(bmp)
             g.SmoothingMode = SmoothingMode.AntiAlias
 
@@ -227,7 +228,9 @@ Partial Public Class Main_mong_bang
             g.DrawArc(Pens.OrangeRed, New Rectangle(5, pic.Height - 5 - (2 * y), 2 * x, 2 * y), 90, 90)
             g.DrawArc(Pens.OrangeRed, New Rectangle(5, pic.Height - 5 - (2 * y), 2 * x, 2 * y), 90, 90)
 
+            Dim oldImage As Image = pic.Image
             pic.Image = bmp
+            If oldImage IsNot Nothing Then oldImage.Dispose()
         Catch
 
         End Try
@@ -400,7 +403,10 @@ Partial Public Class Main_mong_bang
             txtdktruc.Enabled = True
             ' The diameter box is halved into the radius, and the result is rounded on storing
             ' into the Integer, so 15 gives 8.
-            r = txtdktruc.Text / 2
+            Try
+                r = txtdktruc.Text / 2
+            Catch
+            End Try
         End If
         Main1()
     End Sub
@@ -495,8 +501,9 @@ Partial Public Class Main_mong_bang
                 Lm = Double.Parse(Liv_MB.Items(Liv_MB.Items.Count - 1).SubItems(2).Text.ToString)
                 txtL.Text = Lm
             Else
-                ' After this message the drawing still goes on, using whatever Lm already held.
+                ' After this message nothing is drawn.
                 MsgBox("Chưa có thông tin chiều dài móng!", , "Thông báo")
+                Exit Sub
             End If
             ' The form is hidden so the user can pick a point in the drawing. SYS_GET_OUT2 set to
             ' True means the pick was cancelled, and the form comes back.

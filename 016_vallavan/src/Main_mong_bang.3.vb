@@ -237,6 +237,7 @@ Partial Public Class Main_mong_bang
         Try
             Dim bmp_1 As New Bitmap(pic.Width, pic.Height)
             ' g must point at this bitmap before Drawdashdotline, which draws through the g field.
+            If g IsNot Nothing Then g.Dispose()
             g = Graphics.FromImage(bmp_1)
             g.SmoothingMode = SmoothingMode.AntiAlias
             ' CInt rounds half to even. A width of 201 gives X = 100.
@@ -268,7 +269,9 @@ Partial Public Class Main_mong_bang
             g.DrawArc(Pens.OrangeRed, New Rectangle(5, pic.Height - 5 - 2 * y, 2 * x, 2 * y), 90, 90)
 
 
+            Dim oldImage As Image = pic.Image
             pic.Image = bmp_1
+            If oldImage IsNot Nothing Then oldImage.Dispose()
         Catch ex As System.Exception
         End Try
     End Sub
