@@ -24,6 +24,11 @@ Partial Public Class Main_mong_bang
         'Sua kich thuoc cot
         If Liv_MB.FocusedItem Is Nothing Then Exit Sub
         Dim idx As Integer = Liv_MB.FocusedItem.Index
+        Dim L_moi As Decimal
+        If Not Decimal.TryParse(txt_L_phu.Text.Trim, L_moi) Then
+            MsgBox("Khoảng cách nhịp phải là số.", vbOKOnly, "Thông báo!")
+            Exit Sub
+        End If
 
         Liv_MB.Items(idx).SubItems(1).Text = txt_L_phu.Text.Trim
         Liv_MB.Items(idx).SubItems(3).Text = txt_RongCotMB.Text.Trim

@@ -12,6 +12,11 @@ Partial Public Class Main_mong_bang
     Private Sub btnSua_Click(sender As Object, e As EventArgs) Handles btnSua.Click
         If Liv_MB.FocusedItem Is Nothing Then Return
         Dim _SelectedIndex As Integer = Liv_MB.FocusedItem.Index
+        Dim L_moi As Decimal
+        If Not Decimal.TryParse(txt_L_phu.Text.Trim(), L_moi) Then
+            MsgBox("Khoảng cách nhịp phải là số.", vbOKOnly, "Thông báo!")
+            Return
+        End If
         Liv_MB.Items(_SelectedIndex).SubItems(1).Text = txt_L_phu.Text.Trim()
         Liv_MB.Items(_SelectedIndex).SubItems(3).Text = txt_RongCotMB.Text.Trim()
         Liv_MB.Items(_SelectedIndex).SubItems(4).Text = txt_MepTraiDenTim.Text.Trim()
