@@ -80,8 +80,8 @@ Partial Public Class Main_mong_bang
     End Sub
 
     ''' <summary>
-    ''' Editing the width later does not call Mong_bang_lech, so a locked side keeps the half-width
-    ''' it copied when the offset option was last changed.
+    ''' Editing the width later does not call Mong_bang_lech, but the locked sides are refreshed
+    ''' here with the new half-width.
     ''' </summary>
     Private Sub txt_RongCotMB_TextChanged(sender As Object, e As EventArgs) Handles txt_RongCotMB.TextChanged
         Try
@@ -90,6 +90,8 @@ Partial Public Class Main_mong_bang
             ' then throws, and txt_MepTraiDenTim keeps its previous value. For example, 400 gives
             ' 200, and 45 gives 22.5.
             txt_MepTraiDenTim.Text = CStr(CDbl(txt_RongCotMB.Text) / 2)
+            If Lech_PHAI1.Checked OrElse Lech_2_ben.Checked Then txt_Trai.Text = txt_MepTraiDenTim.Text
+            If Lech_TRAI1.Checked OrElse Lech_2_ben.Checked Then txt_Phai.Text = txt_MepTraiDenTim.Text
         Catch ex As Exception
 
         End Try
@@ -200,23 +202,24 @@ Partial Public Class Main_mong_bang
 
     Public Sub LoadDataToListView(fileName As String)
         Dim FormName As String
-        lvVersion.Items.Clear()
-        ' The path and DATA_VERSION are replaced before the format check. A rejected file still
-        ' becomes the target of later save, delete and update calls, with the list left cleared.
-        PATH_FILE_USER_STORE = fileName
-        DATA_VERSION = OpenSettingAsVersion(fileName)
-        If DATA_VERSION.Count > 0 Then
-            FormName = DATA_VERSION.FirstOrDefault.FormName
+        ' The path and DATA_VERSION are replaced only after the format check. A rejected file
+        ' leaves the current file, its data and the list as they were.
+        Dim loaded = OpenSettingAsVersion(fileName)
+        If loaded.Count > 0 Then
+            FormName = loaded.FirstOrDefault.FormName
             ' Only the first entry's FormName is compared with this form's name.
             If Not FormName = Me.Name Then
                 MsgBox("File không đúng định dạng!", MsgBoxStyle.MsgBoxHelp, "Thông báo!")
                 Exit Sub
             End If
-            For Each chkbox In DATA_VERSION
-                Dim I As New ListViewItem(chkbox.Name)
-                lvVersion.Items.Add(I)
-            Next
         End If
+        lvVersion.Items.Clear()
+        PATH_FILE_USER_STORE = fileName
+        DATA_VERSION = loaded
+        For Each chkbox In DATA_VERSION
+            Dim I As New ListViewItem(chkbox.Name)
+            lvVersion.Items.Add(I)
+        Next
     End Sub
 
     Private Sub btn_add_file_Click(sender As Object, e As EventArgs) Handles btn_add_file.Click
@@ -270,7 +273,7 @@ Partial Public Class Main_mong_bang
     End Sub
 
     Private Sub bt_delete_file_Click(sender As Object, e As EventArgs) Handles bt_delete_file.Click
-        If Not String.IsNullOrEmpty(NameVersion) Then
+        If lvVersion.SelectedItems.Count > 0 AndAlso Not String.IsNullOrEmpty(NameVersion) Then
             ' Ask to user
             Dim Result_Ask = MessageBox.Show("Bạn có muốn xóa: " & NameVersion & "?",
                                              "Thông báo", MessageBoxButtons.YesNo)

@@ -94,8 +94,11 @@ Partial Public Class Main_mong_bang
     Private Sub txt_RongCotMB_TextChanged(sender As Object, e As EventArgs) Handles txt_RongCotMB.TextChanged
         Try
             Ycc.Text = txt_RongCotMB.Text
-            ' The edge-to-center distance is half the column width, so 400 gives 200.
+            ' The edge-to-center distance is half the column width, so 400 gives 200. The locked
+            ' sides take the new half-width.
             txt_MepTraiDenTim.Text = CDbl(txt_RongCotMB.Text) / 2
+            If Lech_PHAI1.Checked OrElse Lech_2_ben.Checked Then txt_Trai.Text = txt_MepTraiDenTim.Text
+            If Lech_TRAI1.Checked OrElse Lech_2_ben.Checked Then txt_Phai.Text = txt_MepTraiDenTim.Text
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
         End Try
     End Sub
@@ -194,20 +197,23 @@ Partial Public Class Main_mong_bang
     End Sub
     Public Sub LoadDataToListView(fileName As String)
 
-        lvVersion.Items.Clear()
-        PATH_FILE_USER_STORE = fileName
-        DATA_VERSION = OpenSettingAsVersion(fileName)
+        Dim loaded = OpenSettingAsVersion(fileName)
         ' Check if the loaded data is valid and matches the form name
         Dim formName As String
-        ' Only the first entry's FormName is checked against this form. On a mismatch the list
-        ' stays empty, but PATH_FILE_USER_STORE and DATA_VERSION already point at the rejected
-        ' file. An empty file simply lists nothing, with no message.
-        If DATA_VERSION.Count > 0 Then
-            formName = DATA_VERSION.FirstOrDefault().FormName
+        ' Only the first entry's FormName is checked against this form. On a mismatch the current
+        ' file, its data and the list stay as they were. An empty file simply lists nothing, with
+        ' no message.
+        If loaded.Count > 0 Then
+            formName = loaded.FirstOrDefault().FormName
             If formName <> Me.Name Then
                 MsgBox("File không đúng định dạng!", MsgBoxStyle.MsgBoxHelp, "Thông báo!")
                 Return
             End If
+        End If
+        lvVersion.Items.Clear()
+        PATH_FILE_USER_STORE = fileName
+        DATA_VERSION = loaded
+        If DATA_VERSION.Count > 0 Then
 
             ' Add the Name to the first subitem of the ListViewItem
             For Each item As VerisonState In DATA_VERSION
@@ -269,7 +275,7 @@ L0:
     Private Sub bt_delete_file_Click(sender As Object, e As EventArgs) Handles bt_delete_file.Click
 
         ' Check if an item is selected
-        If Not String.IsNullOrEmpty(NameVersion) Then
+        If lvVersion.SelectedItems.Count > 0 AndAlso Not String.IsNullOrEmpty(NameVersion) Then
             ' Show a confirmation messagebox
             Dim result As DialogResult = MessageBox.Show("Bạn có muốn xóa: " & NameVersion & "?", "Thông báo", MessageBoxButtons.YesNo)
 
@@ -376,7 +382,9 @@ L0:
                 Lm = Double.Parse(Liv_MB.Items(Liv_MB.Items.Count - 1).SubItems(2).Text.ToString())
                 txtL.Text = Lm
             Else
+                ' This footing has no length, so it is not drawn.
                 MsgBox("Chưa có thông tin chiều dài móng!", MsgBoxStyle.ApplicationModal, "Thông báo")
+                Continue For
             End If
             Me.Hide()
             If lanDauTien Then
