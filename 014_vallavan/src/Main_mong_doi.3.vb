@@ -11,8 +11,9 @@ Partial Public Class Main_mong_doi
 
     <CommandMethod("MOD_VALLAVAN")>
     Public Sub Ve_mong_doi()
-        Dim frm As New Main_mong_doi
-        Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(frm)
+        Using frm As New Main_mong_doi
+            Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(frm)
+        End Using
     End Sub
     Private Sub btn_vemong_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_vemong.Click
         Dim ban_quyen99 As New Active_main

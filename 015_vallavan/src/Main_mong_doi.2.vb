@@ -61,8 +61,9 @@ Partial Public Class Main_mong_doi
     <Autodesk.AutoCAD.Runtime.CommandMethod("MOD_VALLAVAN")>
     Public Sub Ve_mong_doi()
 
-        Dim Dialog As New Main_mong_doi()
-        Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(Dialog)
+        Using Dialog As New Main_mong_doi()
+            Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(Dialog)
+        End Using
 
     End Sub
 
