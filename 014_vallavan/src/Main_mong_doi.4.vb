@@ -97,25 +97,20 @@ Partial Public Class Main_mong_doi
             x_bt4 = -btl : y_bt4 = Y1 + Y2 + Y3 + btl
 
             Dim Xa, Xb, Xc, Xd As Double
-            ' Xa to Xd all start at 0 from their Dim. They become 50 only when X1, X5, Y1 and Y3
-            ' are all nonzero, so one zero edge leaves the neck flush with the columns on every
-            ' side, not only on that side.
+            ' Each of Xa to Xd is 50, or 0 on a side whose overhang (X1, X5, Y1 or Y3) is zero,
+            ' so one zero edge leaves the neck flush with the columns only on that side.
+            Xa = 50 : Xb = 50 : Xc = 50 : Xd = 50
             If X1 = 0 Then
                 Xa = 0
-            Else
-                If X5 = 0 Then
-                    Xb = 0
-                Else
-                    If Y1 = 0 Then
-                        Xc = 0
-                    Else
-                        If Y3 = 0 Then
-                            Xd = 0
-                        Else
-                            Xa = 50 : Xb = 50 : Xc = 50 : Xd = 50
-                        End If
-                    End If
-                End If
+            End If
+            If X5 = 0 Then
+                Xb = 0
+            End If
+            If Y1 = 0 Then
+                Xc = 0
+            End If
+            If Y3 = 0 Then
+                Xd = 0
             End If
             ' The neck rectangle encloses both columns with the Xa to Xd margins. Example: X1 =
             ' 500 gives a left edge at 450.
@@ -462,7 +457,7 @@ Partial Public Class Main_mong_doi
                 Ve_Thep_Doc_Co_Cot1(x_c2_7, y_c2_7, x_c2_8, y_c2_8, x_c2_9, y_c2_9, x_c2_10, y_c2_10, x_c2_11, y_c2_11, x_c2_12, y_c2_12, "LA.TC", 0, -0.41421123542850447, x_goc_mc, y_goc_mc)
             End If
             Dim SL_thep_cot2 As Integer
-            SL_thep_cot2 = (X2 - 100) / ((SL_Cx5 + SL_Cy5) / 2 - 1)
+            SL_thep_cot2 = (X4 - 100) / ((SL_Cx5 + SL_Cy5) / 2 - 1)
             Ve_Thep_Doc_Co_Cot_AR11(x_c2_1, y_c2_1, x_c2_2, y_c2_2, x_c2_3, y_c2_3, x_c2_4, y_c2_4, x_c2_5, y_c2_5b, x_c2_6, y_c2_6b, "LA.TC", 0, 0.41421123542850447, (SL_Cx5 + SL_Cy5) / 2 - 1, SL_thep_cot2, x_goc_mc, y_goc_mc)
 
             'thep dai cot 1
@@ -472,11 +467,13 @@ Partial Public Class Main_mong_doi
             so_nhanh_dai4 = (Hdm + Hcm + Hcom + Hg + Neo_thep * DK_Thep4) / a4
             Ve_Line_Ar(x_goc_mc + x_c1_4, y_goc_mc + y_c1_4, x_goc_mc + x_c1_10, y_goc_mc + y_c1_10, "LA.TD", 0, 0, so_nhanh_dai4, a4)
             Dim n_dai4 As Integer
-            ' The step is a4 converted to Integer, so a4 must be at least 1. A zero step never
-            ' ends this loop. One leader runs from each stirrup level (110 + n) to the label.
-            For n_dai4 = 0 To Hdm + Hcm + Hcom + Hg + Neo_thep * DK_Thep4 Step a4
-                AddLeader(x_mc23 - 120, 110 + n_dai4, x_mc23 - 120, y_mc23 + 190, x_mc23 + 300, y_mc23 + 190, "LA.DIM", x_goc_mc, y_goc_mc)
-            Next
+            ' The step is a4 converted to Integer. When that is zero the leaders are skipped.
+            ' One leader runs from each stirrup level (110 + n) to the label.
+            If CInt(a4) <> 0 Then
+                For n_dai4 = 0 To Hdm + Hcm + Hcom + Hg + Neo_thep * DK_Thep4 Step a4
+                    AddLeader(x_mc23 - 120, 110 + n_dai4, x_mc23 - 120, y_mc23 + 190, x_mc23 + 300, y_mc23 + 190, "LA.DIM", x_goc_mc, y_goc_mc)
+                Next
+            End If
             KyHieuR(x_mc23 - 120, 110, x_mc23 - 120, y_mc23 + 190, x_mc23 + 300, y_mc23 + 190, "LA.DIM", caochu, str_thep4, "4", caochu, 0.7, "LA.TEXT", x_goc_mc, y_goc_mc)
             KyHieuL(x_mc20 + 50, y_mc20 + 350, x_mc20 + 50, y_mc20 + 350, x_mc20 - 300, y_mc20 + 350, "LA.DIM", caochu, str_thep3, "3", caochu, 0.7, "LA.TEXT", x_goc_mc, y_goc_mc)
             AddLeader(x_mc23 - 50, y_mc20 + 350, x_mc20 + 50, y_mc20 + 350, x_mc20 - 300, y_mc20 + 350, "LA.DIM", x_goc_mc, y_goc_mc)
@@ -486,10 +483,12 @@ Partial Public Class Main_mong_doi
             so_nhanh_dai6 = (Hdm + Hcm + Hcom + Hg + Neo_thep * DK_Thep6) / a6
             Ve_Line_Ar(x_goc_mc + x_c2_4, y_goc_mc + y_c2_4, x_goc_mc + x_c2_10, y_goc_mc + y_c2_10, "LA.TD", 0, 0, so_nhanh_dai6, a6)
             Dim n_dai6 As Integer
-            ' The same rule applies to a6: it must be at least 1 for this loop to end.
-            For n_dai6 = 0 To Hdm + Hcm + Hcom + Hg + Neo_thep * DK_Thep6 Step a6
-                AddLeader(x_mc5 - 120, 110 + n_dai6, x_mc5 - 120, y_mc5 + 190, x_mc5 + 300, y_mc5 + 190, "LA.DIM", x_goc_mc, y_goc_mc)
-            Next
+            ' The same rule applies to a6.
+            If CInt(a6) <> 0 Then
+                For n_dai6 = 0 To Hdm + Hcm + Hcom + Hg + Neo_thep * DK_Thep6 Step a6
+                    AddLeader(x_mc5 - 120, 110 + n_dai6, x_mc5 - 120, y_mc5 + 190, x_mc5 + 300, y_mc5 + 190, "LA.DIM", x_goc_mc, y_goc_mc)
+                Next
+            End If
             KyHieuR(x_mc5 - 120, 110, x_mc5 - 120, y_mc5 + 190, x_mc5 + 300, y_mc5 + 190, "LA.DIM", caochu, str_thep6, "6", caochu, 0.7, "LA.TEXT", x_goc_mc, y_goc_mc)
             KyHieuL(x_mc24 + 50, y_mc20 + 350, x_mc24 + 50, y_mc20 + 350, x_mc24 - 300, y_mc20 + 350, "LA.DIM", caochu, str_thep5, "5", caochu, 0.7, "LA.TEXT", x_goc_mc, y_goc_mc)
             AddLeader(x_mc5 - 50, y_mc20 + 350, x_mc24 + 50, y_mc20 + 350, x_mc24 - 300, y_mc20 + 350, "LA.DIM", x_goc_mc, y_goc_mc)

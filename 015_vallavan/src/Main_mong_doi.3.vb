@@ -126,24 +126,13 @@ Partial Public Class Main_mong_doi
                 Dim KT1 As Double = 0 'tieu de
                 Dim KP1 As Double = 0 'tieu de
 
-                ' Only the final Else sets the offsets. A zero in any one of X1, X5, Y1, Y3 leaves
-                ' all four at 0, so the outer ring and the section slopes then meet the column
-                ' faces.
-                If X1 = 0 Then
-                    kT = 0
-                ElseIf X5 = 0 Then
-                    kP = 0
-                ElseIf Y1 = 0 Then
-                    KT1 = 0
-                ElseIf Y3 = 0 Then
-                    KP1 = 0
-                Else
-                    kT = 50
-                    kP = 50
-                    KT1 = 50
-                    KP1 = 50
-
-                End If
+                ' Each offset is 50, or 0 on a side whose overhang (X1, X5, Y1 or Y3) is zero, so
+                ' the outer ring and the section slopes meet the column faces only on that side.
+                kT = 50 : kP = 50 : KT1 = 50 : KP1 = 50
+                If X1 = 0 Then kT = 0
+                If X5 = 0 Then kP = 0
+                If Y1 = 0 Then KT1 = 0
+                If Y3 = 0 Then KP1 = 0
 
                 ' Ring around both columns, 50 outside their faces when the offsets apply: (X1 -
                 ' 50, Y1 - 50) to (X1 + X2 + X3 + X4 + 50, Y1 + Y2 + 50). The four lines below

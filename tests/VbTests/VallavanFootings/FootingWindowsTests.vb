@@ -163,6 +163,24 @@ Public Class FootingWindowsTests
         Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString = "%%UMẶT CẮT A-A")
     End Sub
 
+    ' A double footing flush with its left column (X1 = 0): only on that side does the ring round the
+    ' columns meet the column face; on the three other sides it stays 50 outside them.
+    <Fact>
+    Public Sub MOD_ring_round_the_columns_keeps_its_margin_where_the_footing_overhangs()
+        Ui.OnShown(Of Main_mong_doi)(
+            Sub(f)
+                Fill(f, "txt_X1", "0", "txt_X2", "400", "txt_X3", "1000", "txt_X4", "400", "txt_X5", "500",
+                     "txt_Y1", "700", "txt_Y2", "400", "txt_Y3", "700")
+                Host.AddAnswers({"1000,2000"})
+                f.VE_MONGDOI()
+                f.Close()
+            End Sub)
+        Call New Main_mong_doi().Ve_mong_doi()
+
+        Dim khac = Ents(Of Polyline)().Where(Function(p) p.Layer = LA_KHAC()).Select(Function(p) Box(p)).ToList()
+        Assert.Contains("1000,2650-2850,3150", khac)
+    End Sub
+
     ' VMC_SXCAD: the pile cap window (frmMainPFD, with its default cap: the temporary project file
     ' of an earlier run removed) draws the cap's plan, its column and its piles at the picked point.
     <Fact>
