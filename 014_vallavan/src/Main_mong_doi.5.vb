@@ -51,11 +51,11 @@ Partial Public Class Main_mong_doi
         Save_mong_doi()
     End Sub
     Private Function GhiFile_mong_doi(ByVal filename As String) As Boolean
-        ' The second argument opens the file in append mode, so each save adds one more line and
-        ' never replaces earlier ones. The reader keeps the last line, so the latest save is what
-        ' gets loaded.
-        Dim objstreamfile As New StreamWriter(filename, True)
+        ' The second argument opens the file in overwrite mode, so each save replaces the file
+        ' with one line. The reader keeps the last line, so the latest save is what gets loaded.
+        Dim objstreamfile As StreamWriter = Nothing
         Try
+            objstreamfile = New StreamWriter(filename, False)
 
             ' This writes 28 tab-separated fields in a fixed order. The reader maps them back by
             ' position 0 to 27, so any field added, removed or moved must change both methods the
@@ -71,7 +71,7 @@ Partial Public Class Main_mong_doi
             ' writer.
             Return False
         Finally
-            objstreamfile.Close()
+            If objstreamfile IsNot Nothing Then objstreamfile.Close()
         End Try
         Return True
     End Function
@@ -96,10 +96,10 @@ Partial Public Class Main_mong_doi
             ' Every line is read in turn and overwrites the same text boxes, so only the values
             ' from the last line stay.
             While Not fileReader.EndOfStream
-                ' If a line has fewer than 28 fields, the first missing index throws and the
-                ' method returns False. The text boxes filled before that point keep their new
-                ' values.
+                ' If a line has fewer than 28 fields, it is rejected before any text box of that
+                ' line is changed, and the method shows a notice and returns False.
                 Dim strArray() As String = fileReader.ReadLine.ToString.Split(vbTab)
+                If strArray.Length < 28 Then Throw New FormatException()
                 txt_X1.Text = strArray(0)
                 txt_X2.Text = strArray(1)
                 txt_X3.Text = strArray(2)
@@ -131,6 +131,7 @@ Partial Public Class Main_mong_doi
 
             End While
         Catch ex As Exception
+            MessageBox.Show("Không đọc được file móng đôi!", "Thông báo!")
             Return False
 
         Finally

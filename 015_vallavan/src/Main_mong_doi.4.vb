@@ -49,11 +49,11 @@ Partial Public Class Main_mong_doi
 
 
     Private Function GhiFile_mong_doi(ByVal filename As String) As Boolean
-        ' Opened in append mode, so each save adds one line to the file instead of replacing it.
-        ' The reader loops over every line, so the last line written is the one that ends up on
-        ' the form.
-        Dim writer As New StreamWriter(filename, True)
+        ' Opened in overwrite mode, so each save replaces the file with one line. The reader loops
+        ' over every line, so the last line written is the one that ends up on the form.
+        Dim writer As StreamWriter = Nothing
         Try
+            writer = New StreamWriter(filename, False)
             ' Writes 28 tab-separated fields on one line. The order must match indices 00–27 in
             ' DocFile_mong_doi exactly. A value containing a tab would shift every later field by
             ' one.
@@ -87,11 +87,11 @@ Partial Public Class Main_mong_doi
                              & txt_sl_mong.Text _
                              )
             Return True
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             Return False
         Finally
             ' Runs on both success and failure so the file handle is released.
-            writer.Close()
+            If writer IsNot Nothing Then writer.Close()
         End Try
     End Function
 
@@ -122,9 +122,10 @@ Partial Public Class Main_mong_doi
             ' Each line overwrites all 28 fields, so only the last line's values remain. An empty
             ' file leaves the form unchanged and still returns True.
             Do Until reader.EndOfStream
-                ' A line with fewer than 28 tab-separated fields throws IndexOutOfRangeException
-                ' at the first missing index. That exception is not caught here.
+                ' A line with fewer than 28 tab-separated fields is rejected with a notice before
+                ' any box of that line is changed.
                 arr_data = reader.ReadLine.ToString.Split(vbTab)
+                If arr_data.Length < 28 Then MessageBox.Show("Không đọc được file móng đôi!", "Thông báo!") : Return False
                 txt_X1.Text = arr_data(00)
                 txt_X2.Text = arr_data(01)
                 txt_X3.Text = arr_data(02)
