@@ -333,7 +333,7 @@ Partial Public Class frm_MongBang
                     r = 10
                 Else
                     r = (Min(PictureBox1.Height, PictureBox1.Width) - 20) / (2 * maxsl) - 1
-                    If r = 0 Then
+                    If r < 1 Then
                         r = 1
                     End If
                 End If

@@ -299,7 +299,7 @@ Partial Public Class Main_mong_bang
                     r = 10
                 Else
                     r = (Math.Min(PictureBox1.Height, PictureBox1.Width) - 20) / (2 * maxsl) - 1
-                    If r = 0 Then r = 1
+                    If r < 1 Then r = 1
                 End If
             End If
         End If

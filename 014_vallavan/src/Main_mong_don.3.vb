@@ -20,13 +20,17 @@ Partial Public Class Main_mong_don
                 ' circles overlap.
                 Dim d2 As Double = (Pic1.Width - 20 - 2 * rr * n) / (n - 1)
                 For i As Integer = 0 To n - 1 Step 1
-                    g.FillEllipse(New SolidBrush(c1), New Rectangle(10 + i * (d2 + 2 * rr), y, 2 * rr, 2 * rr))
-                    g.DrawEllipse(New Pen(c2), New Rectangle(10 + i * (d2 + 2 * rr), y, 2 * rr, 2 * rr))
+                    Using br As New SolidBrush(c1), pn As New Pen(c2)
+                        g.FillEllipse(br, New Rectangle(10 + i * (d2 + 2 * rr), y, 2 * rr, 2 * rr))
+                        g.DrawEllipse(pn, New Rectangle(10 + i * (d2 + 2 * rr), y, 2 * rr, 2 * rr))
+                    End Using
                 Next
             Else
                 ' A single bar is centred.
-                g.FillEllipse(New SolidBrush(c1), New Rectangle(Pic1.Width / 2 - rr, y, 2 * rr, 2 * rr))
-                g.DrawEllipse(New Pen(c2), New Rectangle(Pic1.Width / 2 - rr, y, 2 * rr, 2 * rr))
+                Using br As New SolidBrush(c1), pn As New Pen(c2)
+                    g.FillEllipse(br, New Rectangle(Pic1.Width / 2 - rr, y, 2 * rr, 2 * rr))
+                    g.DrawEllipse(pn, New Rectangle(Pic1.Width / 2 - rr, y, 2 * rr, 2 * rr))
+                End Using
             End If
         End If
     End Sub
@@ -38,12 +42,16 @@ Partial Public Class Main_mong_don
                     ' bottom. Checked, the layout spans edge to edge like Velop.
                     Dim d1 As Double = (Pic1.Height - 20) / (n + 1)
                     For i As Integer = 1 To n
-                        g.FillEllipse(New SolidBrush(c1), New Rectangle(x, 10 + i * d1 - rr, 2 * rr, 2 * rr))
-                        g.DrawEllipse(New Pen(c2), New Rectangle(x, 10 + i * d1 - rr, 2 * rr, 2 * rr))
+                        Using br As New SolidBrush(c1), pn As New Pen(c2)
+                            g.FillEllipse(br, New Rectangle(x, 10 + i * d1 - rr, 2 * rr, 2 * rr))
+                            g.DrawEllipse(pn, New Rectangle(x, 10 + i * d1 - rr, 2 * rr, 2 * rr))
+                        End Using
                     Next
                 Else
-                    g.FillEllipse(New SolidBrush(c1), New Rectangle(x, Pic1.Height / 2 - rr, 2 * rr, 2 * rr))
-                    g.DrawEllipse(New Pen(c2), New Rectangle(x, Pic1.Height / 2 - rr, 2 * rr, 2 * rr))
+                    Using br As New SolidBrush(c1), pn As New Pen(c2)
+                        g.FillEllipse(br, New Rectangle(x, Pic1.Height / 2 - rr, 2 * rr, 2 * rr))
+                        g.DrawEllipse(pn, New Rectangle(x, Pic1.Height / 2 - rr, 2 * rr, 2 * rr))
+                    End Using
                 End If
             End If
         ElseIf CheckBox1.Checked = True Then
@@ -51,12 +59,16 @@ Partial Public Class Main_mong_don
                 If n > 1 Then
                     Dim d3 As Double = (Pic1.Height - 20 - 2 * rr * n) / (n - 1)
                     For k As Integer = 0 To n - 1 Step 1
-                        g.FillEllipse(New SolidBrush(c1), New Rectangle(x, 10 + k * (d3 + 2 * rr), 2 * rr, 2 * rr))
-                        g.DrawEllipse(New Pen(c2), New Rectangle(x, 10 + k * (d3 + 2 * rr), 2 * rr, 2 * rr))
+                        Using br As New SolidBrush(c1), pn As New Pen(c2)
+                            g.FillEllipse(br, New Rectangle(x, 10 + k * (d3 + 2 * rr), 2 * rr, 2 * rr))
+                            g.DrawEllipse(pn, New Rectangle(x, 10 + k * (d3 + 2 * rr), 2 * rr, 2 * rr))
+                        End Using
                     Next
                 Else
-                    g.FillEllipse(New SolidBrush(c1), New Rectangle(x, Pic1.Height / 2 - rr, 2 * rr, 2 * rr))
-                    g.DrawEllipse(New Pen(c2), New Rectangle(x, Pic1.Height / 2 - rr, 2 * rr, 2 * rr))
+                    Using br As New SolidBrush(c1), pn As New Pen(c2)
+                        g.FillEllipse(br, New Rectangle(x, Pic1.Height / 2 - rr, 2 * rr, 2 * rr))
+                        g.DrawEllipse(pn, New Rectangle(x, Pic1.Height / 2 - rr, 2 * rr, 2 * rr))
+                    End Using
                 End If
             End If
         End If
@@ -74,7 +86,7 @@ Partial Public Class Main_mong_don
                     rr = 5
                 Else
                     rr = (Math.Min(Pic1.Height, Pic1.Width) - 20) / (maxsl + 20) - 2
-                    If rr = 0 Then rr = 1
+                    If rr < 1 Then rr = 1
                 End If
             End If
         End If
@@ -205,18 +217,22 @@ Partial Public Class Main_mong_don
         Main1()
     End Sub
     Private Sub txt_SL_Thep_Cx1_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_SL_Thep_Cx1.Validated
-        ' ErrorProvider.Clear removes the error from every control, including the other count box.
+        ' Only this box's error is cleared, so the other count box keeps its own.
+        Dim sl As Double
+        If Not Double.TryParse(txt_SL_Thep_Cx1.Text, sl) Then Exit Sub
         If CDbl(txt_SL_Thep_Cx1.Text) Mod 2 <> 0 Then
             ErrorProvider1.SetError(txt_SL_Thep_Cx1, "Số lượng thanh thép một phương theo Cx là số chẵn !")
         ElseIf CDbl(txt_SL_Thep_Cx1.Text) Mod 2 = 0 Then
-            ErrorProvider1.Clear()
+            ErrorProvider1.SetError(txt_SL_Thep_Cx1, "")
         End If
     End Sub
     Private Sub txt_SL_Thep_Cy1_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_SL_Thep_Cy1.Validated
+        Dim sl As Double
+        If Not Double.TryParse(txt_SL_Thep_Cy1.Text, sl) Then Exit Sub
         If CDbl(txt_SL_Thep_Cy1.Text) Mod 2 <> 0 Then
             ErrorProvider1.SetError(txt_SL_Thep_Cy1, "Số lượng thanh thép một phương theo Cy là số chẵn !")
         ElseIf CDbl(txt_SL_Thep_Cy1.Text) Mod 2 = 0 Then
-            ErrorProvider1.Clear()
+            ErrorProvider1.SetError(txt_SL_Thep_Cy1, "")
         End If
     End Sub
     Private Sub CheckBox1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox1.CheckedChanged
@@ -227,10 +243,11 @@ Partial Public Class Main_mong_don
     <CommandMethod("VMD_SXCAD1")> _
     Public Sub Ve_Mong_Don()
         ' Khai norlazo form
-        Dim frm_ve_mong_don As New Main_mong_don
-        ' The modal dialog blocks until the form closes, so the thank-you message follows the
-        ' whole session.
-        Application.ShowModalDialog(frm_ve_mong_don)
+        Using frm_ve_mong_don As New Main_mong_don
+            ' The modal dialog blocks until the form closes, so the thank-you message follows the
+            ' whole session.
+            Application.ShowModalDialog(frm_ve_mong_don)
+        End Using
         Dim ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
         Dim msg As String = ""
         msg = msg & vbLf & "Cảm ơn bạn đã sử dụng sxCAD!"
@@ -261,7 +278,7 @@ Partial Public Class Main_mong_don
         If txt_Neo_thep_MD.Text = "" Then
             txt_Neo_thep_MD.Text = 30
             txt_thep_chan_Cot_MD.Text = 300
-            txt_baove_thep_MD.Text = 50
+            txt_baove_thep_MD.Text = 30
             txt_hatch_bt_MD.Text = 10
             txt_caochu_MD.Text = 70
             txt_kc2dim_MD.Text = 150
@@ -290,9 +307,15 @@ Partial Public Class Main_mong_don
 
 
     Public Sub VeMbMD()
-        ' On Error Resume Next covers the whole drawing step. A CDec that fails skips its
-        ' assignment and leaves that value at zero, and the remaining steps still run.
+        ' On Error Resume Next covers the whole drawing step. The dimension boxes are checked to
+        ' be numeric before the form hides, so the user can still correct them.
         On Error Resume Next
+        For Each tb As System.Windows.Forms.Control In New System.Windows.Forms.Control() {txt_Xmong, txt_Ymong, txt_Xcc1, txt_Ycc1, txt_Btl, txt_Hdm1, txt_Hcm, txt_Hcom, txt_Hg, txt_Xcot1, txt_Ycot1, txt_X11, txt_Y11, txt_FaX, txt_a_X, txt_FaY, txt_a_Y, txt_SL_Thep_Cx1, txt_SL_Thep_Cy1, txt_DK_Thep1, txt_FaDai1, txt_aDai1}
+            If Not IsNumeric(tb.Text) Then
+                NorlazoLoi("Giá trị kích thước không hợp lệ hoặc bị bỏ trống")
+                Exit Sub
+            End If
+        Next
 
         ' Odd bar counts stop the drawing here, before the form hides. This matches the check done
         ' in the Validated handlers.

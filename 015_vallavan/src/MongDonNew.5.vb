@@ -264,12 +264,16 @@ Partial Public Class MongDonNew
                 Dim dx As Double = (Pic1.Width - 20 - 2 * rr * n) / (n - 1)
                 For i As Integer = 0 To n - 1
                     ' Rectangle takes Integer, so the Double position is rounded implicitly.
-                    g.FillEllipse(New SolidBrush(c1), New Rectangle(10 + i * (dx + 2 * rr), y, 2 * rr, 2 * rr))
-                    g.DrawEllipse(New Pen(c2), New Rectangle(10 + i * (dx + 2 * rr), y, 2 * rr, 2 * rr))
+                    Using br As New SolidBrush(c1), pn As New Pen(c2)
+                        g.FillEllipse(br, New Rectangle(10 + i * (dx + 2 * rr), y, 2 * rr, 2 * rr))
+                        g.DrawEllipse(pn, New Rectangle(10 + i * (dx + 2 * rr), y, 2 * rr, 2 * rr))
+                    End Using
                 Next
             Else
-                g.FillEllipse(New SolidBrush(c1), New Rectangle(Pic1.Width / 2 - rr, y, 2 * rr, 2 * rr))
-                g.DrawEllipse(New Pen(c2), New Rectangle(Pic1.Width / 2 - rr, y, 2 * rr, 2 * rr))
+                Using br As New SolidBrush(c1), pn As New Pen(c2)
+                    g.FillEllipse(br, New Rectangle(Pic1.Width / 2 - rr, y, 2 * rr, 2 * rr))
+                    g.DrawEllipse(pn, New Rectangle(Pic1.Width / 2 - rr, y, 2 * rr, 2 * rr))
+                End Using
             End If
         End If
     End Sub
@@ -281,12 +285,16 @@ Partial Public Class MongDonNew
                     ' 50, with centres at 60, 110 and 160.
                     Dim dy As Double = (Pic1.Height - 20) / (n + 1)
                     For j = 1 To n
-                        g.FillEllipse(New SolidBrush(c1), New Rectangle(x, 10 + j * dy - rr, 2 * rr, 2 * rr))
-                        g.DrawEllipse(New Pen(c2), New Rectangle(x, 10 + j * dy - rr, 2 * rr, 2 * rr))
+                        Using br As New SolidBrush(c1), pn As New Pen(c2)
+                            g.FillEllipse(br, New Rectangle(x, 10 + j * dy - rr, 2 * rr, 2 * rr))
+                            g.DrawEllipse(pn, New Rectangle(x, 10 + j * dy - rr, 2 * rr, 2 * rr))
+                        End Using
                     Next
                 Else
-                    g.FillEllipse(New SolidBrush(c1), New Rectangle(x, Pic1.Height / 2 - rr, 2 * rr, 2 * rr))
-                    g.DrawEllipse(New Pen(c2), New Rectangle(x, Pic1.Height / 2 - rr, 2 * rr, 2 * rr))
+                    Using br As New SolidBrush(c1), pn As New Pen(c2)
+                        g.FillEllipse(br, New Rectangle(x, Pic1.Height / 2 - rr, 2 * rr, 2 * rr))
+                        g.DrawEllipse(pn, New Rectangle(x, Pic1.Height / 2 - rr, 2 * rr, 2 * rr))
+                    End Using
                 End If
             End If
         Else
@@ -295,12 +303,16 @@ Partial Public Class MongDonNew
                     ' This is the same edge-to-edge spacing as Velop, applied vertically.
                     Dim dy As Double = (Pic1.Height - 20 - 2 * rr * n) / (n - 1)
                     For j As Integer = 0 To n - 1
-                        g.FillEllipse(New SolidBrush(c1), New Rectangle(x, 10 + j * (dy + 2 * rr), 2 * rr, 2 * rr))
-                        g.DrawEllipse(New Pen(c2), New Rectangle(x, 10 + j * (dy + 2 * rr), 2 * rr, 2 * rr))
+                        Using br As New SolidBrush(c1), pn As New Pen(c2)
+                            g.FillEllipse(br, New Rectangle(x, 10 + j * (dy + 2 * rr), 2 * rr, 2 * rr))
+                            g.DrawEllipse(pn, New Rectangle(x, 10 + j * (dy + 2 * rr), 2 * rr, 2 * rr))
+                        End Using
                     Next
                 Else
-                    g.FillEllipse(New SolidBrush(c1), New Rectangle(x, Pic1.Height / 2 - rr, 2 * rr, 2 * rr))
-                    g.DrawEllipse(New Pen(c2), New Rectangle(x, Pic1.Height / 2 - rr, 2 * rr, 2 * rr))
+                    Using br As New SolidBrush(c1), pn As New Pen(c2)
+                        g.FillEllipse(br, New Rectangle(x, Pic1.Height / 2 - rr, 2 * rr, 2 * rr))
+                        g.DrawEllipse(pn, New Rectangle(x, Pic1.Height / 2 - rr, 2 * rr, 2 * rr))
+                    End Using
                 End If
             End If
         End If

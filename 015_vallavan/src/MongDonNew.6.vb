@@ -31,7 +31,7 @@ Partial Public Class MongDonNew
                 Else
                     rr = CInt((Math.Min(Pic1.Height, Pic1.Width) - 20) / (maxsl + 20) - 2)
                     ' Keeps the circles drawable when the picture is very small or maxsl is large.
-                    If rr = 0 Then rr = 1
+                    If rr < 1 Then rr = 1
                 End If
             End If
         End If
@@ -209,6 +209,7 @@ Partial Public Class MongDonNew
     End Sub
 
     Private Sub txt_SL_Thep_Cy_Validated(sender As Object, e As EventArgs) Handles txt_SL_Thep_Cy.Validated
+        If Not IsNumeric(txt_SL_Thep_Cy.Text) Then Exit Sub
         If CDbl(txt_SL_Thep_Cy.Text) Mod 2 <> 0 Then
             ErrorProvider1.SetError(txt_SL_Thep_Cy, "Số lượng thanh thép một phương theo Cy là số chẵn !")
         ElseIf CDbl(txt_SL_Thep_Cy.Text) Mod 2 = 0 Then

@@ -271,7 +271,7 @@ Partial Public Class Mong_bang_new
                     r = 10
                 Else
                     r = CInt((Math.Min(PictureBox1.Height, PictureBox1.Width) - 20) / (2 * maxsl) - 1)
-                    If r = 0 Then
+                    If r < 1 Then
                         r = 1
                     End If
                 End If

@@ -65,7 +65,7 @@ Partial Public Class Main_mong_bang
                     r = (Math.Min(PictureBox1.Height, PictureBox1.Width) - 20) / (2 * maxsl) - 1          'Bán kính
                     ' Large counts can round the radius to 0, e.g. maxsl = 20 gives 0.95 - 1 =
                     ' -0.05, so 1 px is the floor.
-                    If r = 0 Then
+                    If r < 1 Then
                         r = 1
                     End If
                 End If

@@ -270,15 +270,17 @@ Partial Public Class MongDonNew
             ' 4: (220 − 20 − 40) / 3 = 53.3, so the last circle ends at 210.
             Dim m As Double = (Pic1.Width - 20 - 2 * rr * n) / (n - 1)
             For i As Integer = 0 To n - 1
-                Dim ena As New SolidBrush(c1)
-                g.FillEllipse(ena, New Rectangle(10 + i * (m + 2 * rr), y, 2 * rr, 2 * rr))
-                g.DrawEllipse(New Pen(c2), New Rectangle(10 + i * (m + 2 * rr), y, 2 * rr, 2 * rr))
+                Using ena As New SolidBrush(c1), pn As New Pen(c2)
+                    g.FillEllipse(ena, New Rectangle(10 + i * (m + 2 * rr), y, 2 * rr, 2 * rr))
+                    g.DrawEllipse(pn, New Rectangle(10 + i * (m + 2 * rr), y, 2 * rr, 2 * rr))
+                End Using
             Next
         Else
-            Dim ena As New SolidBrush(c1)
             ' y is the top of the circle, not its centre.
-            g.FillEllipse(ena, New Rectangle(Pic1.Width / 2 - rr, y, 2 * rr, 2 * rr))
-            g.DrawEllipse(New Pen(c2), New Rectangle(Pic1.Width / 2 - rr, y, 2 * rr, 2 * rr))
+            Using ena As New SolidBrush(c1), pn As New Pen(c2)
+                g.FillEllipse(ena, New Rectangle(Pic1.Width / 2 - rr, y, 2 * rr, 2 * rr))
+                g.DrawEllipse(pn, New Rectangle(Pic1.Width / 2 - rr, y, 2 * rr, 2 * rr))
+            End Using
         End If
     End Sub
     '------------------------------------------

@@ -15,13 +15,17 @@ Partial Public Class MongDonNew
                     Dim d = (Pic1.Height - 20) / (n + 1)
                     For i = 1 To n
                         'Giải thuật ở file ve kieu de phòng bị triển khai
-                        g.FillEllipse(New SolidBrush(c1), New Rectangle(x, ((10 + i * d) - rr), 2 * rr, 2 * rr))
-                        g.DrawEllipse(New Pen(c2), New Rectangle(x, ((10 + i * d) - rr), 2 * rr, 2 * rr))
+                        Using br As New SolidBrush(c1), pn As New Pen(c2)
+                            g.FillEllipse(br, New Rectangle(x, ((10 + i * d) - rr), 2 * rr, 2 * rr))
+                            g.DrawEllipse(pn, New Rectangle(x, ((10 + i * d) - rr), 2 * rr, 2 * rr))
+                        End Using
                     Next
 
                 Else
-                    g.FillEllipse(New SolidBrush(c1), New Rectangle(x, Pic1.Height / 2 - rr, 2 * rr, 2 * rr))
-                    g.DrawEllipse(New Pen(c2), New Rectangle(x, Pic1.Height / 2 - rr, 2 * rr, 2 * rr))
+                    Using br As New SolidBrush(c1), pn As New Pen(c2)
+                        g.FillEllipse(br, New Rectangle(x, Pic1.Height / 2 - rr, 2 * rr, 2 * rr))
+                        g.DrawEllipse(pn, New Rectangle(x, Pic1.Height / 2 - rr, 2 * rr, 2 * rr))
+                    End Using
                 End If
             End If
         Else
@@ -33,13 +37,17 @@ Partial Public Class MongDonNew
                     Dim d = (Pic1.Height - 20 - (2 * rr * n)) / (n - 1)
                     For i = 0 To n - 1
                         'Giải thuật ở file ve kieu de phòng bị triển khai
-                        g.FillEllipse(New SolidBrush(c1), New Rectangle(x, (10 + i * (d + 2 * rr)), 2 * rr, 2 * rr))
-                        g.DrawEllipse(New Pen(c2), New Rectangle(x, (10 + i * (d + 2 * rr)), 2 * rr, 2 * rr))
+                        Using br As New SolidBrush(c1), pn As New Pen(c2)
+                            g.FillEllipse(br, New Rectangle(x, (10 + i * (d + 2 * rr)), 2 * rr, 2 * rr))
+                            g.DrawEllipse(pn, New Rectangle(x, (10 + i * (d + 2 * rr)), 2 * rr, 2 * rr))
+                        End Using
                     Next
 
                 Else
-                    g.FillEllipse(New SolidBrush(c1), New Rectangle(x, Pic1.Height / 2 - rr, 2 * rr, 2 * rr))
-                    g.DrawEllipse(New Pen(c2), New Rectangle(x, Pic1.Height / 2 - rr, 2 * rr, 2 * rr))
+                    Using br As New SolidBrush(c1), pn As New Pen(c2)
+                        g.FillEllipse(br, New Rectangle(x, Pic1.Height / 2 - rr, 2 * rr, 2 * rr))
+                        g.DrawEllipse(pn, New Rectangle(x, Pic1.Height / 2 - rr, 2 * rr, 2 * rr))
+                    End Using
                 End If
             End If
         End If
@@ -59,8 +67,8 @@ Partial Public Class MongDonNew
                     rr = 5
                 Else
                     rr = CInt(Math.Min(Pic1.Height, Pic1.Width) - 20) / (maxsl + 20) - 2
-                    ' Keeps the circles visible when the rounded radius comes out as 0.
-                    If rr = 0 Then
+                    ' Keeps the circles visible when the rounded radius comes out as 0 or less.
+                    If rr < 1 Then
                         rr = 1
                     End If
                 End If
@@ -254,6 +262,7 @@ Partial Public Class MongDonNew
     End Sub
 
     Private Sub txt_SL_Thep_Cy_Validated(sender As Object, e As EventArgs) Handles txt_SL_Thep_Cy.Validated
+        If Not IsNumeric(txt_SL_Thep_Cy.Text) Then Exit Sub
         If CDbl(txt_SL_Thep_Cy.Text) Mod 2 <> 0 Then
             ErrorProvider1.SetError(txt_SL_Thep_Cy, "Số lượng thanh thép một phương theo Cy là số chẵn !")
         Else

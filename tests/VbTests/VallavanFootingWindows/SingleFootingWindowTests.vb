@@ -112,6 +112,25 @@ Public Class SingleFootingWindowTests
         Assert.All(Ents(Of DBText)().Where(Function(t) t.TextString.StartsWith("%%uMẶT")), Sub(t) Assert.Equal(105, t.Height))
     End Sub
 
+    ' "Vẽ nhiều móng" with the footing's Y size left empty is refused with a message while the window is
+    ' still up, and nothing is drawn.
+    <Fact>
+    Public Sub Ve_nhieu_mong_refuses_an_empty_size()
+        Dim said As New List(Of String)
+        Ui.OnShown(Of Main_mong_don)(
+            Sub(f)
+                Ui.Ctl(f, "txt_Xmong").Text = "2000"
+                Ui.Ctl(f, "txt_Ymong").Text = ""
+                Ui.Answer("OK", said)
+                Ui.Click(Ui.Ctl(f, "btn_ve_nhieu_mong"))
+                f.Close()
+            End Sub)
+        Call New Main_mong_don().Ve_Mong_Don()
+
+        Assert.Equal({"Giá trị kích thước không hợp lệ hoặc bị bỏ trống"}, said)
+        Assert.Empty(Ents(Of Entity)())
+    End Sub
+
     ' The placement radios, with the axis (the picked point) in the 400 x 300 column's middle: centred
     ' the 2400 x 2000 footing stands on it by its middle; "lệch X", "lệch Y" and both put the column
     ' against the footing's left, bottom or both edges.
