@@ -27,17 +27,18 @@ Partial Public Class Main_mong_don
     End Sub
 
     Private Function GhiFile(ByVal filename As String) As Boolean
-        ' Append mode: every save adds one line to the file. DocFile applies each line in turn, so
-        ' the last saved line is what the form shows.
-        Dim wto As New StreamWriter(filename, True)
+        ' Overwrite mode: every save replaces the file with one line. DocFile applies each line in
+        ' turn, so the last saved line is what the form shows.
+        Dim wto As StreamWriter = Nothing
         Try
+            wto = New StreamWriter(filename, False)
             ' 23 tab-separated fields in a fixed order. DocFile reads them back by position, so
             ' any change here must be matched there index for index.
             wto.WriteLine(txt_Xmong.Text & vbTab & txt_Ymong.Text & vbTab & txt_Xcc1.Text & vbTab & txt_Ycc1.Text & vbTab & txt_Btl.Text & vbTab & txt_Hdm1.Text & vbTab & txt_Hcm.Text & vbTab & txt_Hcom.Text & vbTab & txt_Hg.Text & vbTab & txt_Xcot1.Text & vbTab & txt_Ycot1.Text & vbTab & txt_X11.Text & vbTab & txt_Y11.Text & vbTab & txt_FaX.Text & vbTab & txt_a_X.Text & vbTab & txt_FaY.Text & vbTab & txt_a_Y.Text & vbTab & txt_SL_Thep_Cx1.Text & vbTab & txt_SL_Thep_Cy1.Text & vbTab & txt_DK_Thep1.Text & vbTab & txt_FaDai1.Text & vbTab & txt_aDai1.Text & vbTab & txt_Hm.Text)
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             Return False
         Finally
-            wto.Close()
+            If wto IsNot Nothing Then wto.Close()
         End Try
         Return True
     End Function
@@ -49,6 +50,7 @@ Partial Public Class Main_mong_don
                 ' Every line needs all 23 fields, indices 0 to 22. The combo boxes are stored and
                 ' restored by their displayed text.
                 linetext = rti.ReadLine().ToString().Split(CChar(vbTab))
+                If linetext.Length < 23 Then Return False
                 txt_Xmong.Text = linetext(0)
                 txt_Ymong.Text = linetext(1)
                 txt_Xcc1.Text = linetext(2)
