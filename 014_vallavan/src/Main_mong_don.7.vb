@@ -16,10 +16,9 @@ Partial Public Class Main_mong_don
     ''' </summary>
     Public Shared Sub xuat_tien_luong_mong_don()
         Dim sKey As String = "HKEY_CURRENT_USER\Software\sxcad_altarix.com\mong_don"
-        ' With On Error Resume Next in force for the whole method, a statement that throws is
-        ' skipped and the command carries on. Bad input therefore gives wrong or empty results
-        ' rather than an error message.
-        On Error Resume Next
+        ' A statement that throws sends control to Loi_Xuat, which reports the error on the
+        ' command line and ends the command.
+        On Error GoTo Loi_Xuat
 
         Dim edt As Editor = DocumentManager.MdiActiveDocument.Editor
         Dim Obj_Results As PromptSelectionResult = edt.GetSelection()
@@ -448,6 +447,7 @@ Partial Public Class Main_mong_don
                 Dim Neo_thep As Decimal = My.Computer.Registry.GetValue(sKey, "Neo_thep_MD", Nothing)
                 Dim Khoang_Ho As Decimal = My.Computer.Registry.GetValue(sKey, "thep_chan_Cot_MD", Nothing)
                 Dim norlazo_ve As Decimal = My.Computer.Registry.GetValue(sKey, "baove_thep_MD", Nothing)
+                On Error GoTo Loi_Xuat
 
                 ' Each group's table is shifted 2500 mm along X from the previous one, all on the
                 ' same Y. Group 1 sits at pt.X and group 3 at pt.X + 5000.
@@ -464,7 +464,7 @@ Partial Public Class Main_mong_don
                 ' Math.Round uses banker's rounding, so an exact half goes to the even count: 1250
                 ' / 500 = 2.5 gives 2 bars, and 1500 / 200 = 7.5 gives 8. Ly 2000 at spacing 150
                 ' gives 13.33, which rounds to 13. No end bar is added here, unlike the stirrups.
-                ' A zero spacing makes the division throw, and that error is then skipped.
+                ' A zero spacing makes the division throw, and that error is then reported.
                 Dim thepa_So_thanh As Decimal = Math.Round(Ly / FaY, 0)
                 Dim thepa_Total_So_thanh As Decimal = thepa_So_thanh * SoLuong
                 Dim thepa_Total_Dai As Decimal = thepa_Dai * thepa_Total_So_thanh
@@ -569,6 +569,9 @@ Partial Public Class Main_mong_don
             End While
         End If
 
+        Exit Sub
+Loi_Xuat:
+        DocumentManager.MdiActiveDocument.Editor.WriteMessage(vbLf & "Lỗi: " & Err.Description)
     End Sub
 
 #End Region
