@@ -21,10 +21,11 @@ Partial Public Class Main_thang_bo
     ''' </summary>
     <CommandMethod("VCT_VALLAVAN1")> _
     Public Sub VeThang()
-        Dim main As New Main_thang_bo()
-        ' ShowModalDialog blocks the command until the dialog closes, with the AutoCAD window as
-        ' owner.
-        acadApp.ShowModalDialog(main)
+        Using main As New Main_thang_bo()
+            ' ShowModalDialog blocks the command until the dialog closes, with the AutoCAD window as
+            ' owner.
+            acadApp.ShowModalDialog(main)
+        End Using
     End Sub
     Private Sub btnVe_Click(sender As System.Object, e As System.EventArgs) Handles btnVe.Click
 
