@@ -58,12 +58,12 @@ Partial Public Class Main_thang_bo
         Project_Save_Thang()
     End Sub
     Private Function GhiFile_Thang(ByVal filename As String) As Boolean
-        Dim Project_File As System.IO.StreamWriter
-        ' The writer opens in append mode, so every save adds another line to the file instead of
-        ' replacing it. DocFile_Thang reads each line in turn, so the last line saved is the one
-        ' that ends up in the form.
-        Project_File = New System.IO.StreamWriter(filename, True)
+        Dim Project_File As System.IO.StreamWriter = Nothing
         Try
+            ' The writer opens in overwrite mode, so every save replaces the file with a single
+            ' line. DocFile_Thang reads each line in turn, so the line saved is the one that ends
+            ' up in the form.
+            Project_File = New System.IO.StreamWriter(filename, False)
             ' Writes 26 tab-separated fields, indexes 0 to 25. DocFile_Thang reads them back by
             ' position, so a field added, removed or moved here must change there in the same
             ' place. A tab typed into any box shifts every later column.
@@ -94,12 +94,11 @@ Partial Public Class Main_thang_bo
                                    fa88.Text & Chr(9) &
                                    Ten_Thang.Text
                                    )
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
-            ' Only AutoCAD runtime exceptions become False here. Other exceptions, such as file
-            ' I/O errors, reach the caller after Finally closes the writer.
+        Catch ex As System.Exception
+            ' Any failure, such as a locked or read-only file, becomes False here.
             Return False
         Finally
-            Project_File.Close()
+            If Project_File IsNot Nothing Then Project_File.Close()
         End Try
         Return True
     End Function
@@ -114,9 +113,9 @@ Partial Public Class Main_thang_bo
             ' With an empty file the loop never runs, nothing in the form changes, and the
             ' function still returns True.
             While thong_ke.EndOfStream = False
-                ' A line with fewer than 26 fields throws at the first missing index. Boxes filled
-                ' before that index keep their new values.
+                ' A line with fewer than 26 fields is skipped and changes no box.
                 str = thong_ke.ReadLine().ToString().Split(Chr(9))
+                If str.Length < 26 Then Continue While
                 Thang_L1.Text = str(0)
                 Thang_L2.Text = str(1)
                 Thang_L3.Text = str(2)
@@ -196,7 +195,7 @@ Partial Public Class Main_thang_bo
             If .ShowDialog() <> DialogResult.OK Then
                 Exit Sub
             Else
-                ' The chosen path is kept before reading, so a later Save appends to the file that
+                ' The chosen path is kept before reading, so a later Save writes to the file that
                 ' was opened.
                 SYS_File_Project_thang = .FileName
             End If
