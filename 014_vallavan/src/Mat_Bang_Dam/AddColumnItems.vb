@@ -209,7 +209,7 @@ Module AddColumnItems
 			Dim pt1 As Point3d = dm.XLine1Point
 			Dim pt2 As Point3d = Coords.Near(dm.XLine2Point, dm.XLine1Point.Polar(dm.Rotation, dm.Measurement), dm.XLine1Point.Polar(dm.Rotation, -dm.Measurement))
 			Dim _line As New Line(pt1, pt2)
-			_line.TransformBy(Matrix3d.Displacement(dm.DimLinePoint.GetAsVector()))
+			Move(_line, dm.DimLinePoint)
 			pt1 = _line.StartPoint
 			pt2 = _line.EndPoint
 			Dim dist = pt1.DistanceTo(pt2)

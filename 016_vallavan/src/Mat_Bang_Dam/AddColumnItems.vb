@@ -193,7 +193,7 @@ Namespace Mat_Bang_Dam
 			Try
 				Dim p1 As Point3d = dm.XLine1Point, p2 As Point3d = Coords.Near(dm.XLine2Point, p1.Polar(dm.Rotation, dm.Measurement), p1.Polar(dm.Rotation, -dm.Measurement))
 				Dim dl1 As New Line(p1, p2)
-				dl1.TransformBy(Matrix3d.Displacement(dm.DimLinePoint.GetAsVector))
+				Move(dl1, dm.DimLinePoint)
 				p1 = dl1.StartPoint : p2 = dl1.EndPoint
 				Dim dl As Double = p1.DistanceTo(p2)
 				If loc = DimLocation.Start OrElse loc = DimLocation.End Then
