@@ -43,6 +43,10 @@ Module ApplyFloorNames
                     If ent.GetXDataForApplication("MIVELIA.MBD.BEA") IsNot Nothing Then Continue For 'Bỏ qua các kích thước đã gán (BEA=Bang Em Am -XDATA-)
                     objs.Add(ent.Clone)
                 Next
+                For Each o As DBObject In objs
+                    o.Dispose()
+                Next
+                objs.Dispose()
                 ''''''''''CHƠI ĐƯỜNG BIÊN
                 CheckOverrides.CheckOverride(bcids, False, True, True)
                 For Each bmid In bcids
@@ -152,6 +156,7 @@ Module ApplyFloorNames
                         End If
                     End If
                 Catch ex As Exception
+                    acCurEd.WriteMessage(vbLf & ex.Message)
                 End Try
                 trans.Commit()
             End Using

@@ -45,6 +45,10 @@ Public Module ApplyFloorNames
                 If ent.GetXDataForApplication("MIVELIA.MBD.BEA") IsNot Nothing Then Continue For
                 cooset.Add(TryCast(ent.Clone, DBObject))
             Next
+            For Each o As DBObject In cooset
+                o.Dispose()
+            Next
+            cooset.Dispose()
 
             If GetAll AndAlso bounds.Count > 0 Then
                 bounds = Curves.BreakInSets(bounds, 1)
@@ -241,6 +245,7 @@ Public Module ApplyFloorNames
                 End If
             Catch ex As Exception
                 Debug.Print(ex.ToString)
+                ed.WriteMessage(vbLf & ex.Message)
             End Try
 
             tr.Commit()
