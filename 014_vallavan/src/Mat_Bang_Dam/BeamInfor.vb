@@ -108,8 +108,9 @@ Namespace Mat_Bang_Dam
                     ' When the text does not parse, TryParse sets the field to 0.
                     Double.TryParse(tvs(2).Value.ToString(), B)
                     Double.TryParse(tvs(3).Value.ToString(), H)
-                    ' Entry 4 is read into Left here.
+                    ' Entry 4 is read into Left and Dx here.
                     Double.TryParse(tvs(4).Value.ToString(), Left)
+                    Dx = tvs(4).Value.ToString()
                     Double.TryParse(tvs(5).Value.ToString(), Bottom)
                 End If
                 Dim pts = Curves.Coordinates(cv)

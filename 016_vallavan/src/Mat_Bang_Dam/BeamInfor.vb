@@ -114,6 +114,7 @@ Public Class BeamInfor
                 Double.TryParse(args(2).Value.ToString, B)
                 Double.TryParse(args(3).Value.ToString, H)
                 Double.TryParse(args(4).Value.ToString, Left)
+                Dx = args(4).Value.ToString
                 Double.TryParse(args(5).Value.ToString, Bottom)
             End If
             Dim cc = cv.Coordinates
