@@ -79,7 +79,7 @@ Public Class BeamInforWPF
                 If Dim1 Is Nothing OrElse Not Dim1.Bounds.HasValue OrElse Curves.Length(Dim1) < 10 Then
                     Continue For
                 End If
-                boundaries.Add(Dim1)
+                boundaries.Add(DirectCast(Dim1.Clone(), Curve))
             Next
 
             Beam.Items = TinhGoiDam(ObjData, Beam, boundaries)

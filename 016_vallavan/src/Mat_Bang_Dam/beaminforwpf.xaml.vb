@@ -63,7 +63,7 @@ Public Class BeamInforWPF
                 Dim cv = TryCast(ts.GetObject(lineID, OpenMode.ForRead), Curve)
                 ' Curves shorter than 10 units are ignored as supports.
                 If cv Is Nothing OrElse Not cv.Bounds.HasValue OrElse Curves.Length(cv) < 10 Then Continue For
-                Bds.Add(cv)
+                Bds.Add(DirectCast(cv.Clone(), Curve))
             Next
 
             ' The segments are recomputed against the picked beams and supports and replace the
