@@ -90,19 +90,19 @@ Namespace Mat_bang_dam
             ' "thep-loai-d16" gives "16". A name without a dash is used whole.
             Me.DK = Splits.Last.Replace("d", "").Replace("D", "")
 
-            Me.DAI =
-            Me.L2 =
+            Me.DAI = basex.ToString
+            Me.L2 = basex.ToString
             Me.L3 = basex.ToString
 
             Me.CD = "CD"
 
-            Me.SL1 =
+            Me.SL1 = "1"
             Me.SLA = "1"
 
-            Me.D =
-            Me.R =
-            Me.H =
-            Me.SV =
+            Me.D = "200"
+            Me.R = "200"
+            Me.H = "200"
+            Me.SV = "200"
             Me.Buoc = "200"
         End Sub
 
