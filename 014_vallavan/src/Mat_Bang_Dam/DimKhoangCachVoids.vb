@@ -22,6 +22,7 @@ Class DimKhoangCachVoids
                 Dim did = Tbls.Search(db, "S.DIM50", Tbls.TBType.DimStyle)
                 If did = ObjectId.Null Then
                     TongHopBlockSteels.InitBLocks(db)
+                    did = Tbls.Search(db, "S.DIM50", Tbls.TBType.DimStyle)
                 End If
                 ' Any exception skips Commit, so no dimension from this run is kept.
                 Using tr = Curs.Start(Nothing)
@@ -45,7 +46,7 @@ Class DimKhoangCachVoids
                     Dim rdls As New List(Of RotatedDimension)
                     For Each br In brs
                         ' A near-zero X scale falls back to 1 so the divisions below stay finite.
-                        Dim scx = If(br.ScaleFactors.X > 0.001, br.ScaleFactors.X, 1)
+                        Dim scx = If(Math.Abs(br.ScaleFactors.X) > 0.001, Math.Abs(br.ScaleFactors.X), 1)
                         ' L1 and L3 are divided by the scale before BlockTransform multiplies it
                         ' back, so the bar keeps its real length. For example, L1 = 500 at scale 2
                         ' gives local -250 and world 500.
@@ -108,6 +109,7 @@ Class DimKhoangCachVoids
                 End Using
 
             Catch ex As System.Exception
+                ed.WriteMessage(vbLf & ex.Message)
             End Try
         End Using
     End Sub

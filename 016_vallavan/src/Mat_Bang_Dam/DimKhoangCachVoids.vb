@@ -14,6 +14,7 @@ Class DimKhoangCachVoids
                 Dim oidDimStyle = Tbls.Search(db, "SDIM25", Tbls.TBType.DimStyle)
                 If oidDimStyle = ObjectId.Null Then
                     Khoi_Tao_sxcad()
+                    oidDimStyle = Tbls.Search(db, "SDIM25", Tbls.TBType.DimStyle)
                 End If
                 Using tr = Curs.Start()
                     Dim edgesCurve As New List(Of Curve)
@@ -34,8 +35,9 @@ Class DimKhoangCachVoids
                     Next
                     Dim kcDims As New List(Of RotatedDimension)
                     For Each bref In edgesBlockRef
-                        ' A zero or negative X scale falls back to 1 so the division stays finite.
-                        Dim blScale = If(bref.ScaleFactors.X > 0.001, bref.ScaleFactors.X, 1)
+                        ' A near-zero X scale falls back to 1 so the division stays finite; a mirrored
+                        ' (negative) scale counts by its size.
+                        Dim blScale = If(Math.Abs(bref.ScaleFactors.X) > 0.001, Math.Abs(bref.ScaleFactors.X), 1)
                         ' L1 and L3 are divided by the X scale because BlockTransform scales them
                         ' back up. With scale 2 and L1 = 500, the local offset is 250, which lands
                         ' 500 units from the insertion point.
@@ -115,7 +117,7 @@ Class DimKhoangCachVoids
                     tr.Commit()
                 End Using
             Catch ex As Exception
-
+                ed.WriteMessage(vbLf & ex.Message)
             End Try
         End Using
 

@@ -367,7 +367,7 @@ Friend Module DimKhoangCachVoids
         ' Dimensioning needs at least one outline and one block.
         If ids.Count < 2 Then Exit Sub
         Using lock = Curs.Document.LockDocument
-            ' Any exception ends the command silently. The transaction is then disposed without
+            ' Any exception ends the command with its message. The transaction is then disposed without
             ' commit, so nothing from this run is added.
             Try
                 Dim db As Database = Curs.Database
@@ -401,8 +401,8 @@ Friend Module DimKhoangCachVoids
 
                     For Each block In blocks
                         Dim sc As Double
-                        ' Zero or negative X scale falls back to 1.
-                        sc = If(block.ScaleFactors.X > 0.001, block.ScaleFactors.X, 1)
+                        ' A near-zero X scale falls back to 1; a mirrored (negative) one counts by its size.
+                        sc = If(Math.Abs(block.ScaleFactors.X) > 0.001, Math.Abs(block.ScaleFactors.X), 1)
                         ' L1 and L3 are divided by the scale because BlockTransform scales them
                         ' again. For example, L1 = 1000 at scale 2 gives −500 in block space and
                         ' 1000 in the drawing.
@@ -454,7 +454,7 @@ Friend Module DimKhoangCachVoids
                     tr.Commit()
                 End Using
             Catch ex As Exception
-
+                ed.WriteMessage(vbLf & ex.Message)
             End Try
         End Using
     End Sub
