@@ -18,6 +18,7 @@ Module DocBangTongHopThep
         ' always has a Steels list, empty if no matching block was picked.
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
         Dim ketqua As New CauKienInfor : ketqua.Steels = New List(Of SteelInfor)
+        ketqua.TenCK = TenCK
         Dim acSSPrompt As PromptSelectionResult
         Dim Steels As List(Of SteelInfor)
 

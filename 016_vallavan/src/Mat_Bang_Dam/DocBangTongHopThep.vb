@@ -10,7 +10,7 @@ Module DocBangTongHopThep
     ''' </summary>
     Public Function DocBangTH(ed As Editor, TenCK As String) As CauKienInfor
         Dim doc As Document = Acap.DocumentManager.MdiActiveDocument
-        Dim CK As New CauKienInfor With {.Steels = New List(Of SteelInfor)}
+        Dim CK As New CauKienInfor With {.TenCK = TenCK, .Steels = New List(Of SteelInfor)}
         ' Yêu cầu người dùng chọn các block trong bản vẽ
         Dim selectionResult As PromptSelectionResult =
             ed.GetSelection(
