@@ -17,7 +17,7 @@ Module DocMatBangDam
                 If Curves.Length(c) > 10 Then Boundaries.Add(c)
             Next
         Next
-	    Dim lines = New List(Of Curve) From {Boundaries}
+	    Dim lines = New List(Of Curve)(Boundaries)
 		For Each lt In fsum.LTS.Select(Function(x) x.Curve)
 			For Each c As Curve In Curves.Explode(lt)
 				If Curves.Length(c) > 10 Then Boundaries.Add(c)
