@@ -53,7 +53,7 @@ Module DrawBeamsFromEtabs
                         With bmI
                             Dim p01 = .P01
                             Dim P02 = .P02
-                            If Eq(p01.Dist2d(P02), 1.0R, 0.1) Then Continue For
+                            If Eq(p01.Dist2d(P02), 0.0R, 0.1) Then Continue For
                             Dim Angle01 = p01.GetAngleTo(P02)
                             ' The dimension text is Name?-(BxH); for example, beam B1 at 220x500
                             ' gives "B1?-(220x500)".
@@ -148,6 +148,7 @@ Module DrawBeamsFromEtabs
                 Dim idc = SplitBeams(ids.ToCollection)
                 MCR_apply(idc, False)
             Catch ex As AcadEx
+                MessageBox.Show(ex.Message)
             End Try
         End Using
     End Sub

@@ -66,7 +66,7 @@ Namespace Mat_Bang_Dam
                         For Each ctv In fl.FLS.Beams
                             Dim p11 As Point3d = ctv.P01
                             Dim p12 As Point3d = ctv.P02
-                            If Maths.Eq(p11.Dist2d(p12), 1, 0.1) Then Continue For
+                            If Maths.Eq(p11.Dist2d(p12), 0, 0.1) Then Continue For
                             Dim ag = p11.GetAngleTo(p12)
                             ' The dimension is rotated to the beam's angle with its line through
                             ' the midpoint, so it lies on the beam. Name B1 with 300x600 reads
@@ -183,6 +183,7 @@ Namespace Mat_Bang_Dam
                     Dim lsNew As ObjectIdCollection = SplitBeams(lsb.ToCollection)
                     MCR_apply(lsNew, False)
                 Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                    MessageBox.Show(ex.Message)
                 End Try
             End Using
         End Sub
