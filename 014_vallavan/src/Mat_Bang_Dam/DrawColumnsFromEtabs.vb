@@ -63,6 +63,9 @@ Module DrawColumnsFromEtabs
                     Xdatas.AddXdata(oidHat, "MIVELIA.VHH.HAT", pl.ObjectId)
                     oids.Add(oidHat.ObjectId)
                     cho_huy_hat.Add(oidHat.ObjectId)
+                    For k = 1 To ent.Count - 1
+                        ent(k).Dispose()
+                    Next
                 End If
             Next
             tr.Commit()
@@ -103,7 +106,7 @@ Module DrawColumnsFromEtabs
         Using acTrans As Transaction = acadDB.TransactionManager.StartTransaction()
             ' Open the block table records
             Dim acBlkTbl As BlockTable = TryCast(acTrans.GetObject(acadDB.BlockTableId, OpenMode.ForRead), BlockTable)
-            Dim acBlkTblRec As BlockTableRecord = TryCast(acTrans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForRead), BlockTableRecord)
+            Dim acBlkTblRec As BlockTableRecord = TryCast(acTrans.GetObject(acadDB.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord)
             Dim dot As DrawOrderTable = TryCast(acTrans.GetObject(acBlkTblRec.DrawOrderTableId, OpenMode.ForWrite), DrawOrderTable)
             dot.MoveToBottom(objToMove)
             acTrans.Commit()

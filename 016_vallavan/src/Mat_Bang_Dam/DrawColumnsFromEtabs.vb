@@ -60,6 +60,9 @@ Namespace Mat_Bang_Dam
 					' Only the outline is drawn here. It is first in the collection, and the size
 					' labels are not used.
 					Dim pl As Polyline = TryCast(col(0), Polyline)
+					For k = 1 To col.Count - 1
+						col(k).Dispose()
+					Next
 					If pl Is Nothing Then Continue For
 					pl.SetLayer(LA_BT)
 
