@@ -204,7 +204,7 @@ Namespace Mat_Bang_Dam
                 Dim db As Database = aco.MdiActiveDocument.Database
                 ' This is an empty side database with no document, read only to copy a block out
                 ' of it.
-                Dim db1 As New Database(False, True)
+                Using db1 As New Database(False, True)
                 Dim ThisAssembly As Reflection.Assembly = Reflection.Assembly.GetExecutingAssembly
                 Dim ThisAssemblyPath As String = System.IO.Directory.GetParent(ThisAssembly.Location).ToString
                 ' The trailing backslash lets NameFile be a path relative to the add-in folder.
@@ -227,7 +227,7 @@ Namespace Mat_Bang_Dam
                 Dim mapping As IdMapping = New IdMapping
                 ' Replace overwrites a definition of the same name already in the drawing.
                 db1.WblockCloneObjects(idc, db.BlockTableId, mapping, DuplicateRecordCloning.Replace, False)
-                db1.Dispose()
+                End Using
             Catch ex As System.Exception
                 MsgBox("Err thư viện", MsgBoxStyle.Exclamation, "Thông báo!")
             End Try

@@ -229,7 +229,7 @@ Module DrawGrids2
             Dim doc As DocumentCollection = Core.Application.DocumentManager
             Dim ed As Editor = doc.MdiActiveDocument.Editor
             Dim db As Database = doc.MdiActiveDocument.Database
-            Dim sourceDb As New Database(False, True)
+            Using sourceDb As New Database(False, True)
 
             Dim executionPath As String = System.Reflection.Assembly.GetExecutingAssembly().Location
             Dim Path As String = System.IO.Directory.GetParent(executionPath).ToString
@@ -258,7 +258,7 @@ Module DrawGrids2
             End Using
             Dim im As New IdMapping
             sourceDb.WblockCloneObjects(blkIds, db.BlockTableId, im, DuplicateRecordCloning.Replace, False)
-            sourceDb.Dispose()
+            End Using
         Catch ex As Exception
             MsgBox("Err thư viện", vbExclamation, "Thông báo!")
         End Try
