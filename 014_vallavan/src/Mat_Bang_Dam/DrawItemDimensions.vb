@@ -27,6 +27,10 @@ Module DrawItems
         Dim pt0 As Point3d = Point3d.Origin
         Dim str As String = ""
         Dim res As PromptStatus = JigTranslation(cvs, pt0, "", str, vbLf & "Specify a location: ")
+        l.Dispose()
+        For Each o As DBObject In cvs
+            o.Dispose()
+        Next
         ' Returns Nothing when the user cancels, and earlier when the list is empty.
         If res <> PromptStatus.OK Then Return Nothing
         ' Only the one picked point is returned, not one point per storey.

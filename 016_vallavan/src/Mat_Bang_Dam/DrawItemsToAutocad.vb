@@ -42,6 +42,10 @@ Namespace Mat_Bang_Dam
             Dim kstr As String = ""
 
             Dim result As PromptStatus = Jigs.JigTranslation(cvs, ptb, "", kstr, vbLf & "Specify a location: ")
+            plg.Dispose()
+            For Each o As DBObject In cvs
+                o.Dispose()
+            Next
 
             ' Any status other than OK, such as a cancel, returns Nothing instead of a point.
             If result <> PromptStatus.OK Then Return Nothing
