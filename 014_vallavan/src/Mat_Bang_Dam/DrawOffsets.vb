@@ -75,6 +75,7 @@ Module DrawOffsets
                 ' drawing.
                 MCRApply.MCR_apply(ids1, False)
             Catch ex As System.Exception
+                System.Windows.Forms.MessageBox.Show(ex.Message)
             End Try
         End Using
     End Sub

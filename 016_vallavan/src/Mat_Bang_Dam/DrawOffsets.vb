@@ -96,6 +96,7 @@ Namespace Mat_Bang_Dam
                     ' This runs after Commit, so it sees the dimensions already written.
                     MCRApply.MCR_apply(ids, False)
                 Catch ex As Exception
+                    MessageBox.Show(ex.Message)
                 End Try
             End Using
         End Sub
