@@ -163,7 +163,7 @@ Module ExportKLSanWPF
                         ws.Cells(r0, 6).Value2 = 2
                         ws.Cells(r0, 7).Value2 = l.Dai.ToString(m2PrecisionFormat)
                         ws.Cells(r0, 8).Value2 = l.Rong.ToString(m2PrecisionFormat)
-                        ws.Cells(r0, 10).Value2 = "=r[" & (0 - r0 + r1 + 1).ToString & "]c[-1]*r[0]c[-4]*(r[0]c[-3]+r[0]c[-2])"
+                        ws.Cells(r0, 10).Value2 = "=r[0]c[-1]*r[0]c[-4]*(r[0]c[-3]+r[0]c[-2])"
                     End If
                     ws.Cells(r0, 10).NumberFormat = "0.00#"
                 Next
@@ -401,7 +401,7 @@ Module ExportKLSanWPF
                     ElseIf b.Items.Count > 1 Then
                         r0 = r0 + 1
                         Dim s1 = String.Join("+", b.Items.Select(Function(x) (Curves.Length(x.Curve) * 0.001).ToString(m2PrecisionFormat) & "*" & (x.B * 0.001) & "*" & (If(bUsingFullFloorConcrete, x.H - a.FLS.Thickm * 1000, x.H) * 0.001)))
-                        ws.Cells(r0, 3).Value2 = "=" & b.Count & "&""*(" & s1 & ")*""&r[0]c[5]&"" = ""&r[0]c[7]"
+                        ws.Cells(r0, 3).Value2 = "=" & b.Count & "&""*(" & s1 & ") = ""&r[0]c[7]"
                         ws.Cells(r0, 3).WrapText = True
                         ws.Cells(r0, 6).Value2 = b.Count
                         ws.Cells(r0, 7).Value2 = "=" & s1
@@ -587,7 +587,7 @@ Module ExportKLSanWPF
                         ws.Cells(r0, 6).Value2 = 2
                         ws.Cells(r0, 7).Value2 = l.Dai.ToString(m2PrecisionFormat)
                         ws.Cells(r0, 8).Value2 = l.Rong.ToString(m2PrecisionFormat)
-                        ws.Cells(r0, 10).Value2 = "=r[" & (0 - r0 + r1 + 1).ToString & "]c[-1]*r[0]c[-4]*(r[0]c[-3]+r[0]c[-2])"
+                        ws.Cells(r0, 10).Value2 = "=r[0]c[-1]*r[0]c[-4]*(r[0]c[-3]+r[0]c[-2])"
                     End If
                     ws.Cells(r0, 10).NumberFormat = "0.00#"
                 Next
@@ -748,10 +748,10 @@ Module ExportKLSanWPF
         For i = 0 To cWidths.Count - 1
             ws.Columns(i + 1).ColumnWidth = cWidths(i)
         Next
+        ws.Rows.AutoFit()
         ws.Rows(1).RowHeight = 50
         ws.Rows(3).RowHeight = 28
         ws.Rows(4).RowHeight = 28
-        ws.Rows.AutoFit()
 
         ex.DecimalSeparator = dvt
         ex.ThousandsSeparator = dvn

@@ -174,7 +174,7 @@ Module ExportKLSanWPF
                         ws.Cells(row, 6).Value2 = 2
                         ws.Cells(row, 7).Value2 = rlt.Dai.ToString(emm)
                         ws.Cells(row, 8).Value2 = rlt.Rong.ToString(emm)
-                        ws.Cells(row, 10).Value2 = "=r[" & (0 - row + rLasGroupe + 1).ToString & "]c[-1]*r[0]c[-4]*(r[0]c[-3]+r[0]c[-2])"
+                        ws.Cells(row, 10).Value2 = "=r[0]c[-1]*r[0]c[-4]*(r[0]c[-3]+r[0]c[-2])"
                     End If
                     ' Shows two to three decimals, e.g. 2.4 as 2.40.
                     ws.Cells(row, 10).NumberFormat = "0.00#"
@@ -384,7 +384,7 @@ Module ExportKLSanWPF
                         ' Each item contributes length*B*depth in m, and the items are joined with
                         ' "+". J is then Count times that sum.
                         Dim SthSuCSxaDam As String = String.Join("+", bm.Items.Select(Function(x) (Curves.Length(x.Curve) * 0.001).ToString(emm) & "*" & x.B * 0.001 & "*" & If(emo, x.H - w.FLS.Thickm * 1000, x.H) * 0.001))
-                        ws.Cells(row, 3).Value2 = "=" & bm.Count & "&""*(" & SthSuCSxaDam & ")*""&r[0]c[5]&"" = ""&r[0]c[7]"
+                        ws.Cells(row, 3).Value2 = "=" & bm.Count & "&""*(" & SthSuCSxaDam & ") = ""&r[0]c[7]"
                         ws.Cells(row, 3).WrapText = True
                         ws.Cells(row, 6).Value2 = bm.Count
                         ws.Cells(row, 7).Value2 = "=" & SthSuCSxaDam
@@ -544,7 +544,7 @@ Module ExportKLSanWPF
                         ws.Cells(row, 6).Value2 = 2
                         ws.Cells(row, 7).Value2 = rlt.Dai.ToString(emm)
                         ws.Cells(row, 8).Value2 = rlt.Rong.ToString(emm)
-                        ws.Cells(row, 10).Value2 = "=r[" & (0 - row + rLasGroupe + 1).ToString & "]c[-1]*r[0]c[-4]*(r[0]c[-3]+r[0]c[-2])"
+                        ws.Cells(row, 10).Value2 = "=r[0]c[-1]*r[0]c[-4]*(r[0]c[-3]+r[0]c[-2])"
                     End If
                     ws.Cells(row, 10).NumberFormat = "0.00#"
                 Next
@@ -671,11 +671,10 @@ Module ExportKLSanWPF
         For c As Integer = 0 To colWidths.Count - 1
             ws.Columns(c + 1).ColumnWidth = colWidths(c)
         Next
+        ws.Rows.AutoFit()
         ws.Rows(1).RowHeight = 50
         ws.Rows(3).RowHeight = 28
         ws.Rows(4).RowHeight = 28
-
-        ws.Rows.AutoFit()
 
         app.DecimalSeparator = saveDecSep
         app.ThousandsSeparator = saveThouSep
