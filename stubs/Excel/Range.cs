@@ -75,6 +75,9 @@ namespace Microsoft.Office.Interop.Excel
             string first = c + XLHelper.GetColumnLetterFromNumber(Col1) + r + Row1;
             return Row1 == Row2 && Col1 == Col2 ? first : first + ":" + c + XLHelper.GetColumnLetterFromNumber(Col2) + r + Row2;
         }
+        /// <summary>The address in the user's language; A1 references read the same in every language.</summary>
+        public string AddressLocal(object RowAbsolute = null, object ColumnAbsolute = null, XlReferenceStyle ReferenceStyle = XlReferenceStyle.xlA1,
+            object External = null, object RelativeTo = null) => Address(RowAbsolute, ColumnAbsolute, ReferenceStyle, External, RelativeTo);
         public Range Rows => new Range(Sheet, Row1, Col1, Row2, Col2, 'r');
         public Range Columns => new Range(Sheet, Row1, Col1, Row2, Col2, 'k');
         public int Row => Row1;
@@ -204,6 +207,7 @@ namespace Microsoft.Office.Interop.Excel
 
         public object Bold { get => font.Bold; set => font.Bold = Convert.ToBoolean(value); }
         public object Size { get => font.FontSize; set => font.FontSize = Convert.ToDouble(value); }
+        public object Italic { get => font.Italic; set => font.Italic = Convert.ToBoolean(value); }
     }
 
     public partial class Borders

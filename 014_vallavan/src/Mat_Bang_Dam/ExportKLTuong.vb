@@ -1,4 +1,5 @@
 Imports Microsoft.Office.Interop.Excel
+Imports System.Globalization
 Namespace Mat_Bang_Dam
 Module ExportKLTuong
     Public Sub Export(wpfs As List(Of ItemSegment))
@@ -12,6 +13,7 @@ Module ExportKLTuong
         Dim previousUseSystemSeparator = eapp.UseSystemSeparators
         Dim decimalSeparator = eapp.DecimalSeparator
         Dim thousandsSeparator = eapp.ThousandsSeparator
+        Try
         eapp.DecimalSeparator = "."
         eapp.ThousandsSeparator = ","
         eapp.UseSystemSeparators = False
@@ -96,24 +98,24 @@ Module ExportKLTuong
                 r += 1
                 ' The default uses the outline area converted from mm² to m², e.g. 2,200,000 mm² ×
                 ' 0.001 × 0.001 = 2.2. It is replaced below when the rectangle has dimensions.
-                ews.Cells(r, (3 + c)).Value2 = "=r[0]c[3]&""*""&" & (tw.Rectangle.Curve.Area * 0.001 * 0.001).ToString(formatCoDinh) & "&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
+                ews.Cells(r, (3 + c)).Value2 = "=r[0]c[3]&""*""&" & (If(tw.Rectangle Is Nothing, 0, tw.Rectangle.Curve.Area) * 0.001 * 0.001).ToString(formatCoDinh, CultureInfo.InvariantCulture) & "&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
                 ews.Cells(r, (3 + c)).WrapText = True
                 ews.Cells(r, (5 + c)).Value2 = "Tường"
                 'SL
                 ews.Cells(r, (6 + c)).Value2 = wpf.Count
-                ews.Cells(r, (10 + c)).Value2 = "=r[0]c[-4]*r[0]c[-1]*" & (tw.Rectangle.Curve.Area * 0.001 * 0.001).ToString(formatCoDinh)
+                ews.Cells(r, (10 + c)).Value2 = "=r[0]c[-4]*r[0]c[-1]*" & (If(tw.Rectangle Is Nothing, 0, tw.Rectangle.Curve.Area) * 0.001 * 0.001).ToString(formatCoDinh, CultureInfo.InvariantCulture)
                 ews.Cells(r, (10 + c)).NumberFormat = s
                 If Not tw.Rectangle Is Nothing AndAlso tw.Rectangle.HasValue Then
                     ews.Cells(r, (3 + c)).Value2 = "=r[0]c[3]&""*""&r[0]c[4]&""*""&r[0]c[5]&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
-                    ews.Cells(r, (7 + c)).Value2 = tw.Rectangle.Dai.ToString(formatCoDinh)
-                    ews.Cells(r, (8 + c)).Value2 = tw.T.ToString(formatCoDinh)
-                    ews.Cells(r, (9 + c)).Value2 = tw.Rectangle.Rong.ToString(formatCoDinh)
+                    ews.Cells(r, (7 + c)).Value2 = tw.Rectangle.Dai.ToString(formatCoDinh, CultureInfo.InvariantCulture)
+                    ews.Cells(r, (8 + c)).Value2 = tw.T.ToString(formatCoDinh, CultureInfo.InvariantCulture)
+                    ews.Cells(r, (9 + c)).Value2 = tw.Rectangle.Rong.ToString(formatCoDinh, CultureInfo.InvariantCulture)
                     ' Volume = quantity × length × thickness × height, e.g. 1 × 4.5 × 0.22 × 3.2 =
                     ' 3.168 m³.
                     ews.Cells(r, (10 + c)).Value2 = "=r[0]c[-4]*r[0]c[-3]*r[0]c[-2]*r[0]c[-1]"
                 End If
                 g = False
-                Dim cs = wpf.Items.Where(Function(x) x.ItemSegmentType <> Nothing AndAlso InsertSteelBlocks.InsideP(x.P01.MidPointTo(x.P01, 0.5), tw.P01, tw.P02, 1)).ToList()
+                Dim cs = wpf.Items.Where(Function(x) x.ItemSegmentType <> Nothing AndAlso InsertSteelBlocks.InsideP(x.P01.MidPointTo(x.P02, 0.5), tw.P01, tw.P02, 1)).ToList()
                 For Each sg In cs.GroupBy(Function(x) x.ItemSegmentType)
                     Dim csl = sg.ToList
                     If sg.Key = ItemSegmentType.Column Then
@@ -121,7 +123,7 @@ Module ExportKLTuong
                         r += 1
                         ' Column lengths are joined as "0.22+0.22", so G holds one summed formula
                         ' for all columns on this wall.
-                        Dim s00 = String.Join("+", csl.Select(Function(x) x.Rectangle.Dai.ToString(formatCoDinh)))
+                        Dim s00 = String.Join("+", csl.Select(Function(x) x.Rectangle.Dai.ToString(formatCoDinh, CultureInfo.InvariantCulture)))
                         ews.Cells(r, (3 + c)).Value2 = "=r[0]c[3]&""*(" & s00 & ")*""&r[0]c[5]&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
                         ews.Cells(r, (3 + c)).WrapText = True
                         ews.Cells(r, (5 + c)).Value2 = WhatType(sg.Key)
@@ -130,8 +132,8 @@ Module ExportKLTuong
                         ews.Cells(r, (6 + c)).Value2 = -wpf.Count
 
                         ews.Cells(r, (7 + c)).Value2 = "=" & s00
-                        ews.Cells(r, (8 + c)).Value2 = tw.T.ToString(formatCoDinh)
-                        ews.Cells(r, (9 + c)).Value2 = tw.H.ToString(formatCoDinh)
+                        ews.Cells(r, (8 + c)).Value2 = tw.T.ToString(formatCoDinh, CultureInfo.InvariantCulture)
+                        ews.Cells(r, (9 + c)).Value2 = tw.H.ToString(formatCoDinh, CultureInfo.InvariantCulture)
                         ews.Cells(r, (10 + c)).Value2 = "=r[0]c[-4]*r[0]c[-3]*r[0]c[-2]*r[0]c[-1]"
                         ews.Cells(r, (10 + c)).NumberFormat = s
 
@@ -139,18 +141,18 @@ Module ExportKLTuong
                     End If
                     For Each cw In sg
                         r += 1
-                        ews.Cells(r, (3 + c)).Value2 = "=r[0]c[3]&""*""&" & (cw.Rectangle.Curve.Area * 0.001 * 0.001).ToString(formatCoDinh) & "&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
+                        ews.Cells(r, (3 + c)).Value2 = "=r[0]c[3]&""*""&" & (If(cw.Rectangle Is Nothing, 0, cw.Rectangle.Curve.Area) * 0.001 * 0.001).ToString(formatCoDinh, CultureInfo.InvariantCulture) & "&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
                         ews.Cells(r, (3 + c)).WrapText = True
                         ews.Cells(r, (5 + c)).Value2 = WhatType(cw.ItemSegmentType) & If(csl.Count = 1, "", " " & (1 + csl.IndexOf(cw)).ToString)
                         ews.Cells(r, (6 + c)).Value2 = -wpf.Count
 
-                        ews.Cells(r, (10 + c)).Value2 = "=r[0]c[-4]*r[0]c[-1]*" & (cw.Rectangle.Curve.Area * 0.001 * 0.001).ToString(formatCoDinh)
+                        ews.Cells(r, (10 + c)).Value2 = "=r[0]c[-4]*r[0]c[-1]*" & (If(cw.Rectangle Is Nothing, 0, cw.Rectangle.Curve.Area) * 0.001 * 0.001).ToString(formatCoDinh, CultureInfo.InvariantCulture)
                         ews.Cells(r, (10 + c)).NumberFormat = s
                         If Not cw.Rectangle Is Nothing AndAlso cw.Rectangle.HasValue Then
                             ews.Cells(r, (3 + c)).Value2 = "=r[0]c[3]&""*""&r[0]c[4]&""*""&r[0]c[6]&""*""&r[0]c[5]&"" = ""&r[0]c[7]"
-                            ews.Cells(r, (7 + c)).Value2 = cw.Rectangle.Dai.ToString(formatCoDinh)
-                            ews.Cells(r, (8 + c)).Value2 = tw.T.ToString(formatCoDinh)
-                            ews.Cells(r, (9 + c)).Value2 = cw.Rectangle.Rong.ToString(formatCoDinh)
+                            ews.Cells(r, (7 + c)).Value2 = cw.Rectangle.Dai.ToString(formatCoDinh, CultureInfo.InvariantCulture)
+                            ews.Cells(r, (8 + c)).Value2 = tw.T.ToString(formatCoDinh, CultureInfo.InvariantCulture)
+                            ews.Cells(r, (9 + c)).Value2 = cw.Rectangle.Rong.ToString(formatCoDinh, CultureInfo.InvariantCulture)
                             ' These absolute A1 addresses are reused by the plastering section to
                             ' link opening sizes to these cells. The masonry section must
                             ' therefore run first.
@@ -192,24 +194,24 @@ Module ExportKLTuong
                 ews.Cells(r, (3 + c)).Font.Italic = True
                 ews.Cells(r, (5 + c)).Value2 = "Trục " & wpf.Name
                 r += 1
-                ews.Cells(r, (3 + c)).Value2 = "=r[0]c[3]&""*""&" & (tw.Rectangle.Curve.Area * 0.001 * 0.001).ToString(formatCoDinh) & "&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
+                ews.Cells(r, (3 + c)).Value2 = "=r[0]c[3]&""*""&" & (If(tw.Rectangle Is Nothing, 0, tw.Rectangle.Curve.Area) * 0.001 * 0.001).ToString(formatCoDinh, CultureInfo.InvariantCulture) & "&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
 
                 ews.Cells(r, (3 + c)).WrapText = True
                 ews.Cells(r, (5 + c)).Value2 = "Tường"
                 ' The quantity is doubled because plaster covers both faces of the wall.
                 ews.Cells(r, (6 + c)).Value2 = 2 * wpf.Count
 
-                ews.Cells(r, (10 + c)).Value2 = "=r[0]c[-4]*r[0]c[-1]*" & (tw.Rectangle.Curve.Area * 0.001 * 0.001).ToString(formatCoDinh)
+                ews.Cells(r, (10 + c)).Value2 = "=r[0]c[-4]*r[0]c[-1]*" & (If(tw.Rectangle Is Nothing, 0, tw.Rectangle.Curve.Area) * 0.001 * 0.001).ToString(formatCoDinh, CultureInfo.InvariantCulture)
                 ews.Cells(r, (10 + c)).NumberFormat = s
                 If Not tw.Rectangle Is Nothing AndAlso tw.Rectangle.HasValue Then
                     ' Plaster area = quantity × length × height. Thickness is left out.
                     ews.Cells(r, (3 + c)).Value2 = "=r[0]c[3]&""*""&r[0]c[4]&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
-                    ews.Cells(r, (7 + c)).Value2 = tw.Rectangle.Dai.ToString(formatCoDinh)
-                    ews.Cells(r, (9 + c)).Value2 = tw.Rectangle.Rong.ToString(formatCoDinh)
+                    ews.Cells(r, (7 + c)).Value2 = tw.Rectangle.Dai.ToString(formatCoDinh, CultureInfo.InvariantCulture)
+                    ews.Cells(r, (9 + c)).Value2 = tw.Rectangle.Rong.ToString(formatCoDinh, CultureInfo.InvariantCulture)
                     ews.Cells(r, (10 + c)).Value2 = "=r[0]c[-4]*r[0]c[-3]*r[0]c[-1]"
                 End If
                 g = False
-                Dim cs = wpf.Items.Where(Function(x) x.ItemSegmentType <> Nothing AndAlso InsertSteelBlocks.InsideP(x.P01.MidPointTo(x.P01, 0.5), tw.P01, tw.P02, 1)).ToList()
+                Dim cs = wpf.Items.Where(Function(x) x.ItemSegmentType <> Nothing AndAlso InsertSteelBlocks.InsideP(x.P01.MidPointTo(x.P02, 0.5), tw.P01, tw.P02, 1)).ToList()
                 For Each sg In cs.GroupBy(Function(x) x.ItemSegmentType)
                     ' Columns are not deducted from the plaster area.
                     If sg.Key = ItemSegmentType.Column Then Continue For
@@ -220,13 +222,13 @@ Module ExportKLTuong
                     Dim lr As New List(Of String)
                     For Each cw In sg
                         r += 1
-                        ews.Cells(r, (3 + c)).Value2 = "=r[0]c[3]&""*""&" & (cw.Rectangle.Curve.Area * 0.001 * 0.001).ToString(formatCoDinh) & "&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
+                        ews.Cells(r, (3 + c)).Value2 = "=r[0]c[3]&""*""&" & (If(cw.Rectangle Is Nothing, 0, cw.Rectangle.Curve.Area) * 0.001 * 0.001).ToString(formatCoDinh, CultureInfo.InvariantCulture) & "&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
                         ews.Cells(r, (3 + c)).WrapText = True
                         ews.Cells(r, (5 + c)).Value2 = WhatType(cw.ItemSegmentType) & If(csl.Count = 1, "", " " & (1 + csl.IndexOf(cw)).ToString)
                         ' Openings are deducted from both faces, hence −2 × the axis quantity.
                         ews.Cells(r, (6 + c)).Value2 = -2 * wpf.Count
 
-                        ews.Cells(r, (10 + c)).Value2 = "=r[0]c[-4]*r[0]c[-1]*" & (cw.Rectangle.Curve.Area * 0.001 * 0.001).ToString(formatCoDinh)
+                        ews.Cells(r, (10 + c)).Value2 = "=r[0]c[-4]*r[0]c[-1]*" & (If(cw.Rectangle Is Nothing, 0, cw.Rectangle.Curve.Area) * 0.001 * 0.001).ToString(formatCoDinh, CultureInfo.InvariantCulture)
                         If Not cw.Rectangle Is Nothing AndAlso cw.Rectangle.HasValue Then
                             ews.Cells(r, (3 + c)).Value2 = "=r[0]c[3]&""*""&r[0]c[4]&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
                             ' These cells link to the masonry section's dimensions, so editing a
@@ -237,7 +239,7 @@ Module ExportKLTuong
                             ' These numbers are shown as literal text in the description, not
                             ' parsed. They use the separator that was saved before the switch,
                             ' matching the display once it is restored.
-                            lr.AddRange(New String() {cw.Rectangle.Dai.ToString(formatCoDinh).Replace(".", decimalSeparator), cw.Rectangle.Rong.ToString(formatCoDinh).Replace(".", decimalSeparator)})
+                            lr.AddRange(New String() {cw.Rectangle.Dai.ToString(formatCoDinh, CultureInfo.InvariantCulture).Replace(".", decimalSeparator), cw.Rectangle.Rong.ToString(formatCoDinh, CultureInfo.InvariantCulture).Replace(".", decimalSeparator)})
                             If cw.ItemSegmentType = ItemSegmentType.Door Then ews.Cells(r, (9 + c)).Font.Color = XlRgbColor.rgbBlue
                             ews.Cells(r, (10 + c)).Value2 = "=r[0]c[-4]*r[0]c[-3]*r[0]c[-1]"
                         End If
@@ -254,7 +256,7 @@ Module ExportKLTuong
                         ' lh holds two addresses per door, so this sums every door's length and
                         ' width on this wall.
                         ews.Cells(r, (7 + c)).Value2 = "=" & String.Join("+", lh)
-                        ews.Cells(r, (9 + c)).Value2 = tw.T.ToString(formatCoDinh)
+                        ews.Cells(r, (9 + c)).Value2 = tw.T.ToString(formatCoDinh, CultureInfo.InvariantCulture)
                         ews.Cells(r, (10 + c)).Value2 = "=r[0]c[-4]*r[0]c[-3]*r[0]c[-1]"
                         ews.Cells(r, (10 + c)).NumberFormat = s
                     End If
@@ -288,6 +290,14 @@ Module ExportKLTuong
         ews.Rows(3).RowHeight = 28
         ews.Rows(4).RowHeight = 28
         ews.Rows.AutoFit()
+        Catch
+            eapp.DecimalSeparator = decimalSeparator
+            eapp.ThousandsSeparator = thousandsSeparator
+            eapp.UseSystemSeparators = previousUseSystemSeparator
+            ewbook.Close(False)
+            eapp.Quit()
+            Throw
+        End Try
         eapp.DecimalSeparator = decimalSeparator
         eapp.ThousandsSeparator = thousandsSeparator
         eapp.UseSystemSeparators = previousUseSystemSeparator

@@ -11,6 +11,7 @@ Imports vallavan.Tornerel_Curve
 Imports vallavan.Banve
 Imports vallavan.Mat_Bang_Dam
 Imports vallavan.tinhts
+Imports System.Globalization
 
 Namespace Mat_Bang_Dam
 Module ExportKLTuong_Old
@@ -37,6 +38,7 @@ Module ExportKLTuong_Old
         Dim oldValueUseSystemSeparators As Boolean = hopExcel.UseSystemSeparators
         Dim oldValueDecimalSeparator As String = hopExcel.DecimalSeparator
         Dim oldValueThousandsSeparator As String = hopExcel.ThousandsSeparator
+        Try
         'Đặt các trạng thái để excel hiểu được (.,)
         hopExcel.DecimalSeparator = "."
         hopExcel.ThousandsSeparator = ","
@@ -136,25 +138,25 @@ Module ExportKLTuong_Old
                 SHEET.Cells(Row, 3 + Col).Font.Italic = True
                 SHEET.Cells(Row, 5 + Col).Value2 = $"Trục {wp.Name}"
                 Row += 1
-                SHEET.Cells(Row, 3 + Col).Value2 = $"=r[0]c[3]&""*""&{(w.Rectangle.Curve.Area * 0.001 * 0.001).ToString(ERO)}&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
+                SHEET.Cells(Row, 3 + Col).Value2 = $"=r[0]c[3]&""*""&{(If(w.Rectangle Is Nothing, 0, w.Rectangle.Curve.Area) * 0.001 * 0.001).ToString(ERO, CultureInfo.InvariantCulture)}&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
                 SHEET.Cells(Row, 3 + Col).WrapText = True
                 SHEET.Cells(Row, 5 + Col).Value2 = "Tường"
                 SHEET.Cells(Row, 6 + Col).Value2 = wp.Count ' Sl
                 ' Without a rectangle, volume is count * height * drawn area, with the area fixed
                 ' as a number. When a rectangle exists, the next block replaces this with F*G*H*I:
                 ' length, wall thickness and height.
-                SHEET.Cells(Row, 10 + Col).Value2 = $"=r[0]c[-4]*r[0]c[-1]*{(w.Rectangle.Curve.Area * 0.001 * 0.001).ToString(ERO)}"
+                SHEET.Cells(Row, 10 + Col).Value2 = $"=r[0]c[-4]*r[0]c[-1]*{(If(w.Rectangle Is Nothing, 0, w.Rectangle.Curve.Area) * 0.001 * 0.001).ToString(ERO, CultureInfo.InvariantCulture)}"
                 SHEET.Cells(Row, 10 + Col).NumberFormat = NumberFormat
                 If w.Rectangle IsNot Nothing AndAlso w.Rectangle.HasValue Then
                     SHEET.Cells(Row, 3 + Col).Value2 = $"=r[0]c[3]&""*""&r[0]c[4]&""*""&r[0]c[5]&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
-                    SHEET.Cells(Row, 7 + Col).Value2 = w.Rectangle.Dai.ToString(ERO)
-                    SHEET.Cells(Row, 8 + Col).Value2 = w.T.ToString(ERO)
-                    SHEET.Cells(Row, 9 + Col).Value2 = w.Rectangle.Rong.ToString(ERO)
+                    SHEET.Cells(Row, 7 + Col).Value2 = w.Rectangle.Dai.ToString(ERO, CultureInfo.InvariantCulture)
+                    SHEET.Cells(Row, 8 + Col).Value2 = w.T.ToString(ERO, CultureInfo.InvariantCulture)
+                    SHEET.Cells(Row, 9 + Col).Value2 = w.Rectangle.Rong.ToString(ERO, CultureInfo.InvariantCulture)
                     SHEET.Cells(Row, 10 + Col).Value2 = $"=r[0]c[-4]*r[0]c[-3]*r[0]c[-2]*r[0]c[-1]"
                 End If
                 isFirst = False
                 ' Windows are left out here, so they are never deducted from the brick volume.
-                Dim columns_Inside As List(Of ItemSegment) = wp.Items.Where(Function(x) x.ItemSegmentType <> ItemSegmentType.Window AndAlso InsertSteelBlocks.InsideP(x.P01.MidPointTo(x.P01, 0.5), w.P01, w.P02, 1)).ToList
+                Dim columns_Inside As List(Of ItemSegment) = wp.Items.Where(Function(x) x.ItemSegmentType <> ItemSegmentType.Window AndAlso InsertSteelBlocks.InsideP(x.P01.MidPointTo(x.P02, 0.5), w.P01, w.P02, 1)).ToList
                 For Each GroupT In columns_Inside.GroupBy(Function(x) x.ItemSegmentType)
                     Dim ListGroup As List(Of ItemSegment) = GroupT.ToList
                     If GroupT.Key = ItemSegmentType.Column Then
@@ -164,7 +166,7 @@ Module ExportKLTuong_Old
                         ' All column lengths in this wall go into one row. For example, "0.3+0.4"
                         ' makes G "=0.3+0.4", and the row deducts count * 0.7 * thickness * wall
                         ' height.
-                        Dim colmnFomular As String = String.Join(Formatstring, From x In ListGroup Select x.Rectangle.Dai.ToString(ERO))
+                        Dim colmnFomular As String = String.Join(Formatstring, From x In ListGroup Select x.Rectangle.Dai.ToString(ERO, CultureInfo.InvariantCulture))
                         SHEET.Cells(Row, 3 + Col).Value2 = $"=r[0]c[3]&""*({colmnFomular})*""&r[0]c[5]&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
                         SHEET.Cells(Row, 3 + Col).WrapText = True
                         SHEET.Cells(Row, 5 + Col).Value2 = WhatType(GroupT.Key)
@@ -172,28 +174,28 @@ Module ExportKLTuong_Old
                         ' as the wall rows.
                         SHEET.Cells(Row, 6 + Col).Value2 = -wp.Count
                         SHEET.Cells(Row, 7 + Col).Value2 = "=" & colmnFomular
-                        SHEET.Cells(Row, 8 + Col).Value2 = w.T.ToString(ERO)
-                        SHEET.Cells(Row, 9 + Col).Value2 = w.H.ToString(ERO)
+                        SHEET.Cells(Row, 8 + Col).Value2 = w.T.ToString(ERO, CultureInfo.InvariantCulture)
+                        SHEET.Cells(Row, 9 + Col).Value2 = w.H.ToString(ERO, CultureInfo.InvariantCulture)
 
                         SHEET.Cells(Row, 10 + Col).Value2 = $"=r[0]c[-4]*r[0]c[-3]*r[0]c[-2]*r[0]c[-1]"
                         SHEET.Cells(Row, 10 + Col).NumberFormat = NumberFormat
                     Else
                         For Each itemS In GroupT
                             Row += 1
-                            SHEET.Cells(Row, 3 + Col).Value2 = $"=r[0]c[3]&""*""&{(itemS.Rectangle.Curve.Area * 0.001 * 0.001).ToString(ERO)}&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
+                            SHEET.Cells(Row, 3 + Col).Value2 = $"=r[0]c[3]&""*""&{(If(itemS.Rectangle Is Nothing, 0, itemS.Rectangle.Curve.Area) * 0.001 * 0.001).ToString(ERO, CultureInfo.InvariantCulture)}&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
                             SHEET.Cells(Row, 3 + Col).WrapText = True
                             ' Numbering is added only when the group holds more than one item, for
                             ' example "Cửa 1" and "Cửa 2".
                             SHEET.Cells(Row, 5 + Col).Value2 = $"{WhatType(itemS.ItemSegmentType)}{If(ListGroup.Count = 1, "", $" {1 + ListGroup.IndexOf(itemS)}")}"
                             SHEET.Cells(Row, 6 + Col).Value2 = -wp.Count
                             ' Sl
-                            SHEET.Cells(Row, 10 + Col).Value2 = $"=r[0]c[-4]*r[0]c[-1]*{(itemS.Rectangle.Curve.Area * 0.001 * 0.001).ToString(ERO)}"
+                            SHEET.Cells(Row, 10 + Col).Value2 = $"=r[0]c[-4]*r[0]c[-1]*{(If(itemS.Rectangle Is Nothing, 0, itemS.Rectangle.Curve.Area) * 0.001 * 0.001).ToString(ERO, CultureInfo.InvariantCulture)}"
                             SHEET.Cells(Row, 10 + Col).NumberFormat = NumberFormat
                             If itemS.Rectangle IsNot Nothing AndAlso itemS.Rectangle.HasValue Then
                                 SHEET.Cells(Row, 3 + Col).Value2 = $"=r[0]c[3]&""*""&r[0]c[4]&""*""&r[0]c[6]&""*""&r[0]c[5]&"" = ""&r[0]c[7]"
-                                SHEET.Cells(Row, 7 + Col).Value2 = itemS.Rectangle.Dai.ToString(ERO)
-                                SHEET.Cells(Row, 8 + Col).Value2 = w.T.ToString(ERO)
-                                SHEET.Cells(Row, 9 + Col).Value2 = itemS.Rectangle.Rong.ToString(ERO)
+                                SHEET.Cells(Row, 7 + Col).Value2 = itemS.Rectangle.Dai.ToString(ERO, CultureInfo.InvariantCulture)
+                                SHEET.Cells(Row, 8 + Col).Value2 = w.T.ToString(ERO, CultureInfo.InvariantCulture)
+                                SHEET.Cells(Row, 9 + Col).Value2 = itemS.Rectangle.Rong.ToString(ERO, CultureInfo.InvariantCulture)
                                 ' Absolute A1 addresses of this opening's length and height cells
                                 ' are kept on the item so the plastering section can link to them
                                 ' instead of repeating numbers. This section must therefore run
@@ -245,22 +247,22 @@ Module ExportKLTuong_Old
                 SHEET.Cells(Row, 3 + Col).Font.Italic = True
                 SHEET.Cells(Row, 5 + Col).Value2 = $"Trục {wp.Name}"
                 Row += 1
-                SHEET.Cells(Row, 3 + Col).Value2 = $"=r[0]c[3]&""*""&{(w.Rectangle.Curve.Area * 0.001 * 0.001).ToString(ERO)}&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
+                SHEET.Cells(Row, 3 + Col).Value2 = $"=r[0]c[3]&""*""&{(If(w.Rectangle Is Nothing, 0, w.Rectangle.Curve.Area) * 0.001 * 0.001).ToString(ERO, CultureInfo.InvariantCulture)}&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
                 SHEET.Cells(Row, 3 + Col).WrapText = True
                 SHEET.Cells(Row, 5 + Col).Value2 = "Tường"
                 ' Both faces of the wall are plastered, which doubles the count. The plastering
                 ' formulas also leave out thickness, so the result is an area.
                 SHEET.Cells(Row, 6 + Col).Value2 = 2 * wp.Count ' Sl
-                SHEET.Cells(Row, 10 + Col).Value2 = $"=r[0]c[-4]*r[0]c[-1]*{(w.Rectangle.Curve.Area * 0.001 * 0.001).ToString(ERO)}"
+                SHEET.Cells(Row, 10 + Col).Value2 = $"=r[0]c[-4]*r[0]c[-1]*{(If(w.Rectangle Is Nothing, 0, w.Rectangle.Curve.Area) * 0.001 * 0.001).ToString(ERO, CultureInfo.InvariantCulture)}"
                 SHEET.Cells(Row, 10 + Col).NumberFormat = NumberFormat
                 If w.Rectangle IsNot Nothing AndAlso w.Rectangle.HasValue Then
                     SHEET.Cells(Row, 3 + Col).Value2 = $"=r[0]c[3]&""*""&r[0]c[4]&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
-                    SHEET.Cells(Row, 7 + Col).Value2 = w.Rectangle.Dai.ToString(ERO)
-                    SHEET.Cells(Row, 9 + Col).Value2 = w.Rectangle.Rong.ToString(ERO)
+                    SHEET.Cells(Row, 7 + Col).Value2 = w.Rectangle.Dai.ToString(ERO, CultureInfo.InvariantCulture)
+                    SHEET.Cells(Row, 9 + Col).Value2 = w.Rectangle.Rong.ToString(ERO, CultureInfo.InvariantCulture)
                     SHEET.Cells(Row, 10 + Col).Value2 = $"=r[0]c[-4]*r[0]c[-3]*r[0]c[-1]"
                 End If
                 isFirst = False
-                Dim columns_Inside As List(Of ItemSegment) = wp.Items.Where(Function(x) x.ItemSegmentType <> ItemSegmentType.Window AndAlso InsertSteelBlocks.InsideP(x.P01.MidPointTo(x.P01, 0.5), w.P01, w.P02, 1)).ToList
+                Dim columns_Inside As List(Of ItemSegment) = wp.Items.Where(Function(x) x.ItemSegmentType <> ItemSegmentType.Window AndAlso InsertSteelBlocks.InsideP(x.P01.MidPointTo(x.P02, 0.5), w.P01, w.P02, 1)).ToList
                 For Each GroupT In columns_Inside.GroupBy(Function(x) x.ItemSegmentType)
                     ' Columns are not deducted from plastering. Only the other groups are
                     ' processed.
@@ -271,12 +273,12 @@ Module ExportKLTuong_Old
                         Dim ListValue As New List(Of String)
                         For Each itemS In GroupT
                             Row += 1
-                            SHEET.Cells(Row, 3 + Col).Value2 = $"=r[0]c[3]&""*""&{(itemS.Rectangle.Curve.Area * 0.001 * 0.001).ToString(ERO)}&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
+                            SHEET.Cells(Row, 3 + Col).Value2 = $"=r[0]c[3]&""*""&{(If(itemS.Rectangle Is Nothing, 0, itemS.Rectangle.Curve.Area) * 0.001 * 0.001).ToString(ERO, CultureInfo.InvariantCulture)}&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
                             SHEET.Cells(Row, 3 + Col).WrapText = True
                             SHEET.Cells(Row, 5 + Col).Value2 = $"{WhatType(itemS.ItemSegmentType)}{If(ListGroup.Count = 1, "", $" {1 + ListGroup.IndexOf(itemS)}")}"
                             ' Openings are deducted from both faces as well.
                             SHEET.Cells(Row, 6 + Col).Value2 = -2 * wp.Count
-                            SHEET.Cells(Row, 10 + Col).Value2 = $"=r[0]c[-4]*r[0]c[-1]*{(itemS.Rectangle.Curve.Area * 0.001 * 0.001).ToString(ERO)}"
+                            SHEET.Cells(Row, 10 + Col).Value2 = $"=r[0]c[-4]*r[0]c[-1]*{(If(itemS.Rectangle Is Nothing, 0, itemS.Rectangle.Curve.Area) * 0.001 * 0.001).ToString(ERO, CultureInfo.InvariantCulture)}"
                             If itemS.Rectangle IsNot Nothing AndAlso itemS.Rectangle.HasValue Then
                                 SHEET.Cells(Row, 3 + Col).Value2 = $"=r[0]c[3]&""*""&r[0]c[4]&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
                                 ' These link to the brick-section cells recorded in DaiAddress and
@@ -287,7 +289,7 @@ Module ExportKLTuong_Old
                                 ' The same values go into display text rather than a formula, so
                                 ' they are converted to the user's own decimal separator, which is
                                 ' put back at the end.
-                                ListValue.AddRange({itemS.Rectangle.Dai.ToString(ERO).Replace(".", oldValueDecimalSeparator), itemS.Rectangle.Rong.ToString(ERO).Replace(".", oldValueDecimalSeparator)})
+                                ListValue.AddRange({itemS.Rectangle.Dai.ToString(ERO, CultureInfo.InvariantCulture).Replace(".", oldValueDecimalSeparator), itemS.Rectangle.Rong.ToString(ERO, CultureInfo.InvariantCulture).Replace(".", oldValueDecimalSeparator)})
                                 If itemS.ItemSegmentType = ItemSegmentType.Door Then
                                     SHEET.Cells(Row, 9 + Col).Font.Color = XlRgbColor.rgbBlue
                                 End If
@@ -305,7 +307,7 @@ Module ExportKLTuong_Old
                             SHEET.Cells(Row, 5 + Col).Value2 = "Cạnh cửa"
                             SHEET.Cells(Row, 6 + Col).Value2 = 2 * wp.Count
                             SHEET.Cells(Row, 7 + Col).Value2 = "=" & String.Join("+", ListAddress)
-                            SHEET.Cells(Row, 9 + Col).Value2 = w.T.ToString(ERO)
+                            SHEET.Cells(Row, 9 + Col).Value2 = w.T.ToString(ERO, CultureInfo.InvariantCulture)
                             SHEET.Cells(Row, 10 + Col).Value2 = $"=r[0]c[-4]*r[0]c[-3]*r[0]c[-1]"
                             SHEET.Cells(Row, 10 + Col).NumberFormat = NumberFormat
                         End If
@@ -329,6 +331,14 @@ Module ExportKLTuong_Old
         SHEET.Rows(3).RowHeight = 28
         SHEET.Rows(4).RowHeight = 28
         SHEET.Rows.AutoFit()
+        Catch
+            hopExcel.DecimalSeparator = oldValueDecimalSeparator
+            hopExcel.ThousandsSeparator = oldValueThousandsSeparator
+            hopExcel.UseSystemSeparators = oldValueUseSystemSeparators
+            hopThu.Close(False)
+            hopExcel.Quit()
+            Throw
+        End Try
         'Trả về giá trị đặt dấu phấu phần cách
         hopExcel.DecimalSeparator = oldValueDecimalSeparator
         hopExcel.ThousandsSeparator = oldValueThousandsSeparator

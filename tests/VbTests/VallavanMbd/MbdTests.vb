@@ -65,4 +65,26 @@ Public Class MbdTests
         wb.Close(False)
         xlApp.Quit()
     End Sub
+
+    ' The wall export (ExportKLTuong_Old) lists each wall of an axis with the openings that lie on it. A door that starts
+    ' at the joint of two walls is deducted from the wall that holds its middle only.
+    Private Shared Function Segment(type As vallavan.Mat_Bang_Dam.ItemSegmentType, x1 As Double, x2 As Double, h As Double) As vallavan.Mat_Bang_Dam.ItemSegment
+        Dim p1 As New Point3d(x1, 0, 0), p2 As New Point3d(x2, 0, 0)
+        Return New vallavan.Mat_Bang_Dam.ItemSegment With {.P01 = p1, .P02 = p2, .T = 0.2, .H = h, .ItemSegmentType = type,
+            .Rectangle = New vallavan.Mat_Bang_Dam.Rectangle With {.Curve = vallavan.Mat_Bang_Dam.Curves.FromExtents(p1, New Point3d(x2, 1000 * h, 0)),
+                .Dai = (x2 - x1) * 0.001, .Rong = h, .HasValue = True}}
+    End Function
+
+    <Fact>
+    Public Sub Wall_export_deducts_a_door_at_a_wall_joint_once()
+        Dim axis As New vallavan.Mat_Bang_Dam.ItemSegment With {.Name = "A", .P01 = Point3d.Origin, .P02 = New Point3d(6000, 0, 0)}
+        axis.Items.Add(Segment(vallavan.Mat_Bang_Dam.ItemSegmentType.Wall, 0, 3000, 3.3))
+        axis.Items.Add(Segment(vallavan.Mat_Bang_Dam.ItemSegmentType.Wall, 3000, 6000, 3.3))
+        axis.Items.Add(Segment(vallavan.Mat_Bang_Dam.ItemSegmentType.Door, 3000, 3900, 2.2))
+        vallavan.Mat_Bang_Dam.ExportKLTuong_Old.ExportOld(New List(Of vallavan.Mat_Bang_Dam.ItemSegment) From {axis})
+        Dim ws = CType(Xl.Application.Running.ActiveWorkbook.Worksheets(1), Xl.Worksheet)
+        Dim labels = Enumerable.Range(1, 40).Select(Function(r) CStr(CType(ws.Cells(r, 5), Xl.Range).Value2)).ToList()
+        Assert.Equal(2, labels.Where(Function(l) l = "Cửa").Count())
+        Xl.Application.Running.Quit()
+    End Sub
 End Class
