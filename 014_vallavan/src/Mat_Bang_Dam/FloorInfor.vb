@@ -48,8 +48,8 @@ Public Class FloorInfor
                 Note = CStr(values(3).Value)
 
                 Coordinates = New List(Of Point3d)
-                ' Every entry from index 6 on must hold a Point3d.
-                For i = 6 To values.Length - 1
+                ' Every entry from index 7 on must hold a Point3d.
+                For i = 7 To values.Length - 1
                     Coordinates.Add(DirectCast(values(i).Value, Point3d))
                 Next
             End If
