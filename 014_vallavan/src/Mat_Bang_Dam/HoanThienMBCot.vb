@@ -131,6 +131,9 @@ Public Module HoanThienMBCot
                 ds.ToDatabase(tr, btr)
             End If
         Next
+        For Each o As DBObject In dbobs
+            o.Dispose()
+        Next
     End Sub
 End Module
 End Namespace

@@ -148,6 +148,9 @@ Public Module HoanThienMBCot
                 End If
             End If
         Next
+        For Each o As DBObject In cs
+            o.Dispose()
+        Next
     End Sub
 End Module
 End Namespace
