@@ -21,6 +21,9 @@ Module JigTables
         Dim ssjj As New InsertTalbeJig(ppo, collection)
         Dim pr As PromptResult = ed.Drag(ssjj)
         Dim rs As PromptStatus = pr.Status
+        For Each obj As DBObject In collection
+            obj.Dispose()
+        Next
 
         If rs = PromptStatus.OK Then
             Using Curs.Document.LockDocument()
@@ -62,7 +65,7 @@ Module JigTables
         ' there is no header. Fields beyond that count are dropped by the loop below.
         Dim arrLine = If(header <> "", header.Split({vbTab}, StringSplitOptions.None), arrLines(0).Split({vbTab}, StringSplitOptions.None))
         Dim rows As Integer = arrLines.Length
-        Dim cols As Integer = arrLine.Length
+        Dim cols As Integer = arrLine.Length + If(stt, 1, 0)
         ' Index of the header row: 1 under a title, 0 without one, and -1 with no header so no row
         ' matches.
         Dim mergerow As Integer = If(header = "", -1, If(title = "", 0, 1)) 'dong vat tu
@@ -86,9 +89,9 @@ Module JigTables
             While col < cols AndAlso col < arr.Length
                 ctable.Cells(row, col).TextHeight = textsize
                 ctable.Cells(row, col).TextString = arr(col)
-                If title <> "" AndAlso row <> 0 Then
+                If title = "" OrElse row <> 0 Then
                     If collen(col) < arr(col).Length Then
-                        ' Widths are tracked only when there is a title, and row 0 is skipped.
+                        ' Widths are tracked for every row except the title row.
                         ' Header text counts at 0.15 of its length so long headings barely widen a
                         ' column; a 20-character heading stores 3.
                         collen(col) = arr(col).Length * If(row = mergerow, 0.15, 1)
@@ -106,7 +109,7 @@ Module JigTables
         Next
         For col As Integer = 0 To cols - 1
             ' Width is 1.5 text heights per character, never under 10 heights. With text size 200
-            ' and a 12-character longest cell: ceil(18) x 200 = 3600. Without a title every column
+            ' and a 12-character longest cell: ceil(18) x 200 = 3600. A column with no text
             ' is 2000.
             ctable.Columns(col).Width = Math.Max(10 * textsize, Math.Ceiling(collen(col) * 1.5) * textsize)
         Next
@@ -128,8 +131,8 @@ Module JigTables
         Dim ed As Editor = doc.Editor
         If dtb Is Nothing Then dtb = HostApplicationServices.WorkingDatabase
         Dim textsize As Double = 200
-        ' Text height comes from the dialog box, floored at 0.1.
-        textsize = Math.Max(0.1, Maths.ToDouble(MyCommands.taodamwpf.tbChieuCao.Text, 0))
+        ' Text height comes from the dialog box, floored at 0.1; it stays 200 when the box is empty or zero.
+        If Maths.ToDouble(MyCommands.taodamwpf.tbChieuCao.Text, 0) > 0 Then textsize = Math.Max(0.1, Maths.ToDouble(MyCommands.taodamwpf.tbChieuCao.Text, 0))
         Dim layer As ObjectId = Tbls.Search(dtb, "0", Tbls.TBType.Layer)
         Dim textstyle As ObjectId = Tbls.Search(dtb, "S.STEXT", Tbls.TBType.TextStyle)
         Dim collection As New DBObjectCollection
@@ -248,7 +251,7 @@ Module JigTables
                 Dim temp As Double = 0
                 ' Header cells are centered, and so is column 0 when rows are numbered or its
                 ' first cell reads STT or ORDER.
-                If (row = 0 AndAlso header <> "") OrElse (col = 0 AndAlso (stt OrElse ArrTexts(0, col).TextString.ToUpper = "STT" OrElse ArrTexts(0, col).TextString.ToUpper = "ORDER")) Then
+                If (row = 0 AndAlso header <> "") OrElse (col = 0 AndAlso (stt OrElse (ArrTexts(0, col) IsNot Nothing AndAlso (ArrTexts(0, col).TextString.ToUpper = "STT" OrElse ArrTexts(0, col).TextString.ToUpper = "ORDER")))) Then
                     ObjT.HorizontalMode = TextHorizontalMode.TextCenter
                     pointdau = New Point3d(pt.X + ListHeader_ColPos(col) + 0.5 * ColCollen(col), pt.Y - ListHeader_RowPos(row) - 0.5 * RowCollen(row), 0)
                     point2 = New Point3d(pointdau.X - 0.5 * Chieudai, pointdau.Y - 0.5 * Chieucao, 0)
@@ -384,7 +387,7 @@ Module JigTables
                 Dim pointdau As Point3d = pt
                 ObjT.VerticalMode = TextVerticalMode.TextVerticalMid
                 Dim temp As Double = 0
-                If (row = 0 AndAlso header <> "") OrElse (col = 0 AndAlso (stt OrElse ArrTexts(0, col).TextString.ToUpper = "STT" OrElse ArrTexts(0, col).TextString.ToUpper = "ORDER")) Then
+                If (row = 0 AndAlso header <> "") OrElse (col = 0 AndAlso (stt OrElse (ArrTexts(0, col) IsNot Nothing AndAlso (ArrTexts(0, col).TextString.ToUpper = "STT" OrElse ArrTexts(0, col).TextString.ToUpper = "ORDER")))) Then
                     ObjT.HorizontalMode = TextHorizontalMode.TextCenter
                     pointdau = New Point3d(pt.X + ListHeader_ColPos(col) + 0.5 * ColCollen(col), pt.Y - ListHeader_RowPos(row) - 0.5 * RowCollen(row), 0)
                     point2 = New Point3d(pointdau.X - 0.5 * Chieudai, pointdau.Y - 0.5 * Chieucao, 0)

@@ -29,6 +29,9 @@ Module JigTables
         Dim jig As InsertTalbeJig = New InsertTalbeJig(jppo, dbos)
 
         Dim res As PromptResult = ed.Drag(jig)
+        For Each dbo As DBObject In dbos
+            dbo.Dispose()
+        Next
 
         If res.Status = PromptStatus.OK Then
             DragPoint = jig.DragPoint
@@ -72,7 +75,7 @@ Module JigTables
         Dim contents_splits = (If(title <> "", title & vbLf, "") & If(header <> "", header & vbLf, "") & contents).Split(vbLf)
         Dim header_splits = If(header <> "", header.Split(vbTab), contents_splits(0).Split(vbTab))
         Dim rows = contents_splits.Length
-        Dim cols = header_splits.Length
+        Dim cols = header_splits.Length + If(stt, 1, 0)
         ' Index of the header row: 0 without a title, 1 after a title, and -1 when there is no
         ' header.
         Dim title_row_index As Int32 = If(header <> "", If(title = "", 0, 1), -1)
@@ -98,9 +101,8 @@ Module JigTables
                 If c < contents_vals.Length Then
                     tbl.Cells(r, c).TextHeight = texth
                     tbl.Cells(r, c).TextString = contents_vals(c)
-                    ' Widths grow from text length only when a title is given. Without a title
-                    ' every column stays at the minimum of 10 × texth.
-                    If title <> "" AndAlso r <> 0 AndAlso dcs(c) < contents_vals(c).Length Then
+                    ' Widths grow from text length in every row but the title row.
+                    If (title = "" OrElse r <> 0) AndAlso dcs(c) < contents_vals(c).Length Then
                         dcs(c) = contents_vals(c).Length * If(r = title_row_index, 0.15, 1)
                     End If
                     If title_row_index = r OrElse contents_vals(c).IsInteger Then
@@ -130,8 +132,8 @@ Module JigTables
         If dtb Is Nothing Then dtb = Autodesk.AutoCAD.DatabaseServices.HostApplicationServices.WorkingDatabase
 
         Dim chieucao As Double = 200
-        ' Any box value below 0.1, including zero, gives a text height of 0.1.
-        chieucao = System.Math.Max(0.1, MyCommands.taodamwpf.tbChieuCao.Text.ToDouble(0))
+        ' An empty or zero box keeps 200; any other value below 0.1 gives a text height of 0.1.
+        If MyCommands.taodamwpf.tbChieuCao.Text.ToDouble(0) > 0 Then chieucao = System.Math.Max(0.1, MyCommands.taodamwpf.tbChieuCao.Text.ToDouble(0))
         Dim stextid = Tbls.Search(dtb, "S.STEXT", Tbls.TBType.TextStyle)
         Dim dbos As New DBObjectCollection
 
@@ -279,7 +281,7 @@ Module JigTables
                 ' header reads STT or ORDER. Numbers are right-aligned at 0.9 of the column width,
                 ' other text left-aligned at 0.1.
                 If (r = 0 AndAlso header <> "") OrElse
-                    (c = 0 AndAlso
+                    (c = 0 AndAlso dbtxt_array(0, c) IsNot Nothing AndAlso
                         (
                         Not (Not stt AndAlso dbtxt_array(0, c).TextString.ToUpper() <> "STT") OrElse
                         dbtxt_array(0, c).TextString.ToUpper() = "ORDER"
@@ -433,7 +435,7 @@ Module JigTables
                 dbtxt.VerticalMode = TextVerticalMode.TextVerticalMid
                 Dim number_value As Double = 0
                 If (r = 0 AndAlso header <> "") OrElse
-                    (c = 0 AndAlso
+                    (c = 0 AndAlso dbtxt_array(0, c) IsNot Nothing AndAlso
                         (
                         Not (Not stt AndAlso dbtxt_array(0, c).TextString.ToUpper() <> "STT") OrElse
                         dbtxt_array(0, c).TextString.ToUpper() = "ORDER"

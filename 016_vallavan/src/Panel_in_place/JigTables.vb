@@ -19,6 +19,9 @@ Module JigTables
         Dim pp As New InsertTalbeJig(pPtOpts, objs)
 
         Dim pr As PromptResult = ed.Drag(pp)
+        For Each obj As DBObject In objs
+            obj.Dispose()
+        Next
 
         Select Case pr.Status
             Case PromptStatus.OK
@@ -189,7 +192,7 @@ Module JigTables
                 Dim v As Double = 0
                 ' Headers and the numbering column are centred. Numbers are right-aligned at 90%
                 ' of the column width, and other text is left-aligned at 10%.
-                If (i = 0 AndAlso header <> "") OrElse (j = 0 AndAlso (stt OrElse ents(0, j).TextString.ToUpper = "STT" OrElse ents(0, j).TextString.ToUpper = "ORDER")) Then
+                If (i = 0 AndAlso header <> "") OrElse (j = 0 AndAlso (stt OrElse (ents(0, j) IsNot Nothing AndAlso (ents(0, j).TextString.ToUpper = "STT" OrElse ents(0, j).TextString.ToUpper = "ORDER")))) Then
                     dt.HorizontalMode = TextHorizontalMode.TextCenter
                     center = New Point3d(pt.X + wtr(j) + 0.5 * ewidth(j), pt.Y - vCollect(i) - 0.5 * hCollect(i), 0)
                     top = New Point3d(center.X - 0.5 * wid, center.Y - 0.5 * hgt, 0)
