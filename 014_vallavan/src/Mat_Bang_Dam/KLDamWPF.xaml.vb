@@ -53,8 +53,8 @@ Namespace Mat_Bang_Dam
                         'xác định dầm ở vùng chọn
                         Dim bnames As New List(Of String)
                         Me.FLS.Beams = DocMatBangDam.TongHopDam(ids0, bnames, Me.FLS)
-                        ' Goals is not cleared here, so each apply adds rows after any existing
-                        ' ones.
+                        ' Goals is cleared here, so each apply replaces any existing rows.
+                        Me.Goals.Children.Clear()
                         For Each bm As BeamInfor In Me.FLS.Beams
                             ' The row number is the beam's 1-based position in the list.
                             Dim wpf As New BeamInforWPF(bm, Me.FLS.Beams.IndexOf(bm) + 1)

@@ -35,6 +35,7 @@ Public Class KLDamWPF
                 If List_ss.Any Then
                     Dim Fails As New List(Of String)
                     FLS.Beams = DocMatBangDam.TongHopDam(List_ss, Fails, FLS)
+                    Goals.Children.Clear()
                     For Each a In FLS.Beams
                         ' The beam's position in the list, counted from 1.
                         Dim m = New BeamInforWPF(a, FLS.Beams.IndexOf(a) + 1)
