@@ -45,6 +45,12 @@ Public Class Plan
           If cvs.Count > 0 AndAlso eb IsNot Nothing Then
             EdgeBoundaries.Add(eb)
           End If
+          For i As Integer = 1 To cvs.Count - 1
+            cvs(i).Dispose()
+          Next
+        Next
+        For Each r As Region In Regions
+          r.Dispose()
         Next
       Catch ex As System.Exception
         ' On any failure the curves are joined directly, and only those with positive area are

@@ -77,6 +77,12 @@ Public Class Plan
                     If col.Count > 0 AndAlso edgeCurve IsNot Nothing Then
                         EdgeBoundaries.Add(edgeCurve)
                     End If
+                    For i As Integer = 1 To col.Count - 1
+                        col(i).Dispose()
+                    Next
+                Next
+                For Each r As Region In list
+                    r.Dispose()
                 Next
             Catch ex As Exception
                 ' If region creation throws, the edges are combined directly and only curves with
