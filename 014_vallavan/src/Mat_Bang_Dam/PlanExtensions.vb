@@ -70,7 +70,7 @@ Module PlanExtensions
 
                     ' A beam line goes to the first plan whose offset outline contains its
                     ' midpoint, so with overlapping plans the earlier tagged outline wins.
-                    p = mbs.FirstOrDefault(Function(x) plc.MidPoint.Inside(x.Coordinates50))
+                    p = mbs.FirstOrDefault(Function(x) plc IsNot Nothing AndAlso plc.MidPoint.Inside(x.Coordinates50))
                     If plc IsNot Nothing AndAlso plc.Visible AndAlso plc.Bounds.HasValue AndAlso p IsNot Nothing Then
                         p.Edges.Add(plc.Explode)
                     End If

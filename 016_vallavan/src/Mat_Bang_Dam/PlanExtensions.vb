@@ -123,7 +123,7 @@ Module PlanExtensions
                     Next
                     For Each item In ids
                         Dim sb = TryCast(tr.GetObject(item, OpenMode.ForWrite), Curve)
-                        plan = result.FirstOrDefault(Function(x) sb.MidPoint.Inside(x.Coordinates50))
+                        plan = result.FirstOrDefault(Function(x) sb IsNot Nothing AndAlso sb.MidPoint.Inside(x.Coordinates50))
                         If (sb IsNot Nothing AndAlso sb.Visible AndAlso sb.Bounds.HasValue) AndAlso plan IsNot Nothing Then
                             plan.Edges.Add(sb.Explode)
                         End If
