@@ -163,7 +163,7 @@ Module ReadExcelDatas
                 '/ src/1/xx Tìm floor
                 Dim floorExist = result.FirstOrDefault(Function(x) x.Name = item(1))
                 Dim ePoint = ePoints.FirstOrDefault(Function(x) x.UniqueName = item(3))
-                Dim frameExist As ColumnInfor = frames.FirstOrDefault(Function(x) x.Story = floorExist.Name AndAlso x.Label = item(2))
+                Dim frameExist As ColumnInfor = frames.FirstOrDefault(Function(x) x.Story = item(1) AndAlso x.Label = item(2))
                 If floorExist IsNot Nothing AndAlso ePoint IsNot Nothing AndAlso frameExist IsNot Nothing Then
                     Dim frame As New ColumnInfor With {
                         .Name = MyCommands.taocotwpf.tbTienTo.Text,
@@ -188,7 +188,7 @@ Module ReadExcelDatas
                 Dim p2 = ePoints.FirstOrDefault(Function(x) x.UniqueName = item(2))
                 If p1 IsNot Nothing AndAlso p2 IsNot Nothing Then
                     Dim pnt01 = p1.Location
-                    Dim pnt02 = p1.Location
+                    Dim pnt02 = p2.Location
                     dics_Beams.Add(New BeamInfor With {
                                    .Label = item(0),
                                    .P01 = pnt01.GetUpperLeft(pnt02),

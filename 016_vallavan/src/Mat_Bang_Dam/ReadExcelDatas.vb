@@ -148,7 +148,7 @@ Module ReadExcelDatas
                 Dim Floor = datas.FirstOrDefault(Function(x) x.Name = line(1))
                 Dim pt1 = Points.FirstOrDefault(Function(x) x.UniqueName = line(3))
                 ' A section is matched by storey name plus frame label.
-                Dim cOL = Columns_NoDef.FirstOrDefault(Function(x) x.Story = Floor.Name AndAlso x.Label = line(2))
+                Dim cOL = Columns_NoDef.FirstOrDefault(Function(x) x.Story = line(1) AndAlso x.Label = line(2))
                 If Floor IsNot Nothing AndAlso pt1 IsNot Nothing AndAlso cOL IsNot Nothing Then
                     Dim colInfor As New ColumnInfor With {
                         .Name = MyCommands.taocotwpf.tbTienTo.Text,
@@ -173,8 +173,8 @@ Module ReadExcelDatas
                 If pt1 IsNot Nothing AndAlso pt2 IsNot Nothing Then
                     Beams_Coord.Add(New BeamInfor With {
                         .Label = line(0),
-                        .P01 = GetUpperLeft(pt1.Location, pt1.Location),
-                        .P02 = GetLowerRight(pt1.Location, pt1.Location)
+                        .P01 = GetUpperLeft(pt1.Location, pt2.Location),
+                        .P02 = GetLowerRight(pt1.Location, pt2.Location)
                         })
                 End If
 
