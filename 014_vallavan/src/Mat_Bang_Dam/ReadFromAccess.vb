@@ -53,7 +53,7 @@ Module ReadFromAccess
                         dtAccess.TableName = TableName
 
                     Catch ex As Exception
-
+                        WriteLine("ReadAccess: " & TableName & ": " & ex.Message, "")
 
                     End Try
 

@@ -42,7 +42,8 @@ Module ReadFromAccess
                                 name = "Wall Property Def - Specified"
                         End Select
                         rs.TableName = name
-                    Catch
+                    Catch ex As Exception
+                        EDs.WriteLine("ReadAccess: " & name & ": " & ex.Message, "")
                     End Try
                 Next
                 Return ds
