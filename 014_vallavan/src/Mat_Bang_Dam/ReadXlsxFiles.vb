@@ -14,15 +14,16 @@ Namespace Mat_Bang_Dam
 Module ReadXlsxFiles
     Function ReadFrom(FilePath As String) As DataSet
 
+        Dim stream As FileStream = Nothing
         Try
             Dim excelReader As IExcelDataReader = Nothing
-            Dim stream = File.Open(FilePath, FileMode.Open, FileAccess.Read)
-            ' The extension check is case-sensitive, so ".XLS" or ".XLSX" leaves the reader unset
+            stream = File.Open(FilePath, FileMode.Open, FileAccess.Read)
+            ' The extension check ignores case; any other extension leaves the reader unset
             ' and the function returns Nothing.
-            If Path.GetExtension(FilePath).Equals(".xls") Then
+            If Path.GetExtension(FilePath).Equals(".xls", StringComparison.OrdinalIgnoreCase) Then
                 'Reading from a binary Excel file ('97-2003 format; *.xls)
                 excelReader = ExcelReaderFactory.CreateBinaryReader(stream)
-            ElseIf Path.GetExtension(FilePath).Equals(".xlsx") Then
+            ElseIf Path.GetExtension(FilePath).Equals(".xlsx", StringComparison.OrdinalIgnoreCase) Then
 
                 excelReader = ExcelReaderFactory.CreateOpenXmlReader(stream)
             End If
@@ -48,6 +49,7 @@ Module ReadXlsxFiles
 
         Catch ex As Exception
             ' Any failure while opening or reading is only reported, and the caller gets Nothing.
+            If stream IsNot Nothing Then stream.Close()
             WriteLine("ReadExcel: " & ex.Message, "")
         End Try
 

@@ -44,7 +44,7 @@ Public Class MbdTests
     End Sub
 
     ' The ETABS plan commands read the exported tables with ReadFrom: one DataTable per sheet, named as
-    ' the sheet. The extension test is case-sensitive, so an upper-case ".XLSX" gets no reader.
+    ' the sheet. The extension test ignores case, so an upper-case ".XLSX" reads the same.
     <Fact>
     Public Sub ReadFrom_reads_each_sheet_of_an_etabs_export_as_a_table()
         Dim dir = Path.Combine(Path.GetTempPath(), "mbd-etabs")
@@ -60,7 +60,7 @@ Public Class MbdTests
         wb.SaveAs(f)
         Dim ds = vallavan.Mat_Bang_Dam.ReadXlsxFiles.ReadFrom(f)
         Assert.Equal("B12", CStr(ds.Tables("Beam Object Connectivity").Rows(1)(0)))
-        Assert.Null(vallavan.Mat_Bang_Dam.ReadXlsxFiles.ReadFrom(Path.Combine(dir, "MODEL.XLSX")))
+        Assert.Equal("B12", CStr(vallavan.Mat_Bang_Dam.ReadXlsxFiles.ReadFrom(Path.Combine(dir, "MODEL.XLSX")).Tables("Beam Object Connectivity").Rows(1)(0)))
         ' The workbook and its Excel go, so that no later export finds them running.
         wb.Close(False)
         xlApp.Quit()
