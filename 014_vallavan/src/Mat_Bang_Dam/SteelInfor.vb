@@ -63,6 +63,7 @@ Public Class SteelInfor
             Me.LEG2 = br.Property("leg2")
         End If
         ' Needs the L1–L5 and M values set above for the matching bar type.
+        Me.DK = DK.ToString()
         Me.GetDAI()
 
         Me.CauKien = TenCK
@@ -298,7 +299,9 @@ Public Class SteelInfor
         Dim rbF = d.GetXDataForApplication(SteelInfor.XName)
         If rbF IsNot Nothing Then
             Dim data = rbF.AsArray()
-            If data.Length >= 21 Then
+            If data.Length >= 22 Then
+                ' An older 22-entry record has no L7, so Buoc to SV sit one slot lower there.
+                Dim k As Integer = If(data.Length >= 23, 1, 0)
                 Dim item As New SteelInfor()
                 item.CauKien = data(1).Value.ToString()
                 item.Key = data(2).Value.ToString()
@@ -316,12 +319,12 @@ Public Class SteelInfor
                 item.L5 = data(14).Value.ToString()
                 item.L6 = data(15).Value.ToString()
                 item.L7 = data(16).Value.ToString()
-                item.Buoc = data(16).Value.ToString()
-                item.D = data(17).Value.ToString()
-                item.H = data(18).Value.ToString()
-                item.R = data(19).Value.ToString()
-                item.M = data(20).Value.ToString()
-                item.SV = data(21).Value.ToString()
+                item.Buoc = data(16 + k).Value.ToString()
+                item.D = data(17 + k).Value.ToString()
+                item.H = data(18 + k).Value.ToString()
+                item.R = data(19 + k).Value.ToString()
+                item.M = data(20 + k).Value.ToString()
+                item.SV = data(21 + k).Value.ToString()
 
                 Return item
             End If

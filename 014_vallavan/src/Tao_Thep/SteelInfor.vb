@@ -53,6 +53,7 @@ Public Class SteelInfor
             LEG1 = br.Property("leg1", Nothing)
             LEG2 = br.Property("leg2", Nothing)
         End If
+        DK = D0.ToString
         Me.GetDAI()
         CauKien = TenCK
         Key = Block.Replace(".", "_")

@@ -95,7 +95,8 @@ Public Class SteelInfor
             LEG2 = br.Property("leg2", Nothing)
         End If
 
-        ' Needs L1..L5 and M from the branch above.
+        ' Needs L1..L5 and M from the branch above, and the diameter.
+        DK = duongKinhVal.ToString
         GetDAI()
 
         CauKien = TenCK

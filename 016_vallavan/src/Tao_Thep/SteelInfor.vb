@@ -58,7 +58,8 @@ Public Class SteelInfor
         End If
 
         ' GetDAI reads the L1–L5 and M just assigned above, so it must stay after the shape
-        ' branches.
+        ' branches, and the diameter.
+        Me.DK = diameter.ToString
         Me.GetDAI()
 
         Me.CauKien = TenCK
