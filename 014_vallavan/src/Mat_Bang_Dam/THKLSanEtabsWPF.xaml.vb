@@ -44,7 +44,7 @@ Partial Public Class THKLSanEtabsWPF
     Private Sub bRemoveFloor_Click(sender As Object, e As RoutedEventArgs)
         If kls.Any = False Then Exit Sub
         ' Only Yes clears the floors; No and Cancel keep them.
-        If System.Windows.MessageBox.Show("Bạn có muốn xóa toàn bộ sàn thống kê hay không?", "Defs.Caption", MessageBoxButton.YesNoCancel) = MessageBoxResult.Yes Then
+        If System.Windows.MessageBox.Show("Bạn có muốn xóa toàn bộ sàn thống kê hay không?", Defs.Caption, MessageBoxButton.YesNoCancel) = MessageBoxResult.Yes Then
             ' Replacing the list and clearing Goals together keeps the two in step.
             kls = New List(Of SanEtabsWPF)
             Goals.Children.Clear()
@@ -63,7 +63,7 @@ Partial Public Class THKLSanEtabsWPF
             If System.Windows.MessageBox.Show("Thông tin thống kê chưa đầy đủ cho Mặt bằng: " & vbLf &
                                               " - Sàn: " & String.Join(vbLf & " - Sàn: ", From x In x0 Select x.tbTenSan.Text) & vbLf &
                                               "Bạn có muốn tiếp tục hay không?",
-        "Defs.Caption", MessageBoxButton.YesNoCancel) <> MessageBoxResult.Yes Then
+        Defs.Caption, MessageBoxButton.YesNoCancel) <> MessageBoxResult.Yes Then
                 doGo = True
             Else
                 doGo = False
@@ -153,7 +153,7 @@ Partial Public Class THKLSanEtabsWPF
                     End Using
                 End If
             Catch ex As Exception
-
+                System.Windows.MessageBox.Show(ex.Message, "Chương trình Mặt bằng dầm")
             End Try
         Else
             Dim x0 As New Active_main()
@@ -172,6 +172,7 @@ Partial Public Class THKLSanEtabsWPF
                     DrawBeamsFromEtabs.DrawBeams(kls)
                 End If
             Catch ex As Exception
+                System.Windows.MessageBox.Show(ex.Message, "Chương trình Mặt bằng dầm")
             End Try
         Else
             Dim x0 As New Active_main()

@@ -24,7 +24,7 @@ Public Class THKLSanEtabsWPF
         ' Any returns a Boolean, so comparing it with 0 is true only when no floor is listed, and
         ' then nothing is asked.
         If kls.Any = 0 Then Return
-        Dim re = Windows.MessageBox.Show("Bạn có muốn xóa toàn bộ sàn thống kê hay không?", "Defs.Caption", Windows.MessageBoxButton.YesNoCancel)
+        Dim re = Windows.MessageBox.Show("Bạn có muốn xóa toàn bộ sàn thống kê hay không?", Defs.Caption, Windows.MessageBoxButton.YesNoCancel)
         If re = Windows.MessageBoxResult.Yes Then
             ' kls and Goals.Children must be reset together, since select-all walks kls while
             ' GetChecked walks the panel.
@@ -46,7 +46,7 @@ Public Class THKLSanEtabsWPF
             Dim re = Windows.MessageBox.Show("Thông tin thống kê chưa đầy đủ cho Mặt bằng: " & vbLf &
                                      " - Sàn: " & String.Join(vbLf & " - Sàn: ", klBads.Select(Function(x) x.tbTenSan.Text)) & vbLf &
                                      "Bạn có muốn tiếp tục hay không?",
-                                         "Defs.Caption", Windows.MessageBoxButton.YesNoCancel)
+                                         Defs.Caption, Windows.MessageBoxButton.YesNoCancel)
             If re <> Windows.MessageBoxResult.Yes Then Return
         End If
 
@@ -118,7 +118,7 @@ Public Class THKLSanEtabsWPF
             End Using
 
         Catch ex As Exception
-
+            Windows.MessageBox.Show(ex.Message, "Chương trình Mặt bằng dầm")
         End Try
     End Sub
 
@@ -135,7 +135,7 @@ Public Class THKLSanEtabsWPF
             If dd.Any = 0 Then Exit Sub
             Dim arr = DrawBeamsFromEtabs.DrawBeams(dd)
         Catch ex As Exception
-
+            Windows.MessageBox.Show(ex.Message, "Chương trình Mặt bằng dầm")
         End Try
     End Sub
 
