@@ -34,7 +34,7 @@ Module TongHopDams
             ext = ext.GetOffset(1000)
             DoiLineStyle(ext)
         Catch ex As Exception
-
+            EDs.Princ(ex.Message, "")
         End Try
     End Sub
 
@@ -187,7 +187,7 @@ Module TongHopDams
                 Next
 
                 ' An exception before this leaves the transaction uncommitted, so no dimension
-                ' text changes. The caller's Catch then ends the command with no message.
+                ' text changes. The caller's Catch then ends the command and prints the message.
                 ts.Commit()
             End Using
         End Using

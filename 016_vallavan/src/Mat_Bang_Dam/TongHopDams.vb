@@ -234,7 +234,7 @@ Module TongHopDams
             e3d = e3d.GetOffset(1000)
             DoiLineStyle(e3d)
         Catch ex As Exception
-
+            Princ(ex.Message, "")
         End Try
     End Sub
     ''' <summary>
