@@ -66,7 +66,7 @@ Public Class TonghopCot
                     If col.Name = "" Then Continue For
                     ' Group members share the trimmed name, with B and H compared through Maths.Eq
                     ' using 0.1; the first column found stays the group's representative.
-                    Dim firstOrDefault = cols.FirstOrDefault(Function(x) x.Name = col.Name.Trim AndAlso Maths.Eq(x.B, col.B, 0.1) AndAlso Maths.Eq(x.H, col.H, 0.1))
+                    Dim firstOrDefault = cols.FirstOrDefault(Function(x) x.Name.Trim = col.Name.Trim AndAlso Maths.Eq(x.B, col.B, 0.1) AndAlso Maths.Eq(x.H, col.H, 0.1))
                     If Not firstOrDefault Is Nothing Then
                         firstOrDefault.Count += 1
                         firstOrDefault.ObjectIdCollection.Add(col.ObjectId)

@@ -76,7 +76,7 @@ Public Class TonghopCot
                     If col.Name = "" Then Continue For
                     ' The first matching group absorbs the outline. Sizes go through Eq with 0.1,
                     ' and circles never merge with polylines.
-                    Dim c2 = pls.FirstOrDefault(Function(x) x.Name = col.Name.Trim _
+                    Dim c2 = pls.FirstOrDefault(Function(x) x.Name.Trim = col.Name.Trim _
                                                     AndAlso Maths.Eq(x.B, col.B, 0.1) _
                                                     AndAlso Maths.Eq(x.H, col.H, 0.1) _
                                                     AndAlso x.Circle = col.Circle)
