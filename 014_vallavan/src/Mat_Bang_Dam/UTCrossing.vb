@@ -96,10 +96,17 @@ Namespace Mat_bang_dam
                     ' 2 and 8, and the 8 is kept.
                     Dim CV2 = separateCV.OrderBy(Function(x) Curves.Length(x)).LastOrDefault
                     listids.Add(CV2.ToDatabase(tr, btr))
+                    For Each piece In separateCV
+                        If piece IsNot CV2 AndAlso piece.ObjectId.IsNull Then piece.Dispose()
+                    Next
                     ' The original is erased only after its replacement is in the database.
                     cv1.Erase(True)
                 End If
             Next cv1
+
+            For Each beam In listbeam
+                If beam IsNot Nothing Then beam.Dispose()
+            Next
 
             ' Ids erased during processing are dropped from the result.
             Return listids.Where(Function(x) Not x.IsErased).ToList

@@ -118,6 +118,9 @@ Friend Module UTCrossing
             Else
                 mgd(cv) = Nothing
             End If
+            For Each tmp In brokenCvs
+                If Not (bakDelete AndAlso cvsMg.Contains(tmp)) AndAlso tmp.ObjectId.IsNull Then tmp.Dispose()
+            Next
         Next
         ' Writing and erasing wait until every curve is split, so each split uses the original
         ' set.
