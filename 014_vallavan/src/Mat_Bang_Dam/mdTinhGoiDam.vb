@@ -15,8 +15,9 @@ Module mdTinhGoiDam
         ' Mirrors the start point away from the end: start (0,0), end (100,0) gives (-100,0).
         ' Ordering by distance from it sorts points along the span direction.
         Dim p0dau = ln1.StartPoint + ln1.EndPoint.GetVectorTo(ln1.StartPoint)
-        If ln1.Length <= 10 Then Return allbeams1
+        If ln1.Length <= 10 Then ln1.Dispose() : Return allbeams1
         Dim p0hets = IntersectWithInside(ln1, bounds, 700, 0.001)
+        ln1.Dispose()
 
         For Each b In allbeams1
             b.G1 = allbeams1.Except(Beam.Items).FirstOrDefault(Function(x) Maths.Eq(x.P01.Dist2d(b.P01), 0, 0.1) OrElse

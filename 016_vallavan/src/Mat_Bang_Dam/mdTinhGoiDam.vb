@@ -87,6 +87,7 @@ Public Module mdTinhGoiDam
                     End If
                 Next
             End If
+            axisLine.Dispose()
         End If
 
         a = s
