@@ -310,12 +310,7 @@ Partial Public Class Main_mong_don
         ' On Error Resume Next covers the whole drawing step. The dimension boxes are checked to
         ' be numeric before the form hides, so the user can still correct them.
         On Error Resume Next
-        For Each tb As System.Windows.Forms.Control In New System.Windows.Forms.Control() {txt_Xmong, txt_Ymong, txt_Xcc1, txt_Ycc1, txt_Btl, txt_Hdm1, txt_Hcm, txt_Hcom, txt_Hg, txt_Xcot1, txt_Ycot1, txt_X11, txt_Y11, txt_FaX, txt_a_X, txt_FaY, txt_a_Y, txt_SL_Thep_Cx1, txt_SL_Thep_Cy1, txt_DK_Thep1, txt_FaDai1, txt_aDai1}
-            If Not IsNumeric(tb.Text) Then
-                NorlazoLoi("Giá trị kích thước không hợp lệ hoặc bị bỏ trống")
-                Exit Sub
-            End If
-        Next
+        If Not Kich_Thuoc_Hop_Le() Then Exit Sub
 
         ' Odd bar counts stop the drawing here, before the form hides. This matches the check done
         ' in the Validated handlers.

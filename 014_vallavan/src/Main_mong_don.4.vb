@@ -11,16 +11,22 @@ Imports Autodesk.AutoCAD.ApplicationServices
 Partial Public Class Main_mong_don
     Inherits System.Windows.Forms.Form
 
+    ' The dimension boxes of both draw buttons must hold numbers; the first that does not stops the drawing with a notice.
+    Function Kich_Thuoc_Hop_Le() As Boolean
+        For Each tb As System.Windows.Forms.Control In New System.Windows.Forms.Control() {Me.txt_Xmong, Me.txt_Ymong, Me.txt_Xcc1, Me.txt_Ycc1, Me.txt_Btl, Me.txt_Hdm1, Me.txt_Hcm, Me.txt_Hcom, Me.txt_Hg, Me.txt_Xcot1, Me.txt_Ycot1, Me.txt_X11, Me.txt_Y11, Me.txt_FaX, Me.txt_a_X, Me.txt_FaY, Me.txt_a_Y, Me.txt_SL_Thep_Cx1, Me.txt_SL_Thep_Cy1, Me.txt_DK_Thep1, Me.txt_FaDai1, Me.txt_aDai1}
+            If Not IsNumeric(tb.Text) Then
+                NorlazoLoi("Giá trị kích thước không hợp lệ hoặc bị bỏ trống")
+                Return False
+            End If
+        Next
+        Return True
+    End Function
+
     Sub VeMbMD1()
         ' Any statement that fails is skipped. The dimension boxes are checked to be numeric
         ' before the form hides, so the user can still correct them.
         On Error Resume Next
-        For Each tb As System.Windows.Forms.Control In New System.Windows.Forms.Control() {Me.txt_Xmong, Me.txt_Ymong, Me.txt_Xcc1, Me.txt_Ycc1, Me.txt_Btl, Me.txt_Hdm1, Me.txt_Hcm, Me.txt_Hcom, Me.txt_Hg, Me.txt_Xcot1, Me.txt_Ycot1, Me.txt_X11, Me.txt_Y11, Me.txt_FaX, Me.txt_a_X, Me.txt_FaY, Me.txt_a_Y, Me.txt_SL_Thep_Cx1, Me.txt_SL_Thep_Cy1, Me.txt_DK_Thep1, Me.txt_FaDai1, Me.txt_aDai1}
-            If Not IsNumeric(tb.Text) Then
-                NorlazoLoi("Giá trị kích thước không hợp lệ hoặc bị bỏ trống")
-                Exit Sub
-            End If
-        Next
+        If Not Kich_Thuoc_Hop_Le() Then Exit Sub
         ' Bar counts in each direction must be even. This is checked before the form hides, so the
         ' user can still correct them.
         If Me.txt_SL_Thep_Cx1.Text Mod 2 <> 0 Or Me.txt_SL_Thep_Cy1.Text Mod 2 <> 0 Then
