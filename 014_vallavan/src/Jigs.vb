@@ -18,11 +18,7 @@ Module Jigs
         options = New JigPromptPointOptions(If(mes = "", vbLf & "Specify a point", mes))
         options.UseBasePoint = True
         options.BasePoint = basePoint
-        If Not String.IsNullOrEmpty(kword) Then
-            For Each kw As String In kword.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
-                options.Keywords.Add(kw)
-            Next
-        End If
+        If Not String.IsNullOrEmpty(kword) Then Panel_in_place.Vars.AddKword(options.Keywords, kword)
         Dim jig As CopyJig = New CopyJig(source, options)
         Dim res As PromptResult = ed.Drag(jig)
         If res.Status = PromptStatus.OK Then
@@ -45,11 +41,7 @@ Module Jigs
         Dim options As JigPromptPointOptions
         options = New JigPromptPointOptions(If(mes = "", vbLf & "Specify a point", mes))
         options.UseBasePoint = False
-        If Not String.IsNullOrEmpty(kword) Then
-            For Each kw As String In kword.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
-                options.Keywords.Add(kw)
-            Next
-        End If
+        If Not String.IsNullOrEmpty(kword) Then Panel_in_place.Vars.AddKword(options.Keywords, kword)
         Dim jig As CopyJig = New CopyJig(source, options)
         Dim res As PromptResult = ed.Drag(jig)
         If res.Status = PromptStatus.OK Then
