@@ -63,11 +63,7 @@ Partial Public Class Xuat_Tien_luong_main
 
                         'Tach data do vao mang data
                         Dim Data_Array() As String = strContent.Split("^")
-                        Dim Field_Value As Double
-                        If Data_Array.Length < 16 Then Return Nothing
-                        For Field_Index As Integer = 0 To 15
-                            If Not Double.TryParse(Data_Array(Field_Index), Field_Value) Then Return Nothing
-                        Next
+                        If Not AllNumeric(Data_Array, 16) Then Return Nothing
                         If Double.Parse(Data_Array(0)) = 0 Then Return Nothing
 
                         'Lan luot phan tich data

@@ -100,8 +100,9 @@ Partial Public Class Xuat_Tien_luong_main
 
     Private Shared Function AllNumeric(values() As String, count As Integer) As Boolean
         If values Is Nothing OrElse values.Length < count Then Return False
+        Dim value As Double
         For i As Integer = 0 To count - 1
-            If Not IsNumeric(values(i)) Then Return False
+            If Not Double.TryParse(values(i), value) Then Return False
         Next
         Return True
     End Function
