@@ -294,19 +294,13 @@ Public Class Command
             Dim ftype As String = DuoiFile1.Substring(1, DuoiFile1.Length - 1)
 
             ' Insert the file type key
-            Using k As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey(DuoiFile1)
-                k.SetValue("", ftype, Microsoft.Win32.RegistryValueKind.String)
-            End Using
+            Ghi_Khoa(DuoiFile1, ftype)
 
             ' Insert open command for our filetype
-            Using k As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey(ftype & "\shell\open\command")
-                k.SetValue("", Chr(34) & ppath & Chr(34) & " " & Chr(34) & "%l" & Chr(34) & " ", Microsoft.Win32.RegistryValueKind.String)
-            End Using
+            Ghi_Khoa(ftype & "\shell\open\command", Chr(34) & ppath & Chr(34) & " " & Chr(34) & "%l" & Chr(34) & " ")
 
             ' Set the default icon
-            Using k As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey(ftype & "\DefaultIcon")
-                k.SetValue("", ppath & ",0", Microsoft.Win32.RegistryValueKind.String)
-            End Using
+            Ghi_Khoa(ftype & "\DefaultIcon", ppath & ",0")
             'BMH
             Dim cpath As String = Return_App_Path() & "ccd.exe"
 
@@ -318,19 +312,13 @@ Public Class Command
             Dim [ctype] As String = DuoiFile2.Substring(1, DuoiFile2.Length - 1)
 
             ' Insert the file type key
-            Using k As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey(DuoiFile2)
-                k.SetValue("", [ctype], Microsoft.Win32.RegistryValueKind.String)
-            End Using
+            Ghi_Khoa(DuoiFile2, [ctype])
 
             ' Insert open command for our filetype
-            Using k As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey([ctype] & "\shell\open\command")
-                k.SetValue("", Chr(34) & cpath & Chr(34) & " " & Chr(34) & "%l" & Chr(34) & " ", Microsoft.Win32.RegistryValueKind.String)
-            End Using
+            Ghi_Khoa([ctype] & "\shell\open\command", Chr(34) & cpath & Chr(34) & " " & Chr(34) & "%l" & Chr(34) & " ")
 
             ' Set the default icon
-            Using k As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey([ctype] & "\DefaultIcon")
-                k.SetValue("", cpath & ",0", Microsoft.Win32.RegistryValueKind.String)
-            End Using
+            Ghi_Khoa([ctype] & "\DefaultIcon", cpath & ",0")
             'Cot Be Tong
             Dim bpath As String = Return_App_Path() & "cbd.exe"
 
@@ -342,21 +330,22 @@ Public Class Command
             Dim btype As String = DuoiFile3.Substring(1, DuoiFile3.Length - 1)
 
             ' Insert the file type key
-            Using k As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey(DuoiFile3)
-                k.SetValue("", btype, Microsoft.Win32.RegistryValueKind.String)
-            End Using
+            Ghi_Khoa(DuoiFile3, btype)
 
             ' Insert open command for our filetype
-            Using k As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey(btype & "\shell\open\command")
-                k.SetValue("", Chr(34) & bpath & Chr(34) & " " & Chr(34) & "%l" & Chr(34) & " ", Microsoft.Win32.RegistryValueKind.String)
-            End Using
+            Ghi_Khoa(btype & "\shell\open\command", Chr(34) & bpath & Chr(34) & " " & Chr(34) & "%l" & Chr(34) & " ")
 
             ' Set the default icon
-            Using k As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey(btype & "\DefaultIcon")
-                k.SetValue("", bpath & ",0", Microsoft.Win32.RegistryValueKind.String)
-            End Using
+            Ghi_Khoa(btype & "\DefaultIcon", bpath & ",0")
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
         End Try
+    End Sub
+
+    ' Writes the default value of a key under HKEY_CLASSES_ROOT and closes the key.
+    Private Sub Ghi_Khoa(ByVal subKey As String, ByVal value As String)
+        Using k As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey(subKey)
+            k.SetValue("", value, Microsoft.Win32.RegistryValueKind.String)
+        End Using
     End Sub
 
 End Class
