@@ -104,6 +104,12 @@ Module BeamInforExtensions
 
         Dim hat = New Hatch()
         hat.SetLayer("LA.KHAC")
+        curSpace.AppendEntity(hat)
+        tr.AddNewlyCreatedDBObject(hat, True)
+        hat.SetHatchPattern(HatchPatternType.PreDefined, "SOLID")
+        hat.Associative = True
+        hat.AppendLoop(HatchLoopTypes.Outermost, New ObjectIdCollection(New ObjectId() {pl.ObjectId}))
+        hat.EvaluateHatch(True)
         hat.AddXdata("MIVELIA.MBD.HAT", pl.ObjectId)
         ids.Add(hat.ObjectId)
       Next
