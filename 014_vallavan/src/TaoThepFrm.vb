@@ -197,7 +197,7 @@ Partial Public Class TaoThepFrm
         ' stays as chosen.
         If steel Is CurrentSteel Then
             steel.CauKien = TenCK.Text
-        Else
+        ElseIf CurrentSteel IsNot Nothing Then
             ' Any other bar takes block, key and image from the selected shape, and Name is set to
             ' the key.
             steel.Block = CurrentSteel.Block
@@ -210,7 +210,7 @@ Partial Public Class TaoThepFrm
         steel.DK = DK.Text
         steel.SL1 = SL1.Text
         ' For example SL1 "4" and SoluongCK "3" give "12"; non-numeric text counts as 0.
-        steel.SLA = (SL1.Text.ToInt(0) * SoluongCK.Text.ToInt(0)).ToString
+        steel.SLA = (SL1.Text.ToInt(0) * If(CauKien IsNot Nothing, CauKien.SoluongCK.Text, SoluongCK.Text).ToInt(0)).ToString
         steel.DAI = DAI.Text
 
         steel.L1 = L1.Text
@@ -300,7 +300,7 @@ Partial Public Class TaoThepFrm
 
         Dim s As New SteelInfor With {.DAI = DAI.Text, .SL1 = SL1.Text, .SLA = (Tao_Thep.Maths.[CInt](CauKien.SoluongCK.Text, 0) * Tao_Thep.Maths.[CInt](SL1.Text, 0)).ToString}
         If CurrentSteel IsNot Nothing Then s.Image = CurrentSteel.Image
-        ' WriteSteel recomputes SLA from the form's SoluongCK box, replacing the value set just
+        ' WriteSteel recomputes SLA from the active member's SoluongCK, the same value set just
         ' above.
         WriteSteel(s)
 
@@ -631,9 +631,10 @@ Partial Public Class TaoThepFrm
         ' DAI it just loaded.
         If FreeCalculate Then Return 0
 
-        ' CurrentSteel wins over CurrentSteelInfor, and one of the two must be set before any L,
-        ' D, R or M text changes.
-        Dim block = If(CurrentSteel, CurrentSteelInfor).Block
+        ' CurrentSteel wins over CurrentSteelInfor; when neither is set nothing is computed.
+        Dim src = If(CurrentSteel, CurrentSteelInfor)
+        If src Is Nothing Then Return 0
+        Dim block = src.Block
 
         Dim len As Double = SumVis(block)
 
@@ -790,6 +791,7 @@ Partial Public Class TaoThepFrm
             ("Bạn có muốn xóa toàn bộ thông tin trong bảng thống kê hay không?", "sxCAD | Thống kê thép | www.cadtools.example",
              System.Windows.Forms.MessageBoxButtons.YesNoCancel) = System.Windows.Forms.DialogResult.Yes Then
                 CauKiens = New List(Of ucChiTietCaukien)
+                CauKien = Nothing
                 Goals.Controls.Clear()
             End If
         End If
@@ -812,6 +814,7 @@ Partial Public Class TaoThepFrm
             WriteSteel(CurrentSteel)
 
             Dim lns As New DBObjectCollection()
+            Dim merges As New List(Of SteelInfor)
 
             Dim brs = New List(Of Curve)
             For Each s As SelectedObject In sr.Value
@@ -858,10 +861,11 @@ Partial Public Class TaoThepFrm
                     If bd Is Nothing Then
                         lo.Steels.Add(st)
                     Else
-                        ' SL1 becomes the count of all lines with this SH in this member. For
+                        ' SL1 becomes the count of lines merged into this bar. For
                         ' example three matching lines in a member of count 3 give SL1 3 and SLA
                         ' 9.
-                        bd.SL1 = allSteel.Where(Function(x) x.SH = st.SH AndAlso x.CauKien = st.CauKien).Count.ToString
+                        merges.Add(bd)
+                        bd.SL1 = (merges.Where(Function(x) x Is bd).Count + 1).ToString
                         bd.SLA = (bd.SL1.ToInt(0) * lo.SoluongCK.ToInt(0)).ToString
                     End If
                 End If

@@ -164,7 +164,7 @@ Public Class TaoThepFrm
     Public Sub WriteSteel(steel As SteelInfor)
         If steel Is CurrentSteel Then
             steel.CauKien = TenCK.Text
-        Else
+        ElseIf CurrentSteel IsNot Nothing Then
             steel.Block = CurrentSteel.Block
             steel.Key = CurrentSteel.Key
             steel.Image = CurrentSteel.Image
@@ -174,9 +174,9 @@ Public Class TaoThepFrm
         steel.SH = SH.Text
         steel.DK = DK.Text
         steel.SL1 = SL1.Text
-        ' Total count is bars per member times member count, e.g. SL1 "4" and SoluongCK "3" give
-        ' "12". A non-numeric box is passed to ToInt with a fallback of 0.
-        steel.SLA = (Tao_Thep.Maths.ToInt(SL1.Text, 0) * Tao_Thep.Maths.ToInt(SoluongCK.Text, 0)).ToString()
+        ' Total count is bars per member times the active member's count, e.g. SL1 "4" and
+        ' SoluongCK "3" give "12". A non-numeric box is passed to ToInt with a fallback of 0.
+        steel.SLA = (Tao_Thep.Maths.ToInt(SL1.Text, 0) * Tao_Thep.Maths.ToInt(If(CauKien IsNot Nothing, CauKien.SoluongCK.Text, SoluongCK.Text), 0)).ToString()
         steel.DAI = DAI.Text
 
         steel.L1 = L1.Text
@@ -258,8 +258,7 @@ Public Class TaoThepFrm
         If CauKien Is Nothing Then Exit Sub
 
         Dim UCThep As SteelInfor
-        ' WriteSteel below replaces SLA with SL1 times the form's SoluongCK box, so this product
-        ' does not survive.
+        ' WriteSteel below sets SLA again to SL1 times the member's count, the same product.
         Dim UCthep1 As New SteelInfor With {.DAI = DAI.Text, .SL1 = SL1.Text, .SLA = (Tao_Thep.Maths.[CInt](CauKien.SoluongCK.Text, 0) * Tao_Thep.Maths.[CInt](SL1.Text, 0)).ToString()}
         UCThep = UCthep1
         If CurrentSteel IsNot Nothing Then UCThep.Image = CurrentSteel.Image
@@ -291,8 +290,7 @@ Public Class TaoThepFrm
         CauKien.ChiTietThep.SH.Text = SH.Text
         CauKien.ChiTietThep.Dai.Text = DAI.Text
         CauKien.ChiTietThep.SL1.Text = SL1.Text
-        ' The row shows SL1 times this member's own count. WriteSteel stores SL1 times the form's
-        ' SoluongCK box in Steel.SLA.
+        ' The row shows SL1 times this member's own count, as WriteSteel stores in Steel.SLA.
         CauKien.ChiTietThep.SLA.Text = (Tao_Thep.Maths.[CInt](CauKien.SoluongCK.Text, 0) * Tao_Thep.Maths.[CInt](SL1.Text, 0)).ToString
 
         WriteSteel(CauKien.ChiTietThep.Steel)
@@ -547,7 +545,9 @@ Public Class TaoThepFrm
         If FreeCalculate = True Then Return 0
         ' Uses the chosen shape when there is one, otherwise the shape of the bar last loaded or
         ' added.
-        Dim CurrentBlock As String = If(CurrentSteel, CurrentSteelInfor).Block
+        Dim src = If(CurrentSteel, CurrentSteelInfor)
+        If src Is Nothing Then Return 0
+        Dim CurrentBlock As String = src.Block
         Dim dLL As Double = SumVis(CurrentBlock)
 
         If CurrentBlock.ToUpper = "TH.3" OrElse CurrentBlock.ToUpper = "TH.8" OrElse CurrentBlock.ToUpper = "TH.20" OrElse
@@ -659,6 +659,7 @@ Public Class TaoThepFrm
         If CauKiens IsNot Nothing AndAlso CauKiens.Count > 0 Then
             If MessageBox.Show("Bạn có muốn xóa toàn bộ thông tin trong bảng thống kê hay không?", "sxCAD | Thống kê thép | www.cadtools.example", MessageBoxButtons.YesNoCancel) = Windows.Forms.DialogResult.Yes Then
                 CauKiens = New List(Of ucChiTietCaukien)
+                CauKien = Nothing
                 Goals.Controls.Clear()
             End If
         End If

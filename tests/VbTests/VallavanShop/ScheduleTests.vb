@@ -16,4 +16,24 @@ Public Class ScheduleTests
         Assert.Equal(New Point3d(100, 200, 0), br.Position)
     End Sub
 
+    ' TKTHEP_SXCAD: a bar added to member 1 (count 3) counts 4 × 3, though 5 is typed already for the
+    ' next member.
+    <Fact>
+    Public Sub TKTHEP_counts_a_bar_by_its_members_count()
+        Dim sla As String = Nothing
+        Ui.OnShown(Of vallavan.TaoThepFrm)(
+            Sub(f)
+                Dim count = Ui.Ctl(f, "SoluongCK"), sl1 = Ui.Ctl(f, "SL1"), addThep = Ui.Ctl(f, "bAddThep")
+                count.Text = "3"
+                CType(Ui.Ctl(f, "bAddCK"), Windows.Forms.Button).PerformClick()
+                count.Text = "5"
+                sl1.Text = "4"
+                CType(addThep, Windows.Forms.Button).PerformClick()
+                sla = f.CauKien.ChiTietThep.Steel.SLA
+                f.Close()
+            End Sub)
+        Call New vallavan.TaoThepFrm().ShowDialog()  ' as TKTHEP_SXCAD shows it (its command class holds a WPF field)
+        Assert.Equal("12", sla)
+    End Sub
+
 End Class
