@@ -3,9 +3,8 @@ Imports Autodesk.AutoCAD.GraphicsInterface
 
 Namespace Tao_Thep
 ''' <summary>
-''' Shape tables keyed by block name in the form "TH.n". BlockTHVector and BlockTH ignore case in
-''' their keys. BlockTHHeight was built without a comparer, so its lookups are case-sensitive. A
-''' name that differs only in case can therefore find its outline and fields but miss its height.
+''' Shape tables keyed by block name in the form "TH.n". All three tables ignore case in their
+''' keys, so a name that differs only in case finds its outline, fields and height alike.
 ''' All three are public, mutable fields shared by every caller, so a change made at runtime is seen
 ''' everywhere.
 ''' </summary>
@@ -89,9 +88,9 @@ Module Defs
     ''' Fixed symbol height per shape. Only two values occur, 90 and 180, and GetHeight falls back
     ''' to choosing between the same two. This table has an entry for TH.70, which has no outline in
     ''' BlockTHVector, so a height lookup can succeed for a shape that has no points defined.
-    ''' Lookups here are case-sensitive, unlike the other two tables.
+    ''' Lookups here ignore case, like the other two tables.
     ''' </summary>
-    Public BlockTHHeight As New Dictionary(Of String, Double) From {{"TH.2", 90},
+    Public BlockTHHeight As New Dictionary(Of String, Double)(StringComparer.OrdinalIgnoreCase) From {{"TH.2", 90},
                                                                     {"TH.3", 90},
                                                                     {"TH.6", 90},
                                                                     {"TH.7", 90},
@@ -279,9 +278,9 @@ Module Defs
             ' br must be non-Nothing on this path, since its RealName is read here.
             oBlock = br.RealName
         End If
-        ' Case-sensitive lookup, because BlockTHHeight has no comparer. A name that differs in
-        ' case from the table keys goes to the extents branch below, even when BlockTH and
-        ' BlockTHVector would match it.
+        ' Case-insensitive lookup, because BlockTHHeight uses the OrdinalIgnoreCase comparer, as
+        ' BlockTH and BlockTHVector do. Only a name missing from the table goes to the extents
+        ' branch below.
         If BlockTHHeight.ContainsKey(oBlock) Then
             Return BlockTHHeight(oBlock)
         Else

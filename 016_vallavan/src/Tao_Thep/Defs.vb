@@ -85,10 +85,10 @@ Module Defs
 
     ''' <summary>
     ''' Label height per block name, only ever 90 or 180. The key set is wider than BlockTHVector's:
-    ''' TH.70 and TH.100 to TH.107 have a height and tag fields but no point list. Lookups here are
-    ''' case-sensitive because no comparer is passed.
+    ''' TH.70 and TH.100 to TH.107 have a height and tag fields but no point list. Lookups here
+    ''' ignore case, like the other two tables.
     ''' </summary>
-    Public BlockTHHeight As New Dictionary(Of String, Double) From {
+    Public BlockTHHeight As New Dictionary(Of String, Double)(StringComparer.OrdinalIgnoreCase) From {
         {"TH.2", 90},
         {"TH.3", 90},
         {"TH.6", 90},
@@ -286,9 +286,7 @@ Module Defs
         ' Only an exactly empty string triggers the name lookup; a value made of spaces is used as
         ' the key as it stands.
         If keyBlock = "" Then keyBlock = br.RealName()
-        ' This table uses the default case-sensitive comparer, unlike BlockTH and BlockTHVector. A
-        ' key must match the stored case exactly, so "th.2" misses the table and falls through to
-        ' the bounds rule.
+        ' Case is ignored, as in BlockTH and BlockTHVector, so "th.2" finds "TH.2".
         If BlockTHHeight.ContainsKey(keyBlock) Then
             Return BlockTHHeight.Item(keyBlock)
         Else
