@@ -197,15 +197,17 @@ Module DrawShapes
                                 Using tr As Autodesk.AutoCAD.DatabaseServices.Transaction = HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
                                     Dim st As TextStyleTableRecord
                                     st = TryCast(tr.GetObject(txt.TextStyleId, OpenMode.ForRead), TextStyleTableRecord)
-                                    shp.TextFrame2.TextRange.Font.Fill.ForeColor.RGB = scolor.ToArgb
+                                    shp.TextFrame2.TextRange.Font.Fill.ForeColor.RGB = ColorTranslator.ToOle(scolor)
 
                                     ' The style's font file is looked up only in the fixed Windows
                                     ' fonts folder. Arial is used when the file is not there.
                                     Dim exStyleName = "c:\windows\fonts\" & st.FileName
                                     Dim fFonte As String = "Arial"
                                     If File.Exists(exStyleName) Then
-                                        fontCol.AddFontFile(exStyleName)
-                                        fFonte = fontCol.Families(0).Name
+                                        Using styleCol As New PrivateFontCollection()
+                                            styleCol.AddFontFile(exStyleName)
+                                            fFonte = styleCol.Families(0).Name
+                                        End Using
                                     End If
                                     ' Shape-file styles keep the sheet's default font.
                                     If Not st.IsShapeFile Then
@@ -241,12 +243,13 @@ Module DrawShapes
                                 Dim k As Short
                                 k = 0
                                 Do While k <= 3
-                                    solPts(k, 0) = (sol.GetPointAt(k).X - xmin) * AllScale
-                                    solPts(k, 1) = (ymax - sol.GetPointAt(k).Y) * AllScale
+                                    Dim r As Integer = If(k < 2, CInt(k), 5 - k)
+                                    solPts(r, 0) = (sol.GetPointAt(k).X - xmin) * AllScale
+                                    solPts(r, 1) = (ymax - sol.GetPointAt(k).Y) * AllScale
                                     k += 1
                                 Loop
                                 shp = ws.Shapes.AddPolyline(solPts)
-                                shp.Fill.ForeColor.RGB = scolor.ToArgb
+                                shp.Fill.ForeColor.RGB = ColorTranslator.ToOle(scolor)
                                 shp.Fill.Visible = True
                                 shp.Line.Visible = False
                             End If
@@ -258,7 +261,7 @@ Module DrawShapes
 
         ' The line colour is set on every returned shape, groups included.
         If shp IsNot Nothing Then
-            shp.Line.ForeColor.RGB = scolor.ToArgb
+            shp.Line.ForeColor.RGB = ColorTranslator.ToOle(scolor)
         End If
         Return shp
     End Function

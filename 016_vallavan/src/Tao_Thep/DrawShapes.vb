@@ -173,7 +173,7 @@ Module DrawShapes
 
                     Using tr As Transaction = HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
                         Dim st As TextStyleTableRecord = TryCast(tr.GetObject(txt.TextStyleId, OpenMode.ForRead), TextStyleTableRecord)
-                        shp.TextFrame2.TextRange.Font.Fill.ForeColor.RGB = clr.ToArgb
+                        shp.TextFrame2.TextRange.Font.Fill.ForeColor.RGB = ColorTranslator.ToOle(clr)
                         ' The style's font file is looked up in the Windows fonts folder, with
                         ' Arial used when it is missing. Shape-file styles keep Excel's default
                         ' font.
@@ -217,18 +217,19 @@ Module DrawShapes
                 If sld IsNot Nothing Then
                     Dim pts(3, 1) As Single
                     For n As Short = 0 To 3
-                        pts(n, 0) = CSng((sld.GetPointAt(n).X - xmin) * AllScale)
-                        pts(n, 1) = CSng((ymax - sld.GetPointAt(n).Y) * AllScale)
+                        Dim r As Integer = If(n < 2, CInt(n), 5 - n)
+                        pts(r, 0) = CSng((sld.GetPointAt(n).X - xmin) * AllScale)
+                        pts(r, 1) = CSng((ymax - sld.GetPointAt(n).Y) * AllScale)
                     Next
                     shp = ws.Shapes.AddPolyline(pts)
-                    shp.Fill.ForeColor.RGB = clr.ToArgb
+                    shp.Fill.ForeColor.RGB = ColorTranslator.ToOle(clr)
                     shp.Fill.Visible = Microsoft.Office.Core.MsoTriState.msoTrue
                     shp.Line.Visible = Microsoft.Office.Core.MsoTriState.msoFalse
                 End If
             End If
         End If
         If shp IsNot Nothing Then
-            shp.Line.ForeColor.RGB = clr.ToArgb
+            shp.Line.ForeColor.RGB = ColorTranslator.ToOle(clr)
         End If
         Return shp
     End Function
