@@ -46,7 +46,7 @@ Module Exportings
         Next
 
         For x = Asc("A") To Asc("Z")
-            For y = Asc("A") To Asc("Z") + 3
+            For y = Asc("A") To Asc("Z")
                 hdrs.Add(ChrW(x).ToString() & ChrW(y).ToString())
             Next
         Next

@@ -37,7 +37,7 @@ Friend Module Exportings
             rls.Add(ChrW(x).ToString)
         Next
         For x1 = Asc("A") To Asc("Z")
-            For x2 = Asc("A") To Asc("Z") + 3
+            For x2 = Asc("A") To Asc("Z")
                 rls.Add(ChrW(x1).ToString & ChrW(x2).ToString)
             Next
         Next

@@ -355,7 +355,7 @@ Module Exportings
         Next
 
         For j As Integer = Asc("A") To Asc("Z")
-            For p = Asc("A") To Asc("]")
+            For p = Asc("A") To Asc("Z")
                 l.Add(ChrW(j).ToString + ChrW(p).ToString)
             Next
         Next
