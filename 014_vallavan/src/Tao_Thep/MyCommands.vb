@@ -36,6 +36,7 @@ Partial Public Class MyCommands
         Dim lnlst_target As New List(Of LineInfor)
         Dim lnlst As New List(Of Ln3d)
         Dim e3d As New Extents3d()
+        Dim e3dEmpty As Boolean = True
         Dim hh0 As Double = 0.0
         Dim excepts As List(Of System.Type)
         excepts = New List(Of Type) From {GetType(DBText), GetType(MText), GetType(AttributeDefinition), GetType(AttributeReference)}
@@ -76,10 +77,12 @@ Partial Public Class MyCommands
                 ' The selection extents set the tolerances. Entities without bounds add only their
                 ' base point.
                 If Not en.Bounds Is Nothing Then
-                    e3d.AddExtents(en.Bounds.Value)
+                    If e3dEmpty Then e3d = en.Bounds.Value Else e3d.AddExtents(en.Bounds.Value)
                 Else
-                    e3d.AddPoint(Ents.BasePoint(en))
+                    Dim bp As Point3d = Ents.BasePoint(en)
+                    If e3dEmpty Then e3d = New Extents3d(bp, bp) Else e3d.AddPoint(bp)
                 End If
+                e3dEmpty = False
                 'Phat thep sat
                 Dim br As BlockReference = Nothing
                 Dim te As DBText = Nothing
@@ -287,7 +290,7 @@ Partial Public Class MyCommands
         pm.Stop()
         sw1.Stop()
         EDs.WriteLine("Total time for Reading infor: " & sw1.Elapsed.TotalMilliseconds, "")
-        sw1.Start()
+        sw1.Restart()
         pm.SetLimit(txtlst.Count)
         pm.Start("Sorting infor:...")
         ' Both lists may have grown, so they are sorted again before distances are taken.
@@ -415,7 +418,7 @@ Partial Public Class MyCommands
         EDs.WriteLine("Total time for Sorting: " & sw1.Elapsed.TotalMilliseconds.ToString, "")
         Threading.Thread.Sleep(10)
         pm.Stop()
-        sw1.Start()
+        sw1.Restart()
         Exportings.Export(txtlst_used, columnCells, lnCells, Disty0, Distx0, sprslst)
         sw1.Stop()
         EDs.WriteLine("Total time for Export: " & sw1.Elapsed.TotalMilliseconds.ToString, "")

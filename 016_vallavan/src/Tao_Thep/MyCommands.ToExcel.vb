@@ -43,6 +43,7 @@ Partial Public Class MyCommands
         Dim lineInfos1 As List(Of LineInfor) = New List(Of LineInfor)
         Dim linelists As List(Of Ln3d) = New List(Of Ln3d)
         Dim ext3dblk = New Extents3d
+        Dim extEmpty As Boolean = True
         Dim rheightblk As Double = 0
         Dim _textTypes = New List(Of Type) From {
             GetType(DBText), GetType(MText),
@@ -78,10 +79,12 @@ Partial Public Class MyCommands
                 ' Entities without bounds still widen the extents through their base point. The
                 ' tolerances are derived from these extents.
                 If idc.Bounds.HasValue Then
-                    ext3dblk.AddExtents(idc.Bounds.Value)
+                    If extEmpty Then ext3dblk = idc.Bounds.Value Else ext3dblk.AddExtents(idc.Bounds.Value)
                 Else
-                    ext3dblk.AddPoint(Ents.BasePoint(idc))
+                    Dim bp As Point3d = Ents.BasePoint(idc)
+                    If extEmpty Then ext3dblk = New Extents3d(bp, bp) Else ext3dblk.AddPoint(bp)
                 End If
+                extEmpty = False
 
                 Dim blkref As BlockReference = Nothing
                 Dim dbtx As DBText = Nothing
@@ -304,7 +307,7 @@ Partial Public Class MyCommands
         sw.Stop()
         WriteLine("Total time for Reading infor: " & sw.Elapsed.TotalMilliseconds, "")
         '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
-        sw.Start()
+        sw.Restart()
         pm.SetLimit(txtInfos.Count)
         pm.Start("Sorting infor:...")
         ' Re-sorted because x and y lines were appended above.
@@ -450,7 +453,7 @@ Partial Public Class MyCommands
 
         Threading.Thread.Sleep(10)
         pm.Stop()
-        sw.Start() ' Start timer
+        sw.Restart() ' Start timer
         Exportings.Export(cellList, sm0, sm1, khoangcach_X, khoangcach_Y, stpls)
         sw.Stop() ' Stop timer
         WriteLine("Total time for Export: " & sw.Elapsed.TotalMilliseconds.ToString, "")
