@@ -99,7 +99,7 @@ Public Class SteelInfor
             DT = L2
         ElseIf RealName.Any("THEP-LOAI 2") Then
             L2 = Round(l1l3).ToString
-            DAI = (ToDouble(L2, 0) + Round(ToDouble(L4, 0) + ToDouble(L5, 0), 1)).ToString
+            DAI = (ToDouble(L2, 0) + Round(ToDouble(L1, 0) + ToDouble(L3, 0), 1)).ToString
             DAI = Hieu_Chinh_Chieu_Daitk(DAI, ToDouble(DK, 0)).ToString
             DT = DAI
         ElseIf RealName.Any("THEP-LOAI 3") Then
