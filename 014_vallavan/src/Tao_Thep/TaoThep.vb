@@ -200,6 +200,9 @@ Namespace Tao_Thep
                 If en IsNot Nothing Then
                     Me.LNS.Add(New Ln3d(en.StartPoint, en.EndPoint))
                 End If
+                If TypeOf obj Is DBObject Then
+                    DirectCast(obj, DBObject).Dispose()
+                End If
             Next
 
         End Sub
@@ -215,6 +218,7 @@ Namespace Tao_Thep
             For Each obj As Curve In Ents.Explode(cv)
                 Dim lst As New LineInfor(obj)
                 lns.Add(lst)
+                obj.Dispose()
             Next
         End Sub
         <System.Runtime.CompilerServices.Extension>

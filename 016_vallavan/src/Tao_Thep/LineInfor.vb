@@ -29,6 +29,7 @@ Public Class LineInfor
             If ln IsNot Nothing Then
                 LNS.Add(New Ln3d(ln.StartPoint, ln.EndPoint))
             End If
+            o.Dispose()
         Next
     End Sub
 End Class
@@ -40,6 +41,7 @@ Friend Module LineInforExtensions
         For Each ln As Curve In cv.Explode
             Dim ln1 = (New LineInfor(ln))
             lns.Add(ln1)
+            ln.Dispose()
         Next
     End Sub
     <System.Runtime.CompilerServices.Extension()>
