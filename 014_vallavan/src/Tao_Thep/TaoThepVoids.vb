@@ -24,7 +24,7 @@ Namespace Tao_Thep
                     InitialDWG(sp, True, True, True)
                     'Erase file
                     File.Delete(sp)
-                Catch exx As Autodesk.AutoCAD.Runtime.Exception
+                Catch exx As System.Exception
                     Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
                     Dim de As Editor = doc.Editor
                     de.WriteMessage(vbLf & "Error: " & exx.Message)
@@ -279,6 +279,7 @@ Namespace Tao_Thep
                     ' Work on a clone so that reversing and measuring never change the selected
                     ' entity. The clone is never added to the database.
                     Dim cvThep = TryCast(tr.GetObject(pConic.Value(0).ObjectId, OpenMode.ForWrite).Clone, Curve)
+                    If cvThep Is Nothing Then Exit Sub
                     st.DAI = DoubleExtensions.ToString(Curves.Length(cvThep), 3)
                     st.DAI = SteelInfor.Hieu_Chinh_Chieu_Daitk(st.DAI.ToDouble(0), st.DK.ToDouble(0)).ToString
 
@@ -289,6 +290,7 @@ Namespace Tao_Thep
                     ' Points closer together than 10% of the bar length are merged, so a 1000-long
                     ' bar drops any kink shorter than about 100 before shape matching.
                     cs = Coords.RemoveDuplicate(Coords.Coordinates(cvThep), 0.1 * Curves.Length(cvThep))
+                    cvThep.Dispose()
                     ' A two-point bar is straight and takes the first two-point template.
                     If cs.Count = 2 Then
                         If Defs.BlockTHVector.Any(Function(x) x.Value.Count = 2) Then
@@ -433,6 +435,7 @@ Namespace Tao_Thep
             Dim p0 = Coords.Center(cv.Bounds.Value)
             Dim ln As New Line(Coords.Move(p0, 0, 10000000000, 0), Coords.Move(p0, 0, -10000000000, 0))
             Dim ls = Curves.ToList(Curves.IntersectWith(ln, cv, Autodesk.AutoCAD.DatabaseServices.Intersect.OnBothOperands))
+            ln.Dispose()
             Dim rs As Point3d
             If ls.Count <= 0 Then
                 ' With no crossing, the curve midpoint is returned.

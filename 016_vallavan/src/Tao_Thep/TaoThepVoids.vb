@@ -25,7 +25,7 @@ Namespace Tao_Thep
                 If Not System.IO.File.Exists(ThuVien) Then
                     Try
                         System.IO.File.WriteAllBytes(ThuVien, My.Resources.ThuVien)
-                    Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                    Catch ex As System.Exception
                         Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
                         Dim ed As Autodesk.AutoCAD.EditorInput.Editor = doc.Editor
                         ed.WriteMessage(vbLf & ("Error: " & ex.Message))
@@ -297,8 +297,9 @@ Namespace Tao_Thep
                 Using tr = db.TransactionManager.StartTransaction
                     Dim cvcs As DBObjectCollection = New DBObjectCollection
                     ' Work is done on a clone, so reversing it does not alter the drawn entity.
-                    Dim br = TryCast(tr.GetObject(psr.Value(0).ObjectId, OpenMode.ForWrite), Curve).Clone
+                    Dim br = tr.GetObject(psr.Value(0).ObjectId, OpenMode.ForWrite).Clone
                     Dim cv = TryCast(br, Curve)
+                    If cv Is Nothing Then Return
                     ' The length is taken before any reversal. Reversal does not change it.
                     st.DAI = DoubleExtensions.ToString(cv.Length, 3)
                     ' The curve is reversed when its end lies left of or below its start, so
@@ -309,6 +310,7 @@ Namespace Tao_Thep
                     ' Points closer than a tenth of the length are merged. For a 1000-long bar the
                     ' tolerance is 100.
                     Dim pts = cv.Coordinates.RemoveDuplicate(0.1 * cv.Length)
+                    cv.Dispose()
                     ' Two points mean a straight bar, which maps to the first template that has
                     ' two points.
                     If pts.Count = 2 Then
@@ -447,6 +449,7 @@ Namespace Tao_Thep
             ' curve at that X.
             Dim ln = New Line(pm.Move(0, 10000000000.0, 0), pm.Move(0, -10000000000.0, 0))
             Dim pts = TimGiaoCat.IntersectWith(ln, cv, Intersect.OnBothOperands).ToList
+            ln.Dispose()
             If pts.Count > 0 Then
                 ' Ordering by -Y and taking the last item returns the lowest crossing.
                 Return pts.OrderBy(Function(x) -x.Y).LastOrDefault
