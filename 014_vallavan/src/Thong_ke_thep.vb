@@ -10,9 +10,10 @@ Public Class Thong_ke_thep
     <CommandMethod("BTK_VALLAVAN")> _
     Public Sub CHENBANGTHONGKE()
         Dim ptRet As Point3d = Point3d.Origin
-        ' The returned status is not checked. If the pick is cancelled, ptRet stays at the origin
-        ' and the table is still placed there.
-        ManagedInput.GetPoint(Point3d.Origin, ptRet, "Chọn điểm đặt bảng thống kê")
+        ' If the pick is cancelled, the command stops without placing the table.
+        If ManagedInput.GetPoint(Point3d.Origin, ptRet, "Chọn điểm đặt bảng thống kê") <> PromptStatus.OK Then
+            Exit Sub
+        End If
         ' The Z coordinate is forced to 0.
         Call KhoiTao(New Point3d(ptRet.X, ptRet.Y, 0), "BANG_THONG_KE_THEP_MAU")
 
@@ -21,10 +22,10 @@ Public Class Thong_ke_thep
 
     ''' <summary>
     ''' Copies the block definition from Data\Template.dwg beside the plug-in into the current
-    ''' drawing, then inserts it. Errors are ignored line by line.
+    ''' drawing, then inserts it. Errors are reported on the command line.
     ''' </summary>
     Public Sub KhoiTao(ByVal insPoint As Point3d, ByVal TenBlock As String)
-        On Error Resume Next
+        On Error GoTo LoiKhoiTao
         Dim AcDocMng As DocumentCollection = Core.Application.DocumentManager
         Dim AcDoc As Editor = AcDocMng.MdiActiveDocument.Editor
         Dim AcDb As Database = AcDocMng.MdiActiveDocument.Database
@@ -39,7 +40,7 @@ Public Class Thong_ke_thep
         Dim sLink As String = sPath + "Data\" + "Template.dwg"
         ' Without the template nothing is inserted and no message is shown.
         If Not System.IO.File.Exists(sLink) Then
-
+            acDb1.Dispose()
             Exit Sub
         End If
 
@@ -86,13 +87,16 @@ Public Class Thong_ke_thep
         End Using
         Dim acIdMap As New IdMapping()
 
-        ' If the drawing already has a block with this name, the copy gets a mangled name.
-        ' Insert_Blog then uses the existing definition. An empty collection copies nothing.
-        acDb1.WblockCloneObjects(acObjIdColl, AcDb.BlockTableId, acIdMap, DuplicateRecordCloning.MangleName, False)
+        ' If the drawing already has a block with this name, it is replaced by the template's definition.
+        ' An empty collection copies nothing.
+        acDb1.WblockCloneObjects(acObjIdColl, AcDb.BlockTableId, acIdMap, DuplicateRecordCloning.Replace, False)
         acDb1.Dispose()
 
         Call Insert_Blog(insPoint, TenBlock)
-
+        Exit Sub
+LoiKhoiTao:
+        If acDb1 IsNot Nothing AndAlso Not acDb1.IsDisposed Then acDb1.Dispose()
+        Core.Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(vbLf & Err.Description)
     End Sub
 
     Public Sub Insert_Blog(ByVal insPoint As Point3d, ByVal Ten_Block As String)
