@@ -87,11 +87,13 @@ Public Class ColumnItem
 
                 End If
             End If
+            If tbMain.ContextMenuStrip IsNot Nothing Then tbMain.ContextMenuStrip.Dispose()
             tbMain.ContextMenuStrip = contMenu
             tbMain.BackColor = SystemColors.Highlight
 
         Else
             ' Clearing the menu keeps a stale right-click menu from opening after a left click.
+            If tbMain.ContextMenuStrip IsNot Nothing Then tbMain.ContextMenuStrip.Dispose()
             tbMain.ContextMenuStrip = Nothing
 
             FRMS.frmMain.ShowColumnDetail()
