@@ -23,6 +23,7 @@ Public Class ColumnSectionItem
         SYS_Current_Column_ID = (Column_ID)
         ' Column IDs start at 1 while list indexes start at 0.
         FRMS.frmMain.lstColumn.SelectedIndex = (Column_ID) - 1
+        If tbMain.ContextMenuStrip IsNot Nothing Then tbMain.ContextMenuStrip.Dispose()
         If e.Button = Windows.Forms.MouseButtons.Right Then
             Dim mnuMain As New ContextMenuStrip
 

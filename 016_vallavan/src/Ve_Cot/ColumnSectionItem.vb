@@ -24,6 +24,7 @@ Public Class ColumnSectionItem
         SYS_Current_Column_ID = CInt(Column_ID)
         ' Column_ID is 1-based while the list index is 0-based.
         FRMS.frmMain.lstColumn.SelectedIndex = CInt(Column_ID - 1)
+        If Me.tbMain.ContextMenuStrip IsNot Nothing Then Me.tbMain.ContextMenuStrip.Dispose()
         If Not e.Button = MouseButtons.Right Then
             ' Drops the menu left by an earlier right-click, so a left click only opens the
             ' editor.
