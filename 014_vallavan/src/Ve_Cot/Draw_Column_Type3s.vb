@@ -501,7 +501,7 @@ L2:
         For I = 1 To col_Stirrup.G_Sub_Nx
             Dim stirrup As STIRRUP_INFO = Data_Column_Stirrup_X_List(Col_ID, Story_ID, I)
             If stirrup.B_Type = 1 Then
-                Data_Column_Stirrup_X_List(Col_ID, Story_ID, I).A_Label = If(Square AndAlso OutLabelTypeX_2, TYPE_1_WHY, iOrder)
+                Data_Column_Stirrup_X_List(Col_ID, Story_ID, I).A_Label = If(Square AndAlso OutLabelTypeY_1, TYPE_1_WHY, iOrder)
             End If
         Next
 
@@ -668,7 +668,7 @@ L2:
         Dim ThepPhu_Fi As Integer
         ThepPhu_Fi = Data_Column_Properties_List(Col_ID, GStory_ID).D_Stirrup.A_Fi_Main
         ThepPhu_StrNum = "%%c" & ThepPhu_Fi &
-                              SYS_Symbol_A & Regs.Get("ByDemands\NT\TKC", "aGiuaCot", 100, Nothing) & "(" & Regs.Get("ByDemands\NT\TKC", "aDauCot", 100, Nothing) & "  "
+                              SYS_Symbol_A & Regs.Get("ByDemands\NT\TKC", "aGiuaCot", 100, Nothing) & "(" & Regs.Get("ByDemands\NT\TKC", "aDauCot", 100, Nothing) & ")"
 
 
         ' The stirrup leader drops 150 in from the inner face, or to the section centre when the

@@ -814,7 +814,7 @@ Module Draw_Column_Type3s
         For i As Integer = 1 To CS.G_Sub_Nx
             Dim ST As STIRRUP_INFO = molSYS_VAR.Data_Column_Stirrup_X_List(Col_ID, Story_ID, i)
             If ST.B_Type = 1 Then
-                molSYS_VAR.Data_Column_Stirrup_X_List(Col_ID, Story_ID, i).A_Label = If(Vuong And Co_X2, Label_Y1, Label)
+                molSYS_VAR.Data_Column_Stirrup_X_List(Col_ID, Story_ID, i).A_Label = If(Vuong And Co_Y1, Label_Y1, Label)
             End If
         Next
     End Sub
