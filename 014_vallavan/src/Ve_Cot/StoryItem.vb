@@ -93,14 +93,17 @@ Public Class StoryItem
                 If Data_Story_Num > 0 AndAlso Not Data_Story_List Is Nothing AndAlso SYS_Current_GStory_ID >= 0 AndAlso SYS_Current_GStory_ID <= Data_Story_Num Then
                     Dim ItemAdd_SG = New ToolStripMenuItem("Thêm cột cho tầng " & Data_Story_List(SYS_Current_GStory_ID).A_Label.Trim & "/" & CStr(Data_Story_Num))
                     AddHandler ItemAdd_SG.Click, AddressOf FRMS.frmMain.bLoadPlan_FromId
+                    menu.Items.Add(ItemAdd_SG)
                 End If
 
             End If
 
             tbMain.BackColor = SystemColors.Highlight
+            If tbMain.ContextMenuStrip IsNot Nothing Then tbMain.ContextMenuStrip.Dispose()
             tbMain.ContextMenuStrip = menu
         Else
             ' Drop the menu from an earlier right press so a left click does not bring it back.
+            If tbMain.ContextMenuStrip IsNot Nothing Then tbMain.ContextMenuStrip.Dispose()
             tbMain.ContextMenuStrip = Nothing
             FRMS.frmMain.frmStory_Mod.Relist_Story_Table(SYS_Current_GStory_ID - 1)
             FRMS.frmMain.frmStory_Mod.ShowDialog()

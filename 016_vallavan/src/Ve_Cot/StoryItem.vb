@@ -106,9 +106,11 @@ Public Class StoryItem
             End If
             ' The highlight stays until MouseLeave restores the designer's background color.
             tbMain.BackColor = SystemColors.Highlight
+            If tbMain.ContextMenuStrip IsNot Nothing Then tbMain.ContextMenuStrip.Dispose()
             tbMain.ContextMenuStrip = Menu
         Else
             ' Cleared so the menu from an earlier right click does not stay attached.
+            If tbMain.ContextMenuStrip IsNot Nothing Then tbMain.ContextMenuStrip.Dispose()
             tbMain.ContextMenuStrip = Nothing
             FRMS.frmMain.frmStory_Mod.Relist_Story_Table(SYS_Current_GStory_ID - 1)
             FRMS.frmMain.frmStory_Mod.ShowDialog()
