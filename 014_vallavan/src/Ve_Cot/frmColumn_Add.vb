@@ -481,7 +481,7 @@ Public Class frmColumn_Add
     ''' </summary>
     Dim initialSize As Size
     Private Sub pic_vallaVan_MouseEnter(sender As Object, e As EventArgs) Handles pic_vallaVan.MouseEnter
-        initialSize = Pic_facebook.Size
+        initialSize = pic_vallaVan.Size
         ' Grows by 10% per side with rounding. Example: 45x49 becomes 49x54, since 4.5 rounds to 4
         ' and 4.9 rounds to 5.
         pic_vallaVan.Size += New Size(pic_vallaVan.Width * 0.1, pic_vallaVan.Height * 0.1)
