@@ -95,7 +95,7 @@ Public Class frmDrawMain
     ''' </summary>
     Private Sub butPageSize_Setup_Click(sender As Object, e As EventArgs) Handles butPageSize_Setup.Click
 
-        Dim frmPage As New frmConfig_PageSize
+        Using frmPage As New frmConfig_PageSize
         With frmPage
             .lstPageSize.Items.Clear()
             For idx As Integer = 1 To SYS_Config_Page_Num
@@ -105,6 +105,7 @@ Public Class frmDrawMain
 
             If .ShowDialog = Windows.Forms.DialogResult.Cancel Then Exit Sub
         End With
+        End Using
         '========================================
         '------------------------------
         cboPageSize.Items.Clear()
@@ -190,20 +191,21 @@ Public Class frmDrawMain
     End Sub
 
     Private Sub Panel1_MouseMove(sender As System.Object, e As System.Windows.Forms.MouseEventArgs) Handles Panel1.MouseMove
-        Dim x As Integer = SystemInformation.VirtualScreen.Width
-        Dim y As Integer = SystemInformation.VirtualScreen.Height
+        Dim x As Integer = SystemInformation.VirtualScreen.Right
+        Dim y As Integer = SystemInformation.VirtualScreen.Bottom
         If drag Then
             ' The form moves by the cursor offset since the press. Pressed at (500,300) with the
             ' form at (400,200), a cursor at (520,310) puts the form at (420,210).
             Dim dif As Point = Point.Subtract(Cursor.Position, New Size(dragCursor))
             Dim newLocation As Point = System.Drawing.Point.Add(dragForm, New Size(dif))
 
-            ' The clamp treats the virtual screen as running from (0,0) to its width and height.
-            If newLocation.X < 0 Then
-                newLocation.X = 0
+            ' The clamp keeps the form within the virtual screen, which can start left of or
+            ' above the primary monitor.
+            If newLocation.X < SystemInformation.VirtualScreen.Left Then
+                newLocation.X = SystemInformation.VirtualScreen.Left
             End If
-            If newLocation.Y < 0 Then
-                newLocation.Y = 0
+            If newLocation.Y < SystemInformation.VirtualScreen.Top Then
+                newLocation.Y = SystemInformation.VirtualScreen.Top
             End If
 
             If newLocation.X + Me.Width > x Then 'Monitoring width of Form
@@ -256,7 +258,7 @@ Public Class frmDrawMain
 
     Private initialSize As Size
     Private Sub pic_vallaVan_MouseEnter(sender As Object, e As EventArgs) Handles pic_vallaVan.MouseEnter
-        initialSize = Pic_facebook.Size 'Save the initial size.
+        initialSize = pic_vallaVan.Size 'Save the initial size.
         ' Each hover grows the picture by 10 percent, so a height of 81 gains CInt(8.1) = 8. One
         ' shared initialSize holds the size to restore on leave.
         pic_vallaVan.Size += New Size(CInt(pic_vallaVan.Width * 0.1), CInt(pic_vallaVan.Height * 0.1))

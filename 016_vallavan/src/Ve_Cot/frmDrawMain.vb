@@ -86,7 +86,7 @@ Public Class frmDrawMain
     End Sub
 
     Private Sub butPageSize_Setup_Click(sender As Object, e As EventArgs) Handles butPageSize_Setup.Click
-        Dim frm As New frmConfig_PageSize
+        Using frm As New frmConfig_PageSize
         With frm
             .lstPageSize.Items.Clear()
             For i As Integer = 1 To SYS_Config_Page_Num
@@ -99,6 +99,7 @@ Public Class frmDrawMain
                 Exit Sub
             End If
         End With
+        End Using
         Me.cboPageSize.Items.Clear()
         For i As Integer = 1 To SYS_Config_Page_Num
             Me.cboPageSize.Items.Add(SYS_Config_Page_Size(i).A_Label.Trim)
