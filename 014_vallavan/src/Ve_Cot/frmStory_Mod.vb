@@ -57,14 +57,16 @@ Public Class frmStory_Mod
         End If
 
         Dim Level As Decimal = Val(Me.txtLevel.Text)
+        If Data_Story_Num >= 1 Then Level = Data_Story_List(Data_Story_Num).C_Level + Height / 1000
 
-        ' The array grows by one and the new story goes last. Its level is taken from the box as
-        ' typed, not recomputed.
+        ' The array grows by one and the new story goes last. A first story takes its level from the
+        ' box as typed; any later one sits its height above the current top story.
         Data_Story_Num += 1
         ReDim Preserve Data_Story_List(Data_Story_Num)
         Data_Story_List(Data_Story_Num).A_Label = Name
         Data_Story_List(Data_Story_Num).B_Height = Height
         Data_Story_List(Data_Story_Num).C_Level = Level
+        Data_Story_List(Data_Story_Num).D_Beam = If(Val(txtHBeams.Text) < 10, 400, Val(txtHBeams.Text))
 
         Relist_Story_Table()
 

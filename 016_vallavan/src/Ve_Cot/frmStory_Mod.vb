@@ -53,9 +53,10 @@ Public Class frmStory_Mod
             Exit Sub
         End If
 
-        ' The level is stored as entered; no recalculation from heights runs when a storey is
-        ' added.
+        ' A first storey takes its level as entered; any later one sits its height above the
+        ' current top storey.
         Dim z As Decimal = Val(Me.txtLevel.Text)
+        If Data_Story_Num >= 1 Then z = Data_Story_List(Data_Story_Num).C_Level + h / 1000
 
         Data_Story_Num += 1
         ' Grows the array to the new count so the new storey sits at index Data_Story_Num, keeping
@@ -64,6 +65,7 @@ Public Class frmStory_Mod
         Data_Story_List(Data_Story_Num).A_Label = story_name
         Data_Story_List(Data_Story_Num).B_Height = h
         Data_Story_List(Data_Story_Num).C_Level = z
+        Data_Story_List(Data_Story_Num).D_Beam = Val(txtHBeams.Text)
         Relist_Story_Table()
 
     End Sub

@@ -212,5 +212,23 @@ Namespace Global.Concrete_Column_Design.Tests
             Assert.Equal(7.5D, Data_Story_List(2).C_Level)
             Assert.Equal(10.5D, Data_Story_List(3).C_Level)
         End Sub
+        <Fact>
+        Sub A_story_added_in_the_editor_sits_its_height_above_the_top_story()
+            Dim Main = My.Forms.frmMain
+            VbTests.Ui.OnShown(Of Ve_Cot.frmProject_New)(Sub(f)
+                                                             f.txtStory_num.Text = "3"
+                                                             f.txtStory_Height.Text = "3000"
+                                                             VbTests.Ui.OnShown(Of Ve_Cot.frmStory_Mod)(Sub(m)
+                                                                                                            m.Data1.Rows(1).Selected = True
+                                                                                                            m.txtStory_Name.Text = "4"
+                                                                                                            m.butAdd.PerformClick()
+                                                                                                            m.bApplyStoryDetail.PerformClick()
+                                                                                                        End Sub)
+                                                             f.bEditDetailStory.PerformClick()
+                                                         End Sub)
+            VbTests.Ui.Click(Main.Button5)
+            Assert.Equal(4, Data_Story_Num)
+            Assert.Equal(12D, Data_Story_List(4).C_Level)
+        End Sub
     End Class
 End Namespace
