@@ -29,7 +29,7 @@ Module mdl2
         Dim ed As Editor = DocManager.MdiActiveDocument.Editor
         Dim a_Db As Database = DocManager.MdiActiveDocument.Database
         ' A side database with no default content and no document, used only as the clone source.
-        Dim ImportDB As New Database(False, True)
+        Using ImportDB As New Database(False, True)
 
         Dim Template_Str As String = Return_App_Pathc() & "Data\Template.dwg"
         If Not System.IO.File.Exists(Template_Str) Then MsgBox("Không tìm thấy file 'Template.dwg'!" & Template_Str, MsgBoxStyle.Critical, "Lỗi:") : SYS_GET_OUTc = True : Exit Sub
@@ -56,7 +56,7 @@ Module mdl2
         ImportDB.WblockCloneObjects(blockIds, a_Db.BlockTableId, mapping, DuplicateRecordCloning.Replace, False)
 
         ' Disposed only after the clone, because WblockCloneObjects reads from this database.
-        ImportDB.Dispose()
+        End Using
         SYS_GET_OUTc = False
     End Sub
 
