@@ -46,6 +46,7 @@ Public Class mdl8
         ElseIf ketNoi.DialogResult = Windows.Forms.DialogResult.Yes Then
             ReadPlanColumns.ReadCols()
         End If
+        ketNoi.Dispose()
     End Sub
 
     Sub rcc_draw_import(ByVal ReOpen As Boolean, Optional QickDrawOpen As Boolean = False)
@@ -102,6 +103,7 @@ Public Class mdl8
             ' Resets the current colour so later entities take their layer's colour.
             Core.Application.SetSystemVariable("CECOLOR", "BYLAYER")
         End If
+        vDrawingForm.Dispose()
 
     End Sub
 

@@ -67,6 +67,7 @@ Public Class mdl8
             ' leaves it unchanged.
             Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("CECOLOR", "BYLAYER")
         End If
+        FrmMain.Dispose()
     End Sub
 End Class
 End Namespace
