@@ -20,9 +20,9 @@ Module mdlThongKe
         If S_Dau < 10 Then S_Dau = 100
         Dim S_Giua As Integer
         S_Giua = Regs.Get("ObveRia\NT\TKC", "aGiuaCot", 200, Nothing)
-        ' Values under 10 also fall back to 100 here, keeping the division by S_Giua away from
+        ' Values under 10 fall back to the 200 default here, keeping the division by S_Giua away from
         ' zero.
-        If S_Giua < 10 Then S_Giua = 100
+        If S_Giua < 10 Then S_Giua = 200
         Dim gtext As New ArrayList
         For i1 As Integer = 1 To Data_Column_Num
             For i2 As Integer = 1 To Data_Story_Num
@@ -51,9 +51,9 @@ Module mdlThongKe
                     H_Story2 = Data_Story_List(i2 + 1).B_Height
                     Main_Fi_Upper = Data_Column_Properties_List(i1, GStory_ID + 1).C_Bar.B_Fi_Main
                 End If
-                ' On the top story H_Story2 stays 0, so this starts a new group unless the story
-                ' below also has zero height.
-                If H_Storya <> H_Story2 Then Begin_Story = True
+                ' A story starts a new group unless the stories below and above have its height. On
+                ' the top story H_Story2 stays 0, so it always starts one.
+                If H_Storya <> H_Story2 OrElse H_Storya <> H_Story1 Then Begin_Story = True
 
                 'Ve Thong Tin Cot
                 If Begin_Story Then

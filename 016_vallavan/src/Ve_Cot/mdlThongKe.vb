@@ -8,7 +8,7 @@ Namespace Ve_Cot
 			' in the stirrup count below.
 			If aDauCot < 10 Then aDauCot = 100
 			Dim aGiuaCot As Integer = Regs.Get("ByDemands\NT\TKC", "aGiuaCot", 200, Nothing)
-			If aGiuaCot < 10 Then aGiuaCot = 100
+			If aGiuaCot < 10 Then aGiuaCot = 200
 			Dim Story_Group_List As New ArrayList
 
 
@@ -55,10 +55,10 @@ Namespace Ve_Cot
 						End If
 
 
-						' A run of stories continues only while the story below and the story
-						' above have equal heights. Otherwise a new set of rows opens at this
-						' story.
-						If Not (HSUP_PREV_STORY = HSUP_NEXT_STORY) Then CO_THEM_MOI_NUT_TOI_DAU_CA_NHOM = True
+						' A run of stories continues only while the story below, this story and
+						' the story above have equal heights. Otherwise a new set of rows opens
+						' at this story.
+						If Not (HSUP_PREV_STORY = HSUP_NEXT_STORY) OrElse HSUP_PREV_STORY <> HSUP_THIS_STORY Then CO_THEM_MOI_NUT_TOI_DAU_CA_NHOM = True
 
 
 						' All rows are sized from the story that opens the run. Later stories in
@@ -387,7 +387,7 @@ Namespace Ve_Cot
 			Dim aDauCot As Integer = Regs.Get("ByDemands\NT\TKC", "aDauCot", 100, Nothing)
 			If aDauCot < 10 Then aDauCot = 100
 			Dim aGiuaCot As Integer = Regs.Get("ByDemands\NT\TKC", "aGiuaCot", 200, Nothing)
-			If aGiuaCot < 10 Then aGiuaCot = 100
+			If aGiuaCot < 10 Then aGiuaCot = 200
 			Dim Story_Group_List As New ArrayList
 
 
@@ -429,7 +429,7 @@ Namespace Ve_Cot
 						End If
 
 
-						If Not (HSUP_PREV_STORY = HSUP_NEXT_STORY) Then CO_THEM_MOI_NUT_TOI_DAU_CA_NHOM = True
+						If Not (HSUP_PREV_STORY = HSUP_NEXT_STORY) OrElse HSUP_PREV_STORY <> HSUP_THIS_STORY Then CO_THEM_MOI_NUT_TOI_DAU_CA_NHOM = True
 
 
 						If CO_THEM_MOI_NUT_TOI_DAU_CA_NHOM Then
