@@ -40,13 +40,13 @@ Module modReadColumnInfors
             ' Only existing columns 1 to Data_Column_Num - 1 are copied, so the new column starts
             ' from default values.
             For Col_ID = 1 To Data_Column_Num - 1
-                For Story_ID = 1 To Data_Story_Group_Num
+                For Story_ID = 1 To Data_Story_Num
                     tTmp(Col_ID, Story_ID) = Data_Column_Properties_List(Col_ID, Story_ID)
                 Next
             Next
             ReDim Data_Column_Properties_List(Data_Column_Num, Data_Story_Num)
             For Col_ID = 1 To Data_Column_Num - 1
-                For Story_ID = 1 To Data_Story_Group_Num
+                For Story_ID = 1 To Data_Story_Num
                     Data_Column_Properties_List(Col_ID, Story_ID) = tTmp(Col_ID, Story_ID)
                 Next
             Next
@@ -77,7 +77,7 @@ Module modReadColumnInfors
 
             ReDim tTmp2(Data_Column_Num, Data_Story_Num, Stirrup_Max_Num)
             For Col_ID = 1 To Data_Column_Num - 1
-                For Story_ID = 1 To Data_Story_Group_Num
+                For Story_ID = 1 To Data_Story_Num
                     For Stirrup_ID = 1 To Stirrup_Max_Num
                         tTmp2(Col_ID, Story_ID, Stirrup_ID) = Data_Column_Stirrup_X_List(Col_ID, Story_ID, Stirrup_ID)
                     Next
@@ -85,14 +85,14 @@ Module modReadColumnInfors
             Next
             ReDim Data_Column_Stirrup_X_List(Data_Column_Num, Data_Story_Num, Stirrup_Max_Num)
             For Col_ID = 1 To Data_Column_Num - 1
-                For Story_ID = 1 To Data_Story_Group_Num
+                For Story_ID = 1 To Data_Story_Num
                     For Stirrup_ID = 1 To Stirrup_Max_Num
                         Data_Column_Stirrup_X_List(Col_ID, Story_ID, Stirrup_ID) = tTmp2(Col_ID, Story_ID, Stirrup_ID)
                     Next
                 Next
             Next
             For Col_ID = 1 To Data_Column_Num - 1
-                For Story_ID = 1 To Data_Story_Group_Num
+                For Story_ID = 1 To Data_Story_Num
                     For Stirrup_ID = 1 To Stirrup_Max_Num
                         tTmp2(Col_ID, Story_ID, Stirrup_ID) = Data_Column_Stirrup_Y_List(Col_ID, Story_ID, Stirrup_ID)
                     Next
@@ -101,7 +101,7 @@ Module modReadColumnInfors
             ReDim Data_Column_Stirrup_Y_List(Data_Column_Num, Data_Story_Num, Stirrup_Max_Num)
 
             For Col_ID = 1 To Data_Column_Num - 1
-                For Story_ID = 1 To Data_Story_Group_Num
+                For Story_ID = 1 To Data_Story_Num
                     For Stirrup_ID = 1 To Stirrup_Max_Num
                         Data_Column_Stirrup_Y_List(Col_ID, Story_ID, Stirrup_ID) = tTmp2(Col_ID, Story_ID, Stirrup_ID)
                     Next

@@ -2,6 +2,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports AcStandIn
 Imports vallavan
 Imports Ccd = Concrete_Column_Design.molSYS_VAR
+Imports VC = vallavan.Ve_Cot.molSYS_VAR
 
 ' Columns of the vallavan plug-in (area slabs): VCOT1_SXCAD opens a column project (mdl3) and draws the
 ' column elevation sheets (mdl1) on the AutoCAD stand-in's drawing; prompts are answered from Host's list.
@@ -99,6 +100,44 @@ Public Class ColumnTests
         Dim texts = Host.SpaceEntities(Db()).OfType(Of DBText)().Select(Function(t) t.TextString).ToList()
         Assert.Contains("8%%c18", texts)
         Assert.Contains("+7.800", texts)
+    End Sub
+
+    ' TKCNEW's "Thêm cột cho tầng" appends the plan's columns: with three stories in one story group, the column already
+    ' there keeps its section on the upper stories.
+    <Fact>
+    Public Sub Plan_columns_appended_keep_the_upper_stories_of_the_columns_before()
+        Ve_Cot.molSYS_VAR.Data_Story_Num = 3 : Ve_Cot.molSYS_VAR.Data_Story_Group_Num = 1 : Ve_Cot.molSYS_VAR.Data_Column_Num = 1
+        ReDim Ve_Cot.molSYS_VAR.Data_Column_List(1), Ve_Cot.molSYS_VAR.Data_Column_Properties_List(1, 3)
+        ReDim Ve_Cot.molSYS_VAR.Data_Column_Stirrup_X_List(1, 3, 100), Ve_Cot.molSYS_VAR.Data_Column_Stirrup_Y_List(1, 3, 100)
+        Ve_Cot.molSYS_VAR.Data_Column_List(1).A_Label = "C1"
+        Ve_Cot.molSYS_VAR.Data_Column_Properties_List(1, 3).B_Section.A_Cx = 500
+        Ve_Cot.modReadColumnInfors.Project_Read_ColumnInfor(New List(Of ColumnInfor) From {New ColumnInfor With {.Name = "C2", .B = 300, .H = 300}}, 3, 1)
+        Assert.Equal(2, Ve_Cot.molSYS_VAR.Data_Column_Num)
+        Assert.Equal(500D, Ve_Cot.molSYS_VAR.Data_Column_Properties_List(1, 3).B_Section.A_Cx)
+    End Sub
+
+    ' TKCNEW's steel schedule: a column over story T1 and a story group T2 to T4, all 3600 high but T3 of 3000, gets a row
+    ' of its own for T3, whose stirrups and bars are not those of the story below.
+    <Fact>
+    Public Sub The_column_schedule_gives_a_story_of_another_height_its_own_row()
+        VC.Data_Story_Num = 4 : VC.Data_Story_Group_Num = 2 : VC.Data_Column_Num = 1
+        ReDim VC.Data_Story_List(4), VC.Data_Story_Group_List(2), VC.Data_Column_List(1), VC.Data_Column_Properties_List(1, 4)
+        ReDim VC.Data_Column_Stirrup_X_List(1, 4, 100), VC.Data_Column_Stirrup_Y_List(1, 4, 100)
+        For i = 1 To 4
+            VC.Data_Story_List(i).A_Label = "T" & i : VC.Data_Story_List(i).B_Height = If(i = 3, 3000, 3600)
+        Next
+        VC.Data_Story_Group_List(1).A_Story_Start = 1 : VC.Data_Story_Group_List(1).B_Story_End = 1
+        VC.Data_Story_Group_List(2).A_Story_Start = 2 : VC.Data_Story_Group_List(2).B_Story_End = 4
+        VC.Data_Column_List(1).A_Label = "C1" : VC.Data_Column_List(1).D_Quantity = 1 : VC.Data_Column_List(1).F_Rectangle = True
+        For g = 1 To 2
+            With VC.Data_Column_Properties_List(1, g)
+                .A_Exist = True : .B_Section.A_Cx = 300 : .B_Section.B_Cy = 300
+                .C_Bar.B_Fi_Main = 18 : .C_Bar.E_nCx = 2 : .C_Bar.F_nCy = 2 : .D_Stirrup.A_Fi_Main = 8
+            End With
+        Next
+        Ve_Cot.mdlThongKe.Column_Thong_Ke_Collected1()
+        Dim Rows = Ve_Cot.Thong_ke_thep_cot.TK_Listc.Take(Ve_Cot.Thong_ke_thep_cot.TK_Numc + 1).Where(Function(t) t.A_Symbol = 1)
+        Assert.Equal({"C1 (TẦNG T1)", "C1 (TẦNG T2)", "C1 (TẦNG T3)", "C1 (TẦNG T4)"}, Rows.Select(Function(t) t.B_Name.Trim))
     End Sub
 
     ' VCOT1_SXCAD opens the project that ccd.exe saves: its story, group, column, section and stirrup records.
