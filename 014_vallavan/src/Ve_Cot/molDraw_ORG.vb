@@ -10,6 +10,7 @@ Module molDraw_ORG
         Dim gr As Graphics
         gr = Graphics.FromImage(bm)
         gr.DrawLine(tPen, CSng(X1), CSng(Y1), CSng(X2), CSng(Y2))
+        gr.Dispose()
 
     End Sub
     Sub Add_Line_with_Width(ByVal bm As Bitmap, ByVal X1 As Decimal, ByVal Y1 As Decimal, ByVal X2 As Decimal, ByVal Y2 As Decimal, tColor As Color, tWidth As Single)
@@ -17,6 +18,8 @@ Module molDraw_ORG
         gr = Graphics.FromImage(bm)
         Dim tPen As New Pen(tColor, tWidth)
         gr.DrawLine(tPen, CSng(X1), CSng(Y1), CSng(X2), CSng(Y2))
+        tPen.Dispose()
+        gr.Dispose()
 
     End Sub
 
@@ -40,6 +43,7 @@ Module molDraw_ORG
         Dim gr As Graphics
         gr = Graphics.FromImage(bm)
         gr.DrawArc(tPen, CSng(Center_X - R), CSng(Center_Y - R), CSng(2 * R), CSng(2 * R), CSng(Start_Angle), CSng(tAngle))
+        gr.Dispose()
     End Sub
 
     ''' <summary>
@@ -49,12 +53,16 @@ Module molDraw_ORG
         Dim fontDem1 As New Font("Arial", 9, FontStyle.Regular)
         Dim gr0 As Graphics = Graphics.FromImage(bm)
         gr0.DrawString(tText, fontDem1, tBrush, CSng(X), CSng(Y))
+        gr0.Dispose()
+        fontDem1.Dispose()
 
     End Sub
     Sub Add_Text_with_Size(ByRef bm As Bitmap, ByVal tText As String, ByVal X As Decimal, ByVal Y As Decimal, tBrush As Brush, Text_Size As Integer)
         Dim fontDem1 As New Font("Arial", Text_Size, FontStyle.Regular)
         Dim gr0 As Graphics = Graphics.FromImage(bm)
         gr0.DrawString(tText, fontDem1, tBrush, CSng(X), CSng(Y))
+        gr0.Dispose()
+        fontDem1.Dispose()
 
     End Sub
 
@@ -75,6 +83,10 @@ Module molDraw_ORG
 
         Dim gr1 As Graphics = Graphics.FromImage(bm)
         gr1.FillPath(Brushes.White, GraphPath)
+        gr1.Dispose()
+        Rotat.Dispose()
+        GraphPath.Dispose()
+        Family.Dispose()
 
     End Sub
 
@@ -82,6 +94,8 @@ Module molDraw_ORG
         Dim fontDem1 As New Font("Arial", 10, FontStyle.Regular)
         Dim gr0 As Graphics = Graphics.FromImage(bm)
         gr0.DrawString(tText, fontDem1, tBrush, CSng(X), CSng(Y))
+        gr0.Dispose()
+        fontDem1.Dispose()
 
     End Sub
 
@@ -92,13 +106,16 @@ Module molDraw_ORG
     ''' </summary>
     Sub Add_SNode(ByRef bm As Bitmap, ByVal X As Decimal, ByVal Y As Decimal, ByVal D As Decimal, fill As Boolean, cl As Color)
 
-        Dim tPen As Pen = New Pen(New SolidBrush(cl), 3)
+        Dim tPen As Pen = New Pen(cl, 3)
         Dim tSBrush = New SolidBrush(Color.Red)
         Dim gr0 As Graphics = Graphics.FromImage(bm)
         gr0.DrawEllipse(tPen, CSng(X - D / 2), CSng(Y - D / 2), CSng(D), CSng(D))
         If fill = True Then
             gr0.FillEllipse(tSBrush, CSng(X - D / 2), CSng(Y - D / 2), CSng(D), CSng(D))
         End If
+        gr0.Dispose()
+        tSBrush.Dispose()
+        tPen.Dispose()
 
     End Sub
 
@@ -110,6 +127,8 @@ Module molDraw_ORG
         Dim tPen As Pen = New Pen(Color.Yellow, 3)
         Dim gr0 As Graphics = Graphics.FromImage(bm)
         gr0.DrawEllipse(tPen, CSng(X - D / 2), CSng(Y - D / 2), CSng(D), CSng(D))
+        gr0.Dispose()
+        tPen.Dispose()
 
     End Sub
 
