@@ -151,7 +151,6 @@ Module molOpen
             tIsOK = False
         End Try
 
-        tIsOK = True
         FRMS.frmMain.Text = "Concrete Column Design [FILE := " & IO.Path.GetFileNameWithoutExtension(SYS_FILE_PROJECT) & "]"
         Return tIsOK
     End Function

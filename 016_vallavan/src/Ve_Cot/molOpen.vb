@@ -186,8 +186,6 @@ Module molOpen
             bRes = False
         End Try
 
-        bRes = True
-
         FRMS.frmMain.Text = "Concrete Column Design [FILE := " & System.IO.Path.GetFileNameWithoutExtension(SYS_FILE_PROJECT) & "]"
 
         Project_Open_Ex = bRes
