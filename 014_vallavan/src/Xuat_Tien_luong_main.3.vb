@@ -149,6 +149,7 @@ Partial Public Class Xuat_Tien_luong_main
                 Me.Close()
             ElseIf Xuat_txt.Checked = True Then
                 Dim dt As DataTable = Create_Data_COC("")
+                If dt Is Nothing Then Exit Sub
                 Dim myDataSet As New DataSet()
                 myDataSet.Tables.Add(dt)
                 ' Unlike the Excel and AutoCAD paths, the text and CSV outputs leave the dialog
@@ -156,6 +157,7 @@ Partial Public Class Xuat_Tien_luong_main
                 ExportDatasetTotxt(myDataSet)
             ElseIf Xuat_csv.Checked = True Then
                 Dim dt As DataTable = Create_Data_COC("")
+                If dt Is Nothing Then Exit Sub
                 Dim myDataSet As New DataSet()
                 myDataSet.Tables.Add(dt)
                 ExportDatasetTocsv(myDataSet)
@@ -300,11 +302,13 @@ Partial Public Class Xuat_Tien_luong_main
                 Me.Close()
             ElseIf Xuat_txt.Checked = True Then
                 Dim dt As DataTable = Create_Data_MBANG("")
+                If dt Is Nothing Then Exit Sub
                 Dim myDataSet As New DataSet()
                 myDataSet.Tables.Add(dt)
                 ExportDatasetTotxt(myDataSet)
             ElseIf Xuat_csv.Checked = True Then
                 Dim dt As DataTable = Create_Data_MBANG("")
+                If dt Is Nothing Then Exit Sub
                 Dim myDataSet As New DataSet()
                 myDataSet.Tables.Add(dt)
                 ExportDatasetTocsv(myDataSet)
@@ -442,11 +446,13 @@ Partial Public Class Xuat_Tien_luong_main
                 acDoc.SendStringToExecute("_.XTL_VALLAVAN" & " ", False, False, False)
             ElseIf Xuat_txt.Checked = True Then
                 Dim dt As DataTable = Create_Data_COT("")
+                If dt Is Nothing Then Exit Sub
                 Dim myDataSet As New DataSet()
                 myDataSet.Tables.Add(dt)
                 ExportDatasetTotxt(myDataSet)
             ElseIf Xuat_csv.Checked = True Then
                 Dim dt As DataTable = Create_Data_COT("")
+                If dt Is Nothing Then Exit Sub
                 Dim myDataSet As New DataSet()
                 myDataSet.Tables.Add(dt)
                 ExportDatasetTocsv(myDataSet)

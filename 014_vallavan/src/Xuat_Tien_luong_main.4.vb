@@ -20,9 +20,9 @@ Partial Public Class Xuat_Tien_luong_main
     ''' line has that xdata.
     ''' </summary>
     Private Function Create_Data_MBANG(ByVal originData As String) As DataTable
-        ' With Resume Next a failing statement is skipped, so a missing or unparsable field leaves
-        ' its variable at 0 and the table is still built.
-        On Error Resume Next
+        ' A failing statement jumps to the handler at the end, so a missing or unparsable field
+        ' makes the function return Nothing instead of a table.
+        On Error GoTo Loi_du_lieu
         'Kiểm tra tập lựa chọn
         Dim ed As Editor = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor
         Dim lresult As PromptSelectionResult = ed.GetSelection
@@ -160,6 +160,9 @@ Partial Public Class Xuat_Tien_luong_main
                 End If
             Next
         End Using
+        Return Nothing
+Loi_du_lieu:
+        Return Nothing
     End Function
 
 #End Region
@@ -169,7 +172,7 @@ Partial Public Class Xuat_Tien_luong_main
     ''' Same flow as Create_Data_MBANG, but it reads XData_mongdon and expects 9 fields.
     ''' </summary>
     Private Function Create_Data_COC(ByVal originData As String) As DataTable
-        On Error Resume Next
+        On Error GoTo Loi_du_lieu
         'Kiểm tra tập lựa chọn
         Dim ed As Editor = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor
         Dim lresult As PromptSelectionResult = ed.GetSelection
@@ -276,6 +279,9 @@ Partial Public Class Xuat_Tien_luong_main
                 End If
             Next
         End Using
+        Return Nothing
+Loi_du_lieu:
+        Return Nothing
     End Function
 
 #End Region

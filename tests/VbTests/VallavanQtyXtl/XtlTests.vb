@@ -98,6 +98,18 @@ Public Class XtlTests
         Assert.Equal(30, lines.Length)
     End Sub
 
+    ' A strip footing whose data stops short gives no take-off to write, and the click ends quietly.
+    <Fact>
+    Public Sub Strip_footing_with_short_data_writes_no_text_file()
+        Draw("line 0,0 1000,0 xdata=MONG_BANG_TL|1000:1000^1000^500^500")
+        Dim file = Path.Combine(Path.GetTempPath(), "xtl_mb_short.txt")
+        IO.File.Delete(file)
+        Host.StartDialogDriver()
+        Host.AddAnswers({"all", "file " & file})
+        Run(Function(f) f.rdo_mong_bang, Function(f) f.Xuat_txt)
+        Assert.False(IO.File.Exists(file))
+    End Sub
+
     ' Pile caps, single footings and beams to AutoCAD go to the project quantity window, columns to
     ' the plan's quantity palette.
     <Fact>
