@@ -26,11 +26,10 @@ Partial Public Class Xuat_Tien_luong_main
         Dim Bt4 As String = ""
 
 
-        ' On Error Resume Next means a failing statement is skipped and the next one runs. A
-        ' missing or non-numeric field therefore leaves its variable at zero or at its earlier
-        ' value instead of stopping the method, so the formula text can show zeros in place of a
-        ' data error.
-        On Error Resume Next
+        ' A failing statement jumps to Loi_Du_Lieu below. A missing or non-numeric field
+        ' therefore stops the method with a message and returns Nothing instead of writing
+        ' zeros into the formula text.
+        On Error GoTo Loi_Du_Lieu
         Dim acDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim objEd As Editor = acDoc.Editor
 
@@ -365,6 +364,9 @@ Partial Public Class Xuat_Tien_luong_main
             Next
         End Using
         Return ket_qua
+Loi_Du_Lieu:
+        MsgBox(Err.Description)
+        Return Nothing
     End Function
 
 End Class
