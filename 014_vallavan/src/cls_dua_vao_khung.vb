@@ -62,6 +62,7 @@ Public Class cls_dua_vao_khung
                 dbo.AllowNone = True
                 dbo.AllowNegative = False
                 dbo.DefaultValue = OverLimit
+                dbo.UseDefaultValue = True
                 Dim dbr As PromptDoubleResult = ed.GetDistance(dbo)
                 ' Exit While leaves ppr at Keyword, so the check after the loop ends the command.
                 If dbr.Status = PromptStatus.Cancel Then

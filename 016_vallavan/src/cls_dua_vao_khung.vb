@@ -64,6 +64,7 @@ Public Class cls_dua_vao_khung
                 pdo.AllowNone = True
                 pdo.AllowNegative = False
                 pdo.DefaultValue = Over
+                pdo.UseDefaultValue = True
                 Dim prd = ed.GetDistance(pdo)
                 If prd.Status = PromptStatus.Cancel Then
                     Exit While

@@ -65,6 +65,16 @@ Public Class ToolsTests
                      refs.Select(Function(r) Math.Round(r.Position.X, 6) & "," & Math.Round(r.Position.Y, 6)))
     End Sub
 
+    ' GHK_VALLAVAN's Over keyword: Enter at its distance prompt keeps the overlap shown, and the
+    ' command goes on to the two points.
+    <Fact>
+    Public Sub GHK_keeps_the_overlap_on_enter()
+        Draw("line 0,0 3000,0", "line 0,200 3000,200")
+        Host.AddAnswers({"all", "Over", "enter", "0,-1000", "1000,-1000"})
+        cls_dua_vao_khung.TaoGhepKhung()
+        Assert.Equal(4, Ents(Of BlockReference)().Count())
+    End Sub
+
     ' 4T_VALLAVAN: one aligned dimension per line and one arc dimension per arc or arc segment, about its
     ' centre, measuring the arc itself, also past a half circle: a bulge of 2 (253.74° of radius 625,
     ' 2767.87) and an arc of 270° of radius 500 (2356.19).
