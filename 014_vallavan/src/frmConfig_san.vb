@@ -590,6 +590,7 @@ Public Class frmConfig_san
     End Sub
 
     Private Sub Panel1_MouseMove(sender As System.Object, e As System.Windows.Forms.MouseEventArgs) Handles Panel1.MouseMove
+        Dim screenBounds = SystemInformation.VirtualScreen
         Dim screenWidth = SystemInformation.VirtualScreen.Width
         Dim screenHeight = SystemInformation.VirtualScreen.Height
         If drag Then
@@ -597,12 +598,12 @@ Public Class frmConfig_san
             ' moving from (100,100) to (130,90) takes a form at (200,200) to (230,190).
             Dim diff = System.Drawing.Point.Subtract(System.Windows.Forms.Cursor.Position, New Size(dragCursor))
             Dim finish As Point = System.Drawing.Point.Add(dragForm, New Size(diff))
-            ' Clamped so the whole form stays within the virtual screen size: an 809-pixel-wide
-            ' form on a 1920-pixel-wide screen stops at X = 1111.
-            If finish.X < 0 Then finish.X = 0
-            If finish.Y < 0 Then finish.Y = 0
-            If finish.X + Me.Width > screenWidth Then finish.X = screenWidth - Me.Width
-            If finish.Y + Me.Height > screenHeight Then finish.Y = screenHeight - Me.Height
+            ' Clamped so the whole form stays within the virtual screen bounds: an 809-pixel-wide
+            ' form on a 1920-pixel-wide screen starting at X = 0 stops at X = 1111.
+            If finish.X < screenBounds.Left Then finish.X = screenBounds.Left
+            If finish.Y < screenBounds.Top Then finish.Y = screenBounds.Top
+            If finish.X + Me.Width > screenBounds.Left + screenWidth Then finish.X = screenBounds.Left + screenWidth - Me.Width
+            If finish.Y + Me.Height > screenBounds.Top + screenHeight Then finish.Y = screenBounds.Top + screenHeight - Me.Height
             Me.Location = finish
         End If
     End Sub
@@ -671,7 +672,7 @@ Public Class frmConfig_san
         Process.Start(link_YTB)
     End Sub
     Private Sub pic_vallaVan_MouseEnter(sender As Object, e As EventArgs) Handles pic_vallaVan.MouseEnter
-        initialSize = Pic_facebook.Size
+        initialSize = pic_vallaVan.Size
         ' Grows by 10% of the current size, rounded: 75 x 81 becomes 83 x 89.
         pic_vallaVan.Size += New Size(CInt(pic_vallaVan.Width * 0.1), CInt(pic_vallaVan.Height * 0.1))
     End Sub

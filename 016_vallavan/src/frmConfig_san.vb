@@ -513,7 +513,7 @@ Public Class frmConfig_san
     Private initialSize As Size
 
     Private Sub pic_sxCAD_MouseEnter(sender As Object, e As EventArgs) Handles pic_sxCAD.MouseEnter
-        initialSize = Pic_facebook.Size ' Lưu kích thước ban đầu
+        initialSize = pic_sxCAD.Size ' Lưu kích thước ban đầu
         pic_sxCAD.Size += New Size(pic_sxCAD.Width * 0.1, pic_sxCAD.Height * 0.1) ' Tăng 10%
     End Sub
 
