@@ -62,7 +62,7 @@ Public Class frmDrawSection
                 .Item(0, i - 1).Value = i
                 ' The name cell is filled only when C_isHaveLabel is set. Other rows stay blank
                 ' because Rows.Clear removed the old cells.
-                If AXIS_INFO.C_isHaveLabel Then .Item(1, i - 1).Value = i
+                If AXIS_INFO.C_isHaveLabel Then .Item(1, i - 1).Value = AXIS_INFO.B_Label
                 ' Int rounds down, so 1234.7 shows as 1234 and -2.5 shows as -3. The grid shows
                 ' whole units while the list keeps the exact coordinate.
                 .Item(2, i - 1).Value = Int(dTOADO_AXIS)
@@ -365,9 +365,11 @@ Public Class frmDrawSection
                 Select Case e.ColumnIndex
                     'SELECT CASE (doi ten truc-
                     Case 1
-                        If .Item(1, e.RowIndex).Value <> " " Then
+                        If Convert.ToString(.Item(1, e.RowIndex).Value).Trim() <> "" Then
                             Data_Section_Axis_List(e.RowIndex + 1).C_isHaveLabel = True
                             Data_Section_Axis_List(e.RowIndex + 1).B_Label = .Item(1, e.RowIndex).Value
+                        Else
+                            Data_Section_Axis_List(e.RowIndex + 1).C_isHaveLabel = False
                         End If
 
 
@@ -586,7 +588,8 @@ Public Class frmDrawSection
 
             Call GRAPHIC_Draw_Model_SAN()
         Catch ex As Exception
-
+            Form_Thong_Norlazo_Nhap_So_Lieu_Khong_Hop_Le()
+            Call Relist_Bar_Bottom()
         End Try
     End Sub
 
@@ -766,7 +769,8 @@ Public Class frmDrawSection
 
             Call GRAPHIC_Draw_Model_SAN()
         Catch ex As Exception
-
+            Form_Thong_Norlazo_Nhap_So_Lieu_Khong_Hop_Le()
+            Call Relist_Bar_Top()
         End Try
     End Sub
 
@@ -1266,7 +1270,7 @@ Public Class frmDrawSection
     End Sub
 
     Private Sub pic_vallaVan_MouseEnter(sender As Object, e As EventArgs) Handles pic_vallaVan.MouseEnter
-        initialSize = Pic_facebook.Size
+        initialSize = pic_vallaVan.Size
         ' Grows by 10 % of the current size. Example: 75 x 76 becomes 83 x 84, since 7.5 and 7.6
         ' both round to 8.
         pic_vallaVan.Size += New Size(pic_vallaVan.Width * 0.1, pic_vallaVan.Height * 0.1)
