@@ -119,16 +119,18 @@ Public Class frmGetBeamDIM
 
         Dim j As Integer
         Dim TD_DIM_Span As STR_BEAM_DIM_SPAN_INFO
-        For j = 1 To Beam_DIM_Axis_Num - 1
-            TD_DIM_Span.A_L = dataGEO_Axis.Item(1, j - 1).Value
-            TD_DIM_Span.B_B = dataGEO_Axis.Item(2, j - 1).Value
-            TD_DIM_Span.C_H = dataGEO_Axis.Item(3, j - 1).Value
-            TD_DIM_Span.D_Dx = dataGEO_Axis.Item(4, j - 1).Value
+        Try
+            For j = 1 To Beam_DIM_Axis_Num - 1
+                TD_DIM_Span.A_L = dataGEO_Axis.Item(1, j - 1).Value
+                TD_DIM_Span.B_B = dataGEO_Axis.Item(2, j - 1).Value
+                TD_DIM_Span.C_H = dataGEO_Axis.Item(3, j - 1).Value
+                TD_DIM_Span.D_Dx = dataGEO_Axis.Item(4, j - 1).Value
 
-            FilePut(stream, TD_DIM_Span, j)
-        Next j
-
-        FileClose(stream)
+                FilePut(stream, TD_DIM_Span, j)
+            Next j
+        Finally
+            FileClose(stream)
+        End Try
 
         ' Ghi file Thông tin Gối dầm
         stream = FreeFile()
@@ -397,7 +399,7 @@ Hien_Form:
 
                 ' Kiểm tra tính gần nhau giữa 2 Mép Cột trái và phải với Trục
                 If j = 1 Then
-                    If TD_Sup_Truc_Phai < TD_Axis Then
+                    If TD_Sup_Truc_Phai < TD_Axis Or Beam_DIM_Axis_Num = 1 Then
                         ' When the pair lies to one side of the axis, B_Dx can fall outside 0..A_B
                         ' or become negative. For example, axis 6000 with edges 6100–6500 gives
                         ' B_Dx -100.
@@ -569,7 +571,7 @@ Hien_Form:
 
                 ' Kiểm tra tính gần nhau giữa 2 Mép Cột trái và phải với Trục
                 If j = 1 Then
-                    If TD_Sup_Truc_Phai < TD_Axis Then
+                    If TD_Sup_Truc_Phai < TD_Axis Or Beam_DIM_Axis_Num = 1 Then
                         Beam_DIM_SUP_List(j).A_B = CInt(TD_Sup_Truc_Phai - TD_Sup_Truc_Trai)
                         Beam_DIM_SUP_List(j).B_Dx = CInt(TD_Axis - TD_Sup_Truc_Trai)
                         Exit For
@@ -653,6 +655,11 @@ Hien_Form:
         vitri_Ngoac_mo = Text_Theo_Phan_Tu.IndexOf("(")
         vitri_X = Text_Theo_Phan_Tu.IndexOf("x")
         vitri_Ngoac_dong = Text_Theo_Phan_Tu.IndexOf(")")
+
+        If vitri_X <= vitri_Ngoac_mo Or vitri_Ngoac_dong <= vitri_X Then
+            MsgBox("Không đọc được tham số kích thước từ Text được chọn!", MsgBoxStyle.Information, "Thông báo!")
+            Exit Sub
+        End If
 
         Dim TD_SPAN_B As Integer = CInt(Val(Text_Theo_Phan_Tu.Substring(vitri_Ngoac_mo + 1, vitri_X - vitri_Ngoac_mo - 1)) * 10)
         Dim TD_SPAN_H As Integer = CInt(Val(Text_Theo_Phan_Tu.Substring(vitri_X + 1, vitri_Ngoac_dong - vitri_X - 1)) * 10)

@@ -96,6 +96,18 @@ Public Class BeamJobsTests
         Assert.All(Records(Of STR_BEAM_DIM_SUP_INFO)("cbd4.arx", 3), Sub(s) Assert.Equal({300, 150}, {s.A_B, s.B_Dx}))
     End Sub
 
+    ' With a single axis (two picks half a unit apart), column edges to its right are its support.
+    <Fact>
+    Public Sub LKD1_gives_a_single_axis_the_support_to_its_right()
+        File.Delete(Path.Combine(Path.GetDirectoryName(GetType(myCommand).Assembly.Location), "cbd4.arx"))
+        Host.StartDialogDriver()
+        Host.AddAnswers({"click butAXIS_New", "6000,0", "6000.2,0", "enter", "click butSUP_New", "6100,0", "6500,0", "enter", "click butSave_Exit"})
+        Call New frmGetBeamDIM().Xuat_du_lieu()
+        Host.PumpDialogs()
+        Dim s = Records(Of STR_BEAM_DIM_SUP_INFO)("cbd4.arx", 1)(0)
+        Assert.Equal({400, -100}, {s.A_B, s.B_Dx})
+    End Sub
+
     ' Fewer than two axis points are refused with a message, and the axis list stays as it was.
     <Fact>
     Public Sub Beam_dimensions_need_two_axes()
