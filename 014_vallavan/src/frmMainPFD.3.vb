@@ -219,9 +219,13 @@ Partial Public Class frmMainPFD
 #Region "GEO Direction"
 
     Private Sub radGEO_Shape_Type_1_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles radGEO_Shape_Type_1.CheckedChanged
-        If SYS_Load_File_Status2 = True Then Exit Sub
+        Try
+            If SYS_Load_File_Status2 = True Then Exit Sub
 
-        Get_Data()
+            Get_Data()
+        Catch ex As Exception
+
+        End Try
     End Sub
 
     Private Sub picGEO_Shape_Type_1_Click(sender As System.Object, e As System.EventArgs) Handles picGEO_Shape_Type_1.Click

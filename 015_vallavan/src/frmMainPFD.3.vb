@@ -165,8 +165,11 @@ Partial Public Class frmMainPFD
 
     Private Sub radGEO_Shape_Type_1_CheckedChanged(sender As Object, e As EventArgs) Handles radGEO_Shape_Type_1.CheckedChanged
 
-        If SYS_Load_File_Status2 Then Exit Sub
-        Get_Data()
+        Try
+            If SYS_Load_File_Status2 Then Exit Sub
+            Get_Data()
+        Catch ex As Exception
+        End Try
 
     End Sub
 
@@ -181,8 +184,11 @@ Partial Public Class frmMainPFD
         Get_Data()
     End Sub
     Private Sub radGEO_Shape_Type_2_CheckedChanged(sender As Object, e As EventArgs) Handles radGEO_Shape_Type_2.CheckedChanged
-        If SYS_Load_File_Status2 Then Exit Sub
-        Get_Data()
+        Try
+            If SYS_Load_File_Status2 Then Exit Sub
+            Get_Data()
+        Catch ex As Exception
+        End Try
     End Sub
 
     Private Sub picGEO_Shape_Type_2_Click(sender As Object, e As EventArgs) Handles picGEO_Shape_Type_2.Click
@@ -192,8 +198,11 @@ Partial Public Class frmMainPFD
     End Sub
 
     Private Sub radGEO_Shape_Type_3_CheckedChanged(sender As Object, e As EventArgs) Handles radGEO_Shape_Type_3.CheckedChanged
-        If SYS_Load_File_Status2 Then Exit Sub
-        Get_Data()
+        Try
+            If SYS_Load_File_Status2 Then Exit Sub
+            Get_Data()
+        Catch ex As Exception
+        End Try
 
     End Sub
 
@@ -204,8 +213,11 @@ Partial Public Class frmMainPFD
     End Sub
 
     Private Sub radGEO_Shape_Type_4_CheckedChanged(sender As Object, e As EventArgs) Handles radGEO_Shape_Type_4.CheckedChanged
-        If SYS_Load_File_Status2 Then Exit Sub
-        Get_Data()
+        Try
+            If SYS_Load_File_Status2 Then Exit Sub
+            Get_Data()
+        Catch ex As Exception
+        End Try
     End Sub
 
     Private Sub picGEO_Shape_Type_4_Click(sender As Object, e As EventArgs) Handles picGEO_Shape_Type_4.Click
