@@ -10,6 +10,7 @@ Partial Public Class frmMainPFD
         ' The form is hidden so the drawing can be clicked. Every exit, including a cancelled
         ' pick, goes through the label below so the form is shown again.
         Me.Hide()
+        Try
 
         'Input geo pile only
         SYS_GET_OUT2 = False
@@ -39,6 +40,8 @@ Partial Public Class frmMainPFD
         ' afterwards when the two beams differ, because the Down handler sets only its own fields.
         txtGEO_Beam_BD.Text = CStr(w)
         txtGEO_Beam_XD.Text = CStr(gx)
+        Catch ex As Exception
+        End Try
 
 xClearDoNothing:
         Me.Show()
@@ -47,6 +50,7 @@ xClearDoNothing:
 
     Private Sub butGEO_Select_Beam_Down_Click(sender As Object, e As EventArgs) Handles butGEO_Select_Beam_Down.Click
         Me.Hide()
+        Try
 
         'Input geo pile only
         SYS_GET_OUT2 = False
@@ -66,6 +70,8 @@ xClearDoNothing:
 
         txtGEO_Beam_BD.Text = CStr(w)
         txtGEO_Beam_XD.Text = CStr(gx)
+        Catch ex As Exception
+        End Try
 
 xClearDoNothing:
         Me.Show()
@@ -74,6 +80,7 @@ xClearDoNothing:
 
     Private Sub butGEO_Select_Beam_Left_Click(sender As Object, e As EventArgs) Handles butGEO_Select_Beam_Left.Click
         Me.Hide()
+        Try
 
         'Input geo pile only
         SYS_GET_OUT2 = False
@@ -99,6 +106,8 @@ xClearDoNothing:
         ' pick it after Left when the two differ.
         txtGEO_Beam_BR.Text = CStr(w)
         txtGEO_Beam_YR.Text = CStr(gx)
+        Catch ex As Exception
+        End Try
 
 xClearDoNothing:
         Me.Show()
@@ -107,6 +116,7 @@ xClearDoNothing:
 
     Private Sub butGEO_Select_Beam_Right_Click(sender As Object, e As EventArgs) Handles butGEO_Select_Beam_Right.Click
         Me.Hide()
+        Try
 
         'Input geo pile only
         SYS_GET_OUT2 = False
@@ -126,6 +136,8 @@ xClearDoNothing:
 
         txtGEO_Beam_BR.Text = CStr(w)
         txtGEO_Beam_YR.Text = CStr(gx)
+        Catch ex As Exception
+        End Try
 
 xClearDoNothing:
         Me.Show()
@@ -475,10 +487,8 @@ xClearDoNothing:
     Private Sub chkBAR_isHaveBasementsFloor_CheckedChanged(sender As Object, e As EventArgs) Handles chkBAR_isHaveBasementsFloor.CheckedChanged
         grpBAR_Basement_Floor.Visible = chkBAR_isHaveBasementsFloor.Checked
         If SYS_Load_File_Status2 = False Then chkBAR_isHaveTypical.Checked = chkBAR_isHaveBasementsFloor.Checked
-        ' Checking Top off below runs the Top handler, which copies Top's state onto Mid. When Top
-        ' was checked before, that handler runs and Mid ends up unchecked even though this line
-        ' just checked it.
-        If SYS_Load_File_Status2 = False Then chkBAR_isHaveMid.Checked = chkBAR_isHaveBasementsFloor.Checked
+        ' Checking Top off below runs the Top handler, which copies Top's state onto Mid, so Mid
+        ' is set after the Top block.
 
         If chkBAR_isHaveBasementsFloor.Checked = True Then
             ' The basement floor layer and the top layer are exclusive. Top is forced off and
@@ -488,6 +498,7 @@ xClearDoNothing:
         Else
             chkBAR_isHaveTop.Enabled = True
         End If
+        If SYS_Load_File_Status2 = False Then chkBAR_isHaveMid.Checked = chkBAR_isHaveBasementsFloor.Checked
 
         If SYS_Load_File_Status2 = False Then Get_Data()
     End Sub

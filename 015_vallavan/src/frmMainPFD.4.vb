@@ -50,6 +50,7 @@ Partial Public Class frmMainPFD
             Me.Show()
             Exit Sub
         End If
+        Try
 
 
         ' The beam width is the distance between its two picked edges, rounded to a whole drawing
@@ -57,8 +58,8 @@ Partial Public Class frmMainPFD
         LX = Math.Round(System.Math.Abs(P2.X - P3.X))
         ' The offset is the beam centre measured from the cap centre. With Lx = 2000, cap left
         ' edge at X = 100 and beam edges at 800 and 1200: centre 1000 - 100 = 900, and 900 - 1000
-        ' = -100, so negative means left of centre. txtGEO_Lx must hold a number, because this
-        ' handler has no Catch.
+        ' = -100, so negative means left of centre. When txtGEO_Lx holds no number, the Catch
+        ' leaves the beam boxes as they were and the form is shown again.
         OFFSET_X = -CDec(CDbl(txtGEO_Lx.Text)) / 2 + Math.Round((P3.X + P2.X) / 2 - P1.X)
 
         txtGEO_Beam_BU.Text = LX
@@ -68,6 +69,8 @@ Partial Public Class frmMainPFD
         txtGEO_Beam_XD.Text = OFFSET_X
 
 
+        Catch ex As Exception
+        End Try
         Me.Show()
     End Sub
 
@@ -95,6 +98,7 @@ Partial Public Class frmMainPFD
             Me.Show()
             Exit Sub
         End If
+        Try
 
 
         LX = Math.Round(Math.Abs(P2.X - P3.X))
@@ -105,6 +109,8 @@ Partial Public Class frmMainPFD
         txtGEO_Beam_XD.Text = OFFSET_X
 
 
+        Catch ex As Exception
+        End Try
         Me.Show()
     End Sub
 
@@ -136,6 +142,7 @@ Partial Public Class frmMainPFD
             Me.Show()
             Exit Sub
         End If
+        Try
 
         LY = Math.Round(Math.Abs(P2.Y - P3.Y))
         ' Same rule along Y, using the cap height Ly and the bottom edge of the cap.
@@ -149,6 +156,8 @@ Partial Public Class frmMainPFD
         txtGEO_Beam_YR.Text = OFFSET_Y
 
 
+        Catch ex As Exception
+        End Try
         Me.Show()
     End Sub
 
@@ -176,6 +185,7 @@ Partial Public Class frmMainPFD
             Me.Show()
             Exit Sub
         End If
+        Try
 
         LY = Math.Round(Math.Abs(P2.Y - P3.Y))
         OFFSET_Y = -CDec(CDbl(txtGEO_Ly.Text)) / 2 + Math.Round((P3.Y + P2.Y) / 2 - P1.Y)
@@ -185,6 +195,8 @@ Partial Public Class frmMainPFD
         txtGEO_Beam_YR.Text = OFFSET_Y
 
 
+        Catch ex As Exception
+        End Try
         Me.Show()
     End Sub
 
@@ -551,15 +563,14 @@ Partial Public Class frmMainPFD
 
     ''' <summary>
     ''' Clearing Top fires its own handler when Top was checked. Outside loading, that handler sets
-    ''' Mid to the new Top state, which is unchecked. This runs after the line below set Mid, so the
-    ''' final Mid state depends on this order.
+    ''' Mid to the new Top state, which is unchecked. Mid is therefore set after it, so Mid follows
+    ''' this box.
     ''' </summary>
     Private Sub chkBAR_isHaveBasementsFloor_CheckedChanged(sender As Object, e As EventArgs) Handles chkBAR_isHaveBasementsFloor.CheckedChanged
         grpBAR_Basement_Floor.Visible = chkBAR_isHaveBasementsFloor.Checked
         ' The Typical and Mid layers follow this box only on user changes, so the combination
         ' saved in a file survives loading.
         If Not SYS_Load_File_Status2 Then chkBAR_isHaveTypical.Checked = chkBAR_isHaveBasementsFloor.Checked
-        If Not SYS_Load_File_Status2 Then chkBAR_isHaveMid.Checked = chkBAR_isHaveBasementsFloor.Checked
         ' A basement floor excludes the top layer, so Top is cleared and locked while this box is
         ' checked.
         If chkBAR_isHaveBasementsFloor.Checked Then
@@ -568,6 +579,7 @@ Partial Public Class frmMainPFD
         Else
             chkBAR_isHaveTop.Enabled = True
         End If
+        If Not SYS_Load_File_Status2 Then chkBAR_isHaveMid.Checked = chkBAR_isHaveBasementsFloor.Checked
         If Not SYS_Load_File_Status2 Then Get_Data()
     End Sub
 

@@ -199,6 +199,18 @@ Public Class FootingWindowsTests
         Assert.Equal(4, Ents(Of BlockReference)().Count())
         Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString = "ĐC-1")
     End Sub
+
+    ' The pile cap window hides for a beam's three picks and comes back after them, also when its cap
+    ' length holds no number.
+    <Fact>
+    Public Sub VMC_beam_pick_shows_the_window_again_without_a_cap_length()
+        File.Delete(Path.Combine(Path.GetDirectoryName(GetType(frmMainPFD).Assembly.Location), "Data", "pfd.arx"))
+        Host.StartDialogDriver()
+        Host.AddAnswers({"type txtGEO_Lx x", "click butGEO_Select_Beam_Up", "0,0", "400,0", "600,0", "close"})
+        Call New myCommand2().Ve_Mong_Coc()
+        Host.PumpDialogs()
+        Assert.Equal(0, Host.AnswersLeft)
+    End Sub
     ' XMD_SXCAD (the footing window's section button queues it): the footings picked in the plan,
     ' known by their data, get their sections A-A and B-B and their plan, drawn at the picked point.
     <Fact>
