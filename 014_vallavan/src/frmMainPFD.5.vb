@@ -292,10 +292,14 @@ KetThuc:
                 End If
             Next
             If Not c Then
+                Dim n As Integer = 0
+                For q = 1 To dataPILE_Pile.RowCount
+                    If CInt(dataPILE_Pile.Item(0, q - 1).Value) > n Then n = CInt(dataPILE_Pile.Item(0, q - 1).Value)
+                Next
                 dataPILE_Pile.RowCount = dataPILE_Pile.RowCount + 1
 
-                ' A new row is numbered with the row count at the time it is added.
-                dataPILE_Pile.Item(0, dataPILE_Pile.RowCount - 1).Value = dataPILE_Pile.RowCount
+                ' A new row is numbered one above the highest existing number.
+                dataPILE_Pile.Item(0, dataPILE_Pile.RowCount - 1).Value = n + 1
                 dataPILE_Pile.Item(1, dataPILE_Pile.RowCount - 1).Value = x
                 dataPILE_Pile.Item(2, dataPILE_Pile.RowCount - 1).Value = y
             End If

@@ -179,10 +179,14 @@ exit_:
             Next
 
             If find = False Then
+                Dim n As Integer = 0
+                For i = 1 To dataPILE_Pile.RowCount
+                    If CInt(dataPILE_Pile.Item(0, i - 1).Value) > n Then n = CInt(dataPILE_Pile.Item(0, i - 1).Value)
+                Next
                 dataPILE_Pile.RowCount = dataPILE_Pile.RowCount + 1
 
-                ' The number column is the 1-based row position at the time of adding.
-                dataPILE_Pile.Item(0, dataPILE_Pile.RowCount - 1).Value = dataPILE_Pile.RowCount
+                ' A new row is numbered one above the highest existing number.
+                dataPILE_Pile.Item(0, dataPILE_Pile.RowCount - 1).Value = n + 1
                 dataPILE_Pile.Item(1, dataPILE_Pile.RowCount - 1).Value = px
                 dataPILE_Pile.Item(2, dataPILE_Pile.RowCount - 1).Value = py
             End If
