@@ -7,7 +7,7 @@ Partial Public Class frmMainPFD
     Inherits System.Windows.Forms.Form
 
     Public Shared Sub xuat_tien_luong_mong_coc()
-        On Error Resume Next
+        On Error GoTo Loi_du_lieu
         Dim Bra As Decimal
         Dim Lma As Decimal
         Dim Hmb As Decimal
@@ -111,6 +111,8 @@ Partial Public Class frmMainPFD
         V4 = Math.Round((((Bra * Lma - (Bra1 * Lma1)) * Hmb) + (Hc * Be * Le)), 3)
         mdl_mongdon.ChonDiemChen(Point3d.Origin, mdl_mongdon.pt, "Chọn vị trí đặt bảng dự toán móng cọc")
         xuat_tien_luong_ra_cad.EX_DT_MCOC(mdl_mongdon.pt.X, mdl_mongdon.pt.Y, 2, S1, V1, S2, S21, V2, S3, V3, S4, S41, V4)
+        Exit Sub
+Loi_du_lieu:
 
     End Sub
 
