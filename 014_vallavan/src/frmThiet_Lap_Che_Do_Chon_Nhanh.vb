@@ -24,7 +24,7 @@ Public Class frmThiet_Lap_Che_Do_Chon_Nhanh
             Dim i As Integer
             ' A layer already in the list is refused, so each name appears at most once per list.
             For i = 1 To lstLAYER_Axis.Items.Count
-                If .SelectedItem = lstLAYER_Axis.Items(i - 1) Then
+                If .Text = lstLAYER_Axis.Items(i - 1) Then
                     MsgBox("Tên Layer đã tồn tại!", vbInformation, "Thông báo !")
                     .Focus()
                     Exit Sub
@@ -107,7 +107,7 @@ Public Class frmThiet_Lap_Che_Do_Chon_Nhanh
         With cboLAYER_BORDER
             Dim i As Integer
             For i = 0 To lstLAYER_Border.Items.Count - 1
-                If .SelectedItem = lstLAYER_Border.Items(i) And Not i = index Then
+                If .Text = lstLAYER_Border.Items(i) And Not i = index Then
                     MsgBox("Tên Layer đã tồn tại!", vbInformation, "Thông báo !")
                     .Focus()
                     Exit Sub
@@ -217,7 +217,7 @@ Public Class frmThiet_Lap_Che_Do_Chon_Nhanh
         With cboLAYER_AXIS
             Dim i As Integer
             For i = 1 To lstLAYER_Axis.Items.Count
-                If .SelectedItem = lstLAYER_Axis.Items(i - 1) Then
+                If .Text = lstLAYER_Axis.Items(i - 1) Then
                     MsgBox("Tên Layer đã tồn tại!", vbInformation, "Thông báo !")
                     .Focus()
                     Exit Sub

@@ -18,7 +18,7 @@ Public Class frmThiet_Lap_Che_Do_Chon_Nhanh
             For i = 1 To lstLAYER_Axis.Items.Count
                 ' A layer already in the list is refused, so adding never creates a second copy of
                 ' a name.
-                If (.SelectedItem = lstLAYER_Axis.Items(i - 1)) Then
+                If (.Text = lstLAYER_Axis.Items(i - 1)) Then
                     MsgBox("Tên Layer đã tồn tại!", MsgBoxStyle.Information, "Thông báo !")
                     .Focus()
                     Exit Sub
@@ -101,7 +101,7 @@ Public Class frmThiet_Lap_Che_Do_Chon_Nhanh
         Dim n_Sel As Integer = lstLAYER_Border.SelectedIndex
         With cboLAYER_BORDER
             For i = 0 To lstLAYER_Border.Items.Count - 1
-                If (.SelectedItem = lstLAYER_Border.Items(i)) And i <> n_Sel Then
+                If (.Text = lstLAYER_Border.Items(i)) And i <> n_Sel Then
                     MsgBox("Tên Layer đã tồn tại!", MsgBoxStyle.Information, "Thông báo !")
                     .Focus()
                     Exit Sub
@@ -225,7 +225,7 @@ Public Class frmThiet_Lap_Che_Do_Chon_Nhanh
         'Them layer
         With cboLAYER_AXIS
             For i = 1 To lstLAYER_Axis.Items.Count
-                If (.SelectedItem = lstLAYER_Axis.Items(i - 1)) Then
+                If (.Text = lstLAYER_Axis.Items(i - 1)) Then
                     MsgBox("Tên Layer đã tồn tại!", MsgBoxStyle.Information, "Thông báo !")
                     .Focus()
                     Exit Sub
