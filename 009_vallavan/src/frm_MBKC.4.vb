@@ -375,6 +375,8 @@ Partial Public Class frm_MBKC
 
     Private Sub btnSuaX_Click(sender As Object, e As EventArgs) Handles btnSuaX.Click
         If Liv_X.FocusedItem Is Nothing OrElse Liv_X.FocusedItem.SubItems.Count < 6 Then Exit Sub
+        Dim kc As Decimal
+        If Not Decimal.TryParse(txt_kcX.Text.Trim(), kc) Then Exit Sub
         Dim i As Integer = Liv_X.FocusedItem.Index
 
         Liv_X.Items(i).SubItems(1).Text = txt_kcX.Text.Trim()
@@ -476,6 +478,8 @@ Partial Public Class frm_MBKC
     End Sub
     Private Sub btnSuaY_Click(sender As Object, e As EventArgs) Handles btnSuaY.Click
         If Liv_Y.FocusedItem Is Nothing OrElse Liv_Y.FocusedItem.SubItems.Count < 6 Then Exit Sub
+        Dim kc As Decimal
+        If Not Decimal.TryParse(txt_kcY.Text.Trim(), kc) Then Exit Sub
         Dim i As Integer = Liv_Y.FocusedItem.Index
         Liv_Y.Items(i).SubItems(1).Text = txt_kcY.Text.Trim()
         Liv_Y.Items(i).SubItems(3).Text = txt_BY.Text.Trim()

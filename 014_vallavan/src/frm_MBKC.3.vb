@@ -351,10 +351,14 @@ Partial Public Class frm_MBKC
     Private Sub btnSuaX_Click(sender As System.Object, e As System.EventArgs) Handles btnSuaX.Click
         If Liv_X.FocusedItem Is Nothing Then Exit Sub
         Dim r As Integer = Liv_X.FocusedItem.Index
+        Dim kc As Decimal
+        If Not Decimal.TryParse(txt_kcX.Text.Trim(), kc) Then Exit Sub
         Liv_X.Items(r).SubItems(1).Text = txt_kcX.Text.Trim()
-        Liv_X.Items(r).SubItems(3).Text = txt_BX.Text.Trim()
-        Liv_X.Items(r).SubItems(4).Text = txt_HX.Text.Trim()
-        Liv_X.Items(r).SubItems(5).Text = txt_B1X.Text.Trim()
+        If Liv_X.Items(r).SubItems.Count > 5 Then
+            Liv_X.Items(r).SubItems(3).Text = txt_BX.Text.Trim()
+            Liv_X.Items(r).SubItems(4).Text = txt_HX.Text.Trim()
+            Liv_X.Items(r).SubItems(5).Text = txt_B1X.Text.Trim()
+        End If
         ' Only the spacing feeds the totals, and rows before r are unchanged, so rebuilding starts
         ' at the edited row.
         UpdateRowIndex(r)
@@ -441,9 +445,11 @@ Partial Public Class frm_MBKC
         If i >= 0 Then
             ' Loads the focused row into the edit boxes so btnSuaX starts from its current values.
             txt_kcX.Text = r.Items(i).SubItems(1).Text
-            txt_BX.Text = r.Items(i).SubItems(3).Text
-            txt_HX.Text = r.Items(i).SubItems(4).Text
-            txt_B1X.Text = r.Items(i).SubItems(5).Text
+            If r.Items(i).SubItems.Count > 5 Then
+                txt_BX.Text = r.Items(i).SubItems(3).Text
+                txt_HX.Text = r.Items(i).SubItems(4).Text
+                txt_B1X.Text = r.Items(i).SubItems(5).Text
+            End If
         End If
     End Sub
 
@@ -484,6 +490,8 @@ Partial Public Class frm_MBKC
     Private Sub btnSuaY_Click(sender As System.Object, e As System.EventArgs) Handles btnSuaY.Click
         If Liv_Y.FocusedItem Is Nothing Then Exit Sub
         Dim r As Integer = Liv_Y.FocusedItem.Index
+        Dim kc As Decimal
+        If Not Decimal.TryParse(txt_kcY.Text.Trim(), kc) Then Exit Sub
         Liv_Y.Items(r).SubItems(1).Text = txt_kcY.Text.Trim()
         Liv_Y.Items(r).SubItems(3).Text = txt_BY.Text.Trim()
         Liv_Y.Items(r).SubItems(4).Text = txt_HY.Text.Trim()

@@ -93,4 +93,60 @@ Public Class GridPlanTests
         End Using
     End Sub
 
+    ' "Sửa" on an X axis with a spacing that is not a number keeps the axis, where the handler failed with
+    ' the text stored.
+    <Fact>
+    Public Sub Editing_an_axis_with_a_spacing_that_is_not_a_number_keeps_it()
+        Using frm = Plan()
+            frm.Show()
+            frm.Liv_X.Items(1).Focused = True
+            frm.txt_kcX.Text = "6 m"
+            VbTests.Ui.Click(frm.btnSuaX)
+            Assert.Equal({"6000", "10000"}, {frm.Liv_X.Items(1).SubItems(1).Text, frm.Liv_X.Items(2).SubItems(2).Text})
+        End Using
+    End Sub
+
+    ' The elevations over levels 0, 3000 and 6600 give the overall height (each side of both views) and the
+    ' overall X width once, where every level but the top repeated them.
+    <Fact>
+    Public Sub The_elevations_dimension_the_overall_height_and_width_once()
+        SetUpDrawing()
+        Using frm = Plan()
+            frm.THEM_CAO_H()
+            For Each h In {"3000", "3600"}
+                frm.txt_Cao_Cot.Text = h : frm.THEM_CAO_H()
+            Next
+            frm.Drawwing_Axis1()
+        End Using
+        Dim dims = Ents(Of Dimension)().Select(Function(d) Math.Round(d.Measurement)).ToList()
+        Assert.Equal({4, 1}, {dims.Where(Function(m) m = 6600).Count(), dims.Where(Function(m) m = 10000).Count()})
+    End Sub
+
+    ' The beam elevations of two X spans leave one take-off line for the building, where each span added one
+    ' more and the take-off counted the building twice.
+    <Fact>
+    Public Sub The_beam_elevations_leave_one_take_off_line()
+        SetUpDrawing()
+        Draw("layer LA.KHAC 7", "layer LA.TD 7", "layer LA.MC 7")
+        Using frm = Plan()
+            frm.THEM_CAO_H()
+            frm.txt_Cao_Cot.Text = "3000" : frm.THEM_CAO_H()
+            frm.vedam_vecot()
+        End Using
+        Assert.Single(Ents(Of Polyline)().Where(Function(p) p.GetXDataForApplication(mdl_mbkc.APP_XDATA_KLMBKC) IsNot Nothing))
+    End Sub
+
+    ' The take-off of 8 columns 0.3 x 0.4, 7.2 high through 2 slabs 0.12 thick: the column formwork takes the
+    ' slab bands off each of the 4 column lines, 4*(7.2*1.4-2*0.12*1.4) = 38.98.
+    <Fact>
+    Public Sub The_take_off_takes_the_slab_bands_off_each_column_line()
+        Draw("layer LA.KHAC 7")
+        Using frm As New frm_MBKC
+            frm.Add_PL_Xdata_KL_MBKC(0, 0, 1, 0, 0, 0, 2, 10, 5, 0.12, 4, 10, 0.2, 0.38, 6, 5, 0.25, 0.38, 8, 7.2, 0.3, 0.4)
+            Host.AddAnswers({"all"})
+            frm.Lay_Khoi_luong_MBKC()
+            Assert.Equal("38.98", CStr(frm.Data123.Rows(1).Cells(3).Value))
+        End Using
+    End Sub
+
 End Class
