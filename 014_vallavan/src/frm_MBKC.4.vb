@@ -43,9 +43,11 @@ Partial Public Class frm_MBKC
         Dim nIndex As Integer = lvy.FocusedItem.Index
         If nIndex >= 0 Then
             txt_kcY.Text = lvy.Items(nIndex).SubItems(1).Text
-            txt_BY.Text = lvy.Items(nIndex).SubItems(3).Text
-            txt_HY.Text = lvy.Items(nIndex).SubItems(4).Text
-            txt_B1Y.Text = lvy.Items(nIndex).SubItems(5).Text
+            If lvy.Items(nIndex).SubItems.Count > 5 Then
+                txt_BY.Text = lvy.Items(nIndex).SubItems(3).Text
+                txt_HY.Text = lvy.Items(nIndex).SubItems(4).Text
+                txt_B1Y.Text = lvy.Items(nIndex).SubItems(5).Text
+            End If
         End If
     End Sub
     'CAP NHAT LAI STT VA CAO DO MAT BANG
@@ -190,7 +192,7 @@ Partial Public Class frm_MBKC
                 Call SetLayerColor_SETUP()
             End If
         Catch exx As Autodesk.AutoCAD.Runtime.Exception
-            MsgBox(exx, MsgBoxStyle.Exclamation, "Thông báo !")
+            MsgBox(exx.Message, MsgBoxStyle.Exclamation, "Thông báo !")
         End Try
         ' Also reached after the warnings above, so the dialog closes either way.
         Me.Close()
@@ -342,12 +344,15 @@ Partial Public Class frm_MBKC
         Ve_hinh_cao_H(PictureBox2, Liv_X, Liv_Y, Liv_H)
     End Sub
     Private Sub btn_Sua_tang_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Sua_tang.Click
+        If Liv_H.FocusedItem Is Nothing Then Exit Sub
         Dim i As Integer = Liv_H.FocusedItem.Index
         Liv_H.Items(i).SubItems(1).Text = txt_Cao_Cot.Text.Trim
-        Liv_H.Items(i).SubItems(3).Text = txt_X_Cot.Text.Trim
-        Liv_H.Items(i).SubItems(4).Text = txt_Y_Cot.Text.Trim
-        Liv_H.Items(i).SubItems(5).Text = txt_X1_Cot.Text.Trim
-        Liv_H.Items(i).SubItems(6).Text = txt_Y1_Cot.Text.Trim
+        If Liv_H.Items(i).SubItems.Count > 6 Then
+            Liv_H.Items(i).SubItems(3).Text = txt_X_Cot.Text.Trim
+            Liv_H.Items(i).SubItems(4).Text = txt_Y_Cot.Text.Trim
+            Liv_H.Items(i).SubItems(5).Text = txt_X1_Cot.Text.Trim
+            Liv_H.Items(i).SubItems(6).Text = txt_Y1_Cot.Text.Trim
+        End If
         ' Levels of the rows below depend on this one, so they are recomputed from i down.
         UpdateRowIndex_H(i)
         Ve_hinh_cao_H(PictureBox2, Liv_X, Liv_Y, Liv_H)
@@ -406,10 +411,12 @@ Partial Public Class frm_MBKC
         Dim nIndex As Integer = lvy.FocusedItem.Index
         If nIndex >= 0 Then
             txt_Cao_Cot.Text = lvy.Items(nIndex).SubItems(1).Text
-            txt_X_Cot.Text = lvy.Items(nIndex).SubItems(3).Text
-            txt_Y_Cot.Text = lvy.Items(nIndex).SubItems(4).Text
-            txt_X1_Cot.Text = lvy.Items(nIndex).SubItems(5).Text
-            txt_Y1_Cot.Text = lvy.Items(nIndex).SubItems(6).Text
+            If lvy.Items(nIndex).SubItems.Count > 6 Then
+                txt_X_Cot.Text = lvy.Items(nIndex).SubItems(3).Text
+                txt_Y_Cot.Text = lvy.Items(nIndex).SubItems(4).Text
+                txt_X1_Cot.Text = lvy.Items(nIndex).SubItems(5).Text
+                txt_Y1_Cot.Text = lvy.Items(nIndex).SubItems(6).Text
+            End If
         End If
     End Sub
     'CAP NHAT LAI STT VA CAO DO MAT BANG
