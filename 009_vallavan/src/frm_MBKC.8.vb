@@ -39,24 +39,24 @@ Partial Public Class frm_MBKC
                 Dim H2 As Decimal = Liv_H.Items.Item(i + 1).SubItems(2).Text
                 Dim da1 As Decimal = Liv_H.Items.Item(i).SubItems(2).Text
                 AddDim_MBKC(X_min - P1, Y_min + H1, X_min - P1, Y_min + H2, X_min - P2, Y_min, 90)
-                AddDim_MBKC(X_min - P1, Y_min, X_min - P1, Y_min + h, X_min - P3, Y_min, 90)
+                If i = 0 Then AddDim_MBKC(X_min - P1, Y_min, X_min - P1, Y_min + h, X_min - P3, Y_min, 90)
                 AddDim_MBKC(X_min + P1 + chieudai, Y_min + H1, X_min + P1 + chieudai, Y_min + H2, X_min + P2 + chieudai, Y_min, 90)
-                AddDim_MBKC(X_min + P1 + chieudai, Y_min, X_min + P1 + chieudai, Y_min + h, X_min + P3 + chieudai, Y_min, 90)
+                If i = 0 Then AddDim_MBKC(X_min + P1 + chieudai, Y_min, X_min + P1 + chieudai, Y_min + h, X_min + P3 + chieudai, Y_min, 90)
                 KhoiTao("CAODO1")
                 mdl_steel.Insert_Blog(New Point3d(P3 + chieudai + X_min, ds + Y_min, 0), "CAODO1")
                 ' The elevation value goes 450 right of and 250 above its marker.
                 Addtext(P3 + chieudai + 450 + X_min, ds + 250 + Y_min, 250, da1, "LA.TEXT", 0.7)
-                mdl_steel.Insert_Blog(New Point3d(P3 + chieudai + X_min, h + Y_min, 0), "CAODO1")
-                Addtext(P3 + chieudai + 450 + X_min, h + 250 + Y_min, 250, h, "LA.TEXT", 0.7)
+                If i = 0 Then mdl_steel.Insert_Blog(New Point3d(P3 + chieudai + X_min, h + Y_min, 0), "CAODO1")
+                If i = 0 Then Addtext(P3 + chieudai + 450 + X_min, h + 250 + Y_min, 250, h, "LA.TEXT", 0.7)
                 AddDim_MBKC(X_max - P1, Y_min + H1, X_max - P1, Y_min + H2, X_max - P2, Y_min, 90)
-                AddDim_MBKC(X_max - P1, Y_min, X_max - P1, Y_min + h, X_max - P3, Y_min, 90)
+                If i = 0 Then AddDim_MBKC(X_max - P1, Y_min, X_max - P1, Y_min + h, X_max - P3, Y_min, 90)
                 AddDim_MBKC(X_max + P1 + chieurong, Y_min + H1, X_max + P1 + chieurong, Y_min + H2, X_max + P2 + chieurong, Y_min, 90)
-                AddDim_MBKC(X_max + P1 + chieurong, Y_min, X_max + P1 + chieurong, Y_min + h, X_max + P3 + chieurong, Y_min, 90)
+                If i = 0 Then AddDim_MBKC(X_max + P1 + chieurong, Y_min, X_max + P1 + chieurong, Y_min + h, X_max + P3 + chieurong, Y_min, 90)
                 KhoiTao("CAODO1")
                 mdl_steel.Insert_Blog(New Point3d(P3 + chieurong + X_max, ds + Y_min, 0), "CAODO1")
                 Addtext(P3 + chieurong + 450 + X_max, ds + 250 + Y_min, 250, da1, "LA.TEXT", 0.7)
-                mdl_steel.Insert_Blog(New Point3d(P3 + chieurong + X_max, h + Y_min, 0), "CAODO1")
-                Addtext(P3 + chieurong + 450 + X_max, h + 250 + Y_min, 250, h, "LA.TEXT", 0.7)
+                If i = 0 Then mdl_steel.Insert_Blog(New Point3d(P3 + chieurong + X_max, h + Y_min, 0), "CAODO1")
+                If i = 0 Then Addtext(P3 + chieurong + 450 + X_max, h + 250 + Y_min, 250, h, "LA.TEXT", 0.7)
             End If
             Dim TEXT11 As String = "TẦNG " & Liv_H.Items.Item(i - 1).SubItems(0).Text
             Dim Cao_do As Int32 = Liv_H.Items.Item(i - 1).SubItems(2).Text
@@ -73,7 +73,7 @@ Partial Public Class frm_MBKC
                 Dim G1 As Decimal = Liv_X.Items.Item(i).SubItems(2).Text
                 Dim G2 As Decimal = Liv_X.Items.Item(i + 1).SubItems(2).Text
                 AddDim_MBKC(X_min + G1, Y_min - P1, X_min + G2, Y_min - P1, X_min, Y_min - P2, 0)
-                AddDim_MBKC(X_min, Y_min - P1, X_min + chieudai, Y_min - P1, X_min, Y_min - P3, 0)
+                If i = 0 Then AddDim_MBKC(X_min, Y_min - P1, X_min + chieudai, Y_min - P1, X_min, Y_min - P3, 0)
             End If
             Mat_Bang_Dam.NewProject("TY2", "Data\Template.dwg")
             Insert_Block1(ddg, -P3, "TY2", X_min, Y_min)
@@ -91,7 +91,7 @@ Partial Public Class frm_MBKC
                 Dim G1 As Decimal = Liv_Y.Items.Item(i).SubItems(2).Text
                 Dim G2 As Decimal = Liv_Y.Items.Item(i + 1).SubItems(2).Text
                 AddDim_MBKC(X_max + G1, Y_max - P1, X_max + G2, Y_max - P1, X_max, Y_max - P2, 0)
-                AddDim_MBKC(X_max, Y_max - P1, X_max + chieurong, Y_max - P1, X_max, Y_max - P3, 0)
+                If i = 0 Then AddDim_MBKC(X_max, Y_max - P1, X_max + chieurong, Y_max - P1, X_max, Y_max - P3, 0)
             End If
             Insert_Block1(dd, -P3, "TY2", X_max, Y_max)
             Dim Text1 As String = Liv_Y.Items.Item(i).SubItems(0).Text

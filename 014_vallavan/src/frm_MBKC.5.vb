@@ -60,12 +60,12 @@ Partial Public Class frm_MBKC
                     'Số 1
                     AddDim_MB(CInt(dX0 - t), CInt(dY0 + h1), CInt(dX0 - t), CInt(dY0 + h2), CInt(dX0 - d_t), CInt(dY0), 90)
 
-                    AddDim_MB(CInt(dX0 - t), CInt(dY0), CInt(dX0 - t), CInt(dY0 + h), CInt(dX0 - ch), CInt(dY0), 90)
+                    If i = 0 Then AddDim_MB(CInt(dX0 - t), CInt(dY0), CInt(dX0 - t), CInt(dY0 + h), CInt(dX0 - ch), CInt(dY0), 90)
 
                     'Số 2
                     AddDim_MB(CInt(dX0 + t + x1), CInt(dY0 + h1), CInt(dX0 + t + x1), CInt(dY0 + h2), CInt(dX0 + d_t + x1), CInt(dY0), 90)
 
-                    AddDim_MB(CInt(dX0 + t + x1), CInt(dY0), CInt(dX0 + t + x1), CInt(dY0 + h), CInt(dX0 + ch + x1), CInt(dY0), 90)
+                    If i = 0 Then AddDim_MB(CInt(dX0 + t + x1), CInt(dY0), CInt(dX0 + t + x1), CInt(dY0 + h), CInt(dX0 + ch + x1), CInt(dY0), 90)
 
 
                     'Ghi diểm Cao Độ
@@ -76,19 +76,19 @@ Partial Public Class frm_MBKC
                     Addtext(ch + x1 + 450 + dX0, y + 250 + dY0, 250, h3, "LA.TEXT", 0.7)
 
                     'trục hiện hữu bên trái (Cao độ thiết kế)
-                    mdl_steel.Insert_Blog(New Point3d(ch + x1 + dX0, h + dY0, 0), "CAODO1")
-                    Addtext(ch + x1 + 450 + dX0, h + 250 + dY0, 250, h, "LA.TEXT", 0.7)
+                    If i = 0 Then mdl_steel.Insert_Blog(New Point3d(ch + x1 + dX0, h + dY0, 0), "CAODO1")
+                    If i = 0 Then Addtext(ch + x1 + 450 + dX0, h + 250 + dY0, 250, h, "LA.TEXT", 0.7)
 
                     '=======Trục im phuơng Y
                     'Số 1
                     AddDim_MB(CInt(dX1 - t), CInt(dY1 + h1), CInt(dX1 - t), CInt(dY1 + h2), CInt(dX1 - d_t), CInt(dY1), 90)
 
-                    AddDim_MB(CInt(dX1 - t), CInt(dY1), CInt(dX1 - t), CInt(dY1 + h), CInt(dX1 - ch), CInt(dY1), 90)
+                    If i = 0 Then AddDim_MB(CInt(dX1 - t), CInt(dY1), CInt(dX1 - t), CInt(dY1 + h), CInt(dX1 - ch), CInt(dY1), 90)
 
                     'Số 2
                     AddDim_MB(CInt(dX1 + t + y1), CInt(dY1 + h1), CInt(dX1 + t + y1), CInt(dY1 + h2), CInt(dX1 + d_t + y1), CInt(dY1), 90)
 
-                    AddDim_MB(CInt(dX1 + t + y1), CInt(dY1), CInt(dX1 + t + y1), CInt(dY1 + h), CInt(dX1 + ch + y1), CInt(dY1), 90)
+                    If i = 0 Then AddDim_MB(CInt(dX1 + t + y1), CInt(dY1), CInt(dX1 + t + y1), CInt(dY1 + h), CInt(dX1 + ch + y1), CInt(dY1), 90)
 
                     'Ghi diểm Cao Độ
                     'trục hiện hữu bên phải (Số 2)
@@ -97,8 +97,8 @@ Partial Public Class frm_MBKC
                     Addtext(ch + y1 + 450 + dX1, y + 250 + dY1, 250, h3, "LA.TEXT", 0.7)
 
                     'trục hiện hữu bên Phải ( Cao độ thiết kế)
-                    mdl_steel.Insert_Blog(New Point3d(ch + y1 + dX1, h + dY1, 0), "CAODO1")
-                    Addtext(ch + y1 + 450 + dX1, h + 250 + dY1, 250, h, "LA.TEXT", 0.7)
+                    If i = 0 Then mdl_steel.Insert_Blog(New Point3d(ch + y1 + dX1, h + dY1, 0), "CAODO1")
+                    If i = 0 Then Addtext(ch + y1 + 450 + dX1, h + 250 + dY1, 250, h, "LA.TEXT", 0.7)
 
                 End If
 
@@ -132,7 +132,7 @@ Partial Public Class frm_MBKC
                     xb = Liv_X.Items(i + 1).SubItems(2).Text
 
                     AddDim_MB(CInt(dX0 + xa), CInt(dY0 - t), CInt(dX0 + xb), CInt(dY0 - t), CInt(dX0), CInt(dY0 - d_t), 0)
-                    AddDim_MB(CInt(dX0), CInt(dY0 - t), CInt(dX0 + x1), CInt(dY0 - t), CInt(dX0), CInt(dY0 - ch), 0)
+                    If i = 0 Then AddDim_MB(CInt(dX0), CInt(dY0 - t), CInt(dX0 + x1), CInt(dY0 - t), CInt(dX0), CInt(dY0 - ch), 0)
 
                 End If
                 NewProject("TY2", "Data\Template.dwg")
@@ -159,7 +159,7 @@ Partial Public Class frm_MBKC
                     yb = Liv_Y.Items(i + 1).SubItems(2).Text
 
                     AddDim_MB(CInt(dX1 + ya), CInt(dY1 - t), CInt(dX1 + yb), CInt(dY1 - t), CInt(dX1), CInt(dY1 - d_t), 0)
-                    AddDim_MB(CInt(dX1), CInt(dY1 - t), CInt(dX1 + y1), CInt(dY1 - t), CInt(dX1), CInt(dY1 - ch), 0)
+                    If i = 0 Then AddDim_MB(CInt(dX1), CInt(dY1 - t), CInt(dX1 + y1), CInt(dY1 - t), CInt(dX1), CInt(dY1 - ch), 0)
 
                 End If
                 ' TY2 is passed to NewProject only in the X loop above.
