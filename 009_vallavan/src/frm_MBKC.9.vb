@@ -8,10 +8,9 @@ Partial Public Class frm_MBKC
     Public Sub vedam_vecot()
         If Liv_H.Items.Count = 0 Then Exit Sub
 
-        ' From here on, a failing statement is skipped and the next one runs. A blank or
-        ' non-numeric cell, or an empty X or Y list, leaves its variable unassigned instead of
-        ' stopping the drawing.
-        On Error Resume Next
+        ' From here on, a failing statement stops drawing and the error is shown. A blank or
+        ' non-numeric cell is reported instead of being drawn as a stale or zero value.
+        On Error GoTo loi_du_lieu
         ' Column 2 of the last row is taken as the overall extent and row 0 as the start, so rows
         ' must be ordered by that column.
         Dim DaiTong_X As Decimal = Double.Parse(Liv_X.Items(Liv_X.Items.Count - 1).SubItems.Item(2).Text.ToString)
@@ -259,7 +258,7 @@ Partial Public Class frm_MBKC
                                 ' between machines.
                                 Dim str As String = PS & "^" & PL_TRONG & "^" & PL_DAI & "^" & PHIMEP & "^" & SLPLMx & "^" & DaiPLTrongX & "^" & DaiPLDaiX & "^" & DaiPhimepX & "^" & SLPLMy & "^" & DaiPLTrongY & "^" & DaiPLDaiY & "^" & DaiPhimepY & "^" & TlThepPl & "^" & TlThepBtkc & "^" & VLx & "^" & VLy
                                 ' Every pass calls this again with the same point pt.
-                                Add_Line_Xdata_MAT_BANG_KET_CAU(0, 0, 1, 0, str, pt.X, pt.Y)
+                                If i = 0 AndAlso j = 0 AndAlso k = 0 Then Add_Line_Xdata_MAT_BANG_KET_CAU(0, 0, 1, 0, str, pt.X, pt.Y)
 
                                 ' Lengths are divided by 1000 before the call, so 30300 becomes
                                 ' 30.3. The counts PS, SLPLMx, SLPLMy and TlThepPl are passed
@@ -277,7 +276,7 @@ Partial Public Class frm_MBKC
                                 Dim Canh18 As Decimal = TlThepBtkc / 1000
                                 Dim Canh19 As Decimal = VLx / 1000
                                 Dim Canh20 As Decimal = VLy / 1000
-                                Add_PL_Xdata_KL_MBKC(0, 0, 1, 0, pt.X, pt.Y, PS, Canh2, Canh3, Canh4, SLPLMx, Canh8, Canh9, Canh10, SLPLMy, Canh14, Canh15, Canh16, TlThepPl, Canh18, Canh19, Canh20)
+                                If i = 0 AndAlso j = 0 AndAlso k = 0 Then Add_PL_Xdata_KL_MBKC(0, 0, 1, 0, pt.X, pt.Y, PS, Canh2, Canh3, Canh4, SLPLMx, Canh8, Canh9, Canh10, SLPLMy, Canh14, Canh15, Canh16, TlThepPl, Canh18, Canh19, Canh20)
 
                             End If
                         End If
@@ -285,6 +284,9 @@ Partial Public Class frm_MBKC
                 Next
             Next
         Next
+        Exit Sub
+loi_du_lieu:
+        MsgBox(Err.Description)
     End Sub
 
 End Class

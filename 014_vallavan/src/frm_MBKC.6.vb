@@ -5,10 +5,9 @@ Partial Public Class frm_MBKC
 
         If Liv_H.Items.Count = 0 Then Exit Sub
 
-        ' From here on, any statement that throws is skipped and the next one runs. A cell
-        ' that fails to convert leaves its variable at its previous value (0 for a fresh
-        ' Decimal), and drawing goes on.
-        On Error Resume Next
+        ' From here on, any statement that throws stops drawing and the error is shown. A cell
+        ' that fails to convert is reported instead of being used as a stale or zero value.
+        On Error GoTo loi_du_lieu
 
         '-------------------------------tong chiều dài trục X và trục Y , khai báo toạ độ
         Dim Xtong, Xdau, Ytong, Ydau, Htong, Hdau As Decimal
@@ -284,8 +283,10 @@ Partial Public Class frm_MBKC
                                 ' decimals in the current culture.
                                 Dim giatri As String = CStr(sotang) & "^" & CStr(Lx_tong) & "^" & CStr(Ly_tong) & "^" & CStr(bsan) & "^" & sldam_y & "^" & Lx_s & "^" & bdam_y & "^" & hdam_y & "^" & sldam_x & "^" & Ly_s & "^" & bdam_x & "^" & hdam_x & "^" & _
                                                        CStr(slcot) & "^" & CStr(Hcot) & "^" & CStr(tiet_b) & "^" & CStr(tiet_h)
-                                ' Every pass attaches another entity at pt.
-                                Add_Line_Xdata_MAT_BANG_KET_CAU(0, 0, 1, 0, giatri, pt.X, pt.Y)
+                                ' Only the first pass attaches the entity at pt.
+                                If i = 0 AndAlso j = 0 AndAlso z1 = 0 Then
+                                    Add_Line_Xdata_MAT_BANG_KET_CAU(0, 0, 1, 0, giatri, pt.X, pt.Y)
+                                End If
 
                                 Dim LXm, LYm, Bsm, LXm2, BDYm, HDYm, LYm2, BDXm, HDXm, Hcotm, TBm, THm As Decimal
                                 ' Lengths go from millimetres to metres, so 24300 becomes
@@ -307,13 +308,18 @@ Partial Public Class frm_MBKC
                                 ' Counts are passed as they are and lengths in metres, so this
                                 ' call does not take the millimetre values of the string
                                 ' above.
-                                Add_PL_Xdata_KL_MBKC(0, 0, 1, 0, pt.X, pt.Y, sotang, LXm, LYm, Bsm, sldam_y, LXm2, BDYm, HDYm, _
-                                                     sldam_x, LYm2, BDXm, HDXm, slcot, Hcotm, TBm, THm)
+                                If i = 0 AndAlso j = 0 AndAlso z1 = 0 Then
+                                    Add_PL_Xdata_KL_MBKC(0, 0, 1, 0, pt.X, pt.Y, sotang, LXm, LYm, Bsm, sldam_y, LXm2, BDYm, HDYm, _
+                                                         sldam_x, LYm2, BDXm, HDXm, slcot, Hcotm, TBm, THm)
+                                End If
                             End If
                         End If
                     End If
                 Next
             Next
         Next
+        Exit Sub
+loi_du_lieu:
+        MsgBox(Err.Description)
     End Sub
 End Class
