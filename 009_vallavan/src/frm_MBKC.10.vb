@@ -43,14 +43,14 @@ Partial Public Class frm_MBKC
         ' An empty grid returns before Excel is started or attached.
         If Data123.Rows.Count = 0 Then Return
 
-        Dim xlType As System.Type = System.Type.GetTypeFromProgID(_xlClassId, True)
+        Dim xlType As System.Type = System.Type.GetTypeFromProgID(_xlClassId, False)
         Dim app As Excel.Application = Nothing
         Try
             ' Reuses a running Excel; if none is running this throws and a new instance is
             ' created.
             app = Marshal.GetActiveObject(_xlClassId)
         Catch
-            app = Activator.CreateInstance(xlType, True)
+            If xlType IsNot Nothing Then app = Activator.CreateInstance(xlType, True)
         End Try
 
         If app Is Nothing Then

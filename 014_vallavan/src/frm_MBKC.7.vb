@@ -57,9 +57,9 @@ Partial Public Class frm_MBKC
     End Sub
     Public Sub Xuat_tl_excel()
         If Data123.Rows.Count = 0 Then Return
-        ' Passing True makes this throw when the ProgID is not registered, so the check after the
-        ' Try does not cover that case.
-        Dim xlType As Type = Type.GetTypeFromProgID(_xlClassId, True)
+        ' Passing False makes this return Nothing when the ProgID is not registered, so the check
+        ' after the Try covers that case.
+        Dim xlType As Type = Type.GetTypeFromProgID(_xlClassId, False)
         ' Dimension variables 
         Dim xlapp As Excel.Application = Nothing
         Try
@@ -68,7 +68,7 @@ Partial Public Class frm_MBKC
             xlapp = DirectCast(GetActiveObject(_xlClassId), Excel.Application)
         Catch ex As Exception
             ' Không Excel đang chạy, nên sử dụng một mới. 
-            xlapp = DirectCast(Activator.CreateInstance(xlType, True), Excel.Application)
+            If xlType IsNot Nothing Then xlapp = DirectCast(Activator.CreateInstance(xlType, True), Excel.Application)
         End Try
         If xlapp Is Nothing Then
             MessageBox.Show("Excel is not properly installed!!")
