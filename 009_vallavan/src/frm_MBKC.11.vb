@@ -86,21 +86,21 @@ dd1:
             Dim Klcot1 As Double = 0
             For Each klm_m As info_KLMBKC In list123_klmbkc
                 Dim list_col_c1 As New List(Of String)
-                ' Column formwork for one outline, taken as (columns per slab) × column perimeter
-                ' × H_cot, minus the slab thickness band. Example: Soluong_cot 4, Soluong_san 2,
-                ' H_cot 3, X 0.3, Y 0.4, H_san 0.1 gives 2×3×2×0.7 − 2×0.1×2×0.7 = 8.4 − 0.28 =
-                ' 8.12. Soluong_san must not be zero, since it is a divisor.
-                Dim kl123 = klm_m.Soluong_cot / klm_m.Soluong_san * klm_m.H_cot * 2 * (klm_m.X_cot + klm_m.Y_cot) _
-                - klm_m.Soluong_san * klm_m.H_san * 2 * (klm_m.X_cot + klm_m.Y_cot)
+                ' Column formwork for one outline, taken as (columns per slab) × (column perimeter
+                ' × H_cot, minus the slab thickness bands). Example: Soluong_cot 4, Soluong_san 2,
+                ' H_cot 3, X 0.3, Y 0.4, H_san 0.1 gives 2×(3×2×0.7 − 2×0.1×2×0.7) = 2×(4.2 − 0.28) =
+                ' 7.84. Soluong_san must not be zero, since it is a divisor.
+                Dim kl123 = klm_m.Soluong_cot / klm_m.Soluong_san * (klm_m.H_cot * 2 * (klm_m.X_cot + klm_m.Y_cot) _
+                - klm_m.Soluong_san * klm_m.H_san * 2 * (klm_m.X_cot + klm_m.Y_cot))
                 list_col_c1.Add("")
                 ' The label repeats the formula of kl123 term by term. When Count > 1 it is
                 ' wrapped as "Count*(…)". Any change to kl123 has to be made here too, or the
                 ' shown formula will no longer match its result. The number after the prefix is
                 ' the group's position, so a group has the same number in every section.
                 list_col_c1.Add("CỘT" & list123_klmbkc.IndexOf(klm_m) + 1 & ": " & If(klm_m.Count > 1, klm_m.Count & "*(", "") _
-                 & ToStr(klm_m.Soluong_cot / klm_m.Soluong_san, 2) & "*" & ToStr(klm_m.H_cot, 2) & "*" & ToStr(2, 2) & "*(" & ToStr(klm_m.X_cot, 2) _
+                 & ToStr(klm_m.Soluong_cot / klm_m.Soluong_san, 2) & "*(" & ToStr(klm_m.H_cot, 2) & "*" & ToStr(2, 2) & "*(" & ToStr(klm_m.X_cot, 2) _
                  & "+" & ToStr(klm_m.Y_cot, 2) & ")-" & ToStr(klm_m.Soluong_san, 2) & "*" & ToStr(klm_m.H_san, 2) _
-                 & "*" & ToStr(2, 2) & "*(" & ToStr(klm_m.X_cot, 2) & "+" & ToStr(klm_m.Y_cot, 2) & ")" & If(klm_m.Count > 1, ")", "") _
+                 & "*" & ToStr(2, 2) & "*(" & ToStr(klm_m.X_cot, 2) & "+" & ToStr(klm_m.Y_cot, 2) & "))" & If(klm_m.Count > 1, ")", "") _
                  & " = " & ToStr(kl123 * klm_m.Count, 2))
                 list_col_c1.Add("")
                 list_col_c1.Add("")
@@ -288,13 +288,13 @@ dd1:
                 Dim list_col_c7 As New List(Of String)
                 ' Same expression as column formwork in section 1. If one changes, the other needs
                 ' the same change to keep the two equal.
-                Dim kl123 = klm_m.Soluong_cot / klm_m.Soluong_san * klm_m.H_cot * 2 * (klm_m.X_cot + klm_m.Y_cot) _
-                - klm_m.Soluong_san * klm_m.H_san * 2 * (klm_m.X_cot + klm_m.Y_cot)
+                Dim kl123 = klm_m.Soluong_cot / klm_m.Soluong_san * (klm_m.H_cot * 2 * (klm_m.X_cot + klm_m.Y_cot) _
+                - klm_m.Soluong_san * klm_m.H_san * 2 * (klm_m.X_cot + klm_m.Y_cot))
                 list_col_c7.Add("")
                 list_col_c7.Add("CỘT" & list123_klmbkc.IndexOf(klm_m) + 1 & ": " & If(klm_m.Count > 1, klm_m.Count & "*(", "") _
-                 & ToStr(klm_m.Soluong_cot / klm_m.Soluong_san, 2) & "*" & ToStr(klm_m.H_cot, 2) & "*" & ToStr(2, 2) & "*(" & ToStr(klm_m.X_cot, 2) _
+                 & ToStr(klm_m.Soluong_cot / klm_m.Soluong_san, 2) & "*(" & ToStr(klm_m.H_cot, 2) & "*" & ToStr(2, 2) & "*(" & ToStr(klm_m.X_cot, 2) _
                  & "+" & ToStr(klm_m.Y_cot, 2) & ")-" & ToStr(klm_m.Soluong_san, 2) & "*" & ToStr(klm_m.H_san, 2) _
-                 & "*" & ToStr(2, 2) & "*(" & ToStr(klm_m.X_cot, 2) & "+" & ToStr(klm_m.Y_cot, 2) & ")" & If(klm_m.Count > 1, ")", "") _
+                 & "*" & ToStr(2, 2) & "*(" & ToStr(klm_m.X_cot, 2) & "+" & ToStr(klm_m.Y_cot, 2) & "))" & If(klm_m.Count > 1, ")", "") _
                  & " = " & ToStr(kl123 * klm_m.Count, 2))
                 list_col_c7.Add("")
                 list_col_c7.Add("")

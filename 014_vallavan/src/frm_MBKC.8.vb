@@ -79,17 +79,17 @@ Partial Public Class frm_MBKC
             ST = 0
             For Each kl In listKL_CAT
                 rowST = New List(Of String)
-                ' Column formwork per unit is the column perimeter times height, scaled by columns
-                ' per slab, minus the slab-thickness band. Example: 8 columns, 2 slabs, H_cot 3.6,
-                ' X 0.3, Y 0.4, H_san 0.12 gives 4*3.6*2*0.7 - 2*0.12*2*0.7 = 20.16 - 0.336 =
-                ' 19.824. When Soluong_san is 0, the Double division gives Infinity or NaN rather
+                ' Column formwork per unit is the column perimeter times height, minus the
+                ' slab-thickness band, all scaled by columns per slab. Example: 8 columns, 2 slabs, H_cot 3.6,
+                ' X 0.3, Y 0.4, H_san 0.12 gives 4*(3.6*2*0.7 - 2*0.12*2*0.7) = 4*(5.04 - 0.336) =
+                ' 18.816. When Soluong_san is 0, the Double division gives Infinity or NaN rather
                 ' than an exception.
-                DKS = kl.Soluong_cot / kl.Soluong_san * kl.H_cot * 2 * (kl.X_cot + kl.Y_cot) - kl.Soluong_san * kl.H_san * 2 * (kl.X_cot + kl.Y_cot)
+                DKS = kl.Soluong_cot / kl.Soluong_san * (kl.H_cot * 2 * (kl.X_cot + kl.Y_cot) - kl.Soluong_san * kl.H_san * 2 * (kl.X_cot + kl.Y_cot))
                 rowST.Add("")
                 ' This text must mirror the DKS expression term by term. When Count > 1 the whole
                 ' expression is shown as "Count*(...)", and the value after "=" is already
                 ' multiplied by Count.
-                rowST.Add("CỘT" & listKL_CAT.IndexOf(kl) + 1 & ": " & If(kl.Count > 1, kl.Count & "*(", "") & ToStr(kl.Soluong_cot / kl.Soluong_san, 2) & "*" & ToStr(kl.H_cot, 2) & "*" & ToStr(2, 2) & "*(" & ToStr(kl.X_cot, 2) & "+" & ToStr(kl.Y_cot, 2) & ")-" & ToStr(kl.Soluong_san, 2) & "*" & ToStr(kl.H_san, 2) & "*" & ToStr(2, 2) & "*(" & ToStr(kl.X_cot, 2) & "+" & ToStr(kl.Y_cot, 2) & ")" & If(kl.Count > 1, ")", "") & " = " & ToStr(DKS * kl.Count, 2))
+                rowST.Add("CỘT" & listKL_CAT.IndexOf(kl) + 1 & ": " & If(kl.Count > 1, kl.Count & "*(", "") & ToStr(kl.Soluong_cot / kl.Soluong_san, 2) & "*(" & ToStr(kl.H_cot, 2) & "*" & ToStr(2, 2) & "*(" & ToStr(kl.X_cot, 2) & "+" & ToStr(kl.Y_cot, 2) & ")-" & ToStr(kl.Soluong_san, 2) & "*" & ToStr(kl.H_san, 2) & "*" & ToStr(2, 2) & "*(" & ToStr(kl.X_cot, 2) & "+" & ToStr(kl.Y_cot, 2) & "))" & If(kl.Count > 1, ")", "") & " = " & ToStr(DKS * kl.Count, 2))
                 rowST.Add("")
                 rowST.Add("")
                 ' ST is the item total across all groups, so it must be reset to 0 before each
@@ -244,9 +244,9 @@ Partial Public Class frm_MBKC
                 rowST = New List(Of String)
                 ' Column plaster uses the same expression as column formwork (item 1); a change to
                 ' one should be made to both. DTVC is reused here only as a scratch value.
-                DTVC = kl.Soluong_cot / kl.Soluong_san * kl.H_cot * 2 * (kl.X_cot + kl.Y_cot) - kl.Soluong_san * kl.H_san * 2 * (kl.X_cot + kl.Y_cot)
+                DTVC = kl.Soluong_cot / kl.Soluong_san * (kl.H_cot * 2 * (kl.X_cot + kl.Y_cot) - kl.Soluong_san * kl.H_san * 2 * (kl.X_cot + kl.Y_cot))
                 rowST.Add("")
-                rowST.Add("CỘT" & listKL_CAT.IndexOf(kl) + 1 & ": " & If(kl.Count > 1, kl.Count & "*(", "") & ToStr(kl.Soluong_cot / kl.Soluong_san, 2) & "*" & ToStr(kl.H_cot, 2) & "*" & ToStr(2, 2) & "*(" & ToStr(kl.X_cot, 2) & "+" & ToStr(kl.Y_cot, 2) & ")-" & ToStr(kl.Soluong_san, 2) & "*" & ToStr(kl.H_san, 2) & "*" & ToStr(2, 2) & "*(" & ToStr(kl.X_cot, 2) & "+" & ToStr(kl.Y_cot, 2) & ")" & If(kl.Count > 1, ")", "") & " = " & ToStr(DTVC * kl.Count, 2))
+                rowST.Add("CỘT" & listKL_CAT.IndexOf(kl) + 1 & ": " & If(kl.Count > 1, kl.Count & "*(", "") & ToStr(kl.Soluong_cot / kl.Soluong_san, 2) & "*(" & ToStr(kl.H_cot, 2) & "*" & ToStr(2, 2) & "*(" & ToStr(kl.X_cot, 2) & "+" & ToStr(kl.Y_cot, 2) & ")-" & ToStr(kl.Soluong_san, 2) & "*" & ToStr(kl.H_san, 2) & "*" & ToStr(2, 2) & "*(" & ToStr(kl.X_cot, 2) & "+" & ToStr(kl.Y_cot, 2) & "))" & If(kl.Count > 1, ")", "") & " = " & ToStr(DTVC * kl.Count, 2))
                 rowST.Add("")
                 rowST.Add("")
                 ST += DTVC * kl.Count
