@@ -99,7 +99,9 @@ Partial Public Class frm_MBKC
         Do While If(midPoint.DistanceTo(Point3d.Origin) = 0, Tao_Thep.JigTranslation(cols, midPoint, "", str1, ""), Tao_Thep.JigTranslationWithoutBasePoint(cols, midPoint, "", str1, "")) = PromptStatus.OK
             ' Places columns at the picked point. The preview set is then rebuilt, because the old
             ' one served the jig that just finished.
-            GenerateColumns(cl, {midPoint})
+            For Each id As ObjectId In GenerateColumns(cl, {midPoint}).Values
+                If Not id.IsNull Then ids.Add(id)
+            Next
             cols = GenerateColumns1(cl)
             If cols.Count = 0 Then Exit Sub
         Loop

@@ -100,7 +100,9 @@ Partial Public Class frm_MBKC
         ' The first placement uses a base-point jig while pt is still at the origin; later ones do
         ' not. Any status other than OK, such as a cancel or keyword, ends the loop.
         Do While If(pt.DistanceTo(Point3d.Origin) = 0, Jigs.JigTranslation(ents, pt, "", keyword, ""), Jigs.JigTranslationWithoutBasePoint(ents, pt, "", keyword, "")) = PromptStatus.OK
-            ColumnInforExtensions.GenerateColumns(cl, New Point3d() {pt})
+            For Each id As ObjectId In ColumnInforExtensions.GenerateColumns(cl, New Point3d() {pt}).Values
+                If Not id.IsNull Then ids.Add(id)
+            Next
             ' Fresh preview entities are built for the next pass. An empty set ends the command.
             ents = ColumnInforExtensions.GenerateColumns1(cl)
             If ents.Count = 0 Then Return
@@ -162,13 +164,19 @@ Partial Public Class frm_MBKC
                 Next
                 ' Outlines that explode into fewer than four straight segments stay in the drawing
                 ' unconverted, because the erase at the end is skipped.
-                If lnsOfColumn.Count < 4 Then Continue For
+                If lnsOfColumn.Count < 4 Then
+                    DisposeAll(dbOfColumns)
+                    Continue For
+                End If
                 Dim pts1 As List(Of Point3d) = Mat_Bang_Cot.TimGiaoCats.ToList(Coords.Coordinates(pl))
                 ' The outline vertex nearest the insertion point is the corner where exactly two
                 ' edges must meet. Otherwise the outline is skipped.
                 Dim pto1 As Point3d = pts1.OrderBy(Function(x) pto.DistanceTo(x)).FirstOrDefault
                 Dim lns0 As List(Of Autodesk.AutoCAD.DatabaseServices.Line) = lnsOfColumn.Where(Function(x) x.StartPoint.DistanceTo(pto1) < 0.1 OrElse x.EndPoint.DistanceTo(pto1) < 0.1).ToList
-                If lns0.Count <> 2 Then Continue For
+                If lns0.Count <> 2 Then
+                    DisposeAll(dbOfColumns)
+                    Continue For
+                End If
                 Dim ln1 As Autodesk.AutoCAD.DatabaseServices.Line = lns0(0)
                 Dim ln2 As Autodesk.AutoCAD.DatabaseServices.Line = lns0(1)
                 ' ln1 is the edge reaching further left. It gives B and the offsets, and ln2 gives
@@ -228,12 +236,19 @@ Partial Public Class frm_MBKC
                             ' the rotation.
                             venga.TransformBy(Matrix3d.Displacement(Coords.Center(venga.Bounds.Value).GetVectorTo(Coords.Center(pl.Bounds.Value))))
                         End If
+                        DisposeAll(dbOfVenga)
                     End If
                 End If
+                DisposeAll(dbOfColumns)
                 pl.Erase(True)
             Next
             tr.Commit()
         End Using
         Close()
+    End Sub
+    Private Shared Sub DisposeAll(ByVal objs As DBObjectCollection)
+        For Each o As DBObject In objs
+            o.Dispose()
+        Next
     End Sub
 End Class
