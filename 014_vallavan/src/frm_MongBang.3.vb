@@ -10,8 +10,9 @@ Partial Public Class frm_MongBang
     Public Sub Ve_Mong_Bang()
         ' Each command run builds a fresh form. ShowModalDialog blocks until the dialog closes,
         ' and closing triggers the settings save.
-        Dim mg As New frm_MongBang
-        Application.ShowModalDialog(mg)
+        Using mg As New frm_MongBang
+            Application.ShowModalDialog(mg)
+        End Using
     End Sub
 
 #Region "Form_Closing"
