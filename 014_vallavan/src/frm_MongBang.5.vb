@@ -48,9 +48,9 @@ Partial Public Class frm_MongBang
                             ByVal KhoangCachY As Integer,
                             ByVal SoLuongX As Integer,
                             ByVal KhoangCachX As Integer)
-        ' A failing statement is skipped and the next one runs, so the transaction still reaches
+        ' A failing statement raises an error, so the transaction is disposed without reaching
         ' Commit.
-        On Error Resume Next
+        On Error GoTo 0
         Using adTrans As Transaction = acCurDb.TransactionManager.StartTransaction()
             Dim acBT As BlockTable
             acBT = adTrans.GetObject(acCurDb.BlockTableId, _
@@ -170,7 +170,7 @@ Partial Public Class frm_MongBang
                                    ByVal KhoangCachY As Integer,
                                    ByVal SoLuongX As Integer,
                                    ByVal KhoangCachX As Integer)
-        On Error Resume Next
+        On Error GoTo 0
         Using adTrans As Transaction = acCurDb.TransactionManager.StartTransaction()
             Dim acBT As BlockTable
             acBT = adTrans.GetObject(acCurDb.BlockTableId, _
@@ -254,11 +254,12 @@ Partial Public Class frm_MongBang
     End Sub
 
     ''' <summary>
-    ''' The form is hidden while points are picked. It is shown again only after both picks succeed.
+    ''' The form is hidden while points are picked. It is shown again once picking ends.
     ''' </summary>
     Private Sub btnPick_Click(sender As Object, e As EventArgs)
         Me.Hide()
         GetPointsFromUser()
+        Me.Show()
     End Sub
     Public Sub GetPointsFromUser()
         Dim acApp As Autodesk.AutoCAD.ApplicationServices.Document = _
@@ -274,7 +275,7 @@ Partial Public Class frm_MongBang
         AcPrP_Opt1.Message = vbLf & "Chọn điểm đầu(Pick the start point): "
         AcPrP = acApp.Editor.GetPoint(AcPrP_Opt1)
         ' Value is read before the status check. A cancelled pick exits before it is used, and the
-        ' form stays hidden.
+        ' form is not shown here.
         StartPoint = AcPrP.Value
         ' Nếu hủy thì thoát
         If AcPrP.Status = PromptStatus.Cancel Then Exit Sub
@@ -437,11 +438,15 @@ Partial Public Class frm_MongBang
     ''' </summary>
     Sub newbitmap(ByVal pic As PictureBox)
         Try
+            Dim oldG As Graphics = g
+            Dim oldBmp As Image = If(pic.Image Is bmp, bmp, Nothing)
             bmp = New Bitmap(pic.Width, pic.Height)
             g = Graphics.FromImage(bmp)
             Dim r As New Rectangle(0, 0, pic.Width, pic.Height)
             g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
             pic.Image = bmp
+            If oldG IsNot Nothing Then oldG.Dispose()
+            If oldBmp IsNot Nothing Then oldBmp.Dispose()
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
         End Try
     End Sub
