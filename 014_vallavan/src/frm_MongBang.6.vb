@@ -30,8 +30,8 @@ Partial Public Class frm_MongBang
         Dim Cao_do_cm As Decimal = 150
         ' The form is hidden so the user can pick the base point in the drawing.
         Me.Hide()
-        ' From here on, any failing statement is skipped and drawing carries on with the next one.
-        On Error Resume Next
+        ' From here on, any failing statement stops drawing and the user is warned.
+        On Error GoTo Loi_Ve_Co_Cot
         Call ChonDiemChen(Point3d.Origin, pt, {"Chọn vị trí đặt bản vẽ cổ cột"})
         ' The plan section is drawn from the origin and offset by pt, so pt is the plan's
         ' lower-left corner.
@@ -162,6 +162,10 @@ Partial Public Class frm_MongBang
         Dim R23 As Decimal = R22 * Tong_chu_vi_ngang
         Dim D3 As Decimal = Math.Round(R23 * Duong_Kinh_Ch * (DK_Thep_Dai ^ 2), 2)
         Call Add_TK_Type13_Ex_MD(Xts, Yts - 90, 2, Dai_CM_Ct, Rong_CM_Ct, DK_Thep_Cai, DK_Thep_Dai, Tong_So_Luong_Thep_dai, So_luong_dam)
+        Exit Sub
+Loi_Ve_Co_Cot:
+        MsgBox("Không thể vẽ cổ cột: " & Err.Description, MsgBoxStyle.Exclamation)
+        Me.Show()
     End Sub
 
     Private Sub GroupBox10_Enter(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles GroupBox10.Enter
