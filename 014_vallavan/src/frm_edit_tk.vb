@@ -230,7 +230,7 @@ Public Class frm_edit_tk
         ' Checks run in this order. The first failure shows a message, focuses the box and exits,
         ' so the dialog stays open.
         Select Case SYS_DK
-            Case Is > 40
+            Case Is < 1, Is > 40
                 MsgBox("Đường kính không đúng!", MsgBoxStyle.Critical, "Lỗi:")
                 txtDK.Focus()
                 Exit Sub

@@ -76,4 +76,23 @@ Public Class SteelSummaryTests
         Dim att = Atts(mark)
         Assert.Equal({"2700", "3000", "12", "36", "31.96"}, {"L2", "DAI", "SLA", "DT", "TL"}.Select(Function(t) att(t)))
     End Sub
+
+    ' EDD_SXCAD with the diameter box emptied says the diameter is wrong and keeps the mark as it was.
+    <Fact>
+    Public Sub EDD_refuses_an_empty_diameter()
+        Khoi_Tao_sxcad()
+        Draw("insert TH.6 0,0 SH=1 DK=12 L1=300 L2=2000 SL1=4 SLA=8 DAI=2300 DT=18.4 TL=16.34")
+        Dim said As New List(Of String)
+        Ui.OnShown(Of frm_edit_tk)(
+            Sub(f)
+                Ctl(f, "txtDK").Text = ""
+                Ui.Answer("OK", said)
+                CType(Ctl(f, "btn_DongY"), Windows.Forms.Button).PerformClick()
+                f.Close()
+            End Sub)
+        Host.AddAnswers({"all"})
+        Call New clsThongKe().Hieu_Chinh_Thong_Ke()
+        Assert.Equal({"Đường kính không đúng!"}, said)
+        Assert.Equal("12", Atts(Ents(Of BlockReference)().Single())("DK"))
+    End Sub
 End Class
