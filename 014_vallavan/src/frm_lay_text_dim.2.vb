@@ -310,6 +310,9 @@ Partial Public Class frm_lay_text_dim
                     ' Purge removes from idsCol every id that is still referenced, for example by
                     ' dimensions of other types left on the old style.
                     acCurDb.Purge(idsCol)
+                    If idsCol.Contains(acDimsRec.ObjectId) Then
+                        acDimsRec.Erase()
+                    End If
                     acTran.Commit()
                 End Using
                 acDoc.Editor.Regen()
