@@ -337,9 +337,9 @@ Public Class frm_main_so_TTBVv
                         ' dBtexts_DR. If both sample texts share one layer, every text lands in
                         ' DBTexts_STT and the table has no rows.
                         If dText IsNot Nothing AndAlso dText.Layer = layerSTT Then
-                            DBTexts_STT.Add(dText)
+                            DBTexts_STT.Add(New DBText With {.TextString = dText.TextString, .Position = dText.Position})
                         Else
-                            dBtexts_DR.Add(dText)
+                            dBtexts_DR.Add(New DBText With {.TextString = dText.TextString, .Position = dText.Position})
                         End If
                     Next
 
@@ -404,6 +404,11 @@ Public Class frm_main_so_TTBVv
                         listAtt.Add(attRef.Tag)
                     Next
 
+                    If listAtt.Count = 0 Then
+                        MsgBox("Không tìm thấy text ATT trong block đã chọn!")
+                        Exit Sub
+                    End If
+
                     'chon block va text
                     Dim fChonText As New frm_block_khung_ten()
                     fChonText.isChangeSBV = False
@@ -417,12 +422,14 @@ Public Class frm_main_so_TTBVv
                     fChonText.cbxAttTBV.SelectedIndex = 0
 
                     If fChonText.ShowDialog() <> Windows.Forms.DialogResult.OK Then
+                        fChonText.Dispose()
                         Exit Sub
                     End If
 
                     'chon xong add vao dBtexts_DR va DBTexts_STT
                     Dim _STT As String = fChonText.cbxAttTBV.SelectedItem
                     Dim _DR As String = fChonText.cbxAttSBV.SelectedItem
+                    fChonText.Dispose()
 
                     'blockRefs sort
                     Dim _rdLeftToRight As Boolean = rdLeftToRight.Checked
@@ -480,7 +487,7 @@ Public Class frm_main_so_TTBVv
                 AddLine_STT(pntx_tk, pnty_tk - (i + 1) * SYS_Row_Heigth, pntx_tk + 120, pnty_tk - (i + 1) * SYS_Row_Heigth, SYS_Line_Layer)
 
                 'them ndung
-                AddRow(pntx_tk, pnty_tk - (i + 1) * SYS_Row_Heigth, i + 1, DBTexts_STT(i).TextString, dBtexts_DR(i).TextString)
+                AddRow(pntx_tk, pnty_tk - (i + 1) * SYS_Row_Heigth, i + 1, If(i < DBTexts_STT.Count, DBTexts_STT(i).TextString, ""), dBtexts_DR(i).TextString)
             Next
             ' This closes the bottom of the last row.
             AddLine_STT(pntx_tk, pnty_tk - (dBtexts_DR.Count + 1) * SYS_Row_Heigth, pntx_tk + 120, pnty_tk - (dBtexts_DR.Count + 1) * SYS_Row_Heigth, SYS_Line_Layer)
