@@ -22,6 +22,7 @@ Public Class frm_stt_coc
         ' A modeless form's handler runs outside a command, so the document is locked before
         ' anything is drawn.
         Using doc.LockDocument
+        Using trOuter As Transaction = db.TransactionManager.StartTransaction()
 
             ' Non-numeric or empty text makes CDbl throw before any prompt appears.
             Dim txtSize As Double = CDbl(txtHeight.Text)
@@ -243,7 +244,10 @@ Public Class frm_stt_coc
             Dim ppo As PromptPointResult
             ppo = ed.GetPoint(vbLf & "Chọn điểm đặt bảng thống kê cọc:")
             ' Cancelling here keeps the labels already written but draws no table.
-            If Not ppo.Status = PromptStatus.OK Then Exit Sub
+            If Not ppo.Status = PromptStatus.OK Then
+                trOuter.Commit()
+                Exit Sub
+            End If
 
             Dim ptBanVe As Point3d = ppo.Value
             Dim delf_X As Double = ptBanVe.X
@@ -266,7 +270,8 @@ Public Class frm_stt_coc
             Next
             AddLine_stt_coc(delf_X, delf_Y - SYS_Row_Heigth * (lstDataCoc.Count + 1) * SYS_Scale, delf_X + 70 * SYS_Scale, delf_Y - SYS_Row_Heigth * (lstDataCoc.Count + 1) * SYS_Scale, SYS_Line_Layer)
 
-
+            trOuter.Commit()
+        End Using
         End Using
 
 

@@ -64,6 +64,7 @@ Public Class frm_stt_coc
 
         'LOCK HỆ THỐNG
         Using lock As DocumentLock = doc.LockDocument()
+        Using trOuter As Transaction = db.TransactionManager.StartTransaction()
 
             'GAN CÁC BIẾN
             Dim textHeight As Double = sys_STT_COC.txtHeight
@@ -309,7 +310,7 @@ Ve_Bang_Thong_Ke:
             'ĐIỂM ĐẶT BẢNG THỐNG KÊ TỌA ĐỘ
             Dim pto As PromptPointResult = ed.GetPoint(vbLf & "Chọn điểm đặt bảng thống kê cọc:")
             ' Cancelling here leaves the labels already drawn in place without a table.
-            If pto.Status <> PromptStatus.OK Then Exit Sub
+            If pto.Status <> PromptStatus.OK Then trOuter.Commit() : Exit Sub
             Dim punto2 As Point3d = pto.Value()
             Dim punto3x As Double = punto2.X
             Dim punto3y As Double = punto2.Y
@@ -338,6 +339,8 @@ Ve_Bang_Thong_Ke:
             Next
             'Tạo dong cuoi
             AddLine_stt_coc(punto3x, punto3y - SYS_Row_Heigth * (listSP.Count + 1) * SYS_Scale, punto3x + 70.0 * SYS_Scale, punto3y - SYS_Row_Heigth * (listSP.Count + 1) * SYS_Scale, SYS_Line_Layer)
+            trOuter.Commit()
+        End Using
         End Using
     End Sub
 
