@@ -12,8 +12,9 @@ Imports Autodesk.AutoCAD.Windows
 Public Class frm_test_PL
     <CommandMethod("PLL")> _
     Public Sub frm_test_pl()
-        Dim frm As New frm_test_PL
-        Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(frm)
+        Using frm As New frm_test_PL
+            Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(frm)
+        End Using
     End Sub
 
     Private Sub btn_ve_PLL_Click(sender As Object, e As EventArgs) Handles btn_ve_PLL.Click
