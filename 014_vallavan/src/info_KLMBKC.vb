@@ -60,16 +60,22 @@ Public Class info_KLMBKC
                 Double.TryParse(Values(7).Value.ToString(), B_dam_y)
                 Double.TryParse(Values(8).Value.ToString(), H_dam_y)
 
+                If Values.Length > 12 Then
                 Double.TryParse(Values(9).Value.ToString(), sl_dam_x)
                 Double.TryParse(Values(10).Value.ToString(), L_dam_x)
                 Double.TryParse(Values(11).Value.ToString(), B_dam_x)
                 Double.TryParse(Values(12).Value.ToString(), H_dam_x)
+                End If
 
+                If Values.Length > 14 Then
                 Double.TryParse(Values(13).Value.ToString(), Soluong_cot)
                 Double.TryParse(Values(14).Value.ToString(), H_cot)
+                End If
 
+                If Values.Length > 16 Then
                 Double.TryParse(Values(15).Value.ToString(), X_cot)
                 Double.TryParse(Values(16).Value.ToString(), Y_cot)
+                End If
 
             End If
         End If

@@ -50,15 +50,21 @@ Public Class info_KLMBKC
                 Double.TryParse(values(7).Value.ToString(), B_dam_y)
                 Double.TryParse(values(8).Value.ToString(), H_dam_y)
 
+                If values.Length > 12 Then
                 Double.TryParse(values(9).Value.ToString(), sl_dam_x)
                 Double.TryParse(values(10).Value.ToString(), L_dam_x)
                 Double.TryParse(values(11).Value.ToString(), B_dam_x)
                 Double.TryParse(values(12).Value.ToString(), H_dam_x)
+                End If
 
+                If values.Length > 14 Then
                 Double.TryParse(values(13).Value.ToString(), Soluong_cot)
                 Double.TryParse(values(14).Value.ToString(), H_cot)
+                End If
+                If values.Length > 16 Then
                 Double.TryParse(values(15).Value.ToString(), X_cot)
                 Double.TryParse(values(16).Value.ToString(), Y_cot)
+                End If
 
 
             End If
