@@ -96,7 +96,7 @@ Module Maths
     Function CFloat(ByVal obj As Object, ByVal def As Single) As Single
         Dim tmp As Single = def
         Try
-            Single.TryParse(obj.ToString, tmp)
+            If Not Single.TryParse(obj.ToString, tmp) Then tmp = def
         Catch
 
         End Try
@@ -110,7 +110,7 @@ Module Maths
         End If
         Dim tmp As Double = def
         Try
-            Double.TryParse(obj.ToString, tmp)
+            If Not Double.TryParse(obj.ToString, tmp) Then tmp = def
         Catch
 
         End Try
@@ -119,7 +119,7 @@ Module Maths
 
     Function [CInt](str As String, def As Integer) As Integer
         Dim ret As Integer = def
-        Integer.TryParse(str, ret)
+        If Not Integer.TryParse(str, ret) Then ret = def
         Return ret
     End Function
     Function Princ(ByVal obj As Object) As String
@@ -146,6 +146,7 @@ Module Maths
     End Sub
     Function GetDecimal(ByVal number As String) As Integer
         ' Counts the characters after the first dot, so "12.345" gives 3.
+        If number.IndexOf(".") < 0 Then Return 0
         Return number.Substring(number.IndexOf(".") + 1).Length
     End Function
     Function Round(ByVal d As Double, ByVal percent As Double) As Double

@@ -372,7 +372,7 @@ Module mdl_MatBangLuoi
         Dim result As Double = def
         ' A null input throws inside the Try and returns def.
         Try
-            Double.TryParse(obj.ToString, result)
+            If Not Double.TryParse(obj.ToString, result) Then result = def
         Catch
         End Try
         Return result

@@ -109,7 +109,7 @@ Module Maths
         If obj Is Nothing Then Return def
 
         Try
-            Single.TryParse(obj.ToString, k)
+            If Not Single.TryParse(obj.ToString, k) Then k = def
         Catch
         End Try
 
@@ -119,7 +119,7 @@ Module Maths
         If obj Is Nothing Then Return def
         Try
             Dim k As Double = def
-            Double.TryParse(obj.ToString, k)
+            If Not Double.TryParse(obj.ToString, k) Then k = def
             Return k
         Catch
             Return def
@@ -130,7 +130,7 @@ Module Maths
         Dim k As Double = def
         Try
 
-            Double.TryParse(obj.ToString, k)
+            If Not Double.TryParse(obj.ToString, k) Then k = def
 
         Catch
         End Try
@@ -139,12 +139,12 @@ Module Maths
 
     Public Function [CInt](ByVal str As Object, Optional def As Integer = 0) As Integer
         Dim k As Integer = def
-        Integer.TryParse(str.ToString, k)
+        If Not Integer.TryParse(str.ToString, k) Then k = def
         Return k
     End Function
     Public Function ToInt(ByVal str As String, Optional def As Integer = 0) As Integer
         Dim k As Integer = def
-        Integer.TryParse(str, k)
+        If Not Integer.TryParse(str, k) Then k = def
         Return k
     End Function
 
@@ -171,7 +171,9 @@ Module Maths
         list(indexB) = tmp
     End Sub
     Public Function GetDecimal(ByVal number As String) As Integer
-        Return number.Substring(number.IndexOf(".") + 1).Length
+        Dim i As Integer = number.IndexOf(".")
+        If i < 0 Then Return 0
+        Return number.Substring(i + 1).Length
     End Function
     Public Function Round(d As Double, percent As Double) As Double
         ' A step of zero leaves the value unrounded.

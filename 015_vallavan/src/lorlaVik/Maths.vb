@@ -148,7 +148,7 @@ Module Maths
             Return def
         End If
         Try
-            Single.TryParse(obj.ToString(), b)
+            If Not Single.TryParse(obj.ToString(), b) Then b = def
         Catch
         End Try
         Return b
@@ -160,7 +160,7 @@ Module Maths
         End If
         Try
             Dim b As Double = def
-            Double.TryParse(obj.ToString(), b)
+            If Not Double.TryParse(obj.ToString(), b) Then b = def
             Return b
         Catch
         End Try
@@ -173,7 +173,7 @@ Module Maths
         End If
         Dim b As Double = def
         Try
-            Double.TryParse(obj.ToString(), b)
+            If Not Double.TryParse(obj.ToString(), b) Then b = def
         Catch
         End Try
         Return b
@@ -186,13 +186,13 @@ Module Maths
     ''' </summary>
     Public Function [CInt](ByVal str As Object, Optional def As Integer = 0) As Integer
         Dim value As Integer = def
-        Integer.TryParse(str.ToString(), value)
+        If Not Integer.TryParse(str.ToString(), value) Then value = def
         Return value
     End Function
 
     Public Function ToInt(ByVal str As String, Optional def As Integer = 0) As Integer
         Dim value As Integer = def
-        Integer.TryParse(str, value)
+        If Not Integer.TryParse(str, value) Then value = def
         Return value
     End Function
 
@@ -228,6 +228,7 @@ Module Maths
 
     Public Function GetDecimal(ByVal number As String) As Integer
         ' Counts the characters after the first ".", e.g. "12.345" gives 3.
+        If number.IndexOf(".") < 0 Then Return 0
         Return number.Substring(number.IndexOf(".") + 1).Length
     End Function
 

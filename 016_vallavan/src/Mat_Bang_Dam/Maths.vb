@@ -319,6 +319,7 @@ Public Module Maths
     <System.Runtime.CompilerServices.Extension>
     Public Function GetDecimal(number As String) As Integer
         ' Counts everything after the first ".", trailing zeros included, so "1.250" gives 3.
+        If number.IndexOf(".") < 0 Then Return 0
         Return number.Substring(number.IndexOf(".") + 1).Length
     End Function
 

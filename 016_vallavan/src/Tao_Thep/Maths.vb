@@ -96,7 +96,7 @@ Module Maths
         Dim value As Single
         value = def
         Try
-            Single.TryParse(obj.ToString, value)
+            If Not Single.TryParse(obj.ToString, value) Then value = def
         Catch
         End Try
         Return value
@@ -106,7 +106,7 @@ Module Maths
         If obj Is Nothing Then Return def
         Dim value As Double = def
         Try
-            Double.TryParse(obj.ToString, value)
+            If Not Double.TryParse(obj.ToString, value) Then value = def
         Catch
         End Try
         Return value
@@ -115,7 +115,7 @@ Module Maths
     Function ToDouble(ByVal obj As String, Optional def As Double = 0) As Double
         Dim value As Double = def
         Try
-            Double.TryParse(obj.ToString, value)
+            If Not Double.TryParse(obj.ToString, value) Then value = def
         Catch
         End Try
         Return value
@@ -127,12 +127,12 @@ Module Maths
     ''' </summary>
     Function [CInt](str As Object, Optional def As Integer = 0) As Integer
         Dim result As Integer = def
-        Integer.TryParse(str.ToString, result)
+        If Not Integer.TryParse(str.ToString, result) Then result = def
         Return result
     End Function
     Function ToInt(str As String, Optional def As Integer = 0) As Integer
         Dim result As Integer = def
-        Integer.TryParse(str, result)
+        If Not Integer.TryParse(str, result) Then result = def
         Return result
     End Function
 

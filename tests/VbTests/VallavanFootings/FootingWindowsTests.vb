@@ -257,6 +257,23 @@ Public Class FootingWindowsTests
         Call New Ve_Mong_bang_CAD().Ve_Mot_MongBang()
     End Sub
 
+    ' The strip footing window's left overhang box left empty: the footing takes the window's 700.
+    <Fact>
+    Public Sub VMB_empty_overhang_takes_its_default()
+        Dim window As Mong_bang_new = Nothing
+        Ui.OnShown(Of Mong_bang_new)(
+            Sub(f)
+                window = f
+                Fill(f, "txt_Trai", "")
+                Ui.OnShown(Of Active_main)(Sub(a) a.Close())
+                CType(Ctl(f, "btnVe"), Windows.Forms.Button).PerformClick()
+                If f.Visible Then f.Close()
+            End Sub)
+        Call New Mong_bang_new().Ve_Mong_Bang1()
+        window.Dispose()
+        Assert.Equal(700.0, mdl_MongBangNew.MBNew.MepTrai)
+    End Sub
+
     ' VMB_VALLAVAN: the strip footing window takes its axes from points picked in the drawing, and
     ' the footing's long section runs over the spans between the axes plus the two overhangs.
     <Fact>
