@@ -9,10 +9,9 @@ Partial Public Class main_Vach_Be
     Inherits System.Windows.Forms.Form
 
     Sub VE_VACH_BE()
-        ' A statement that throws is skipped and the next one runs. A field that fails CDec leaves
-        ' its variable at 0, a failed division leaves its target unchanged, and a failed drawing
-        ' call leaves that item out with no message.
-        On Error Resume Next
+        ' A statement that throws stops the drawing: the error is shown, the form comes back, and
+        ' anything already drawn stays.
+        On Error GoTo LOI
         Me.Hide()
         ChonDiemChen(Point3d.Origin, pt, "Chọn vị trí đặt...")
         ' Both statements after Then belong to the single-line If. When SYS_GET_OUT2 is set after
@@ -118,8 +117,8 @@ Partial Public Class main_Vach_Be
             ' This is the number of spaces, not bars, and Math.Round on a Decimal rounds halves to
             ' even. E.g. CAO_DO_SAN 3000 at spacing 220 gives 13.64 → 14 spaces, and the next line
             ' respreads them to 214.29 each so the last dot lands exactly on the top slab's
-            ' underside. If this rounds to 0, the division below throws and is skipped, and
-            ' VUNG_HATCH_DM stays 0.
+            ' underside. If this rounds to 0, the division below throws and drawing stops with
+            ' a message.
             Dim KHOANG_CACH_THEO_TL As Decimal = Round(CAO_DO_SAN / KC, 0)
             Dim VUNG_HATCH_DM As Decimal = CAO_DO_SAN / KHOANG_CACH_THEO_TL * TY_LE_HINH_VE
             Dim X_DUONG_MOC As Decimal = 15 * TY_LE_HINH_VE
@@ -595,5 +594,9 @@ Partial Public Class main_Vach_Be
             Dim SOBANG_THEP_VONG_516 As Decimal = Round(Round(CHIEU_DAI / KHOANG_CACH_THEP4, 0) + 1, 0)
             Add_TK_Type_39(TD_X, TD_Y - 90 * 6, 7, CHIEU_DAI_VONG_516, BUOC_THEP_VONG_516, CHIEU_RONG_VONG_THEP07, DUONG_KINH_VONG_THEP7, SOBANG_THEP_VONG_516, SO_NGAN)
         End If
+        Exit Sub
+LOI:
+        MsgBox(Err.Description)
+        Me.Show()
     End Sub
 End Class

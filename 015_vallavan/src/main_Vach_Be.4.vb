@@ -4,9 +4,9 @@ Partial Class main_Vach_Be
     Inherits Form
 
     Sub VE_VACH_BE()
-        ' With this on, any failing step is skipped and drawing goes on. A box whose text CDec
-        ' cannot convert leaves its variable at 0, and every value built from it uses that 0.
-        On Error Resume Next
+        ' A failing step stops the drawing: the error is shown, the form comes back, and anything
+        ' already drawn stays.
+        On Error GoTo LOI
         Me.Hide()
         ' The form is hidden for the point pick. When SYS_GET_OUT2 is set afterwards, the form
         ' returns and nothing is drawn.
@@ -187,7 +187,7 @@ Partial Class main_Vach_Be
             Dim FA_V As Decimal = CDec(cob_FA2_V_a.Text)
             ' Math.Round on a Decimal rounds halves to even, so CDD_V 3000 at spacing 240 gives
             ' 12.5, which becomes 12 intervals. If the quotient rounds to 0, the division in the
-            ' next step fails and KhoangCachJ stays 0.
+            ' next step fails and drawing stops with a message.
             Dim quoteo As Decimal = Math.Round(CDD_V / FA_V, 0)
             ' The spacing is spread so that whole intervals fill CDD_V exactly. For example, 3000
             ' at 180 gives 16.67, rounded to 17 intervals of 176.47, then scaled.
@@ -746,6 +746,10 @@ Partial Class main_Vach_Be
                 Add_TK_Type_39(Sx, Sy - 540, 7, GocMinH2, GocL4, GocMaxH2, GocL3, GocN2, SL_V)
             End If
         End If
+        Exit Sub
+LOI:
+        MsgBox(Err.Description)
+        Me.Show()
     End Sub
 
 End Class

@@ -36,6 +36,19 @@ Public Class TankDrawingTests
         Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString.StartsWith("VÁCH VB1"))
     End Sub
 
+    ' VVB_SXCAD with the wall height box left empty: no section of height 0, the error is shown.
+    <Fact>
+    Public Sub VVB_reports_an_empty_size_box()
+        Dim said As New List(Of String)
+        Host.AddAnswers({"1000,0"})
+        Ui.Answer("OK", said)
+        Using f As New main_Vach_Be
+            f.txt_CDD_V.Text = ""
+            f.VE_VACH_BE()
+        End Using
+        Assert.Single(said)
+    End Sub
+
     ' The 3D tank window's "Vẽ vách" (VeVachBe_3D after its licence check): a middle wall of 200
     ' gets its two faces 200 apart in the middle of 2 x 700 of slab, and its bar list.
     <Fact>
