@@ -355,6 +355,7 @@ Public Class main_detail
 
         ' On cancel or an empty selection, nothing is written to txtL1.
         If curvesSelectionPromptResult.Status <> PromptStatus.OK Then
+            Show()
             Return
         End If
 
@@ -608,6 +609,9 @@ Public Class main_detail
         ' The insertion point is asked only after the transaction closes, and it is stored in the
         ' shared pt.
         ChonDiemChen(Point3d.Origin, pt, "Chọn điểm đặt")
+        If SYS_GET_OUT2 = True Then
+            Exit Sub
+        End If
         '' đặt chữ
         If thong_ke_num_dt > 0 Then
             ' n is Decimal but is used as an array index and for row offsets.
@@ -646,7 +650,9 @@ Public Class main_detail
                 ' for every row.
                 NewProject("TIEUDE.BTKD", "Data\Template.dwg")
 
-                Insert_Block1(-150, 440, "TIEUDE.BTKD", pt1, pt3)
+                If n = 1 Then
+                    Insert_Block1(-150, 440, "TIEUDE.BTKD", pt1, pt3)
+                End If
                 ' Vertical cell borders at fixed X offsets from the pick point form the schedule
                 ' columns. Column widths change only if every offset and the row helpers agree.
                 Addline1(-150, 90, -150, 0, "LA.BT", pt1, pt2)
@@ -881,6 +887,9 @@ Public Class main_detail
             Next
         End Using
         ChonDiemChen(Point3d.Origin, pt, "Chọn điểm đặt")
+        If SYS_GET_OUT2 = True Then
+            Exit Sub
+        End If
         '' đặt chữ
         If thong_ke_num_dt > 0 Then
             For n As Decimal = 1 To thong_ke_num_dt
@@ -914,7 +923,9 @@ Public Class main_detail
 
                 NewProject("TIEUDE.BTKD", "Data\Template.dwg")
 
-                Insert_Block1(-150, 440, "TIEUDE.BTKD", pt1, pt3)
+                If n = 1 Then
+                    Insert_Block1(-150, 440, "TIEUDE.BTKD", pt1, pt3)
+                End If
                 Addline1(-150, 90, -150, 0, "LA.BT", pt1, pt2)
                 Addline1(0, 90, 0, 0, "LA.BT", pt1, pt2)
                 Addline1(100, 90, 100, 0, "LA.BT", pt1, pt2)
@@ -1085,7 +1096,7 @@ Public Class main_detail
     ''' </summary>
     Dim initialSize As Size
     Private Sub pic_vallaVan_MouseEnter(sender As Object, e As EventArgs) Handles pic_vallaVan.MouseEnter
-        initialSize = Pic_facebook.Size
+        initialSize = pic_vallaVan.Size
         ' The Double increments are converted to Integer with rounding to even. 75×81 grows by 8×8
         ' to 83×89.
         pic_vallaVan.Size += New Size(pic_vallaVan.Width * 0.1, pic_vallaVan.Height * 0.1)  ' tăng 10%

@@ -281,7 +281,7 @@ Public Class main_detail
                                                                New TypedValue(-4, "OR>")
                                                            })
         Dim result As PromptSelectionResult = ed.GetSelection(filter)
-        If result.Status <> PromptStatus.OK Then Exit Sub
+        If result.Status <> PromptStatus.OK Then Me.Show() : Exit Sub
         Using tr As Transaction = db.TransactionManager.StartTransaction()
             ' This projection is lazy. The DirectCast and the length calls only run when ToLookup
             ' enumerates it on the next line, so both must stay inside this Using block while the
@@ -475,6 +475,7 @@ Public Class main_detail
             Next
         End Using
         Call ChonDiemChen(Point3d.Origin, pt, New String() {"Chọn điểm đặt"})
+        If SYS_GET_OUT2 Then Exit Sub
         If Thong_Ke_Num_dt > 0 Then
             For i = 1 To Thong_Ke_Num_dt
                 ' The fields are unpacked in storage order. Thep_dai_1 holds the value read from
@@ -497,7 +498,7 @@ Public Class main_detail
                 Dim pt_1_y As Decimal = pt.Y - CInt(i * 90)
                 Dim pt_TT_X As Decimal = pt.X
                 Dim pt_TT_Y As Decimal = pt.Y - 90
-                Insert_Block1(-150, 440, "TIEUDE.BTKD", pt_TT_X, pt_TT_Y)
+                If i = 1 Then Insert_Block1(-150, 440, "TIEUDE.BTKD", pt_TT_X, pt_TT_Y)
                 ' These x offsets from pt.X mark the column borders of one row: -150, 0, 100, 705,
                 ' 830, 1050, 1175, 1300, 1520 and 1740. The Add_TK_* call for the row is given the
                 ' same origin.
@@ -720,6 +721,7 @@ Public Class main_detail
             Next
         End Using
         Call ChonDiemChen(Point3d.Origin, pt, New String() {"Chọn điểm đặt"})
+        If SYS_GET_OUT2 Then Exit Sub
         If Thong_Ke_Num_dt > 0 Then
             For i = 1 To Thong_Ke_Num_dt
                 Dim UserThep() As Decimal = New Decimal() {Thong_Ke_List_dt(i).Dai_Thep1, Thong_Ke_List_dt(i).Dai_Thep2, Thong_Ke_List_dt(i).Dai_Thep3, Thong_Ke_List_dt(i).SH_Thep, Thong_Ke_List_dt(i).SL_Thep, Thong_Ke_List_dt(i).DK_Thep, Thong_Ke_List_dt(i).Loai_Thep, Thong_Ke_List_dt(i).SoLuong_DT}
@@ -736,7 +738,7 @@ Public Class main_detail
                 Dim pt_1_y As Decimal = pt.Y - CInt(i * 90)
                 Dim pt_TT_X As Decimal = pt.X
                 Dim pt_TT_Y As Decimal = pt.Y - 90
-                Insert_Block1(-150, 440, "TIEUDE.BTKD", pt_TT_X, pt_TT_Y)
+                If i = 1 Then Insert_Block1(-150, 440, "TIEUDE.BTKD", pt_TT_X, pt_TT_Y)
                 Addline1(-150, 90, -150, 0, LA_BT, pt_1_x, pt_1_y)
                 Addline1(0, 90, 0, 0, LA_BT, pt_1_x, pt_1_y)
                 Addline1(100, 90, 100, 0, LA_BT, pt_1_x, pt_1_y)
@@ -899,7 +901,7 @@ Public Class main_detail
     Private Sub pic_vallaVan_MouseEnter(sender As Object, e As EventArgs) Handles pic_vallaVan.MouseEnter
         ' The designer gives all four pictures the same 75 × 81 size, so the single stored
         ' initialSize serves each of them on MouseLeave.
-        initialSize = Pic_facebook.Size
+        initialSize = pic_vallaVan.Size
         ' The size grows by 10%, and each factor is rounded half to even into the Integer Size.
         ' For example, 75 × 81 becomes 75 + 8 by 81 + 8, which is 83 × 89.
         pic_vallaVan.Size += New Size(pic_vallaVan.Width * 0.1, pic_vallaVan.Height * 0.1)

@@ -167,6 +167,18 @@ Public Class BeamJobsTests
         End With
     End Sub
 
+    ' A schedule whose insertion point is cancelled is not drawn.
+    <Fact>
+    Public Sub Rebar_schedule_is_not_drawn_when_its_point_is_cancelled()
+        Setup()
+        Dim f As New main_detail
+        f.txtL1.Text = "2400"
+        Host.AddAnswers({"100,100", "all", "esc"})
+        f.DATA_DETAIL()
+        f.THONGKE_DETAIL_THEP()
+        Assert.DoesNotContain(Ents(Of BlockReference)(), Function(b) b.Name.StartsWith("TH.") OrElse b.Name = "TIEUDE.BTKD")
+    End Sub
+
     ' VD1 colours the selection green.
     <Fact>
     Public Sub Selection_is_coloured_green()
