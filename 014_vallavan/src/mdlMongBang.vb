@@ -359,8 +359,8 @@ Partial Public Class frm_MongBang
                 cc.SetDatabaseDefaults()
                 Dim my_center As New Point3d(x1, y1, 0)
                 cc.Center = my_center
-                ' The API rejects a radius of zero or less. The empty Catch then drops the circle
-                ' without any message.
+                ' The API rejects a radius of zero or less. The Catch then writes the message and
+                ' no circle is added.
                 cc.Radius = BanKinh
                 cc.Layer = LayerStyle
                 btr.AppendEntity(cc)
@@ -368,7 +368,7 @@ Partial Public Class frm_MongBang
                 tr.Commit()
             End Using
         Catch ex As Exception
-
+            EDs.WriteLine("AddCircle: " & ex.Message, "")
         End Try
 
     End Sub
@@ -394,7 +394,7 @@ Partial Public Class frm_MongBang
                 tr.Commit()
             End Using
         Catch ex As Exception
-
+            EDs.WriteLine("Duong_Tron: " & ex.Message, "")
         End Try
 
     End Sub
