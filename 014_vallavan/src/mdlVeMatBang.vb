@@ -216,7 +216,6 @@ Module mdlVeMatBang
         End Using
     End Sub
     Public Sub AddPolyline4(ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer, ByVal x3 As Integer, ByVal y3 As Integer, ByVal x4 As Integer, ByVal y4 As Integer, ByVal lays As String, ByVal daypoly As Integer)
-        On Error Resume Next
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
         Dim db As Database = doc.Database
         Using Trans As Transaction = db.TransactionManager.StartTransaction
@@ -241,7 +240,6 @@ Module mdlVeMatBang
         End Using
     End Sub
     Public Sub AddlineCL(ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer, ByVal lays As String, ByVal Color As Integer)
-        On Error Resume Next
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
         Dim db As Database = doc.Database
         Using Trans As Transaction = db.TransactionManager.StartTransaction
