@@ -10,9 +10,9 @@ Module mdl_Edit_Layer
     ''' </summary>
     Public DUONG_DAN_REGEDIT As String = "HKEY_CURRENT_USER\Software\WjnRAR"
     Sub LayerRename(ByVal OldName As String, ByVal NewName As String)
-        ' Any error is ignored and the following steps still run, so the transaction is committed
-        ' even if the rename failed.
-        On Error Resume Next
+        ' Any error disposes the transaction without committing it and is passed on to the
+        ' caller, so a failed rename changes nothing.
+        On Error GoTo RenameFailed
         Dim dwg As Document = Core.Application.DocumentManager.MdiActiveDocument
         Dim acLayerTbl As LayerTable
         Dim acLayerTblRec As LayerTableRecord
@@ -35,6 +35,10 @@ Module mdl_Edit_Layer
         acTrans.Commit()
         acTrans.Dispose()
         acCurDb.Dispose()
+        Exit Sub
+RenameFailed:
+        If acTrans IsNot Nothing Then acTrans.Dispose()
+        Throw Err.GetException()
     End Sub
 
     ''' <summary>
