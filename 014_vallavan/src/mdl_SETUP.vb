@@ -17,7 +17,7 @@ Module mdl_SETUP
     ''' </summary>
     Public Function CheckRegistryValueIsEmpty(ByVal registryKeyPath As String, ByVal registryValueName As String) As Boolean
 
-        Dim registryKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(registryKeyPath)
+        Using registryKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(registryKeyPath)
 
         If registryKey IsNot Nothing Then
             Dim registryValueData As Object = registryKey.GetValue(registryValueName)
@@ -28,6 +28,7 @@ Module mdl_SETUP
                 Return True
             End If
         End If
+        End Using
 
         Return False
     End Function
