@@ -11,7 +11,7 @@ Module mdl_command_khung
     ''' acedCmd runs the buffered command synchronously. It is bound by its exported name, using
     ''' the C calling convention and Unicode strings.
     ''' </summary>
-    <DllImport("accoremgd.dll", CallingConvention:=CallingConvention.Cdecl, EntryPoint:="acedCmd", CharSet:=CharSet.Unicode), SuppressUnmanagedCodeSecurity()> _
+    <DllImport("accore.dll", CallingConvention:=CallingConvention.Cdecl, EntryPoint:="acedCmd", CharSet:=CharSet.Unicode), SuppressUnmanagedCodeSecurity()> _
     Private Function acedCmd(ByVal resbuf As IntPtr) As Integer
     End Function
 
@@ -20,7 +20,7 @@ Module mdl_command_khung
         acedCmd(args.UnmanagedObject)
     End Sub
     Public Sub CommandOld(ByVal ed As Editor, ByVal ParamArray args() As Object)
-        Dim rb As New ResultBuffer
+        Using rb As New ResultBuffer
         For Each arg As Object In args
             ' Dispatch uses the exact runtime type name. Subclasses and unlisted types such as
             ' Single, Long or Boolean throw, and a Nothing argument fails here.
@@ -56,6 +56,7 @@ Module mdl_command_khung
             End Select
         Next
         acedCmd(rb.UnmanagedObject)
+        End Using
     End Sub
 
 End Module

@@ -9,7 +9,7 @@ Imports vallavan.ThuVienScale
 
 Module mdl_command_khung
 
-    <DllImport("accoremgd.dll", CharSet:=CharSet.Unicode, CallingConvention:=CallingConvention.Cdecl, EntryPoint:="acedCmd")>
+    <DllImport("accore.dll", CharSet:=CharSet.Unicode, CallingConvention:=CallingConvention.Cdecl, EntryPoint:="acedCmd")>
     Private Function acedCmd(ByVal resbuf As IntPtr) As Integer
     End Function
 
@@ -25,7 +25,7 @@ Module mdl_command_khung
     ''' before anything is sent, so no partial command runs.
     ''' </summary>
     Public Sub CommandOld(ByVal ed As Editor, ByVal ParamArray args() As Object)
-        Dim buf As New ResultBuffer
+        Using buf As New ResultBuffer
         For Each x In args
             ' Matching is by the exact runtime type name, so derived types fall to Case Else, and
             ' a Nothing argument throws on GetType.
@@ -54,6 +54,7 @@ Module mdl_command_khung
             End Select
         Next
         acedCmd(buf.UnmanagedObject)
+        End Using
     End Sub
 
 End Module
