@@ -109,7 +109,7 @@ Module mdl_dam_mat_cat
             'CÂU LỆNH DƯỚI ĐÂY LÀ ĐỂ GÁN APP ĐANG SỬ DỤNG ĐỂ CÂU LỆNH BÊN TRÊN LÀM VIỆC BÌNH THƯỜNG.
             Dim MyDataMCD1 As New ResultBuffer( _
                                                     New TypedValue(1001, XData_MCD1), _
-                                                        New TypedValue(1070, L) _
+                                                        New TypedValue(1070, CShort(L)) _
                                                     )
             ' Assigning XData replaces only the entries of the application named in the buffer.
             ' Each later assignment therefore adds its own application, and mat_cat_dam1 to
@@ -120,7 +120,7 @@ Module mdl_dam_mat_cat
             'CÂU LỆNH DƯỚI ĐÂY LÀ ĐỂ GÁN APP ĐANG SỬ DỤNG ĐỂ CÂU LỆNH BÊN TRÊN LÀM VIỆC BÌNH THƯỜNG.
             Dim MyDataMCD2 As New ResultBuffer( _
                                                     New TypedValue(1001, XData_MCD2), _
-                                                        New TypedValue(1070, H) _
+                                                        New TypedValue(1070, CShort(H)) _
                                                     )
             acLine.XData() = MyDataMCD2
 
@@ -128,7 +128,7 @@ Module mdl_dam_mat_cat
             'CÂU LỆNH DƯỚI ĐÂY LÀ ĐỂ GÁN APP ĐANG SỬ DỤNG ĐỂ CÂU LỆNH BÊN TRÊN LÀM VIỆC BÌNH THƯỜNG.
             Dim MyDataMCD3 As New ResultBuffer( _
                                                     New TypedValue(1001, XData_MCD3), _
-                                                        New TypedValue(1070, H1) _
+                                                        New TypedValue(1070, CShort(H1)) _
                                                     )
             acLine.XData() = MyDataMCD3
 
@@ -137,7 +137,7 @@ Module mdl_dam_mat_cat
             'CÂU LỆNH DƯỚI ĐÂY LÀ ĐỂ GÁN APP ĐANG SỬ DỤNG ĐỂ CÂU LỆNH BÊN TRÊN LÀM VIỆC BÌNH THƯỜNG.
             Dim MyDataMCD4 As New ResultBuffer( _
                                                     New TypedValue(1001, XData_MCD4), _
-                                                        New TypedValue(1070, Hs) _
+                                                        New TypedValue(1070, CShort(Hs)) _
                                                     )
             acLine.XData() = MyDataMCD4
 
@@ -145,7 +145,7 @@ Module mdl_dam_mat_cat
             'CÂU LỆNH DƯỚI ĐÂY LÀ ĐỂ GÁN APP ĐANG SỬ DỤNG ĐỂ CÂU LỆNH BÊN TRÊN LÀM VIỆC BÌNH THƯỜNG.
             Dim MyDataMCD5 As New ResultBuffer( _
                                                     New TypedValue(1001, XData_MCD5), _
-                                                        New TypedValue(1070, H2) _
+                                                        New TypedValue(1070, CShort(H2)) _
                                                     )
             acLine.XData() = MyDataMCD5
 
@@ -153,7 +153,7 @@ Module mdl_dam_mat_cat
             'CÂU LỆNH DƯỚI ĐÂY LÀ ĐỂ GÁN APP ĐANG SỬ DỤNG ĐỂ CÂU LỆNH BÊN TRÊN LÀM VIỆC BÌNH THƯỜNG.
             Dim MyDataMCD6 As New ResultBuffer( _
                                                     New TypedValue(1001, XData_MCD6), _
-                                                        New TypedValue(1070, B) _
+                                                        New TypedValue(1070, CShort(B)) _
                                                     )
             acLine.XData() = MyDataMCD6
 
@@ -161,7 +161,7 @@ Module mdl_dam_mat_cat
             'CÂU LỆNH DƯỚI ĐÂY LÀ ĐỂ GÁN APP ĐANG SỬ DỤNG ĐỂ CÂU LỆNH BÊN TRÊN LÀM VIỆC BÌNH THƯỜNG.
             Dim MyDataMCD7 As New ResultBuffer( _
                                                     New TypedValue(1001, XData_MCD7), _
-                                                        New TypedValue(1070, B1) _
+                                                        New TypedValue(1070, CShort(B1)) _
                                                     )
             acLine.XData() = MyDataMCD7
 
@@ -169,7 +169,7 @@ Module mdl_dam_mat_cat
             'CÂU LỆNH DƯỚI ĐÂY LÀ ĐỂ GÁN APP ĐANG SỬ DỤNG ĐỂ CÂU LỆNH BÊN TRÊN LÀM VIỆC BÌNH THƯỜNG.
             Dim MyDataMCD8 As New ResultBuffer( _
                                                     New TypedValue(1001, XData_MCD8), _
-                                                        New TypedValue(1070, bv) _
+                                                        New TypedValue(1070, CShort(bv)) _
                                                     )
             acLine.XData() = MyDataMCD8
 
@@ -178,7 +178,7 @@ Module mdl_dam_mat_cat
             'CÂU LỆNH DƯỚI ĐÂY LÀ ĐỂ GÁN APP ĐANG SỬ DỤNG ĐỂ CÂU LỆNH BÊN TRÊN LÀM VIỆC BÌNH THƯỜNG.
             Dim MyDataMCD9 As New ResultBuffer( _
                                                     New TypedValue(1001, XData_MCD9), _
-                                                        New TypedValue(1070, S1) _
+                                                        New TypedValue(1070, CShort(S1)) _
                                                     )
             acLine.XData() = MyDataMCD9
 
@@ -186,7 +186,7 @@ Module mdl_dam_mat_cat
             'CÂU LỆNH DƯỚI ĐÂY LÀ ĐỂ GÁN APP ĐANG SỬ DỤNG ĐỂ CÂU LỆNH BÊN TRÊN LÀM VIỆC BÌNH THƯỜNG.
             Dim MyDataMCD10 As New ResultBuffer( _
                                                     New TypedValue(1001, XData_MCD10), _
-                                                        New TypedValue(1070, S2) _
+                                                        New TypedValue(1070, CShort(S2)) _
                                                     )
             acLine.XData() = MyDataMCD10
 
@@ -194,7 +194,7 @@ Module mdl_dam_mat_cat
             'CÂU LỆNH DƯỚI ĐÂY LÀ ĐỂ GÁN APP ĐANG SỬ DỤNG ĐỂ CÂU LỆNH BÊN TRÊN LÀM VIỆC BÌNH THƯỜNG.
             Dim MyDataMCD11 As New ResultBuffer( _
                                                     New TypedValue(1001, XData_MCD11), _
-                                                        New TypedValue(1070, S3) _
+                                                        New TypedValue(1070, CShort(S3)) _
                                                     )
             acLine.XData() = MyDataMCD11
 
@@ -202,7 +202,7 @@ Module mdl_dam_mat_cat
             'CÂU LỆNH DƯỚI ĐÂY LÀ ĐỂ GÁN APP ĐANG SỬ DỤNG ĐỂ CÂU LỆNH BÊN TRÊN LÀM VIỆC BÌNH THƯỜNG.
             Dim MyDataMCD12 As New ResultBuffer( _
                                                     New TypedValue(1001, XData_MCD12), _
-                                                        New TypedValue(1070, S4) _
+                                                        New TypedValue(1070, CShort(S4)) _
                                                     )
             acLine.XData() = MyDataMCD12
 
@@ -210,7 +210,7 @@ Module mdl_dam_mat_cat
             'CÂU LỆNH DƯỚI ĐÂY LÀ ĐỂ GÁN APP ĐANG SỬ DỤNG ĐỂ CÂU LỆNH BÊN TRÊN LÀM VIỆC BÌNH THƯỜNG.
             Dim MyDataMCD13 As New ResultBuffer( _
                                                     New TypedValue(1001, XData_MCD13), _
-                                                        New TypedValue(1070, S5) _
+                                                        New TypedValue(1070, CShort(S5)) _
                                                     )
             acLine.XData() = MyDataMCD13
 
@@ -218,7 +218,7 @@ Module mdl_dam_mat_cat
             'CÂU LỆNH DƯỚI ĐÂY LÀ ĐỂ GÁN APP ĐANG SỬ DỤNG ĐỂ CÂU LỆNH BÊN TRÊN LÀM VIỆC BÌNH THƯỜNG.
             Dim MyDataMCD14 As New ResultBuffer( _
                                                     New TypedValue(1001, XData_MCD14), _
-                                                        New TypedValue(1070, S11) _
+                                                        New TypedValue(1070, CShort(S11)) _
                                                     )
             acLine.XData() = MyDataMCD14
 
@@ -226,7 +226,7 @@ Module mdl_dam_mat_cat
             'CÂU LỆNH DƯỚI ĐÂY LÀ ĐỂ GÁN APP ĐANG SỬ DỤNG ĐỂ CÂU LỆNH BÊN TRÊN LÀM VIỆC BÌNH THƯỜNG.
             Dim MyDataMCD15 As New ResultBuffer( _
                                                     New TypedValue(1001, XData_MCD15), _
-                                                        New TypedValue(1070, S22) _
+                                                        New TypedValue(1070, CShort(S22)) _
                                                     )
             acLine.XData() = MyDataMCD15
 
@@ -234,7 +234,7 @@ Module mdl_dam_mat_cat
             'CÂU LỆNH DƯỚI ĐÂY LÀ ĐỂ GÁN APP ĐANG SỬ DỤNG ĐỂ CÂU LỆNH BÊN TRÊN LÀM VIỆC BÌNH THƯỜNG.
             Dim MyDataMCD16 As New ResultBuffer( _
                                                     New TypedValue(1001, XData_MCD16), _
-                                                        New TypedValue(1070, S33) _
+                                                        New TypedValue(1070, CShort(S33)) _
                                                     )
             acLine.XData() = MyDataMCD16
 
@@ -242,7 +242,7 @@ Module mdl_dam_mat_cat
             'CÂU LỆNH DƯỚI ĐÂY LÀ ĐỂ GÁN APP ĐANG SỬ DỤNG ĐỂ CÂU LỆNH BÊN TRÊN LÀM VIỆC BÌNH THƯỜNG.
             Dim MyDataMCD17 As New ResultBuffer( _
                                                     New TypedValue(1001, XData_MCD17), _
-                                                        New TypedValue(1070, S44) _
+                                                        New TypedValue(1070, CShort(S44)) _
                                                     )
             acLine.XData() = MyDataMCD17
 
@@ -250,7 +250,7 @@ Module mdl_dam_mat_cat
             'CÂU LỆNH DƯỚI ĐÂY LÀ ĐỂ GÁN APP ĐANG SỬ DỤNG ĐỂ CÂU LỆNH BÊN TRÊN LÀM VIỆC BÌNH THƯỜNG.
             Dim MyDataMCD18 As New ResultBuffer( _
                                                     New TypedValue(1001, XData_MCD18), _
-                                                        New TypedValue(1070, S55) _
+                                                        New TypedValue(1070, CShort(S55)) _
                                                     )
             acLine.XData() = MyDataMCD18
 
@@ -258,7 +258,7 @@ Module mdl_dam_mat_cat
             'CÂU LỆNH DƯỚI ĐÂY LÀ ĐỂ GÁN APP ĐANG SỬ DỤNG ĐỂ CÂU LỆNH BÊN TRÊN LÀM VIỆC BÌNH THƯỜNG.
             Dim MyDataMCD19 As New ResultBuffer( _
                                                     New TypedValue(1001, XData_MCD19), _
-                                                        New TypedValue(1070, S555) _
+                                                        New TypedValue(1070, CShort(S555)) _
                                                     )
             acLine.XData() = MyDataMCD19
 
@@ -266,7 +266,7 @@ Module mdl_dam_mat_cat
             'CÂU LỆNH DƯỚI ĐÂY LÀ ĐỂ GÁN APP ĐANG SỬ DỤNG ĐỂ CÂU LỆNH BÊN TRÊN LÀM VIỆC BÌNH THƯỜNG.
             Dim MyDataMCD20 As New ResultBuffer( _
                                                     New TypedValue(1001, XData_MCD20), _
-                                                        New TypedValue(1070, S6) _
+                                                        New TypedValue(1070, CShort(S6)) _
                                                     )
             acLine.XData() = MyDataMCD20
 
@@ -274,7 +274,7 @@ Module mdl_dam_mat_cat
             'CÂU LỆNH DƯỚI ĐÂY LÀ ĐỂ GÁN APP ĐANG SỬ DỤNG ĐỂ CÂU LỆNH BÊN TRÊN LÀM VIỆC BÌNH THƯỜNG.
             Dim MyDataMCD21 As New ResultBuffer( _
                                                     New TypedValue(1001, XData_MCD21), _
-                                                        New TypedValue(1070, S66) _
+                                                        New TypedValue(1070, CShort(S66)) _
                                                     )
             acLine.XData() = MyDataMCD21
 
@@ -282,7 +282,7 @@ Module mdl_dam_mat_cat
             'CÂU LỆNH DƯỚI ĐÂY LÀ ĐỂ GÁN APP ĐANG SỬ DỤNG ĐỂ CÂU LỆNH BÊN TRÊN LÀM VIỆC BÌNH THƯỜNG.
             Dim MyDataMCD22 As New ResultBuffer( _
                                                     New TypedValue(1001, XData_MCD22), _
-                                                        New TypedValue(1070, S7) _
+                                                        New TypedValue(1070, CShort(S7)) _
                                                     )
             acLine.XData() = MyDataMCD22
 
@@ -290,11 +290,11 @@ Module mdl_dam_mat_cat
             'CÂU LỆNH DƯỚI ĐÂY LÀ ĐỂ GÁN APP ĐANG SỬ DỤNG ĐỂ CÂU LỆNH BÊN TRÊN LÀM VIỆC BÌNH THƯỜNG.
             Dim MyDataMCD23 As New ResultBuffer( _
                                                     New TypedValue(1001, XData_MCD23), _
-                                                        New TypedValue(1070, S77) _
+                                                        New TypedValue(1070, CShort(S77)) _
                                                     )
             acLine.XData() = MyDataMCD23
             AddRegAppTableRecord_MCD(XData_MCD25)
-            acLine.XData() = New ResultBuffer(New TypedValue(1001, XData_MCD25), New TypedValue(1070, Soluong_dam))
+            acLine.XData() = New ResultBuffer(New TypedValue(1001, XData_MCD25), New TypedValue(1070, CShort(Soluong_dam)))
             ' The line is added to model space only after all xdata is attached. If any step above
             ' throws, Using ends acTrans1 without commit and no line is left in the drawing.
             acBlkTblRec1.AppendEntity(acLine)
