@@ -24,8 +24,8 @@ Module mdl_steel
     Public dayY As Decimal
 
     ''' <summary>
-    ''' Captured once, when the module is first used. AddtextRo writes to this database, while the
-    ''' other helpers look up the active document on each call.
+    ''' Captured once, when the module is first used. The helpers look up the active document on
+    ''' each call.
     ''' </summary>
     Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
     Dim acCurDb As Database = acDoc.Database
@@ -41,7 +41,7 @@ Module mdl_steel
         Dim acEd As Editor = acDoc.Editor
         Dim acCurDb As Database = acDoc.Database
         ' noDocument = True gives an empty side database that ReadDwgFile can fill.
-        Dim acDb As New Database(False, True)
+        Using acDb As New Database(False, True)
         'Kiểm tra file bản vẻ có tồn tại hay không?
         Dim AssemblyName As String = Assembly.GetExecutingAssembly().Location
         Dim sPath As String = IO.Directory.GetParent(AssemblyName).ToString()
@@ -74,7 +74,7 @@ Module mdl_steel
         ' Replace overwrites any definition of the same name already in the drawing. An empty id
         ' collection copies nothing.
         acDb.WblockCloneObjects(acBlkDefIds, acCurDb.BlockTableId, acIdMap, DuplicateRecordCloning.Replace, False)
-        acDb.Dispose()
+        End Using
 
     End Sub
 
@@ -145,6 +145,7 @@ Module mdl_steel
     ''' </summary>
     Sub AddtextRo(ByVal x1 As Integer, ByVal y1 As Integer, ByVal Height As Integer, ByVal NameText As String, ByVal LayerStyle As String, ByVal WidthF As Double, ByVal Ro As Integer)
         '        On Error Resume Next
+        Dim acCurDb As Database = Application.DocumentManager.MdiActiveDocument.Database
         Using acTrans As Transaction = acCurDb.TransactionManager.StartTransaction()
             ' Open the Block table for read
             Dim acBlkTbl As BlockTable
