@@ -13,8 +13,8 @@ Imports vallavan.sxBasic
 Module mdl_thang_thep_bim
     ''' <summary>
     ''' Draws a six-vertex open bar whose length is L1 + L2 + L3. Any failure before Commit is
-    ''' swallowed. The Using block then disposes the uncommitted transaction, which aborts it, so
-    ''' nothing is drawn and the caller is not told.
+    ''' passed on to the caller. The Using block then disposes the uncommitted transaction, which
+    ''' aborts it, so nothing is drawn.
     ''' </summary>
     Public Sub AddPL6_4_bim(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double, ByVal x3 As Double, ByVal y3 As Double, ByVal x4 As Double, ByVal y4 As Double, ByVal x5 As Double, ByVal y5 As Double, ByVal x6 As Double, ByVal y6 As Double, ByVal lays As String, ByVal x0 As Double, ByVal y0 As Double, TEN_CK As String, LOAI_BIM As String, SO_HIEU As String, DUONG_KINH As Double, SOLUONG_CK As Double, SOLUONG As Double, L1 As Double, L2 As Double, L3 As Double)
         'L1 là đoạn thẳng đứng thứ nhất
@@ -79,10 +79,11 @@ Module mdl_thang_thep_bim
                 trans_0.Commit()
             End Using
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     ''' <summary>
-    ''' Draws a five-vertex open bar whose length counts only L1 and L2. Failures are swallowed as
+    ''' Draws a five-vertex open bar whose length counts only L1 and L2. Failures are passed on as
     ''' in AddPL6_4_bim.
     ''' </summary>
     Public Sub AddPL5_2_bim(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double, ByVal x3 As Double, ByVal y3 As Double, ByVal x4 As Double, ByVal y4 As Double, ByVal x5 As Double, ByVal y5 As Double, ByVal lays As String, ByVal x0 As Double, ByVal y0 As Double, TEN_CK As String, LOAI_BIM As String, SO_HIEU As String, DUONG_KINH As Double, SOLUONG_CK As Double, SOLUONG As Double, L1 As Double, L2 As Double)
@@ -134,11 +135,12 @@ Module mdl_thang_thep_bim
                 trans_0.Commit()
             End Using
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     ''' <summary>
     ''' Draws a seven-vertex open bar whose DAI is L1 + L2 + L3 + L4 before adjustment. Failures are
-    ''' swallowed as in AddPL6_4_bim.
+    ''' passed on as in AddPL6_4_bim.
     ''' </summary>
     Public Sub AddPL7_4_bim(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double, ByVal x3 As Double, ByVal y3 As Double, ByVal x4 As Double, ByVal y4 As Double, ByVal x5 As Double, ByVal y5 As Double, ByVal x6 As Double, ByVal y6 As Double, ByVal x7 As Double, ByVal y7 As Double, ByVal lays As String, ByVal x0 As Double, ByVal y0 As Double, TEN_CK As String, LOAI_BIM As String, SO_HIEU As String, DUONG_KINH As Double, SOLUONG_CK As Double, SOLUONG As Double, L1 As Double, L2 As Double, L3 As Double, L4 As Double)
         'L1 là đoạn thẳng đứng thứ nhất
@@ -195,6 +197,7 @@ Module mdl_thang_thep_bim
                 trans_0.Commit()
             End Using
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     ''' <summary>
@@ -251,6 +254,7 @@ Module mdl_thang_thep_bim
                 trans_0.Commit()
             End Using
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     ''' <summary>
@@ -302,6 +306,7 @@ Module mdl_thang_thep_bim
                 trans_0.Commit()
             End Using
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     ''' <summary>
@@ -355,11 +360,12 @@ Module mdl_thang_thep_bim
                 trans_0.Commit()
             End Using
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     ''' <summary>
     ''' Draws a closed stirrup inside the rectangle (x1, y1)-(x3, y3), with straight legs inset by
-    ''' Lopbv and corners rounded. Unlike the open shapes it has no Try, so a failure reaches the
+    ''' Lopbv and corners rounded. It has no Try, so a failure reaches the
     ''' caller. The uncommitted transaction is still aborted when the Using block disposes it.
     ''' </summary>
     Public Sub Dai_bim(ByVal x1 As Double, ByVal y1 As Double, ByVal x3 As Double, ByVal y3 As Double, ByVal lays As String, ByVal daypoly As Double, ByVal Lopbv As Double, ByVal x0 As Double, ByVal y0 As Double, TEN_CK As String, LOAI_BIM As String, SO_HIEU As String, DUONG_KINH As Double, SOLUONG_CK As Double, SOLUONG As Double, L1 As Double, L2 As Double, M As Double)
@@ -407,8 +413,8 @@ Module mdl_thang_thep_bim
             info.Block = LOAI_BIM
             info.Key = LOAI_BIM.Replace(".", "_")
             info.CauKien = TEN_CK
-            info.SLA = SOLUONG
-            info.SL1 = SOLUONG * SOLUONG_CK
+            info.SL1 = SOLUONG
+            info.SLA = SOLUONG * SOLUONG_CK
             info.SH = SO_HIEU
             info.DK = DUONG_KINH
             info.L1 = L1

@@ -87,4 +87,12 @@ Public Class StairTests
         ' 2 x 8 treads and the outer landing beam (checked by default).
         Assert.Equal(17, Ents(Of Polyline)().Where(Function(p) p.Layer = "LA.TD").Count())
     End Sub
+
+    ' Two stairs: the landing beam's stirrups (mark 9) count per stair in SL1 and for both in SLA, as every bar.
+    <Fact>
+    Public Sub Landing_beam_stirrups_count_per_stair_and_in_all()
+        Ve(Sub(f) f.txt_so_luong.Text = "2")
+        Dim s = Ents(Of Polyline)().Select(Function(p) Tao_Thep.SteelInfor.ReadFrom(p)).First(Function(i) i IsNot Nothing AndAlso i.SH = "9")
+        Assert.Equal(2 * CDbl(s.SL1), CDbl(s.SLA))
+    End Sub
 End Class
