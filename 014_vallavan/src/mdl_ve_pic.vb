@@ -23,10 +23,13 @@ Module mdl_ve_pic
     ''' paints.
     ''' </summary>
     Public Sub newbtimap(ByVal pic As PictureBox)
+        If g IsNot Nothing Then g.Dispose()
+        Dim oldImage As System.Drawing.Image = pic.Image
         bmp = New Bitmap(pic.Width, pic.Height)
         g = Graphics.FromImage(bmp)
         g.SmoothingMode = SmoothingMode.AntiAlias
         pic.Image = bmp
+        If oldImage IsNot Nothing Then oldImage.Dispose()
 
     End Sub
 
@@ -54,6 +57,10 @@ Module mdl_ve_pic
     ''' order, because the last item sets the extent.
     ''' </summary>
     Public Sub Ve_hinh_truc_XY(ByVal PictureBox1 As PictureBox, ByVal Liv_X As ListView, ByVal Liv_Y As ListView)
+        Dim penCadet As New Pen(Color.CadetBlue, 1)
+        Dim penGreen1 As New Pen(Color.YellowGreen, 1)
+        Dim penGreen2 As New Pen(Color.YellowGreen, 2)
+        Dim p As New Pen(Color.CadetBlue, 1)
         ' Any error, such as non-numeric position text inside a loop, ends the drawing silently
         ' and leaves whatever was already drawn in the picture.
         Try
@@ -78,7 +85,7 @@ Module mdl_ve_pic
             ' Scale in pixels per drawing unit, fitting the larger extent into kkkkk pixels.
             ' Example: kkkkk of 300 with extents of 6000 by 3000 gives u of 0.05 and a 300 by 150
             ' pixel frame. With kkkkk at zero every position collapses onto the frame corner.
-            u = kkkkk / Max(max_X, max_Y)
+            If Max(max_X, max_Y) = 0 Then u = 0 Else u = kkkkk / Max(max_X, max_Y)
             R_X = max_X * u
             R_Y = max_Y * u
 
@@ -86,8 +93,7 @@ Module mdl_ve_pic
             ' of 50 and 75.
             Leftalg = (PictureBox1.Width - R_X) / 2
             Topalg = (PictureBox1.Height - R_Y) / 2
-            g.DrawRectangle(New Pen(Color.YellowGreen, 1), Leftalg + mox, Topalg + moy, R_X, R_Y)
-            Dim p As New Pen(Color.CadetBlue, 1)
+            g.DrawRectangle(penGreen1, Leftalg + mox, Topalg + moy, R_X, R_Y)
             p.EndCap = Drawing2D.LineCap.ArrowAnchor
             Dim Chieu_X As Integer
             Dim Chieu_Y As Integer
@@ -96,8 +102,8 @@ Module mdl_ve_pic
 
                     ' The extension line runs 50 pixels down from the frame's bottom edge, past
                     ' the dimension row at 40 and up to the bubble at 53.
-                    g.DrawLine(New Pen(Color.CadetBlue, 1), CInt(Leftalg + Liv_X.Items(i).SubItems(2).Text * u) + mox, PictureBox1.Height - Topalg + moy, CInt(Leftalg + Liv_X.Items(i).SubItems(2).Text * u) + mox, PictureBox1.Height - Topalg + 50 + moy)
-                    g.DrawLine(New Pen(Color.YellowGreen, 2), CInt(Leftalg + Liv_X.Items(i).SubItems(2).Text * u) + mox, Topalg + moy, CInt(Leftalg + Liv_X.Items(i).SubItems(2).Text * u) + mox, PictureBox1.Height - Topalg + moy)
+                    g.DrawLine(penCadet, CInt(Leftalg + Liv_X.Items(i).SubItems(2).Text * u) + mox, PictureBox1.Height - Topalg + moy, CInt(Leftalg + Liv_X.Items(i).SubItems(2).Text * u) + mox, PictureBox1.Height - Topalg + 50 + moy)
+                    g.DrawLine(penGreen2, CInt(Leftalg + Liv_X.Items(i).SubItems(2).Text * u) + mox, Topalg + moy, CInt(Leftalg + Liv_X.Items(i).SubItems(2).Text * u) + mox, PictureBox1.Height - Topalg + moy)
 
                     If i < Liv_X.Items.Count - 1 Then
                         ' Drawing the segment in both directions with an arrow end cap puts
@@ -117,7 +123,7 @@ Module mdl_ve_pic
                     ' pixels.
                     Chieu_X = g.MeasureString(Liv_X.Items(i).Text, Liv_X.Font).Width
                     Chieu_Y = g.MeasureString(Liv_X.Items(i).Text, Liv_X.Font).Height
-                    g.DrawEllipse(New Pen(Color.YellowGreen, 1), CInt(Leftalg + Liv_X.Items(i).SubItems(2).Text * u - (Math.Max(Chieu_X, Chieu_Y) + 4) / 2) + mox, PictureBox1.Height - Topalg + 53 + moy, Math.Max(Chieu_X, Chieu_Y) + 4, Math.Max(Chieu_X, Chieu_Y) + 4)
+                    g.DrawEllipse(penGreen1, CInt(Leftalg + Liv_X.Items(i).SubItems(2).Text * u - (Math.Max(Chieu_X, Chieu_Y) + 4) / 2) + mox, PictureBox1.Height - Topalg + 53 + moy, Math.Max(Chieu_X, Chieu_Y) + 4, Math.Max(Chieu_X, Chieu_Y) + 4)
                     g.DrawString(Liv_X.Items(i).Text, Liv_X.Font, Brushes.Cyan, CInt(Leftalg + Liv_X.Items(i).SubItems(2).Text * u - Chieu_X / 2) + mox, _
                                                PictureBox1.Height - Topalg + 53 + (Math.Max(Chieu_X, Chieu_Y) + 4 - Chieu_Y) / 2 + moy)
                 Next
@@ -128,23 +134,24 @@ Module mdl_ve_pic
                 For i As Integer = 0 To Liv_Y.Items.Count - 1 'Ve duong cot
                     ' Y positions are measured up from the frame's bottom edge, because screen Y
                     ' grows downward.
-                    g.DrawLine(New Pen(Color.CadetBlue, 1), Leftalg - 50 + mox, CInt(PictureBox1.Height - Topalg - Liv_Y.Items(i).SubItems(2).Text * u) + moy, Leftalg + mox, CInt(PictureBox1.Height - Topalg - Liv_Y.Items(i).SubItems(2).Text * u) + moy)
-                    g.DrawLine(New Pen(Color.YellowGreen, 2), Leftalg + mox, CInt(PictureBox1.Height - Topalg - Liv_Y.Items(i).SubItems(2).Text * u) + moy, PictureBox1.Width - Leftalg + mox, CInt(PictureBox1.Height - Topalg - Liv_Y.Items(i).SubItems(2).Text * u) + moy)
+                    g.DrawLine(penCadet, Leftalg - 50 + mox, CInt(PictureBox1.Height - Topalg - Liv_Y.Items(i).SubItems(2).Text * u) + moy, Leftalg + mox, CInt(PictureBox1.Height - Topalg - Liv_Y.Items(i).SubItems(2).Text * u) + moy)
+                    g.DrawLine(penGreen2, Leftalg + mox, CInt(PictureBox1.Height - Topalg - Liv_Y.Items(i).SubItems(2).Text * u) + moy, PictureBox1.Width - Leftalg + mox, CInt(PictureBox1.Height - Topalg - Liv_Y.Items(i).SubItems(2).Text * u) + moy)
                     If i < Liv_Y.Items.Count - 1 Then
                         g.DrawLine(p, Leftalg - 40 + mox, CInt(PictureBox1.Height - Topalg - Liv_Y.Items(i).SubItems(2).Text * u) + moy, Leftalg - 40 + mox, CInt(PictureBox1.Height - Topalg - Liv_Y.Items(i + 1).SubItems(2).Text * u) + moy)
                         g.DrawLine(p, Leftalg - 40 + mox, CInt(PictureBox1.Height - Topalg - Liv_Y.Items(i + 1).SubItems(2).Text * u) + moy, Leftalg - 40 + mox, CInt(PictureBox1.Height - Topalg - Liv_Y.Items(i).SubItems(2).Text * u) + moy)
                         ' Vertical text runs downward from its start point, so its length is
                         ' subtracted before halving to centre it between the two lines.
-                        Dim s As StringFormat = New StringFormat
+                        Using s As StringFormat = New StringFormat
                         s.FormatFlags = StringFormatFlags.DirectionVertical
                         g.DrawString(Liv_Y.Items(i + 1).SubItems(1).Text, Liv_X.Font, Brushes.Cyan, _
                                                 (Leftalg - 40 + mox), _
                                                 CInt(PictureBox1.Height - Topalg - Liv_Y.Items(i).SubItems(2).Text * u) + (CInt(PictureBox1.Height - Topalg - Liv_Y.Items(i + 1).SubItems(2).Text * u) - CInt(PictureBox1.Height - Topalg - Liv_Y.Items(i).SubItems(2).Text * u) - g.MeasureString(Liv_Y.Items(i + 1).SubItems(1).Text, Liv_Y.Font).Width) / 2 + moy, s)
+                        End Using
 
                     End If
                     Chieu_X = g.MeasureString(Liv_Y.Items(i).Text, Liv_X.Font).Width
                     Chieu_Y = g.MeasureString(Liv_Y.Items(i).Text, Liv_X.Font).Height
-                    g.DrawEllipse(New Pen(Color.YellowGreen, 1), Leftalg - 50 - 3 - (Math.Max(Chieu_X, Chieu_Y) + 4) + mox, CInt(PictureBox1.Height - Topalg - Liv_Y.Items(i).SubItems(2).Text * u - (Math.Max(Chieu_X, Chieu_Y) + 4) / 2) + moy, Math.Max(Chieu_X, Chieu_Y) + 4, Math.Max(Chieu_X, Chieu_Y) + 4)
+                    g.DrawEllipse(penGreen1, Leftalg - 50 - 3 - (Math.Max(Chieu_X, Chieu_Y) + 4) + mox, CInt(PictureBox1.Height - Topalg - Liv_Y.Items(i).SubItems(2).Text * u - (Math.Max(Chieu_X, Chieu_Y) + 4) / 2) + moy, Math.Max(Chieu_X, Chieu_Y) + 4, Math.Max(Chieu_X, Chieu_Y) + 4)
                     Dim Ki_Hieu As String
                     ' The bubble shows ToABCD of the index rather than the item text, while the
                     ' circle is sized from the item text measured above.
@@ -156,6 +163,11 @@ Module mdl_ve_pic
 
         Catch ex As Exception
 
+        Finally
+            p.Dispose()
+            penCadet.Dispose()
+            penGreen1.Dispose()
+            penGreen2.Dispose()
         End Try
 
 
@@ -165,6 +177,10 @@ Module mdl_ve_pic
     ''' horizontal lines and labelled with their own item text.
     ''' </summary>
     Public Sub Ve_hinh_cao_H(ByVal PictureBox2 As PictureBox, ByVal Liv_X As ListView, ByVal Liv_Y As ListView, ByVal Liv_H As ListView)
+        Dim penCadet As New Pen(Color.CadetBlue, 1)
+        Dim penGreen1 As New Pen(Color.YellowGreen, 1)
+        Dim penGreen2 As New Pen(Color.YellowGreen, 2)
+        Dim p As New Pen(Color.CadetBlue, 1)
 
         Try
             newbtimap(PictureBox2)
@@ -186,23 +202,22 @@ Module mdl_ve_pic
                 max_Y = 3000
             End Try
 
-            u = kkkkk / Max(max_X, max_Y)
+            If Max(max_X, max_Y) = 0 Then u = 0 Else u = kkkkk / Max(max_X, max_Y)
 
             R_X = max_X * u
             R_Y = max_Y * u
 
             Leftalg = (PictureBox2.Width - R_X) / 2
             Topalg = (PictureBox2.Height - R_Y) / 2
-            g.DrawRectangle(New Pen(Color.YellowGreen, 1), Leftalg + mox, Topalg + moy, R_X, R_Y)
-            Dim p As New Pen(Color.CadetBlue, 1)
+            g.DrawRectangle(penGreen1, Leftalg + mox, Topalg + moy, R_X, R_Y)
             p.EndCap = Drawing2D.LineCap.ArrowAnchor
             Dim Chieu_X As Integer
             Dim Chieu_Y As Integer
             If Liv_X.Items.Count > 0 Then
                 For i As Integer = 0 To Liv_X.Items.Count - 1 'Ve duong cot
 
-                    g.DrawLine(New Pen(Color.CadetBlue, 1), CInt(Leftalg + Liv_X.Items(i).SubItems(2).Text * u) + mox, PictureBox2.Height - Topalg + moy, CInt(Leftalg + Liv_X.Items(i).SubItems(2).Text * u) + mox, PictureBox2.Height - Topalg + 50 + moy)
-                    g.DrawLine(New Pen(Color.YellowGreen, 2), CInt(Leftalg + Liv_X.Items(i).SubItems(2).Text * u) + mox, Topalg + moy, CInt(Leftalg + Liv_X.Items(i).SubItems(2).Text * u) + mox, PictureBox2.Height - Topalg + moy)
+                    g.DrawLine(penCadet, CInt(Leftalg + Liv_X.Items(i).SubItems(2).Text * u) + mox, PictureBox2.Height - Topalg + moy, CInt(Leftalg + Liv_X.Items(i).SubItems(2).Text * u) + mox, PictureBox2.Height - Topalg + 50 + moy)
+                    g.DrawLine(penGreen2, CInt(Leftalg + Liv_X.Items(i).SubItems(2).Text * u) + mox, Topalg + moy, CInt(Leftalg + Liv_X.Items(i).SubItems(2).Text * u) + mox, PictureBox2.Height - Topalg + moy)
                     If i < Liv_X.Items.Count - 1 Then
                         g.DrawLine(p, CInt(Leftalg + Liv_X.Items(i).SubItems(2).Text * u) + mox, PictureBox2.Height - Topalg + 40 + moy, CInt(Leftalg + Liv_X.Items(i + 1).SubItems(2).Text * u) + mox, PictureBox2.Height - Topalg + 40 + moy)
                         g.DrawLine(p, CInt(Leftalg + Liv_X.Items(i + 1).SubItems(2).Text * u) + mox, PictureBox2.Height - Topalg + 40 + moy, CInt(Leftalg + Liv_X.Items(i).SubItems(2).Text * u) + mox, PictureBox2.Height - Topalg + 40 + moy)
@@ -214,7 +229,7 @@ Module mdl_ve_pic
 
                     Chieu_X = g.MeasureString(Liv_X.Items(i).Text, Liv_X.Font).Width
                     Chieu_Y = g.MeasureString(Liv_X.Items(i).Text, Liv_X.Font).Height
-                    g.DrawEllipse(New Pen(Color.YellowGreen, 1), CInt(Leftalg + Liv_X.Items(i).SubItems(2).Text * u - (Math.Max(Chieu_X, Chieu_Y) + 4) / 2) + mox, PictureBox2.Height - Topalg + 53 + moy, Math.Max(Chieu_X, Chieu_Y) + 4, Math.Max(Chieu_X, Chieu_Y) + 4)
+                    g.DrawEllipse(penGreen1, CInt(Leftalg + Liv_X.Items(i).SubItems(2).Text * u - (Math.Max(Chieu_X, Chieu_Y) + 4) / 2) + mox, PictureBox2.Height - Topalg + 53 + moy, Math.Max(Chieu_X, Chieu_Y) + 4, Math.Max(Chieu_X, Chieu_Y) + 4)
                     g.DrawString(Liv_X.Items(i).Text, Liv_X.Font, Brushes.Cyan, CInt(Leftalg + Liv_X.Items(i).SubItems(2).Text * u - Chieu_X / 2) + mox, _
                                                PictureBox2.Height - Topalg + 53 + (Math.Max(Chieu_X, Chieu_Y) + 4 - Chieu_Y) / 2 + moy)
                 Next
@@ -223,21 +238,22 @@ Module mdl_ve_pic
 
 
                 For i As Integer = 0 To Liv_H.Items.Count - 1 'Ve duong cot
-                    g.DrawLine(New Pen(Color.CadetBlue, 1), Leftalg - 50 + mox, CInt(PictureBox2.Height - Topalg - Liv_H.Items(i).SubItems(2).Text * u) + moy, Leftalg + mox, CInt(PictureBox2.Height - Topalg - Liv_H.Items(i).SubItems(2).Text * u) + moy)
-                    g.DrawLine(New Pen(Color.YellowGreen, 2), Leftalg + mox, CInt(PictureBox2.Height - Topalg - Liv_H.Items(i).SubItems(2).Text * u) + moy, PictureBox2.Width - Leftalg + mox, CInt(PictureBox2.Height - Topalg - Liv_H.Items(i).SubItems(2).Text * u) + moy)
+                    g.DrawLine(penCadet, Leftalg - 50 + mox, CInt(PictureBox2.Height - Topalg - Liv_H.Items(i).SubItems(2).Text * u) + moy, Leftalg + mox, CInt(PictureBox2.Height - Topalg - Liv_H.Items(i).SubItems(2).Text * u) + moy)
+                    g.DrawLine(penGreen2, Leftalg + mox, CInt(PictureBox2.Height - Topalg - Liv_H.Items(i).SubItems(2).Text * u) + moy, PictureBox2.Width - Leftalg + mox, CInt(PictureBox2.Height - Topalg - Liv_H.Items(i).SubItems(2).Text * u) + moy)
                     If i < Liv_H.Items.Count - 1 Then
                         g.DrawLine(p, Leftalg - 40 + mox, CInt(PictureBox2.Height - Topalg - Liv_H.Items(i).SubItems(2).Text * u) + moy, Leftalg - 40 + mox, CInt(PictureBox2.Height - Topalg - Liv_H.Items(i + 1).SubItems(2).Text * u) + moy)
                         g.DrawLine(p, Leftalg - 40 + mox, CInt(PictureBox2.Height - Topalg - Liv_H.Items(i + 1).SubItems(2).Text * u) + moy, Leftalg - 40 + mox, CInt(PictureBox2.Height - Topalg - Liv_H.Items(i).SubItems(2).Text * u) + moy)
-                        Dim s As StringFormat = New StringFormat
+                        Using s As StringFormat = New StringFormat
                         s.FormatFlags = StringFormatFlags.DirectionVertical
                         g.DrawString(Liv_H.Items(i + 1).SubItems(1).Text, Liv_X.Font, Brushes.Cyan, _
                                                 (Leftalg - 40 + mox), _
                                                 CInt(PictureBox2.Height - Topalg - Liv_H.Items(i).SubItems(2).Text * u) + (CInt(PictureBox2.Height - Topalg - Liv_H.Items(i + 1).SubItems(2).Text * u) - CInt(PictureBox2.Height - Topalg - Liv_H.Items(i).SubItems(2).Text * u) - g.MeasureString(Liv_H.Items(i + 1).SubItems(1).Text, Liv_H.Font).Width) / 2 + moy, s)
+                        End Using
 
                     End If
                     Chieu_X = g.MeasureString(Liv_H.Items(i).Text, Liv_X.Font).Width
                     Chieu_Y = g.MeasureString(Liv_H.Items(i).Text, Liv_X.Font).Height
-                    g.DrawEllipse(New Pen(Color.YellowGreen, 1), Leftalg - 50 - 3 - (Math.Max(Chieu_X, Chieu_Y) + 4) + mox, CInt(PictureBox2.Height - Topalg - Liv_H.Items(i).SubItems(2).Text * u - (Math.Max(Chieu_X, Chieu_Y) + 4) / 2) + moy, Math.Max(Chieu_X, Chieu_Y) + 4, Math.Max(Chieu_X, Chieu_Y) + 4)
+                    g.DrawEllipse(penGreen1, Leftalg - 50 - 3 - (Math.Max(Chieu_X, Chieu_Y) + 4) + mox, CInt(PictureBox2.Height - Topalg - Liv_H.Items(i).SubItems(2).Text * u - (Math.Max(Chieu_X, Chieu_Y) + 4) / 2) + moy, Math.Max(Chieu_X, Chieu_Y) + 4, Math.Max(Chieu_X, Chieu_Y) + 4)
                     g.DrawString(Liv_H.Items(i).Text, Liv_H.Font, Brushes.Cyan, (Leftalg - 50 - 3 - (Math.Max(Chieu_X, Chieu_Y) + 4)) + ((Math.Max(Chieu_X, Chieu_Y) + 4 - Chieu_X) / 2 + mox), CInt(PictureBox2.Height - Topalg - Liv_H.Items(i).SubItems(2).Text * u - (Math.Max(Chieu_X, Chieu_Y) + 4) / 2) + ((Math.Max(Chieu_X, Chieu_Y) + 4 - Chieu_Y) / 2 + moy))
                     ' A second label, the item text prefixed with "Tầng ", sits 50 pixels to the
                     ' left of and 50 pixels above the bubble text.
@@ -246,6 +262,11 @@ Module mdl_ve_pic
                 Next
             End If
         Catch ex As Exception
+        Finally
+            p.Dispose()
+            penCadet.Dispose()
+            penGreen1.Dispose()
+            penGreen2.Dispose()
         End Try
 
 

@@ -15,10 +15,13 @@ Module mdl_ve_pic
     ''' g shows in this picture box.
     ''' </summary>
     Public Sub newbtimap(pic As System.Windows.Forms.PictureBox)
+        If g IsNot Nothing Then g.Dispose()
+        Dim oldImage As Drawing.Image = pic.Image
         bmp = New Drawing.Bitmap(pic.Width, pic.Height)
         g = Drawing.Graphics.FromImage(bmp)
         g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
         pic.Image = bmp
+        If oldImage IsNot Nothing Then oldImage.Dispose()
     End Sub
     ''' <summary>
     ''' Set by the elevation drawing on each call and shared at module level.
@@ -110,7 +113,7 @@ Module mdl_ve_pic
             End Try
 
             ' Tỷ lệ khối so với trục X, Y 
-            u = Math.Min(Width / x1, height1 / y1) * zoomFactor
+            If x1 = 0 AndAlso y1 = 0 Then u = 0 Else u = Math.Min(Width / x1, height1 / y1) * zoomFactor
             Dim w1 As Integer = Convert.ToInt32(x1 * u)
             Dim h1 As Integer = Convert.ToInt32(y1 * u)
 
@@ -124,18 +127,19 @@ Module mdl_ve_pic
             y0 = (h2 - h1) \ 2
 
             ' Vẽ hình chữ nhật
-            g.DrawRectangle(New Pen(Color.YellowGreen, 1), x0 + mox, y0 + moy, w1, h1)
+            g.DrawRectangle(Pens.YellowGreen, x0 + mox, y0 + moy, w1, h1)
 
             ' Vẽ hệ trục X, Y
             Dim penMui = New Pen(Color.CadetBlue, 1)
+            Dim pen2 As New Pen(Color.YellowGreen, 2)
             penMui.EndCap = LineCap.ArrowAnchor
 
 
             For i = 0 To Liv_X.Items.Count - 1
                 Dim x As Integer
                 x = x0 + Convert.ToInt32(Convert.ToDouble(Liv_X.Items(i).SubItems(2).Text) * u)
-                g.DrawLine(New Pen(Color.CadetBlue, 1), x + mox, PictureBox1.Height - y0 + moy, x + mox, PictureBox1.Height - y0 + 50 + moy)
-                g.DrawLine(New Pen(Color.YellowGreen, 2), x + mox, y0 + moy, x + mox, PictureBox1.Height - y0 + moy)
+                g.DrawLine(Pens.CadetBlue, x + mox, PictureBox1.Height - y0 + moy, x + mox, PictureBox1.Height - y0 + 50 + moy)
+                g.DrawLine(pen2, x + mox, y0 + moy, x + mox, PictureBox1.Height - y0 + moy)
 
                 If (i < Liv_X.Items.Count - 1) Then
                     ' The two arrow lines run in opposite directions, so the anchor end caps put
@@ -155,7 +159,7 @@ Module mdl_ve_pic
                 Dim h As Integer = g.MeasureString(Liv_X.Items(i).Text, Liv_X.Font).Height
                 ' Bubble diameter is the larger text side plus 4 so the label fits; it starts 53
                 ' px below the block, just past the 50 px extension line.
-                g.DrawEllipse(New Pen(Color.YellowGreen, 1), CInt(x0 + CDbl(Liv_X.Items(i).SubItems(2).Text) * u - (Math.Max(w, h) + 4) / 2) + mox,
+                g.DrawEllipse(Pens.YellowGreen, CInt(x0 + CDbl(Liv_X.Items(i).SubItems(2).Text) * u - (Math.Max(w, h) + 4) / 2) + mox,
                               PictureBox1.Height - y0 + 53 + moy, Math.Max(w, h) + 4, Math.Max(w, h) + 4)
 
                 g.DrawString(Liv_X.Items(i).Text, Liv_X.Font, Brushes.Cyan, CInt(x0 + CDbl(Liv_X.Items(i).SubItems(2).Text) * u - w / 2) + mox,
@@ -167,9 +171,9 @@ Module mdl_ve_pic
                 ' Holds a vertical pixel position despite its name; model Y grows upward, so it is
                 ' subtracted from the bottom edge Height - y0.
                 x = PictureBox1.Height - y0 - Convert.ToInt32(Convert.ToDouble(Liv_Y.Items(i).SubItems(2).Text) * u)
-                g.DrawLine(New Pen(Color.CadetBlue, 1), x0 - 50 + mox, x + moy, x0 + mox, x + moy)
+                g.DrawLine(Pens.CadetBlue, x0 - 50 + mox, x + moy, x0 + mox, x + moy)
                 ' Right end mirrors the left margin, so the line spans exactly the centred block.
-                g.DrawLine(New Pen(Color.YellowGreen, 2), x0 + mox, x + moy, PictureBox1.Width - x0 + mox, x + moy)
+                g.DrawLine(pen2, x0 + mox, x + moy, PictureBox1.Width - x0 + mox, x + moy)
 
                 If i < Liv_Y.Items.Count - 1 Then
                     g.DrawLine(penMui, x0 - 40 + mox, CInt(PictureBox1.Height - y0 - CDbl(Liv_Y.Items(i).SubItems(2).Text) * u) + moy,
@@ -202,7 +206,7 @@ Module mdl_ve_pic
                 End If
                 Dim w As Integer = g.MeasureString(Liv_Y.Items(i).Text, Liv_X.Font).Width
                 Dim h As Integer = g.MeasureString(Liv_Y.Items(i).Text, Liv_X.Font).Height
-                g.DrawEllipse(New Pen(Color.YellowGreen, 1), x0 - 50 - 3 - (Math.Max(w, h) + 4) + mox, CInt(PictureBox1.Height - y0 - CDbl(Liv_Y.Items(i).SubItems(2).Text) * u - (Math.Max(w, h) + 4) / 2) + moy,
+                g.DrawEllipse(Pens.YellowGreen, x0 - 50 - 3 - (Math.Max(w, h) + 4) + mox, CInt(PictureBox1.Height - y0 - CDbl(Liv_Y.Items(i).SubItems(2).Text) * u - (Math.Max(w, h) + 4) / 2) + moy,
                               Math.Max(w, h) + 4, Math.Max(w, h) + 4)
                 ' Y bubbles show a label generated from the row index, while the bubble size above
                 ' is measured from the row's own text.
@@ -212,7 +216,10 @@ Module mdl_ve_pic
 
 
             ' Hiển thị hình ảnh trên PictureBox
+            Dim oldImage As Image = PictureBox1.Image
             PictureBox1.Image = bmp
+            If oldImage IsNot Nothing Then oldImage.Dispose()
+            penMui.Dispose() : pen2.Dispose() : g.Dispose()
         Catch ex As Exception
             ' On failure the picture keeps its previous image.
             MessageBox.Show("Có lỗi xảy ra: " & ex.Message)
@@ -250,7 +257,7 @@ Module mdl_ve_pic
             End If
 
             ' Tỷ lệ khối so với PictureBox, độ dài/cao lấy max(x1,x2), để chiều dài chiều cao tỉ lệ đều
-            u = kkkkk / Math.Max(x1, x2) * zoomFactor
+            If Math.Max(x1, x2) = 0 Then u = 0 Else u = kkkkk / Math.Max(x1, x2) * zoomFactor
             ' Độ dài và độ cao của khối
             Dim w1 As Integer = CInt(x1 * u)
             Dim h1 As Integer = CInt(x2 * u)
