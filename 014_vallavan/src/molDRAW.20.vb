@@ -310,7 +310,7 @@ Partial Module molDraw
                         Case 4
                             Add_SNode_by_ID_with_Line(X1, X2, Y1, dy, 4, 9)
                             Add_SNode_by_ID_with_Line(X1, X2, Y1, dy, 6, 9)
-                        Case 7
+                        Case 9
                             Add_SNode_by_ID_with_Line(X1, X2, Y1, dy, 2, 9)
                             Add_SNode_by_ID_with_Line(X1, X2, Y1, dy, 3, 9)
                             Add_SNode_by_ID_with_Line(X1, X2, Y1, dy, 4, 9)
@@ -325,7 +325,7 @@ Partial Module molDraw
                         Case 4
                             Add_SNode_by_ID_with_Line(X1, X2, Y1, dy, 4, 10)
                             Add_SNode_by_ID_with_Line(X1, X2, Y1, dy, 7, 10)
-                        Case 7
+                        Case 10
                             Add_SNode_by_ID_with_Line(X1, X2, Y1, dy, 2, 10)
                             Add_SNode_by_ID_with_Line(X1, X2, Y1, dy, 3, 10)
                             Add_SNode_by_ID_with_Line(X1, X2, Y1, dy, 4, 10)

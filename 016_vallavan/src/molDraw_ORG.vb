@@ -129,7 +129,7 @@ Partial Module molDraw
                             ' count cannot be swapped when editing these cases.
                             Add_SNode_by_ID_with_Line(X_LeftBar, X_RightBar, Y_Bar, R_Bar, 4, 9)
                             Add_SNode_by_ID_with_Line(X_LeftBar, X_RightBar, Y_Bar, R_Bar, 6, 9)
-                        Case 7
+                        Case 9
                             Add_SNode_by_ID_with_Line(X_LeftBar, X_RightBar, Y_Bar, R_Bar, 2, 9)
                             Add_SNode_by_ID_with_Line(X_LeftBar, X_RightBar, Y_Bar, R_Bar, 3, 9)
                             Add_SNode_by_ID_with_Line(X_LeftBar, X_RightBar, Y_Bar, R_Bar, 4, 9)
@@ -143,7 +143,7 @@ Partial Module molDraw
                         Case 4
                             Add_SNode_by_ID_with_Line(X_LeftBar, X_RightBar, Y_Bar, R_Bar, 4, 10)
                             Add_SNode_by_ID_with_Line(X_LeftBar, X_RightBar, Y_Bar, R_Bar, 7, 10)
-                        Case 7
+                        Case 10
                             Add_SNode_by_ID_with_Line(X_LeftBar, X_RightBar, Y_Bar, R_Bar, 2, 10)
                             Add_SNode_by_ID_with_Line(X_LeftBar, X_RightBar, Y_Bar, R_Bar, 3, 10)
                             Add_SNode_by_ID_with_Line(X_LeftBar, X_RightBar, Y_Bar, R_Bar, 4, 10)
