@@ -24,7 +24,7 @@ Module molDRAW_ORG2
         ' A side database with no default content and no document is what ReadDwgFile needs.
         ' Reading with FileShare.Read still lets another process have Template.dwg open for
         ' reading.
-        Dim TemplateDB As New Database(False, True) 'Doi tuong database tam
+        Using TemplateDB As New Database(False, True) 'Doi tuong database tam
         Dim tFileName As String = molFunc2.Return_App_Path2() + "Data\Template.dwg" 'Cai lan cai ten file DWG chua cac mau subdrawing
         '---Kiêm tra xem coi file Template.dwg co hay ko?
         If Not File.Exists(tFileName) Then 'Neu ko thi norlazo loi va thoat
@@ -83,6 +83,7 @@ Module molDRAW_ORG2
 
         ' SYS_GET_OUT2 is reset to False only after the blocks have been copied.
         SYS_GET_OUT2 = False
+        End Using
     End Sub
     ''' <summary>
     ''' Both arguments are Object, so the property is bound at run time. The first assignment's
@@ -139,11 +140,11 @@ Module molDRAW_ORG2
         ' Add_PLine2c.
         Do While ppr.Status <> PromptStatus.None
             Dim tMPt As Point3d = ppr.Value
-            pArray.Add(tMPt)
             If ppr.Status = PromptStatus.Cancel Then
                 SYS_GET_OUT2 = True
                 Return pArray
             End If
+            pArray.Add(tMPt)
             ppr = acDocEd.GetPoint(ppo)
         Loop
         SYS_GET_OUT2 = False
@@ -562,7 +563,7 @@ Module molDRAW_ORG2
             acBlkTblRec.AppendEntity(oHatch)
             acTrans.AddNewlyCreatedDBObject(oHatch, True)
             oHatch.SetDatabaseDefaults()
-            oHatch.SetHatchPattern(HatchPatternType.UserDefined, "AR-CONC")
+            oHatch.SetHatchPattern(HatchPatternType.PreDefined, "AR-CONC")
             oHatch.PatternScale = tScaleZ
             ' Setting the same pattern again after PatternScale rebuilds the pattern at the new
             ' scale.

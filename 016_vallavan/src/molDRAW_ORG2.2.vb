@@ -202,7 +202,7 @@ Partial Module molDRAW_ORG2
             acHatch.SetDatabaseDefaults()
 
             '--- set hatch pattern style
-            acHatch.SetHatchPattern(HatchPatternType.UserDefined, "AR-CONC")
+            acHatch.SetHatchPattern(HatchPatternType.PreDefined, "AR-CONC")
             acHatch.PatternScale = hatch_bt_MD()
             ' SetHatchPattern is called again after PatternScale changes so the pattern is rebuilt
             ' at the new scale; without it the scale does not take effect.

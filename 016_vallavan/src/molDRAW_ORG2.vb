@@ -53,7 +53,6 @@ Partial Module molDRAW_ORG2
         Dim rPPRes As PromptPointResult = acDoc.Editor.GetPoint(acPPOpts)
         Do While rPPRes.Status <> PromptStatus.None
             Dim v As Point3d = rPPRes.Value
-            Arr_Point.Add(v)
             'We need to get another point so we must
             'redefine the object we use to collate
             'the input from the user
@@ -62,6 +61,7 @@ Partial Module molDRAW_ORG2
                 SYS_GET_OUT2 = True
                 Return Arr_Point
             End If
+            Arr_Point.Add(v)
             rPPRes = acDoc.Editor.GetPoint(acPPOpts)
         Loop
         SYS_GET_OUT2 = False
