@@ -466,18 +466,18 @@ Partial Module molDraw
                     molDraw_ORG.Add_DimX(X_Dim, X_Dim_Max, Min_Y - SYS_DB_H4, -SYS_D_DimFoot1)
                 ' This case draws a single line at the node, from beam top to beam bottom, with no
                 ' break lines and no dimensions. For any i other than 0 the line goes at
-                ' X_Node(Span_Num) and reads Span_List(i - 1).
+                ' X_Node(i) and reads Span_List(i).
                 Case 6
 
                     If i = 0 Then
                         X_End = Xo + X_Node(0)
-                        Yif = Yo + Span_List(i).B_Section.D_Dy
-                        Yjf = Yo + (Span_List(i).B_Section.D_Dy - Span_List(i).B_Section.B_H)
+                        Yif = Yo + Span_List(i + 1).B_Section.D_Dy
+                        Yjf = Yo + (Span_List(i + 1).B_Section.D_Dy - Span_List(i + 1).B_Section.B_H)
                         molDraw_ORG.Add_Line(X_End, Yif, X_End, Yjf, "LA.BT")
                     Else
-                        X_End = Xo + X_Node(Span_Num)
-                        Yif = Yo + Span_List(i - 1).B_Section.D_Dy
-                        Yjf = Yo + (Span_List(i - 1).B_Section.D_Dy - Span_List(i - 1).B_Section.B_H)
+                        X_End = Xo + X_Node(i)
+                        Yif = Yo + Span_List(i).B_Section.D_Dy
+                        Yjf = Yo + (Span_List(i).B_Section.D_Dy - Span_List(i).B_Section.B_H)
 
                         molDraw_ORG.Add_Line(X_End, Yif, X_End, Yjf, "LA.BT")
                     End If

@@ -506,17 +506,17 @@ Partial Module molDraw
                     Dim Yo_Bottom_Beam As Decimal
                     If i = 0 Then
                         ' This case draws only one line at the centre, with no break lines or
-                        ' dimensions. At i = 0 the depth comes from Span_List(0). Elsewhere the x
-                        ' position comes from the last node, X_Node(Span_Num), and the depth from
-                        ' Span_List(i - 1).
+                        ' dimensions. At i = 0 the depth comes from Span_List(1). Elsewhere the x
+                        ' position comes from this node, X_Node(i), and the depth from
+                        ' Span_List(i).
                         Xo_Center = Xo + X_Node(0)
-                        Yo_Top_Beam = Yo + Span_List(i).B_Section.D_Dy
-                        Yo_Bottom_Beam = Yo + (Span_List(i).B_Section.D_Dy - Span_List(i).B_Section.B_H)
+                        Yo_Top_Beam = Yo + Span_List(i + 1).B_Section.D_Dy
+                        Yo_Bottom_Beam = Yo + (Span_List(i + 1).B_Section.D_Dy - Span_List(i + 1).B_Section.B_H)
                         Add_Line(Xo_Center, Yo_Top_Beam, Xo_Center, Yo_Bottom_Beam, LA_BT)
                     Else
-                        Xo_Center = Xo + X_Node(Span_Num)
-                        Yo_Top_Beam = Yo + Span_List(i - 1).B_Section.D_Dy
-                        Yo_Bottom_Beam = Yo + (Span_List(i - 1).B_Section.D_Dy - Span_List(i - 1).B_Section.B_H)
+                        Xo_Center = Xo + X_Node(i)
+                        Yo_Top_Beam = Yo + Span_List(i).B_Section.D_Dy
+                        Yo_Bottom_Beam = Yo + (Span_List(i).B_Section.D_Dy - Span_List(i).B_Section.B_H)
                         Add_Line(Xo_Center, Yo_Top_Beam, Xo_Center, Yo_Bottom_Beam, LA_BT)
                     End If
 

@@ -1,4 +1,5 @@
 Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.Geometry
 Imports AcStandIn
 Imports vallavan
 
@@ -10,7 +11,7 @@ Partial Public Class BeamsTests
 
     ' A cbd.exe project with one two-span beam D1 (bottom and top main bars over both spans), made
     ' through cbd's own window as its tests do.
-    Private Shared Function CbdProject() As String
+    Private Shared Function CbdProject(Optional Edit As Action(Of Reinforced_Concrete_Beam.frmBeam_Full) = Nothing) As String
         Dim Main = Reinforced_Concrete_Beam.My.MyProject.Forms.frmMain
         Main.Form_Default()
         Dim file = Path.Combine(Ui.TempFolder(), "job.cbd")
@@ -27,6 +28,7 @@ Partial Public Class BeamsTests
                 f.butMTB_Add.PerformClick()
                 f.tabMain.SelectedIndex = 9
                 f.txtGEI_Name.Text = "D1"
+                Edit?.Invoke(f)
                 f.butOK.PerformClick()
             End Sub)
         Ui.Click(Main.butAdd_Full_Beam)
@@ -36,8 +38,8 @@ Partial Public Class BeamsTests
     ' VDAM_VALLAVAN: opens the project, and frmMain1 hands on the picked beam as its buttons do once
     ' the licence check passes; the beam is drawn at (0,0), its schedule's blocks (TIEUDE.BTKD, TH.n)
     ' from the setup template that VDAM_VALLAVAN loads first. Returns what was drawn.
-    Private Shared Function DrawBeam() As List(Of Entity)
-        Dim file = CbdProject()
+    Private Shared Function DrawBeam(Optional Edit As Action(Of Reinforced_Concrete_Beam.frmBeam_Full) = Nothing) As List(Of Entity)
+        Dim file = CbdProject(Edit)
         Dim before = Host.SpaceEntities(Db()).Count()
         Ui.ChooseFile(file)
         Ui.OnShown(Of frmMain1)(Sub(f)
@@ -58,6 +60,19 @@ Partial Public Class BeamsTests
         Assert.True(bars.All(Function(p) p.GetXDataForApplication("MIVELIA.MBD.TCT.MB") IsNot Nothing AndAlso p.Length > 7000))
         Assert.True(bars(0).StartPoint.Y < bars(1).StartPoint.Y)
         Assert.Contains(drawn.OfType(Of Polyline)(), Function(p) p.Layer = LA_TD())
+    End Sub
+
+    ' A free end (cantilever) at support 0 is closed by one line at x = 0 from the top of span 1
+    ' down to its bottom (400 deep).
+    <Fact>
+    Public Sub Free_end_of_the_beam_is_closed()
+        Dim drawn = DrawBeam(Sub(f)
+                                 Reinforced_Concrete_Beam.SYS_Current_Support = 0 ' the support the user clicked
+                                 f.tabMain.SelectedIndex = 2
+                                 f.cboSUP_Type.SelectedItem = "Console tự do"
+                             End Sub)
+        Reinforced_Concrete_Beam.Support_List(0).A_Type = 1 : Reinforced_Concrete_Beam.SYS_Current_Support = 1 ' cbd keeps both for the next beam
+        Assert.Contains(drawn.OfType(Of Line)(), Function(l) l.Layer = LA_BT() AndAlso l.StartPoint = New Point3d(0, 0, 0) AndAlso l.EndPoint = New Point3d(0, -400, 0))
     End Sub
 
     ' D2E_VALLAVAN on the drawn beam: the schedule's DAM_DAM line (weight^spans^width^L^h of each span)
