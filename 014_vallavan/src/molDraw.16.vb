@@ -216,7 +216,7 @@ Partial Module molDraw
             Add_DimY(D_Xo, D_YoTop, D_YoSreach, SYS_D_DimFoot2)
         Else '' D_YoTop > Yo
             Add_DimY(D_Xo, Yo, D_YoTop, SYS_D_DimFoot2)
-            Add_DimY(D_Xo, Yo, D_YoSreach, SYS_D_DimFoot2)
+            Add_DimY(D_Xo, D_YoTop, D_YoSreach, SYS_D_DimFoot2)
         End If
     End Sub
     '==========================================

@@ -205,14 +205,14 @@ Partial Module molDraw
         Dim Yb = Ytop - molSYS_VAR.Span_List(molSYS_VAR.Span_Num).B_Section.B_H
 
         ' When the section top is level with Yo, one dimension covers the depth. Otherwise two
-        ' dimensions share Xc and both measure from Yo or from the bottom.
+        ' dimensions share Xc: one from Yo to a face, and the depth from top to bottom.
         If Ytop = Yo Then Add_DimY(Xc, Ytop, Yb, molSYS_VAR.SYS_D_DimFoot2) : Exit Sub
         If Ytop < Yo Then
             Add_DimY(Xc, Yo, Yb, molSYS_VAR.SYS_D_DimFoot2)
             Add_DimY(Xc, Ytop, Yb, molSYS_VAR.SYS_D_DimFoot2)
         Else
             Add_DimY(Xc, Yo, Ytop, molSYS_VAR.SYS_D_DimFoot2)
-            Add_DimY(Xc, Yo, Yb, molSYS_VAR.SYS_D_DimFoot2)
+            Add_DimY(Xc, Ytop, Yb, molSYS_VAR.SYS_D_DimFoot2)
         End If
     End Sub
 
