@@ -328,6 +328,12 @@ Partial Module molDraw
             If N_Sec_Serial.C_Bar.A_Top.D_K3Bar.C_Quantity <> Section_List(i).C_Bar.A_Top.D_K3Bar.C_Quantity Then
                 GoTo D1
             End If
+            If N_Sec_Serial.C_Bar.A_Top.E_TBar.B_Fi <> Section_List(i).C_Bar.A_Top.E_TBar.B_Fi Then
+                GoTo D1
+            End If
+            If N_Sec_Serial.C_Bar.A_Top.E_TBar.C_Quantity <> Section_List(i).C_Bar.A_Top.E_TBar.C_Quantity Then
+                GoTo D1
+            End If
 
             If N_Sec_Serial.C_Bar.B_Bottom.A_IBar.B_Fi <> Section_List(i).C_Bar.B_Bottom.A_IBar.B_Fi Then
                 GoTo D1

@@ -267,7 +267,7 @@ Partial Module molDraw
 		Existed = False
 		' A stored section is reused when its size, both slab flanges, the diameter and count of
 		' each top and bottom bar group, and the stirrup type and diameter all match. Labels,
-		' stirrup spacing, typical top bars, mid bars and the KE data are not compared. Two points
+		' stirrup spacing, mid bars and the KE data are not compared. Two points
 		' that differ only in those share one section, and their labels are merged into it.
 		For k = 1 To Section_Num
 			' Any mismatch jumps to Vi_Tri_1 and moves on to the next stored section.
@@ -293,6 +293,8 @@ Partial Module molDraw
 
 			If Section_Serial.C_Bar.A_Top.D_K3Bar.B_Fi <> Section_List(k).C_Bar.A_Top.D_K3Bar.B_Fi Then GoTo Vi_Tri_1
 			If Section_Serial.C_Bar.A_Top.D_K3Bar.C_Quantity <> Section_List(k).C_Bar.A_Top.D_K3Bar.C_Quantity Then GoTo Vi_Tri_1
+			If Section_Serial.C_Bar.A_Top.E_TBar.B_Fi <> Section_List(k).C_Bar.A_Top.E_TBar.B_Fi Then GoTo Vi_Tri_1
+			If Section_Serial.C_Bar.A_Top.E_TBar.C_Quantity <> Section_List(k).C_Bar.A_Top.E_TBar.C_Quantity Then GoTo Vi_Tri_1
 
 			If Section_Serial.C_Bar.B_Bottom.A_IBar.B_Fi <> Section_List(k).C_Bar.B_Bottom.A_IBar.B_Fi Then GoTo Vi_Tri_1
 			If Section_Serial.C_Bar.B_Bottom.A_IBar.C_Quantity <> Section_List(k).C_Bar.B_Bottom.A_IBar.C_Quantity Then GoTo Vi_Tri_1
