@@ -108,9 +108,9 @@ Partial Module molDraw
         End Select
         Select Case tSection_Stirrup.A_Type_ID
             Case 1, 2
-                Add_Stirrup_Main(Xc, Yt, Xe, Xb, False)
+                If tSection_Stirrup.A_Type_ID = 1 Or tBarCapa_ID <> 0 Then Add_Stirrup_Main(Xc, Yt, Xe, Xb, False)
             Case 3
-                Add_Stirrup_Sub_U(Xc, Yt, Xe, Xb)
+                If tBarCapa_ID <> 0 Then Add_Stirrup_Sub_U(Xc, Yt, Xe, Xb)
             Case 4
                 ' Type 4 with capa 5 uses one centred C leg. Other non-zero capa values use two
                 ' legs, at Xc and Xc + Xe. Capa 0 draws none.

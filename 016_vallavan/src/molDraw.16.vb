@@ -158,11 +158,11 @@ Partial Module molDraw
         Select Case tSection_Stirrup.A_Type_ID
             Case 1, 2
                 ' Types 1 and 2 draw a closed inner stirrup around Xo_Bar to Xo_Bar + Xk, grown by
-                ' SYS_Bar_Ao on each side.
-                Call AddTH14(Xo_Bar - SYS_Bar_Ao, Yo_Bar - tY - SYS_Bar_Ao, 0, 0, Xk + 2 * SYS_Bar_Ao, tY + 2 * SYS_Bar_Ao, 0, General_Info.A_Label.Trim, _
+                ' SYS_Bar_Ao on each side. Type 2 with capa 0 has no inner stirrup.
+                If tSection_Stirrup.A_Type_ID = 1 Or tBarCapa_ID <> 0 Then Call AddTH14(Xo_Bar - SYS_Bar_Ao, Yo_Bar - tY - SYS_Bar_Ao, 0, 0, Xk + 2 * SYS_Bar_Ao, tY + 2 * SYS_Bar_Ao, 0, General_Info.A_Label.Trim, _
                 General_Info.C_Quantity, CType(tStirup_Main.A_Label, String), tStirup_Main.B_Fi, 1, "MIVELIA.MBD.TCT.MB")
             Case 3
-                Call Add_Stirrup_Sub_U(Xo_Bar, Yo_Bar, Xk, tY)
+                If tBarCapa_ID <> 0 Then Call Add_Stirrup_Sub_U(Xo_Bar, Yo_Bar, Xk, tY)
             Case 4
                 ' Id 5 gets one tie at the centre. Any other nonzero id gets ties at both edges of
                 ' the inner span, and id 0 gets none.
