@@ -513,7 +513,7 @@ Partial Module molDraw
                             .D_Fi = SYS_CONKE_Fi
                             .G_L2 = Span_List(i).B_Section.A_B - 2 * SYS_Bar_Ao  'Chay bi
                             Dim ClearSpan As Decimal = X_ClearSpan(i)
-                            Dim N_CONKE As Integer = Math.Round(ClearSpan / (0.6 * SYS_CONKE_A1)) + 1
+                            Dim N_CONKE As Integer = Math.Round(ClearSpan * 3 / (5 * SYS_CONKE_A1)) + 1
                             .E_SL = .E_SL + N_CONKE
                         End With
                     End If

@@ -534,9 +534,9 @@ Partial Module molDraw
                                 .G_L2 = Span_List(j).B_Section.A_B - 2 * SYS_Bar_Ao
                                 'stirrup everage befor
                                 Dim A2 As Decimal = X_ClearSpan(j)
-                                ' Dividing by 0.6 * SYS_CONKE_A1 makes this the densest count.
-                                ' Example: 6000/300 + 1 = 21.
-                                Dim re_A As Integer = Math.Round(A2 / (0.6 * SYS_CONKE_A1)) + 1
+                                ' The middle covers the 3/5 left between the two 1/5 ends.
+                                ' Example: 6000 * 3 / 2500 + 1 = 8.
+                                Dim re_A As Integer = Math.Round(A2 * 3 / (5 * SYS_CONKE_A1)) + 1
                                 .E_SL += re_A
                             End With
                         End If
