@@ -195,7 +195,7 @@ Partial Module molDraw
         End Select
 
         'Them duong ngang ket noi cac thanh thep voi nhau
-        Add_Line(x_text, y_1 - Yo_Text, x_right - 0.5 * Yo_Text, y_1 - Yo_Text, "LA.KHAC")
+        Add_Line(x_text, y_1 - Yo_Text, If(type = 0, Xo, x_right) - 0.5 * Yo_Text, y_1 - Yo_Text, "LA.KHAC")
 
         'Ghi thong tin thep chu
         Add_Text_L_SMText(x_text + 0.4 * SYS_D_TextH_SM, y_1 - Yo_Text + 0.32 * SYS_D_TextH_SM, CStr(Bar_Info.C_Quantity) & "%%c" & Bar_Info.B_Fi)

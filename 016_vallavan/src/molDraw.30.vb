@@ -132,8 +132,8 @@ Partial Module molDraw
                 End If
         End Select
         ' The shelf ends at the foot of the rightmost leader, so it passes under every leader foot
-        ' drawn above.
-        Add_Line(Xo_Tip, Y1 - LineH, X2 - 0.5 * LineH, Y1 - LineH, LA_KHAC)
+        ' drawn above; layout 0's only leader is the centre one.
+        Add_Line(Xo_Tip, Y1 - LineH, If(MBar_ID = 0, Xo, X2) - 0.5 * LineH, Y1 - LineH, LA_KHAC)
         ' The text sits just above the shelf. %%c is the AutoCAD control code for the diameter
         ' symbol, giving text such as 4%%c20.
         Add_Text_L_SMText(Xo_Tip + 0.4 * SYS_D_TextH_SM, Y1 - LineH + 0.32 * SYS_D_TextH_SM, MBar.C_Quantity & "%%c" & MBar.B_Fi)
