@@ -217,13 +217,13 @@ Partial Module molDraw
         Else
             Dim Yo2 As Decimal
             If General_Info.E_Axis_Label.B_Enable Then
-                Yo1 = Yo - Beam_Section_Total_Info.C_Section.B_H - SYS_DB_H4 - SYS_D_DimFoot1 - 2 * SYS_D_TextH_SM - 6 * SYS_D_TextH_BIG
+                Yo1 = Yo - Beam_Section_Total_Info.C_Section.B_H * SYS_Draw_Scale_factor - SYS_DB_H4 - SYS_D_DimFoot1 - 2 * SYS_D_TextH_SM - 6 * SYS_D_TextH_BIG
                 ' The beam title goes 2.4 big text heights below the section captions, centred
                 ' between the two sections.
-                Yo2 = Yo - Beam_Section_Total_Info.C_Section.B_H - SYS_DB_H4 - SYS_D_DimFoot1 - 2 * SYS_D_TextH_SM - 8.4 * SYS_D_TextH_BIG
+                Yo2 = Yo - Beam_Section_Total_Info.C_Section.B_H * SYS_Draw_Scale_factor - SYS_DB_H4 - SYS_D_DimFoot1 - 2 * SYS_D_TextH_SM - 8.4 * SYS_D_TextH_BIG
             Else
-                Yo1 = Yo - Beam_Section_Total_Info.C_Section.B_H - SYS_DB_H4 - 2 * SYS_D_DimFoot1 - 4 * SYS_D_TextH_BIG
-                Yo2 = Yo - Beam_Section_Total_Info.C_Section.B_H - SYS_DB_H4 - 2 * SYS_D_DimFoot1 - 6.4 * SYS_D_TextH_BIG
+                Yo1 = Yo - Beam_Section_Total_Info.C_Section.B_H * SYS_Draw_Scale_factor - SYS_DB_H4 - 2 * SYS_D_DimFoot1 - 4 * SYS_D_TextH_BIG
+                Yo2 = Yo - Beam_Section_Total_Info.C_Section.B_H * SYS_Draw_Scale_factor - SYS_DB_H4 - 2 * SYS_D_DimFoot1 - 6.4 * SYS_D_TextH_BIG
             End If
 
             Draw_Section_Border(Xo, Yo, Beam_Section_Total_Info.C_Section, Beam_Section_Total_Info.D_Slab, General_Info.E_Axis_Label)

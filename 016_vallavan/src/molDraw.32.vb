@@ -179,13 +179,13 @@ Partial Module molDraw
         Else
             Dim Z, Yt1 As Decimal
             If General_Info.E_Axis_Label.B_Enable Then
-                Z = Yo - Beam_Section_Total_Info.C_Section.B_H - SYS_DB_H4 - SYS_D_DimFoot1 - 2 * SYS_D_TextH_SM - 6 * SYS_D_TextH_BIG
+                Z = Yo - Beam_Section_Total_Info.C_Section.B_H * SYS_Draw_Scale_factor - SYS_DB_H4 - SYS_D_DimFoot1 - 2 * SYS_D_TextH_SM - 6 * SYS_D_TextH_BIG
                 ' In both cases the title sits 2.4 large text heights below the section captions
                 ' (8.4 − 6 and 6.4 − 4).
-                Yt1 = Yo - Beam_Section_Total_Info.C_Section.B_H - SYS_DB_H4 - SYS_D_DimFoot1 - 2 * SYS_D_TextH_SM - 8.4 * SYS_D_TextH_BIG
+                Yt1 = Yo - Beam_Section_Total_Info.C_Section.B_H * SYS_Draw_Scale_factor - SYS_DB_H4 - SYS_D_DimFoot1 - 2 * SYS_D_TextH_SM - 8.4 * SYS_D_TextH_BIG
             Else
-                Z = Yo - Beam_Section_Total_Info.C_Section.B_H - SYS_DB_H4 - 2 * SYS_D_DimFoot1 - 4 * SYS_D_TextH_BIG
-                Yt1 = Yo - Beam_Section_Total_Info.C_Section.B_H - SYS_DB_H4 - 2 * SYS_D_DimFoot1 - 6.4 * SYS_D_TextH_BIG
+                Z = Yo - Beam_Section_Total_Info.C_Section.B_H * SYS_Draw_Scale_factor - SYS_DB_H4 - 2 * SYS_D_DimFoot1 - 4 * SYS_D_TextH_BIG
+                Yt1 = Yo - Beam_Section_Total_Info.C_Section.B_H * SYS_Draw_Scale_factor - SYS_DB_H4 - 2 * SYS_D_DimFoot1 - 6.4 * SYS_D_TextH_BIG
             End If
 
 
