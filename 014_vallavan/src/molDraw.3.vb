@@ -301,16 +301,16 @@ Partial Module molDraw
                                 Dim B_x As Decimal
                                 B_x = Round_50(B_bxt * fi - b_xt + SYS_Bar_Ao1)
                                 B_x2 = XR_Node(e_node) - SYS_Bar_Ao1
-                                ' The cap here uses the end span Span_List(e_node), where the left
-                                ' cap uses the start span.
-                                If B_x > Support_List(e_node).B_Section.B_H - Support_List(e_node).B_Section.D_Dy + Span_List(e_node).B_Section.D_Dy - 2 * SYS_Bar_Ao1 Then
-                                    B_x = Support_List(e_node).B_Section.B_H - Support_List(e_node).B_Section.D_Dy + Span_List(e_node).B_Section.D_Dy - 2 * SYS_Bar_Ao1
+                                ' The cap here uses the start span Span_List(s_node + 1), as the
+                                ' left cap does, since the drop starts from B_y1.
+                                If B_x > Support_List(e_node).B_Section.B_H - Support_List(e_node).B_Section.D_Dy + Span_List(s_node + 1).B_Section.D_Dy - 2 * SYS_Bar_Ao1 Then
+                                    B_x = Support_List(e_node).B_Section.B_H - Support_List(e_node).B_Section.D_Dy + Span_List(s_node + 1).B_Section.D_Dy - 2 * SYS_Bar_Ao1
                                 End If
                                 bar_info.F_Shape.A_Type += 1
                                 bar_info.F_Shape.C_X2 = B_x2
                                 bar_info.F_Shape.F_Y3 = B_y1 - B_x
                                 bar_info.F_Shape.H_Xt2 = XR_Node(e_node) - SYS_Bar_Ao
-                                bar_info.F_Shape.J_L2 = Math.Min(Round_50(B_bxt * fi - b_xt + SYS_Bar_Ao), Support_List(e_node).B_Section.B_H - Support_List(e_node).B_Section.D_Dy + Span_List(e_node).B_Section.D_Dy - 2 * SYS_Bar_Ao)
+                                bar_info.F_Shape.J_L2 = Math.Min(Round_50(B_bxt * fi - b_xt + SYS_Bar_Ao), Support_List(e_node).B_Section.B_H - Support_List(e_node).B_Section.D_Dy + Span_List(s_node + 1).B_Section.D_Dy - 2 * SYS_Bar_Ao)
                             End If
                         Case 4
                             Dim B_bxd As Integer
@@ -325,14 +325,14 @@ Partial Module molDraw
                                 Dim B_x As Decimal
                                 B_x = Round_50(B_bxd * fi - b_xd + SYS_Bar_Ao1)
                                 B_x2 = XR_Node(e_node) - SYS_Bar_Ao1
-                                If B_x > Support_List(e_node).B_Section.B_H - Support_List(e_node).B_Section.D_Dy + Span_List(e_node).B_Section.D_Dy - 2 * SYS_Bar_Ao1 Then
-                                    B_x = Support_List(e_node).B_Section.B_H - Support_List(e_node).B_Section.D_Dy + Span_List(e_node).B_Section.D_Dy - 2 * SYS_Bar_Ao1
+                                If B_x > Support_List(e_node).B_Section.B_H - Support_List(e_node).B_Section.D_Dy + Span_List(s_node + 1).B_Section.D_Dy - 2 * SYS_Bar_Ao1 Then
+                                    B_x = Support_List(e_node).B_Section.B_H - Support_List(e_node).B_Section.D_Dy + Span_List(s_node + 1).B_Section.D_Dy - 2 * SYS_Bar_Ao1
                                 End If
                                 bar_info.F_Shape.A_Type += 1
                                 bar_info.F_Shape.C_X2 = B_x2
                                 bar_info.F_Shape.F_Y3 = B_y1 - B_x
                                 bar_info.F_Shape.H_Xt2 = XR_Node(e_node) - SYS_Bar_Ao
-                                bar_info.F_Shape.J_L2 = Math.Min(Round_50(B_bxd * fi - b_xd + SYS_Bar_Ao), Support_List(e_node).B_Section.B_H - Support_List(e_node).B_Section.D_Dy + Span_List(e_node).B_Section.D_Dy - 2 * SYS_Bar_Ao)
+                                bar_info.F_Shape.J_L2 = Math.Min(Round_50(B_bxd * fi - b_xd + SYS_Bar_Ao), Support_List(e_node).B_Section.B_H - Support_List(e_node).B_Section.D_Dy + Span_List(s_node + 1).B_Section.D_Dy - 2 * SYS_Bar_Ao)
                             End If
                         Case 5
                             B_x2 = XR_Node(e_node) - SYS_Bar_Ao1

@@ -297,10 +297,10 @@ Partial Module molDraw
                                     .F_Shape.H_Xt2 = XR1
                                 Else
                                     Dis = Round_50(lov * fi_ - sect_a + molSYS_VAR.SYS_Bar_Ao1)
-                                    ' The cap uses the last span's D_Dy, span enode, against the
-                                    ' end support's depth.
-                                    If Dis > molSYS_VAR.Support_List(enode).B_Section.B_H - molSYS_VAR.Support_List(enode).B_Section.D_Dy + molSYS_VAR.Span_List(enode).B_Section.D_Dy - 2 * molSYS_VAR.SYS_Bar_Ao1 Then
-                                        Dis = molSYS_VAR.Support_List(enode).B_Section.B_H - molSYS_VAR.Support_List(enode).B_Section.D_Dy + molSYS_VAR.Span_List(enode).B_Section.D_Dy - 2 * molSYS_VAR.SYS_Bar_Ao1
+                                    ' The cap uses the start span's D_Dy, span snode + 1, as the
+                                    ' drop starts from dY, against the end support's depth.
+                                    If Dis > molSYS_VAR.Support_List(enode).B_Section.B_H - molSYS_VAR.Support_List(enode).B_Section.D_Dy + molSYS_VAR.Span_List(snode + 1).B_Section.D_Dy - 2 * molSYS_VAR.SYS_Bar_Ao1 Then
+                                        Dis = molSYS_VAR.Support_List(enode).B_Section.B_H - molSYS_VAR.Support_List(enode).B_Section.D_Dy + molSYS_VAR.Span_List(snode + 1).B_Section.D_Dy - 2 * molSYS_VAR.SYS_Bar_Ao1
                                     End If
                                     XR1 = XR_Node(enode) - molSYS_VAR.SYS_Bar_Ao1
                                     '-----------------------------
@@ -308,7 +308,7 @@ Partial Module molDraw
                                     .F_Shape.C_X2 = XR1
                                     .F_Shape.F_Y3 = dY - Dis
                                     .F_Shape.H_Xt2 = XR_Node(enode) - molSYS_VAR.SYS_Bar_Ao
-                                    .F_Shape.J_L2 = Math.Min(Round_50(lov * fi_ - sect_a + molSYS_VAR.SYS_Bar_Ao), molSYS_VAR.Support_List(enode).B_Section.B_H - molSYS_VAR.Support_List(enode).B_Section.D_Dy + molSYS_VAR.Span_List(enode).B_Section.D_Dy - 2 * molSYS_VAR.SYS_Bar_Ao)
+                                    .F_Shape.J_L2 = Math.Min(Round_50(lov * fi_ - sect_a + molSYS_VAR.SYS_Bar_Ao), molSYS_VAR.Support_List(enode).B_Section.B_H - molSYS_VAR.Support_List(enode).B_Section.D_Dy + molSYS_VAR.Span_List(snode + 1).B_Section.D_Dy - 2 * molSYS_VAR.SYS_Bar_Ao)
                                 End If
                             Case 4
                                 lod = molSYS_VAR.SYS_Bar_Lod_Top + lo
@@ -319,8 +319,8 @@ Partial Module molDraw
                                     .F_Shape.H_Xt2 = XR1
                                 Else
                                     Dis = Round_50(lod * fi_ - sect_a + molSYS_VAR.SYS_Bar_Ao1)
-                                    If Dis > molSYS_VAR.Support_List(enode).B_Section.B_H - molSYS_VAR.Support_List(enode).B_Section.D_Dy + molSYS_VAR.Span_List(enode).B_Section.D_Dy - 2 * molSYS_VAR.SYS_Bar_Ao1 Then
-                                        Dis = molSYS_VAR.Support_List(enode).B_Section.B_H - molSYS_VAR.Support_List(enode).B_Section.D_Dy + molSYS_VAR.Span_List(enode).B_Section.D_Dy - 2 * molSYS_VAR.SYS_Bar_Ao1
+                                    If Dis > molSYS_VAR.Support_List(enode).B_Section.B_H - molSYS_VAR.Support_List(enode).B_Section.D_Dy + molSYS_VAR.Span_List(snode + 1).B_Section.D_Dy - 2 * molSYS_VAR.SYS_Bar_Ao1 Then
+                                        Dis = molSYS_VAR.Support_List(enode).B_Section.B_H - molSYS_VAR.Support_List(enode).B_Section.D_Dy + molSYS_VAR.Span_List(snode + 1).B_Section.D_Dy - 2 * molSYS_VAR.SYS_Bar_Ao1
                                     End If
                                     XR1 = XR_Node(enode) - molSYS_VAR.SYS_Bar_Ao1
                                     '-----------------------------
@@ -328,7 +328,7 @@ Partial Module molDraw
                                     .F_Shape.C_X2 = XR1
                                     .F_Shape.F_Y3 = dY - Dis
                                     .F_Shape.H_Xt2 = XR_Node(enode) - molSYS_VAR.SYS_Bar_Ao
-                                    .F_Shape.J_L2 = Math.Min(Round_50(lod * fi_ - sect_a + molSYS_VAR.SYS_Bar_Ao), molSYS_VAR.Support_List(enode).B_Section.B_H - molSYS_VAR.Support_List(enode).B_Section.D_Dy + molSYS_VAR.Span_List(enode).B_Section.D_Dy - 2 * molSYS_VAR.SYS_Bar_Ao)
+                                    .F_Shape.J_L2 = Math.Min(Round_50(lod * fi_ - sect_a + molSYS_VAR.SYS_Bar_Ao), molSYS_VAR.Support_List(enode).B_Section.B_H - molSYS_VAR.Support_List(enode).B_Section.D_Dy + molSYS_VAR.Span_List(snode + 1).B_Section.D_Dy - 2 * molSYS_VAR.SYS_Bar_Ao)
                                 End If
                             Case 5
                                 XR1 = XR_Node(enode) - molSYS_VAR.SYS_Bar_Ao1
