@@ -557,7 +557,9 @@ Partial Module molDraw
                                             Info.I_Shape.B_X1 = LX1
                                             Info.I_Shape.E_Y2 = Y - d1
                                             Info.I_Shape.G_Xt1 = XL_Node(SNode) + 3 * molSYS_VAR.SYS_Bar_Ao
-                                            Info.I_Shape.I_L1 = Round_50(k1 * Fi - a + 3 * molSYS_VAR.SYS_Bar_Ao)
+                                            Info.I_Shape.I_L1 = Min(Round_50(k1 * Fi - a + 3 * molSYS_VAR.SYS_Bar_Ao), _
+                                                                molSYS_VAR.Support_List(SNode).B_Section.B_H - _
+                                                                molSYS_VAR.Support_List(SNode).B_Section.D_Dy + molSYS_VAR.Span_List(SNode + 1).B_Section.D_Dy - 2 * molSYS_VAR.SYS_Bar_Ao - 150)
                                         End If
                                     Case 5, 6
                                         LX1 = XL_Node(SNode) + 2 * molSYS_VAR.SYS_Bar_Ao1

@@ -534,7 +534,7 @@ Partial Module molDraw
                                                 .I_Shape.B_X1 = hi_X2
                                                 .I_Shape.E_Y2 = hi_Y1 - goc_Oi_Tam_Neo_Bar
                                                 .I_Shape.G_Xt1 = XL_Node(ss) + 3 * SYS_Bar_Ao
-                                                .I_Shape.I_L1 = Round_50(hi * fi - b_Sup_L3 + 3 * SYS_Bar_Ao)
+                                                .I_Shape.I_L1 = Min(Round_50(hi * fi - b_Sup_L3 + 3 * SYS_Bar_Ao), Support_List(ss).B_Section.B_H - Support_List(ss).B_Section.D_Dy + Span_List(ss + 1).B_Section.D_Dy - 2 * SYS_Bar_Ao - 150)
                                             End If
                                         Case 5, 6
                                             loi_Xt1 = XL_Node(ss) + 2 * SYS_Bar_Ao1
