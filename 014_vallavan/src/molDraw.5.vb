@@ -102,7 +102,7 @@ Partial Module molDraw
                     Select Case Support_List(N_Span).A_Type
                         Case 1, 2, 7
                             'neu nut giua khong co thep Bat dau
-                            If ((bL1 = False And SuportSize2 >= VTm * S_Fi + SYS_Bar_Ao1) Or (bL1 = True And bL4 = False And bL6 = False And SuportSize2 >= VTm * S_Fi + 2 * SYS_Bar_Ao1) Or (bL1 = True And bL4 = True And bL6 = False And SuportSize2 >= VTm * S_Fi + 3 * SYS_Bar_Ao1) Or (bL1 = True And bL4 = True And bL6 = True And SuportSize2 >= VTm * S_Fi + 4 * SYS_Bar_Ao1)) Then
+                            If ((bL1 = False And SuportSize2 >= VTm * S_Fi + SYS_Bar_Ao1) Or (bL1 = True And bL4 = False And bL6 = False And SuportSize2 >= VTm * S_Fi + 2 * SYS_Bar_Ao1) Or (bL1 = True And bL4 = True And bL6 = False And SuportSize2 >= VTm * S_Fi + 3 * SYS_Bar_Ao1) Or (bL1 = True And bL6 = True And SuportSize2 >= VTm * S_Fi + 4 * SYS_Bar_Ao1)) Then
                                 ' A straight end starts VTm * S_Fi back from XR_Node, e.g. XR_Node
                                 ' 5000 and an anchorage of 600 give 4400.
                                 X_VT1 = XR_Node(N_Span) - VTm * S_Fi
@@ -272,7 +272,7 @@ Partial Module molDraw
                     Select Case Support_List(N_Enode).A_Type
                         Case 1, 2, 7
                             'neu nut giua khong co thep Bat dau
-                            If ((bL1 = False And SuportSize3 >= VTm * S_Fi + SYS_Bar_Ao1) Or (bL1 = True And bL4 = False And bL6 = False And SuportSize3 >= VTm * S_Fi + 2 * SYS_Bar_Ao1) Or (bL1 = True And bL4 = True And bL6 = False And SuportSize3 >= VTm * S_Fi + 3 * SYS_Bar_Ao1) Or (bL1 = True And bL4 = True And bL6 = True And SuportSize3 >= VTm * S_Fi + 4 * SYS_Bar_Ao1)) Then
+                            If ((bL1 = False And SuportSize3 >= VTm * S_Fi + SYS_Bar_Ao1) Or (bL1 = True And bL4 = False And bL6 = False And SuportSize3 >= VTm * S_Fi + 2 * SYS_Bar_Ao1) Or (bL1 = True And bL4 = True And bL6 = False And SuportSize3 >= VTm * S_Fi + 3 * SYS_Bar_Ao1) Or (bL1 = True And bL6 = True And SuportSize3 >= VTm * S_Fi + 4 * SYS_Bar_Ao1)) Then
                                 ' At the right end the anchorage runs forward from XL_Node,
                                 ' mirroring the left end.
                                 X_VT1 = XL_Node(N_Enode) + VTm * S_Fi

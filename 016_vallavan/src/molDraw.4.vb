@@ -94,7 +94,7 @@ Partial Module molDraw
                             ' at this node: none needs Lov*Fi + Ao1, main top only + 2*Ao1, main
                             ' and D_Loc 2 + 3*Ao1, all three + 4*Ao1. If the width is enough the
                             ' end is straight, otherwise hooked.
-                            If (x_Top_T = False And A_B >= (Lov * Fi + SYS_Bar_Ao1)) Or (x_Top_T And Not x_Top_C And Not x_Top_P And A_B >= (Lov * Fi + 2 * SYS_Bar_Ao1)) Or (x_Top_T And x_Top_C And Not x_Top_P And A_B >= (Lov * Fi + 3 * SYS_Bar_Ao1)) Or (x_Top_T And x_Top_C And x_Top_P And A_B >= (Lov * Fi + 4 * SYS_Bar_Ao1)) Then
+                            If (x_Top_T = False And A_B >= (Lov * Fi + SYS_Bar_Ao1)) Or (x_Top_T And Not x_Top_C And Not x_Top_P And A_B >= (Lov * Fi + 2 * SYS_Bar_Ao1)) Or (x_Top_T And x_Top_C And Not x_Top_P And A_B >= (Lov * Fi + 3 * SYS_Bar_Ao1)) Or (x_Top_T And x_Top_P And A_B >= (Lov * Fi + 4 * SYS_Bar_Ao1)) Then
                                 ' With Lov = 30 and Fi = 20 the straight end sits 600 before
                                 ' XR_Node.
                                 L1 = XR_Node(SNode) - Lov * Fi
@@ -244,7 +244,7 @@ Partial Module molDraw
                 If Check_Can_Extend_Bottom_RightNode(ENode) = False Then
                     Select Case Support_List(ENode).A_Type
                         Case 1, 2, 7
-                            If (x_Top_T = False And A_B >= (Lov * Fi + SYS_Bar_Ao1)) Or (x_Top_T And Not x_Top_C And Not x_Top_P And A_B >= (Lov * Fi + 2 * SYS_Bar_Ao1)) Or (x_Top_T And x_Top_C And Not x_Top_P And A_B >= (Lov * Fi + 3 * SYS_Bar_Ao1)) Or (x_Top_T And x_Top_C And x_Top_P And A_B >= (Lov * Fi + 4 * SYS_Bar_Ao1)) Then
+                            If (x_Top_T = False And A_B >= (Lov * Fi + SYS_Bar_Ao1)) Or (x_Top_T And Not x_Top_C And Not x_Top_P And A_B >= (Lov * Fi + 2 * SYS_Bar_Ao1)) Or (x_Top_T And x_Top_C And Not x_Top_P And A_B >= (Lov * Fi + 3 * SYS_Bar_Ao1)) Or (x_Top_T And x_Top_P And A_B >= (Lov * Fi + 4 * SYS_Bar_Ao1)) Then
                                 ' Mirror of the left end: the straight end lies Lov*Fi past
                                 ' XL_Node.
                                 L2 = XL_Node(ENode) + Lov * Fi
