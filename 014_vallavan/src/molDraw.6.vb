@@ -835,25 +835,25 @@ Partial Module molDraw
                                             Else
                                                 Dim temp As Decimal = Round_50(LocBottom * Fi - L6_ATop2 + SYS_Bar_Ao1)
                                                 If Not findsNode Or temp + L1_main <= Span_List(eNode).B_Section.B_H - 5 * SYS_Bar_Ao1 Then
-                                                    xL = XL_Node(eNode) + 3 * SYS_Bar_Ao1
-                                                    bar_add.I_Shape.H_Xt2 = XL_Node(eNode) + 3 * SYS_Bar_Ao
+                                                    xL = XR_Node(eNode) - 3 * SYS_Bar_Ao1
+                                                    bar_add.I_Shape.H_Xt2 = XR_Node(eNode) - 3 * SYS_Bar_Ao
                                                     bar_add.I_Shape.J_L2 = Round_50(LocBottom * Fi - L6_ATop2 + SYS_Bar_Ao)
                                                 Else
                                                     temp = Round_50(LocBottom * Fi - L6_ATop2 + 2 * SYS_Bar_Ao1)
                                                     If Not total_atop_sNode Or temp + L2_ATop <= Span_List(eNode).B_Section.B_H - 6 * SYS_Bar_Ao1 Then
-                                                        xL = XL_Node(eNode) + 4 * SYS_Bar_Ao1
-                                                        bar_add.I_Shape.H_Xt2 = XL_Node(eNode) + 4 * SYS_Bar_Ao
+                                                        xL = XR_Node(eNode) - 4 * SYS_Bar_Ao1
+                                                        bar_add.I_Shape.H_Xt2 = XR_Node(eNode) - 4 * SYS_Bar_Ao
                                                         bar_add.I_Shape.J_L2 = Round_50(LocBottom * Fi - L6_ATop2 + 2 * SYS_Bar_Ao)
                                                     Else
                                                         temp = Round_50(LocBottom * Fi - L6_ATop2 + 3 * SYS_Bar_Ao1)
                                                         If Not total_atop_sNode1 Or temp + L3_ATop1 <= Span_List(eNode).B_Section.B_H - 7 * SYS_Bar_Ao1 Then
-                                                            xL = XL_Node(eNode) + 5 * SYS_Bar_Ao1
-                                                            bar_add.I_Shape.H_Xt2 = XL_Node(eNode) + 5 * SYS_Bar_Ao
+                                                            xL = XR_Node(eNode) - 5 * SYS_Bar_Ao1
+                                                            bar_add.I_Shape.H_Xt2 = XR_Node(eNode) - 5 * SYS_Bar_Ao
                                                             bar_add.I_Shape.J_L2 = Round_50(LocBottom * Fi - L6_ATop2 + 3 * SYS_Bar_Ao)
                                                         Else
                                                             temp = Round_50(LocBottom * Fi - L6_ATop2 + 4 * SYS_Bar_Ao1)
-                                                            xL = XL_Node(eNode) + 6 * SYS_Bar_Ao1
-                                                            bar_add.I_Shape.H_Xt2 = XL_Node(eNode) + 6 * SYS_Bar_Ao
+                                                            xL = XR_Node(eNode) - 6 * SYS_Bar_Ao1
+                                                            bar_add.I_Shape.H_Xt2 = XR_Node(eNode) - 6 * SYS_Bar_Ao
                                                             bar_add.I_Shape.J_L2 = Round_50(LocBottom * Fi - L6_ATop2 + 4 * SYS_Bar_Ao)
                                                         End If
                                                     End If
@@ -876,25 +876,25 @@ Partial Module molDraw
                                             Else
                                                 Dim temp As Decimal = Round_50(LocBottom * Fi - L6_ATop2 + SYS_Bar_Ao1)
                                                 If Not findsNode Or temp + L1_main <= Span_List(eNode).B_Section.B_H - 5 * SYS_Bar_Ao1 Then
-                                                    xL = XL_Node(eNode) + 3 * SYS_Bar_Ao1
-                                                    bar_add.I_Shape.H_Xt2 = XL_Node(eNode) + 3 * SYS_Bar_Ao
+                                                    xL = XR_Node(eNode) - 3 * SYS_Bar_Ao1
+                                                    bar_add.I_Shape.H_Xt2 = XR_Node(eNode) - 3 * SYS_Bar_Ao
                                                     bar_add.I_Shape.J_L2 = Round_50(LocBottom * Fi - L6_ATop2 + SYS_Bar_Ao)
                                                 Else
                                                     temp = Round_50(LocBottom * Fi - L6_ATop2 + 2 * SYS_Bar_Ao1)
                                                     If Not total_atop_sNode Or temp + L2_ATop <= Span_List(eNode).B_Section.B_H - 6 * SYS_Bar_Ao1 Then
-                                                        xL = XL_Node(eNode) + 4 * SYS_Bar_Ao1
-                                                        bar_add.I_Shape.H_Xt2 = XL_Node(eNode) + 4 * SYS_Bar_Ao
+                                                        xL = XR_Node(eNode) - 4 * SYS_Bar_Ao1
+                                                        bar_add.I_Shape.H_Xt2 = XR_Node(eNode) - 4 * SYS_Bar_Ao
                                                         bar_add.I_Shape.J_L2 = Round_50(LocBottom * Fi - L6_ATop2 + 2 * SYS_Bar_Ao)
                                                     Else
                                                         temp = Round_50(LocBottom * Fi - L6_ATop2 + 3 * SYS_Bar_Ao1)
                                                         If Not total_atop_sNode1 Or temp + L3_ATop1 <= Span_List(eNode).B_Section.B_H - 7 * SYS_Bar_Ao1 Then
-                                                            xL = XL_Node(eNode) + 5 * SYS_Bar_Ao1
-                                                            bar_add.I_Shape.H_Xt2 = XL_Node(eNode) + 5 * SYS_Bar_Ao
+                                                            xL = XR_Node(eNode) - 5 * SYS_Bar_Ao1
+                                                            bar_add.I_Shape.H_Xt2 = XR_Node(eNode) - 5 * SYS_Bar_Ao
                                                             bar_add.I_Shape.J_L2 = Round_50(LocBottom * Fi - L6_ATop2 + 3 * SYS_Bar_Ao)
                                                         Else
                                                             temp = Round_50(LocBottom * Fi - L6_ATop2 + 4 * SYS_Bar_Ao1)
-                                                            xL = XL_Node(eNode) + 6 * SYS_Bar_Ao1
-                                                            bar_add.I_Shape.H_Xt2 = XL_Node(eNode) + 6 * SYS_Bar_Ao
+                                                            xL = XR_Node(eNode) - 6 * SYS_Bar_Ao1
+                                                            bar_add.I_Shape.H_Xt2 = XR_Node(eNode) - 6 * SYS_Bar_Ao
                                                             bar_add.I_Shape.J_L2 = Round_50(LocBottom * Fi - L6_ATop2 + 4 * SYS_Bar_Ao)
                                                         End If
                                                     End If

@@ -875,26 +875,26 @@ Partial Module molDraw
                                                 Else
                                                     Y3 = Round_50(an_lm * Fi - x_sp + SYS_Bar_Ao1)
                                                     If bL1_Add_Top = False Or Y3 + L1_Add_Top <= Span_List(ENode).B_Section.B_H - 5 * SYS_Bar_Ao1 Then
-                                                        X2_Two = XL_Node(ENode) + 3 * SYS_Bar_Ao1
-                                                        .I_Shape.H_Xt2 = XL_Node(ENode) + 3 * SYS_Bar_Ao
+                                                        X2_Two = XR_Node(ENode) - 3 * SYS_Bar_Ao1
+                                                        .I_Shape.H_Xt2 = XR_Node(ENode) - 3 * SYS_Bar_Ao
                                                         .I_Shape.J_L2 = Round_50(an_lm * Fi - x_sp + SYS_Bar_Ao)
                                                     Else
                                                         Y3 = Round_50(an_lm * Fi - x_sp + 2 * SYS_Bar_Ao1)
                                                         If bL2_Add_Top = False Or Y3 + L2_Add_Top <= Span_List(ENode).B_Section.B_H - 6 * SYS_Bar_Ao1 Then
-                                                            X2_Two = XL_Node(ENode) + 4 * SYS_Bar_Ao1
-                                                            .I_Shape.H_Xt2 = XL_Node(ENode) + 4 * SYS_Bar_Ao
+                                                            X2_Two = XR_Node(ENode) - 4 * SYS_Bar_Ao1
+                                                            .I_Shape.H_Xt2 = XR_Node(ENode) - 4 * SYS_Bar_Ao
                                                             .I_Shape.J_L2 = Round_50(an_lm * Fi - x_sp + 2 * SYS_Bar_Ao)
                                                         Else
                                                             Y3 = Round_50(an_lm * Fi - x_sp + 3 * SYS_Bar_Ao1)
                                                             If bL3_Add_Top = False Or Y3 + L3_Add_Top <=
                                                                Span_List(ENode).B_Section.B_H - 7 * SYS_Bar_Ao1 Then
-                                                                X2_Two = XL_Node(ENode) + 5 * SYS_Bar_Ao1
-                                                                .I_Shape.H_Xt2 = XL_Node(ENode) + 5 * SYS_Bar_Ao
+                                                                X2_Two = XR_Node(ENode) - 5 * SYS_Bar_Ao1
+                                                                .I_Shape.H_Xt2 = XR_Node(ENode) - 5 * SYS_Bar_Ao
                                                                 .I_Shape.J_L2 = Round_50(an_lm * Fi - x_sp + 3 * SYS_Bar_Ao)
                                                             Else
                                                                 Y3 = Round_50(an_lm * Fi - x_sp + 4 * SYS_Bar_Ao1)
-                                                                X2_Two = XL_Node(ENode) + 6 * SYS_Bar_Ao1
-                                                                .I_Shape.H_Xt2 = XL_Node(ENode) + 6 * SYS_Bar_Ao
+                                                                X2_Two = XR_Node(ENode) - 6 * SYS_Bar_Ao1
+                                                                .I_Shape.H_Xt2 = XR_Node(ENode) - 6 * SYS_Bar_Ao
                                                                 .I_Shape.J_L2 = Round_50(an_lm * Fi - x_sp + 4 * SYS_Bar_Ao)
                                                             End If
                                                         End If
@@ -911,26 +911,26 @@ Partial Module molDraw
                                                 Else
                                                     Y3 = Round_50(an_lm * Fi - x_sp + SYS_Bar_Ao1)
                                                     If bL1_Add_Top = False Or Y3 + L1_Add_Top <= Span_List(ENode).B_Section.B_H - 5 * SYS_Bar_Ao1 Then
-                                                        X2_Two = XL_Node(ENode) + 3 * SYS_Bar_Ao1
-                                                        .I_Shape.H_Xt2 = XL_Node(ENode) + 3 * SYS_Bar_Ao
+                                                        X2_Two = XR_Node(ENode) - 3 * SYS_Bar_Ao1
+                                                        .I_Shape.H_Xt2 = XR_Node(ENode) - 3 * SYS_Bar_Ao
                                                         .I_Shape.J_L2 = Round_50(an_lm * Fi - x_sp + SYS_Bar_Ao)
                                                     Else
                                                         Y3 = Round_50(an_lm * Fi - x_sp + 2 * SYS_Bar_Ao1)
                                                         If bL2_Add_Top = False Or Y3 + L2_Add_Top <= Span_List(ENode).B_Section.B_H - 6 * SYS_Bar_Ao1 Then
-                                                            X2_Two = XL_Node(ENode) + 4 * SYS_Bar_Ao1
-                                                            .I_Shape.H_Xt2 = XL_Node(ENode) + 4 * SYS_Bar_Ao
+                                                            X2_Two = XR_Node(ENode) - 4 * SYS_Bar_Ao1
+                                                            .I_Shape.H_Xt2 = XR_Node(ENode) - 4 * SYS_Bar_Ao
                                                             .I_Shape.J_L2 = Round_50(an_lm * Fi - x_sp + 2 * SYS_Bar_Ao)
                                                         Else
                                                             Y3 = Round_50(an_lm * Fi - x_sp + 3 * SYS_Bar_Ao1)
                                                             If bL3_Add_Top = False Or Y3 + L3_Add_Top <=
                                                                     Span_List(ENode).B_Section.B_H - 7 * SYS_Bar_Ao1 Then
-                                                                X2_Two = XL_Node(ENode) + 5 * SYS_Bar_Ao1
-                                                                .I_Shape.H_Xt2 = XL_Node(ENode) + 5 * SYS_Bar_Ao
+                                                                X2_Two = XR_Node(ENode) - 5 * SYS_Bar_Ao1
+                                                                .I_Shape.H_Xt2 = XR_Node(ENode) - 5 * SYS_Bar_Ao
                                                                 .I_Shape.J_L2 = Round_50(an_lm * Fi - x_sp + 3 * SYS_Bar_Ao)
                                                             Else
                                                                 Y3 = Round_50(an_lm * Fi - x_sp + 4 * SYS_Bar_Ao1)
-                                                                X2_Two = XL_Node(ENode) + 6 * SYS_Bar_Ao1
-                                                                .I_Shape.H_Xt2 = XL_Node(ENode) + 6 * SYS_Bar_Ao
+                                                                X2_Two = XR_Node(ENode) - 6 * SYS_Bar_Ao1
+                                                                .I_Shape.H_Xt2 = XR_Node(ENode) - 6 * SYS_Bar_Ao
                                                                 .I_Shape.J_L2 = Round_50(an_lm * Fi - x_sp + 4 * SYS_Bar_Ao)
                                                             End If
                                                         End If
