@@ -26,6 +26,7 @@ Partial Module molDraw
             ' a sub length of Round_10(250 / 3 + 20) = Round_10(103.33).
             m_L1 = B.A_B - 2 * SYS_Bar_Ao
             m_L2 = B.B_H - 2 * SYS_Bar_Ao
+            m_Sub_L1 = 0
             ' Capacity IDs 1, 2 and 5 keep the full inner width as L1.
             Select Case idCapacity
                 Case 1, 2

@@ -31,6 +31,7 @@ Partial Module molDraw
             Nb = Bar_Capacity(Bar_ID)
             L1 = Section.A_B - (2 * molSYS_VAR.SYS_Bar_Ao)
             L2 = Section.B_H - (2 * molSYS_VAR.SYS_Bar_Ao)
+            L_subpoint = 0
             ' For the capacity IDs listed, type 1 cuts L1 to a fraction of the inner width
             ' plus 20. Other types keep the full L1 and set the sub-piece length instead.
             ' Example, case 3, type 1, inner width 250: 250 * 2 / 3 + 20 = 186.67 before
