@@ -110,8 +110,8 @@ Partial Module molDraw
 
                         ' The part of the section below the beam bottom is drawn separately.
                         If Y_Column_B < Y_beam_B Then
-                            Add_Line(X1S, Y_Column_B, X1S, Y_beam_B, "LA.DUT")
-                            Add_Line(X2S, Y_Column_B, X2S, Y_beam_B, "LA.DUT")
+                            Add_Line(X1S, Y_Column_B, X1S, Y_beam_B, "LA.BT")
+                            Add_Line(X2S, Y_Column_B, X2S, Y_beam_B, "LA.BT")
                         End If
                     Else
                         ' When the slab bottom meets the beam bottom, only the slab top line is

@@ -106,8 +106,8 @@ Partial Module molDraw
                         Add_Line(XLop, YH_Canh_San, XLop, Max(Yd_Canh_San, Yd), LA_DUT)
                         Add_Line(XRop, YH_Canh_San, XRop, Max(Yd_Canh_San, Yd), LA_DUT)
                         If Yd_Canh_San < Yd Then
-                            Add_Line(XLop, Yd_Canh_San, XLop, Yd, LA_DUT)
-                            Add_Line(XRop, Yd_Canh_San, XRop, Yd, LA_DUT)
+                            Add_Line(XLop, Yd_Canh_San, XLop, Yd, LA_BT)
+                            Add_Line(XRop, Yd_Canh_San, XRop, Yd, LA_BT)
                         End If
                     Else
                         ' Exact Decimal compare. When the slab underside lines up with the beam
