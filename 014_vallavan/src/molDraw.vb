@@ -50,9 +50,9 @@ Partial Module molDraw
         ' below.
         Max_Y = Yo + Max_Y + SYS_DB_H2
         Min_Y = Yo + Min_Y - SYS_DB_H3
-        ' This branch only runs when mTop_Bar_Y is exactly -1, and it then puts Min_Y two
-        ' SYS_Bar_Ao1 below that bar level.
-        If Min_Y > mTop_Bar_Y And mTop_Bar_Y = -1 Then Min_Y = mTop_Bar_Y - 2 * SYS_Bar_Ao1
+        ' This branch only runs when a top bar is bent, and it then puts Min_Y two
+        ' SYS_Bar_Ao1 below that bar level, made absolute by Yo like the limits.
+        If Min_Y > Yo + mTop_Bar_Y And mBent Then Min_Y = Yo + mTop_Bar_Y - 2 * SYS_Bar_Ao1
     End Sub
 
     ''' <summary>
