@@ -36,6 +36,7 @@ Module molDraw_ORG
         Dim Template_Path As String = DllPath & "Data\Template.dwg"
         If System.IO.File.Exists(Template_Path) = False Then
             MsgBox("Không tìm thấy file 'Template.dwg'!" & Template_Path, MsgBoxStyle.Critical, "Lỗi:")
+            acCurDb_Temp.Dispose()
             SYS_GET_OUT = True
             Return
         End If
@@ -312,13 +313,12 @@ Module molDraw_ORG
         PointResult = acDoc.Editor.GetPoint(PointOptions)
         While PointResult.Status <> Autodesk.AutoCAD.EditorInput.PromptStatus.None
             Dim ptnStart As Autodesk.AutoCAD.Geometry.Point3d = PointResult.Value
-            ' The value is stored before the status test. On Cancel, the cancelled result's Value
-            ' therefore becomes the last element of the returned list, and SYS_GET_OUT is True.
-            List_pArray.Add(ptnStart)
+            ' On Cancel the points picked so far are returned, and SYS_GET_OUT is True.
             If PointResult.Status = Autodesk.AutoCAD.EditorInput.PromptStatus.Cancel Then
                 SYS_GET_OUT = True
                 Return List_pArray
             End If
+            List_pArray.Add(ptnStart)
             PointResult = acDoc.Editor.GetPoint(PointOptions)
         End While
         SYS_GET_OUT = False
@@ -1369,7 +1369,11 @@ Module molDraw_ORG
             If EL >= 1 Then
                 EL_String = "+" & EL_String
             Else
-                If Left(EL_String, 1) = "." Then EL_String = "+0" & EL_String
+                If Left(EL_String, 1) = "." Then
+                    EL_String = "+0" & EL_String
+                ElseIf EL > 0 Then
+                    EL_String = "+" & EL_String
+                End If
             End If
             ' Padding works from the string's tail. One digit after "." gets "00", two digits get
             ' "0", and no "." among the last four characters gets ".000". Examples: 3.5 →
@@ -1586,7 +1590,7 @@ Module molDraw_ORG
         Using acTrans As Autodesk.AutoCAD.DatabaseServices.Transaction = acCurDb.TransactionManager.StartTransaction()
             For Each Sel_Object As Autodesk.AutoCAD.EditorInput.SelectedObject In acSSet
                 If IsDBNull(Sel_Object) = False Then
-                    Dim acEnt As Autodesk.AutoCAD.DatabaseServices.Entity = acTrans.GetObject(Sel_Object.ObjectId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite)
+                    Dim acEnt As Autodesk.AutoCAD.DatabaseServices.Entity = acTrans.GetObject(Sel_Object.ObjectId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
                     Dim acText As Autodesk.AutoCAD.DatabaseServices.DBText = acEnt
                     Dim tText As String = acText.TextString
                     If tText.IndexOf("(") >= 0 And tText.IndexOf(")") >= 0 And tText.IndexOf("x") >= 0 Then

@@ -54,10 +54,10 @@ Module molDraw_ORG
         Dim _pArray As New ArrayList
         While Not fPointResult.Status = PromptStatus.None
             Dim _ptr As Point3d = fPointResult.Value()
-            _pArray.Add(_ptr)
             If fPointResult.Status = PromptStatus.Cancel Then
                 SYS_GET_OUT = True : Get_Point_Array = _pArray : Exit Function
             End If
+            _pArray.Add(_ptr)
             fPointResult = fEd.GetPoint(fPointOptions)
         End While
         SYS_GET_OUT = False
@@ -977,6 +977,8 @@ Module molDraw_ORG
             Else
                 If Microsoft.VisualBasic.Left(__Text, 1) = "." Then
                     __Text = "+0" & __Text
+                ElseIf EL > 0 Then
+                    __Text = "+" & __Text
                 End If
             End If
             ' Each check looks at where the "." sits counting from the right. One digit after it
@@ -1209,7 +1211,7 @@ Module molDraw_ORG
             For Each acSSObj As SelectedObject In acSSet
                 'UserSelected erased obj so ignore and continue
                 If IsDBNull(acSSObj) Then Continue For
-                Dim acEnt As Entity = CType(tr.GetObject(acSSObj.ObjectId, OpenMode.ForWrite), Entity)
+                Dim acEnt As Entity = CType(tr.GetObject(acSSObj.ObjectId, OpenMode.ForRead), Entity)
                 Dim _Text As DBText = CType(acEnt, DBText)
                 Dim _Ds As String = _Text.TextString
                 ' Kiem tra xem gia tri cua TEXT co phai la Dim hay khong
