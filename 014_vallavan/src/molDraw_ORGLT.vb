@@ -88,13 +88,13 @@ Module molDraw_ORGLT
 
             tPoint = ppr.Value
 
-            Array1.Add(tPoint)
             ' On cancel the list comes back with SYS_GET_OUT_LT True, and the points picked
             ' earlier are kept.
             If ppr.Status = PromptStatus.Cancel Then
                 SYS_GET_OUT_LT = True
                 Return Array1
             End If
+            Array1.Add(tPoint)
             ppr = doc.Editor.GetPoint(ppo)
         Loop
         SYS_GET_OUT_LT = False
@@ -830,6 +830,7 @@ Module molDraw_ORGLT
         Dim TextTemplate As String = Return_App_Path_LT() & "Data\Template.dwg"
         If Not IO.File.Exists(TextTemplate) Then
             MsgBox("Không tìm thấy file 'Template.dwg'!" & TextTemplate, MsgBoxStyle.Critical, "Lỗi:")
+            SourceBaseDb.Dispose()
             SYS_GET_OUT_LT = True
             Exit Sub
         End If
@@ -838,6 +839,7 @@ Module molDraw_ORGLT
         Dim acDb As Database = acDoc.Database
 
         Using acDoc.LockDocument
+          Try
             SourceBaseDb.ReadDwgFile(TextTemplate, IO.FileShare.Read, True, "")
 
             Dim idCurrentSpace As ObjectIdCollection = New ObjectIdCollection()
@@ -864,7 +866,9 @@ Module molDraw_ORGLT
 
             ' Disposed only after cloning, because WblockCloneObjects reads the records from this
             ' database.
+          Finally
             SourceBaseDb.Dispose()
+          End Try
         End Using
 
         SYS_GET_OUT_LT = False
@@ -995,7 +999,7 @@ Module molDraw_ORGLT
                 acPolyline.AddVertexAt(2, New Point2d(Xo + SYS_Ao2, Yo), 0, 0, 0)
                 acPolyline.AddVertexAt(3, New Point2d(Xo + SYS_Ao2, Yo - H), 0, 0, 0)
                 acPolyline.AddVertexAt(4, New Point2d(Xo - SYS_Ao2, Yo - H), 0, 0, 0)
-                acPolyline.AddVertexAt(5, New Point2d(Xo - SYS_Ao2, Yo - H - SYS_Ao2), 0, 0, 0)
+                acPolyline.AddVertexAt(5, New Point2d(Xo - SYS_Ao2, Yo - H + SYS_Ao2), 0, 0, 0)
                 ' A negative bulge turns clockwise. With the vertices mirrored about Xo, the bends
                 ' still bow above Yo and below Yo - H.
                 acPolyline.SetBulgeAt(1, -1)
