@@ -90,7 +90,7 @@ Partial Module molDraw
                     Call Add_Line(R_Al + 2 * Yc2, Yc, R_Al + 2 * Yc2 - 0.5 * Dc, Yc + Dc, "LA.KHAC")
 
                 End If
-                If BarInfo.C_Quantity = 5 Then
+                If BarInfo.C_Quantity = 4 Then
                     Call Add_SNode(R_Al + Yc2, Yc)
                     Call Add_Line(R_Al + Yc2, Yc, R_Al + Yc2 - 0.5 * Dc, Yc + Dc, "LA.KHAC")
                     Call Add_SNode(R_Al + 3 * Yc2, Yc)

@@ -70,7 +70,7 @@ Partial Module molDraw
                     Add_Line(Xin + 2 * Bar_TD, Yin, Xin + 2 * Bar_TD - 0.5 * Bar_D, Yin + Bar_D, LA_KHAC)
 
                 End If
-                If Bar_N_K.C_Quantity = 5 Then
+                If Bar_N_K.C_Quantity = 4 Then
                     Call Add_SNode(Xin + Bar_TD, Yin)
                     Add_Line(Xin + Bar_TD, Yin, Xin + Bar_TD - 0.5 * Bar_D, Yin + Bar_D, LA_KHAC)
                     Call Add_SNode(Xin + 3 * Bar_TD, Yin)
