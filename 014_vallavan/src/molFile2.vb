@@ -15,10 +15,10 @@ Module molFile2
         'add pile data
         '<x#y, x2#y2,....
 
-        Data_Pile_Table.Rows.Add(vbNull, -300, -300)
-        Data_Pile_Table.Rows.Add(vbNull, -300, 300)
-        Data_Pile_Table.Rows.Add(vbNull, 300, -300)
-        Data_Pile_Table.Rows.Add(vbNull, 300, 300)
+        Data_Pile_Table.Rows.Add(Nothing, -300, -300)
+        Data_Pile_Table.Rows.Add(Nothing, -300, 300)
+        Data_Pile_Table.Rows.Add(Nothing, 300, -300)
+        Data_Pile_Table.Rows.Add(Nothing, 300, 300)
 
         'add rebar data
         'is_have_top_bar,is_have_mid_bar, is_have_typical_bar, fxb, axb, shxb, fyb,  ayb,shyb, fxt, axt, shxt, fyt, ayt, shyt, fm, am, shm, ft, at, shtn, shtd, shtg 
@@ -89,8 +89,8 @@ Module molFile2
             .RestoreDirectory = True
             .Filter = "Pile Foundation Design File (*.pfd)|*.pfd"
             If .ShowDialog = Windows.Forms.DialogResult.OK Then
-                ' The project path is replaced before reading. If the read fails, the path still
-                ' names the file that could not be read, while the tables hold defaults.
+                ' The project path is replaced before reading. If the read fails, the path is
+                ' cleared below, while the tables hold defaults.
                 SYS_File_Project2 = .FileName
             Else
                 Exit Sub
@@ -101,6 +101,7 @@ Module molFile2
         File_Open_Ex(SYS_File_Project2, Open_Done)
         If Open_Done = False Then
             MsgBox("Đọc file không thành công!", vbCritical, "Thông báo !")
+            SYS_File_Project2 = ""
             Default_Data()
         End If
         ' The flag is True only while Update_Value runs and is reset before the model is redrawn.
@@ -119,7 +120,7 @@ Module molFile2
         File_Save_Ex(File_Name, Save_Done)
     End Sub
     Sub File_Open_Temp()
-        Dim File_Name As String = Return_App_Path2() & "pfd.arx"
+        Dim File_Name As String = Return_App_Path2() & "pfd1.arx"
         Dim Open_Done As Boolean = False
         ' If the file is missing, Open_Done stays False and defaults are loaded.
         If File.Exists(File_Name) Then
@@ -276,8 +277,9 @@ Module molFile2
     ''' </summary>
     Sub File_Open_Ex(ByVal File_Name As String, ByRef Open_Done As Boolean)
 
+        Dim sr As StreamReader = Nothing
         Try
-            Dim sr As StreamReader = New StreamReader(File_Name, True)
+            sr = New StreamReader(File_Name, True)
             Dim LineIn As String = ""
 
             'Clear data
@@ -425,6 +427,7 @@ Module molFile2
             Open_Done = True
 
         Catch ex As Exception
+            If sr IsNot Nothing Then sr.Close()
             Open_Done = False
             Exit Sub
         End Try

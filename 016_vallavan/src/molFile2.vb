@@ -16,10 +16,10 @@ Module molFile2
                                 1, 200, False, True, 30, 4200, -1.1, True, True, True, True, 0, 220, 500, 0, 220, 550, 0, 220, 500, 0, 220, 500, 1200, 1, -50D, -600D)
 
         ' Four piles at ±300 around the origin form a square with 600 spacing on each side.
-        Data_Pile_Table.Rows.Add(vbNull, -300, -300)
-        Data_Pile_Table.Rows.Add(vbNull, -300, 300)
-        Data_Pile_Table.Rows.Add(vbNull, 300, -300)
-        Data_Pile_Table.Rows.Add(vbNull, 300, 300)
+        Data_Pile_Table.Rows.Add(Nothing, -300, -300)
+        Data_Pile_Table.Rows.Add(Nothing, -300, 300)
+        Data_Pile_Table.Rows.Add(Nothing, 300, -300)
+        Data_Pile_Table.Rows.Add(Nothing, 300, 300)
 
         Data_Rebar_Table.Rows.Add(False, False, False, False, 10, 150, 1, 10, 200, 2, 14, 150, 3, 14, 200, 4, 12, 400, 5, 10, 800, 6, 7, 8, 9, 200, 400)
 
@@ -80,6 +80,7 @@ Module molFile2
         File_Open_Ex(SYS_File_Project2, openDone)
         If Not openDone Then
             MsgBox("Đọc file không thành công!", MsgBoxStyle.Critical, "Thông báo !")
+            SYS_File_Project2 = ""
             Default_Data()
         End If
         ' The flag is True only while Update_Value runs.
