@@ -314,7 +314,7 @@ Module molFuncLT
                         .C_Type_LT = 13
                         .F_L1_LT = B - 2 * H0
                         .G_L2_LT = H - 2 * H0
-                        .M_M_LT = Get_M_LT(d1)
+                        .M_M_LT = Get_M_LT(.D_Fi_LT)
                     End If
 
 
@@ -360,7 +360,7 @@ Module molFuncLT
         Next
     End Sub
     ''' <summary>
-    ''' Folds an angle into (-pi/2, pi/2] by subtracting pi once, so 3*pi/4 becomes -pi/4. The
+    ''' Folds an angle into (-pi/2, pi/2] by subtracting or adding pi once, so 3*pi/4 becomes -pi/4. The
     ''' comparison is rounded to 4 decimals, so values within rounding of pi/2 count as the
     ''' boundary.
     ''' </summary>
@@ -368,8 +368,10 @@ Module molFuncLT
 
         Dim Angle As Double
 
-        If Math.Round(Anfa, 4) > Math.Round(Math.PI / 2, 4) Or Math.Round(Anfa, 4) <= Math.Round(-Math.PI / 2, 4) Then
+        If Math.Round(Anfa, 4) > Math.Round(Math.PI / 2, 4) Then
             Return Anfa - Math.PI
+        ElseIf Math.Round(Anfa, 4) <= Math.Round(-Math.PI / 2, 4) Then
+            Return Anfa + Math.PI
         Else
             Angle = Anfa
         End If

@@ -422,15 +422,16 @@ Partial Module mdl_ve
     End Sub
     ''' <summary>
     ''' Flips a drawing angle so labels never read upside down. Angles in (-π/2, π/2] are returned
-    ''' unchanged; any other angle has π subtracted, which turns it 180°. Example: 3π/4 (135°) gives
-    ''' -π/4 (-45°). Only one π is subtracted and the result is not normalised, so -3π/4 gives
-    ''' -7π/4, which draws the same as π/4.
+    ''' unchanged; any other angle is turned 180° into that range. Example: 3π/4 (135°) gives
+    ''' -π/4 (-45°), and -3π/4 gives π/4.
     ''' </summary>
     Public Function Xoay_Goc_Ve_Chuan_Quy_Uoc_LT(ByVal Anfa As Double) As Double
         ' Both sides are rounded to 4 decimals so an angle that differs from ±π/2 only by
-        ' floating-point noise counts as exactly vertical: +π/2 is kept, -π/2 becomes -3π/2.
-        If Math.Round(Anfa, 4) > Math.Round(Math.PI / 2, 4) Or Math.Round(Anfa, 4) <= Math.Round(-Math.PI / 2, 4) Then
+        ' floating-point noise counts as exactly vertical: +π/2 is kept, -π/2 becomes π/2.
+        If Math.Round(Anfa, 4) > Math.Round(Math.PI / 2, 4) Then
             Xoay_Goc_Ve_Chuan_Quy_Uoc_LT = Anfa - Math.PI
+        ElseIf Math.Round(Anfa, 4) <= Math.Round(-Math.PI / 2, 4) Then
+            Xoay_Goc_Ve_Chuan_Quy_Uoc_LT = Anfa + Math.PI
         Else
             Xoay_Goc_Ve_Chuan_Quy_Uoc_LT = Anfa
         End If

@@ -83,4 +83,22 @@ Public Class LintelLTTests
                       ("LOV-3", 0, 0, 1, 0), ("1", 1, 12, 2, 1070), ("2", 8, 12, 2, 1070), ("3", 13, 6, 8, 120),
                       ("4", 8, 8, 8, 790), ("5", 3, 6, 3, 1070)}, r)
     End Sub
+
+    ' TKLANHTO1 on a 3000 opening: the closed d6 links (shape 13, block TH.14) take the d6 hook, 50, not the
+    ' d14 main bars' 100: 2 x 190 + 2 x 270 + 2 x 50 long.
+    <Fact>
+    Public Sub Closed_links_take_their_own_hook()
+        Draw("pline 0,500 3300,500 layer=LA.KHAC xdata=LEQUOCBAO|1000:1^3000^3300^220^600^60")
+        Host.AddAnswers({"-100,0", "4000,1000", "20000,0"})
+        Call New myCommandLT().KCS_LAT_THONG_KE_MELRONIA_Ex()
+        Dim links = Rows("TH.14").Single()
+        Assert.Equal({"50", "1020", "5.2"}, {links("M"), links("DAI"), links("TL")})
+    End Sub
+
+    ' TKLANHTO1 on a window with nothing in it (AutoCAD gives no selection set) says so.
+    <Fact>
+    Public Sub Schedule_of_an_empty_window_says_nothing_is_selected()
+        Host.AddAnswers({"5000,5000", "6000,6000"})
+        Assert.Contains("[alert] Không có đối tượng nào được chọn!", Output(Sub() Call New myCommandLT().KCS_LAT_THONG_KE_MELRONIA_Ex()))
+    End Sub
 End Class
