@@ -1652,6 +1652,8 @@ Module molThongKeLT
                 TL = l1 + l2
             Case 8
                 TL = l1 + l2 + l3
+            Case 12
+                TL = l1 + 2 * l2 + 2 * m
             Case 13
                 TL = 2 * l1 + 2 * l2 + 2 * m
             Case 15
@@ -1949,11 +1951,12 @@ Module molThongKeLT
             For ii = 1 To r_count - 5
                 Dim t As String
                 t = "%%c" + r_temp(ii + 5).ToString.Trim + ": " + Math.Round(m_temp(ii + 5), 1).ToString.Trim
-                Add_Text_Left_with_Height_Style_Layer_LT(ox + 650 + (ii - 1) * 220, y - 60, t, 25, "S.STEXT", "LA.TEXT")
+                Add_Text_Left_with_Height_Style_Layer_LT(ox + 650 + (ii - 1) * 220, y - 60 - SYS_TK_ROW_HEIGHT_LT, t, 25, "S.STEXT", "LA.TEXT")
             Next
+            y = y - SYS_TK_ROW_HEIGHT_LT
         End If
-        ' The weight summary sits in one extra 90-high band under the bar rows, with its text 60
-        ' below the band's top.
+        ' The weight summary sits in one extra 90-high band under the bar rows (two bands when six
+        ' or more diameters are listed), with each line of text 60 below its band's top.
         y = y - 90
         ' The name is centred halfway between the element's top and the new bottom, so it must be
         ' drawn after y is final.
