@@ -89,7 +89,7 @@ Ghi_Cau_Hinh:
         If SYS_GET_OUT_LT Then GoTo Ket_Thuc
         ps = ed.SelectWindow(p1, p2)
         ss = ps.Value
-        If ss.Count = 0 Then
+        If ss Is Nothing OrElse ss.Count = 0 Then
             Autodesk.AutoCAD.ApplicationServices.Core.Application.ShowAlertDialog("Không có đối tượng nào được chọn!")
         Else
             ' VB ReDim takes an upper bound, so 5 selected objects give slots 0 to 5. Both lists
@@ -115,7 +115,7 @@ Ghi_Cau_Hinh:
             '------------------------------------------------------+
         End If
 Ket_Thuc:
-        ed.WriteMessage(vbLf & "Thanks for using!  Trần Minh Khoa")
+        If ed IsNot Nothing Then ed.WriteMessage(vbLf & "Thanks for using!  Trần Minh Khoa")
     End Sub
 
     
