@@ -113,7 +113,7 @@ Public Class ucChiTietCaukien
         If (Theps Is Nothing) Then Theps = New List(Of ucChiTietThep)
 
         For Each ctTheps As ucChiTietThep In Theps
-            If (Maths.ToInt(TenCK.Text, 0) > 0) Then
+            If Not String.IsNullOrEmpty(TenCK.Text) Then
                 If (ctTheps.Steel IsNot Nothing) Then
                     ctTheps.Steel.CauKien = TenCK.Text
                 End If

@@ -100,7 +100,7 @@ Public Class ucChiTietCaukien
     Private Sub mTenCK_TextChanged(sender As Object, e As EventArgs) Handles TenCK.TextChanged
         If Theps Is Nothing Then Theps = New List(Of ucChiTietThep)
         For Each ctk In Theps
-            If Tao_Thep.Maths.ToInt(TenCK.Text, 0) > 0 Then
+            If Not String.IsNullOrEmpty(TenCK.Text) Then
                 If ctk.Steel IsNot Nothing Then
                     ctk.Steel.CauKien = TenCK.Text
                 End If
