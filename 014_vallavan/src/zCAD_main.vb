@@ -6,10 +6,11 @@ Imports Autodesk.AutoCAD.EditorInput
 Public Class zCAD_main
     <CommandMethod("VE_ZCAD")> _
     Public Sub zCAD_VECHANCOT()
-        Dim f1 As New zCAD_main
-        With f1
-            .ShowDialog()
-        End With
+        Using f1 As New zCAD_main
+            With f1
+                .ShowDialog()
+            End With
+        End Using
     End Sub
     Dim drag As Boolean = False
     Dim dragCursor As Point
@@ -80,20 +81,20 @@ Public Class zCAD_main
     End Sub
 
     Private Sub Panel1_MouseMove(sender As Object, e As MouseEventArgs) Handles Panel1.MouseMove
-        Dim fullWidth As Integer = SystemInformation.VirtualScreen.Width
-        Dim fullHeight As Integer = SystemInformation.VirtualScreen.Height
+        Dim fullWidth As Integer = SystemInformation.VirtualScreen.Right
+        Dim fullHeight As Integer = SystemInformation.VirtualScreen.Bottom
         If (drag) Then
             ' Both points are screen coordinates, so the offset stays correct while the panel
             ' moves with the form.
             Dim [dif] As Point = Point.Subtract(Cursor.Position, New Size(dragCursor))
             Dim newForm As Point = Point.Add(dragForm, New Size([dif]))
-            If (newForm.X < 0) Then
-                newForm.X = 0
+            If (newForm.X < SystemInformation.VirtualScreen.Left) Then
+                newForm.X = SystemInformation.VirtualScreen.Left
             End If
-            If (newForm.Y < 0) Then
-                newForm.Y = 0
+            If (newForm.Y < SystemInformation.VirtualScreen.Top) Then
+                newForm.Y = SystemInformation.VirtualScreen.Top
             End If
-            ' Keeps the whole form on the virtual screen. For example, a width of 1920, a form
+            ' Keeps the whole form on the virtual screen. For example, a right edge of 1920, a form
             ' width of 916 and X = 1200 give X = 1004.
             If (newForm.X + Me.Width > fullWidth) Then
                 newForm.X = (fullWidth - Me.Width)
