@@ -3,7 +3,7 @@ Imports vallavan.CatThep
 Public Module BarDetailsvsPlankExts
     <Runtime.CompilerServices.Extension>
     Function ToPlank(bar As BarDetail) As CutSteelResultReporter.Plank
-        Dim plank = New CutSteelResultReporter.Plank(bar.Length, bar.Diameter)
+        Dim plank = New CutSteelResultReporter.Plank(bar.Length * 1000, bar.Diameter)
         plank.Name = bar.Mark
         plank.count = bar.TotalNum
         Return plank
