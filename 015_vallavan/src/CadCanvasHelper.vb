@@ -65,10 +65,14 @@ Public Class CadCanvasHelper
         Dim maxY = _allPoints.Max(Function(p) p.Y)
         Dim bbW = maxX - minX
         Dim bbH = maxY - minY
-        ' All points on one horizontal or vertical line, or a single point, give a zero extent, so
-        ' scale falls back to 1 to avoid dividing by zero.
-        If bbW <= 0 OrElse bbH <= 0 Then
+        ' Points on one horizontal or vertical line fit the non-zero axis only; a single point gives
+        ' no extent at all, so scale falls back to 1 to avoid dividing by zero.
+        If bbW <= 0 AndAlso bbH <= 0 Then
             _scale = 1
+        ElseIf bbW <= 0 Then
+            _scale = (_canvas.ActualHeight - 2 * _margin) / bbH
+        ElseIf bbH <= 0 Then
+            _scale = (_canvas.ActualWidth - 2 * _margin) / bbW
         Else
             ' The tighter of the two fits wins so both axes stay inside the margin. Example:
             ' canvas 500x300, margin 20, box 100x50 gives min(460/100, 260/50) = 4.6.
