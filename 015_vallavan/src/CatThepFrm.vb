@@ -77,7 +77,8 @@ Public Class CatThepFrm
             Dim param() As String = {Lmax.Text, tyleL.Text, NoiChong.Text, cachnoi_chong}
             Dim settingsString As String = String.Join(Environment.NewLine, param)
             File.WriteAllText(FILE_PATH_CatThep, settingsString)
-        Catch ex As Exception
+        Catch ex As System.Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message, Me.Text, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
         End Try
     End Sub
 

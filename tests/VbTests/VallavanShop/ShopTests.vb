@@ -51,4 +51,21 @@ Public Class ShopTests
             Assert.Equal("Không tận dụng đoạn thừa", f.PhuongAnCatThep.SelectedItem)
         End Using
     End Sub
+
+    ' CTT1_SXCAD: when the settings file cannot be written (its folder is missing), Đồng ý says so.
+    <Fact>
+    Public Sub CatThepFrm_reports_settings_it_cannot_save()
+        Dim kept = vallavan.CatThep.CutBarExts.FILE_PATH_CatThep
+        vallavan.CatThep.CutBarExts.FILE_PATH_CatThep = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"), "sysCatThep.sxc")
+        Dim said As New List(Of String)
+        Try
+            Using f As New vallavan.CatThepFrm
+                Ui.Answer("OK", said)
+                f.Save_Data_text_CatThep()
+            End Using
+        Finally
+            vallavan.CatThep.CutBarExts.FILE_PATH_CatThep = kept
+        End Try
+        Assert.Single(said)
+    End Sub
 End Class
