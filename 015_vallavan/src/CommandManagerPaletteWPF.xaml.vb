@@ -13,6 +13,7 @@ Partial Public Class CommandManagerPaletteWPF
     Private _allCommands As New List(Of CommandItem)
     Private _currentCmd As CommandItem = Nothing
     Private _currentStepIdx As Integer = 0
+    Private _loadFailed As Boolean = False
 
     Public Sub New()
         InitializeComponent()
@@ -22,8 +23,9 @@ Partial Public Class CommandManagerPaletteWPF
 #Region "Data"
 
     Private Sub LoadData()
-        ' With no file, the list stays empty and the combos stay unfilled. Any read or parse error
-        ' below is silently ignored.
+        ' With no file, the list stays empty and the combos stay unfilled. A read or parse error
+        ' below is reported and blocks saving, so the file is not overwritten.
+        _loadFailed = False
         If Not File.Exists(_jsonPath) Then Return
         Try
             Dim json = File.ReadAllText(_jsonPath, System.Text.Encoding.UTF8)
@@ -53,14 +55,20 @@ Partial Public Class CommandManagerPaletteWPF
 
             ApplyFilter()
         Catch ex As Exception
+            _loadFailed = True
+            MessageBox.Show("Lỗi đọc dữ liệu: " & ex.Message, "Lỗi", MessageBoxButton.OK, MessageBoxImage.Warning)
         End Try
     End Sub
 
     Private Sub SaveData()
+        If _loadFailed Then
+            MessageBox.Show("Không thể lưu vì dữ liệu chưa đọc được.", "Lỗi", MessageBoxButton.OK, MessageBoxImage.Warning)
+            Return
+        End If
         Try
             Dim data As New CommandsData With {.Commands = _allCommands}
             Dim json = JsonConvert.SerializeObject(data, Formatting.Indented)
-            ' The whole file is overwritten with every command. A failure is reported, unlike a
+            ' The whole file is overwritten with every command. A failure is reported, like a
             ' failed load.
             File.WriteAllText(_jsonPath, json, System.Text.Encoding.UTF8)
         Catch ex As Exception
