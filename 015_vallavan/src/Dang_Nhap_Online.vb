@@ -133,7 +133,7 @@ Public Class Dang_Nhap_Online
                 End If
             End If
         Catch ex As Exception
-            MessageBox.Show("Không thể kết nối đến máy chủ. Vui lòng kiểm tra kết nối Internet và thử lại.", "Lỗi kết nối", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show("Đã xảy ra lỗi khi đăng nhập: " & ex.Message, "Lỗi", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
     End Sub
     Private Sub LinkLabel1_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
