@@ -39,10 +39,16 @@ Public Class Doi_Mat_Khau
         passold = AESHelper.MD55(passold)
         passnew = AESHelper.MD55(passnew)
 
+        Dim changed As Boolean = False
         Try
             Dim responsed As ResponsedData = APIHelper.SendPostRequestWithFallback(Of ResponsedData)("/changePassword", New With {.username = Constants.username, .password_old = passold, .password_new = passnew})
+            If responsed Is Nothing Then
+                MessageBox.Show("Không nhận được phản hồi từ máy chủ. Vui lòng thử lại.", "Thông báo", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
+            End If
 
             If responsed.data = "200" Then
+                changed = True
                 Dim user_pass As String = Constants.username & "|" & passnew
                 If Not IO.Directory.Exists(Constants.Path_Store) Then
                     IO.Directory.CreateDirectory(Constants.Path_Store)
@@ -54,7 +60,11 @@ Public Class Doi_Mat_Khau
                 MessageBox.Show(responsed.message, "Thông báo", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
         Catch ex As Exception
-            MessageBox.Show("Không thể kết nối đến máy chủ. Vui lòng kiểm tra kết nối Internet và thử lại.", "Lỗi kết nối", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            If changed Then
+                MessageBox.Show("Mật khẩu đã được đổi trên máy chủ nhưng không lưu được thông tin đăng nhập trên máy: " & ex.Message, "Thông báo", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Else
+                MessageBox.Show("Không thể kết nối đến máy chủ. Vui lòng kiểm tra kết nối Internet và thử lại.", "Lỗi kết nối", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            End If
         End Try
     End Sub
 End Class
