@@ -272,8 +272,8 @@ Public Sub Break_Neam_Mirror()
             Else
                 vKhong_Co_Doi_Tuong = True
             End If
-            ' Only an OK selection with zero objects sets the flag. Otherwise the start number is
-            ' asked for.
+            ' A selection that is not OK, or an OK selection with zero objects, sets the flag.
+            ' Otherwise the start number is asked for.
             If Not vKhong_Co_Doi_Tuong Then
                 ' Numbering starts at the entered value. SYS_GET_OUT is checked after the prompt,
                 ' and when it is set the renaming is skipped.
