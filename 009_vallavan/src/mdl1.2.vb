@@ -402,7 +402,7 @@ Partial Module mdl1
         For i = 1 To Stirrup_Info.G_Sub_Nx
             Dim tmp As STIRRUP_INFOc = Data_Column_Stirrup_X_List(Col_ID, Story_ID, i)
             If tmp.B_Type = 2 Then
-                If doingSquare And has_StirrupY_02 And Not has_StirrupX_02 Then MyLavel -= 2
+                If doingSquare And has_StirrupY_02 And Not has_StirrupX_02 Then MyLavel -= If(has_StirrupY_01, 2, 1)
                 Data_Column_Stirrup_X_List(Col_ID, Story_ID, i).A_Label = MyLavel
                 has_StirrupX_02 = True
             End If

@@ -544,7 +544,7 @@ Thoat_Tang_De_Ve_Cuoi:
                 ' stirrup per direction, a non-square section gives 4, 5, 6, 7, while a square one
                 ' gives 4, 5, 4, 5.
                 If Chk_Stt_Cx_Equal_Cy And Not Chk_Stt_XR Then
-                    If Chk_Stt_R Then A_label -= 2
+                    If Chk_Stt_R Then A_label -= If(Chk_Stt_Y, 2, 1)
                 End If
                 Data_Column_Stirrup_X_List(Col_ID, Story_ID, i).A_Label = A_label
                 Chk_Stt_XR = True

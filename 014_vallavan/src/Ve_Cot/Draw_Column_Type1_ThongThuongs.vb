@@ -591,10 +591,11 @@ Find_End_Story_GroupID:
 
             If Stirrup.B_Type = 2 Then
                 ' On a square section the X ties reuse the Y numbers. With all four kinds present
-                ' the marks are: Y edge 4, Y middle 5, X edge 4 (after the minus 2), X middle 5. A
-                ' non-square section gets 4, 5, 6, 7. The decrement applies to the first X edge tie only.
+                ' the marks are: Y edge 4, Y middle 5, X edge 4 (stepped back to the Y edge
+                ' number), X middle 5. A non-square section gets 4, 5, 6, 7. The step back applies
+                ' to the first X edge tie only.
                 If Cot_Vuong_Goc And DateSub_Ny_Exist And Not Stirrup_Main_NoDoc_Exist Then
-                    Bat_Dau_Danh_So_ID = Bat_Dau_Danh_So_ID - 2
+                    Bat_Dau_Danh_So_ID = Bat_Dau_Danh_So_ID - 1 - If(DateSub_Ny_NoDoc_Exist, 1, 0)
                 End If
 
                 Data_Column_Stirrup_X_List(Col_ID, Story_ID, Sub_Nx_ID).A_Label = Bat_Dau_Danh_So_ID

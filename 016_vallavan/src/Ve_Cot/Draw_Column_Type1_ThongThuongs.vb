@@ -403,7 +403,7 @@ LBD:
         For I = 1 To STirrup.G_Sub_Nx
             Dim Data_S As STIRRUP_INFO = Data_Column_Stirrup_X_List(Col_ID, Story_ID, I)
             If (Data_S.B_Type = 2) Then
-                If (ChecknB_SquareSection And ChecknA_Mai And Not ChecknA_Phu) Then Label = Label - 2
+                If (ChecknB_SquareSection And ChecknA_Mai And Not ChecknA_Phu) Then Label = Label - If(ChecknB_Mai, 2, 1)
                 Data_Column_Stirrup_X_List(Col_ID, Story_ID, I).A_Label = Label
                 ChecknA_Phu = True
             End If
