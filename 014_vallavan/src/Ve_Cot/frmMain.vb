@@ -714,6 +714,7 @@ Public Class frmMain
                             If SYS_Current_GStory_ID <= Data_Story_Num Then
                                 Dim tsLoad_Column_From_Plan As New ToolStripMenuItem("Thêm cột cho tầng " & Data_Story_List(SYS_Current_GStory_ID).A_Label.Trim & "/" & Data_Story_Num)
                                 AddHandler tsLoad_Column_From_Plan.Click, AddressOf FRMS.frmMain.bLoadPlan_FromId
+                                objStrip.Items.Add(tsLoad_Column_From_Plan)
                             End If
                         End If
 
@@ -723,7 +724,7 @@ Public Class frmMain
 
             End If
 
-
+            PanelMain.ContextMenuStrip = objStrip
         End If
 
     End Sub
@@ -749,7 +750,7 @@ Public Class frmMain
                             If SYS_Current_GStory_ID <= Data_Story_Num Then
                                 Dim tsLoad_Column_From_Plan As New ToolStripMenuItem("Thêm cột cho tầng " & Data_Story_List(SYS_Current_GStory_ID).A_Label.Trim & "/" & Data_Story_Num)
                                 AddHandler tsLoad_Column_From_Plan.Click, AddressOf FRMS.frmMain.bLoadPlan_FromId
-
+                                objStrip.Items.Add(tsLoad_Column_From_Plan)
                             End If
                         End If
 
