@@ -41,6 +41,9 @@ Module molDraw_Main
         ' Layout stays suspended until the ResumeLayout at the end, so adding many controls does
         ' not trigger a relayout each time.
         frmMain.tpMain.SuspendLayout()
+        For i = frmMain.tpMain.Controls.Count - 1 To 0 Step -1
+            frmMain.tpMain.Controls(i).Dispose()
+        Next
         frmMain.tpMain.Controls.Clear()
         frmMain.tpMain.ColumnStyles.Clear()
         frmMain.tpMain.RowStyles.Clear()
