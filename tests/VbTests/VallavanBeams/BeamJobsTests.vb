@@ -96,6 +96,18 @@ Public Class BeamJobsTests
         Assert.All(Records(Of STR_BEAM_DIM_SUP_INFO)("cbd4.arx", 3), Sub(s) Assert.Equal({300, 150}, {s.A_B, s.B_Dx}))
     End Sub
 
+    ' With a single axis (two picks half a unit apart), column edges to its right are its support.
+    <Fact>
+    Public Sub LKD1_gives_a_single_axis_the_support_to_its_right()
+        File.Delete(Path.Combine(Path.GetDirectoryName(GetType(myCommand).Assembly.Location), "cbd4.arx"))
+        Host.StartDialogDriver()
+        Host.AddAnswers({"click butAXIS_New", "6000,0", "6000.2,0", "enter", "click butSUP_New", "6100,0", "6500,0", "enter", "click butSave_Exit"})
+        Call New frmGetBeamDIM().Xuat_du_lieu()
+        Host.PumpDialogs()
+        Dim s = Records(Of STR_BEAM_DIM_SUP_INFO)("cbd4.arx", 1)(0)
+        Assert.Equal({400, -100}, {s.A_B, s.B_Dx})
+    End Sub
+
     ' Fewer than two axis points are refused with a message, and the axis list stays as it was.
     <Fact>
     Public Sub Beam_dimensions_need_two_axes()
@@ -153,6 +165,18 @@ Public Class BeamJobsTests
         With Thong_Ke_List_dt(1)
             Assert.Equal({1D, 2400D, 2D, 20D, 2D}, {Thong_Ke_Num_dt, .Dai_Thep1, .SL_Thep, .DK_Thep, .SoLuong_DT})
         End With
+    End Sub
+
+    ' A schedule whose insertion point is cancelled is not drawn.
+    <Fact>
+    Public Sub Rebar_schedule_is_not_drawn_when_its_point_is_cancelled()
+        Setup()
+        Dim f As New main_detail
+        f.txtL1.Text = "2400"
+        Host.AddAnswers({"100,100", "all", "esc"})
+        f.DATA_DETAIL()
+        f.THONGKE_DETAIL_THEP()
+        Assert.DoesNotContain(Ents(Of BlockReference)(), Function(b) b.Name.StartsWith("TH.") OrElse b.Name = "TIEUDE.BTKD")
     End Sub
 
     ' VD1 colours the selection green.

@@ -199,6 +199,18 @@ Public Class FootingWindowsTests
         Assert.Equal(4, Ents(Of BlockReference)().Count())
         Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString = "ĐC-1")
     End Sub
+
+    ' The pile cap window hides for a beam's three picks and comes back after them, also when its cap
+    ' length holds no number.
+    <Fact>
+    Public Sub VMC_beam_pick_shows_the_window_again_without_a_cap_length()
+        File.Delete(Path.Combine(Path.GetDirectoryName(GetType(frmMainPFD).Assembly.Location), "Data", "pfd.arx"))
+        Host.StartDialogDriver()
+        Host.AddAnswers({"type txtGEO_Lx x", "click butGEO_Select_Beam_Up", "0,0", "400,0", "600,0", "close"})
+        Call New myCommand2().Ve_Mong_Coc()
+        Host.PumpDialogs()
+        Assert.Equal(0, Host.AnswersLeft)
+    End Sub
     ' XMD_SXCAD (the footing window's section button queues it): the footings picked in the plan,
     ' known by their data, get their sections A-A and B-B and their plan, drawn at the picked point.
     <Fact>
@@ -243,6 +255,23 @@ Public Class FootingWindowsTests
         window.Dispose()    ' with the licence window it owns (see VMD_refuses_an_odd_column_bar_count)
         Host.AddAnswers({"0,0"})
         Call New Ve_Mong_bang_CAD().Ve_Mot_MongBang()
+    End Sub
+
+    ' The strip footing window's left overhang box left empty: the footing takes the window's 700.
+    <Fact>
+    Public Sub VMB_empty_overhang_takes_its_default()
+        Dim window As Mong_bang_new = Nothing
+        Ui.OnShown(Of Mong_bang_new)(
+            Sub(f)
+                window = f
+                Fill(f, "txt_Trai", "")
+                Ui.OnShown(Of Active_main)(Sub(a) a.Close())
+                CType(Ctl(f, "btnVe"), Windows.Forms.Button).PerformClick()
+                If f.Visible Then f.Close()
+            End Sub)
+        Call New Mong_bang_new().Ve_Mong_Bang1()
+        window.Dispose()
+        Assert.Equal(700.0, mdl_MongBangNew.MBNew.MepTrai)
     End Sub
 
     ' VMB_VALLAVAN: the strip footing window takes its axes from points picked in the drawing, and
