@@ -24,13 +24,6 @@ Module mdl_steel
     Public dayY As Decimal
 
     ''' <summary>
-    ''' Captured once, when the module is first used. The helpers look up the active document on
-    ''' each call.
-    ''' </summary>
-    Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
-    Dim acCurDb As Database = acDoc.Database
-
-    ''' <summary>
     ''' Copies the block definition named TenBlock from Data\Template.dwg, beside the add-in
     ''' assembly, into the active drawing. Returns silently if the template file does not exist.
     ''' </summary>
