@@ -482,7 +482,11 @@ Public Class EditThepBlockWPF
                                 ' Khớp nối / móc uốn / nối chồng theo loại thép
                                 Dim rName1 As String = br.RealName().ToUpper()
                                 If rName1.Contains("THEP-LOAI 2") Then
-                                    L += br.DoubleProperty("L4") + br.DoubleProperty("L5")  ' mocTrai + mocPhai
+                                    Dim l4Moi As Double = br.DoubleProperty("L4")
+                                    Dim l5Moi As Double = br.DoubleProperty("L5")
+                                    If txtMocTrai.IsEnabled Then Double.TryParse(txtMocTrai.Text.Trim(), l4Moi)
+                                    If txtMocTrai.IsEnabled AndAlso txtMocPhai.IsEnabled Then Double.TryParse(txtMocPhai.Text.Trim(), l5Moi)
+                                    L += l4Moi + l5Moi  ' mocTrai + mocPhai
                                 ElseIf rName1.Contains("THEP-LOAI 3") Then
                                     Dim mTron As Double = 0
                                     For Each id3 As ObjectId In br.AttributeCollection
@@ -492,6 +496,7 @@ Public Class EditThepBlockWPF
                                             Exit For
                                         End If
                                     Next
+                                    If txtMocTron.IsEnabled Then Double.TryParse(txtMocTron.Text.Trim(), mTron)
                                     L += 2 * mTron  ' móc uốn trái + phải
                                 End If
 
@@ -536,6 +541,7 @@ Public Class EditThepBlockWPF
 
                             End If
 
+                            If dkVal.Length = 0 AndAlso khoangRaiVal.Length = 0 AndAlso currentDk.Length = 0 AndAlso currentKhoangRai.Length = 0 Then dktValue = ""
 
                         End If
 
@@ -602,9 +608,9 @@ Public Class EditThepBlockWPF
                         ' ========== 3. UPDATE MÓC (DynamicBlock DoubleProperty) ==========
                         If txtMocTrai.IsEnabled Then
                             Dim mTrai As Double = 0
-                            Dim mPhai As Double = 0
+                            Dim mPhai As Double = br.DoubleProperty("L5")
                             Double.TryParse(txtMocTrai.Text.Trim(), mTrai)
-                            Double.TryParse(txtMocPhai.Text.Trim(), mPhai)
+                            If txtMocPhai.IsEnabled Then Double.TryParse(txtMocPhai.Text.Trim(), mPhai)
                             br.SetPros("L4", mTrai, "L5", mPhai)
                         End If
 
