@@ -295,11 +295,14 @@ Partial Public Class GarnovoSxcadPaletteWPF
         Dim prefix = srcBlock & "_"
         Dim result As New List(Of String)
         Dim i As Integer = 0
+        Dim owner As String = ""   ' tên thép mẫu của header gần nhất phía trên
         While i < lines.Length
             Dim key = lines(i).Trim()
+            If i < lines.Length - 1 AndAlso lines(i + 1).Trim().StartsWith("TH.", StringComparison.InvariantCultureIgnoreCase) Then owner = key
             If Not String.IsNullOrEmpty(key) AndAlso
                (key.Equals(srcBlock, StringComparison.InvariantCultureIgnoreCase) OrElse
-                key.StartsWith(prefix, StringComparison.InvariantCultureIgnoreCase)) Then
+                (owner.Equals(srcBlock, StringComparison.InvariantCultureIgnoreCase) AndAlso
+                 key.StartsWith(prefix, StringComparison.InvariantCultureIgnoreCase))) Then
                 ' The key line and the line after it are dropped together. Unmatched and empty
                 ' lines move on by one and are written back untrimmed.
                 i += 2  ' bỏ qua cặp key-value này
@@ -319,13 +322,16 @@ Partial Public Class GarnovoSxcadPaletteWPF
         Dim prefix = srcBlock & "_"
         Dim lines = File.ReadAllLines(cmdReadSTables.assemblypath)
         Dim i As Integer = 0
+        Dim owner As String = ""   ' tên thép mẫu của header gần nhất phía trên
         ' Stopping at Length - 1 means a trailing key with no value line is ignored.
         While i < lines.Length - 1
             Dim key = lines(i).Trim()
             Dim val = lines(i + 1).Trim()
             ' The header line equals srcBlock exactly, so it never matches the "srcBlock_" prefix
             ' and stays out of the result.
-            If key.StartsWith(prefix, StringComparison.InvariantCultureIgnoreCase) Then
+            If val.StartsWith("TH.", StringComparison.InvariantCultureIgnoreCase) Then owner = key
+            If owner.Equals(srcBlock, StringComparison.InvariantCultureIgnoreCase) AndAlso
+               key.StartsWith(prefix, StringComparison.InvariantCultureIgnoreCase) Then
                 ' If the same key appears more than once, the later pair overwrites the earlier
                 ' one. For example, "TM1_DK" followed by "Text2" gives the entry "DK" -> "Text2".
                 result(key.Substring(prefix.Length)) = val  ' dst_tag (FieldRaw) -> src_tag
