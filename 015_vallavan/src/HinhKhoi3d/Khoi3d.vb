@@ -703,7 +703,7 @@ Public Class Khoi3d
     ''' unsupported st always gives False.
     ''' </summary>
     Friend Function Eq(st As Khoi3d) As Boolean
-        If st.LoaiKhoi = Khoi3dType.KhongXacDinh OrElse Not SupportSteelDrawing.Contains(st.LoaiKhoi) Then Return False
+        If st.LoaiKhoi = Khoi3dType.KhongXacDinh OrElse Not SupportSteelDrawing.Contains(st.LoaiKhoi) OrElse st.LoaiKhoi <> LoaiKhoi Then Return False
         Select Case LoaiKhoi
             Case Khoi3dType.HinhHopChuNhat
                 Return (L1.Eq(st.L1, 0.1) AndAlso
