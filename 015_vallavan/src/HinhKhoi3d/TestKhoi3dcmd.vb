@@ -63,7 +63,12 @@ Public Class TestKhoi3dcmd
 			Dim mBasePoint As String = ""
 			Dim pStatus = Tao_Thep.Jigs.JigTranslationWithoutBasePoint(ents, brp, "", mBasePoint, "Chon diem dat: ")
 			' Any other status cancels the command, and nothing is added to the drawing.
-			If pStatus <> 5100 Then Return
+			If pStatus <> 5100 Then
+				For Each obj As DBObject In ents
+					obj.Dispose()
+				Next
+				Return
+			End If
 			Dim activeDocument As Document = Core.Application.DocumentManager.MdiActiveDocument
 			Using activeDocument.LockDocument
 				For Each ent As Entity In ents
