@@ -171,6 +171,7 @@ Partial Public Class KHUNG_BTCT_3D_WPF
                         Next
                     End If
                     SetStatus("✓ Đã xóa " & slabDelCount & " ô sàn")
+                    Send3DModel()
 
                 Case "undo"
                     If _undoStack.Count > 0 Then

@@ -171,6 +171,7 @@ Partial Public Class KHUNG_BTCT_3D_WPF
                     Next
                 End If
                 SetStatus($"✓ Đã xóa {cnt} ô sàn")
+                Send3DModel()
 
                 ' A snapshot must contain "grid" and "members"; "slabCells" is optional and
                 ' becomes empty when absent. Foundations and hidden foundations are not restored
