@@ -30,11 +30,8 @@ Partial Public Class BeamSteelDesignForm
         cboSUP_Type.SelectedIndex = sType - 1
         ' Width B
         txtSUP_Cx.Text = Support_List(idx).B_Section.A_B.ToString()
-        ' Dx = B/2, written back to Support_List and displayed
-        Dim dxVal As Decimal = Support_List(idx).B_Section.A_B / 2
-        ' Showing a support always rewrites C_Dx as half of B, replacing any Dx typed earlier. B =
-        ' 300 gives Dx = 150.
-        Support_List(idx).B_Section.C_Dx = dxVal
+        ' Dx: the stored value is displayed as is
+        Dim dxVal As Decimal = Support_List(idx).B_Section.C_Dx
         txtSUP_Dx.Text = dxVal.ToString()
         ' Height H
         txtSUP_H.Text = Support_List(idx).B_Section.B_H.ToString()
@@ -133,7 +130,7 @@ Partial Public Class BeamSteelDesignForm
             Support_List(i).C_Axis_Label.A_Axis_Label = Chr(65 + i)
             Support_List(i).C_Axis_Label.B_Enable = True
         Next
-        ' Redisplaying the current support also resets its Dx to B/2.
+        ' Redisplay the current support.
         Return_Support_Info()
     End Sub
 
@@ -264,7 +261,7 @@ Partial Public Class BeamSteelDesignForm
         Next
 
         Dim qty As Integer = 1
-        Integer.TryParse(cboMBB_Quantity.SelectedItem?.ToString(), qty)
+        If Not Integer.TryParse(cboMBB_Quantity.SelectedItem?.ToString(), qty) Then qty = 1
         Bar_Main_Bottom_Num += 1
         Bar_Main_Bottom_List(Bar_Main_Bottom_Num).A_Label = Bar_Main_Bottom_Num
         Bar_Main_Bottom_List(Bar_Main_Bottom_Num).B_Fi = fi
@@ -299,11 +296,28 @@ Partial Public Class BeamSteelDesignForm
         Dim idx As Integer = lstMBB_Bar.SelectedIndex
         If idx < 0 OrElse cboMBB_Fi.SelectedIndex < 0 Then Exit Sub
         Dim i As Integer = idx + 1
+        Dim sNd As Integer = cboMBB_SNode.SelectedIndex
+        Dim [eNd] As Integer = cboMBB_ENode.SelectedIndex
+        If [eNd] <= sNd Then
+            MessageBox.Show("Gối cuối phải lớn hơn gối đầu.", "Lỗi", MessageBoxButton.OK, MessageBoxImage.Warning)
+            Exit Sub
+        End If
+        For j As Integer = 1 To Bar_Main_Bottom_Num
+            If j = i Then Continue For
+            Dim bar = Bar_Main_Bottom_List(j)
+            If bar.D_SNode < [eNd] AndAlso bar.E_ENode > sNd Then
+                MessageBox.Show(
+                    $"Nhịp {sNd + 1}→{[eNd]} đã có thép chính đáy (Φ{bar.B_Fi}×{bar.C_Quantity}). " &
+                    "Xóa hoặc điều chỉnh nhịp trước khi sửa.",
+                    "Trùng thép đáy", MessageBoxButton.OK, MessageBoxImage.Warning)
+                Exit Sub
+            End If
+        Next
         Bar_Main_Bottom_List(i).B_Fi = CInt(cboMBB_Fi.SelectedItem)
-        Bar_Main_Bottom_List(i).D_SNode = cboMBB_SNode.SelectedIndex
-        Bar_Main_Bottom_List(i).E_ENode = cboMBB_ENode.SelectedIndex
+        Bar_Main_Bottom_List(i).D_SNode = sNd
+        Bar_Main_Bottom_List(i).E_ENode = [eNd]
         Dim qty As Integer = 1
-        Integer.TryParse(cboMBB_Quantity.SelectedItem?.ToString(), qty)
+        If Not Integer.TryParse(cboMBB_Quantity.SelectedItem?.ToString(), qty) Then qty = 1
         Bar_Main_Bottom_List(i).C_Quantity = qty
         ReList_MBB_Bar()
         lstMBB_Bar.SelectedIndex = idx
