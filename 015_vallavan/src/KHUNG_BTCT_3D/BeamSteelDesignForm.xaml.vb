@@ -291,9 +291,9 @@ Partial Public Class BeamSteelDesignForm
         ' A span holds at most 9 sub points, and further adds return without a message.
         If iCount >= 9 Then Exit Sub
         Dim dX As Decimal = 0D : Decimal.TryParse(txtSUB_X.Text.Trim, dX)
-        Dim dCx As Decimal = 200D : Decimal.TryParse(txtSUB_Cx.Text.Trim, dCx)
-        Dim dDx As Decimal = dCx / 2D : Decimal.TryParse(txtSUB_Dx.Text.Trim, dDx)
-        Dim dH As Decimal = 300D : Decimal.TryParse(txtSUB_H.Text.Trim, dH)
+        Dim dCx As Decimal : If Not Decimal.TryParse(txtSUB_Cx.Text.Trim, dCx) Then dCx = 200D
+        Dim dDx As Decimal : If Not Decimal.TryParse(txtSUB_Dx.Text.Trim, dDx) Then dDx = dCx / 2D
+        Dim dH As Decimal : If Not Decimal.TryParse(txtSUB_H.Text.Trim, dH) Then dH = 300D
 
         ' The new point is appended at the end of the span's list, not sorted by X.
         iCount += 1
@@ -309,7 +309,8 @@ Partial Public Class BeamSteelDesignForm
             If .D_Has_Typical Then
                 .E_Typical_Type = If(chkSUB_Type_Stirrup.IsChecked, 1, 2)
                 Dim iNum As Integer = 0 : Integer.TryParse(txtSUB_Bar_Num.Text.Trim, iNum) : .F_Bar_Num = iNum
-                Dim iFi As Integer = 10 : Integer.TryParse(cboSUB_Bar_Fi.SelectedItem?.ToString(), iFi) : .G_Bar_Fi = iFi
+                Dim iFi As Integer : If Not Integer.TryParse(cboSUB_Bar_Fi.SelectedItem?.ToString(), iFi) Then iFi = 10
+                .G_Bar_Fi = iFi
             End If
         End With
 
@@ -323,9 +324,9 @@ Partial Public Class BeamSteelDesignForm
         Dim iSub As Integer = iIdx + 1
 
         Dim dX As Decimal = 0D : Decimal.TryParse(txtSUB_X.Text.Trim, dX)
-        Dim dCx As Decimal = 200D : Decimal.TryParse(txtSUB_Cx.Text.Trim, dCx)
-        Dim dDx As Decimal = dCx / 2D : Decimal.TryParse(txtSUB_Dx.Text.Trim, dDx)
-        Dim dH As Decimal = 300D : Decimal.TryParse(txtSUB_H.Text.Trim, dH)
+        Dim dCx As Decimal : If Not Decimal.TryParse(txtSUB_Cx.Text.Trim, dCx) Then dCx = 200D
+        Dim dDx As Decimal : If Not Decimal.TryParse(txtSUB_Dx.Text.Trim, dDx) Then dDx = dCx / 2D
+        Dim dH As Decimal : If Not Decimal.TryParse(txtSUB_H.Text.Trim, dH) Then dH = 300D
 
         ' Modify rewrites only the position and section; the type and reinforcement fields keep
         ' their stored values.
@@ -390,7 +391,7 @@ Partial Public Class BeamSteelDesignForm
 
     Private Sub txtGEI_Quantity_TextChanged(sender As Object, e As TextChangedEventArgs)
         If _suppressEvents Then Exit Sub
-        Dim iQty As Integer = 1 : Integer.TryParse(txtGEI_Quantity.Text.Trim, iQty)
+        Dim iQty As Integer : If Not Integer.TryParse(txtGEI_Quantity.Text.Trim, iQty) Then iQty = 1
         molSYS_VAR.General_Info.C_Quantity = iQty
     End Sub
 
