@@ -983,8 +983,8 @@ Partial Public Class PilecapDetailForm
         Dim V_total = V_dai + V_co
         ' Bars along X are spaced across Ly, counting both ends. For example, 1800 / 150 = 12
         ' gives 13 bars.
-        Dim nBarsX = CInt(Math.Floor(fd.Ly / fd.Axb)) + 1
-        Dim nBarsY = CInt(Math.Floor(fd.Lx / fd.Ayb)) + 1
+        Dim nBarsX = If(fd.Axb <> 0, CInt(Math.Floor(fd.Ly / fd.Axb)) + 1, 0)
+        Dim nBarsY = If(fd.Ayb <> 0, CInt(Math.Floor(fd.Lx / fd.Ayb)) + 1, 0)
         ' Bend length is added at both ends. For example, 2000 + 2 × 200 gives 2400 mm.
         Dim LBarX = fd.Lx + 2 * fd.BendLength
         Dim LBarY = fd.Ly + 2 * fd.BendLength

@@ -1110,8 +1110,8 @@ Partial Public Class PilecapDetailForm
         Dim volTotal As Double = volDai + volCo
 
         ' ── Số thanh thép + tổng chiều dài (đơn giản cho đài móng) ──
-        Dim nx As Integer = CInt(Math.Floor(data.Ly / data.Axb) + 1)   ' số thanh theo chiều X
-        Dim ny As Integer = CInt(Math.Floor(data.Lx / data.Ayb) + 1)   ' số thanh theo chiều Y
+        Dim nx As Integer = If(data.Axb <> 0, CInt(Math.Floor(data.Ly / data.Axb) + 1), 0)   ' số thanh theo chiều X
+        Dim ny As Integer = If(data.Ayb <> 0, CInt(Math.Floor(data.Lx / data.Ayb) + 1), 0)   ' số thanh theo chiều Y
 
         ' Each bar spans the cap plus a bend at both ends. Example: 2000 + 2 × 200 = 2400 mm.
         Dim lx As Double = data.Lx + 2 * data.BendLength
