@@ -129,7 +129,7 @@ Partial Public Class PilecapListForm
         If item Is Nothing Then Return
         Dim nm = txtMongKey.Text.Trim()
         ' A blank name is replaced by a generated one, so a row never keeps an empty name.
-        If String.IsNullOrEmpty(nm) Then nm = GenerateMongName(_currentColKey)
+        If String.IsNullOrEmpty(nm) Then nm = GenerateMongName(_currentColKey, _queue.Take(_queue.IndexOf(item) + 1).Count(Function(q) q.ColKey.StartsWith("OBL:")))
         item.DisplayName = nm
         RefreshQueueGrid()
         Dim idx = _queue.FindIndex(Function(q) q.ColKey = _currentColKey)
@@ -435,7 +435,7 @@ Partial Public Class PilecapListForm
                 Select(Function(g)
                            ' The group is labelled with its first row's name.
                            Dim repName = g.First().Item.DisplayName
-                           Dim qty = g.Count()
+                           Dim qty = g.Sum(Function(x) x.Item.Quantity)
                            ' Rows with no design, or whose design lookup returned Nothing, share
                            ' one group and are drawn from the default design.
                            Dim fd = If(g.Key <> "__DEFAULT__",

@@ -148,8 +148,8 @@ Namespace KHUNG_BTCT_3D
             If item Is Nothing Then Return
 
             Dim newName As String = txtMongKey.Text.Trim()
-            ' No sequence is passed here, so clearing the name of an OBL foundation gives "MC-00".
-            If String.IsNullOrEmpty(newName) Then newName = GenerateMongName(_currentColKey)
+            ' An OBL foundation gets its position among the OBL rows, as LoadAllColumns numbers it.
+            If String.IsNullOrEmpty(newName) Then newName = GenerateMongName(_currentColKey, _queue.Take(_queue.IndexOf(item) + 1).Count(Function(q) q.ColKey.StartsWith("OBL:")))
             item.DisplayName = newName
             RefreshQueueGrid()
 
@@ -484,9 +484,9 @@ Namespace KHUNG_BTCT_3D
                     Function(g) If(g.Key = "__DEFAULT__", 1, 0)
                 ).Select(Function(g)
                              Dim name As String = g.First().Item.DisplayName
-                             ' The quantity is the number of queue items in the group. For
-                             ' example, three items with the same design give 3.
-                             Dim qty As Integer = g.Count()
+                             ' The quantity is the sum of the items' quantities in the group. For
+                             ' example, three items with the same design and quantity 1 give 3.
+                             Dim qty As Integer = g.Sum(Function(x) x.Item.Quantity)
                              Dim fd As PilecapDesignData = If(g.Key = "__DEFAULT__",
                                  defaultFd,
                                  g.First(Function(x) x.Fd IsNot Nothing).Fd)
