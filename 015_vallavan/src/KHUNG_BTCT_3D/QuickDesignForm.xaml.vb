@@ -253,8 +253,7 @@ Namespace KHUNG_BTCT_3D
             ' ----- 10. HasDesign -----
             _data.HasDesign = molSYS_VAR.Span_Num > 0 AndAlso
                   (molSYS_VAR.Bar_Main_Bottom_Num > 0 OrElse
-                   molSYS_VAR.Bar_Main_Top_Num > 0 OrElse
-                   molSYS_VAR.Span_Num > 0)
+                   molSYS_VAR.Bar_Main_Top_Num > 0)
         End Sub
 
 
@@ -383,20 +382,21 @@ Namespace KHUNG_BTCT_3D
             cboSPAN_BarCapacity.SelectedIndex = ci
 
             ' Sàn: mặc định
-            molSYS_VAR.Span_List([iS]).C_Slab.A_Left.A_Enable = True
-            molSYS_VAR.Span_List([iS]).C_Slab.B_Right.A_Enable = True
 
-            ' Showing a span switches both slabs on and fills a zero thickness with 100. The slab
-            ' combo is then set to index 3 to match.
+            ' A slab side whose thickness is still zero has never been set: showing the span
+            ' switches it on with thickness 100. The slab combo is set from the stored enable flags.
             If molSYS_VAR.Span_List([iS]).C_Slab.A_Left.B_Hf = 0D Then
+                molSYS_VAR.Span_List([iS]).C_Slab.A_Left.A_Enable = True
                 molSYS_VAR.Span_List([iS]).C_Slab.A_Left.B_Hf = 100D
             End If
             If molSYS_VAR.Span_List([iS]).C_Slab.B_Right.B_Hf = 0D Then
+                molSYS_VAR.Span_List([iS]).C_Slab.B_Right.A_Enable = True
                 molSYS_VAR.Span_List([iS]).C_Slab.B_Right.B_Hf = 100D
             End If
 
             'gán ComboBox và TextBox sàn phải và trái
-            cboSLAB_Type.SelectedIndex = 3
+            cboSLAB_Type.SelectedIndex = If(molSYS_VAR.Span_List([iS]).C_Slab.A_Left.A_Enable, 1, 0) +
+                                         If(molSYS_VAR.Span_List([iS]).C_Slab.B_Right.A_Enable, 2, 0)
             txtSLAB_Hf1.Text = molSYS_VAR.Span_List([iS]).C_Slab.A_Left.B_Hf.ToString()
             txtSLAB_Cf1.Text = molSYS_VAR.Span_List([iS]).C_Slab.A_Left.C_Cf.ToString()
             txtSLAB_Hf2.Text = molSYS_VAR.Span_List([iS]).C_Slab.B_Right.B_Hf.ToString()
@@ -437,18 +437,18 @@ Namespace KHUNG_BTCT_3D
             ' Khởi tạo default cho TẤT CẢ nhịp
             ' Trường vẫn = 0 (giá trị mặc định) → fallback; trường đã có giá trị → giữ nguyên
             For i = 1 To molSYS_VAR.Span_Num
-                ' Only fields still at zero take defaults (length 3900). Slab thickness 100 on
-                ' both sides and capacity id 1 are written on every span, replacing earlier
-                ' values.
+                ' Only fields still at zero take defaults (length 3900, slab thickness 100 on
+                ' both sides, capacity id 1). A slab side is switched on only while its thickness
+                ' is still zero.
                 If molSYS_VAR.Span_List(i).A_Lenght = 0D Then molSYS_VAR.Span_List(i).A_Lenght = 3900D
                 If molSYS_VAR.Span_List(i).B_Section.A_B = 0D Then molSYS_VAR.Span_List(i).B_Section.A_B = iq
                 If molSYS_VAR.Span_List(i).B_Section.B_H = 0D Then molSYS_VAR.Span_List(i).B_Section.B_H = ig
                 If molSYS_VAR.Span_List(i).B_Section.C_Dx = 0D Then molSYS_VAR.Span_List(i).B_Section.C_Dx = iq / 2D
-                molSYS_VAR.Span_List(i).C_Slab.A_Left.A_Enable = True
-                molSYS_VAR.Span_List(i).C_Slab.A_Left.B_Hf = 100D
-                molSYS_VAR.Span_List(i).C_Slab.B_Right.A_Enable = True
-                molSYS_VAR.Span_List(i).C_Slab.B_Right.B_Hf = 100D
-                molSYS_VAR.Span_List(i).E_BarCapacity_ID = 1
+                If molSYS_VAR.Span_List(i).C_Slab.A_Left.B_Hf = 0D Then molSYS_VAR.Span_List(i).C_Slab.A_Left.A_Enable = True
+                If molSYS_VAR.Span_List(i).C_Slab.A_Left.B_Hf = 0D Then molSYS_VAR.Span_List(i).C_Slab.A_Left.B_Hf = 100D
+                If molSYS_VAR.Span_List(i).C_Slab.B_Right.B_Hf = 0D Then molSYS_VAR.Span_List(i).C_Slab.B_Right.A_Enable = True
+                If molSYS_VAR.Span_List(i).C_Slab.B_Right.B_Hf = 0D Then molSYS_VAR.Span_List(i).C_Slab.B_Right.B_Hf = 100D
+                If molSYS_VAR.Span_List(i).E_BarCapacity_ID = 0 Then molSYS_VAR.Span_List(i).E_BarCapacity_ID = 1
 
                 ' Stirrup_List(i).B_Fi = 0 → trường đang ở giá trị mặc định → gán default
                 If molSYS_VAR.Stirrup_List(i).B_Fi = 0 Then
