@@ -625,8 +625,8 @@ Partial Public Class SteelColumnListForm
         Regs.Set(cot_Thep_VallaVan, "rCotBien", rdoCotBien.IsChecked.ToString(), Nothing)
         ' ── Khoảng nối thép ──
         Dim dNoi As Integer = 30
-        ' TryParse writes 0 on failure, so a non-numeric entry stores 0, not 30.
-        Integer.TryParse(txtDNoi.Text.Trim(), dNoi)
+        ' TryParse writes 0 on failure, so a non-numeric entry is set back to 30.
+        If Not Integer.TryParse(txtDNoi.Text.Trim(), dNoi) Then dNoi = 30
         Regs.Set(cot_Thep_VallaVan, "txtKhoangNoiThep", dNoi.ToString(), Nothing)
 
         ' ── Đoạn vượt nối ──

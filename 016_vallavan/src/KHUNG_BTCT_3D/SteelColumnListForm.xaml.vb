@@ -717,8 +717,8 @@ Partial Public Class SteelColumnListForm
         Ve_Cot.Regs.Set(path, "rCotBien", rdoCotBien.IsChecked.ToString(), Nothing)
 
         Dim dNoi As Integer = 30
-        ' TryParse writes 0 on failure, so a non-numeric entry stores 0 rather than 30.
-        Integer.TryParse(txtDNoi.Text.Trim(), dNoi)
+        ' TryParse writes 0 on failure, so a non-numeric entry is set back to 30.
+        If Not Integer.TryParse(txtDNoi.Text.Trim(), dNoi) Then dNoi = 30
         Ve_Cot.Regs.Set(path, "txtKhoangNoiThep", dNoi.ToString(), Nothing)
 
         Dim l2Moi As Integer = 0
