@@ -226,8 +226,12 @@ Partial Public Class KHUNG_BTCT_3D_WPF
         '  Chỉnh sửa tên trục đang được chọn trong datagridX (người dùng bấm chọn mới dc)
         If _editingAxisX Is Nothing Then SetStatus("Chọn một trục trong danh sách trước khi sửa.") : Return
         Dim _xSpacing As Double = 0
-        If Not Double.TryParse(txt_Xspacing.Text, _xSpacing) OrElse _xSpacing <= 0 Then
+        If Not Double.TryParse(txt_Xspacing.Text, _xSpacing) OrElse (_xSpacing <= 0 AndAlso _grid.AxesX.IndexOf(_editingAxisX) <> 0) Then
             MessageBox.Show("Nhập khoảng cách trục hợp lệ (mm).", "Thông báo", MessageBoxButton.OK, MessageBoxImage.Exclamation) : Return
+        End If
+        Dim _newXName As String = txt_Xname.Text.Trim()
+        If _newXName <> "" AndAlso _grid.AxesX.Any(Function(a_) a_ IsNot _editingAxisX AndAlso a_.Name = _newXName) Then
+            MessageBox.Show("Trục Y '" & _newXName & "' đã tồn tại. Vui lòng đặt tên khác.", "Trùng tên", MessageBoxButton.OK, MessageBoxImage.Exclamation) : Return
         End If
         _editingAxisX.Spacing = _xSpacing
         _editingAxisX.Name = If((txt_Xname.Text.Trim() = ""), _editingAxisX.Name, txt_Xname.Text.Trim())
@@ -366,8 +370,12 @@ Partial Public Class KHUNG_BTCT_3D_WPF
         '  Chỉnh sửa tên trục đang được chọn trong datagridY (người dùng bấm chọn mới dc)
         If _editingAxisY Is Nothing Then SetStatus("Chọn một trục trong danh sách trước khi sửa.") : Return
         Dim _ySpacing As Double = 0
-        If Not Double.TryParse(txt_Yspacing.Text, _ySpacing) OrElse _ySpacing <= 0 Then
+        If Not Double.TryParse(txt_Yspacing.Text, _ySpacing) OrElse (_ySpacing <= 0 AndAlso _grid.AxesY.IndexOf(_editingAxisY) <> 0) Then
             MessageBox.Show("Nhập khoảng cách trục hợp lệ (mm).", "Thông báo", MessageBoxButton.OK, MessageBoxImage.Exclamation) : Return
+        End If
+        Dim _newYName As String = txt_Yname.Text.Trim()
+        If _newYName <> "" AndAlso _grid.AxesY.Any(Function(a_) a_ IsNot _editingAxisY AndAlso a_.Name = _newYName) Then
+            MessageBox.Show("Trục X '" & _newYName & "' đã tồn tại. Vui lòng đặt tên khác.", "Trùng tên", MessageBoxButton.OK, MessageBoxImage.Exclamation) : Return
         End If
         _editingAxisY.Spacing = _ySpacing
         _editingAxisY.Name = If((txt_Yname.Text.Trim() = ""), _editingAxisY.Name, txt_Yname.Text.Trim())

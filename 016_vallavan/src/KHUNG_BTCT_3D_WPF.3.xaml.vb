@@ -171,8 +171,13 @@ Partial Public Class KHUNG_BTCT_3D_WPF
     Private Sub btnXEdit_Click(ByVal sender As Object, ByVal e As RoutedEventArgs)
         If _editingAxisX Is Nothing Then SetStatus("Chọn một trục trong danh sách trước khi sửa.") : Exit Sub
         Dim spacing As Double = 0.0
-        If Not Double.TryParse(txt_Xspacing.Text, spacing) OrElse spacing <= 0 Then
+        If Not Double.TryParse(txt_Xspacing.Text, spacing) OrElse (spacing <= 0 AndAlso _grid.AxesX.IndexOf(_editingAxisX) <> 0) Then
             MessageBox.Show("Nhập khoảng cách trục hợp lệ (mm).", "Thông báo", MessageBoxButton.OK, MessageBoxImage.Warning)
+            Exit Sub
+        End If
+        Dim newName As String = txt_Xname.Text.Trim()
+        If newName <> "" AndAlso _grid.AxesX.Any(Function(a) a IsNot _editingAxisX AndAlso a.Name.ToUpper() = newName.ToUpper()) Then
+            MessageBox.Show("Trục Y '" & newName & "' đã tồn tại. Vui lòng đặt tên khác.", "Trùng tên", MessageBoxButton.OK, MessageBoxImage.Warning)
             Exit Sub
         End If
         _editingAxisX.Spacing = spacing
@@ -303,8 +308,13 @@ Partial Public Class KHUNG_BTCT_3D_WPF
     Private Sub btnYEdit_Click(ByVal sender As Object, ByVal e As RoutedEventArgs)
         If _editingAxisY Is Nothing Then SetStatus("Chọn một trục trong danh sách trước khi sửa.") : Exit Sub
         Dim spacing As Double = 0.0
-        If Not Double.TryParse(txt_Yspacing.Text, spacing) OrElse spacing <= 0 Then
+        If Not Double.TryParse(txt_Yspacing.Text, spacing) OrElse (spacing <= 0 AndAlso _grid.AxesY.IndexOf(_editingAxisY) <> 0) Then
             MessageBox.Show("Nhập khoảng cách trục hợp lệ (mm).", "Thông báo", MessageBoxButton.OK, MessageBoxImage.Warning)
+            Exit Sub
+        End If
+        Dim newName As String = txt_Yname.Text.Trim()
+        If newName <> "" AndAlso _grid.AxesY.Any(Function(a) a IsNot _editingAxisY AndAlso a.Name.ToUpper() = newName.ToUpper()) Then
+            MessageBox.Show("Trục X '" & newName & "' đã tồn tại. Vui lòng đặt tên khác.", "Trùng tên", MessageBoxButton.OK, MessageBoxImage.Warning)
             Exit Sub
         End If
         _editingAxisY.Spacing = spacing
