@@ -92,8 +92,8 @@ Partial Public Class KHUNG_BTCT_3D_WPF
         Me.Show()
         If SYS_GET_OUT Then Return
 
-        ' This checks picked points, not distinct levels. If every point rounds to one level, no
-        ' story is made and all stories are cleared.
+        ' This checks picked points. Distinct levels are checked again after rounding, so the
+        ' stories are kept if every point rounds to one level.
         If pointArray.Count < 2 Then
             System.Windows.MessageBox.Show(
                 "Cần chọn ít nhất 2 điểm (norlazo gồm cao độ ±0)!",
@@ -111,6 +111,12 @@ Partial Public Class KHUNG_BTCT_3D_WPF
         Next
         ' Sorting makes pick order irrelevant and keeps every height positive.
         lvls.Sort()
+        If lvls.Count < 2 Then
+            System.Windows.MessageBox.Show(
+                "Cần chọn ít nhất 2 điểm (norlazo gồm cao độ ±0)!",
+                "Thông báo", System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Information)
+            Return
+        End If
 
         _grid.AxesZ.Clear()
         For i = 0 To lvls.Count - 2
@@ -338,9 +344,10 @@ Partial Public Class KHUNG_BTCT_3D_WPF
         For Each nc As KHUNG_BTCT_3D.SlabCell In _slabCells.Cells
             Dim prev As KHUNG_BTCT_3D.SlabCell = Nothing
             If prevCellMapML.TryGetValue(nc.Id, prev) AndAlso prev.BelowStoryId = nc.BelowStoryId Then
-                ' Only thickness and offset are restored here; IsActive restarts as True. The
-                ' grid-lines branch also restores IsActive.
+                ' Thickness, offset and IsActive are restored here, as in the grid-lines
+                ' branch.
                 nc.Thickness = prev.Thickness : nc.SlabOffset = prev.SlabOffset
+                nc.IsActive = prev.IsActive
             End If
         Next
         ' [MANUAL] Restore tiết diện dầm thường đã custom

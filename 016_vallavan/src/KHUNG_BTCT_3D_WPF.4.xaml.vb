@@ -87,8 +87,8 @@ Partial Public Class KHUNG_BTCT_3D_WPF
         Me.Show()
         If SYS_GET_OUT Then Return
 
-        ' This counts raw points. If duplicates collapse to one level, the loop below adds no
-        ' storey and AxesZ ends empty.
+        ' This counts raw points. Distinct levels are checked again after rounding, so the
+        ' storeys are kept if every point rounds to one level.
         If ptArr.Count < 2 Then
             MessageBox.Show("Cần chọn ít nhất 2 điểm (norlazo gồm cao độ ±0)!",
                             "Thông báo", MessageBoxButton.OK, MessageBoxImage.Information)
@@ -109,6 +109,11 @@ Partial Public Class KHUNG_BTCT_3D_WPF
         ' Sorting makes every spacing positive whatever order the points were picked in. For
         ' example, Y 6600, 0, 3300 gives two storeys of 3300.
         ys.Sort()
+        If ys.Count < 2 Then
+            MessageBox.Show("Cần chọn ít nhất 2 điểm (norlazo gồm cao độ ±0)!",
+                            "Thông báo", MessageBoxButton.OK, MessageBoxImage.Information)
+            Return
+        End If
 
         ' Tạo AxesZ
         _grid.AxesZ.Clear()
@@ -344,10 +349,11 @@ Partial Public Class KHUNG_BTCT_3D_WPF
         ' Khôi phục thuộc tính Slab sau re-generate.
         For Each s In _slabCells.Cells
             Dim old As SlabCell = Nothing
-            ' Only thickness and offset carry over, so every regenerated slab starts active.
+            ' Thickness, offset and active state carry over, as in the grid-lines branch.
             If oldSlabById2.TryGetValue(s.Id, old) AndAlso old.BelowStoryId = s.BelowStoryId Then
                 s.Thickness = old.Thickness
                 s.SlabOffset = old.SlabOffset
+                s.IsActive = old.IsActive
             End If
         Next
 
