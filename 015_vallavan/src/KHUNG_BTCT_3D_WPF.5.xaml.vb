@@ -192,10 +192,11 @@ Partial Public Class KHUNG_BTCT_3D_WPF
                         End If
 
                         ' Tính vị trí trên CAD
+                        ' Grid columns whose X or Y axis id is not found in the grid are skipped.
+                        If Not col.UseAbsolutePos AndAlso
+                            (Not _grid.AxesX.Any(Function(ax) ax.Id = col.AxisIdEnd) OrElse
+                             Not _grid.AxesY.Any(Function(ax) ax.Id = col.AxisIdStart)) Then Continue For ' Bỏ qua nếu không có trục giao
                         Dim pos = GetFoundationPos(col, _grid, origin)
-                        ' Point3d.Origin is what GetFoundationPos returns when either grid axis id
-                        ' is not found.
-                        If pos = Point3d.Origin Then Continue For ' Bỏ qua nếu không có trục giao
 
                         ' Tên hiển thị: dùng _pilecapListForm nếu có, không thì fallback theo key
                         ' OBL: dùng sequential naming thay vì key

@@ -40,9 +40,11 @@ Namespace KHUNG_BTCT_3D
                 If mem.StoryId <> storyId Then Continue For
                 ' Chỉ vẽ nếu kích thước hợp lệ
                 If mem.B < 1 OrElse mem.H < 1 Then Continue For
+                ' Quan trọng: Bỏ qua nếu không tìm thấy trục giao (vị trí không xác định)
+                If Not mem.UseAbsolutePos AndAlso
+                    (Not grid.AxesX.Any(Function(ga) ga.Id = mem.AxisIdStart) OrElse
+                     Not grid.AxesY.Any(Function(ga) ga.Id = mem.AxisIdEnd)) Then Continue For
                 Dim pos = GetColumnPos(mem, grid, origin)
-                ' Quan trọng: Bỏ qua nếu vị trí không xác định để ngăn vẽ tại (0,0)
-                If pos = Point3d.Origin AndAlso Not mem.UseAbsolutePos Then Continue For
                 Dim w = mem.H
                 Dim h = mem.B
                 Dim ofX = mem.OffsetB1y
@@ -121,7 +123,7 @@ Namespace KHUNG_BTCT_3D
         End Sub
         ''' <summary>
         ''' AxisIdStart is looked up among the X axes and AxisIdEnd among the Y axes. A missing axis
-        ''' returns Origin, which the caller skips.
+        ''' returns Origin; the caller skips such members before asking.
         ''' </summary>
         Private Function GetColumnPos(mem As Member, grid As GridSystem, origin As Point3d) As Point3d
             If mem.UseAbsolutePos Then
