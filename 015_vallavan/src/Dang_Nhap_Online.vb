@@ -177,6 +177,8 @@ Public Class Dang_Nhap_Online
                         ' Gửi mail thành công
                         Dim _msg As String = "Mật khẩu mới đã được gởi qua email của bạn." & vbCrLf & "--------------------------------------" & vbCrLf & "CHÚ Ý: KIỂM TRA TRONG SPAM HOẶC THƯ RÁC!"
                         MsgBox(_msg, MsgBoxStyle.Information, "Thông báo!")
+                    Else
+                        MessageBox.Show("Mật khẩu đã được khôi phục nhưng không thể gởi email. Vui lòng thử lại.", "Thông báo", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End If
                 Else
                     MessageBox.Show(CStr(resetPasswordResponse.data), "Thông báo", MessageBoxButtons.OK, MessageBoxIcon.Error)

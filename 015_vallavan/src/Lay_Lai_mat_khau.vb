@@ -33,6 +33,8 @@ Public Class Lay_Lai_mat_khau
                     If isSuccess Then
                         Dim thongbao As String = "Mật khẩu mới đã được gởi qua email của bạn." & vbCrLf & "--------------------------------------" & vbCrLf & "CHÚ Ý: KIỂM TRA TRONG SPAM HOẶC THƯ RÁC!"
                         MsgBox(thongbao, MsgBoxStyle.Information, "Thông báo!")
+                    Else
+                        MessageBox.Show("Mật khẩu đã được khôi phục nhưng không thể gởi email. Vui lòng thử lại.", "Thông báo", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End If
                 Else
                     MessageBox.Show(CStr(responsed.data), "Thông báo", MessageBoxButtons.OK, MessageBoxIcon.Error)
