@@ -85,23 +85,24 @@ Partial Public Class Main_be
         ' ShowModalDialog blocks until the dialog closes and keeps AutoCAD's main window as its
         ' owner.
         Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(fMain)
+        fMain.Dispose()
     End Sub
     ''' <summary>
-    ''' Every compartment and wall-type option calls the same refresh. One radio switch raises
+    ''' Every compartment and wall-type option calls the refresh for the current wall type. One radio switch raises
     ''' CheckedChanged on both the cleared button and the set button, so the refresh can run twice.
     ''' That is harmless because it reads only the current Checked states.
     ''' </summary>
     Private Sub RDO_be_1_ngan_CheckedChanged(sender As Object, e As EventArgs) Handles RDO_be_1_ngan.CheckedChanged
-        Hien_An_Anh()
+        If RDO_co_thep_1_lop.Checked Then Hien_An_Anh1() Else Hien_An_Anh()
     End Sub
     Private Sub RDO_be_2_ngan_CheckedChanged(sender As Object, e As EventArgs) Handles RDO_be_2_ngan.CheckedChanged
-        Hien_An_Anh()
+        If RDO_co_thep_1_lop.Checked Then Hien_An_Anh1() Else Hien_An_Anh()
     End Sub
     Private Sub RDO_be_3_ngan_CheckedChanged(sender As Object, e As EventArgs) Handles RDO_be_3_ngan.CheckedChanged
-        Hien_An_Anh()
+        If RDO_co_thep_1_lop.Checked Then Hien_An_Anh1() Else Hien_An_Anh()
     End Sub
     Private Sub RadioButton1_CheckedChanged(sender As Object, e As EventArgs) Handles RDO_be_3_ngan_2.CheckedChanged
-        Hien_An_Anh()
+        If RDO_co_thep_1_lop.Checked Then Hien_An_Anh1() Else Hien_An_Anh()
     End Sub
     Private Sub RDO_khong_thep_CheckedChanged(sender As Object, e As EventArgs) Handles RDO_khong_thep.CheckedChanged
         Hien_An_Anh()

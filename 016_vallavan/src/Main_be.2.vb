@@ -26,24 +26,26 @@ Partial Public Class Main_be
         ' Unlike Form.ShowDialog, this makes the AutoCAD main window the owner and blocks the
         ' command until the dialog closes.
         Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(frm)
+        frm.Dispose()
     End Sub
 
     ''' <summary>
     ''' Switching between options fires CheckedChanged twice, once for the button being cleared and
-    ''' once for the one being set. Hien_An_Anh therefore runs twice per change. It must read the
+    ''' once for the one being set. The refresh for the current wall type (Hien_An_Anh, or
+    ''' Hien_An_Anh1 for one-layer steel) therefore runs twice per change. It must read the
     ''' state of all the buttons rather than the sender, and give the same result when called
     ''' repeatedly.
     ''' </summary>
     Private Sub RDO_be_1_ngan_CheckedChanged(sender As Object, e As EventArgs) Handles RDO_be_1_ngan.CheckedChanged
-        Hien_An_Anh()
+        If RDO_co_thep_1_lop.Checked Then Hien_An_Anh1() Else Hien_An_Anh()
     End Sub
 
     Private Sub RDO_be_2_ngan_CheckedChanged(sender As Object, e As EventArgs) Handles RDO_be_2_ngan.CheckedChanged
-        Hien_An_Anh()
+        If RDO_co_thep_1_lop.Checked Then Hien_An_Anh1() Else Hien_An_Anh()
     End Sub
 
     Private Sub RDO_be_3_ngan_CheckedChanged(sender As Object, e As EventArgs) Handles RDO_be_3_ngan.CheckedChanged
-        Hien_An_Anh()
+        If RDO_co_thep_1_lop.Checked Then Hien_An_Anh1() Else Hien_An_Anh()
     End Sub
 
     ''' <summary>
@@ -51,7 +53,7 @@ Partial Public Class Main_be
     ''' control means updating that clause too.
     ''' </summary>
     Private Sub RadioButton1_CheckedChanged(sender As Object, e As EventArgs) Handles RDO_be_3_ngan_2.CheckedChanged
-        Hien_An_Anh()
+        If RDO_co_thep_1_lop.Checked Then Hien_An_Anh1() Else Hien_An_Anh()
     End Sub
 
     Private Sub RDO_khong_thep_CheckedChanged(sender As Object, e As EventArgs) Handles RDO_khong_thep.CheckedChanged

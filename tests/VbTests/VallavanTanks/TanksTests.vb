@@ -93,4 +93,15 @@ Public Class TanksTests
         ' The lean-concrete pad is widened by H4 on each side: 2.2 * 1.7 * 0.1.
         Assert.Equal(0.374, Math.Round(CDbl(b.bt_lot), 6))
     End Sub
+
+    ' The septic tank window (VBP_VALLAVAN): with one-layer steel chosen, picking two compartments
+    ' shows that tank and sets its code, 6, as with two-layer steel.
+    <Fact>
+    Public Sub Septic_tank_window_follows_the_compartments_with_one_layer_steel()
+        Using f As New Main_be
+            f.RDO_co_thep_1_lop.Checked = True
+            f.RDO_be_2_ngan.Checked = True
+            Assert.Equal(6D, f.LOAI_BE)
+        End Using
+    End Sub
 End Class
