@@ -622,10 +622,10 @@ Partial Public Class Main_coc
         Dim rong_tk2 As Decimal = CDec(Hc_mui - 2 * ban_thep)
         Dim buoc_tk2 As Decimal = 60
         Dim dk_tk2 As Decimal = FA_dai_mui
-        ' The tip stirrup count is built from the body zone counts. For 18 + 20 + 10 lines and
-        ' so_luoi_thep = 4 it gives (48 - 2) * 2 = 92. The body row below subtracts the full
-        ' so_luoi_thep.
-        Dim sl_tk2 As Decimal = Math.Round((sl_lines_tdsd_L1 + sl_lines_tdsd_L2 + sl_lines_tdsd_L3 - so_luoi_thep / 2) * 2, 0)
+        ' The tip stirrup count is the number of lines drawn in the six tip zones, less
+        ' so_luoi_thep for the single mesh at the plate end. The body row below subtracts
+        ' so_luoi_thep for each of its two ends.
+        Dim sl_tk2 As Decimal = Math.Round(SL1_m + SL2_m + SL3_m + SL4_m + SL5_m + SL6_m + 1 - so_luoi_thep, 0)
         Add_TK_Type13_Ex_MD(ct_4_mac, ct_4_mr - 90, 2, dai_tk2, rong_tk2, buoc_tk2, dk_tk2, sl_tk2, sl_tk_mui)
 
         ' Mesh bars are at 60 pitch in both directions. Hc_mui = 300 and ban_thep = 30 give 240 /
@@ -684,9 +684,8 @@ Partial Public Class Main_coc
             Dim sl_tk11 As Decimal = 2
             Add_TK_MOCCAU_COC(ct_4_mac, ct_4_mr - 900, 11, dai_tk11, dk_tk11, sl_tk11, sl_tk_than)
 
-            ' This equals sl_tk_than up to Decimal rounding, so 1 / 3 * 3 gives 0.9999… It throws
-            ' DivideByZeroException when the tip quantity is 0.
-            Dim sl_tk12_coc As Decimal = sl_tk_than / sl_tk_mui * sl_tk_mui
+            ' Joint plates are counted per body pile.
+            Dim sl_tk12_coc As Decimal = sl_tk_than
             Dim quy_cach_tk12 As String = "-" & rong_ma & "x" & cao_ma & "x" & day_ma
             Dim dai_tk12 As Decimal = 0
             Dim sl_tk12 As Decimal = 4

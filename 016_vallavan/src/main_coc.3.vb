@@ -669,9 +669,10 @@ Partial Public Class Main_coc
         Dim with_luoi_c As Decimal = f_Hc_mui - 2 * t_cao_thep
         Dim s_luoi_c As Decimal = 60
         Dim fa_luoi_c As Decimal = f_FA_dai_mui
-        ' The result is the sum of the three group counts minus half the sheet count, doubled
-        ' and rounded. For example, counts of 4, 5 and 6 with 4 sheets give (15 - 2) * 2 = 26.
-        Dim tong_L_luoi_c As Decimal = Math.Round((n_luoi_t1 + n_luoi_t2 + n_luoi_t3 - f_so_luoi_thep / 2) * 2, 0)
+        ' The tip stirrup count is the number of lines drawn in the six tip groups, less the
+        ' sheet count for the single mesh at the plate end. Row 9 below subtracts the sheet
+        ' count for each of the body's two ends.
+        Dim tong_L_luoi_c As Decimal = Math.Round(n_luoi_m1 + n_luoi_m2 + n_luoi_m3 + n_luoi_m4 + n_luoi_m5 + n_luoi_m6 + 1 - f_so_luoi_thep, 0)
         Call Add_TK_Type13_Ex_MD(tieude_x, tieude_y - 90, 2, l_luoi_c, with_luoi_c, s_luoi_c, fa_luoi_c, tong_L_luoi_c, tong_sl_coc_mui)
 
         ' The count is bars at 60 spacing across the clear width, plus one, rounded. For
@@ -719,8 +720,8 @@ Partial Public Class Main_coc
             Dim with_luoi_than As Decimal = f_Hc_than - 2 * t_cao_thep
             Dim s_luoi_than As Decimal = 60
             Dim fa_luoi_than As Decimal = f_FA_dai_than
-            ' This is the same sum as row 2, but the full sheet count is subtracted. Counts of
-            ' 4, 5 and 6 with 4 sheets give (15 - 4) * 2 = 22.
+            ' The three body group counts less the sheet count, doubled for the two halves.
+            ' Counts of 4, 5 and 6 with 4 sheets give (15 - 4) * 2 = 22.
             Dim tong_L_luoi_than As Decimal = Math.Round((n_luoi_t1 + n_luoi_t2 + n_luoi_t3 - f_so_luoi_thep) * 2, 0)
             Call Add_TK_Type13_Ex_MD(tieude_x, tieude_y - 720, 9, l_luoi_than, with_luoi_than, s_luoi_than, fa_luoi_than, tong_L_luoi_than, tong_sl_coc_than)
 
@@ -739,8 +740,8 @@ Partial Public Class Main_coc
             Dim m_mc_than As Decimal = 2
             Call Add_TK_MOCCAU_COC(tieude_x, tieude_y - 900, 11, L_mc_than, fa_mc_than, m_mc_than, tong_sl_coc_than)
 
-            ' This throws DivideByZeroException when the tip pile count is 0.
-            Dim sl_ban_noi As Decimal = tong_sl_coc_than / tong_sl_coc_mui * tong_sl_coc_mui
+            ' Joint plates are counted per body pile.
+            Dim sl_ban_noi As Decimal = tong_sl_coc_than
             Dim text_ban_noi As String = "-" & f_rong_ma & "x" & f_cao_ma & "x" & f_day_ma
             Dim l_ban_noi As Decimal
             l_ban_noi = 0

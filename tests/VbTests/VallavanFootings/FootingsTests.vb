@@ -44,4 +44,35 @@ Public Class FootingsTests
         Assert.Contains("1000,450-5900,450", body)
         Assert.Contains("5900,750-1000,750", body)
     End Sub
+
+    ' The same pile's steel table. The tip's six stirrup groups over its 5 m draw 17, 8, 4, 4, 8 and
+    ' 15 + 1 spaces, 58 lines with the one at the point; row 2 bills them less the line and the 4 mesh
+    ' sheets at its one plate end (53), as row 9 bills the body's 58 less those at both ends (48).
+    ' Row 12 bills 4 joint plates for each of the 4 bodies.
+    <Fact>
+    Public Sub Precast_pile_table_bills_the_tip_stirrups_drawn_in_the_tip()
+        Dim before = Host.SpaceEntities(Db()).Count()
+        Ui.OnShown(Of Main_coc)(
+            Sub(f)
+                For Each t In {f.txt_sl_coc_than, f.txt_sl_coc_mui, f.txt_SL_FA_than, f.txt_SL_FA_mui, f.txt_so_luoi_thep}
+                    t.Text = "4"
+                Next
+                f.txt_Lc_than.Text = "6000" : f.txt_Lc_mui.Text = "5000"
+                f.txt_Hc_than.Text = "300" : f.txt_Hc_mui.Text = "300"
+                f.txt_FA_than.Text = "16" : f.txt_FA_mui.Text = "16" : f.txt_FA_dai_than.Text = "6" : f.txt_FA_dai_mui.Text = "6"
+                f.txt_L1.Text = "500" : f.txt_A1.Text = "50" : f.txt_L2.Text = "1000" : f.txt_A2.Text = "100" : f.txt_L3.Text = "2000" : f.txt_A3.Text = "200"
+                f.txt_cao_ma.Text = "200" : f.txt_rong_ma.Text = "100" : f.txt_day_ma.Text = "10"
+                f.txt_dkm.Text = "20" : f.txt_dai_thep_mui.Text = "100" : f.txt_dai_mui_coc.Text = "300" : f.txt_dkmc.Text = "30"
+                f.cCococThan.Checked = True
+                Host.AddAnswers({"1000,2000"})
+                f.VE_COC()
+                f.Close()
+            End Sub)
+        Call New Main_coc().Ve_coc_ep()
+        Dim rows = Host.SpaceEntities(Db()).Skip(before).OfType(Of BlockReference)().Select(Function(b) Atts(b)).
+            Where(Function(a) a.ContainsKey("SH")).ToDictionary(Function(a) a("SH"))
+        Assert.Equal("53", rows("2")("SL1"))
+        Assert.Equal("48", rows("9")("SL1"))
+        Assert.Equal("16", rows("12")("SLA"))
+    End Sub
 End Class
