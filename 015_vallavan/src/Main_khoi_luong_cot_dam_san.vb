@@ -694,10 +694,11 @@ Public Class Main_khoi_luong_cot_dam_san
 
             'Vào bảng
             For Each dl In WPF.FLS.Columns.OrderBy(Function(x) x.Name)
-                ' When cCaoCot is checked, the typed height is used as is. It is in mm, since it
-                ' is scaled by 0.001 below, and text that does not parse gives 0.
+                ' When cCaoCot is checked, the typed height is used. A value below 10 is taken as
+                ' metres and turned into mm, since it is scaled by 0.001 below, and text that does
+                ' not parse gives 0.
                 chieu_cao = dl.Height
-                If WPF.cCaoCot.IsChecked Then chieu_cao = If(Mat_Bang_Dam.Maths.CDouble(WPF.tbChieuCaoCot.Text, 0) < 10, Mat_Bang_Dam.Maths.CDouble(WPF.tbChieuCaoCot.Text, 0), Mat_Bang_Dam.Maths.CDouble(WPF.tbChieuCaoCot.Text, 0))
+                If WPF.cCaoCot.IsChecked Then chieu_cao = If(Mat_Bang_Dam.Maths.CDouble(WPF.tbChieuCaoCot.Text, 0) < 10, Mat_Bang_Dam.Maths.CDouble(WPF.tbChieuCaoCot.Text, 0) * 1000, Mat_Bang_Dam.Maths.CDouble(WPF.tbChieuCaoCot.Text, 0))
                 If dl.Circle Then
                     ' Round column formwork is circumference, with pi taken as 3.14. Example: D
                     ' 400, height 3300 gives 2*3.14*0.2*3.3 = 4.1448. A rectangular column uses
@@ -763,7 +764,7 @@ Public Class Main_khoi_luong_cot_dam_san
 
             For Each dl In WPF.FLS.Columns.OrderBy(Function(x) x.Name)
                 chieu_cao = dl.Height
-                If WPF.cCaoCot.IsChecked Then chieu_cao = If(Mat_Bang_Dam.Maths.CDouble(WPF.tbChieuCaoCot.Text, 0) < 10, Mat_Bang_Dam.Maths.CDouble(WPF.tbChieuCaoCot.Text, 0), Mat_Bang_Dam.Maths.CDouble(WPF.tbChieuCaoCot.Text, 0))
+                If WPF.cCaoCot.IsChecked Then chieu_cao = If(Mat_Bang_Dam.Maths.CDouble(WPF.tbChieuCaoCot.Text, 0) < 10, Mat_Bang_Dam.Maths.CDouble(WPF.tbChieuCaoCot.Text, 0) * 1000, Mat_Bang_Dam.Maths.CDouble(WPF.tbChieuCaoCot.Text, 0))
                 If dl.Circle Then
                     ' Round column volume is 3.14 * r * r * height. Example: D 400, height 3300
                     ' gives 3.14*0.2*0.2*3.3 = 0.41448.
