@@ -84,7 +84,7 @@ Partial Public Class Main_mong_doi
 
             Dim filePath As String = saveFileDialog.FileName
             File.WriteAllLines(filePath, jsonData)
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             MsgBox("Lỗi!" & vbLf & ex.Message)
         End Try
     End Sub
@@ -95,32 +95,41 @@ Partial Public Class Main_mong_doi
         openFileDialog.Multiselect = False
 
         If openFileDialog.ShowDialog() = DialogResult.OK Then
-            ' Clear existing data
-            mdl_them_sua_xoa_MOD.SYS_LIST_MOD.Clear()
-
             ' Open and parse file
             Dim filePath As String = openFileDialog.FileName
-            Dim jsonData As String() = File.ReadAllLines(filePath)
+            Dim danhSachMoi As New List(Of mod1)
+            Try
+                Dim jsonData As String() = File.ReadAllLines(filePath)
 
-            For Each jsonLine As String In jsonData
-                ' Each line is split on "$" into 28 fields: index 0 is the name and 1 to 27 are
-                ' decimals in constructor order. The order TongHopDuLieu writes must match this,
-                ' or the values load into the wrong fields. A short line throws
-                ' IndexOutOfRangeException.
-                Dim dataArray As String() = Mat_Bang_Dam.StringExtensions.Split(jsonLine, "$", StringSplitOptions.None)
-                Dim newMod As New mod1(dataArray(0), CDec(dataArray(1)), CDec(dataArray(2)), CDec(dataArray(3)),
-                                        CDec(dataArray(4)), CDec(dataArray(5)), CDec(dataArray(6)),
-                                        CDec(dataArray(7)), CDec(dataArray(8)), CDec(dataArray(9)),
-                                        CDec(dataArray(10)), CDec(dataArray(11)), CDec(dataArray(12)),
-                                        CDec(dataArray(13)), CDec(dataArray(14)), CDec(dataArray(15)),
-                                        CDec(dataArray(16)), CDec(dataArray(17)), CDec(dataArray(18)),
-                                        CDec(dataArray(19)), CDec(dataArray(20)), CDec(dataArray(21)),
-                                        CDec(dataArray(22)), CDec(dataArray(23)), CDec(dataArray(24)),
-                                        CDec(dataArray(25)), CDec(dataArray(26)), CDec(dataArray(27)))
-                ' KL_MOD runs on each loaded foundation, the same as on add, so loaded and
-                ' typed-in items reach the list in the same state.
-                newMod.KL_MOD()
+                For Each jsonLine As String In jsonData
+                    ' Each line is split on "$" into 28 fields: index 0 is the name and 1 to 27 are
+                    ' decimals in constructor order. The order TongHopDuLieu writes must match this,
+                    ' or the values load into the wrong fields. A short line throws
+                    ' IndexOutOfRangeException.
+                    Dim dataArray As String() = Mat_Bang_Dam.StringExtensions.Split(jsonLine, "$", StringSplitOptions.None)
+                    Dim newMod As New mod1(dataArray(0), CDec(dataArray(1)), CDec(dataArray(2)), CDec(dataArray(3)),
+                                            CDec(dataArray(4)), CDec(dataArray(5)), CDec(dataArray(6)),
+                                            CDec(dataArray(7)), CDec(dataArray(8)), CDec(dataArray(9)),
+                                            CDec(dataArray(10)), CDec(dataArray(11)), CDec(dataArray(12)),
+                                            CDec(dataArray(13)), CDec(dataArray(14)), CDec(dataArray(15)),
+                                            CDec(dataArray(16)), CDec(dataArray(17)), CDec(dataArray(18)),
+                                            CDec(dataArray(19)), CDec(dataArray(20)), CDec(dataArray(21)),
+                                            CDec(dataArray(22)), CDec(dataArray(23)), CDec(dataArray(24)),
+                                            CDec(dataArray(25)), CDec(dataArray(26)), CDec(dataArray(27)))
+                    ' KL_MOD runs on each loaded foundation, the same as on add, so loaded and
+                    ' typed-in items reach the list in the same state.
+                    newMod.KL_MOD()
 
+                    danhSachMoi.Add(newMod)
+                Next
+            Catch ex As System.Exception
+                MsgBox("Lỗi!" & vbLf & ex.Message)
+                Exit Sub
+            End Try
+
+            ' Clear existing data
+            mdl_them_sua_xoa_MOD.SYS_LIST_MOD.Clear()
+            For Each newMod As mod1 In danhSachMoi
                 mdl_them_sua_xoa_MOD.SYS_LIST_MOD.Add(newMod)
             Next
 
@@ -250,10 +259,23 @@ Partial Public Class Main_mong_doi
 
         ' Kiểm tra xem móng đã được tìm thấy chưa
         If selectedMod IsNot Nothing Then
+            ' Names are the only key, so a name held by another foundation is refused here.
+            For Each [mod] As mod1 In mdl_them_sua_xoa_MOD.SYS_LIST_MOD
+                If [mod] IsNot selectedMod AndAlso [mod].Ten_mod = txtName_md.Text Then
+                    MessageBox.Show("Tên móng đã tồn tại.", "Thông báo!", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Exit Sub
+                End If
+            Next
+            ' Every box is read once before any field changes. If a box holds text CDec cannot
+            ' read, the exception stops here and the foundation keeps its old values.
+            Dim kiemTra As Decimal() = {CDec(txt_X1.Text), CDec(txt_X2.Text), CDec(txt_X3.Text), CDec(txt_X4.Text),
+                CDec(txt_X5.Text), CDec(txt_Y1.Text), CDec(txt_Y2.Text), CDec(txt_Y3.Text), CDec(txt_Hg.Text),
+                CDec(txt_Hcom.Text), CDec(txt_Hcm.Text), CDec(txt_Hdm.Text), CDec(txt_btl.Text), CDec(txt_SL_Cx3.Text),
+                CDec(txt_SL_Cy3.Text), CDec(txt_DK_Thep3.Text), CDec(txt_DK_Thep4.Text), CDec(txt_a4.Text),
+                CDec(txt_SL_Cx5.Text), CDec(txt_SL_Cy5.Text), CDec(txt_DK_Thep5.Text), CDec(txt_DK_Thep6.Text),
+                CDec(txt_a6.Text), CDec(txt_FaX1.Text), CDec(txt_a_X1.Text), CDec(txt_FaY2.Text), CDec(txt_a_Y2.Text)}
             ' Cập nhật thông tin của móng từ các control Textbox
             selectedMod.Ten_mod = txtName_md.Text
-            ' Fields are assigned one at a time. If a box holds text CDec cannot read, the
-            ' exception stops here and the fields above keep their new values.
             selectedMod.X1 = CDec(txt_X1.Text)
             selectedMod.X2 = CDec(txt_X2.Text)
             selectedMod.X3 = CDec(txt_X3.Text)
