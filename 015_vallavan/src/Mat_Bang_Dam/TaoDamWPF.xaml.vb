@@ -227,6 +227,7 @@ Public Class TaoDamWPF
                 selectedpoint = ed.GetPoint(promptOptions)
             End While
         Catch ex As Exception
+            WriteLine(ex.Message, "")
         End Try
 
     End Sub
