@@ -36,7 +36,7 @@ Namespace Mat_Bang_Tuong
                         Return PromptStatus.Error
                     End If
 
-                    Dim brfSamp As New BlockReference(Point3d.Origin, blockId)
+                    Using brfSamp As New BlockReference(Point3d.Origin, blockId)
                     For Each id In ids
                         ' Erased objects are opened too; ids that are not block references are
                         ' skipped.
@@ -59,6 +59,7 @@ Namespace Mat_Bang_Tuong
                         AddDoor(clon, New List(Of AttributeReference), seg0)
                         spBr.Erase(True)
                     Next
+                    End Using
                     tr.Commit()
                 End Using
             End Using
