@@ -32,7 +32,7 @@ Partial Public Class MongDonNew
             ' From the second pick on, the previous point becomes the base point, so a rubber-band
             ' line trails from it.
             If i > 0 Then
-                PTR9.BasePoint = ptUCS(i - 1)
+                PTR9.BasePoint = ptUCS(i - 1).TransformBy(ct.Inverse())
             End If
             Dim ptWCS As PromptPointResult = ed.GetPoint(PTR9)
             ' Cancelling any of the nine prompts shows the form again and returns before any text
