@@ -61,6 +61,7 @@ Partial Public Class MongDonNew
         ' ShowModalDialog blocks until the dialog closes, so the greeting below is printed only
         ' after the user dismisses it.
         Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(myForm)
+        myForm.Dispose()
         Dim ed As Editor = Core.Application.DocumentManager.MdiActiveDocument.Editor
         ed.WriteMessage(vbLf & "vallaVan chúc bạn làm việc hiệu quả *_*")
     End Sub

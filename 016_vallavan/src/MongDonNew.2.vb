@@ -13,6 +13,7 @@ Partial Public Class MongDonNew
     Dim f As New MongDonNew
     ' Blocks until the dialog closes, so the message below appears only afterwards.
     Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(f)
+    f.Dispose()
     Dim ed As Autodesk.AutoCAD.EditorInput.Editor
     ed = Core.Application.DocumentManager.MdiActiveDocument.Editor
     ' The leading line feed keeps the message off the current command-line prompt.
