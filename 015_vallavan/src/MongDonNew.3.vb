@@ -134,9 +134,9 @@ Partial Public Class MongDonNew
             End If
             sys_MongDonNew.ThepDuoiX = ThepDuoiX
 
-            ' CDbl throws InvalidCastException on empty or non-numeric text, so these fields must
-            ' hold numbers. The form is already hidden at this point.
-            sys_MongDonNew.bvc = CDbl(txt_bvc.Text) ' Chuyển đổi từ chuỗi sang kiểu Double
+            ' Empty or non-numeric text in these fields is read as 0, like the fields above. The
+            ' form is already hidden at this point.
+            sys_MongDonNew.bvc = ToDouble(txt_bvc.Text, 0) ' Chuyển đổi từ chuỗi sang kiểu Double
 
             Dim _MongCuTram As Double
             If rdb_MongCuTram.Checked Then
@@ -145,10 +145,10 @@ Partial Public Class MongDonNew
                 _MongCuTram = 0
             End If
             sys_MongDonNew.MongCuTram = _MongCuTram
-            sys_MongDonNew.Lcu = CDbl(txt_Lcu.Text)
-            sys_MongDonNew.DKcu = CDbl(txt_DKcu.Text)
-            sys_MongDonNew.MatdoCu = CDbl(txt_MatdoCu.Text)
-            sys_MongDonNew.DayDemCat = CDbl(txt_DayDemCat.Text)
+            sys_MongDonNew.Lcu = ToDouble(txt_Lcu.Text, 0)
+            sys_MongDonNew.DKcu = ToDouble(txt_DKcu.Text, 0)
+            sys_MongDonNew.MatdoCu = ToDouble(txt_MatdoCu.Text, 0)
+            sys_MongDonNew.DayDemCat = ToDouble(txt_DayDemCat.Text, 0)
 
             Dim _MongDemCat As Double
             If rdb_MongDemCat.Checked Then
@@ -387,7 +387,7 @@ Partial Public Class MongDonNew
                 MessageBox.Show("Tên móng đã tồn tại.", "Thông báo!", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                 ' Tách phần chuỗi phía trước (ký tự không nằm trong dãy số từ cuối chuỗi)
-                Dim prefix As String = String.Empty
+                Dim prefix As String = tenck
                 Dim suffixNumber As Integer
 
                 ' Duyệt chuỗi từ cuối để tìm số phía cuối và phần chuỗi phía trước
@@ -487,8 +487,22 @@ Partial Public Class MongDonNew
             End If
         Next
 
-        ' Fields are written one at a time. If a CDbl conversion throws partway through, the
-        ' fields before it are already changed.
+        For Each vmd As VMDNew In sys_LIST_VMD_new
+            If vmd IsNot vmdToEdit AndAlso vmd.TenCK = txtName_md.Text Then
+                MessageBox.Show("Tên móng đã tồn tại.", "Thông báo!", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
+            End If
+        Next
+
+        For Each t As Control In New Control() {txtSL_md, txt_Xmong, txt_Ymong, txt_Xccot, txt_Yccot, txt_Xcot, txt_Ycot, txt_Hcom, txt_Hcm, txt_Hdm, txt_Xcc, txt_Ycc, txt_X1, txt_Y1, txt_CDN, txt_CDTN,
+                                                 txt_CDG, txt_Hgiang, txt_btl, txt_bv, txt_bvc, txt_Lcu, txt_DKcu, txt_MatdoCu, txt_DayDemCat, txt_SL_Thep_Cx, txt_SL_Thep_Cy, txt_DK_Thep, txt_FaDai, txt_aDai, txt_FaX, txt_FaY, txt_a_X, txt_a_Y}
+            If Not IsNumeric(t.Text) Then
+                MessageBox.Show("Giá trị nhập vào không hợp lệ!", "Thông báo!", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
+            End If
+        Next
+
+        ' Fields are written one at a time, after every numeric field has been checked above.
         If vmdToEdit IsNot Nothing Then
             ' Cập nhật thông tin của VMD
             vmdToEdit.TenCK = txtName_md.Text

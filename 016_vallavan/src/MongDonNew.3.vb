@@ -251,11 +251,11 @@ Partial Public Class MongDonNew
             If vmd.TenCK = tenMong Then
                 MessageBox.Show("Tên móng đã tồn tại.", "Thông báo!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 ' Xử lý khi tên móng đã tồn tại
-                Dim basePartFK As String = String.Empty
+                Dim basePartFK As String = tenMong
                 Dim currentNumberFK As Integer
 
                 ' For a name ending in digits, the trailing number is incremented: "M12" becomes
-                ' "M13" and "M09" becomes "M10". A name with no digit at all becomes "1".
+                ' "M13" and "M09" becomes "M10". A name with no digit at all gets "1" appended.
                 For i As Integer = tenMong.Length - 1 To 0 Step -1
                     If Char.IsDigit(tenMong(i)) Then
                         Dim startIdx As Integer = i
@@ -337,14 +337,28 @@ Partial Public Class MongDonNew
             End If
         Next
 
+        For Each vmd As VMDNew In SYS_LIST_VMD_new
+            If vmd IsNot selectedVMD AndAlso vmd.TenCK = txtName_md.Text Then
+                MessageBox.Show("Tên móng đã tồn tại.", "Thông báo!", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
+            End If
+        Next
+
+        For Each t As Control In New Control() {txtSL_md, txt_Xmong, txt_Ymong, txt_Xccot, txt_Yccot, txt_Xcot, txt_Ycot, txt_Hcom, txt_Hcm, txt_Hdm, txt_Xcc, txt_Ycc, txt_X1, txt_Y1, txt_CDN, txt_CDTN,
+                                                 txt_CDG, txt_Hgiang, txt_btl, txt_bv, txt_bvc, txt_Lcu, txt_DKcu, txt_MatdoCu, txt_DayDemCat, txt_SL_Thep_Cx, txt_SL_Thep_Cy, txt_DK_Thep, txt_FaDai, txt_aDai, txt_FaX, txt_FaY, txt_a_X, txt_a_Y}
+            If Not IsNumeric(t.Text) Then
+                MessageBox.Show("Giá trị nhập vào không hợp lệ!", "Thông báo!", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
+            End If
+        Next
+
         ' Every field, including the name, is overwritten from the form. If the selected name is
         ' no longer in the list, nothing changes.
         If selectedVMD IsNot Nothing Then
             selectedVMD.TenCK = txtName_md.Text
             selectedVMD.SLMong = txtSL_md.Text
             selectedVMD.LoaiMong = If(rdo_Dung_Tam.Checked, 1, If(rdo_Lech_X.Checked, 2, If(rdo_Lech_Y.Checked, 3, If(rdo_Lech_X_Y.Checked, 4, 0))))
-            ' Fields are written one at a time. A conversion that throws stops the update partway,
-            ' leaving the earlier fields already changed.
+            ' Fields are written one at a time, after every numeric field has been checked above.
             selectedVMD.Xm = txt_Xmong.Text
             selectedVMD.Ym = txt_Ymong.Text
             selectedVMD.Xccot = txt_Xccot.Text

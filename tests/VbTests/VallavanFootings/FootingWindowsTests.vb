@@ -66,6 +66,32 @@ Public Class FootingWindowsTests
         Assert.Equal({"Số lượng thép Cx phải là số chẵn !"}, said)
         Assert.Empty(Ents(Of Entity)())
     End Sub
+    ' Editing the kept footing MD2 under the name of the kept MD1 is refused with a message: both keep
+    ' their names.
+    <Fact>
+    Public Sub VMD_edit_refuses_the_name_of_another_kept_footing()
+        Dim said As New List(Of String)
+        Dim names As String() = Nothing
+        Ui.OnShown(Of MongDonNew)(
+            Sub(f)
+                Dim list = CType(Ctl(f, "lib_list"), Windows.Forms.ListBox)
+                For Each name In {"MD1", "MD2"}
+                    FillFooting(f, "4")
+                    Fill(f, "txtName_md", name)
+                    CType(Ctl(f, "btn_add_file"), Windows.Forms.Button).PerformClick()
+                Next
+                list.SelectedIndex = 1
+                Fill(f, "txtName_md", "MD1")
+                Ui.Answer("OK", said)
+                CType(Ctl(f, "btn_edit_file"), Windows.Forms.Button).PerformClick()
+                names = list.Items.Cast(Of String)().ToArray()
+                f.Close()
+            End Sub)
+        Call New MongDonNew().Ve_Mong_Don()
+
+        Assert.Equal({"MD1", "MD2"}, names)
+        Assert.Equal({"Tên móng đã tồn tại."}, said)
+    End Sub
     ' An edge footing (offset in X and Y) stands on the picked point by its corner, its column in that
     ' corner, and its lean concrete keeps its 100 margin only on the two other sides.
     <Fact>
@@ -179,6 +205,34 @@ Public Class FootingWindowsTests
 
         Dim khac = Ents(Of Polyline)().Where(Function(p) p.Layer = LA_KHAC()).Select(Function(p) Box(p)).ToList()
         Assert.Contains("1000,2650-2850,3150", khac)
+    End Sub
+
+    ' Editing the kept double footing MOD2 under the name of the kept MOD1 is refused with a message:
+    ' both keep their names.
+    <Fact>
+    Public Sub MOD_edit_refuses_the_name_of_another_kept_footing()
+        Dim said As New List(Of String)
+        Dim names As String() = Nothing
+        Ui.OnShown(Of Main_mong_doi)(
+            Sub(f)
+                Dim list = CType(Ctl(f, "lib_list"), Windows.Forms.ListBox)
+                Ui.Answer("Yes")
+                CType(Ctl(f, "bt_delete_All_file"), Windows.Forms.Button).PerformClick()
+                For Each name In {"MOD1", "MOD2"}
+                    Fill(f, "txtName_md", name)
+                    CType(Ctl(f, "btn_Them"), Windows.Forms.Button).PerformClick()
+                Next
+                list.SelectedIndex = 1
+                Fill(f, "txtName_md", "MOD1")
+                Ui.Answer("OK", said)
+                CType(Ctl(f, "btn_edit_file"), Windows.Forms.Button).PerformClick()
+                names = list.Items.Cast(Of String)().ToArray()
+                f.Close()
+            End Sub)
+        Call New Main_mong_doi().Ve_mong_doi()
+
+        Assert.Equal({"MOD1", "MOD2"}, names)
+        Assert.Equal({"Tên móng đã tồn tại."}, said)
     End Sub
 
     ' VMC_SXCAD: the pile cap window (frmMainPFD, with its default cap: the temporary project file
