@@ -126,13 +126,13 @@ Partial Public Class MongDonNew
     openFileDialog.Multiselect = False
     'Kiểm tra nếu người dùng chọn tệp
     If openFileDialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
-      ' The list is emptied before the file is read, so opening a file replaces the current
+      ' The list is emptied after the file is read, so opening a file replaces the current
       ' footings instead of adding to them.
-      SYS_LIST_VMD_new.Clear()
-      'Lưu đường dẫn tệp hiện tại
-      currentFilePath = openFileDialog.FileName
+      Dim openedPath As String = openFileDialog.FileName
+      Dim loaded As New List(Of VMDNew)
+      Try
       'Đọc tất cả các dòng từ tệp vào mảng lines
-      Dim lines As String() = System.IO.File.ReadAllLines(currentFilePath)
+      Dim lines As String() = System.IO.File.ReadAllLines(openedPath)
       For Each line As String In lines
         ' StringSplitOptions.None keeps empty fields, so each value stays at its fixed position
         ' even when a field is blank.
@@ -144,8 +144,18 @@ Partial Public Class MongDonNew
         ' Every loaded footing runs KL_VMD_new before it enters the list, the same call made again
         ' when it is selected.
         newObj.KL_VMD_new()
-        SYS_LIST_VMD_new.Add(newObj)
+        loaded.Add(newObj)
       Next
+      Catch ex As System.Exception
+        MsgBox("Lỗi!" & vbLf & ex.Message)
+        Exit Sub
+      End Try
+      SYS_LIST_VMD_new.Clear()
+      For Each m_d As VMDNew In loaded
+        SYS_LIST_VMD_new.Add(m_d)
+      Next
+      'Lưu đường dẫn tệp hiện tại
+      currentFilePath = openedPath
       Me.Text = "sxCAD - Vẽ móng đơn xuất khối lượng  | www.altarix.com - " & System.IO.Path.GetFileName(currentFilePath)
       'Hiển thị danh sách đối tượng
 

@@ -141,16 +141,11 @@ Partial Public Class MongDonNew
         ' Cancelling leaves the current list and path unchanged.
         If openFileDiaLogModel.ShowDialog() <> DialogResult.OK Then Exit Sub
 
-        ' The list is emptied before any line is read, so opening replaces the project rather than
-        ' appending to it. If a line fails to parse, the list keeps only the footings read before
-        ' it.
-        SYS_LIST_VMD_new.Clear()
-
-
-        ' The path is stored before reading, so a later Save targets this file even if reading it
-        ' fails.
-        currentFilePath = openFileDiaLogModel.FileName
-        Dim linesRead = File.ReadAllLines(currentFilePath)
+        ' The list is emptied after every line is read, so opening replaces the project rather than
+        ' appending to it. If a line fails to parse, the list and the path stay as they were.
+        Dim loaded As New List(Of VMDNew)
+        Try
+        Dim linesRead = File.ReadAllLines(openFileDiaLogModel.FileName)
 
         For Each lineRead In linesRead
             Dim x() As String = lineRead.Split(New String() {"$"}, StringSplitOptions.None)
@@ -160,10 +155,16 @@ Partial Public Class MongDonNew
             ' there throws InvalidCastException.
             Dim VMDNew As New VMDNew(x(0), CDbl(x(1)), CDbl(x(2)), CDbl(x(3)), CDbl(x(4)), CDbl(x(5)), CDbl(x(6)), CDbl(x(7)), CDbl(x(8)), CDbl(x(9)), CDbl(x(10)), CDbl(x(11)), CDbl(x(12)), CDbl(x(13)), CDbl(x(14)), CDbl(x(15)), CDbl(x(16)), CDbl(x(17)), CDbl(x(18)), CDbl(x(19)), CDbl(x(20)), CDbl(x(21)), CDbl(x(22)), CDbl(x(23)), CDbl(x(24)), CDbl(x(25)), CDbl(x(26)), CDbl(x(27)), CDbl(x(28)), CDbl(x(29)), CDbl(x(30)), CDbl(x(31)), CDbl(x(32)), CDbl(x(33)), CDbl(x(34)), CDbl(x(35)), CDbl(x(36)), CDbl(x(37)), CDbl(x(38)), CDbl(x(39)), CDbl(x(40)), CDbl(x(41)), CDbl(x(42)), CDbl(x(43)))
             VMDNew.KL_VMD_new()
-            SYS_LIST_VMD_new.Add(VMDNew)
+            loaded.Add(VMDNew)
 
         Next
-
+        Catch ex As System.Exception
+            MsgBox("Lỗi!" & vbLf & ex.Message)
+            Exit Sub
+        End Try
+        SYS_LIST_VMD_new.Clear()
+        SYS_LIST_VMD_new.AddRange(loaded)
+        currentFilePath = openFileDiaLogModel.FileName
 
 
         Me.Text = "sxCAD - Vẽ móng đơn xuất khối lượng  | www.cadtools.example - " & Path.GetFileName(currentFilePath)
