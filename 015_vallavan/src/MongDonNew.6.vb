@@ -340,7 +340,7 @@ Partial Public Class MongDonNew
                     Dim coll_cot As New DBObjectCollection
                     Dim lst_cot As New List(Of Curve)
                     For Each objid As SelectedObject In selres_cot.Value
-                        Dim obj As Curve = TryCast(tr.GetObject(objid.ObjectId, OpenMode.ForWrite), Curve)
+                        Dim obj As Curve = TryCast(tr.GetObject(objid.ObjectId, OpenMode.ForRead), Curve)
                         If obj Is Nothing Then Continue For
                         coll_cot.Add(obj)
                         lst_cot.Add(obj)
@@ -348,7 +348,7 @@ Partial Public Class MongDonNew
                     Dim lstMB As New List(Of Curve)
                     If selres_mb.Status = PromptStatus.OK Then
                         For Each objidmb As SelectedObject In selres_mb.Value
-                            Dim objmb As Curve = TryCast(tr.GetObject(objidmb.ObjectId, OpenMode.ForWrite), Curve)
+                            Dim objmb As Curve = TryCast(tr.GetObject(objidmb.ObjectId, OpenMode.ForRead), Curve)
                             If objmb Is Nothing OrElse Not objmb.Bounds.HasValue Then Continue For
                             lstMB.Add(objmb)
                         Next
@@ -392,12 +392,12 @@ Partial Public Class MongDonNew
                         Dim cobmnn As Double = If(cob_MongNhaCongNghiep.Checked, 1, 0)
                         Dim cobtdcn As Double = If(cob_ThepDeCoNeo.Checked, 1, 0)
                         Dim cobld As Double = If(cob_lop_duoi_x.Checked, 1, 0)
-                        Dim bvc As Double = CDbl(txt_bvc.Text)
+                        Dim bvc As Double = ToDouble(txt_bvc.Text, 0)
                         Dim cobmct As Double = If(rdb_MongCuTram.Checked, 1, 0)
-                        Dim lcu As Double = CDbl(txt_Lcu.Text)
-                        Dim dkcu As Double = CDbl(txt_DKcu.Text)
-                        Dim madocu As Double = CDbl(txt_MatdoCu.Text)
-                        Dim daydemcat As Double = CDbl(txt_DayDemCat.Text)
+                        Dim lcu As Double = ToDouble(txt_Lcu.Text, 0)
+                        Dim dkcu As Double = ToDouble(txt_DKcu.Text, 0)
+                        Dim madocu As Double = ToDouble(txt_MatdoCu.Text, 0)
+                        Dim daydemcat As Double = ToDouble(txt_DayDemCat.Text, 0)
                         Dim cobmdc As Double = If(rdb_MongDemCat.Checked, 1, 0)
                         Dim slcx1 As Double = ToDouble(txt_SL_Thep_Cx.Text, 0)
                         Dim slcy1 As Double = ToDouble(txt_SL_Thep_Cy.Text, 0)

@@ -115,12 +115,12 @@ Partial Public Class MongDonNew
                         Dim ThepDeCoNeo As Double = If(cob_MongNhaCongNghiep.Checked = True, 1, 0)
                         Dim MongNhaCongNghiep As Double = If(cob_ThepDeCoNeo.Checked = True, 1, 0)
                         Dim Thep_lopduoi_x As Double = If(cob_lop_duoi_x.Checked = True, 1, 0)
-                        Dim bvc As Double = CType(txt_bvc.Text, Double)
+                        Dim bvc As Double = ToDouble(txt_bvc.Text, 0)
                         Dim CoCuTram As Double = If(rdb_MongCuTram.Checked = True, 1, 0)
-                        Dim Lcutram As Double = CType(txt_Lcu.Text, Double)
-                        Dim DKcutram As Double = CType(txt_DKcu.Text, Double)
-                        Dim MatDocutram As Double = CType(txt_MatdoCu.Text, Double)
-                        Dim DayDemCat As Double = CType(txt_DayDemCat.Text, Double)
+                        Dim Lcutram As Double = ToDouble(txt_Lcu.Text, 0)
+                        Dim DKcutram As Double = ToDouble(txt_DKcu.Text, 0)
+                        Dim MatDocutram As Double = ToDouble(txt_MatdoCu.Text, 0)
+                        Dim DayDemCat As Double = ToDouble(txt_DayDemCat.Text, 0)
                         Dim NenDemCat As Double = If(rdb_MongDemCat.Checked = True, 1, 0)
 
                         Dim sl_thep_x As Double = ToDouble(txt_SL_Thep_Cx.Text, 0) 'số luợng thép Cx (trên phương X)
@@ -216,8 +216,8 @@ Partial Public Class MongDonNew
                 End Using
             End Using
         Catch etex As Autodesk.AutoCAD.Runtime.Exception
-            ' Only AutoCAD runtime exceptions are reported here; any other exception, such as a
-            ' failed CType conversion, passes to the caller.
+            ' Only AutoCAD runtime exceptions are reported here; any other exception passes to the
+            ' caller.
             EDs.WriteLine(etex.Message, "")
         End Try
     End Sub
@@ -295,7 +295,7 @@ Partial Public Class MongDonNew
             ' Nếu có điểm trước → dùng làm neo và hiển thị rubber-band
             If i > 0 Then
                 ' Each prompt draws a rubber band from the previous pick.
-                ppo.BasePoint = ptR(i - 1)
+                ppo.BasePoint = ptR(i - 1).TransformBy(ucsMatrix.Inverse())
             End If
 
             Dim ppr As PromptPointResult = ed.GetPoint(ppo)
