@@ -128,9 +128,9 @@ Partial Public Class Mong_bang_new
 
                 Else
                     Dim Mongd = ListBang.BMS.FirstOrDefault
-                    ' The match is by substring, so the first segment whose name contains this
-                    ' name is taken.
-                    Dim Mong_Sau = BMS2.FirstOrDefault(Function(x) x.Name.Contains(Mongd.Name))
+                    ' The match is by the whole name, so the first segment with this name is
+                    ' taken.
+                    Dim Mong_Sau = BMS2.FirstOrDefault(Function(x) x.Name = Mongd.Name)
                     ' Row 1 is the left end of the strip, with length 0 and position 0. It takes
                     ' its widths from the first segment.
                     Dim infor = New DanhSachInfo()
@@ -156,7 +156,7 @@ Partial Public Class Mong_bang_new
                     listviewinfoM.Add(infor)
 
                     For Each Mong In ListBang.BMS
-                        Dim Mong_True = BMS2.FirstOrDefault(Function(x) x.Name.Contains(Mong.Name))
+                        Dim Mong_True = BMS2.FirstOrDefault(Function(x) x.Name = Mong.Name)
                         ' Segment rows are numbered from 2 because row 1 is the start row. ToaDo
                         ' carries the running position to the far end of each segment.
                         infor = New DanhSachInfo() With {.STT = ListBang.BMS.IndexOf(Mong) + 2, .L = Round(Mong.Line.Length, 1), .ToaDo = toado + Round(Mong.Line.Length, 1), .RongCCotX = txt_RongXcc.Text, .MepTraiDenTimX = txt_MepTraiDenTim.Text, .RongCCotY = txt_RongYcc.Text, .CaoCCot = txt_CaoHcc.Text}
@@ -171,10 +171,9 @@ Partial Public Class Mong_bang_new
 
 
                         listviewinfoM.Add(infor)
-                        ' When GetBP is 0, each segment row just added is overwritten with the
-                        ' first segment's widths and an offset equal to B. This is not limited to
-                        ' the final row.
-                        If listviewinfoM.Count > 0 Then
+                        ' When GetBP is 0, the final segment row is overwritten with the
+                        ' first segment's widths and an offset equal to B. Other rows are kept.
+                        If ListBang.BMS.IndexOf(Mong) = ListBang.BMS.Count - 1 Then
                             If Mong_Sau IsNot Nothing Then
                                 If ListBang.GetBP = 0 Then
                                     Dim tam = listviewinfoM(listviewinfoM.Count - 1)
