@@ -164,6 +164,7 @@ Partial Public Class Mong_bang_new
         algleft = 5
         Try
             Dim bm As New Bitmap(pic.Width, pic.Height)
+            If g IsNot Nothing Then g.Dispose()
             g = Graphics.FromImage(bm)    'Lấy đối tượng đồ hoạ từ bitmap
             g.SmoothingMode = SmoothingMode.AntiAlias
             Drawdashdotline(New Point(pic.Width / 2, 5), New Point(pic.Width / 2, pic.Height - 5), 15.4)
