@@ -107,8 +107,8 @@ Public Class Obstacle
         Dim bottom As Double = -200
 
         ' For the loops below, i = 0 builds the lower barrier from bottom up to gapY1, and i = 1
-        ' builds the upper one from top down to gapY2. The sign of dir differs by style. In 1, 3,
-        ' 6 and 7, dir points from the inner edge into the gap. In 4, 8 to 29 and 36, it points
+        ' builds the upper one from top down to gapY2. The sign of dir differs by style. In 1, 3
+        ' and 7, dir points from the inner edge into the gap. In 4, 6, 8 to 29 and 36, it points
         ' from the inner edge into the barrier. Copying an offset between styles without checking
         ' dir flips the part across the gap edge. Any _type outside 1 to 36 falls to Case Else.
         Select Case _type
@@ -397,14 +397,14 @@ Public Class Obstacle
                     Dim isTop As Boolean = (i = 1)
                     Dim outer As Double = If(isTop, top, bottom)
                     Dim inner As Double = If(isTop, gapY2, gapY1)
-                    Dim dir As Integer = If(isTop, -1, 1)
+                    Dim dir As Integer = If(isTop, 1, -1)
 
                     ' 1. Cuboid Steel Anchor ending 15 units short of the gap
                     Dim zoneA As New Polyline()
                     zoneA.AddVertexAt(0, New Point2d(-bridgeW / 2, outer), 0, 0, 0)
                     zoneA.AddVertexAt(1, New Point2d(bridgeW / 2, outer), 0, 0, 0)
-                    ' dir points into the gap here, so the block's inner edge lies 15 units past
-                    ' the gap edge, inside the gap.
+                    ' dir points into the barrier here, so the block's inner edge lies 15 units
+                    ' back from the gap edge, inside the barrier.
                     zoneA.AddVertexAt(2, New Point2d(bridgeW / 2, inner + dir * 15), 0, 0, 0)
                     zoneA.AddVertexAt(3, New Point2d(-bridgeW / 2, inner + dir * 15), 0, 0, 0)
                     zoneA.Closed = True
@@ -421,9 +421,9 @@ Public Class Obstacle
                         Dim spikeW As Double = 4 + _random.NextDouble() * 3
                         Dim spike As New Polyline()
                         Dim spikeBase As Double = inner + dir * 15
-                        ' The tip lies spikeLen back from the base, toward the barrier. spikeLen
-                        ' 12 leaves it 3 units inside the gap, and any spikeLen over 15 carries it
-                        ' past the gap edge into the barrier.
+                        ' The tip lies spikeLen on from the base, toward the gap. spikeLen 12
+                        ' leaves it 3 units short of the gap edge, and any spikeLen over 15 carries
+                        ' it past the gap edge into the gap.
                         Dim spikeTip As Double = inner + dir * (15 - spikeLen)
                         spike.AddVertexAt(0, New Point2d(spikeX - spikeW / 2, spikeBase), 0, 0, 0)
                         spike.AddVertexAt(1, New Point2d(spikeX + spikeW / 2, spikeBase), 0, 0, 0)
@@ -436,7 +436,7 @@ Public Class Obstacle
                     ' 3. Small blue droplets near the gap
                     For p As Integer = 0 To 3
                         Dim dropX As Double = (_random.NextDouble() - 0.5) * bridgeW
-                        ' Droplets land 2 to 12 units inside the gap, across ±15 in X.
+                        ' Droplets land 2 to 12 units back from the gap edge, across ±15 in X.
                         Dim dropY As Double = inner + dir * (_random.NextDouble() * 10 + 2)
                         Dim drop As New Circle(New Point3d(dropX, dropY, 0), Vector3d.ZAxis, 1.0)
                         DirectCast(drop, Entity).ColorIndex = 5 ' Blue
@@ -1404,12 +1404,12 @@ Public Class Obstacle
                 _entities.Add(upperPipe)
 
                 Dim upperCap As New Polyline()
-                ' The upper cap covers gapY2 to gapY2 + 10 and has bulge 1 on its vertical sides
-                ' as well.
+                ' The upper cap covers gapY2 to gapY2 + 10. Its vertices run the other way round,
+                ' so its vertical sides take bulge -1 to curve outward.
                 upperCap.AddVertexAt(0, New Point2d(-pipeW / 2 - 4, gapY2 + 10), 0, 0, 0)
-                upperCap.AddVertexAt(1, New Point2d(pipeW / 2 + 4, gapY2 + 10), 1, 0, 0)
+                upperCap.AddVertexAt(1, New Point2d(pipeW / 2 + 4, gapY2 + 10), -1, 0, 0)
                 upperCap.AddVertexAt(2, New Point2d(pipeW / 2 + 4, gapY2), 0, 0, 0)
-                upperCap.AddVertexAt(3, New Point2d(-pipeW / 2 - 4, gapY2), 1, 0, 0)
+                upperCap.AddVertexAt(3, New Point2d(-pipeW / 2 - 4, gapY2), -1, 0, 0)
                 upperCap.Closed = True
                 DirectCast(upperCap, Entity).ColorIndex = 3
                 _entities.Add(upperCap)
