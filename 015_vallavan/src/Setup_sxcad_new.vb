@@ -16,8 +16,9 @@ Public Class Setup_sxcad_new
 
     <CommandMethod("SSETUP_SXCAD")>
     Public Sub sxCAD_SETUP_new()
-        Dim frm As New Setup_sxcad_new()
-        Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(frm)
+        Using frm As New Setup_sxcad_new()
+            Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(frm)
+        End Using
     End Sub
     Private Sub Setup_sxcad_Load(sender As Object, e As EventArgs) Handles Me.Load
         Open_Data_text_sxcad()
@@ -212,7 +213,7 @@ Public Class Setup_sxcad_new
                             ' After a successful JSON load, the line-based reader is skipped.
                             Return
                         End If
-                    Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                    Catch ex As Newtonsoft.Json.JsonException
                     End Try
                 End If
             End If
@@ -537,12 +538,12 @@ Public Class Setup_sxcad_new
 
             For i As Integer = 0 To lines.Count - 1
                 ' Only a line holding exactly "(defun c:" plus the old name plus "()" matches, and
-                ' only the first such line is changed. The part up to and including the first
-                ' colon is kept, and the new name and "()" are appended, so that colon must be the
-                ' one after "c".
+                ' only the first such line is changed. The part up to and including the colon of
+                ' the match is kept, the old name is replaced by the new one, and the rest of the
+                ' line stays as it was.
                 If lines(i).Contains("(defun c:" & oldName & "()") Then
-                    Dim posColon As Integer = lines(i).IndexOf(":") + 1
-                    Dim updatedLine As String = lines(i).Substring(0, posColon) & newCmdName & "()"
+                    Dim posColon As Integer = lines(i).IndexOf("(defun c:" & oldName & "()") + "(defun c:".Length
+                    Dim updatedLine As String = lines(i).Substring(0, posColon) & newCmdName & lines(i).Substring(posColon + oldName.Length)
                     lines(i) = updatedLine
                     cmdList(selectedIndex).RawDefun = updatedLine
                     Exit For

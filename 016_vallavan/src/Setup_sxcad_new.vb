@@ -24,8 +24,9 @@ Public Class Setup_sxcad_new
     ''' </summary>
     <CommandMethod("SSETUP_SXCAD")>
     Public Sub sxCAD_SETUP_new()
-        Dim f As New Setup_sxcad_new
-        Application.ShowModalDialog(f)
+        Using f As New Setup_sxcad_new
+            Application.ShowModalDialog(f)
+        End Using
     End Sub
 
     Private Sub Setup_sxcad_Load(sender As Object, e As EventArgs) Handles MyBase.Load
@@ -196,7 +197,7 @@ Public Class Setup_sxcad_new
                             ' deserialisation falls through to it.
                             Exit Sub ' Exit if JSON read success
                         End If
-                    Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                    Catch ex As Newtonsoft.Json.JsonException
                         ' Fallback to line format if parse fails
                     End Try
                 End If
