@@ -93,6 +93,7 @@ Public Class ShopThepSettingsWPF
         ' Attached only after the shared value is applied, so setting the text above does not call
         ' OnChanged. The text box's TextChanged event bubbles up from inside the editable combo
         ' box.
+        tbChieuCaoText.RemoveHandler(TextBox.TextChangedEvent, New TextChangedEventHandler(AddressOf tbChieuCaoText_SyncChanged))
         tbChieuCaoText.AddHandler(TextBox.TextChangedEvent, New TextChangedEventHandler(AddressOf tbChieuCaoText_SyncChanged))
     End Sub
     Private Sub tbChieuCaoText_SyncChanged(sender As Object, e As TextChangedEventArgs)
