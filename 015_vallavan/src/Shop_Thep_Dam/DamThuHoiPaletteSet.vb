@@ -6,8 +6,8 @@ Public Class DamThuHoiPaletteSet
     Inherits PaletteSet
 
     ''' <summary>
-    ''' Shared, so all instances use one flag. It starts False, so a new document leaves the palette
-    ''' hidden until an activation records it as visible.
+    ''' Shared, so all instances use one flag. It starts False. Activation and closing record the
+    ''' current visibility; opening keeps a shown palette and shows again one recorded as shown.
     ''' </summary>
     Private Shared wasVisible As Boolean = False
 
@@ -21,12 +21,13 @@ Public Class DamThuHoiPaletteSet
 
     Private Sub OnDocumentOpened(sender As Object, e As Autodesk.AutoCAD.ApplicationServices.DocumentCollectionEventArgs)
         ' Nếu có document hợp lệ và trước đó được hiển thị, mở lại PaletteSet
-        Me.Visible = e.Document IsNot Nothing AndAlso wasVisible
+        Me.Visible = e.Document IsNot Nothing AndAlso (wasVisible OrElse Me.Visible)
     End Sub
 
 
     Private Sub OnDocumentClosing(sender As Object, e As Autodesk.AutoCAD.ApplicationServices.DocumentCollectionEventArgs)
-        ' Reapplies the visibility recorded at the last activation.
+        ' Records the current visibility and reapplies it.
+        wasVisible = Me.Visible
         Me.Visible = wasVisible
     End Sub
     Private Sub OnDocumentActivated(sender As Object, e As DocumentCollectionEventArgs)
