@@ -70,10 +70,11 @@ Namespace Shop_Tuong
                         ' fields are ignored.
                         If parts.Length >= 4 AndAlso parts(0).Trim().Length > 0 Then
                             Dim scale = 20.0
+                            Dim parsed As Double
                             ' Invariant culture matches Save, so a scale written as "1.5" reads
                             ' back the same under any locale.
-                            Double.TryParse(parts(3), Globalization.NumberStyles.Float,
-                                            Globalization.CultureInfo.InvariantCulture, scale)
+                            If Double.TryParse(parts(3), Globalization.NumberStyles.Float,
+                                            Globalization.CultureInfo.InvariantCulture, parsed) Then scale = parsed
                             result.Add(New WallMaterial() With {
                                 .Name = parts(0).Trim(),
                                 .Symbol = parts(1).Trim(),
