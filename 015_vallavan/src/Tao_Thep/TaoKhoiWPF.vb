@@ -179,9 +179,9 @@ Public Class TaoKhoiWPF
         ' 0. For example, SL1 = 4 with SoluongCK = 3 gives "12".
         steel.SLA = (Maths.ToInt(SL1.Text, 0) * Maths.ToInt(SoluongCK.Text, 0)).ToString()
         steel.Volumn =
-                            Maths.CDouble(Volumn.Text, 0) / 1000000000.0
+                            Maths.CDouble(Volumn.Text, 0) * 1000000000.0
 
-        steel.VanKhuon = Maths.CDouble(VanKhuon.Text, 0) / 1000000.0
+        steel.VanKhuon = Maths.CDouble(VanKhuon.Text, 0) * 1000000.0
         steel.L1 = Maths.CDouble(L1.Text, 0)
         steel.L2 = Maths.CDouble(L2.Text, 0)
         steel.L3 = Maths.CDouble(L3.Text, 0)
