@@ -18,6 +18,7 @@ Public Class ThangInfo
         Dim resbuff = cv.GetXDataForApplication("THANG_BO")
         If resbuff IsNot Nothing Then
             Dim values = resbuff.AsArray()
+            resbuff.Dispose()
             ' Entry 0 is the application name. Values run from 1 to 11, so at least 12 entries are
             ' needed.
             If values.Length > 11 Then

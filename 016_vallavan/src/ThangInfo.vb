@@ -32,6 +32,7 @@ Public Class ThangInfo
         Dim Listdata = cv.GetXDataForApplication("THANG_BO")
         If Listdata IsNot Nothing Then
             Dim dl() = Listdata.AsArray
+            Listdata.Dispose()
             ' Entry 0 is the registered application name, so the eleven values sit at indices 1 to
             ' 11.
             If dl.Length > 11 Then
