@@ -8,6 +8,7 @@ Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Runtime
 Imports Autodesk.AutoCAD.ApplicationServices.Core
 Imports System.Runtime.InteropServices
+Imports System.Globalization
 Imports vallavan.Shop_Tuong
 Imports vallavan.Mat_Bang_Dam
 
@@ -93,12 +94,12 @@ Public Class TuongWPF
 
         ' If the stored symbol is not in the store, the selection made by RefreshMaterials stays.
         ChonVatLieu(s.MaterialSymbol)
-        txtWidth.Text = s.WallWidth.ToString()
+        txtWidth.Text = s.WallWidth.ToString(CultureInfo.InvariantCulture)
         cboJust.SelectedIndex = JustToIndex(s.Justification)
         chkFill.IsChecked = s.DrawFill
 
         chkNhapTrucTiep.IsChecked = s.UseDirectHeight
-        txtCaoTrucTiep.Text = s.DirectHeight.ToString()
+        txtCaoTrucTiep.Text = s.DirectHeight.ToString(CultureInfo.InvariantCulture)
         txtCaoTrucTiep.IsEnabled = s.UseDirectHeight
 
         ' Trát 4 mặt.
@@ -166,11 +167,11 @@ Public Class TuongWPF
     Private Sub NapTratSide(side As PlasterSide, cbo As ComboBox, tbDay As TextBox,
                             chkHet As CheckBox, tbCao As TextBox)
         cbo.SelectedIndex = ModeToIndex(side.Mode)
-        tbDay.Text = side.Thickness.ToString()
+        tbDay.Text = side.Thickness.ToString(CultureInfo.InvariantCulture)
         chkHet.IsChecked = side.FullHeight
         ' A height of 0 is shown as blank. GomTratSide reads blank back as 0, so the value
         ' survives a round trip.
-        tbCao.Text = If(side.Height > 0, side.Height.ToString(), "")
+        tbCao.Text = If(side.Height > 0, side.Height.ToString(CultureInfo.InvariantCulture), "")
         tbCao.IsEnabled = Not side.FullHeight
     End Sub
 
@@ -239,13 +240,13 @@ Public Class TuongWPF
         ' Đẩy giá trị Fill mà tường đã tạo
         chkFill.IsChecked = data.CoHatch
         ' Đẩy bề rộng tường.
-        txtWidth.Text = data.Width.ToString()
+        txtWidth.Text = data.Width.ToString(CultureInfo.InvariantCulture)
 
         ' Đẩy giá trị Height đã từng nhập tay (bỏ qua nếu không có)
         If data.Height > 0 Then
             _dangNap = True
             chkNhapTrucTiep.IsChecked = True
-            txtCaoTrucTiep.Text = data.Height.ToString()
+            txtCaoTrucTiep.Text = data.Height.ToString(CultureInfo.InvariantCulture)
             txtCaoTrucTiep.IsEnabled = True ' cần thiết vì đang đưa vào trạng thái cho phép nhập
             _dangNap = False
         End If
