@@ -35,8 +35,8 @@ Public Class frmStory_Mod
     End Sub
     ''' <summary>
     ''' Appends a story at the end. Val gives 0 for non-numeric text, so the height check also
-    ''' rejects non-numbers. The typed level is stored as is; levels are recomputed only by the edit
-    ''' buttons.
+    ''' rejects non-numbers. The typed level is stored only for the first story; a later story's
+    ''' level is derived from the story below it.
     ''' </summary>
     Private Sub butAdd_Click(sender As Object, e As EventArgs) Handles butAdd.Click
         Dim story_name As String = txtStory_Name.Text
@@ -45,9 +45,9 @@ Public Class frmStory_Mod
             txtStory_Name.Focus()
             Exit Sub
         End If
-        ' Stored labels are compared trimmed, but the typed name is not.
+        ' Stored labels and the typed name are both compared trimmed.
         For i = 1 To Data_Story_Num
-            If Data_Story_List(i).A_Label.Trim = story_name Then
+            If Data_Story_List(i).A_Label.Trim = story_name.Trim Then
                 MsgBox("Tên Mặt bằng đã tồn tại!", MsgBoxStyle.OkCancel + MsgBoxStyle.Critical, "Thong norlazo")
                 txtStory_Name.SelectAll()
                 txtStory_Name.Focus()
@@ -72,6 +72,7 @@ Public Class frmStory_Mod
         Data_Story_List(Data_Story_Num).A_Label = story_name
         Data_Story_List(Data_Story_Num).B_Height = h_tang
         Data_Story_List(Data_Story_Num).C_Level = h_cao_do
+        If Data_Story_Num > 1 Then Data_Story_List(Data_Story_Num).C_Level = Data_Story_List(Data_Story_Num - 1).C_Level + (Data_Story_List(Data_Story_Num).B_Height / 1000)
         Relist_Story_Table()
     End Sub
     ''' <summary>
@@ -90,7 +91,7 @@ Public Class frmStory_Mod
             End If
             For i = 1 To Data_Story_Num
                 ' Skips the story's own row, so keeping its current name is allowed.
-                If Data_Story_List(i).A_Label.Trim = story_name And i <> story_id Then
+                If Data_Story_List(i).A_Label.Trim = story_name.Trim And i <> story_id Then
                     MsgBox("Tên Mặt bằng đã tồn tại!", MsgBoxStyle.OkCancel + MsgBoxStyle.Critical, "Thong norlazo")
                     txtStory_Name.SelectAll()
                     txtStory_Name.Focus()

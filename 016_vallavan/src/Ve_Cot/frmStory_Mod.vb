@@ -36,7 +36,7 @@ Public Class frmStory_Mod
             Exit Sub
         End If
         For i = 1 To Data_Story_Num
-            If Data_Story_List(i).A_Label.Trim() = story_name Then
+            If Data_Story_List(i).A_Label.Trim() = story_name.Trim() Then
                 MsgBox("Tên Mặt bằng đã tồn tại!", vbCritical + vbOKCancel, "Thong norlazo")
                 txtStory_Name.SelectAll()
                 txtStory_Name.Focus()
@@ -86,7 +86,7 @@ Public Class frmStory_Mod
                 Exit Sub
             End If
             For i = 1 To Data_Story_Num
-                If Data_Story_List(i).A_Label.Trim() = story_name And i <> story_id Then
+                If Data_Story_List(i).A_Label.Trim() = story_name.Trim() And i <> story_id Then
                     MsgBox("Tên Mặt bằng đã tồn tại!", vbCritical + vbOKCancel, "Thong norlazo")
                     txtStory_Name.SelectAll()
                     txtStory_Name.Focus()

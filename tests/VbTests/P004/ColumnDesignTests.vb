@@ -230,5 +230,24 @@ Namespace Global.Concrete_Column_Design.Tests
             Assert.Equal(4, Data_Story_Num)
             Assert.Equal(12D, Data_Story_List(4).C_Level)
         End Sub
+        <Fact>
+        Sub A_story_name_typed_with_a_trailing_space_is_refused_as_taken()
+            Dim Said As New List(Of String)
+            Dim Main = My.Forms.frmMain
+            VbTests.Ui.OnShown(Of Ve_Cot.frmProject_New)(Sub(f)
+                                                             f.txtStory_num.Text = "3"
+                                                             f.txtStory_Height.Text = "3000"
+                                                             VbTests.Ui.OnShown(Of Ve_Cot.frmStory_Mod)(Sub(m)
+                                                                                                            m.txtStory_Name.Text = Data_Story_List(2).A_Label.Trim() & " "
+                                                                                                            VbTests.Ui.Answer("OK", Said)
+                                                                                                            m.butAdd.PerformClick()
+                                                                                                            m.bApplyStoryDetail.PerformClick()
+                                                                                                        End Sub)
+                                                             f.bEditDetailStory.PerformClick()
+                                                         End Sub)
+            VbTests.Ui.Click(Main.Button5)
+            Assert.Equal(3, Data_Story_Num)
+            Assert.Equal({"Tên Mặt bằng đã tồn tại!"}, Said.ToArray())
+        End Sub
     End Class
 End Namespace
