@@ -30,8 +30,8 @@ Module WPFsExts
 	<System.Runtime.CompilerServices.Extension()>
 	Public Sub HideThisRow(ByVal obj As Grid)
 		Dim m As Grid = TryCast(obj.Parent, Grid)
-		' The parent must be a Grid with a row at this index.
-		m.RowDefinitions(Grid.GetRow(obj)).Height = New GridLength(0)
+		' Acts only when the parent is a Grid; it must have a row at this index.
+		If m IsNot Nothing Then m.RowDefinitions(Grid.GetRow(obj)).Height = New GridLength(0)
 	End Sub
 
 	<System.Runtime.CompilerServices.Extension()>

@@ -30,7 +30,7 @@ Module WPFsExts
     <System.Runtime.CompilerServices.Extension()>
     Sub HideThisRow(obj As Grid)
         Dim parent = TryCast(obj.Parent, System.Windows.Controls.Grid)
-        parent.RowDefinitions.Item(System.Windows.Controls.Grid.GetRow(obj)).Height = New System.Windows.GridLength(0)
+        If parent IsNot Nothing Then parent.RowDefinitions.Item(System.Windows.Controls.Grid.GetRow(obj)).Height = New System.Windows.GridLength(0)
     End Sub
 
     <System.Runtime.CompilerServices.Extension()>
