@@ -523,12 +523,11 @@ Partial Public Class WallDesignWindow
         SaveToData()
         _saved = True
 
-        ' The window is hidden while the drawing routine runs, and Show is reached only if
-        ' that call returns normally. The window stays open afterwards and DialogResult is not
-        ' set.
-        Hide()
-        WallDrawModule_Be3D.VeVachBe_3D(_data, _grid.NorlazoVeThep, _grid.TyLeBanVe)
-        Show()
+        ' The window steps aside while the drawing routine picks its point and comes back after
+        ' it, still modal. The window stays open afterwards and DialogResult is not set.
+        Using ui = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor.StartUserInteraction(Me)
+            WallDrawModule_Be3D.VeVachBe_3D(_data, _grid.NorlazoVeThep, _grid.TyLeBanVe)
+        End Using
     End Sub
 
     Private Sub btnClose_Click(sender As Object, e As RoutedEventArgs)

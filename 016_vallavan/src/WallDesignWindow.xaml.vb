@@ -451,10 +451,11 @@ Public Class WallDesignWindow
         ' not prompt.
         SaveToData()
         _saved = True
-        ' The window is hidden while the drawing routine runs and shown again after it returns.
-        Me.Hide()
-        WallDrawModule_Be3D.VeVachBe_3D(_data, _grid.NorlazoVeThep, _grid.TyLeBanVe)
-        Me.Show()
+        ' The window steps aside while the drawing routine picks its point and comes back after
+        ' it, still modal, so the caller's ShowDialog waits for Save or Close.
+        Using ui = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor.StartUserInteraction(Me)
+            WallDrawModule_Be3D.VeVachBe_3D(_data, _grid.NorlazoVeThep, _grid.TyLeBanVe)
+        End Using
     End Sub
 
     Private Sub btnClose_Click(sender As Object, e As RoutedEventArgs)

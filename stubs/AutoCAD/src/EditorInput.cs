@@ -480,6 +480,12 @@ namespace Autodesk.AutoCAD.EditorInput
     }
     // ---------- the editor ----------
 
+    public sealed class EditorUserInteraction : IDisposable
+    {
+        public void End() { }
+        public void Dispose() => End();
+    }
+
     public sealed partial class Editor
     {
         internal readonly Document doc;
@@ -492,6 +498,8 @@ namespace Autodesk.AutoCAD.EditorInput
         internal SelectionSet implied;
 
         public void WriteMessage(string message) => Host.Write(message);
+        // Lets the user work in the drawing while a modal window waits (no screen here: nothing to hide).
+        public EditorUserInteraction StartUserInteraction(System.Windows.Window modalWindow) => new EditorUserInteraction();
         public void WriteMessage(string message, params object[] args) => Host.Write(args == null || args.Length == 0 ? message : string.Format(CultureInfo.CurrentCulture, message, args));
 
         // --- answers ---
