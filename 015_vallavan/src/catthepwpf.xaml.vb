@@ -62,8 +62,8 @@ Public Class CatThepWPF
             Dim content As String = String.Join(Environment.NewLine, tkval)
             File.WriteAllText(FILE_PATH_CatThep, content)
 
-        Catch ex As Exception
-
+        Catch ex As System.Exception
+            MessageBox.Show(ex.Message)
         End Try
 
     End Sub
@@ -85,8 +85,8 @@ Public Class CatThepWPF
             Dim content As String = String.Join(Environment.NewLine, tkval)
             File.WriteAllText(FILE_PATH_CatThep, content)
 
-        Catch ex As Exception
-
+        Catch ex As System.Exception
+            MessageBox.Show(ex.Message)
         End Try
 
     End Sub
