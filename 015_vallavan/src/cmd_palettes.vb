@@ -38,11 +38,13 @@ Public Class cmd_palettes
                                          End Function
 
         AddHandler Docs.DocumentDestroyed, Function(s, e)
-                                               Return Visible = (e.Document IsNot Nothing AndAlso wasVisible)
+                                               Visible = (e.Document IsNot Nothing AndAlso wasVisible)
+                                               Return True
                                            End Function
 
         AddHandler doc.BeginDocumentClose, Function(s, e)
-                                               Return wasVisible = Visible
+                                               wasVisible = Visible
+                                               Return True
                                            End Function
     End Sub
 End Class
