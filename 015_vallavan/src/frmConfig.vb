@@ -20,7 +20,7 @@ Public Class frmConfig
     ''' the user can retype it.
     ''' </summary>
     Private Sub butOK_Click(sender As Object, e As EventArgs) Handles butOK.Click
-        If CDbl(txtTextHeight.Text) <= 0 Then
+        If Not IsNumeric(txtTextHeight.Text) OrElse CDbl(txtTextHeight.Text) <= 0 Then
             MsgBox("Chiều cao chữ phải > 0!", MsgBoxStyle.Critical, "Thông báo !")
             With txtTextHeight
                 .SelectAll()
@@ -38,7 +38,7 @@ Public Class frmConfig
             Exit Sub
         End If
         'Chieu dai noi
-        If CDbl(txtChieuDaiNoi.Text) < 0 Then
+        If Not IsNumeric(txtChieuDaiNoi.Text) OrElse CDbl(txtChieuDaiNoi.Text) < 0 Then
             MsgBox("Chiều dài nối phải >=0!", MsgBoxStyle.Critical, "Thông báo !")
             With txtChieuDaiNoi
                 .SelectAll()
@@ -49,7 +49,7 @@ Public Class frmConfig
 
         ' Cover, like lap length, may be zero, while text height and bar spacing must be strictly
         ' above zero.
-        If CDbl(txtAo.Text) < 0 Then
+        If Not IsNumeric(txtAo.Text) OrElse CDbl(txtAo.Text) < 0 Then
             MsgBox("Chiều dày lớp bảo vệ phải >=0!", MsgBoxStyle.Critical, "Thông báo !")
             With txtAo
                 .SelectAll()
@@ -57,7 +57,7 @@ Public Class frmConfig
             End With
             Exit Sub
         End If
-        If CDbl(txtKhoang_Cach_Thep_Cau_Tao.Text) <= 0 Then
+        If Not IsNumeric(txtKhoang_Cach_Thep_Cau_Tao.Text) OrElse CInt(txtKhoang_Cach_Thep_Cau_Tao.Text) <= 0 Then
             MsgBox("Khoảng các giữa các thanh thép cấu tạo phải >0!", MsgBoxStyle.Critical, "Thông báo !")
             With txtKhoang_Cach_Thep_Cau_Tao
                 .SelectAll()
@@ -89,7 +89,7 @@ Public Class frmConfig
     ''' Same checks and save as butOK_Click; keep both in step when a rule changes.
     ''' </summary>
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
-        If CDbl(txtTextHeight.Text) <= 0 Then
+        If Not IsNumeric(txtTextHeight.Text) OrElse CDbl(txtTextHeight.Text) <= 0 Then
             MsgBox("Chiều cao chữ phải > 0!", MsgBoxStyle.Critical, "Thông báo !")
             With txtTextHeight
                 .SelectAll()
@@ -106,7 +106,7 @@ Public Class frmConfig
             Exit Sub
         End If
         'Chieu dai noi
-        If CDbl(txtChieuDaiNoi.Text) < 0 Then
+        If Not IsNumeric(txtChieuDaiNoi.Text) OrElse CDbl(txtChieuDaiNoi.Text) < 0 Then
             MsgBox("Chiều dài nối phải >=0!", MsgBoxStyle.Critical, "Thông báo !")
             With txtChieuDaiNoi
                 .SelectAll()
@@ -115,7 +115,7 @@ Public Class frmConfig
             Exit Sub
         End If
 
-        If CDbl(txtAo.Text) < 0 Then
+        If Not IsNumeric(txtAo.Text) OrElse CDbl(txtAo.Text) < 0 Then
             MsgBox("Chiều dày lớp bảo vệ phải >=0!", MsgBoxStyle.Critical, "Thông báo !")
             With txtAo
                 .SelectAll()
@@ -123,7 +123,7 @@ Public Class frmConfig
             End With
             Exit Sub
         End If
-        If CDbl(txtKhoang_Cach_Thep_Cau_Tao.Text) <= 0 Then
+        If Not IsNumeric(txtKhoang_Cach_Thep_Cau_Tao.Text) OrElse CInt(txtKhoang_Cach_Thep_Cau_Tao.Text) <= 0 Then
             MsgBox("Khoảng các giữa các thanh thép cấu tạo phải >0!", MsgBoxStyle.Critical, "Thông báo !")
             With txtKhoang_Cach_Thep_Cau_Tao
                 .SelectAll()
@@ -152,6 +152,8 @@ Public Class frmConfig
     Private Sub Panel1_MouseMove(sender As Object, e As MouseEventArgs) Handles Panel1.MouseMove
         Dim ScreenArea_Width As Integer = SystemInformation.VirtualScreen.Width
         Dim ScreenArea_Height As Integer = SystemInformation.VirtualScreen.Height
+        Dim ScreenArea_Left As Integer = SystemInformation.VirtualScreen.Left
+        Dim ScreenArea_Top As Integer = SystemInformation.VirtualScreen.Top
 
         If drag Then
             ' Cursor travel since the press, added to the form's position at the press: pressed at
@@ -159,19 +161,19 @@ Public Class frmConfig
             ' (120,110).
             Dim currentScreen As Point = Point.Subtract(Cursor.Position, New Size(dragCursor))
             Dim pointResult As Point = Point.Add(dragForm, New Size(currentScreen))
-            If pointResult.X < 0 Then
-                pointResult.X = 0
+            If pointResult.X < ScreenArea_Left Then
+                pointResult.X = ScreenArea_Left
             End If
-            If pointResult.Y < 0 Then
-                pointResult.Y = 0
+            If pointResult.Y < ScreenArea_Top Then
+                pointResult.Y = ScreenArea_Top
             End If
-            ' Keeps the right and bottom edges inside the virtual screen; these run after the zero
-            ' clamps, so a form larger than the screen ends up with a negative position.
-            If pointResult.X + Me.Width > ScreenArea_Width Then
-                pointResult.X = ScreenArea_Width - Me.Width
+            ' Keeps the right and bottom edges inside the virtual screen; these run after the left
+            ' and top clamps, so a form larger than the screen ends up before the screen's origin.
+            If pointResult.X + Me.Width > ScreenArea_Left + ScreenArea_Width Then
+                pointResult.X = ScreenArea_Left + ScreenArea_Width - Me.Width
             End If
-            If pointResult.Y + Me.Height > ScreenArea_Height Then
-                pointResult.Y = ScreenArea_Height - Me.Height
+            If pointResult.Y + Me.Height > ScreenArea_Top + ScreenArea_Height Then
+                pointResult.Y = ScreenArea_Top + ScreenArea_Height - Me.Height
             End If
 
             Me.Location = pointResult

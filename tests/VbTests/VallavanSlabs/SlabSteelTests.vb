@@ -120,7 +120,8 @@ Public Class SlabSteelTests
     End Sub
 
     ' CDS_SXCAD: the settings window saves the slab settings (Data\csd1.arx beside the plug-in), which CONFIG_Load gives the
-    ' slab commands; a text height of 0 is refused with a message and saves nothing. The file and settings are put back.
+    ' slab commands; a text height of 0 is refused with a message and saves nothing, and so is a bar spacing that
+    ' rounds to 0. The file and settings are put back.
     <Fact>
     Public Sub CDS_saves_the_slab_settings_and_refuses_a_zero_text_height()
         Dim file = Path.Combine(Path.GetDirectoryName(GetType(myCommandsan).Assembly.Location), "Data", "csd1.arx")
@@ -140,6 +141,18 @@ Public Class SlabSteelTests
             Dim said As New List(Of String)
             Using frm As New frmConfig
                 frm.txtTextHeight.Text = "0" : frm.txtKhoang_Cach_Thep_Cau_Tao.Text = "100"
+                VbTests.Ui.Answer("OK", said)
+                VbTests.Ui.Click(frm.butOK)
+            End Using
+            Assert.Single(said)
+            CONFIG_Load()
+            Assert.Equal(250, SYS_Config_SAN.E_Khoang_cach_thep_cau_tao)
+
+            ' A bar spacing of 0.4 rounds to 0 when stored, so it is refused like 0.
+            said.Clear()
+            Using frm As New frmConfig
+                frm.txtTextHeight.Text = "3" : frm.txtASymbol.Text = "a" : frm.txtChieuDaiNoi.Text = "40"
+                frm.txtAo.Text = "20" : frm.txtKhoang_Cach_Thep_Cau_Tao.Text = "0.4"
                 VbTests.Ui.Answer("OK", said)
                 VbTests.Ui.Click(frm.butOK)
             End Using
