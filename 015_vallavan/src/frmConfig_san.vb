@@ -337,10 +337,17 @@ Public Class frmConfig_san
     ''' <summary>
     ''' OK copies every box into its SYS_ global, saves the config file, writes the stirrup-note and
     ''' option choices under REGEDIT_MD, then closes. Every numeric box must hold numeric text here.
-    ''' CInt and CDec throw on empty or non-numeric text, and nothing after the failing line runs,
-    ''' so the file is not saved.
+    ''' The boxes are checked first, and on empty or non-numeric text nothing is assigned or saved.
     ''' </summary>
     Private Sub butOK_Click(sender As Object, e As EventArgs) Handles butOK.Click
+        For Each t As TextBox In {txtLov_top, txtLov_Bottom, txtLoc_top, txtLoc_bottom, txtLod_top, txtLod_bottom, txtLo_Add, txtTypical_Conke_Fi, txtTypical_Conke_A, txtTypical_Bar_Top_Fi, txtTypical_Bar_Top_Len, txtTypical_Bar_Mid_Fi, txtTypical_Bar_Mid_A, txtTypical_Bar_Mid_Len, txtTypical_Bar_Mid_Stirrup_Fi, txtTypical_Bar_Mid_Stirrup_A, txtTypical_STI_Sub_Fi, txtTypical_STI_Sub_A, txtTypical_Bar_Bottom_Div, txtTypical_Bar_Div_Top_1, txtTypical_Bar_Div_Top_2, txtTypical_Bar_Div_Top_3, txtTypical_HoopL, txtTK_Chieu_dai_noi_chong, txtMISC_Draw_Scale, txtMISC_Ao, txtTypical_Bar_Mid_H}
+            If Not IsNumeric(t.Text) Then
+                MsgBox("Giá trị nhập cần là số", vbCritical, "Thông báo!")
+                t.SelectAll()
+                t.Focus()
+                Exit Sub
+            End If
+        Next
 
         SYS_Bar_Lov_Top = CInt(txtLov_top.Text)
         SYS_Bar_Lov_Bottom = CInt(txtLov_Bottom.Text)
@@ -545,7 +552,7 @@ Public Class frmConfig_san
     ''' </summary>
     Private initialSize As Size
     Private Sub pic_sxCAD_MouseEnter(sender As Object, e As EventArgs) Handles pic_sxCAD.MouseEnter
-        initialSize = Pic_facebook.Size
+        initialSize = pic_sxCAD.Size
         pic_sxCAD.Size += New Size(pic_sxCAD.Width * 0.1, pic_sxCAD.Height * 0.1)
     End Sub
 

@@ -293,10 +293,17 @@ Public Class frmConfig_san
     End Sub
 
     ''' <summary>
-    ''' No re-validation happens on OK. The text boxes are copied as they stand, so the TextChanged
-    ''' checks are the only guard on these values.
+    ''' The boxes are checked first, and on empty or non-numeric text nothing is assigned or saved.
     ''' </summary>
     Private Sub butOK_Click(sender As Object, e As EventArgs) Handles butOK.Click
+        For Each t As TextBox In {txtLov_top, txtLov_Bottom, txtLoc_top, txtLoc_bottom, txtLod_top, txtLod_bottom, txtLo_Add, txtTypical_Conke_Fi, txtTypical_Conke_A, txtTypical_Bar_Top_Fi, txtTypical_Bar_Top_Len, txtTypical_Bar_Mid_Fi, txtTypical_Bar_Mid_A, txtTypical_Bar_Mid_Len, txtTypical_Bar_Mid_Stirrup_Fi, txtTypical_Bar_Mid_Stirrup_A, txtTypical_STI_Sub_Fi, txtTypical_STI_Sub_A, txtTypical_Bar_Bottom_Div, txtTypical_Bar_Div_Top_1, txtTypical_Bar_Div_Top_2, txtTypical_Bar_Div_Top_3, txtTypical_HoopL, txtTK_Chieu_dai_noi_chong, txtMISC_Draw_Scale, txtMISC_Ao, txtTypical_Bar_Mid_H}
+            If Not IsNumeric(t.Text) Then
+                MsgBox("Giá trị nhập cần là số", vbCritical, "Thông báo!")
+                t.SelectAll()
+                t.Focus()
+                Exit Sub
+            End If
+        Next
         'lưu thông tin cấu hình và thoát
         SYS_Bar_Lov_Top = txtLov_top.Text
         SYS_Bar_Lov_Bottom = txtLov_Bottom.Text
