@@ -75,7 +75,14 @@ Public Class frmKLDamShop
                     End If
                     If dam.Nhips(i).H > dam.Nhips(i - 1).H Then
                         dam.Nhips(i).LVK += dam.Nhips(i).G1
-                    Else
+                    ElseIf i = 1 Then
+                        ' The first joint goes to the first span when it is strictly taller; on
+                        ' equal heights the second span takes it.
+                        If dam.Nhips(0).H > dam.Nhips(1).H Then
+                            dam.Nhips(0).LVK += dam.Nhips(0).G2
+                        Else
+                            dam.Nhips(1).LVK += dam.Nhips(1).G1
+                        End If
                     End If
                 Next
             End If

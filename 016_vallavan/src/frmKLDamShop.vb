@@ -99,6 +99,15 @@ Public Class frmKLDamShop
                     If dam.Nhips(i).H > dam.Nhips(i - 1).H Then  'Nhịp trước giảm độ cao đầu, giảm 1 đầu tiên
                         dam.Nhips(i).LVK += dam.Nhips(i).G1
                     Else
+                        If i = 1 Then
+                            ' The first joint goes to the first span when it is strictly taller; on
+                            ' equal heights the second span takes it.
+                            If dam.Nhips(0).H > dam.Nhips(1).H Then
+                                dam.Nhips(0).LVK += dam.Nhips(0).G2
+                            Else
+                                dam.Nhips(1).LVK += dam.Nhips(1).G1
+                            End If
+                        End If
                         'nhịp sau giảm độ cao đầu, giảm 1 đầu tiên (vừa nhận G1 của nhịp trước và cũng nhận G2 của nhịp sau)
                     End If
                 Next

@@ -178,4 +178,19 @@ Public Class QtyTests
         Assert.Equal(True, ws.Cells(1, 3).Font.Bold)
         Assert.True(Xl.Application.Running.Visible)
     End Sub
+
+    ' The beam take-off of the beam shop (frmKLDamShop): in a three-span beam whose first span is the
+    ' taller at its joint with the second, that joint's length goes to the first span's sides.
+    <Fact>
+    Public Sub Beam_takeoff_gives_the_first_joint_to_the_taller_first_span()
+        Dim dam As New Shop_Thep_Dam.DamBT()
+        For Each h In {500.0, 400.0, 400.0}
+            dam.Nhips.Add(New Shop_Thep_Dam.NhipInfor With {.TenDam = "D1", .SL = 1, .L = 5000, .B = 200, .H = h, .HS = 100, .G1 = 300, .G2 = 300})
+        Next
+        Using f As New frmKLDamShop()
+            f.Lay_khoi_luong_MB(New List(Of Shop_Thep_Dam.DamBT) From {dam}, Nothing)
+            ' (5600*2*400 + 5000*200) + (5000*2*300 + 5000*200) + (5600*2*300 + 5000*200) mm²
+            Assert.Equal(13.84, f.DKL(64).KhoiLuong, 6)
+        End Using
+    End Sub
 End Class
