@@ -99,9 +99,9 @@ Partial Public Class frmMainPFD
         ' Drawing through CreateGraphics is not kept; the next repaint of the picture box erases
         ' it.
         Using g As Graphics = picModel.CreateGraphics()
-            ' Fills the whole client area with white, hiding anything painted earlier until the
-            ' next repaint.
-            g.Clear(Color.White) ' Clear old drawings
+            ' Repaints the picture box first, removing any crosshair drawn earlier while keeping
+            ' the model drawing.
+            picModel.Refresh() ' Clear old drawings
             ' Draw new crosshair
             g.DrawLine(Pens.Black, location.X - 20, location.Y, location.X + 20, location.Y)
             g.DrawLine(Pens.Black, location.X, location.Y - 20, location.X, location.Y + 20)
