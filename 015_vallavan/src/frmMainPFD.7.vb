@@ -423,7 +423,7 @@ Partial Public Class frmMainPFD
             Dim Dir_Temp As String = File_Save_Temp()
 
         Catch ex As System.Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "Thông báo !")
         End Try
     End Sub
 
