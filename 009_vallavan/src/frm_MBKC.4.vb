@@ -92,9 +92,9 @@ Partial Public Class frm_MBKC
         Dim ptEnd3_span_beam_DIM As Point3d
         ' The cancel flag is cleared first so that an earlier cancel does not stop this pick.
         sys_get_out = False
-        ' The form is hidden while points are picked in the drawing; every path reaches Me.Show
-        ' again.
-        Me.Hide()
+        ' The form steps aside while points are picked in the drawing and comes back, still modal,
+        ' when the Using block ends.
+        Using ui As EditorUserInteraction = acad.DocumentManager.MdiActiveDocument.Editor.StartUserInteraction(Me)
         arrPoints_span_beam_DIM = Get_Point_Array("Chọn các điểm là các trục: ")
         ' When picking is cancelled nothing is changed and the form simply reappears.
         If sys_get_out = True Then
@@ -136,7 +136,7 @@ Partial Public Class frm_MBKC
 
             Relist_Support()
         End If
-        Me.Show()
+        End Using
     End Sub
 
     Private Sub btn_Get_data_x_Click(sender As Object, e As EventArgs) Handles btn_Get_data_x.Click
@@ -145,7 +145,7 @@ Partial Public Class frm_MBKC
         Dim ptStart_span_beam_DIM As Point3d
         Dim ptEnd3_span_beam_DIM As Point3d
         sys_get_out = False
-        Me.Hide()
+        Using ui As EditorUserInteraction = acad.DocumentManager.MdiActiveDocument.Editor.StartUserInteraction(Me)
         arrPoints_span_beam_DIM = Get_Point_Array("Chọn các điểm là các trục: ")
         If sys_get_out = True Then
         ElseIf arrPoints_span_beam_DIM.Count < 2 Then
@@ -196,7 +196,7 @@ Partial Public Class frm_MBKC
 
             Relist_Support()
         End If
-        Me.Show()
+        End Using
     End Sub
 
     Private Sub Section_Sap_Xep_Lai_Truc_Theo_Toa_Do()

@@ -1,5 +1,6 @@
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.ApplicationServices.Core
+Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.Runtime
 Imports System.IO
@@ -82,13 +83,15 @@ Partial Public Class frm_MBKC
     End Sub
 
     Private Sub btn_Get_data_y_Click(sender As Object, e As EventArgs) Handles btn_Get_data_y.Click
-        THEM_TRUC_Y()
+        If Liv_Y.Items.Count = 0 Then
+            THEM_TRUC_Y()
+        End If
         Dim Pts As New ArrayList
         SYS_GET_OUT = False
 
-        ' The form is hidden so points can be picked in the drawing. Every branch below reaches
-        ' Me.Show.
-        Me.Hide()
+        ' The form is hidden so points can be picked in the drawing. Leaving the Using block
+        ' shows it again on every path.
+        Using ui As EditorUserInteraction = Core.Application.DocumentManager.MdiActiveDocument.Editor.StartUserInteraction(Me)
         Pts = Get_Point_Array("Chọn các điểm là các trục: ")
 
         If SYS_GET_OUT Then
@@ -142,17 +145,19 @@ Partial Public Class frm_MBKC
             End Using
         End If
 
-        Me.Show()
+        End Using
     End Sub
 
     Private Sub btn_Get_data_x_Click(sender As Object, e As EventArgs) Handles btn_Get_data_x.Click
         ' With an empty list this adds the zero origin row, so Relist_Axis_X takes the branch that
         ' appends the picked spacings.
-        THEM_TRUC_X()
+        If Liv_X.Items.Count = 0 Then
+            THEM_TRUC_X()
+        End If
         Dim Pts As New ArrayList
         SYS_GET_OUT = False
 
-        Me.Hide()
+        Using ui As EditorUserInteraction = Core.Application.DocumentManager.MdiActiveDocument.Editor.StartUserInteraction(Me)
         Pts = Get_Point_Array("Chọn các điểm là các trục: ")
 
         If SYS_GET_OUT Then
@@ -192,7 +197,7 @@ Partial Public Class frm_MBKC
                 Relist_Support()
             End Using
         End If
-        Me.Show()
+        End Using
     End Sub
 
     Private Sub Section_Sap_Xep_Lai_Truc_Theo_Toa_Do()
@@ -232,10 +237,10 @@ Partial Public Class frm_MBKC
 
                     itm = New ListViewItem(CStr(Liv_X.Items.Count + 1))
                     itm.SubItems.Add(CStr(ktg))
-                    Dim so As Integer = Nothing
+                    Dim so As Decimal = Nothing
                     ' The new row's coordinate is the sum of every existing spacing plus the new
                     ' one. Existing 0 and 3000 with a new 4500 give 7500. Cell text is converted
-                    ' to Integer implicitly, so non-numeric text throws.
+                    ' to Decimal implicitly, so non-numeric text throws.
                     For k As Integer = 0 To Liv_X.Items.Count - 1
                         so += Liv_X.Items(k).SubItems(1).Text
                     Next
@@ -273,7 +278,7 @@ Partial Public Class frm_MBKC
 
                     itm = New ListViewItem(CStr(Liv_Y.Items.Count + 1))
                     itm.SubItems.Add(CStr(ktg))
-                    Dim so As Integer = Nothing
+                    Dim so As Decimal = Nothing
                     For k As Integer = 0 To Liv_Y.Items.Count - 1
                         so += Liv_Y.Items(k).SubItems(1).Text
                     Next
@@ -359,11 +364,18 @@ Partial Public Class frm_MBKC
                 Exit Sub
             End If
             With Liv_X
-                Dim i As Integer = .FocusedItem.Index
+                Dim i As Integer = .SelectedIndices(0)
+                Dim kcX As Decimal
+                If Not Decimal.TryParse(txt_kcX.Text.Trim(), kcX) Then
+                    MsgBox("The spacing must be a number.", MsgBoxStyle.OkOnly, "Notification")
+                    Exit Sub
+                End If
                 .Items(i).SubItems(1).Text = txt_kcX.Text.Trim
-                .Items(i).SubItems(3).Text = txt_BX.Text.Trim
-                .Items(i).SubItems(4).Text = txt_HX.Text.Trim
-                .Items(i).SubItems(5).Text = txt_B1X.Text.Trim
+                If .Items(i).SubItems.Count > 5 Then
+                    .Items(i).SubItems(3).Text = txt_BX.Text.Trim
+                    .Items(i).SubItems(4).Text = txt_HX.Text.Trim
+                    .Items(i).SubItems(5).Text = txt_B1X.Text.Trim
+                End If
                 ' Changing one spacing shifts the coordinate of every later row, so all rows from
                 ' i down are recomputed.
                 UpdateRowIndex(Liv_X, i)
@@ -409,7 +421,7 @@ Partial Public Class frm_MBKC
                     itm = New ListViewItem(CStr(Liv_X.Items.Count + 1))
                     itm.SubItems.Add(CStr(txt_kcX.Text))
 
-                    Dim so As Integer = Nothing
+                    Dim so As Decimal = Nothing
                     For k As Integer = 0 To Liv_X.Items.Count - 1
                         so += Liv_X.Items(k).SubItems(1).Text
                     Next
@@ -442,7 +454,7 @@ Partial Public Class frm_MBKC
                 Liv_X.Items(i).SubItems(0).Text = CStr(i + 1)
                 Liv_X.Items(i).SubItems(2).Text = CStr(a + b)
             Next
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As FormatException
         End Try
     End Sub
 End Class

@@ -498,8 +498,9 @@ namespace Autodesk.AutoCAD.EditorInput
         internal SelectionSet implied;
 
         public void WriteMessage(string message) => Host.Write(message);
-        // Lets the user work in the drawing while a modal window waits (no screen here: nothing to hide).
-        public EditorUserInteraction StartUserInteraction(System.Windows.Window modalWindow) => new EditorUserInteraction();
+        // Lets the user work in the drawing while a modal form or WPF window waits (no screen here: nothing to hide).
+        // One parameter of type object, so that calling it from a form loads no WPF assembly (Mono has none).
+        public EditorUserInteraction StartUserInteraction(object modalWindow) => new EditorUserInteraction();
         public void WriteMessage(string message, params object[] args) => Host.Write(args == null || args.Length == 0 ? message : string.Format(CultureInfo.CurrentCulture, message, args));
 
         // --- answers ---
