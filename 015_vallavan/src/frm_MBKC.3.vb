@@ -35,9 +35,11 @@ Partial Public Class frm_MBKC
             End If
 
             txt_kcX.Text = x.Items(I1).SubItems(1).Text
-            txt_BX.Text = x.Items(I1).SubItems(3).Text
-            txt_HX.Text = x.Items(I1).SubItems(4).Text
-            txt_B1X.Text = x.Items(I1).SubItems(5).Text
+            If x.Items(I1).SubItems.Count > 5 Then
+                txt_BX.Text = x.Items(I1).SubItems(3).Text
+                txt_HX.Text = x.Items(I1).SubItems(4).Text
+                txt_B1X.Text = x.Items(I1).SubItems(5).Text
+            End If
 
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             MessageBox.Show("Có lỗi xảy ra: " & ex.Message)
@@ -76,12 +78,19 @@ Partial Public Class frm_MBKC
                 Exit Sub
             End If
             If Liv_Y.SelectedItems.Count > 0 Then
-                ' The focused row is edited and re-totalled from that row down.
-                Dim I1 As Integer = Liv_Y.FocusedItem.Index
+                ' The selected row is edited and re-totalled from that row down.
+                Dim I1 As Integer = Liv_Y.SelectedIndices(0)
+                Dim kcY As Decimal
+                If Not Decimal.TryParse(txt_kcY.Text.Trim(), kcY) Then
+                    MsgBox("The spacing must be a number.", vbOKOnly, "Notification")
+                    Exit Sub
+                End If
                 Liv_Y.Items(I1).SubItems(1).Text = txt_kcY.Text.Trim()
-                Liv_Y.Items(I1).SubItems(3).Text = txt_BY.Text.Trim()
-                Liv_Y.Items(I1).SubItems(4).Text = txt_HY.Text.Trim()
-                Liv_Y.Items(I1).SubItems(5).Text = txt_B1Y.Text.Trim()
+                If Liv_Y.Items(I1).SubItems.Count > 5 Then
+                    Liv_Y.Items(I1).SubItems(3).Text = txt_BY.Text.Trim()
+                    Liv_Y.Items(I1).SubItems(4).Text = txt_HY.Text.Trim()
+                    Liv_Y.Items(I1).SubItems(5).Text = txt_B1Y.Text.Trim()
+                End If
                 UpdateRowIndex_Y(I1)
                 Ve_hinh_truc_XY(PicXY, Liv_X, Liv_Y)
             Else
@@ -129,7 +138,7 @@ Partial Public Class frm_MBKC
         txt_BY.Enabled = False
         txt_B1Y.Enabled = False
         Dim lv As ListViewItem
-        Dim dai As Integer
+        Dim dai As Decimal
         If Liv_Y.Items.Count = 0 Then
 
             ' The origin row has only three cells: number, spacing 0 and cumulative 0. It has no
@@ -146,8 +155,8 @@ Partial Public Class frm_MBKC
             lv = New ListViewItem(Liv_Y.Items.Count + 1)
             lv.SubItems.Add(txt_kcY.Text)
             ' The cumulative value is the sum of every existing spacing plus the new one. For
-            ' example, spacings 0, 3000 and 4500 plus a new 6000 give 13500. It is held in an
-            ' Integer, so it is a whole number.
+            ' example, spacings 0, 3000 and 4500 plus a new 6000 give 13500. Fractions are kept,
+            ' as UpdateRowIndex_Y gives them.
             dai = 0
             For i As Integer = 0 To Liv_Y.Items.Count - 1
 
@@ -177,9 +186,11 @@ Partial Public Class frm_MBKC
             End If
 
             txt_kcY.Text = x.Items(I1).SubItems(1).Text
-            txt_BY.Text = x.Items(I1).SubItems(3).Text
-            txt_HY.Text = x.Items(I1).SubItems(4).Text
-            txt_B1Y.Text = x.Items(I1).SubItems(5).Text
+            If x.Items(I1).SubItems.Count > 5 Then
+                txt_BY.Text = x.Items(I1).SubItems(3).Text
+                txt_HY.Text = x.Items(I1).SubItems(4).Text
+                txt_B1Y.Text = x.Items(I1).SubItems(5).Text
+            End If
 
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             MessageBox.Show("Có lỗi xảy ra: " & ex.Message)
@@ -289,8 +300,9 @@ Partial Public Class frm_MBKC
 
         Dim col_point As New ArrayList
         molSYS_VAR.SYS_GET_OUT = False
-        ' The form is hidden so the user can pick in the drawing window.
-        Me.Hide()
+        ' The form is hidden so the user can pick in the drawing window. Leaving the Using block
+        ' shows it again on every path.
+        Using ui As EditorUserInteraction = Core.Application.DocumentManager.MdiActiveDocument.Editor.StartUserInteraction(Me)
 
         col_point = Get_Point_Array("Chọn các điểm là các trục: ")
         If molSYS_VAR.SYS_GET_OUT = True Then
@@ -333,7 +345,7 @@ Partial Public Class frm_MBKC
                 End Using
             End If
         End If
-        Me.Show()
+        End Using
         ' --- TỰ ĐỘNG LƯU TANGZ ---
         TangZManager.SaveTangZ(Liv_Z)
         ' --- CẬP NHẬT (RELOAD) VIEW 3D ---
