@@ -70,6 +70,10 @@ Partial Public Class frm_MBKC
                         ed.WriteMessage(vbLf & "vallaVan chúc bạn làm việc hiệu quả *_*")
 
                     End Using
+                Else
+                    For Each obj As Entity In objs
+                        obj.Dispose()
+                    Next
                 End If
 
 
