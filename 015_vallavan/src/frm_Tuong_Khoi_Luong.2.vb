@@ -101,10 +101,10 @@ Partial Public Class frm_Tuong_Khoi_Luong
                 Data.Add(s)
 
                 'Neu khong phai tuong thi phai tru di
-                Dim ls3 = lls.Items.Where(Function(inf) inf.ItemSegmentType <> ls.ItemSegmentType).ToList
+                Dim ls3 = lls.Items.Where(Function(inf) ts.IndexOf(ls) = 0 AndAlso inf.ItemSegmentType <> ls.ItemSegmentType).ToList
                 Dim ls4 = ls3.GroupBy(Function(inf) inf.ItemSegmentType)
-                ' These deductions sit inside the loop over ts, so they repeat once for each
-                ' Wall item in the same group.
+                ' These deductions sit inside the loop over ts, but are made only with the
+                ' first Wall item in the same group.
                 For Each gr In ls4
                     If gr.Key = ItemSegmentType.Column Then
 
@@ -278,7 +278,7 @@ Partial Public Class frm_Tuong_Khoi_Luong
 
                     Data.Add(s)
 
-                    Dim ls3 = lls.Items.Where(Function(inf) inf.ItemSegmentType <> ls.ItemSegmentType).ToList
+                    Dim ls3 = lls.Items.Where(Function(inf) ts.IndexOf(ls) = 0 AndAlso inf.ItemSegmentType <> ls.ItemSegmentType).ToList
                     Dim ls4 = ls3.GroupBy(Function(inf) inf.ItemSegmentType)
                     For Each gr In ls4
                         If gr.Key = ItemSegmentType.Column Then
@@ -671,7 +671,7 @@ Partial Public Class frm_Tuong_Khoi_Luong
                              "(" & k.Rectangle.Dai.ToString(Lds) & "*2 + 2 *" & k.Rectangle.Rong.ToString(Lds) & ") * " & (k.T * 0.001).ToString(Lds)) &
                           ") = " &
                           (k.Count * If(k.ItemSegmentType <> ItemSegmentType.Window,
-                                        (CDbl(k.Rectangle.Dai.ToString(Lds)) + 2 * CDbl(k.Rectangle.Rong.ToString(Lds))) * CDbl(k.T.ToString(Lds)),
+                                        (2 * CDbl(k.Rectangle.Dai.ToString(Lds)) + CDbl(k.Rectangle.Rong.ToString(Lds))) * CDbl(k.T.ToString(Lds)),
                                         (CDbl(k.Rectangle.Dai.ToString(Lds)) * 2 + 2 * CDbl(k.Rectangle.Rong.ToString(Lds))) * k.T) * 0.001).ToString(Lds))
                     s.Add("")
                     s.Add("")
@@ -691,7 +691,7 @@ Partial Public Class frm_Tuong_Khoi_Luong
                         s.Add((k.T * 0.001).ToString(Lds))
                     ElseIf k.ItemSegmentType = ItemSegmentType.Door Then
                         s.Add(CStr(1))
-                        s.Add((k.Rectangle.Dai + 2 * k.Rectangle.Rong).ToString(Lds))
+                        s.Add((2 * k.Rectangle.Dai + k.Rectangle.Rong).ToString(Lds))
                         s.Add((k.T * 0.001).ToString(Lds))
                     End If
                     Data.Add(s)
@@ -769,7 +769,7 @@ Partial Public Class frm_Tuong_Khoi_Luong
                         s.Add(ExportKLTuong.WhatType(ItemSegmentType.Ceiling) & " " & k.Name & ": " & k.Count & "*(" & k.Rectangle.GetBxH() & ") = " & (k.Count * (k.Rectangle.Dai * k.Rectangle.Rong)).ToString(Lds3))
                     Else
                         ' Here the text uses the region area when IsNN holds, else Area. The
-                        ' total below follows Rectangle.HasValue and takes Curve.Area instead.
+                        ' total below follows Rectangle.HasValue and takes the same area.
                         Dim dt As Double = If(k.Region.IsNN, k.Region.Area, k.Area)
                         s.Add(ExportKLTuong.WhatType(ItemSegmentType.Ceiling) & " " & k.Name & ": " & k.Count & "*" & (dt * 0.000001).ToString(Lds3) & " = " & (k.Count * dt * 0.000001).ToString(Lds3))
                     End If
@@ -785,12 +785,13 @@ Partial Public Class frm_Tuong_Khoi_Luong
                         s.Add(k.Rectangle.Rong.ToString(Lds))
                         s.Add("")
                     Else
-                        ' Curve.Area is scaled by 1e-6. Example: 12,000,000 becomes 12.
-                        tongc += k.Count * k.Curve.Area * 0.000001
+                        ' The area is scaled by 1e-6. Example: 12,000,000 becomes 12.
+                        Dim dt2 As Double = If(k.Region.IsNN, k.Region.Area, k.Area)
+                        tongc += k.Count * dt2 * 0.000001
                         s.Add("")
                         s.Add("")
                         s.Add(ExportKLTuong.WhatType(ItemSegmentType.Ceiling) & " " & k.Name)
-                        s.Add((k.Count * k.Curve.Area * 0.000001).ToString(Lds))
+                        s.Add((k.Count * dt2 * 0.000001).ToString(Lds))
                         s.Add("")
                         s.Add("")
                         s.Add("")
@@ -1028,13 +1029,14 @@ Partial Public Class frm_Tuong_Khoi_Luong
                 s.Add(ExportKLTuong.WhatType(ItemSegmentType.SanBT) & " Biên Sàn " & k.Name & ": " & c1 & "*" & dsl1 & "*" & SDT1 & " = " & (c1 * CDbl(dsl1) * SDT1).ToString(Lds3))
                 Data.Add(s)
 
-                ' wbs1 is the beam-bottom area of the whole floor, yet it is subtracted inside
-                ' the slab loop, so it comes off once per slab.
+                ' wbs1 is the beam-bottom area of the whole floor; it is subtracted with the
+                ' first slab and then cleared, so it comes off once.
                 If wbs1 > 0 Then
                     s = New List(Of String) From {"", ""}
                     tongc -= wbs1
                     s.Add(ExportKLTuong.WhatType(ItemSegmentType.SanBT) & " Trừ đáy dầm: -" & wbs1 & " = -" & wbs1)
                     Data.Add(s)
+                    wbs1 = 0
                 End If
 
                 If DMelroNia > 0 Then

@@ -134,6 +134,33 @@ Public Class TankDrawingTests
         End Using
     End Sub
 
+    ' A wall T1 in two pieces of 5 x 3 m, 0.2 thick, with a door of 0.9 x 2.1 m: the door comes off
+    ' the masonry once, 6 - 2.1 x 0.9 x 0.2 = 5.622 m3, and off the plaster once, 60 - 2 x 2.1 x 0.9
+    ' = 56.22 m2.
+    <Fact>
+    Public Sub Wall_quantities_take_a_door_off_a_two_piece_wall_once()
+        Dim wall As New Mat_Bang_Dam.ItemSegment With {.Name = "T1", .B = 200, .L = 10000}
+        For Each x0 In {0, 5000}
+            Dim pl As New Polyline()
+            pl.AddVertexAt(0, New Point2d(x0, 0), 0, 0, 0) : pl.AddVertexAt(1, New Point2d(x0 + 5000, 0), 0, 0, 0)
+            pl.AddVertexAt(2, New Point2d(x0 + 5000, 3000), 0, 0, 0) : pl.AddVertexAt(3, New Point2d(x0, 3000), 0, 0, 0)
+            pl.Closed = True
+            wall.Items.Add(New Mat_Bang_Dam.ItemSegment With {.Name = "T1", .ItemSegmentType = Mat_Bang_Dam.ItemSegmentType.Wall, .T = 0.2, .Rectangle = New Mat_Bang_Dam.Rectangle(pl)})
+        Next
+        Dim dp As New Polyline()
+        dp.AddVertexAt(0, New Point2d(1000, 0), 0, 0, 0) : dp.AddVertexAt(1, New Point2d(1900, 0), 0, 0, 0)
+        dp.AddVertexAt(2, New Point2d(1900, 2100), 0, 0, 0) : dp.AddVertexAt(3, New Point2d(1000, 2100), 0, 0, 0)
+        dp.Closed = True
+        wall.Items.Add(New Mat_Bang_Dam.ItemSegment With {.Name = "D1", .ItemSegmentType = Mat_Bang_Dam.ItemSegmentType.Door, .T = 200, .Rectangle = New Mat_Bang_Dam.Rectangle(dp)})
+        Dim fl As New Mat_Bang_Dam.FloorSumary
+        fl.Walls.Add(wall)
+        Using f As New frm_Tuong_Khoi_Luong
+            f.Lay_khoi_luong_MB(fl)
+            Assert.Equal(5.622, f.DKL(80).KhoiLuong, 6)
+            Assert.Equal(56.22, f.DKL(81).KhoiLuong, 6)
+        End Using
+    End Sub
+
     ' WSEC_SXCAD's elevation of the walls behind the cut: a far wall seen from 1000 to 6000 along
     ' the cut is trimmed where a nearer wall (its face from 4000 to 8000) hides it, so 1000-4000 shows.
     <Fact>
