@@ -118,9 +118,9 @@ Partial Public Class frm_Tuong_Khoi_Luong
 
                 khoiluongs.Add(head1)
                 first = False
-                ' An item counts as part of this segment when both its P01 and P02 lie within
-                ' tolerance of the segment's own P01 and P02.
-                Dim openings = item.Items.Where(Function(x) anonymous.P01.Dist2d(x.P01) < tolerance AndAlso anonymous.P02.Dist2d(x.P02) < tolerance).ToList
+                ' A non-wall item counts as part of this segment when both its P01 and P02 lie
+                ' within tolerance of the segment's own P01 and P02.
+                Dim openings = item.Items.Where(Function(x) x.ItemSegmentType <> ItemSegmentType.Wall AndAlso anonymous.P01.Dist2d(x.P01) < tolerance AndAlso anonymous.P02.Dist2d(x.P02) < tolerance).ToList
 
                 Dim items = openings
                 For Each group_items_ItemSegmentType In items.GroupBy(Function(x) x.ItemSegmentType)
