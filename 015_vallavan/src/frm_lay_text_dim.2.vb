@@ -20,8 +20,8 @@ Partial Public Class frm_lay_text_dim
 
         ' Danh sách chứa thông tin layer
         Dim listLayer As New List(Of Layer)
-        Dim listTextstyle As New List(Of TextStyleTableRecord)
-        Dim listDimstyle As New List(Of DimStyleTableRecord)
+        Dim listTextstyle As New List(Of String)
+        Dim listDimstyle As New List(Of String)
 
         ' All three symbol tables are read in this one transaction into lists. The combo boxes are
         ' filled only after the Using block, from those lists.
@@ -53,7 +53,7 @@ Partial Public Class frm_lay_text_dim
                 acTextRec = acTrans.GetObject(acObjIDTextStyle, OpenMode.ForRead)
 
                 ' Thêm thông tin vào danh sách
-                listTextstyle.Add(acTextRec)
+                listTextstyle.Add(acTextRec.Name)
             Next acObjIDTextStyle
             ' ------------------------------------------------------------Mở danh sách DimStyle để đọc--------------------------
             Dim acDimTbl As DimStyleTable = acTrans.GetObject(acCurDb.DimStyleTableId, OpenMode.ForRead)
@@ -68,7 +68,7 @@ Partial Public Class frm_lay_text_dim
                 ' Check if the DimStyle was found
                 If Not acDimRec Is Nothing Then
                     ' Add information to the list
-                    listDimstyle.Add(acDimRec)
+                    listDimstyle.Add(acDimRec.Name)
                 End If
             Next acObjIDDimStyle
             ' Commit ends a transaction that opened nothing for write, so the drawing is not
@@ -188,8 +188,8 @@ Partial Public Class frm_lay_text_dim
 
         cbxTextStyle0Font.Items.Clear()
         cbxTextStyleOfDim.Items.Clear()
-        For Each acTextRec In listTextstyle
-            Dim Textstyle As String = acTextRec.Name
+        For Each acTextName As String In listTextstyle
+            Dim Textstyle As String = acTextName
 
             cbxTextStyle0.Items.Add(Textstyle)
             cbxTextStyle1.Items.Add(Textstyle)
@@ -207,8 +207,8 @@ Partial Public Class frm_lay_text_dim
         cbxDimStyle0.Items.Clear()
         cbxDimStyle1.Items.Clear()
         cbxDimStyle_Mod.Items.Clear()
-        For Each acDimRec In listDimstyle
-            Dim Dimstyle As String = acDimRec.Name
+        For Each acDimName As String In listDimstyle
+            Dim Dimstyle As String = acDimName
 
             cbxDimStyle0.Items.Add(Dimstyle)
             cbxDimStyle1.Items.Add(Dimstyle)
