@@ -67,6 +67,8 @@ Partial Public Class frm_lay_text_dim
                 MsgBox("Chuyển thành công", MsgBoxStyle.Information, "Thông báo")
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
                 MsgBox("Lỗi!" & vbLf & ex.Message)
+            Catch ex As System.InvalidCastException
+                MsgBox("Lỗi!" & vbLf & ex.Message)
             End Try
         End Using
     End Sub
@@ -125,6 +127,8 @@ Partial Public Class frm_lay_text_dim
                 dwg.Editor.Regen()
                 MsgBox("Chuyển thành công", MsgBoxStyle.Information, "Thông báo")
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                MsgBox("Lỗi!" & vbLf & ex.Message)
+            Catch ex As System.InvalidCastException
                 MsgBox("Lỗi!" & vbLf & ex.Message)
             End Try
         End Using

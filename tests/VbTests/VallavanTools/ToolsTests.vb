@@ -165,6 +165,23 @@ Public Class ToolsTests
         End Using
     End Sub
 
+    ' TLL_VALLAVAN's font change with a text height box that holds no number tells of the error and
+    ' leaves the texts as they were.
+    <Fact>
+    Public Sub TLL_font_change_without_a_number_for_the_height_tells_of_the_error()
+        Draw("text 0,0 2.5 abc")
+        Dim said As New List(Of String)
+        Using f As New frm_lay_text_dim()
+            f.Add_ten_layer_cob()
+            f.cbxTextStyle0Font.SelectedItem = "Standard"
+            f.txtTextHeight.Text = "x"
+            Ui.Answer("OK", said)
+            Ui.Click(f.btnChuyenFont)
+        End Using
+        Assert.StartsWith("Lỗi!", Assert.Single(said))
+        Assert.Equal(2.5, Ents(Of DBText)().Single().Height)
+    End Sub
+
     ' SF_VALLAVAN frames the objects a text's field reads (its _ObjId references); a text without a
     ' field has none.
     <Fact>
