@@ -56,6 +56,7 @@ Public Class frm_stt_coc
         Dim db As Database = doc.Database
         Dim ed As Editor = doc.Editor
         Using doc.LockDocument
+            Using trPile As Transaction = db.TransactionManager.StartOpenCloseTransaction()
             'Gán tham số
             Dim HgtH As Double = sys_STT_COC.txtHeight
             Dim DeTaX As Double = sys_STT_COC.txtDeltaX
@@ -130,7 +131,7 @@ Public Class frm_stt_coc
                     Using tr As Transaction = db.TransactionManager.StartTransaction()
                         For Each objId As ObjectId In IdArray
                             ' Lấy đối tượng block
-                            Dim blRef As BlockReference = tr.GetObject(objId, OpenMode.ForRead)
+                            Dim blRef As BlockReference = trPile.GetObject(objId, OpenMode.ForRead)
                             If Not blRef Is Nothing Then
                                 ' Only references whose block name matches one of the sample
                                 ' blocks picked first are numbered. Every other insert is ignored.
@@ -189,7 +190,7 @@ Public Class frm_stt_coc
                     Using tr As Transaction = db.TransactionManager.StartTransaction()
                         For Each objId As ObjectId In IdArray
                             ' Lấy đối tượng block
-                            Dim blRef As BlockReference = tr.GetObject(objId, OpenMode.ForRead)
+                            Dim blRef As BlockReference = trPile.GetObject(objId, OpenMode.ForRead)
                             If Not blRef Is Nothing Then
                                 If t_bl_coc.Contains(blRef.Name) Then
                                     lstbl.Add(blRef)
@@ -240,7 +241,7 @@ Public Class frm_stt_coc
                 Using tr As Transaction = db.TransactionManager.StartTransaction()
                     For Each objId As ObjectId In IdArray
                         ' Lấy đối tượng block
-                        Dim blRef As BlockReference = tr.GetObject(objId, OpenMode.ForRead)
+                        Dim blRef As BlockReference = trPile.GetObject(objId, OpenMode.ForRead)
                         If Not blRef Is Nothing Then
                             If t_bl_coc.Contains(blRef.Name) Then
                                 lstbon.Add(blRef)
@@ -312,6 +313,7 @@ Public Class frm_stt_coc
             ' This closes the last row. lstbon.Count equals lstTg.Count here because both lists
             ' grow together.
             AddLine_stt_coc(Pnt_X, Pnt_Y - SYS_Row_Heigth * (lstbon.Count + 1) * sys_scale, Pnt_X + 70 * sys_scale, Pnt_Y - SYS_Row_Heigth * (lstbon.Count + 1) * sys_scale, SYS_Line_Layer)
+            End Using
 
 
         End Using
