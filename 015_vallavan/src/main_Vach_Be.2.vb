@@ -96,11 +96,11 @@ Partial Public Class main_Vach_Be
                 chb_V_NAP_NGOAI.Visible = True
                 txt_V_NAP_NGOAI.Visible = True
                 Label21.Visible = True
-                txt_V_NAP_NGOAI.Text = 200
+                If Val(txt_V_NAP_NGOAI.Text) = 0 Then txt_V_NAP_NGOAI.Text = 200
                 chv_V_DAY_NGOAI.Visible = True
                 txt_V_DAY_NGOAI.Visible = True
                 Label16.Visible = True
-                txt_V_DAY_NGOAI.Text = 200
+                If Val(txt_V_DAY_NGOAI.Text) = 0 Then txt_V_DAY_NGOAI.Text = 200
                 chb_TAI_DAY.Visible = False
                 txt_TAI_DAY.Visible = False
                 Label15.Visible = False
@@ -110,7 +110,7 @@ Partial Public Class main_Vach_Be
             If chb_V_NAP_TRONG.Checked = True Then
                 txt_V_NAP_TRONG.Visible = True
                 Label22.Visible = True
-                txt_V_NAP_TRONG.Text = 200
+                If Val(txt_V_NAP_TRONG.Text) = 0 Then txt_V_NAP_TRONG.Text = 200
             Else
                 txt_V_NAP_TRONG.Visible = False
                 Label22.Visible = False
@@ -119,7 +119,7 @@ Partial Public Class main_Vach_Be
             If chb_V_NAP_NGOAI.Checked = True Then
                 txt_V_NAP_NGOAI.Visible = True
                 Label21.Visible = True
-                txt_V_NAP_NGOAI.Text = 200
+                If Val(txt_V_NAP_NGOAI.Text) = 0 Then txt_V_NAP_NGOAI.Text = 200
             Else
                 txt_V_NAP_NGOAI.Visible = False
                 Label21.Visible = False
@@ -128,7 +128,7 @@ Partial Public Class main_Vach_Be
             If chb_V_DAY_TRONG.Checked = True Then
                 txt_V_DAY_TRONG.Visible = True
                 Label17.Visible = True
-                txt_V_DAY_TRONG.Text = 200
+                If Val(txt_V_DAY_TRONG.Text) = 0 Then txt_V_DAY_TRONG.Text = 200
             Else
                 txt_V_DAY_TRONG.Visible = False
                 Label17.Visible = False
@@ -137,7 +137,7 @@ Partial Public Class main_Vach_Be
             If chv_V_DAY_NGOAI.Checked = True Then
                 txt_V_DAY_NGOAI.Visible = True
                 Label16.Visible = True
-                txt_V_DAY_NGOAI.Text = 200
+                If Val(txt_V_DAY_NGOAI.Text) = 0 Then txt_V_DAY_NGOAI.Text = 200
             Else
                 txt_V_DAY_NGOAI.Visible = False
                 Label16.Visible = False
@@ -147,7 +147,7 @@ Partial Public Class main_Vach_Be
                 txt_TAI_DAY.Visible = True
                 Label15.Visible = True
                 ' The base load defaults to 300, while the plate thicknesses default to 200.
-                txt_TAI_DAY.Text = 300
+                If Val(txt_TAI_DAY.Text) = 0 Then txt_TAI_DAY.Text = 300
             Else
                 txt_TAI_DAY.Visible = False
                 Label15.Visible = False
@@ -162,12 +162,9 @@ Partial Public Class main_Vach_Be
 
     Private Sub Vach_be_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
-        ' Saved settings are restored before the first preview, so the preview reflects the
-        ' restored values.
-        mdl_new_open_save.RestoreFormSetting(Me)
-
         ' Khởi tạo chb_THEP_VAT_GOC checkbox
         With chb_THEP_VAT_GOC
+            .Name = "chb_THEP_VAT_GOC"
             .Text = "Thép vát góc"
             .Checked = True
             .ForeColor = Color.White
@@ -183,6 +180,10 @@ Partial Public Class main_Vach_Be
         GroupBox4.Controls.Add(chb_THEP_VAT_GOC)
         ' This height leaves room for the checkbox placed at y = 140.
         GroupBox4.Height = 170
+
+        ' Saved settings are restored before the first preview, so the preview reflects the
+        ' restored values.
+        mdl_new_open_save.RestoreFormSetting(Me)
 
         Call ve_hinh()
         ' The CAD link is prepared last, after the form and the preview are set up.
