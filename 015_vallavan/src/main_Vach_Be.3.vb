@@ -12,6 +12,7 @@ Partial Public Class main_Vach_Be
             Dim output As New Bitmap(
             pic1.Width,
             pic1.Height)
+            If g IsNot Nothing Then g.Dispose()
             g = Graphics.FromImage(output)
             g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
             '=================================================
@@ -55,9 +56,9 @@ Partial Public Class main_Vach_Be
             '=================================================
             '  CHIEU RONG &CAO 
             Dim CHIEU_RONG_V As Decimal = 2 * Left2 + B_THANH
-            ' Example: H_NAP 500, H_DAY 400, Cach_De_Dan 1200 and Cach_de_ngoai 200 give 500 + 400
-            ' + 1000 = 1900.
-            Dim CHIEU_CAO_V As Decimal = H_NAP + H_DAY + (Cach_De_Dan - Cach_de_ngoai)
+            ' Example: H_NAP 500, H_DAY 400 and Cach_De_Dan 1200 give 500 + 400
+            ' + 1200 = 2100.
+            Dim CHIEU_CAO_V As Decimal = H_NAP + H_DAY + Cach_De_Dan
             '=================================================
 
             Dim x_scale As Decimal = (pic1.Width - Shift_x) / (CHIEU_RONG_V + Shift_x) * 1
@@ -144,22 +145,24 @@ Partial Public Class main_Vach_Be
                 Dim mau_Dien As Color = Color.Silver
                 ' Thick orange pens trace wall segments and thin silver ones the remaining edges.
                 ' The loop order must match the point order above.
-                g.DrawLine(New Pen(mau_Vach, 5), pts(0), pts(1))  ' Pen VACH 
-                g.DrawLine(New Pen(mau_Dien, 2), pts(1), pts(2))  ' Pen DIEN
-                g.DrawLine(New Pen(mau_Vach, 5), pts(2), pts(3))  ' Pen VACH 
-                g.DrawLine(New Pen(mau_Vach, 5), pts(3), pts(4))
-                g.DrawLine(New Pen(mau_Vach, 5), pts(4), pts(5))
-                g.DrawLine(New Pen(mau_Vach, 5), pts(5), pts(6))  ' Pen vach 
-                g.DrawLine(New Pen(mau_Vach, 5), pts(6), pts(7))  ' Pen vach 
-                g.DrawLine(New Pen(mau_Dien, 2), pts(7), pts(8))  ' Pen Dien 
-                g.DrawLine(New Pen(mau_Vach, 5), pts(8), pts(9))  ' Pen vach 
-                g.DrawLine(New Pen(mau_Dien, 2), pts(9), pts(10))   ' pen dien 
-                g.DrawLine(New Pen(mau_Vach, 5), pts(10), pts(11))  ' pen vach 
-                g.DrawLine(New Pen(mau_Vach, 5), pts(11), pts(12))  ' pen vach 
-                g.DrawLine(New Pen(mau_Vach, 5), pts(12), pts(13))
-                g.DrawLine(New Pen(mau_Vach, 5), pts(13), pts(14))
-                g.DrawLine(New Pen(mau_Vach, 5), pts(14), pts(15))
-                g.DrawLine(New Pen(mau_Dien, 2), pts(15), pts(0))
+                Using pen_Vach As New Pen(mau_Vach, 5), pen_Dien As New Pen(mau_Dien, 2)
+                    g.DrawLine(pen_Vach, pts(0), pts(1))  ' Pen VACH 
+                    g.DrawLine(pen_Dien, pts(1), pts(2))  ' Pen DIEN
+                    g.DrawLine(pen_Vach, pts(2), pts(3))  ' Pen VACH 
+                    g.DrawLine(pen_Vach, pts(3), pts(4))
+                    g.DrawLine(pen_Vach, pts(4), pts(5))
+                    g.DrawLine(pen_Vach, pts(5), pts(6))  ' Pen vach 
+                    g.DrawLine(pen_Vach, pts(6), pts(7))  ' Pen vach 
+                    g.DrawLine(pen_Dien, pts(7), pts(8))  ' Pen Dien 
+                    g.DrawLine(pen_Vach, pts(8), pts(9))  ' Pen vach 
+                    g.DrawLine(pen_Dien, pts(9), pts(10))   ' pen dien 
+                    g.DrawLine(pen_Vach, pts(10), pts(11))  ' pen vach 
+                    g.DrawLine(pen_Vach, pts(11), pts(12))  ' pen vach 
+                    g.DrawLine(pen_Vach, pts(12), pts(13))
+                    g.DrawLine(pen_Vach, pts(13), pts(14))
+                    g.DrawLine(pen_Vach, pts(14), pts(15))
+                    g.DrawLine(pen_Dien, pts(15), pts(0))
+                End Using
                 ' The overlay is drawn after the outline so it paints over the same segments. Each
                 ' segment is a 45° corner cut whose legs equal the tested value, so a zero value
                 ' would only give a zero-length line.
@@ -179,6 +182,7 @@ Partial Public Class main_Vach_Be
                     If V_DAY_NGOAI > 0 Then
                         g.DrawLine(myPen5, pts(11), pts(12))
                     End If
+                    myPen5.Dispose()
                 End If
             Else
                 Dim Tai_Day_dau_X As Decimal = 0
@@ -250,19 +254,21 @@ Partial Public Class main_Vach_Be
                 Dim mau_Vach As Color = Color.Orange
                 Dim mau_Dien As Color = Color.Silver
 
-                g.DrawLine(New Pen(mau_Vach, 5), pts(0), pts(1))  ' ' 1 2
-                g.DrawLine(New Pen(mau_Dien, 2), pts(1), pts(2))  ' ' 2 3
-                g.DrawLine(New Pen(mau_Vach, 5), pts(2), pts(3))  ' ' 3 4
-                g.DrawLine(New Pen(mau_Vach, 5), pts(3), pts(4))  ' ' 4 5
-                g.DrawLine(New Pen(mau_Vach, 5), pts(4), pts(5))  ' ' 5 6
-                g.DrawLine(New Pen(mau_Vach, 5), pts(5), pts(6))  ' ' 6 7
-                g.DrawLine(New Pen(mau_Vach, 5), pts(6), pts(7))  ' ' 7 8
-                g.DrawLine(New Pen(mau_Dien, 2), pts(7), pts(8))  ' ' 8 9
-                g.DrawLine(New Pen(mau_Vach, 5), pts(8), pts(9))  ' ' 9 10
-                g.DrawLine(New Pen(mau_Vach, 5), pts(9), pts(10))  ' ' 10 11
-                g.DrawLine(New Pen(mau_Vach, 5), pts(10), pts(11))  '' 11 12
-                g.DrawLine(New Pen(mau_Vach, 5), pts(11), pts(12))  '' 12 13
-                g.DrawLine(New Pen(mau_Vach, 5), pts(12), pts(0))
+                Using pen_Vach As New Pen(mau_Vach, 5), pen_Dien As New Pen(mau_Dien, 2)
+                    g.DrawLine(pen_Vach, pts(0), pts(1))  ' ' 1 2
+                    g.DrawLine(pen_Dien, pts(1), pts(2))  ' ' 2 3
+                    g.DrawLine(pen_Vach, pts(2), pts(3))  ' ' 3 4
+                    g.DrawLine(pen_Vach, pts(3), pts(4))  ' ' 4 5
+                    g.DrawLine(pen_Vach, pts(4), pts(5))  ' ' 5 6
+                    g.DrawLine(pen_Vach, pts(5), pts(6))  ' ' 6 7
+                    g.DrawLine(pen_Vach, pts(6), pts(7))  ' ' 7 8
+                    g.DrawLine(pen_Dien, pts(7), pts(8))  ' ' 8 9
+                    g.DrawLine(pen_Vach, pts(8), pts(9))  ' ' 9 10
+                    g.DrawLine(pen_Vach, pts(9), pts(10))  ' ' 10 11
+                    g.DrawLine(pen_Vach, pts(10), pts(11))  '' 11 12
+                    g.DrawLine(pen_Vach, pts(11), pts(12))  '' 12 13
+                    g.DrawLine(pen_Vach, pts(12), pts(0))
+                End Using
                 '======================================================================
                 '   THEP GOC VAT
                 If chb_THEP_VAT_GOC.Checked = True Then
@@ -284,11 +290,14 @@ Partial Public Class main_Vach_Be
                         End If
 
                     End If
+                    myPen5.Dispose()
                 End If
             End If
             ' The image is only replaced when every step above succeeded; any exception leaves the
             ' old preview in place.
+            Dim old_Image As System.Drawing.Image = pic1.Image
             pic1.Image = output
+            If old_Image IsNot Nothing Then old_Image.Dispose()
         Catch ex As System.Exception
             ' Bắt lỗi 
         End Try
@@ -367,6 +376,7 @@ Partial Public Class main_Vach_Be
     Sub SHOW_VE_VACH_BE()
         With New main_Vach_Be
             .ShowDialog()
+            .Dispose()
         End With
     End Sub
 End Class
