@@ -447,6 +447,7 @@ Public Class TaoTuongWPF
         ' table there. If the jig is cancelled, nothing is added.
         Dim br As New BlockReference(Point3d.Origin, pointid)
         Dim lst As DBObjectCollection = br.Explode
+        br.Dispose()
         Dim sE = Point3d.Origin
         Dim xts As String = ""
 
@@ -455,6 +456,10 @@ Public Class TaoTuongWPF
                 it.TransformBy(Matrix3d.Displacement(sE.GetAsVector))
             Next
             lst.ToDatabase()
+        Else
+            For Each it As DBObject In lst
+                it.Dispose()
+            Next
         End If
 
     End Sub
