@@ -168,7 +168,7 @@ Partial Public Class TaoCKWPF
             If steel.ItemSegmentType = Mat_Bang_Dam.ItemSegmentType.Door OrElse steel.ItemSegmentType = Mat_Bang_Dam.ItemSegmentType.Window Then
             End If
         Else
-            If ItemTypes.Contains(steel.ItemSegmentType) Then
+            If ItemTypes.Contains(steel.ItemSegmentType) AndAlso ItemTypes.IndexOf(steel.ItemSegmentType) < OtherObjects.Count Then
                 ' The type is set first. Selecting it runs the selection handler, which loads the
                 ' saved per-type values, and the writes below then replace them with the segment's
                 ' own.
@@ -466,7 +466,7 @@ Partial Public Class TaoCKWPF
                 End If
                 ' Leaving here still disposes the document lock, because the Using block ends.
                 Return
-            ElseIf tp = Mat_Bang_Dam.ItemSegmentType.Wall Then
+            ElseIf tp = Mat_Bang_Dam.ItemSegmentType.Wall AndAlso itOthro IsNot Nothing Then
                 Dim col As WallInfor = WallInfor.ReadColumn(lbTenCKKhac.Text, itOthro.B.ToString("0.00"), itOthro.H.ToString("0.00"), "")
                 col.Name = itOthro.Name
                 col.Prefix = itOthro.Prefix
