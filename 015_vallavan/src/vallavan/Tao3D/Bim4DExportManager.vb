@@ -1248,7 +1248,7 @@ Public Class Bim4DExportManager
         ' once phase i+2 begins, that is, one step after its concrete started. Example: at
         ' currentPhase 2 the wire of group 0 is still drawn while group 1 fades in; at
         ' currentPhase 3 that wire is hidden.
-        sb.Append("            const solidDone = (i + 1) < currentPhase;" & vbLf)
+        sb.Append("            const solidDone = (i + 2) < currentPhase;" & vbLf)
         sb.Append("            dg.groupWire.visible = shouldShow;" & vbLf)
         sb.Append("            dg.groupWire.traverse(child => {" & vbLf)
         sb.Append("                if (child.isLineSegments) {" & vbLf)
