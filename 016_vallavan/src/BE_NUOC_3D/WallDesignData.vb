@@ -81,12 +81,12 @@ Namespace BE_NUOC_3D
 
         ''' <summary>Clone để mirror (copy tham số, segment lấy từ vế đối)</summary>
         Public Function Clone() As WallDesignData
-            ' VatLieu and WallOpenings are not copied. The clone has material "Bê tông" and its
-            ' own empty opening list.
+            ' WallOpenings are not copied. The clone has its own empty opening list.
             Dim c As New WallDesignData()
             c.AxisId = Me.AxisId
             c.AxisDir = Me.AxisDir
             c.LOAI_VACH = Me.LOAI_VACH
+            c.VatLieu = Me.VatLieu
             ' Segment ids are copied unchanged, so the clone has the same DictKey as the source
             ' until the caller sets new ones.
             c.SegStartId = Me.SegStartId
