@@ -112,6 +112,7 @@ Partial Public Class BE_NUOC_3D_WPF
         Catch
         End Try
         Try
+            RemoveHandler Application.QuitWillStart, AddressOf OnAutoCADQuit
             RemoveHandler Application.DocumentManager.DocumentCreated, AddressOf OnDocumentChanging
             RemoveHandler Application.DocumentManager.DocumentToBeDestroyed, AddressOf OnDocumentChanging
         Catch
@@ -1020,6 +1021,8 @@ Partial Public Class BE_NUOC_3D_WPF
     End Sub
 
     Private Sub SyncUIFromGrid()
+        Dim wasLoaded As Boolean = _isLoaded
+        _isLoaded = False
         txtTankHeight.Text = _grid.TankHeight.ToString("N0")
         lblTankHeightY.Text = _grid.TankHeight.ToString("N0")
         txtBaseThick.Text = _grid.DefaultBaseThickness.ToString("N0")
@@ -1032,6 +1035,7 @@ Partial Public Class BE_NUOC_3D_WPF
         txtCover.Text = _grid.NorlazoVeThep.ToString("N0")
         txtTyLe.Text = _grid.TyLeBanVe.ToString("N0")
         txtBeTongLot.Text = _grid.ChieuDayBeTongLot.ToString("N0")
+        _isLoaded = wasLoaded
     End Sub
 
     ' ── Sự kiện tham số mặc định ──
@@ -1124,10 +1128,9 @@ HookEvents:
 
         InitDefaultGrid()
         _isLoaded = True
-        ' _isLoaded is already True here, so each text and checkbox assignment in SyncUIFromGrid
-        ' raises its Changed handler. Each handler parses the "N0" text back into _grid and calls
-        ' Send3DModel. Because N0 shows whole numbers, a fractional value such as 250.4 comes back
-        ' as 250.
+        ' _isLoaded is already True here, but SyncUIFromGrid clears it while it fills the text
+        ' boxes and checkbox, so their Changed handlers do not parse the "N0" text back into
+        ' _grid. A fractional value such as 250.4 keeps its precision.
         RefreshAllGrids()
         ' Everything after the awaits runs without yielding, and WebMessageReceived is raised on
         ' this same thread. So the "ready" message is handled only after the restored grid below
