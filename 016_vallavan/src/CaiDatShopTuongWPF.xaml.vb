@@ -62,7 +62,7 @@ Public Class CaiDatShopTuongWPF
             Dim s = Shop_Tuong.WallSettings.Current
 
             ' --- Tỷ lệ → cao chữ
-            txtTyLe.Text = s.TyLeBanVe.ToString()
+            txtTyLe.Text = s.TyLeBanVe.ToString(System.Globalization.CultureInfo.InvariantCulture)
             ' Called directly because txtTyLe_TextChanged ignores this assignment while _dangNap
             ' is set.
             TinhLaiCaoChu()
@@ -93,9 +93,9 @@ Public Class CaiDatShopTuongWPF
             dgLoaiCK.ItemsSource = _loaiCK
 
             ' --- Chiều cao
-            txtCaoDoChan.Text = s.FloorBottomElev.ToString()
-            txtCaoDoTren.Text = s.FloorTopElev.ToString()
-            txtCaoDam.Text = s.BeamHeight.ToString()
+            txtCaoDoChan.Text = s.FloorBottomElev.ToString(System.Globalization.CultureInfo.InvariantCulture)
+            txtCaoDoTren.Text = s.FloorTopElev.ToString(System.Globalization.CultureInfo.InvariantCulture)
+            txtCaoDam.Text = s.BeamHeight.ToString(System.Globalization.CultureInfo.InvariantCulture)
             chkDim2Lop.IsChecked = s.Dim2Lop
             TinhLaiChieuCao()
 
