@@ -20,6 +20,7 @@ Friend Module CreateCutSteelTables
         Dim jig As New InsertTalbeJig(jopts, dbs)
         Dim prs = If(specify, ed.Drag(jig), Nothing)
         Dim pst = If(specify, prs.Status, PromptStatus.OK)
+        For Each pdbo As DBObject In dbs : pdbo.Dispose() : Next : dbs.Dispose()
         ' The text height is floored at 100, with 200 as the default.
         Dim th As Double = Math.Max(100, Regs.Get(KeyPath, "TextHeight", 200))
 
