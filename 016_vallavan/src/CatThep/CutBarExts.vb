@@ -251,8 +251,8 @@ Namespace CatThep
         Private Function Num2Char(intNum As Integer) As String
             Num2Char = ""
             Do While intNum > 26
-                Num2Char = Chr(64 + (intNum Mod 26)) & Num2Char
-                intNum \= 26
+                Num2Char = Chr(65 + ((intNum - 1) Mod 26)) & Num2Char
+                intNum = (intNum - 1) \ 26
             Loop
             Num2Char = Chr(64 + intNum) & Num2Char
         End Function
