@@ -6,6 +6,9 @@ Imports System.Threading.Tasks
 Partial Public Class ChatbotKhoiLuongWPF
     Inherits UserControl
 
+    ' Số thứ tự của lần gửi câu hỏi mới nhất
+    Private _lanGuiHienTai As Integer = 0
+
     ' Constructor khi đang ở trong Cad
     Public Sub New()
         InitializeComponent()
@@ -52,7 +55,10 @@ Partial Public Class ChatbotKhoiLuongWPF
     ' ================== HÀM LÀM VIỆC CHÍNH ==================
     Private Async Sub XuLyGuiCauHoiCongTrinh()
 
-        ' The whole body sits inside Try because errors in an Async Sub have no caller to catch
+        _lanGuiHienTai += 1
+        Dim lanGui As Integer = _lanGuiHienTai
+
+        ' The work sits inside Try because errors in an Async Sub have no caller to catch
         ' them.
         Try
             ' ... Lấy câu hỏi và thông tin công trình ...
@@ -78,6 +84,7 @@ Partial Public Class ChatbotKhoiLuongWPF
             ' Task.Run keeps the blocking call off the UI thread. The Await resumes on the UI
             ' thread, so txtAnswer can be updated afterwards.
             Dim reply As String = Await Task.Run(Function() mdl_webhook_chatbot.CallN8N_FromFile(cauHoi, projectInfo))
+            If lanGui <> _lanGuiHienTai Then Return
             txtAnswer.Clear()
             ' vbCrLf is listed first so a CR LF pair counts as one break, not two. None keeps
             ' empty lines, so blank lines in the reply still show.
@@ -91,8 +98,10 @@ Partial Public Class ChatbotKhoiLuongWPF
 
                 ' delay ngắn nhưng KHÔNG block UI
                 Await Task.Delay(300)
+                If lanGui <> _lanGuiHienTai Then Return
             Next
         Catch ex As Exception
+            If lanGui <> _lanGuiHienTai Then Return
             txtAnswer.Text = "Không kết nối được tới ChatBot: " & ex.Message
         End Try
 
