@@ -40,8 +40,9 @@ Public Class Cmd2_DimDoanThang_Cung
 
         ' Lưu biến hệ thống
         Dim clayer As Object = Application.GetSystemVariable("CLAYER")
-        ' Both values are saved before anything changes, so the Finally block can put them back.
+        ' These values are saved before anything changes, so the Finally block can put them back.
         Dim osmode As Object = Application.GetSystemVariable("OSMODE")
+        Dim cmdecho As Object = Application.GetSystemVariable("CMDECHO")
 
         ' The wildcard matches every entity type whose name ends in LINE, plus ARC. Anything that
         ' is not a Line, Arc or Curve is skipped in the loop below.
@@ -146,7 +147,7 @@ Public Class Cmd2_DimDoanThang_Cung
             ' Runs after both Using blocks have closed, whether the transaction committed or not.
             Application.SetSystemVariable("CLAYER", clayer)
             Application.SetSystemVariable("OSMODE", osmode)
-            Application.SetSystemVariable("CMDECHO", 1)
+            Application.SetSystemVariable("CMDECHO", cmdecho)
         End Try
 
     End Sub
@@ -250,6 +251,7 @@ Public Class Cmd2_DimDoanThang_Cung
 
         ' For a polyline each vertex-to-vertex segment is one parameter unit. An open 4-vertex
         ' polyline has EndParam 3, giving 3 segments; Fix drops any fractional tail.
+        If TypeOf cur Is Spline OrElse TypeOf cur Is Xline OrElse TypeOf cur Is Ray Then Return
         Dim soDoan As Integer = CInt(Fix(cur.EndParam))
         Dim pl As Polyline = TryCast(cur, Polyline)
         ' Chế độ chỉ Text  →  dim nằm trên đoạn thẳng (offset=0)
@@ -294,6 +296,8 @@ Public Class Cmd2_DimDoanThang_Cung
                     midPt.X + derivAtMid.X,
                     midPt.Y + derivAtMid.Y,
                     midPt.Z + derivAtMid.Z)
+                ' A polyline arc segment gives its exact center.
+                If pl IsNot Nothing Then ptCenter = pl.GetArcSegmentAt(i).Center
 
                 ' Hướng offset ra ngoài: từ tâm giả qua midPt rồi tiếp tục
                 ' Chế độ chỉ Text thì ptOut = midPt (nằm trên đường)
