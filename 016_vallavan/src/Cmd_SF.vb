@@ -142,11 +142,11 @@ Public Class Cmd_SF
 
         ' Xác định tên thuộc tính field theo loại đối tượng
         Dim fieldName As String = Nothing
-        ' The property name given to GetField depends on the entity type.
+        ' The property name given to GetField is the same for all supported text types.
         If TypeOf ent Is DBText OrElse TypeOf ent Is AttributeReference Then
-            fieldName = "TEXTSTRING"
+            fieldName = "TEXT"
         ElseIf TypeOf ent Is MText Then
-            fieldName = "CONTENTS"
+            fieldName = "TEXT"
         End If
 
         If fieldName Is Nothing Then Return result

@@ -146,9 +146,9 @@ Module AutoSF
         Dim propName As String = Nothing
         If TypeOf ent Is DBText OrElse
        TypeOf ent Is AttributeReference Then
-            propName = "TEXTSTRING"
+            propName = "TEXT"
         ElseIf TypeOf ent Is MText Then
-            propName = "CONTENTS"
+            propName = "TEXT"
         End If
         If propName Is Nothing Then Return result
         Dim fieldId As ObjectId
