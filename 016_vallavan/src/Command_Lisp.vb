@@ -40,6 +40,7 @@ Public Class Command_Lisp
         ss = ss & "(defun wake_osnap ()(setvar ""OSMODE"" (logand (getvar ""OSMODE"") -16385)))" & vbCrLf
         ss = ss & "(defun toggle_osnap ()(setvar ""OSMODE"" (boole 6 (getvar ""OSMODE"") 16384)))" & vbCrLf
         ss = ss & "(SETQ CMD (GETVAR ""CMDECHO""))" & vbCrLf
+        ss = ss & "(SETQ OSM (GETVAR ""OSMODE""))" & vbCrLf
         ss = ss & "(SETQ OLDERR *error*" & vbCrLf
         ss = ss & "      *error* myerror)" & vbCrLf
         ss = ss & "(PRINC ""Choose dimesions:"")" & vbCrLf
@@ -75,8 +76,6 @@ Public Class Command_Lisp
         ' extension lines. GOCX is square to it and so runs along the dimension line.
         ss = ss & "(SETQ GOCY (ANGLE PT10 PT14))" & vbCrLf
         ss = ss & "(SETQ GOCX (+ GOCY (/ PI 2)))" & vbCrLf
-        ss = ss & "   )" & vbCrLf
-        ss = ss & ")" & vbCrLf
         ss = ss & "(SETVAR ""OSMODE"" 0)" & vbCrLf
         ' The length 2 only fixes a direction. INTERS with NIL treats both pairs as infinite
         ' lines, so any nonzero length gives the same intersection.
@@ -99,6 +98,8 @@ Public Class Command_Lisp
         ss = ss & "(ENTMOD DS)" & vbCrLf
         ss = ss & "   )" & vbCrLf
         ss = ss & ")" & vbCrLf
+        ss = ss & "   )" & vbCrLf
+        ss = ss & ")" & vbCrLf
         ' The counter advances outside the type check, so non-dimension entities in the selection
         ' are passed over.
         ss = ss & "(SETQ DEM (+ DEM 1))" & vbCrLf
@@ -106,6 +107,8 @@ Public Class Command_Lisp
         ss = ss & ")" & vbCrLf
         ss = ss & "(COMMAND ""UCS"" ""P"")" & vbCrLf
         ss = ss & "(wake_osnap)" & vbCrLf
+        ss = ss & "(SETVAR ""OSMODE"" OSM)" & vbCrLf
+        ss = ss & "(SETVAR ""CMDECHO"" CMD)" & vbCrLf
         ss = ss & "(setq *error* OLDERR)" & vbCrLf
         ss = ss & "(PRINC)" & vbCrLf
         ss = ss & ")" & vbCrLf
@@ -170,8 +173,6 @@ Public Class Command_Lisp
         ss = ss & vbTab & vbTab & "   (PROGN" & vbCrLf
         ss = ss & vbTab & vbTab & vbTab & "(SETQ GOCY (ANGLE PT10 PT14))" & vbCrLf
         ss = ss & vbTab & vbTab & vbTab & "(SETQ GOCX (+ GOCY (/ PI 2)))" & vbCrLf
-        ss = ss & vbTab & vbTab & "   )" & vbCrLf
-        ss = ss & vbTab & vbTab & ")" & vbCrLf
         ss = ss & vbTab & vbTab & "(SETVAR ""OSMODE"" 0)" & vbCrLf
         ss = ss & vbTab & vbTab & "(SETQ PTI (POLAR PT GOCX 2))" & vbCrLf
         ss = ss & vbTab & vbTab & "(SETQ PT13I (POLAR PT13 GOCY 2))" & vbCrLf
@@ -188,6 +189,8 @@ Public Class Command_Lisp
         ss = ss & vbTab & vbTab & "(SETQ DS (SUBST N13 O13 DS))" & vbCrLf
         ss = ss & vbTab & vbTab & "(SETQ DS (SUBST N14 O14 DS))" & vbCrLf
         ss = ss & vbTab & vbTab & "(ENTMOD DS)" & vbCrLf
+        ss = ss & vbTab & vbTab & "   )" & vbCrLf
+        ss = ss & vbTab & vbTab & ")" & vbCrLf
         ss = ss & vbTab & "   )" & vbCrLf
         ss = ss & vbTab & ")" & vbCrLf
         ss = ss & vbTab & "(SETQ DEM (+ DEM 1))" & vbCrLf
@@ -546,7 +549,7 @@ Public Class Command_Lisp
         ss = ss & "(while (setq p (getpoint ""\nBase point <exit>: ""))" & vbCrLf
         ss = ss & "    (wtxt cn p)" & vbCrLf
         ss = ss & "    (if (= n """") " & vbCrLf
-        ss = ss & "        (setq cn (incC cn))" & vbCrLf
+        ss = ss & "        (if (wcmatch cn ""*[Zz]"") (progn (alert ""Over character!"") (exit)) (setq cn (incC cn)))" & vbCrLf
         ' The number is taken again from the current cn each time, since c stays the same.
         ss = ss & "        (setq cn (strcat c (incN (vl-string-subst """" c cn) dn)))        " & vbCrLf
         ss = ss & "    )" & vbCrLf
@@ -1012,9 +1015,10 @@ Public Class Command_Lisp
         ss = ss & "(setq DCL_ID (load_dialog ""acad.dcl""))" & vbCrLf
         ss = ss & "(if (not (new_dialog ""acad_txtedit"" DCL_ID)) (exit))" & vbCrLf
         ss = ss & "(set_tile ""text_edit"" (rtos (atof SNHAP1)))" & vbCrLf
-        ' The typed value is kept only when the callback reports reason 2 (the edit box lost
-        ' focus); otherwise the original text is used.
-        ss = ss & "(action_tile ""text_edit"" ""(if (= 2 $reason)(setq SNHAP $value)(setq SNHAP SNHAP1))"")" & vbCrLf
+        ' The typed value is kept when the callback reports reason 1 (Enter) or 2 (the edit box
+        ' lost focus); otherwise the original text is used.
+        ss = ss & "(action_tile ""text_edit"" ""(if (or (= 1 $reason) (= 2 $reason))(setq SNHAP $value)(setq SNHAP SNHAP1))"")" & vbCrLf
+        ss = ss & "(setq SNHAP SNHAP1)" & vbCrLf
         ss = ss & "(start_dialog)" & vbCrLf
         ss = ss & "(unload_dialog DCL_ID)" & vbCrLf
         ss = ss & "(if (= SNHAP """")(setq SNHAP (cdr(assoc 1 SOCHON))))" & vbCrLf
@@ -1739,6 +1743,18 @@ Public Class Command_Lisp
         ' Xuất text ra file csv
         Dim ss As String = "(princ ""\nBy : http://cadtools.example/"")" & vbCrLf
         ss = ss & "(defun c:A2E1 ( / hangdau)" & vbCrLf
+        ss = ss & "(defun csvcell (str / pos)" & vbCrLf
+        ss = ss & "(if (wcmatch str ""*[`,\""]*"")" & vbCrLf
+        ss = ss & "(progn" & vbCrLf
+        ss = ss & "(setq pos 0)" & vbCrLf
+        ss = ss & "(while (setq pos (vl-string-position 34 str pos))" & vbCrLf
+        ss = ss & "(setq str (vl-string-subst ""\""\"""" ""\"""" str pos) pos (+ pos 2))" & vbCrLf
+        ss = ss & ")" & vbCrLf
+        ss = ss & "(strcat ""\"""" str ""\"""")" & vbCrLf
+        ss = ss & ")" & vbCrLf
+        ss = ss & "str" & vbCrLf
+        ss = ss & ")" & vbCrLf
+        ss = ss & ")" & vbCrLf
         ss = ss & "(defun sosanh (e1 e2 / p1 p2)" & vbCrLf
         ss = ss & "(setq p1 (car e1)" & vbCrLf
         ss = ss & "p2 (car e2)" & vbCrLf
@@ -1785,7 +1801,7 @@ Public Class Command_Lisp
         ss = ss & ")" & vbCrLf
         ss = ss & ")" & vbCrLf
         ss = ss & ")" & vbCrLf
-        ss = ss & "(princ (cdr e) fid)" & vbCrLf
+        ss = ss & "(princ (csvcell (cdr e)) fid)" & vbCrLf
         ss = ss & "(setq oldy (cadr (car e)))" & vbCrLf
         ss = ss & ")" & vbCrLf
         ss = ss & "(close fid)" & vbCrLf

@@ -42,6 +42,21 @@ Public Class CoreTests
         Assert.Equal(0, OpenParens(lisp))
     End Sub
 
+    ' DD_SXCAD's program turns running snaps and command echo off while it moves the dimensions; it reads
+    ' both settings first and sets them back before it ends.
+    <Fact>
+    Public Sub DD_program_puts_back_the_snaps_and_echo_it_turns_off()
+        Directory.CreateDirectory(Path.Combine(PluginDir, "Data"))
+        Call New Command_Lisp().DD_LSP()
+        Host.TakeQueued()
+        Dim lisp = IO.File.ReadAllText(Path.Combine(PluginDir, "Data", "Temp_lsp.sxc"))
+        For Each name In {"OSMODE", "CMDECHO"}
+            Dim saved = Text.RegularExpressions.Regex.Match(lisp, "\(SETQ (\w+) \(GETVAR """ & name & """\)\)")
+            Assert.True(saved.Success, name)
+            Assert.Contains("(SETVAR """ & name & """ " & saved.Groups(1).Value & ")", lisp)
+        Next
+    End Sub
+
     ' The parens a LISP text leaves open (strings and comments skipped), -1 once a ")" closes none.
     Private Shared Function OpenParens(lisp As String) As Integer
         Dim depth = 0, i = 0
