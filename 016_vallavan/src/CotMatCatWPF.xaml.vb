@@ -44,8 +44,8 @@ Public Class CotMatCatWPF
 
         DKDai.ItemsSource = DKTheps
         DKDai.SelectedIndex = 2
-        cob_LoaiDai.SelectedIndex = 0 ' dai vuong
         cob_LoaiDai.ItemsSource = LoaiDai
+        cob_LoaiDai.SelectedIndex = 0 ' dai vuong
         ADai.ItemsSource = ATheps
         ADai.SelectedIndex = 2
         PaletteUtils.AssignSaveAndGetSettings(New List(Of UIElement) From {TenCK, SoLuongCK, cCotVuong, cCotTron, H, Cx, Cy, NorlazoVeThep, SLCx, SLCy, DK, cDKBS, DKBS, DKDai, cob_LoaiDai, cachvedaiBS, ADai, ThepThang, motdauneo, haidauneo, MocThep, Lnoi, Tylebanve}, "SXCAD.MBD", Me.GetType().Name)
@@ -299,7 +299,7 @@ Public Class CotMatCatWPF
             Dim origin As List(Of Point3d) = LayThongTinThep(id)
             ' Nothing is returned when P2 or P3 is cancelled. An empty list is returned when P1 is
             ' cancelled.
-            If origin Is Nothing OrElse origin.Count < 3 Then
+            If origin Is Nothing OrElse origin.Count < 3 OrElse id.IsNull Then
                 Return
             End If
 
