@@ -82,7 +82,7 @@ Public Module CotMatCat_canvas
         cad.DrawCircle_no_plus(x0, y0, R_cot, thang, 2, "Bê tông cột D" & cl.Cx)
         Dim R_dai As Double = R_cot - cl.NorlazoVeThep
         'Đai cột
-        cad.DrawCircle_no_plus(x0, y0, R_dai, cam, 2, "Đai cột D" & cl.DK)
+        cad.DrawCircle_no_plus(x0, y0, R_dai, cam, 2, "Đai cột D" & cl.DKDai)
 
         ' --- 3. Vẽ thanh chủ ---
         Dim SLthanh As Integer = cl.SLCx
