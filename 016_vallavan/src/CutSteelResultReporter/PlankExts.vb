@@ -298,7 +298,6 @@ Public Module PlankExts
                                                                                     ' templateListItem.
                                                                                     lba.ItemTemplate = templateListItem
                                                                                     lba.SetBinding(ItemsControl.ItemsSourceProperty, "Cuts")
-                                                                                    lba.DataContext = lba
                                                                                     gdGateProject.Children.Add(lba)
                                                                                     Return gdGateProject
 
@@ -309,6 +308,7 @@ Public Module PlankExts
       .Binding = New System.Windows.Data.Binding("{Binding RelativeSource={RelativeSource Mode=FindAncestor, AncestorType={x:Type ListBoxItem}}, Path=IsSelected}")
       }
     )
+        lb.ItemTemplate = templateList
         lb.DataContext = lb
 
     End Sub
