@@ -75,10 +75,15 @@ Module DatabaseExtensions
         Dim db As New Database(False, True)
         ' Shared read lets other sessions keep the file open. True allows code page conversion,
         ' and Nothing means no password.
-        db.ReadDwgFile(filename,
-                       FileOpenMode.OpenForReadAndAllShare,
-                       True,
-                       Nothing)
+        Try
+            db.ReadDwgFile(filename,
+                           FileOpenMode.OpenForReadAndAllShare,
+                           True,
+                           Nothing)
+        Catch
+            db.Dispose()
+            Throw
+        End Try
         wasOpened = False
         Return db
     End Function

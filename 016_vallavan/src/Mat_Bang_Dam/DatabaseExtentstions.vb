@@ -114,7 +114,12 @@ Module DatabaseExtentstions
         Dim tempDb As New Autodesk.AutoCAD.DatabaseServices.Database(False, True)
         ' The file is read with sharing allowed, into a database that has no document and no
         ' default drawing.
-        tempDb.ReadDwgFile(filename, FileOpenMode.OpenForReadAndAllShare, True, Nothing)
+        Try
+            tempDb.ReadDwgFile(filename, FileOpenMode.OpenForReadAndAllShare, True, Nothing)
+        Catch
+            tempDb.Dispose()
+            Throw
+        End Try
 
         ' Pass as output paramenter "WasOpen"
         wasOpened = False

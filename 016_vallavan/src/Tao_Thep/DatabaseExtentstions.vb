@@ -64,7 +64,12 @@ Module DatabaseExtentstions
         ' A side database with no document. When wasOpened is False, the caller owns it and must
         ' dispose it.
         Dim db As New Database(False, True)
-        db.ReadDwgFile(filename, FileOpenMode.OpenForReadAndAllShare, True, Nothing)
+        Try
+            db.ReadDwgFile(filename, FileOpenMode.OpenForReadAndAllShare, True, Nothing)
+        Catch
+            db.Dispose()
+            Throw
+        End Try
         wasOpened = False
         Return db
     End Function
