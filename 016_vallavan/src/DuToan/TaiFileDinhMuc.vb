@@ -6,7 +6,7 @@ Namespace DuToan
 Module TaiFileDinhMuc
     Public Function TaiFile(Optional path As String = Nothing) As List(Of DinhMuc)
         Dim ds As New List(Of DinhMuc)
-        Dim lines = Files.ReadSampleFile(LoaiFile.DinhMuc)
+        Dim lines = If(String.IsNullOrEmpty(path), Files.ReadSampleFile(LoaiFile.DinhMuc), IO.File.ReadAllLines(path))
         For i As Int32 = 0 To lines.Length - 1
             Dim elems = lines(i).Split(vbTab)
             Dim strings = elems.Select(Function(x) x.Trim).ToList
@@ -152,7 +152,7 @@ Module TaiFileDinhMuc
     Public Function CDouble2(obj As Object, Optional def As Double = 0) As Double
         Dim result As Double = def
         Try
-            Double.TryParse(obj.ToString, result)
+            If Not Double.TryParse(obj.ToString, result) Then result = def
         Catch
         End Try
         Return result
@@ -161,7 +161,7 @@ Module TaiFileDinhMuc
     Public Function CDouble(ByVal obj As TextBox, Optional def As Double = 0) As Double
         Dim result As Double = def
         Try
-            Double.TryParse(obj.Text, result)
+            If Not Double.TryParse(obj.Text, result) Then result = def
         Catch
         End Try
         Return result
@@ -170,7 +170,7 @@ Module TaiFileDinhMuc
     Public Function CDouble(ByVal obj As Label, Optional def As Double = 0) As Double
         Dim result As Double = def
         Try
-            Double.TryParse(obj.Text, result)
+            If Not Double.TryParse(obj.Text, result) Then result = def
         Catch
         End Try
         Return result
