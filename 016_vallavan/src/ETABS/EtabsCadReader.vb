@@ -145,7 +145,7 @@ Public Module EtabsCadReader
                     Dim doorInfor = New vallavan.Mat_Bang_Dam.FloorSumary()
 
                     doorInfor.Name = FloorInfor.Name
-                    doorInfor.Boundaries.Add(crv)
+                    doorInfor.Boundaries.Add(CType(crv.Clone(), Curve))
                     doorInfor.Thickness = FloorInfor.Thickness
 
                     doorList.Add(doorInfor)
@@ -274,7 +274,7 @@ Public Module EtabsCadReader
 
                 ftlacot = New SelectionFilter(New TypedValue() {
                    New TypedValue(DxfCode.Start, "*LINE"),
-                    New TypedValue(DxfCode.XDataStart, "MIVELIA.MBD.LT")
+                    New TypedValue(DxfCode.ExtendedDataRegAppName, "MIVELIA.MBD.LT")
                     })
                 pSR = mainEd.SelectAll(ftlacot)
                 If pSR.Status = PromptStatus.OK Then
@@ -286,7 +286,7 @@ Public Module EtabsCadReader
 
                 ftlacot = New SelectionFilter(New TypedValue() {
                    New TypedValue(DxfCode.Start, "*LINE"),
-                    New TypedValue(DxfCode.XDataStart, "MIVELIA.MBD.ST")
+                    New TypedValue(DxfCode.ExtendedDataRegAppName, "MIVELIA.MBD.ST")
                     })
                 pSR = mainEd.SelectAll(ftlacot)
                 If pSR.Status = PromptStatus.OK Then
@@ -301,6 +301,7 @@ Public Module EtabsCadReader
                     Dim floorRegion = Region.CreateFromCurves(vallavan.Mat_Bang_Dam.DBObjectCollections.ToCollection(Of Curve)(plineWalls))
                     Dim regions = floorRegion.OfType(Of Region).ToList()
                     Dim mainFloor As Curve = Nothing
+                    Dim tempObjs As New List(Of DBObject)(floorRegion.OfType(Of DBObject)())
 
                     If regions.Count > 0 Then
                         ' Regions are sorted by ascending area so that the last one is the
@@ -312,6 +313,8 @@ Public Module EtabsCadReader
                         If lastRegion.Area > 10 Then
                             Dim exploded = vallavan.Mat_Bang_Dam.Curves.Explode(lastRegion)
                             Dim x10 = vallavan.Mat_Bang_Dam.Curves.TryCombine(exploded, False, 0.01)
+                            tempObjs.AddRange(exploded.OfType(Of DBObject)())
+                            tempObjs.AddRange(x10.OfType(Of DBObject)())
                             If x10.Count > 0 Then
                                 ' Among the combined curves, the one with the largest area above 1
                                 ' is chosen. If none qualifies, mainFloor stays Nothing and no
@@ -376,6 +379,9 @@ Public Module EtabsCadReader
                         End If
 
                     End If
+                    For Each o In tempObjs.Distinct()
+                        o.Dispose()
+                    Next
                 End If
 
                 data.Floors = floorSumaries
