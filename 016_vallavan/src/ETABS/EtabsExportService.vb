@@ -295,9 +295,10 @@ Public Class EtabsExportService
     Public Shared Sub ExportColumns(mySapModel As cSapModel, batches As List(Of EtabsBatch(Of ColumnInfor)), stories As List(Of TangItem))
         If batches Is Nothing OrElse batches.Count = 0 Then Return
 
-        ' Every column is placed on every story, from zBot = CaoDo − HTang up to zTop = CaoDo.
+        ' Every column is placed on every story of positive height, from zBot = CaoDo − HTang up to zTop = CaoDo.
         ' CaoDo 7.2 and HTang 3.6 give a column from 3.6 to 7.2.
         For Each s In stories
+            If SafeDouble(s.HTang) <= 0 Then Continue For
             Dim zBot As Double = SafeDouble(s.CaoDo) - SafeDouble(s.HTang)
             Dim zTop As Double = SafeDouble(s.CaoDo)
 
@@ -369,6 +370,7 @@ Public Class EtabsExportService
         If batches Is Nothing OrElse batches.Count = 0 Then Return
 
         For Each s In stories
+            If SafeDouble(s.HTang) <= 0 Then Continue For
             Dim zBot As Double = SafeDouble(s.CaoDo) - SafeDouble(s.HTang)
             Dim zTop As Double = SafeDouble(s.CaoDo)
 
@@ -432,7 +434,7 @@ Public Class EtabsExportService
                 zSan = SafeDouble(stories(0).CaoDo)
             End If
 
-            Dim sName As String = "S" & If(fItem.Thickness < 1.0, fItem.Thickness * 1000.0, fItem.Thickness)
+            Dim sName As String = "S" & If(fItem.Thickness <= 0, 100.0, If(fItem.Thickness < 10.0, fItem.Thickness * 1000.0, fItem.Thickness))
             Dim retName As String = ""
 
             For Each curve In fItem.Boundaries
@@ -489,6 +491,8 @@ Public Class EtabsExportService
     ''' <summary>
     ''' Gán tải tường lên các Frame ETABS của dầm đỡ (đã lưu trong EtabsFrameNames).
     ''' </summary>
+    Private Shared wallLoadPattern As String = "DW"
+
     Public Shared Sub ExportWallLoadsOnBeams(mySapModel As cSapModel, wallLoads As List(Of WallLoadResult), ByRef successCnt As Integer, ByRef failCnt As Integer, ByRef debugInfo As String)
         If wallLoads Is Nothing OrElse wallLoads.Count = 0 Then Return
         Dim sbFail As New StringBuilder()
@@ -505,7 +509,7 @@ Public Class EtabsExportService
 
                 ' Gán Frame Load (Distributed) - eItemType.Objects.
                 ' MyType=1 (Forces), Dir=6 (Gravity).
-                Dim retCodeFl As Integer = mySapModel.FrameObj.SetLoadDistributed(frameName, "DW", 1, 6, wallRes.StartDist, wallRes.EndDist, valForceNegative, valForceNegative, "Global", True, False, eItemType.Objects)
+                Dim retCodeFl As Integer = mySapModel.FrameObj.SetLoadDistributed(frameName, wallLoadPattern, 1, 6, wallRes.StartDist, wallRes.EndDist, valForceNegative, valForceNegative, "Global", True, False, eItemType.Objects)
 
                 If retCodeFl = 0 Then
                     successCnt += 1
@@ -542,6 +546,7 @@ Public Class EtabsExportService
         ret = mySapModel.LoadPatterns.Add(config.DL, eLoadPatternType.Dead, 1.0, True)
         ret = mySapModel.LoadPatterns.Add(config.SDL, eLoadPatternType.SuperDead, 0.0, True)
         ret = mySapModel.LoadPatterns.Add(config.DW, eLoadPatternType.SuperDead, 0.0, True)
+        wallLoadPattern = config.DW
         ret = mySapModel.LoadPatterns.Add(config.LL1, eLoadPatternType.Live, 0.0, True)
         ret = mySapModel.LoadPatterns.Add(config.LL2, eLoadPatternType.Live, 0.0, True)
         ret = mySapModel.LoadPatterns.Add(config.WXL, eLoadPatternType.Wind, 0.0, True)
@@ -620,11 +625,11 @@ Public Class EtabsExportService
         Next
 
         ' Tổ hợp norlazo THB (gồm các tổ hợp 1-13)
-        ret = mySapModel.RespCombo.Add(thbName, 0)
+        ret = mySapModel.RespCombo.Add(thbName, 1)
         ' The 13 here must match the highest combination number created above. Each combination
         ' enters at 1.0 because cct is already inside it.
         For iis As Integer = 1 To 13
-            ret = mySapModel.RespCombo.SetCaseList(thbName, eCNameType.LoadCase, prefix & iis.ToString(), 1.0)
+            ret = mySapModel.RespCombo.SetCaseList(thbName, eCNameType.LoadCombo, prefix & iis.ToString(), 1.0)
         Next
 
         ' 3. Bộ tổ hợp CVN (tĩnh tải + từng trường hợp gió)
@@ -641,9 +646,9 @@ Public Class EtabsExportService
         Next
 
         ' Tổ hợp norlazo CVN (Wind Envelope)
-        ret = mySapModel.RespCombo.Add("THBCVN", 0)
+        ret = mySapModel.RespCombo.Add("THBCVN", 1)
         For it As Integer = 1 To 4
-            ret = mySapModel.RespCombo.SetCaseList("THBCVN", eCNameType.LoadCase, "CVN" & it, 1.0)
+            ret = mySapModel.RespCombo.SetCaseList("THBCVN", eCNameType.LoadCombo, "CVN" & it, 1.0)
         Next
 
         ' 4. Bộ Tổ hợp CVV (tĩnh tải + LL2), nhân hệ số cct.
@@ -798,7 +803,7 @@ Public Class EtabsExportService
         Dim result As Double
         ' Invariant culture is tried first so that "3.6" reads the same on every machine, then the
         ' current culture. Anything else, including Nothing, gives 0.
-        If Double.TryParse(value.ToString(), NumberStyles.Any, CultureInfo.InvariantCulture, result) Then
+        If Double.TryParse(value.ToString(), NumberStyles.Float, CultureInfo.InvariantCulture, result) Then
             Return result
         End If
         If Double.TryParse(value.ToString(), result) Then

@@ -46,6 +46,14 @@ Public Class Frame3dTests
         Assert.Equal(2 * (1200.0 + 500) * 400, k.VanKhuon, 3)
     End Sub
 
+    ' Blocks of different shapes are never the same block, even with equal L1, L2 and H.
+    <Fact>
+    Public Sub Khoi3d_box_and_five_sided_block_of_equal_sizes_differ()
+        Dim box As New Khoi3d With {.LoaiKhoi = Khoi3dType.HinhHopChuNhat, .L1 = 1000, .L2 = 500, .H = 300}
+        Dim five As New Khoi3d With {.LoaiKhoi = Khoi3dType.Hinh5Canh, .L1 = 1000, .L2 = 500, .H = 300}
+        Assert.False(box.Eq(five))
+    End Sub
+
     ' VEKHOI_SXCAD: a six-sided footing outline goes to the picked point on LA.TC, carrying its shape
     ' (200 x 300, 400 high, corner cuts 10..40) for ReadFrom.
     <Fact>
@@ -153,6 +161,20 @@ Public Class Frame3dTests
         Assert.All(frames, Sub(f) Assert.Equal({4000.0, 1000.0, 4000.0, 1000.0}, {f.Xi, f.Yi, f.Xj, f.Yj}))
         Assert.Equal({0.0, 3600.0, 3600.0, 6900.0}, {frames(0).Zi, frames(0).Zj, frames(1).Zi, frames(1).Zj})
         Assert.True(running.SapModel.PropFrame.Sections.ContainsKey(frames(0).Section))
+    End Sub
+
+    ' MHE_VALLAVAN's load combinations: THB is the envelope of TH1..TH13, and THBCVN of CVN1..CVN4,
+    ' each taking the combinations themselves.
+    <Fact>
+    Public Sub Etabs_export_envelopes_the_combinations()
+        vallavan.ETABS.EtabsConnectionService.Dispose()
+        Dim running As New ETABSv1.ETABSObject()
+        running.ApplicationStart()
+        vallavan.ETABS.EtabsExportService.ExportLoadCombinations(New vallavan.ETABS.LoadCombinationConfig())
+        Dim combos = running.SapModel.RespCombo.Combos
+        Assert.Equal({1, 1}, {combos("THB").ComboType, combos("THBCVN").ComboType})
+        Assert.Equal(Enumerable.Range(1, 13).Select(Function(i) "TH" & i), combos("THB").Cases.Select(Function(c) c.Item2))
+        Assert.Equal({"CVN1", "CVN2", "CVN3", "CVN4"}, combos("THBCVN").Cases.Select(Function(c) c.Item2))
     End Sub
 
     ' KHUNG3D_SXCAD, column plan of a story (after the drawing's setup, as the window does): the grid's
