@@ -63,7 +63,8 @@ Public Class AutoHealService
 
                     ' The first column in list order within range wins, not the nearest. A node
                     ' within 0.1 of the centroid is left where it is.
-                    If dist > 0.1 AndAlso dist <= colCentroid.Item2 Then
+                    If dist <= 0.1 Then Return pt
+                    If dist <= colCentroid.Item2 Then
                         Return New Point3d(colCentroid.Item1.X, colCentroid.Item1.Y, pt.Z)
                     End If
                 Next
