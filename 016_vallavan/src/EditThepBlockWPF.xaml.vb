@@ -498,13 +498,18 @@ Partial Public Class EditThepBlockWPF
                                 Dim chieuDaiTong As Double = br.DoubleProperty("L1", 0) + br.DoubleProperty("L3", 0)
                                 Dim bnUpper = br.RealName().ToUpper()
                                 If bnUpper.Contains("THEP-LOAI 2") Then
-                                    chieuDaiTong += br.DoubleProperty("L4", 0) + br.DoubleProperty("L5", 0)
+                                    Dim l4Moi As Double = br.DoubleProperty("L4", 0)
+                                    Dim l5Moi As Double = br.DoubleProperty("L5", 0)
+                                    If txtMocTrai.IsEnabled Then Double.TryParse(txtMocTrai.Text.Trim(), l4Moi)
+                                    If txtMocTrai.IsEnabled AndAlso txtMocPhai.IsEnabled Then Double.TryParse(txtMocPhai.Text.Trim(), l5Moi)
+                                    chieuDaiTong += l4Moi + l5Moi
                                 ElseIf bnUpper.Contains("THEP-LOAI 3") Then
                                     Dim mVal As Double = 0
                                     For Each attId As ObjectId In br.AttributeCollection
                                         Dim ar = TryCast(tr.GetObject(attId, OpenMode.ForRead), AttributeReference)
                                         If ar IsNot Nothing AndAlso ar.Tag.ToUpper() = "M" Then Double.TryParse(ar.TextString, mVal) : Exit For
                                     Next
+                                    If txtMocTron.IsEnabled Then Double.TryParse(txtMocTron.Text.Trim(), mVal)
                                     chieuDaiTong += 2 * mVal
                                 End If
                                 Dim lamtronL As Integer = 0
@@ -527,6 +532,7 @@ Partial Public Class EditThepBlockWPF
                                 If stepVal > 0 Then soLuongCN1 = CInt(Math.Ceiling(totalHeight / stepVal)) + 1
                                 dkt = soLuongCN1.ToString() & dkt & "-L=" & chieuDaiTong.ToString("0")
                             End If
+                            If dVal.Length = 0 AndAlso krVal.Length = 0 AndAlso currentD.Length = 0 AndAlso currentKR.Length = 0 Then dkt = ""
                         End If
 
                         ' Detect loại hiện tại (KHÔNG auto đổi block — giữ liên kết vẽ)
@@ -600,7 +606,11 @@ Partial Public Class EditThepBlockWPF
                             Dim mocTraiVal As Double = 0
                             Dim mocPhaiVal As Double = 0
                             Double.TryParse(txtMocTrai.Text.Trim(), mocTraiVal)
-                            Double.TryParse(txtMocPhai.Text.Trim(), mocPhaiVal)
+                            If txtMocPhai.IsEnabled Then
+                                Double.TryParse(txtMocPhai.Text.Trim(), mocPhaiVal)
+                            Else
+                                mocPhaiVal = br.DoubleProperty("L5", 0)
+                            End If
                             br.SetPros("L4", mocTraiVal, "L5", mocPhaiVal)
                         End If
 
