@@ -40,7 +40,9 @@ Public Class FormSettingsManager
             xmlString = File.ReadAllText(FileName)
             Dim VersionS = Me.DeserializeXmlStringToObject(Of List(Of VerisonState))(xmlString)
             ' Only the first stored version is restored.
-            RestoreSettingsToForm(MyForm, VersionS.FirstOrDefault.ListVerison)
+            If VersionS IsNot Nothing AndAlso VersionS.FirstOrDefault IsNot Nothing Then
+                RestoreSettingsToForm(MyForm, VersionS.FirstOrDefault.ListVerison)
+            End If
         End If
     End Sub
     ' Hàm serialize
