@@ -39,7 +39,7 @@ Partial Class Frm_Linto
 
                 Dim acCurve As Curve = TryCast(acTrans.GetObject(selObj.ObjectId, OpenMode.ForRead), Curve)
 
-                If acCurve IsNot Nothing Then
+                If acCurve IsNot Nothing AndAlso acCurve.Bounds.HasValue Then
                     acEnts.Add(acCurve)
                 End If
             Next
@@ -352,8 +352,8 @@ Partial Class Frm_Linto
                         AddDimSXC(y, X - 150, y + B1, X - 150, y, X - 250, 0, 0, 0, Ty_le_matcat)
 
                         mdl_ve.Insert_Blog(New Point3d(y + B1 + 150, X + 0, 0), "CAODO_SXC")
-                        ' Level text: CDo = 3300 gives 3.3 and then "+3.300".
-                        Addtext(y + B1 + 150 + 150, X + 0 + 65, CaoChu, "+" & CDo / 1000 & "00", LA_TEXT, 0.7)
+                        ' Level text in metres with three decimals: CDo = 3300 gives "+3.300" and 3000 gives "+3.000".
+                        Addtext(y + B1 + 150 + 150, X + 0 + 65, CaoChu, "+" & (CDo / 1000).ToString("0.000"), LA_TEXT, 0.7)
                         Addtext(y - 170, X - 400, CaoChu, "%%uLANH TÔ LT-" & i & "(SL: " & Soluong & ") L=" & CInt(Llto), LA_TEXT, 0.7)
 
                         ' Table origin: T11 = pt.X + 2350. T12 = pt.Y + 270 - 180*dem is this
@@ -421,10 +421,9 @@ Partial Class Frm_Linto
                             ' Closed stirrup length is both inner sides twice plus 120 for hooks,
                             ' e.g. (150 + 170)*2 + 120 = 760.
                             Dim L_ln As Decimal = (L_ln1 + L_ln2) * 2 + 120
-                            ' Math.Round on Decimal rounds halves to even, so 7.5 gives 8 and 8.5
-                            ' also gives 8. This count can differ from the rounded-up nSApTon used
-                            ' for the drawing.
-                            Dim So_ln As Decimal = Math.Round(L_l1 / A2, 0) + 1
+                            ' Math.Ceiling rounds up, as nSApTon does for the drawing, so 7.5 gives
+                            ' 8 and 8.5 gives 9.
+                            Dim So_ln As Decimal = Math.Ceiling(L_l1 / A2) + 1
                             Dim ThepDoc_ln As Decimal = So_ln * Soluongtk
                             Dim ThepNgang_ln As Decimal = L_ln * ThepDoc_ln
                             Dim khoiluongTang1 As Decimal = Math.Round(ThepNgang_ln * CapThep * Math.Pow(N_ln, 2), 3)
@@ -436,7 +435,7 @@ Partial Class Frm_Linto
                             Dim N_ln As Decimal = Fi2
                             ' An open tie is the inner width plus two hooks of length Moc(Fi2).
                             Dim L_ln As Decimal = L_ln1 + 2 * d 'Cộng 2 móc
-                            Dim So_ln As Decimal = Math.Round(L_l1 / A2, 0) + 1
+                            Dim So_ln As Decimal = Math.Ceiling(L_l1 / A2) + 1
                             Dim ThepDoc_ln As Decimal = So_ln * Soluongtk
                             Dim ThepNgang_ln As Decimal = L_ln * ThepDoc_ln
                             Dim khoiluongTang1 As Decimal = Math.Round(ThepNgang_ln * CapThep * Math.Pow(N_ln, 2), 3)
@@ -499,7 +498,7 @@ Partial Class Frm_Linto
                         AddDimSXC(y, X - 150, y + B1, X - 150, y, X - 250, 0, 0, 0, Ty_le_matcat)
 
                         mdl_ve.Insert_Blog(New Point3d(y + B1 + 150, X + 0, 0), "CAODO_SXC")
-                        Addtext(y + B1 + 150 + 150, X + 0 + 65, CaoChu, "+" & CDo / 1000 & "00", LA_TEXT, 0.7)
+                        Addtext(y + B1 + 150 + 150, X + 0 + 65, CaoChu, "+" & (CDo / 1000).ToString("0.000"), LA_TEXT, 0.7)
                         Addtext(y - 170, X - 400, CaoChu, "%%uLANH TÔ LT-" & i & "(SL: " & Soluong & ") L=" & CInt(Llto), LA_TEXT, 0.7)
 
                         Dim T11 As Decimal = pt.X + 250 + 600 + 1500
@@ -553,7 +552,7 @@ Partial Class Frm_Linto
                         Dim d As Decimal = Moc(Fi2)
                         Dim N_ln As Decimal = Fi2
                         Dim L_ln As Decimal = L_ln1 + 2 * d 'Cộng 2 móc
-                        Dim So_ln As Decimal = Math.Round(L_l1 / A2, 0) + 1
+                        Dim So_ln As Decimal = Math.Ceiling(L_l1 / A2) + 1
                         Dim ThepDoc_ln As Decimal = So_ln * Soluongtk
                         Dim ThepNgang_ln As Decimal = L_ln * ThepDoc_ln
                         Dim khoiluongTang1 As Decimal = Math.Round(ThepNgang_ln * CapThep * Math.Pow(N_ln, 2), 3)
@@ -622,7 +621,7 @@ Partial Class Frm_Linto
                         ' The canopy level mark sits at the top of the section, where the lintels
                         ' place it at the bottom.
                         mdl_ve.Insert_Blog(New Point3d(y + B1 + B2 + 320, X + H1, 0), "CAODO_SXC")
-                        Addtext(y + B1 + B2 + 320 + 150, X + H1 + 65, CaoChu, "+" & CDo / 1000 & "00", LA_TEXT, 0.7)
+                        Addtext(y + B1 + B2 + 320 + 150, X + H1 + 65, CaoChu, "+" & (CDo / 1000).ToString("0.000"), LA_TEXT, 0.7)
                         Addtext(y + 200, X - 420, CaoChu, "%%uÔ VĂNG LOV-" & i & "(SL: " & Soluong & ") L=" & CInt(Llto), LA_TEXT, 0.7)
 
                         Dim T11 As Decimal = pt.X + 250 + 600 + 1500
@@ -680,7 +679,7 @@ Partial Class Frm_Linto
                             Dim L_moc As Decimal = 5 * 12
                             Dim N_ln As Decimal = Fi2
                             Dim L_ln As Decimal = (L_ln1 + L_ln2) * 2 + 120
-                            Dim So_ln As Decimal = Math.Round(L_l1 / A2, 0) + 1
+                            Dim So_ln As Decimal = Math.Ceiling(L_l1 / A2) + 1
                             Dim ThepDoc_ln As Decimal = So_ln * Soluongtk
                             Dim ThepNgang_ln As Decimal = L_ln * ThepDoc_ln
                             Dim khoiluongTang1 As Decimal = Math.Round(ThepNgang_ln * CapThep * Math.Pow(N_ln, 2), 3)
@@ -690,7 +689,7 @@ Partial Class Frm_Linto
                             Dim d As Decimal = Moc(Fi2)
                             Dim N_ln As Decimal = Fi2
                             Dim L_ln As Decimal = L_ln1 + 2 * d 'Cộng 2 móc
-                            Dim So_ln As Decimal = Math.Round(L_l1 / A2, 0) + 1
+                            Dim So_ln As Decimal = Math.Ceiling(L_l1 / A2) + 1
                             Dim ThepDoc_ln As Decimal = So_ln * Soluongtk
                             Dim ThepNgang_ln As Decimal = L_ln * ThepDoc_ln
                             Dim khoiluongTang1 As Decimal = Math.Round(ThepNgang_ln * CapThep * Math.Pow(N_ln, 2), 3)

@@ -16,7 +16,7 @@ Partial Public Class Frm_Linto
 
         Dim sel As PromptSelectionResult = ed.GetSelection()
         If sel.Status = PromptStatus.OK Then
-        ElseIf sel.Status = PromptStatus.Cancel Then
+        Else
             Exit Sub
         End If
         Dim selSet As SelectionSet = sel.Value
@@ -34,9 +34,9 @@ Partial Public Class Frm_Linto
         Using tr As Transaction = db.TransactionManager.StartTransaction()
             Dim listCurve As New List(Of Curve)()
             For Each selObj As SelectedObject In selSet
-                ' Selected objects that are not curves are dropped here.
+                ' Selected objects that are not curves, or that have no bounds, are dropped here.
                 Dim curve = TryCast(tr.GetObject(selObj.ObjectId, OpenMode.ForRead), Curve)
-                If curve Is Nothing Then
+                If curve Is Nothing OrElse Not curve.Bounds.HasValue Then
                     Continue For
                 End If
                 listCurve.Add(curve)
@@ -321,7 +321,7 @@ Partial Public Class Frm_Linto
 
                         Insert_Blog(New Point3d(x0 + mg3 + 150, y0 + 0, 0), "CAODO_SXC")
                         ' Elevation is shown in metres. CDo 2700 gives "+2.700".
-                        Addtext(x0 + mg3 + 150 + 150, y0 + 0 + 65, tylebang, "+" & mg7 / 1000 & "00", LA_TEXT, 0.7)
+                        Addtext(x0 + mg3 + 150 + 150, y0 + 0 + 65, tylebang, "+" & (mg7 / 1000).ToString("0.000"), LA_TEXT, 0.7)
                         Addtext(x0 - 170, y0 - 400, tylebang, "%%uLANH TÔ LT-" & i & "(SL: " & mg17 & ") L=" & CInt(mg1), LA_TEXT, 0.7)
 
                         '<============================ Vẽ bảng tên cấu kiện '1 hàng 14 cột, 10 hàng
@@ -380,9 +380,9 @@ Partial Public Class Frm_Linto
                             ' Perimeter of the inner rectangle plus two 60 hooks (L_moc). bh = 150
                             ' and dh = 150 give 720.
                             Dim L As Decimal = (bh + dh) * 2 + 120
-                            ' Math.Round on Decimal rounds halves to even. 1950 / 150 = 13 gives
-                            ' 14 stirrups, while 1950 / 300 = 6.5 rounds to 6 and gives 7.
-                            Dim biq_dao_t4 As Decimal = (Math.Round(khoang_cach_ngam / mg11, 0) + 1)
+                            ' Math.Ceiling rounds up, as the drawing does. 1950 / 150 = 13 gives
+                            ' 14 stirrups, while 1950 / 300 = 6.5 rounds up to 7 and gives 8.
+                            Dim biq_dao_t4 As Decimal = (Math.Ceiling(khoang_cach_ngam / mg11) + 1)
                             Dim CD_t4 As Decimal = biq_dao_t4 * biq_dao
                             Dim SLTS_t4 As Decimal = L * CD_t4
                             Dim Trong_luong_t4 As Decimal = Math.Round(((SLTS_t4 * pi0) * d ^ 2), 3)
@@ -395,7 +395,7 @@ Partial Public Class Frm_Linto
                             ' Straight length plus a hook at each end, with the hook length taken
                             ' from the diameter.
                             Dim L As Decimal = b + 2 * A
-                            Dim biq_dai_t1 As Decimal = (Math.Round(khoang_cach_ngam / mg11, 0) + 1)
+                            Dim biq_dai_t1 As Decimal = (Math.Ceiling(khoang_cach_ngam / mg11) + 1)
                             Dim CD_b As Decimal = biq_dai_t1 * biq_dao
                             Dim SLTS_b As Decimal = L * CD_b
                             Dim Trong_luong_b As Decimal = Math.Round(((SLTS_b * pi0) * d ^ 2), 3)
@@ -451,7 +451,7 @@ Partial Public Class Frm_Linto
                         AddDimSXC(x0, y0 - 150, x0 + mg3, y0 - 150, x0, y0 - 250, 0, 0, 0, curClayer)
 
                         Insert_Blog(New Point3d(x0 + mg3 + 150, y0 + 0, 0), "CAODO_SXC")
-                        Addtext(x0 + mg3 + 150 + 150, y0 + 0 + 65, tylebang, "+" & mg7 / 1000 & "00", LA_TEXT, 0.7)
+                        Addtext(x0 + mg3 + 150 + 150, y0 + 0 + 65, tylebang, "+" & (mg7 / 1000).ToString("0.000"), LA_TEXT, 0.7)
                         Addtext(x0 - 170, y0 - 400, tylebang, "%%uLANH TÔ LT-" & i & "(SL: " & mg17 & ") L=" & CInt(mg1), LA_TEXT, 0.7)
 
                         '<============================ Vẽ bảng tên cấu kiện '1 hàng 14 cột, 10 hàng
@@ -493,7 +493,7 @@ Partial Public Class Frm_Linto
                         Dim A As Decimal = Moc(mg10)
                         Dim d As Decimal = mg10
                         Dim L As Decimal = b + 2 * A
-                        Dim biq_dai_t1 As Decimal = (Math.Round(khoang_cach_ngam / mg11, 0) + 1)
+                        Dim biq_dai_t1 As Decimal = (Math.Ceiling(khoang_cach_ngam / mg11) + 1)
                         Dim CD_b As Decimal = biq_dai_t1 * biq_dao
                         Dim SLTS_b As Decimal = L * CD_b
                         Dim Trong_luong_b As Decimal = Math.Round(((SLTS_b * pi0) * d ^ 2), 3)
@@ -566,7 +566,7 @@ Partial Public Class Frm_Linto
                         ' The canopy's elevation mark sits at the top of the section (y0 + H1),
                         ' while lintels put it at y0.
                         Insert_Blog(New Point3d(x0 + mg3 + mg4 + 320, y0 + mg5, 0), "CAODO_SXC")
-                        Addtext(x0 + mg3 + mg4 + 320 + 150, y0 + mg5 + 65, tylebang, "+" & mg7 / 1000 & "00", LA_TEXT, 0.7)
+                        Addtext(x0 + mg3 + mg4 + 320 + 150, y0 + mg5 + 65, tylebang, "+" & (mg7 / 1000).ToString("0.000"), LA_TEXT, 0.7)
                         Addtext(x0 + 200, y0 - 420, tylebang, "%%uÔ VĂNG LOV-" & i & "(SL: " & mg17 & ") L=" & CInt(mg1), LA_TEXT, 0.7)
 
                         '<============================ Vẽ bảng tên cấu kiện '1 hàng 14 cột, 10 hàng
@@ -619,7 +619,7 @@ Partial Public Class Frm_Linto
                             Dim L_moc As Decimal = 60
                             Dim d As Decimal = mg10
                             Dim L As Decimal = (bh + dh) * 2 + 120
-                            Dim biq_dao_t4 As Decimal = (Math.Round(khoang_cach_ngam / mg11, 0) + 1)
+                            Dim biq_dao_t4 As Decimal = (Math.Ceiling(khoang_cach_ngam / mg11) + 1)
                             Dim CD_t4 As Decimal = biq_dao_t4 * biq_dao
                             Dim SLTS_t4 As Decimal = L * CD_t4
                             Dim Trong_luong_t4 As Decimal = Math.Round(((SLTS_t4 * pi0) * d ^ 2), 3)
@@ -630,7 +630,7 @@ Partial Public Class Frm_Linto
                             Dim A As Decimal = Moc(mg10)
                             Dim d As Decimal = mg10
                             Dim L As Decimal = b + 2 * A
-                            Dim biq_dai_t1 As Decimal = (Math.Round(khoang_cach_ngam / mg11, 0) + 1)
+                            Dim biq_dai_t1 As Decimal = (Math.Ceiling(khoang_cach_ngam / mg11) + 1)
                             Dim CD_b As Decimal = biq_dai_t1 * biq_dao
                             Dim SLTS_b As Decimal = L * CD_b
                             Dim Trong_luong_b As Decimal = Math.Round(((SLTS_b * pi0) * d ^ 2), 3)

@@ -92,6 +92,25 @@ Public Class TankDrawingTests
         Assert.Equal(New Point3d(1400, 100, 0), labels(0).Position)
     End Sub
 
+    ' THONGKELANHTO_SXCAD on a lintel at level 3000 (a whole metre) marks the section "+3.000", where the mark
+    ' read "+300" (the quotient with two zeros added).
+    <Fact>
+    Public Sub Lintel_schedule_marks_a_whole_metre_level_in_metres()
+        With sys_MelroNia
+            .NgamTuong_LT = 200 : .B1_LT = 220 : .H1_LT = 200 : .CDo_LT = 3000 : .SL1_LT = 4 : .Loai_LT = 1
+            .Fi1_LT = 12 : .Fi2_LT = 6 : .A2_LT = 200 : .Fi3_LT = 6 : .A3_LT = 200 : .Fi4_LT = 6 : .A4_LT = 200
+            .TyLeMatCat = 20 : .TyLeMatBang = 100
+        End With
+        Host.AddAnswers({"0,0", "3000,0", "all", "0,-5000"})
+        Using f As New Frm_Linto
+            f.VE_GHI_Xdata()
+            f.XuatMongThongKe1()
+        End Using
+        Dim texts = Ents(Of DBText)().Select(Function(t) t.TextString).ToList()
+        Assert.Contains("+3.000", texts)
+        Assert.DoesNotContain("+300", texts)
+    End Sub
+
     ' SXCAD_WREC with the palette's wall type (T1, 200 x 3000): the picked rectangle becomes the
     ' wall's axis, joining the middles of its short sides, and its short side the thickness,
     ' stored on the axis for the wall counts to read.
