@@ -28,6 +28,7 @@ Public Class GameEngine
     Dim _isNewRecord As Boolean = False
     Private _uiEntities As Dictionary(Of String, Entity)
     Private _uiIds As IntegerCollection
+    Private _uiHashes As New IntegerCollection()
     Private _gameOverTime As Long = 0   ' Tránh spam phím khi chết
     ' ================= BIẾN CẤU HÌNH ĐỘ KHÓ =================
     Dim _gravity As Double = -400.0
@@ -214,7 +215,7 @@ Public Class GameEngine
                 ' Chỉ khi Menu mới cần Enter/Space để bắt đầu
                 If jumpPressed OrElse confirmPressed Then
                     _state = GameState.Playing
-                    _soundManager.PlayJump()
+                    If _playerData.IsSoundOn Then _soundManager.PlayJump()
                     UpdateUI()
                 End If
             Case GameState.Playing
@@ -245,6 +246,7 @@ Public Class GameEngine
 
                     UpdateUI()
                     Thread.Sleep(200) ' Chống nảy phím
+                    Return
                 End If
 
             Case GameState.GameOver
@@ -414,7 +416,7 @@ Public Class GameEngine
             _tm.AddTransient(mt, TransientDrawingMode.DirectShortTerm, 128, _uiIds)
             ' The hash code is recorded so HideEntity can tell whether an entity is still
             ' registered as a transient.
-            _uiIds.Add(mt.GetHashCode())
+            _uiHashes.Add(mt.GetHashCode())
         ElseIf dirty Then
             _tm.UpdateTransient(mt, _uiIds)
         End If
@@ -442,9 +444,9 @@ Public Class GameEngine
             Else
                 ' Cách 2: Nếu là Shape (Vẽ thủ công, khó giữ key) thì Erase hẳn
                 ' (Trường hợp này dành cho Game Over Panel, xóa một lần là đủ)
-                If _uiIds.Contains(ent.GetHashCode()) Then
+                If _uiHashes.Contains(ent.GetHashCode()) Then
                     _tm.EraseTransient(ent, _uiIds)
-                    _uiIds.Remove(ent.GetHashCode())
+                    _uiHashes.Remove(ent.GetHashCode())
                     ent.Dispose()
                     _uiEntities.Remove(key)
                 End If
@@ -481,7 +483,7 @@ Public Class GameEngine
 
         If isNew Then
             _tm.AddTransient(c, TransientDrawingMode.DirectShortTerm, 128, _uiIds)
-            _uiIds.Add(c.GetHashCode())
+            _uiHashes.Add(c.GetHashCode())
         ElseIf dirty Then
             _tm.UpdateTransient(c, _uiIds)
         End If
@@ -595,7 +597,7 @@ Public Class GameEngine
             p.ConstantWidth = 1.0 ' Viền dày hơn chút cho đẹp
         End If
         _tm.AddTransient(p, TransientDrawingMode.DirectShortTerm, 128, _uiIds)
-        _uiIds.Add(p.GetHashCode())
+        _uiHashes.Add(p.GetHashCode())
         ' 2. Nếu Fill = True, vẽ các khung nhỏ lồng nhau để tạo khối đặc
         If fill Then
             ' Fill is drawn as up to six closed frames, each 1 unit further in. An 8-unit-wide
@@ -618,7 +620,7 @@ Public Class GameEngine
                 pSmall.Closed = True
                 pSmall.ColorIndex = color
                 _tm.AddTransient(pSmall, TransientDrawingMode.DirectShortTerm, 128, _uiIds)
-                _uiIds.Add(pSmall.GetHashCode())
+                _uiHashes.Add(pSmall.GetHashCode())
             Next
         End If
     End Sub
@@ -631,7 +633,7 @@ Public Class GameEngine
         mt.Location = New Point3d(100, y, 0)
         mt.ColorIndex = color
         _tm.AddTransient(mt, TransientDrawingMode.DirectShortTerm, 128, _uiIds)
-        _uiIds.Add(mt.GetHashCode())
+        _uiHashes.Add(mt.GetHashCode())
     End Sub
     Private Sub GameOver()
         If _playerData.IsSoundOn Then _soundManager.PlayCrash()
