@@ -254,13 +254,15 @@ Partial Public Class GarnovoSxcadPaletteWPF
         If Not IO.File.Exists(cmdReadSTables.assemblypath) Then Exit Sub
         Dim lines = IO.File.ReadAllLines(cmdReadSTables.assemblypath)
         Dim prefix As String = srcBlock & "_"
+        Dim others = OtherBlockNames(srcBlock, lines)
         Dim newLines As New List(Of String)
         Dim i As Integer = 0
         While i < lines.Length
             Dim key As String = lines(i).Trim()
             If Not String.IsNullOrEmpty(key) AndAlso
                (key.Equals(srcBlock, StringComparison.InvariantCultureIgnoreCase) OrElse
-                key.StartsWith(prefix, StringComparison.InvariantCultureIgnoreCase)) Then
+                (key.StartsWith(prefix, StringComparison.InvariantCultureIgnoreCase) AndAlso
+                 Not IsOtherBlockKey(key, others))) Then
                 ' Skips the matched line and the line after it, so the header pair and each
                 ' srcBlock_tag/value pair go together.
                 i += 2
@@ -278,13 +280,15 @@ Partial Public Class GarnovoSxcadPaletteWPF
         If Not IO.File.Exists(cmdReadSTables.assemblypath) Then Return result
         Dim prefix As String = srcBlock & "_"
         Dim lines = IO.File.ReadAllLines(cmdReadSTables.assemblypath)
+        Dim others = OtherBlockNames(srcBlock, lines)
         Dim i As Integer = 0
         ' Matched keys consume their value line (step 2); other lines step 1. A later duplicate
         ' key overwrites an earlier one, so the last saved value wins.
         While i < lines.Length - 1
             Dim key As String = lines(i).Trim()
             Dim val As String = lines(i + 1).Trim()
-            If key.StartsWith(prefix, StringComparison.InvariantCultureIgnoreCase) Then
+            If key.StartsWith(prefix, StringComparison.InvariantCultureIgnoreCase) AndAlso
+               Not IsOtherBlockKey(key, others) Then
                 result(key.Substring(prefix.Length)) = val
                 i += 2
             Else
@@ -292,6 +296,28 @@ Partial Public Class GarnovoSxcadPaletteWPF
             End If
         End While
         Return result
+    End Function
+
+    ' Names of saved blocks (header line followed by a "TH." line) that start with srcBlock_.
+    Private Function OtherBlockNames(srcBlock As String, lines As String()) As List(Of String)
+        Dim names As New List(Of String)
+        Dim prefix As String = srcBlock & "_"
+        For j As Integer = 0 To lines.Length - 2
+            Dim k As String = lines(j).Trim()
+            If k.StartsWith(prefix, StringComparison.InvariantCultureIgnoreCase) AndAlso
+               lines(j + 1).Trim().StartsWith("TH.", StringComparison.InvariantCultureIgnoreCase) Then
+                names.Add(k)
+            End If
+        Next
+        Return names
+    End Function
+
+    Private Function IsOtherBlockKey(key As String, others As List(Of String)) As Boolean
+        For Each n In others
+            If key.Equals(n, StringComparison.InvariantCultureIgnoreCase) OrElse
+               key.StartsWith(n & "_", StringComparison.InvariantCultureIgnoreCase) Then Return True
+        Next
+        Return False
     End Function
 
 #End Region

@@ -448,7 +448,10 @@ Public Class MyCommands
             If MsgBox(question, MsgBoxStyle.YesNoCancel) <> MsgBoxResult.Yes Then Return
             cmdReadSTables.dics.Remove(srcName)
             Dim oldKeys As New List(Of String)
+            ' Block mẫu khác có tên bắt đầu bằng srcName_ (giá trị là block TH.) giữ nguyên cùng các tag của nó.
+            Dim others = cmdReadSTables.dics.Where(Function(x) x.Key.StartsWith(srcName & "_", StringComparison.OrdinalIgnoreCase) AndAlso x.Value.StartsWith("TH.", StringComparison.OrdinalIgnoreCase)).Select(Function(x) x.Key).ToList()
             For Each kv In cmdReadSTables.dics
+                If others.Any(Function(n) kv.Key.Equals(n, StringComparison.OrdinalIgnoreCase) OrElse kv.Key.StartsWith(n & "_", StringComparison.OrdinalIgnoreCase)) Then Continue For
                 If ThuVienScale.ThuVien_Scale.Cons(kv.Key, srcName) AndAlso kv.Key.Length > srcName.Length AndAlso kv.Key.StartsWith(srcName & "_", StringComparison.OrdinalIgnoreCase) Then oldKeys.Add(kv.Key)
             Next
             For Each key In oldKeys
