@@ -30,7 +30,7 @@ Partial Public Class GiaoNemWPF
         ' "VALLAVAN.MBD" key and this class's name; a control left out gets nothing from that
         ' call.
         Dim comboboxControls As New List(Of UIElement) From {
-            cbBuocGiao, cbBuocGiao, tbXaGoKhoSan, cbXaGoLoaiChinhSan,
+            cbBuocGiao, cbBuocGiaoDam, tbXaGoKhoSan, cbXaGoLoaiChinhSan,
             tbKCXGPhuSan, tbDaiXGChinhDam, cbXaGoDam, tbRongDam,
             tbKCXGPhuDam, cbCatSanTheo
         }
