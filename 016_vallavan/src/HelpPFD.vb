@@ -707,8 +707,8 @@ Module HelpPFD
 
                 Draw_Linear_Rebars(_lstPoly, 1, axb, bv_thep_mong(), bend_lenght, "T", LA_TC, ddlabel, dddslck, fxb, shxb.ToString, denta_x)
                 Draw_Linear_Rebars(_lstPoly, 2, ayb, bv_thep_mong(), bend_lenght, "R", LA_TC, ddlabel, dddslck, fyb, shyb.ToString, denta_y)
-                Draw_Linear_Rebars(_lstPoly, 1, axt, bv_thep_mong(), dddh - 100 - bv_thep_mong(), "B", LA_TD, ddlabel, dddslck, fxt, shxt.ToString, 0)
-                Draw_Linear_Rebars(_lstPoly, 2, ayt, bv_thep_mong(), dddh - 100 - bv_thep_mong(), "L", LA_TD, ddlabel, dddslck, fyt, shyt.ToString, 0)
+                Draw_Linear_Rebars(_lstPoly, 1, axt, bv_thep_mong(), dddh - 100 - 2 * bv_thep_mong(), "B", LA_TD, ddlabel, dddslck, fxt, shxt.ToString, 0)
+                Draw_Linear_Rebars(_lstPoly, 2, ayt, bv_thep_mong(), dddh - 100 - 2 * bv_thep_mong(), "L", LA_TD, ddlabel, dddslck, fyt, shyt.ToString, 0)
             Else
                 ' Bend lengths of 49 or less are drawn as straight bars.
                 ' Draw_Section_Rebar_Main_Ex uses the same threshold, and the plan and section

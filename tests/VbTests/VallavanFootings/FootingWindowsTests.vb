@@ -254,6 +254,40 @@ Public Class FootingWindowsTests
         Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString = "ĐC-1")
     End Sub
 
+    ' The pile cap window's section export in linear mode (HelpPFD.Draw_Main, as its export button calls
+    ' it past the licence check), for a cap with top bars and a column lapped at two levels: the top
+    ' bars' legs, the column starters' counts and the column tie are drawn as the bar schedule has them.
+    <Fact>
+    Public Sub PFD_linear_export_draws_the_bars_as_scheduled()
+        File.Delete(Path.Combine(Path.GetDirectoryName(GetType(frmMainPFD).Assembly.Location), "Data", "pfd.arx"))
+        Ui.OnShown(Of frmMainPFD)(
+            Sub(f)
+                molSYS_VAR2.Data_Rebar_Table.Rows(0)("is_have_top_bar") = True
+                molSYS_VAR2.Data_Column_Table.Rows(0)("is_single") = 0
+                molSYS_VAR2.TuyenTinh = True
+                HelpPFD.Draw_Main(0, 0)
+                f.Close()
+            End Sub)
+        Call New myCommand2().Ve_Mong_Coc()
+
+        Dim bars = Ents(Of Polyline)().Select(Function(p) New With {.P = p, .S = Tao_Thep.SteelInfor.ReadFrom(p)}).Where(Function(b) b.S IsNot Nothing).ToList()
+        Dim col = molSYS_VAR2.Data_Column_Table.Rows(0)
+        Dim h = CDbl(molSYS_VAR2.Data_Pilecap_Table.Rows(0)("h"))
+        Dim shxt = molSYS_VAR2.Data_Rebar_Table.Rows(0)("shxt").ToString()
+        Dim marked = Function(block As String, sh As Object) bars.Where(Function(b) b.S.Block = block AndAlso b.S.SH = sh.ToString()).ToList()
+        ' Top bar legs: h - 100 less a cover at each end, as scheduled.
+        Assert.NotEmpty(marked("TH.9", shxt))
+        Assert.All(marked("TH.9", shxt), Sub(b) Assert.Equal(h - 100 - 2 * CDbl(bv_thep_mong()), CDbl(b.S.L1)))
+        ' 2 x 2 bars: 4 around the column, half of them lapped low (sh1) and half high (sh2).
+        For Each sh In {col("sh1"), col("sh2")}
+            Assert.NotEmpty(marked("TH.6", sh))
+            Assert.All(marked("TH.6", sh), Sub(b) Assert.Equal(2.0, CDbl(b.S.SL1)))
+        Next
+        ' The ties span the column less one cover on each side.
+        Assert.NotEmpty(marked("TH.14", col("sh3")))
+        Assert.All(marked("TH.14", col("sh3")), Sub(b) Assert.Equal(CDbl(col("cx")) - 2 * CDbl(bv_thep()), b.P.GeometricExtents.MaxPoint.X - b.P.GeometricExtents.MinPoint.X, 3))
+    End Sub
+
     ' The pile cap window hides for a beam's three picks and comes back after them, also when its cap
     ' length holds no number.
     <Fact>
