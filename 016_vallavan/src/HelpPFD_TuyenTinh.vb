@@ -782,11 +782,6 @@ Friend Class HelpPFD_TuyenTinh
         ' Bars around the column perimeter, with corners counted once. Example: ncx 4, ncy 3 gives
         ' 10.
         Dim chu_vi_cot As Integer = 2 * ncx + 2 * ncy - 4
-        If N_Canh = 0 Then
-            ' Integer halving rounds to even, so 9 becomes 4. Each call below halves again: 10
-            ' becomes 5 per bar without this branch, and 2.5 per bar with it.
-            chu_vi_cot = chu_vi_cot / 2
-        End If
 
         Dim caoChu As Double = CDbl(caochu_MD())
         Dim bm_C_J = 3 * caoChu
@@ -841,7 +836,7 @@ Friend Class HelpPFD_TuyenTinh
         ' 1000, a3 200 gives Int(4.5) + 1 = 5.
         Dim So_Buoc_BT As Double = Int((h_chon_cot_thep + Chieu_Cao_Dai_Mong - 200) / a3) + 1
         AddTH14_TuyenTinh(x_oTBT,
-                           CDbl(Yo), 0, 0, x_ntBT, y_ntBT, CDbl(bv_thep()),
+                           CDbl(Yo), 0, 0, x_ntBT, y_ntBT, 0,
                           Label_dai_mong,
                                            SLCK_dai_mong, SH3.ToString(), F3, So_Buoc_BT)
 
