@@ -106,7 +106,9 @@ Public Class MyCommands
                 pline.Closed = True
                 pline.Normal = Vector3d.ZAxis
                 Dim soild As Solid3d = New Solid3d()
-                soild.CreateSweptSolid(pline, New Line(pline.MiddleCenterE, pline.MiddleCenterE + H * Vector3d.ZAxis), New SweepOptions())
+                Using sweepPath As New Line(pline.MiddleCenterE, pline.MiddleCenterE + H * Vector3d.ZAxis)
+                    soild.CreateSweptSolid(pline, sweepPath, New SweepOptions())
+                End Using
                 Dim aPoints2d As Polyline = Nothing
                 If kn.LoaiKhoi = Khoi3dType.HinhMong OrElse kn.LoaiKhoi = Khoi3dType.HinhMongDon Then
                     Dim bg = aPoints.FirstOrDefault
@@ -129,11 +131,15 @@ Public Class MyCommands
                         Dim plinev = FromExtents(bg_HangRao.Bounds.Value.MinPoint, bg_HangRao.Bounds.Value.MaxPoint)
                         plinev.Closed = True
                         plinev.Normal = Vector3d.ZAxis
-                        soid.CreateSweptSolid(plinev, New Line(plinev.MiddleCenterE, plinev.MiddleCenterE + kn.H3 * Vector3d.ZAxis), New SweepOptions())
+                        Using neckPath As New Line(plinev.MiddleCenterE, plinev.MiddleCenterE + kn.H3 * Vector3d.ZAxis)
+                            soid.CreateSweptSolid(plinev, neckPath, New SweepOptions())
+                        End Using
                         ' Centring the neck at H1 + H2 + H3/2 makes it span from H1 + H2 to H1 +
                         ' H2 + H3, directly above the taper.
                         soid.TransformBy(Matrix3d.Displacement(soid.MiddleCenter3d.GetVectorTo(plinev.MiddleCenterE + (kn.H1 + kn.H2 + 0.5 * kn.H3) * Vector3d.ZAxis)))
                         soild.BooleanOperation(BooleanOperationType.BoolUnite, soid)
+                        soid.Dispose()
+                        plinev.Dispose()
                     End If
 
                 End If
@@ -144,11 +150,16 @@ Public Class MyCommands
                     ' The upper section is raised by H2, so the loft is H2 tall.
                     aPoint3d1.TransformBy(Matrix3d.Displacement(New Vector3d(0, 0, kn.H2)))
                     Dim sound As Solid3d = New Solid3d()
-                    sound.CreateLoftedSolid(New Entity() {aPoint3d, aPoint3d1}, New Entity() {}, New Line(aPoint3d.MiddleCenter3d, aPoint3d1.MiddleCenter3d), New LoftOptions())
+                    Using loftPath As New Line(aPoint3d.MiddleCenter3d, aPoint3d1.MiddleCenter3d)
+                        sound.CreateLoftedSolid(New Entity() {aPoint3d, aPoint3d1}, New Entity() {}, loftPath, New LoftOptions())
+                    End Using
+                    aPoint3d.Dispose()
+                    aPoint3d1.Dispose()
                     ' Moves the loft so its bottom sits at H1. For example, H1 = 300 and H2 = 200
                     ' put it between 300 and 500.
                     sound.TransformBy(Matrix3d.Displacement(Coords.Move(sound.MiddleCenter3d, 0, 0, -0.5 * kn.H2).GetVectorTo(pline.MiddleCenterE + kn.H1 * Vector3d.ZAxis)))
                     soild.BooleanOperation(BooleanOperationType.BoolUnite, sound)
+                    sound.Dispose()
                     aPoints2d.ToDatabase(ts, ms)
                 End If
                 If kn.LoaiKhoi = Khoi3dType.KhongXacDinh Then soild.ColorIndex = 253
