@@ -54,7 +54,7 @@ Public Class JigFirstPoint
                         ' it. Being nearer the lower one adds a half turn.
                         br.Rotation = 0
                         br.Position = result
-                        center = Coords.Polar(br.Position, 0, Seg.B * 0.5)
+                        If Seg IsNot Nothing Then center = Coords.Polar(br.Position, 0, Seg.B * 0.5)
                         Dim pt1 = New Point3d(0.45 * 1000, 0.45 * 1000, 0).TransformBy(br.BlockTransform)
                         Dim pt2 = New Point3d(0.45 * 1000, -0.45 * 1000, 0).TransformBy(br.BlockTransform)
                         br.Rotation = Curves.AngleAtPoint(Pline, result) + If(pt2.DistanceTo(dragPoint) < pt1.DistanceTo(dragPoint), Math.PI, 0)
@@ -191,8 +191,7 @@ Public Class JigPlaceDim
     Public Shared Function GetDimPoint(start As Point3d, endpt As Point3d, ByRef pt As Point3d) As PromptStatus
         Dim ed As Editor = acadApp.DocumentManager.MdiActiveDocument.Editor
         Dim option1 As New JigPromptPointOptions(vbLf & "Xác định vị trí dim")
-        option1.UserInputControls = UserInputControls.Accept3dCoordinates
-        option1.UserInputControls = UserInputControls.NullResponseAccepted
+        option1.UserInputControls = UserInputControls.Accept3dCoordinates Or UserInputControls.NullResponseAccepted
         Dim myJig As New JigPlaceDim(start, endpt, option1)
         Dim rs = ed.Drag(myJig)
         If rs.Status = PromptStatus.OK Then
