@@ -16,15 +16,15 @@ Public Class JigThirdPoint : Inherits DrawJig
     Public Sub New(_br As BlockReference, options As JigPromptPointOptions, c0 As Mat_Bang_Dam.ItemSegment, Optional _mid As Boolean = False, Optional _left As Boolean = False, Optional _right As Boolean = False)
         br = _br
         moptions = options
-        Dim pt1 = br.Position
-        If Mid Then pt1 = pt1.TransformBy(Matrix3d.Displacement(New Vector3d(0.5 * seg.B, 0, 0).TransformBy(br.BlockTransform))) Else If Right Then pt1 = pt1.TransformBy(Matrix3d.Displacement(New Vector3d(seg.B, 0, 0).TransformBy(br.BlockTransform)))
-        moptions.BasePoint = pt1
-        moptions.UseBasePoint = True
-
         seg = c0
         Mid = _mid
         Left = _left
         Right = _right
+
+        Dim pt1 = br.Position
+        If Mid Then pt1 = pt1.TransformBy(Matrix3d.Displacement(New Vector3d(0.5 * seg.B, 0, 0).TransformBy(br.BlockTransform))) Else If Right Then pt1 = pt1.TransformBy(Matrix3d.Displacement(New Vector3d(seg.B, 0, 0).TransformBy(br.BlockTransform)))
+        moptions.BasePoint = pt1
+        moptions.UseBasePoint = True
     End Sub
 
     Protected Overrides Function WorldDraw(draw As WorldDraw) As Boolean
