@@ -26,8 +26,7 @@ Public Class JigViewSide : Inherits DrawJig
 
 
         Dim options As New JigPromptPointOptions(vbLf & "Xác định hướng nhìn")
-        options.UserInputControls = UserInputControls.Accept3dCoordinates
-        options.UserInputControls = UserInputControls.NullResponseAccepted
+        options.UserInputControls = UserInputControls.Accept3dCoordinates Or UserInputControls.NullResponseAccepted
         Dim myJig As New JigViewSide(start, endpt, options)
 
 
@@ -35,6 +34,9 @@ Public Class JigViewSide : Inherits DrawJig
             If result.Status = PromptStatus.OK Then
                 pt = myJig.dragPoint
             End If
+        myJig.C0.Dispose()
+        myJig.LN0.Dispose()
+        myJig.AR.Dispose()
         Return result.Status
     End Function
     Public Sub New(ByVal start As Point3d, endp As Point3d, options As JigPromptPointOptions)
