@@ -227,12 +227,10 @@ Partial Public Class BeamSteelDesignForm
             _data.SubPoints.Add(lst)
         Next
 
-        ' The last alternative repeats Span_Num > 0, so HasDesign is True exactly when at least
-        ' one span exists; the bar counts never change the result.
+        ' HasDesign needs at least one span and at least one main bar, bottom or top.
         _data.HasDesign = (molSYS_VAR.Span_Num > 0 AndAlso
                    (molSYS_VAR.Bar_Main_Bottom_Num > 0 OrElse
-                    molSYS_VAR.Bar_Main_Top_Num > 0 OrElse
-                    molSYS_VAR.Span_Num > 0))
+                    molSYS_VAR.Bar_Main_Top_Num > 0))
     End Sub
 
     ''' <summary>
@@ -375,14 +373,15 @@ Partial Public Class BeamSteelDesignForm
         cboSPAN_BarCapacity.SelectedIndex = bcIdx   ' Se cho ra gia tri Bar_Capacity_ID tren tung nhip
 
         ' 'Load Slab thi khai norlazo cac bien theo nhap tren thanh can ben trai phai
-        molSYS_VAR.Span_List(idx).C_Slab.A_Left.A_Enable = True ' Default Set slab= True
-        molSYS_VAR.Span_List(idx).C_Slab.B_Right.A_Enable = True ' Default Set slab= True
+        ' A slab side with no thickness yet has never been set, so it takes the default (on, 100).
+        If molSYS_VAR.Span_List(idx).C_Slab.A_Left.B_Hf = 0 Then molSYS_VAR.Span_List(idx).C_Slab.A_Left.A_Enable = True ' Default Set slab= True
+        If molSYS_VAR.Span_List(idx).C_Slab.B_Right.B_Hf = 0 Then molSYS_VAR.Span_List(idx).C_Slab.B_Right.A_Enable = True ' Default Set slab= True
         If molSYS_VAR.Span_List(idx).C_Slab.A_Left.B_Hf = 0 Then molSYS_VAR.Span_List(idx).C_Slab.A_Left.B_Hf = 100D ' Neu gia tri ban dau tren file excel chua khai norlazo bang 0
         If molSYS_VAR.Span_List(idx).C_Slab.B_Right.B_Hf = 0 Then molSYS_VAR.Span_List(idx).C_Slab.B_Right.B_Hf = 100D ' Neu gia tri ban dau tren file excel chua khai norlazo bang 0
 
-        ' Index 3 enables both sides, which matches the flags just forced to True; the guard is
+        ' The index follows the stored flags: 0 none, 1 left, 2 right, 3 both; the guard is
         ' still on, so the slab handler does not run here.
-        cboSLAB_Type.SelectedIndex = 3  ' Set mac dinh khi chon nhip thi se hien slab theo phuong an "San hai ben"
+        cboSLAB_Type.SelectedIndex = If(molSYS_VAR.Span_List(idx).C_Slab.A_Left.A_Enable, 1, 0) + If(molSYS_VAR.Span_List(idx).C_Slab.B_Right.A_Enable, 2, 0)
 
         txtSLAB_Hf1.Text = molSYS_VAR.Span_List(idx).C_Slab.A_Left.B_Hf.ToString()   ' Nhap gia tri ban sàn trái            
         txtSLAB_Cf1.Text = molSYS_VAR.Span_List(idx).C_Slab.A_Left.C_Cf.ToString() ' Nhap gia tri Do vuon sàn trái
@@ -419,13 +418,13 @@ Partial Public Class BeamSteelDesignForm
             If molSYS_VAR.Span_List(i).B_Section.A_B = 0 Then molSYS_VAR.Span_List(i).B_Section.A_B = secB
             If molSYS_VAR.Span_List(i).B_Section.B_H = 0 Then molSYS_VAR.Span_List(i).B_Section.B_H = secH
             If molSYS_VAR.Span_List(i).B_Section.C_Dx = 0 Then molSYS_VAR.Span_List(i).B_Section.C_Dx = secB / 2D
-            ' Unlike length and section, the slab settings and the bar capacity ID are reset on
-            ' every span, including spans that already existed.
-            molSYS_VAR.Span_List(i).C_Slab.A_Left.A_Enable = True 'Mac dinh Sàn = True
-            molSYS_VAR.Span_List(i).C_Slab.A_Left.B_Hf = 100D  ' Mac dinh chieu dai sàn = 100
-            molSYS_VAR.Span_List(i).C_Slab.B_Right.A_Enable = True  'Mac dinh Sàn = True
-            molSYS_VAR.Span_List(i).C_Slab.B_Right.B_Hf = 100D   ' Mac dinh chieu dai sàn = 100
-            molSYS_VAR.Span_List(i).E_BarCapacity_ID = 1       ' Set ID mac dinh là 1 (Tuong ung la bo tri 3 thanh)
+            ' Like length and section, the slab settings and the bar capacity ID take defaults
+            ' only where still unset (slab thickness 0, capacity ID 0), so existing spans keep them.
+            If molSYS_VAR.Span_List(i).C_Slab.A_Left.B_Hf = 0 Then molSYS_VAR.Span_List(i).C_Slab.A_Left.A_Enable = True 'Mac dinh Sàn = True
+            If molSYS_VAR.Span_List(i).C_Slab.A_Left.B_Hf = 0 Then molSYS_VAR.Span_List(i).C_Slab.A_Left.B_Hf = 100D  ' Mac dinh chieu dai sàn = 100
+            If molSYS_VAR.Span_List(i).C_Slab.B_Right.B_Hf = 0 Then molSYS_VAR.Span_List(i).C_Slab.B_Right.A_Enable = True  'Mac dinh Sàn = True
+            If molSYS_VAR.Span_List(i).C_Slab.B_Right.B_Hf = 0 Then molSYS_VAR.Span_List(i).C_Slab.B_Right.B_Hf = 100D   ' Mac dinh chieu dai sàn = 100
+            If molSYS_VAR.Span_List(i).E_BarCapacity_ID = 0 Then molSYS_VAR.Span_List(i).E_BarCapacity_ID = 1       ' Set ID mac dinh là 1 (Tuong ung la bo tri 3 thanh)
             ' Stirrup defaults are applied only where no diameter is set yet, so stirrups on
             ' existing spans are kept.
             If molSYS_VAR.Stirrup_List(i).B_Fi = 0 Then          ' Kiem tra gia tri DK da chon chua nếu chua có thi nap mac dinh
