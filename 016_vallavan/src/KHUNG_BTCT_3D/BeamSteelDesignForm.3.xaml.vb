@@ -92,10 +92,9 @@ Partial Public Class BeamSteelDesignForm
 
         ' ── Section ────────────────────────────────────────────────
         txtSUP_Cx.Text = molSYS_VAR.Support_List(i).B_Section.A_B.ToString()
-        ' Dx is reset to half the width every time a support is shown, so a Dx typed earlier is
-        ' overwritten. A width of 300 gives a Dx of 150.
-        Dim d As Decimal = molSYS_VAR.Support_List(i).B_Section.A_B / 2
-        molSYS_VAR.Support_List(i).B_Section.C_Dx = d
+        ' Dx shows the stored value, so a Dx typed earlier is kept. Changing the width resets Dx
+        ' to half the width.
+        Dim d As Decimal = molSYS_VAR.Support_List(i).B_Section.C_Dx
         txtSUP_Dx.Text = d.ToString()
         txtSUP_H.Text = molSYS_VAR.Support_List(i).B_Section.B_H.ToString()
 
@@ -336,7 +335,7 @@ Partial Public Class BeamSteelDesignForm
         Next
 
         Dim qty As Integer = 1
-        Integer.TryParse(cboMBB_Quantity.SelectedItem?.ToString(), qty)
+        If Not Integer.TryParse(cboMBB_Quantity.SelectedItem?.ToString(), qty) Then qty = 1
 
         ' ── Them vao list ────────────────────────────────────────────
         molSYS_VAR.Bar_Main_Bottom_Num += 1
@@ -371,12 +370,29 @@ Partial Public Class BeamSteelDesignForm
         If idx < 0 OrElse cboMBB_Fi.SelectedIndex < 0 Then Exit Sub
         Dim vi As Integer = idx + 1
 
+        Dim j As Integer = cboMBB_SNode.SelectedIndex
+        Dim i As Integer = cboMBB_ENode.SelectedIndex
+        If i <= j Then
+            MessageBox.Show("Gối cuối phải lớn hơn gối đầu.", "Lỗi", MessageBoxButton.OK, MessageBoxImage.Warning)
+            Exit Sub
+        End If
+        For k As Integer = 1 To molSYS_VAR.Bar_Main_Bottom_Num
+            If k = vi Then Continue For
+            With molSYS_VAR.Bar_Main_Bottom_List(k)
+                If .D_SNode < i AndAlso .E_ENode > j Then
+                    MessageBox.Show($"Nhịp {j + 1}→{i} đã có thép chính đáy (Φ{.B_Fi}×{.C_Quantity}). Xóa hoặc điều chỉnh nhịp trước khi sửa.",
+                                    "Trùng thép đáy", MessageBoxButton.OK, MessageBoxImage.Warning)
+                    Exit Sub
+                End If
+            End With
+        Next
+
         molSYS_VAR.Bar_Main_Bottom_List(vi).B_Fi = CInt(cboMBB_Fi.SelectedItem)
         molSYS_VAR.Bar_Main_Bottom_List(vi).D_SNode = cboMBB_SNode.SelectedIndex
         molSYS_VAR.Bar_Main_Bottom_List(vi).E_ENode = cboMBB_ENode.SelectedIndex
 
         Dim qty As Integer = 1
-        Integer.TryParse(cboMBB_Quantity.SelectedItem?.ToString(), qty)
+        If Not Integer.TryParse(cboMBB_Quantity.SelectedItem?.ToString(), qty) Then qty = 1
         molSYS_VAR.Bar_Main_Bottom_List(vi).C_Quantity = qty
 
         ReList_MBB_Bar()
