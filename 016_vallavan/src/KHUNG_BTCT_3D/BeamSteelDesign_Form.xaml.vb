@@ -14,7 +14,7 @@ Namespace KHUNG_BTCT_3D
             If molSYS_VAR.Bar_Add_Top_Num >= 49 OrElse cboATB_Fi.SelectedIndex < 0 Then Return
 
             Dim fi As Integer = CInt(cboATB_Fi.SelectedItem)
-            Dim qty As Integer = 1 : Integer.TryParse(cboATB_Quantity.SelectedItem?.ToString(), qty)
+            Dim qty As Integer = 1 : If Not Integer.TryParse(cboATB_Quantity.SelectedItem?.ToString(), qty) Then qty = 1
             Dim sNode As Integer = cboATB_SNode.SelectedIndex
             Dim eNode As Integer = cboATB_ENode.SelectedIndex
             Dim loc As Integer = cboATB_Loc.SelectedIndex + 1
@@ -102,7 +102,7 @@ Namespace KHUNG_BTCT_3D
             If idx < 0 OrElse cboATB_Fi.SelectedIndex < 0 Then Return
             ' List row idx shows entry idx + 1; the label is kept as it is.
             Dim iID As Integer = idx + 1
-            Dim qty As Integer = 1 : Integer.TryParse(cboATB_Quantity.SelectedItem?.ToString(), qty)
+            Dim qty As Integer = 1 : If Not Integer.TryParse(cboATB_Quantity.SelectedItem?.ToString(), qty) Then qty = 1
             With molSYS_VAR.Bar_Add_Top_List(iID)
                 .B_Fi = CInt(cboATB_Fi.SelectedItem)
                 .D_Loc = cboATB_Loc.SelectedIndex + 1
@@ -337,9 +337,9 @@ Namespace KHUNG_BTCT_3D
             ' At most 9 sub points per span; they are stored 1-based at [span, 1..count].
             Dim j As Integer = molSYS_VAR.Span_List(_currentSpan).D_SubPoint_Num : If j >= 9 Then Return
             Dim x As Decimal = 0 : Decimal.TryParse(txtSUB_X.Text.Trim, x)
-            Dim cx As Decimal = 200 : Decimal.TryParse(txtSUB_Cx.Text.Trim, cx)
-            Dim dx As Decimal = cx / 2 : Decimal.TryParse(txtSUB_Dx.Text.Trim, dx)
-            Dim h As Decimal = 300 : Decimal.TryParse(txtSUB_H.Text.Trim, h)
+            Dim cx As Decimal = 200 : If Not Decimal.TryParse(txtSUB_Cx.Text.Trim, cx) Then cx = 200
+            Dim dx As Decimal = cx / 2 : If Not Decimal.TryParse(txtSUB_Dx.Text.Trim, dx) Then dx = cx / 2
+            Dim h As Decimal = 300 : If Not Decimal.TryParse(txtSUB_H.Text.Trim, h) Then h = 300
             ' The count is raised first so the new point is written at slot j.
             j += 1 : molSYS_VAR.Span_List(_currentSpan).D_SubPoint_Num = j
             With molSYS_VAR.SubPoint_List(_currentSpan, j)
@@ -348,7 +348,8 @@ Namespace KHUNG_BTCT_3D
                 .D_Has_Typical = CBool(chkSUB_HasTypical.IsChecked)
                 If .D_Has_Typical Then
                     .E_Typical_Type = If(chkSUB_Type_Stirrup.IsChecked, 1, 2) : Dim n As Integer = 0 : Integer.TryParse(txtSUB_Bar_Num.Text.Trim, n) : .F_Bar_Num = n
-                    Dim fi As Integer = 10 : Integer.TryParse(cboSUB_Bar_Fi.SelectedItem?.ToString(), fi) : .G_Bar_Fi = fi
+                    Dim fi As Integer = 10 : If Not Integer.TryParse(cboSUB_Bar_Fi.SelectedItem?.ToString(), fi) Then fi = 10
+                    .G_Bar_Fi = fi
                 End If
             End With
             ReList_SubPoint() : Draw_Model_Canvas()
@@ -359,9 +360,9 @@ Namespace KHUNG_BTCT_3D
             If idx < 0 Then Return
             Dim iID As Integer = idx + 1
             Dim x As Decimal = 0 : Decimal.TryParse(txtSUB_X.Text.Trim, x)
-            Dim cx As Decimal = 200 : Decimal.TryParse(txtSUB_Cx.Text.Trim, cx)
-            Dim dx As Decimal = cx / 2 : Decimal.TryParse(txtSUB_Dx.Text.Trim, dx)
-            Dim h As Decimal = 300 : Decimal.TryParse(txtSUB_H.Text.Trim, h)
+            Dim cx As Decimal = 200 : If Not Decimal.TryParse(txtSUB_Cx.Text.Trim, cx) Then cx = 200
+            Dim dx As Decimal = cx / 2 : If Not Decimal.TryParse(txtSUB_Dx.Text.Trim, dx) Then dx = cx / 2
+            Dim h As Decimal = 300 : If Not Decimal.TryParse(txtSUB_H.Text.Trim, h) Then h = 300
             ' Only position and section are updated; type and extra reinforcement keep their
             ' stored values.
             With molSYS_VAR.SubPoint_List(_currentSpan, iID)
@@ -410,7 +411,7 @@ Namespace KHUNG_BTCT_3D
         Private Sub txtGEI_Quantity_TextChanged(sender As Object, e As TextChangedEventArgs)
             If _suppressEvents Then Return
             Dim q As Integer = 1
-            Integer.TryParse(txtGEI_Quantity.Text.Trim, q)
+            If Not Integer.TryParse(txtGEI_Quantity.Text.Trim, q) Then q = 1
             molSYS_VAR.General_Info.C_Quantity = q
         End Sub
 
