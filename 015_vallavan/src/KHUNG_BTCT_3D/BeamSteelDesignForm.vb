@@ -22,7 +22,7 @@ Partial Public Class BeamSteelDesignForm
         Dim en As Integer = Math.Max(0, cboABB_ENode.SelectedIndex)
         Dim et As Integer = cboABB_EType.SelectedIndex + 1
         Dim qty As Integer = 1
-        Integer.TryParse(cboABB_Quantity.SelectedItem?.ToString(), qty)
+        If Not Integer.TryParse(cboABB_Quantity.SelectedItem?.ToString(), qty) Then qty = 1
 
         ' ── Kiểm tra trùng vị trí với thép bổ sung đáy đã có (cùng lớp) ─
         For i = 1 To Bar_Add_Bottom_Num
@@ -89,7 +89,7 @@ Partial Public Class BeamSteelDesignForm
         Dim selIdx As Integer = lstABB_Bar.SelectedIndex
         If selIdx < 0 OrElse cboABB_Fi.SelectedIndex < 0 Then Exit Sub
         Dim i As Integer = selIdx + 1, qty As Integer = 1
-        Integer.TryParse(cboABB_Quantity.SelectedItem?.ToString(), qty)
+        If Not Integer.TryParse(cboABB_Quantity.SelectedItem?.ToString(), qty) Then qty = 1
         With Bar_Add_Bottom_List(i)
             .B_Fi = CInt(cboABB_Fi.SelectedItem)
             .D_Loc = cboABB_Loc.SelectedIndex + 1
@@ -204,7 +204,7 @@ Partial Public Class BeamSteelDesignForm
         Next i0
 
         ' ── Tính số lượng và kiểm tra bw ──────────────────────────────────
-        Dim qty = 1 : Integer.TryParse(cboMTB_Quantity.SelectedItem?.ToString(), qty)
+        Dim qty = 1 : If Not Integer.TryParse(cboMTB_Quantity.SelectedItem?.ToString(), qty) Then qty = 1
         Dim bw As Decimal = Support_List(sn).B_Section.A_B
         ' The split happens only at an interior start support whose width exceeds 2 × SYS_Bar_Ao1
         ' × fi; for example, with fi = 20 the width must exceed 40 × SYS_Bar_Ao1. Support 0 always
@@ -258,7 +258,7 @@ Partial Public Class BeamSteelDesignForm
         Dim i As Integer = selIdx + 1
         Dim oldQty As Integer = Bar_Main_Top_List(i).C_Quantity
         Dim newQty As Integer = 1
-        Integer.TryParse(cboMTB_Quantity.SelectedItem?.ToString(), newQty)
+        If Not Integer.TryParse(cboMTB_Quantity.SelectedItem?.ToString(), newQty) Then newQty = 1
         With Bar_Main_Top_List(i)
             .B_Fi = CInt(cboMTB_Fi.SelectedItem)
             .D_SNode = cboMTB_SNode.SelectedIndex : .E_ENode = cboMTB_ENode.SelectedIndex
@@ -292,7 +292,7 @@ Partial Public Class BeamSteelDesignForm
         Bar_Main_Top_Num = 0
         ' Clearing main top bars also empties every extra top bar, not just layer 1.
         Bar_Add_Top_Num = 0
-        ReList_MTB_Bar() : Draw_Model_Canvas()
+        ReList_MTB_Bar() : ReList_ATB_Bar() : Draw_Model_Canvas()
     End Sub
 
     ' =========================================================================
@@ -327,6 +327,7 @@ Partial Public Class BeamSteelDesignForm
                 i += 1
             End If
         Loop
+        ReList_ATB_Bar()
     End Sub
 
     Private Sub ReList_ATB_All()
@@ -416,7 +417,7 @@ Partial Public Class BeamSteelDesignForm
         If cboATB_Fi.SelectedIndex < 0 Then Exit Sub
         Dim fi As Integer = CInt(cboATB_Fi.SelectedItem)
         Dim qty As Integer = 1
-        Integer.TryParse(cboATB_Quantity.SelectedItem?.ToString(), qty)
+        If Not Integer.TryParse(cboATB_Quantity.SelectedItem?.ToString(), qty) Then qty = 1
         Dim sn As Integer = cboATB_SNode.SelectedIndex
         Dim en As Integer = cboATB_ENode.SelectedIndex
         Dim loc As Integer = cboATB_Loc.SelectedIndex + 1
@@ -483,7 +484,7 @@ Partial Public Class BeamSteelDesignForm
         Dim selIdx As Integer = lstATB_Bar.SelectedIndex
         If selIdx < 0 OrElse cboATB_Fi.SelectedIndex < 0 Then Exit Sub
         Dim i As Integer = selIdx + 1, qty As Integer = 1
-        Integer.TryParse(cboATB_Quantity.SelectedItem?.ToString(), qty)
+        If Not Integer.TryParse(cboATB_Quantity.SelectedItem?.ToString(), qty) Then qty = 1
         With Bar_Add_Top_List(i)
             .B_Fi = CInt(cboATB_Fi.SelectedItem)
             .D_Loc = cboATB_Loc.SelectedIndex + 1

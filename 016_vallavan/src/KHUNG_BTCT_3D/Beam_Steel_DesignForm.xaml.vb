@@ -67,9 +67,8 @@ Partial Public Class BeamSteelDesignForm
         Dim eNode_value As Integer = Math.Max(0, cboABB_ENode.SelectedIndex)      ' 0-based, index trùng trực tiếp
         Dim eType_value As Integer = cboABB_EType.SelectedIndex + 1  ' 1-based từ index 0-based
         Dim q_value As Integer = 1
-        ' If the parse fails, including when nothing is selected, TryParse sets q_value to 0, not
-        ' 1.
-        Integer.TryParse(cboABB_Quantity.SelectedItem?.ToString, q_value)
+        ' If the parse fails, including when nothing is selected, q_value falls back to 1.
+        If Not Integer.TryParse(cboABB_Quantity.SelectedItem?.ToString, q_value) Then q_value = 1
 
         Dim fi_dec As Decimal, as_dec As Decimal
 
@@ -172,7 +171,7 @@ Partial Public Class BeamSteelDesignForm
             .G_ENode = cboABB_ENode.SelectedIndex
             .H_EType = cboABB_EType.SelectedIndex + 1
             Dim q As Integer = 1
-            Integer.TryParse(cboABB_Quantity.SelectedItem?.ToString, q)
+            If Not Integer.TryParse(cboABB_Quantity.SelectedItem?.ToString, q) Then q = 1
             .C_Quantity = q
         End With
 
@@ -301,7 +300,7 @@ Partial Public Class BeamSteelDesignForm
             End With
         Next
         Dim q_value As Integer = 1
-        Integer.TryParse(cboMTB_Quantity.SelectedItem?.ToString, q_value)
+        If Not Integer.TryParse(cboMTB_Quantity.SelectedItem?.ToString, q_value) Then q_value = 1
 
         Dim fi_dec As Decimal
         Dim as_dec As Decimal
@@ -370,7 +369,7 @@ Partial Public Class BeamSteelDesignForm
         ' The old quantity is kept so the cascade runs only when the quantity really changed.
         Dim old_q As Integer = Bar_Main_Top_List(i).C_Quantity
         Dim new_q As Integer = 1
-        Integer.TryParse(cboMTB_Quantity.SelectedItem?.ToString, new_q)
+        If Not Integer.TryParse(cboMTB_Quantity.SelectedItem?.ToString, new_q) Then new_q = 1
 
         With Bar_Main_Top_List(i)
             .B_Fi = CInt(cboMTB_Fi.SelectedItem)
@@ -419,6 +418,7 @@ Partial Public Class BeamSteelDesignForm
         ' Clearing main top bars also clears every extra top bar on all layers, not only layer 1.
         Bar_Add_Top_Num = 0
         ReList_MTB_Bar()
+        ReList_ATB_Bar()
         Draw_Model_Canvas()
     End Sub
 
@@ -461,6 +461,7 @@ Partial Public Class BeamSteelDesignForm
                 End If
             End With
         Loop
+        ReList_ATB_Bar()
     End Sub
 
     Private Sub ReList_ATB_All()
