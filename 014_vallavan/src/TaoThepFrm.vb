@@ -259,7 +259,7 @@ Partial Public Class TaoThepFrm
             Catch
             End Try
 
-            Dim currentRow As Integer = If(CauKien.Theps.Count = 0, 0, CauKien.Theps.Count - 1)
+            Dim currentRow As Integer = If(CauKien.Theps.Count = 0, 0, CauKien.Theps.Count)
             If CauKien.ChiTietThep IsNot Nothing Then
                 'Them tại vị trí kế tiếp của Thep duoc Activated
                 currentRow = CauKien.Theps.IndexOf(CauKien.ChiTietThep) + 1
@@ -448,8 +448,8 @@ Partial Public Class TaoThepFrm
     End Sub
 
     Private Sub InsertIntoForm(ckInfos As List(Of CauKienInfor))
-        ' This is plain string order, so "10" comes before "2".
-        ckInfos = ckInfos.OrderBy(Function(x) x.TenCK).ToList
+        ' Integer names are padded to three digits, so "2" comes before "10".
+        ckInfos = ckInfos.OrderBy(Function(x) If(IsInteger(x.TenCK), CInt(x.TenCK).ToString("000"), x.TenCK)).ToList
         For Each ck In ckInfos
             ' Each member is made active so the bars added next attach to it. rename False keeps
             ' the SH values that were read.
@@ -494,7 +494,12 @@ Partial Public Class TaoThepFrm
             Dim namebd As String = ""
 
             If Not Jigs.JigTranslationWithoutBasePoint(objs, insputPoint, "", namebd, Chr(10) & "Xác định điểm đặt: ") _
-                   = PromptStatus.OK Then Exit Sub
+                   = PromptStatus.OK Then
+                For Each obj As DBObject In objs
+                    obj.Dispose()
+                Next
+                Exit Sub
+            End If
 
             Using tr = Curs.Start(Nothing)
                 Dim btr = TryCast(tr.GetObject(db.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
@@ -873,8 +878,7 @@ Partial Public Class TaoThepFrm
             Next
             tr.Commit()
         End Using
-        ' Integer names are padded to three digits so 2 sorts before 10. InsertIntoForm then
-        ' reorders the members by plain TenCK, so only the bar order set below survives.
+        ' Integer names are padded to three digits so 2 sorts before 10.
         info = info.OrderBy(Function(x)
                                 Return If(IsInteger(x.TenCK), CInt(x.TenCK).ToString("000"), x.TenCK)
                             End Function).ToList

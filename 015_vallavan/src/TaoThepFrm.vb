@@ -220,7 +220,7 @@ Public Class TaoThepFrm
         End Try
         ' Used only when no bar is selected. When one is selected, the new bar goes right after
         ' it.
-        Dim rowIndex As Integer = If(CauKien.Theps.Count = 0, 0, CauKien.Theps.Count - 1)
+        Dim rowIndex As Integer = If(CauKien.Theps.Count = 0, 0, CauKien.Theps.Count)
 
         If CauKien.ChiTietThep IsNot Nothing Then
             rowIndex = CauKien.Theps.IndexOf(CauKien.ChiTietThep) + 1
@@ -387,9 +387,8 @@ Public Class TaoThepFrm
         End If
     End Sub
     Private Sub InsertIntoForm(ckInfos As List(Of CauKienInfor))
-        ' Default string order, so "10" comes before "2". This replaces the natural member order
-        ' set by the caller.
-        ckInfos = ckInfos.OrderBy(Function(x) x.TenCK).ToList()
+        ' Natural order, so "2" comes before "10".
+        ckInfos = ckInfos.OrderBy(Function(x) x.TenCK, New NaturalStringComparer).ToList()
         For Each ck As CauKienInfor In ckInfos
             AddCK(ck, True)
             For Each steel As SteelInfor In ck.Steels
@@ -433,7 +432,12 @@ Public Class TaoThepFrm
         Dim input As String = ""
         ' The objects are built at the origin and dragged; ptF receives the picked point.
         Dim kq As ade.PromptStatus = Jigs.JigTranslationWithoutBasePoint(objsj, ptF, "", input, vbLf & "Xác định điểm đặt: ")
-        If kq <> ade.PromptStatus.OK Then Exit Sub
+        If kq <> ade.PromptStatus.OK Then
+            For Each obj As ads.DBObject In objsj
+                obj.Dispose()
+            Next
+            Exit Sub
+        End If
 
         Dim mat4d As adg.Matrix3d
         Using tr As cad.Transaction = Curs.Start(Nothing)

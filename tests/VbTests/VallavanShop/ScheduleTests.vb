@@ -36,4 +36,24 @@ Public Class ScheduleTests
         Assert.Equal("12", sla)
     End Sub
 
+    ' TKTHEP_SXCAD's "read the schedule" lists the members it reads (here 10 drawn above 2) in natural order.
+    <Fact>
+    Public Sub TKTHEP_lists_read_members_in_natural_order()
+        Def("B.BangDauCK", "line 0,0 1000,100", "attdef TenCK 10,10 25 ""x""", "attdef SoluongCK 500,10 25 ""1""")
+        Def("TH.1", "line 0,0 500,0", "attdef SH 0,10 25 ""1""", "attdef DAI 100,10 25 ""500""")
+        Draw("insert B.BangDauCK 0,0 TenCK=10 SoluongCK=1", "insert TH.1 1200,50 SH=1",
+             "insert B.BangDauCK 0,-500 TenCK=2 SoluongCK=1", "insert TH.1 1200,-450 SH=1")
+        Host.AddAnswers({"all"})
+        Dim names As List(Of String) = Nothing
+        Ui.OnShown(Of vallavan.TaoThepFrm)(
+            Sub(f)
+                Ui.Click(Ui.Ctl(f, "bReadTable"))
+                Dim cks = CType(GetType(vallavan.TaoThepFrm).GetField("CauKiens", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f), List(Of vallavan.ucChiTietCaukien))
+                names = cks.Select(Function(c) c.TenCK.Text).ToList()
+                f.Close()
+            End Sub)
+        Call New vallavan.TaoThepFrm().ShowDialog()
+        Assert.Equal({"2", "10"}, names)
+    End Sub
+
 End Class
