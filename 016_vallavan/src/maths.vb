@@ -60,7 +60,7 @@ Module Maths
         Dim numeric = New String(x.Skip(letters.Length).TakeWhile(
                            Function(n) Char.IsNumber(n)).Reverse().ToArray())
 
-        Dim numeric_Trailing_Zeros = New String(numeric.TakeWhile(Function(n) n.Equals("0"c)).ToArray())
+        Dim numeric_Trailing_Zeros = New String(numeric.Substring(0, numeric.Length - 1).TakeWhile(Function(n) n.Equals("0"c)).ToArray())
 
         Dim suffix = x.Substring(letters.Length + numeric.Length)
 

@@ -108,7 +108,7 @@ Module Maths
         reversed = New String(text.Reverse().ToArray)
         prefix = New String((From c In reversed Select c Take While Not Char.IsNumber(c)).ToArray)
         lead = New String((From c In reversed Skip prefix.Length Select c Take While Char.IsNumber(c)).Reverse().ToArray)
-        zeros = New String((From c In lead Select c Take While c.Equals("0"c)).ToArray)
+        zeros = New String((From c In lead.Substring(0, lead.Length - 1) Select c Take While c.Equals("0"c)).ToArray)
         suffix = reversed.Substring(prefix.Length + lead.Length)
         ' Throws if the digit run is too long for an Integer.
         number = Integer.Parse(lead)

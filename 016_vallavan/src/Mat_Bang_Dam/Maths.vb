@@ -142,7 +142,7 @@ Public Module Maths
         Dim _approach As IEnumerable(Of Char) = rev.Skip(_infix.Length) 'số
         Dim _number1 As String = New String(_approach.TakeWhile(Function(n) Char.IsNumber(n)).Reverse.ToArray)
         Dim num_temp_N1 As String = _number1
-        Dim pre As String = New String(num_temp_N1.TakeWhile(Function(n) n.Equals("0"c)).ToArray)
+        Dim pre As String = New String(num_temp_N1.Substring(0, num_temp_N1.Length - 1).TakeWhile(Function(n) n.Equals("0"c)).ToArray)
         ' This is everything before the digit run, still reversed, and it is copied back
         ' unchanged.
         Dim _hauto As String = rev.Substring(_infix.Length + _number1.Length)

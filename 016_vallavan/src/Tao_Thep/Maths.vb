@@ -63,7 +63,7 @@ Module Maths
         tmp = New String(text.Reverse.ToArray)
         Dim text1 As String = New String(tmp.TakeWhile(Function(n) Not Char.IsNumber(n)).ToArray())
         Dim text2 As String = New String(tmp.Skip(text1.Length).TakeWhile(Function(n) Char.IsNumber(n)).Reverse.ToArray)
-        Dim text2_1 As String = New String(text2.TakeWhile(Function(n) n.Equals("0"c)).ToArray())
+        Dim text2_1 As String = New String(text2.Substring(0, text2.Length - 1).TakeWhile(Function(n) n.Equals("0"c)).ToArray())
         Dim text3 As String = tmp.Substring(text1.Length + text2.Length)
 
         Dim Value As Integer = Integer.Parse(text2)
