@@ -637,6 +637,7 @@ Partial Public Class frmMainPFD
     Private Sub btn_XuatMatCat_Click(sender As Object, e As EventArgs) Handles btn_XuatMatCat.Click
         If lstCOL_col.Items.Count = 0 Then
             NorlazoLoi("Chưa có thông tin cột, Xem lại Tab 'Thông tin cột'")
+            Exit Sub
         End If
         Dim canhbao As New Active_main
         ' The licence is checked before any point is picked. On failure the licence dialog is
