@@ -23,7 +23,10 @@ Partial Public Class MongDonNew
         openFd.Multiselect = False
 
         ' Nếu file bị null thì thoát,ngược lại thì đọc dữ liệu
-        If openFd.ShowDialog <> DialogResult.OK Then Exit Sub
+        If openFd.ShowDialog <> DialogResult.OK Then
+            Me.Show()
+            Exit Sub
+        End If
         Dim savePath As String = openFd.FileName
 
         Dim DuLieu() As String
@@ -220,6 +223,7 @@ Partial Public Class MongDonNew
         Try
             ' A zero width or height throws here, and the Catch leaves g on the previous bitmap.
             Dim bm As Bitmap = New Bitmap(pic.Width, pic.Height)
+            If g IsNot Nothing Then g.Dispose()
             g = Graphics.FromImage(bm)
             g.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
             Dim A(7) As Point

@@ -72,6 +72,8 @@ Partial Public Class MongDonNew
 
             Next
             Me.Close()
+        Else
+            Me.Show()
         End If
     End Sub
 
@@ -227,6 +229,7 @@ Partial Public Class MongDonNew
             Dim bmp As New Bitmap(pic.Width, pic.Height)
             ' g is kept as a field so Velop and Drawdashdotline draw into this same bitmap
             ' afterward.
+            If g IsNot Nothing Then g.Dispose()
             g = Graphics.FromImage(bmp)
             g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
             Dim p(7) As Point
