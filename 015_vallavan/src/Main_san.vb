@@ -24,18 +24,20 @@ Public Class Main_san
         ' Limits are taken from the virtual screen so the form can be dragged across all monitors.
         Dim screenWidth As Integer = Windows.Forms.SystemInformation.VirtualScreen.Width
         Dim screenheight As Integer = Windows.Forms.SystemInformation.VirtualScreen.Height
+        Dim screenLeft As Integer = Windows.Forms.SystemInformation.VirtualScreen.Left
+        Dim screenTop As Integer = Windows.Forms.SystemInformation.VirtualScreen.Top
         If drag Then
             Dim dif As Point = Point.Subtract(Cursor.Position, New Size(dragCursor))
             Dim DRAW_LOAD_PLIDE_LOADts As Point = Point.Add(dragForm, New Size(dif))
             ' The new location is clamped so the whole form stays inside the virtual screen. For
-            ' example, width 1920 with a 545-wide form caps X at 1375.
-            If DRAW_LOAD_PLIDE_LOADts.X < 0 Then DRAW_LOAD_PLIDE_LOADts.X = 0
-            If DRAW_LOAD_PLIDE_LOADts.Y < 0 Then DRAW_LOAD_PLIDE_LOADts.Y = 0
-            If DRAW_LOAD_PLIDE_LOADts.X + Me.Width > screenWidth Then
-                DRAW_LOAD_PLIDE_LOADts.X = screenWidth - Me.Width
+            ' example, width 1920 starting at 0 with a 545-wide form caps X at 1375.
+            If DRAW_LOAD_PLIDE_LOADts.X < screenLeft Then DRAW_LOAD_PLIDE_LOADts.X = screenLeft
+            If DRAW_LOAD_PLIDE_LOADts.Y < screenTop Then DRAW_LOAD_PLIDE_LOADts.Y = screenTop
+            If DRAW_LOAD_PLIDE_LOADts.X + Me.Width > screenLeft + screenWidth Then
+                DRAW_LOAD_PLIDE_LOADts.X = screenLeft + screenWidth - Me.Width
             End If
-            If DRAW_LOAD_PLIDE_LOADts.Y + Me.Height > screenheight Then
-                DRAW_LOAD_PLIDE_LOADts.Y = screenheight - Me.Height
+            If DRAW_LOAD_PLIDE_LOADts.Y + Me.Height > screenTop + screenheight Then
+                DRAW_LOAD_PLIDE_LOADts.Y = screenTop + screenheight - Me.Height
             End If
             Me.Location = DRAW_LOAD_PLIDE_LOADts
         End If
@@ -105,7 +107,6 @@ Public Class Main_san
         Using EDs.DOC.LockDocument
             Call Khoi_Tao_sxcad()
             Tbls.InitContents()
-            Me.Hide()
             With txtTyLeBanVe
                 If Val(.Text) <= 0 Then
                     MsgBox("Giá trị nhập không hợp lệ!", MsgBoxStyle.Information, "Thông báo !")
@@ -130,6 +131,7 @@ Public Class Main_san
                     Return
                 End If
             End With
+            Me.Hide()
             If SYS_GET_OUT_SAN = False Then
                 Call Create_Dim_Style_SAN(SYS_Draw_Scale_SAN_SAN)
             End If
@@ -289,7 +291,7 @@ Public Class Main_san
             FileOpen(myfilenumber, ts, Microsoft.VisualBasic.OpenMode.Random, OpenAccess.Write, , Len(SYS_Work_Log))
             FilePut(myfilenumber, SYS_Work_Log, 1)
             FileClose(myfilenumber)
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
         End Try
         SYS_DynProp_KhoangRai = If(cbSYS_DynProp_KhoangRai.Checked, "ON", "OFF")
     End Sub
@@ -760,7 +762,6 @@ ketthuc:
         Using EDs.DOC.LockDocument
             Call Khoi_Tao_sxcad()
             Tbls.InitContents()
-            Me.Hide()
             With txtTyLeBanVe
                 If Val(.Text) <= 0 Then
                     MsgBox("Giá trị nhập không hợp lệ!", MsgBoxStyle.Information, "Thông báo !")
@@ -785,6 +786,7 @@ ketthuc:
                     Return
                 End If
             End With
+            Me.Hide()
             If SYS_GET_OUT_SAN = False Then
                 Call Create_Dim_Style_SAN(SYS_Draw_Scale_SAN_SAN)
             End If

@@ -98,6 +98,24 @@ Public Class SlabSteelTests
         Assert.Contains(Ents(Of BlockReference)(), Function(b) b.Layer = "LA.TC")
     End Sub
 
+    ' The slab bar window's draw button on a bar diameter of 0: the message is shown and the window stays open for the
+    ' fix, where it was hidden before the check.
+    <Fact>
+    Public Sub Slab_bar_window_stays_open_on_a_zero_bar_diameter()
+        SetUpDrawing()
+        CONFIG_Load()
+        Dim said As New List(Of String)
+        Using frm As New Main_san
+            frm.Show()
+            frm.txtTyLeBanVe.Text = "100"
+            frm.txtBar_Fi.Text = "0"
+            VbTests.Ui.Answer("OK", said)
+            VbTests.Ui.Click(frm.Button10)
+            Assert.True(frm.Visible)
+        End Using
+        Assert.Equal({"Giá trị nhập không hợp lệ!"}, said.ToArray())
+    End Sub
+
     ' STS_SXCAD: the picked bar's diameter, spacing and count open in the bar editor; OK rewrites the bar with the new spacing
     ' and labels it.
     <Fact>
