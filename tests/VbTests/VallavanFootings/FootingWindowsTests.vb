@@ -66,6 +66,32 @@ Public Class FootingWindowsTests
         Assert.Equal({"Số lượng thép Cx phải là số chẵn !"}, said)
         Assert.Empty(Ents(Of Entity)())
     End Sub
+    ' Editing the kept footing MD2 under the name of the kept MD1 is refused with a message: both keep
+    ' their names.
+    <Fact>
+    Public Sub VMD_edit_refuses_the_name_of_another_kept_footing()
+        Dim said As New List(Of String)
+        Dim names As String() = Nothing
+        Ui.OnShown(Of MongDonNew)(
+            Sub(f)
+                Dim list = CType(Ctl(f, "lib_list"), Windows.Forms.ListBox)
+                For Each name In {"MD1", "MD2"}
+                    FillFooting(f, "4")
+                    Fill(f, "txtName_md", name)
+                    CType(Ctl(f, "btn_add_file"), Windows.Forms.Button).PerformClick()
+                Next
+                list.SelectedIndex = 1
+                Fill(f, "txtName_md", "MD1")
+                Ui.Answer("OK", said)
+                CType(Ctl(f, "btn_edit_file"), Windows.Forms.Button).PerformClick()
+                names = list.Items.Cast(Of String)().ToArray()
+                f.Close()
+            End Sub)
+        Call New MongDonNew().Ve_Mong_Don()
+
+        Assert.Equal({"MD1", "MD2"}, names)
+        Assert.Equal({"Tên móng đã tồn tại."}, said)
+    End Sub
     ' An edge footing (offset in X and Y) stands on the picked point by its corner, its column in that
     ' corner, and its lean concrete keeps its 100 margin only on the two other sides.
     <Fact>
@@ -181,6 +207,34 @@ Public Class FootingWindowsTests
         Assert.Contains("1000,2650-2850,3150", khac)
     End Sub
 
+    ' Editing the kept double footing MOD2 under the name of the kept MOD1 is refused with a message:
+    ' both keep their names.
+    <Fact>
+    Public Sub MOD_edit_refuses_the_name_of_another_kept_footing()
+        Dim said As New List(Of String)
+        Dim names As String() = Nothing
+        Ui.OnShown(Of Main_mong_doi)(
+            Sub(f)
+                Dim list = CType(Ctl(f, "lib_list"), Windows.Forms.ListBox)
+                Ui.Answer("Yes")
+                CType(Ctl(f, "bt_delete_All_file"), Windows.Forms.Button).PerformClick()
+                For Each name In {"MOD1", "MOD2"}
+                    Fill(f, "txtName_md", name)
+                    CType(Ctl(f, "btn_Them"), Windows.Forms.Button).PerformClick()
+                Next
+                list.SelectedIndex = 1
+                Fill(f, "txtName_md", "MOD1")
+                Ui.Answer("OK", said)
+                CType(Ctl(f, "btn_edit_file"), Windows.Forms.Button).PerformClick()
+                names = list.Items.Cast(Of String)().ToArray()
+                f.Close()
+            End Sub)
+        Call New Main_mong_doi().Ve_mong_doi()
+
+        Assert.Equal({"MOD1", "MOD2"}, names)
+        Assert.Equal({"Tên móng đã tồn tại."}, said)
+    End Sub
+
     ' VMC_SXCAD: the pile cap window (frmMainPFD, with its default cap: the temporary project file
     ' of an earlier run removed) draws the cap's plan, its column and its piles at the picked point.
     <Fact>
@@ -198,6 +252,40 @@ Public Class FootingWindowsTests
         Assert.Equal({"4400,4400-5600,5600", "4890,4890-5110,5110"}, plan.OrderBy(Function(b) b))
         Assert.Equal(4, Ents(Of BlockReference)().Count())
         Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString = "ĐC-1")
+    End Sub
+
+    ' The pile cap window's section export in linear mode (HelpPFD.Draw_Main, as its export button calls
+    ' it past the licence check), for a cap with top bars and a column lapped at two levels: the top
+    ' bars' legs, the column starters' counts and the column tie are drawn as the bar schedule has them.
+    <Fact>
+    Public Sub PFD_linear_export_draws_the_bars_as_scheduled()
+        File.Delete(Path.Combine(Path.GetDirectoryName(GetType(frmMainPFD).Assembly.Location), "Data", "pfd.arx"))
+        Ui.OnShown(Of frmMainPFD)(
+            Sub(f)
+                molSYS_VAR2.Data_Rebar_Table.Rows(0)("is_have_top_bar") = True
+                molSYS_VAR2.Data_Column_Table.Rows(0)("is_single") = 0
+                molSYS_VAR2.TuyenTinh = True
+                HelpPFD.Draw_Main(0, 0)
+                f.Close()
+            End Sub)
+        Call New myCommand2().Ve_Mong_Coc()
+
+        Dim bars = Ents(Of Polyline)().Select(Function(p) New With {.P = p, .S = Tao_Thep.SteelInfor.ReadFrom(p)}).Where(Function(b) b.S IsNot Nothing).ToList()
+        Dim col = molSYS_VAR2.Data_Column_Table.Rows(0)
+        Dim h = CDbl(molSYS_VAR2.Data_Pilecap_Table.Rows(0)("h"))
+        Dim shxt = molSYS_VAR2.Data_Rebar_Table.Rows(0)("shxt").ToString()
+        Dim marked = Function(block As String, sh As Object) bars.Where(Function(b) b.S.Block = block AndAlso b.S.SH = sh.ToString()).ToList()
+        ' Top bar legs: h - 100 less a cover at each end, as scheduled.
+        Assert.NotEmpty(marked("TH.9", shxt))
+        Assert.All(marked("TH.9", shxt), Sub(b) Assert.Equal(h - 100 - 2 * CDbl(bv_thep_mong()), CDbl(b.S.L1)))
+        ' 2 x 2 bars: 4 around the column, half of them lapped low (sh1) and half high (sh2).
+        For Each sh In {col("sh1"), col("sh2")}
+            Assert.NotEmpty(marked("TH.6", sh))
+            Assert.All(marked("TH.6", sh), Sub(b) Assert.Equal(2.0, CDbl(b.S.SL1)))
+        Next
+        ' The ties span the column less one cover on each side.
+        Assert.NotEmpty(marked("TH.14", col("sh3")))
+        Assert.All(marked("TH.14", col("sh3")), Sub(b) Assert.Equal(CDbl(col("cx")) - 2 * CDbl(bv_thep()), b.P.GeometricExtents.MaxPoint.X - b.P.GeometricExtents.MinPoint.X, 3))
     End Sub
 
     ' The pile cap window hides for a beam's three picks and comes back after them, also when its cap

@@ -46,6 +46,14 @@ Public Class Frame3dTests
         Assert.Equal(2 * (1200.0 + 500) * 400, k.VanKhuon, 3)
     End Sub
 
+    ' Blocks of different shapes are never the same block, even with equal L1, L2 and H.
+    <Fact>
+    Public Sub Khoi3d_box_and_five_sided_block_of_equal_sizes_differ()
+        Dim box As New Khoi3d With {.LoaiKhoi = Khoi3dType.HinhHopChuNhat, .L1 = 1000, .L2 = 500, .H = 300}
+        Dim five As New Khoi3d With {.LoaiKhoi = Khoi3dType.Hinh5Canh, .L1 = 1000, .L2 = 500, .H = 300}
+        Assert.False(box.Eq(five))
+    End Sub
+
     ' VEKHOI_SXCAD: a six-sided footing outline goes to the picked point on LA.TC, carrying its shape
     ' (200 x 300, 400 high, corner cuts 10..40) for ReadFrom.
     <Fact>
@@ -155,6 +163,20 @@ Public Class Frame3dTests
         Assert.True(running.SapModel.PropFrame.Sections.ContainsKey(frames(0).Section))
     End Sub
 
+    ' MHE_VALLAVAN's load combinations: THB is the envelope of TH1..TH13, and THBCVN of CVN1..CVN4,
+    ' each taking the combinations themselves.
+    <Fact>
+    Public Sub Etabs_export_envelopes_the_combinations()
+        vallavan.ETABS.EtabsConnectionService.Dispose()
+        Dim running As New ETABSv1.ETABSObject()
+        running.ApplicationStart()
+        vallavan.ETABS.EtabsExportService.ExportLoadCombinations(New vallavan.ETABS.LoadCombinationConfig())
+        Dim combos = running.SapModel.RespCombo.Combos
+        Assert.Equal({1, 1}, {combos("THB").ComboType, combos("THBCVN").ComboType})
+        Assert.Equal(Enumerable.Range(1, 13).Select(Function(i) "TH" & i), combos("THB").Cases.Select(Function(c) c.Item2))
+        Assert.Equal({"CVN1", "CVN2", "CVN3", "CVN4"}, combos("THBCVN").Cases.Select(Function(c) c.Item2))
+    End Sub
+
     ' KHUNG3D_SXCAD, column plan of a story (after the drawing's setup, as the window does): the grid's
     ' X axes run up the drawing and its Y axes across, so the column on X2 (6000) / Y2 (4500) lands
     ' 4500 right and 6000 up from the origin, H wide and B high, tagged as a plan column.
@@ -176,6 +198,24 @@ Public Class Frame3dTests
         Assert.Equal(New Point3d(14700, 26150, 0), col.GeometricExtents.MaxPoint)
         Assert.Equal("C1", CStr(col.GetXDataForApplication(ColumnInfor.XName).AsArray()(1).Value))
         Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString.EndsWith("CỘT TẦNG T1"))
+    End Sub
+
+    ' The same plan with the base point at the world origin: the column on the first axes X1 / Y1
+    ' (both at 0) stands at the origin and is drawn like any other.
+    <Fact>
+    Public Sub Frame_column_plan_draws_the_column_on_the_first_axes_at_the_world_origin()
+        Dim grid As New KHUNG_BTCT_3D.GridSystem()
+        grid.AxesX.Add(New KHUNG_BTCT_3D.GridAxis With {.Id = "X1", .Name = "1"})
+        grid.AxesY.Add(New KHUNG_BTCT_3D.GridAxis With {.Id = "Y1", .Name = "A"})
+        grid.AxesZ.Add(New KHUNG_BTCT_3D.GridAxis With {.Id = "Z1", .Name = "T1", .StoryHeight = 3600})
+        Dim members As New KHUNG_BTCT_3D.MemberCollection()
+        members.Members.Add(New KHUNG_BTCT_3D.Member With {.Id = "C_Z1_X1_Y1", .Name = "C1", .Type = KHUNG_BTCT_3D.MemberType.Column,
+            .B = 300, .H = 400, .OffsetB1 = 150, .OffsetB1y = 200, .StoryId = "Z1", .AxisIdStart = "X1", .AxisIdEnd = "Y1"})
+        mdl_setup_sxcad.Khoi_Tao_sxcad()
+        KHUNG_BTCT_3D.ExportHelper.ExportColumnsOnly(grid, members, grid.AxesZ(0), Point3d.Origin, 100, Db(), drawDim:=False)
+        Dim col = Ents(Of Polyline)().Single(Function(pl) pl.GetXDataForApplication(ColumnInfor.XName) IsNot Nothing)
+        Assert.Equal(New Point3d(-200, -150, 0), col.GeometricExtents.MinPoint)
+        Assert.Equal(New Point3d(200, 150, 0), col.GeometricExtents.MaxPoint)
     End Sub
 
     ' The frame's pile caps go to the pile-cap program as its project file: what File_Open_Ex reads

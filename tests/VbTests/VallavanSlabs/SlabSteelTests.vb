@@ -98,6 +98,24 @@ Public Class SlabSteelTests
         Assert.Contains(Ents(Of BlockReference)(), Function(b) b.Layer = "LA.TC")
     End Sub
 
+    ' The slab bar window's draw button on a bar diameter of 0: the message is shown and the window stays open for the
+    ' fix, where it was hidden before the check.
+    <Fact>
+    Public Sub Slab_bar_window_stays_open_on_a_zero_bar_diameter()
+        SetUpDrawing()
+        CONFIG_Load()
+        Dim said As New List(Of String)
+        Using frm As New Main_san
+            frm.Show()
+            frm.txtTyLeBanVe.Text = "100"
+            frm.txtBar_Fi.Text = "0"
+            VbTests.Ui.Answer("OK", said)
+            VbTests.Ui.Click(frm.Button10)
+            Assert.True(frm.Visible)
+        End Using
+        Assert.Equal({"Giá trị nhập không hợp lệ!"}, said.ToArray())
+    End Sub
+
     ' STS_SXCAD: the picked bar's diameter, spacing and count open in the bar editor; OK rewrites the bar with the new spacing
     ' and labels it.
     <Fact>
@@ -120,7 +138,8 @@ Public Class SlabSteelTests
     End Sub
 
     ' CDS_SXCAD: the settings window saves the slab settings (Data\csd1.arx beside the plug-in), which CONFIG_Load gives the
-    ' slab commands; a text height of 0 is refused with a message and saves nothing. The file and settings are put back.
+    ' slab commands; a text height of 0 is refused with a message and saves nothing, and so is a bar spacing that
+    ' rounds to 0. The file and settings are put back.
     <Fact>
     Public Sub CDS_saves_the_slab_settings_and_refuses_a_zero_text_height()
         Dim file = Path.Combine(Path.GetDirectoryName(GetType(myCommandsan).Assembly.Location), "Data", "csd1.arx")
@@ -140,6 +159,18 @@ Public Class SlabSteelTests
             Dim said As New List(Of String)
             Using frm As New frmConfig
                 frm.txtTextHeight.Text = "0" : frm.txtKhoang_Cach_Thep_Cau_Tao.Text = "100"
+                VbTests.Ui.Answer("OK", said)
+                VbTests.Ui.Click(frm.butOK)
+            End Using
+            Assert.Single(said)
+            CONFIG_Load()
+            Assert.Equal(250, SYS_Config_SAN.E_Khoang_cach_thep_cau_tao)
+
+            ' A bar spacing of 0.4 rounds to 0 when stored, so it is refused like 0.
+            said.Clear()
+            Using frm As New frmConfig
+                frm.txtTextHeight.Text = "3" : frm.txtASymbol.Text = "a" : frm.txtChieuDaiNoi.Text = "40"
+                frm.txtAo.Text = "20" : frm.txtKhoang_Cach_Thep_Cau_Tao.Text = "0.4"
                 VbTests.Ui.Answer("OK", said)
                 VbTests.Ui.Click(frm.butOK)
             End Using

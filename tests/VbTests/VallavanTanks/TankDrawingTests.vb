@@ -92,6 +92,25 @@ Public Class TankDrawingTests
         Assert.Equal(New Point3d(1400, 100, 0), labels(0).Position)
     End Sub
 
+    ' THONGKELANHTO_SXCAD on a lintel at level 3000 (a whole metre) marks the section "+3.000", where the mark
+    ' read "+300" (the quotient with two zeros added).
+    <Fact>
+    Public Sub Lintel_schedule_marks_a_whole_metre_level_in_metres()
+        With sys_MelroNia
+            .NgamTuong_LT = 200 : .B1_LT = 220 : .H1_LT = 200 : .CDo_LT = 3000 : .SL1_LT = 4 : .Loai_LT = 1
+            .Fi1_LT = 12 : .Fi2_LT = 6 : .A2_LT = 200 : .Fi3_LT = 6 : .A3_LT = 200 : .Fi4_LT = 6 : .A4_LT = 200
+            .TyLeMatCat = 20 : .TyLeMatBang = 100
+        End With
+        Host.AddAnswers({"0,0", "3000,0", "all", "0,-5000"})
+        Using f As New Frm_Linto
+            f.VE_GHI_Xdata()
+            f.XuatMongThongKe1()
+        End Using
+        Dim texts = Ents(Of DBText)().Select(Function(t) t.TextString).ToList()
+        Assert.Contains("+3.000", texts)
+        Assert.DoesNotContain("+300", texts)
+    End Sub
+
     ' SXCAD_WREC with the palette's wall type (T1, 200 x 3000): the picked rectangle becomes the
     ' wall's axis, joining the middles of its short sides, and its short side the thickness,
     ' stored on the axis for the wall counts to read.
@@ -131,6 +150,33 @@ Public Class TankDrawingTests
             Assert.Contains("T1: 2.0*5*3 = 30", rows)
             Assert.Equal(3.0, f.DKL(80).KhoiLuong, 6)
             Assert.StartsWith("Tổng giá trị phần tường", f.txt_tong_gia_tri_cong_trinh.Text)
+        End Using
+    End Sub
+
+    ' A wall T1 in two pieces of 5 x 3 m, 0.2 thick, with a door of 0.9 x 2.1 m: the door comes off
+    ' the masonry once, 6 - 2.1 x 0.9 x 0.2 = 5.622 m3, and off the plaster once, 60 - 2 x 2.1 x 0.9
+    ' = 56.22 m2.
+    <Fact>
+    Public Sub Wall_quantities_take_a_door_off_a_two_piece_wall_once()
+        Dim wall As New Mat_Bang_Dam.ItemSegment With {.Name = "T1", .B = 200, .L = 10000}
+        For Each x0 In {0, 5000}
+            Dim pl As New Polyline()
+            pl.AddVertexAt(0, New Point2d(x0, 0), 0, 0, 0) : pl.AddVertexAt(1, New Point2d(x0 + 5000, 0), 0, 0, 0)
+            pl.AddVertexAt(2, New Point2d(x0 + 5000, 3000), 0, 0, 0) : pl.AddVertexAt(3, New Point2d(x0, 3000), 0, 0, 0)
+            pl.Closed = True
+            wall.Items.Add(New Mat_Bang_Dam.ItemSegment With {.Name = "T1", .ItemSegmentType = Mat_Bang_Dam.ItemSegmentType.Wall, .T = 0.2, .Rectangle = New Mat_Bang_Dam.Rectangle(pl)})
+        Next
+        Dim dp As New Polyline()
+        dp.AddVertexAt(0, New Point2d(1000, 0), 0, 0, 0) : dp.AddVertexAt(1, New Point2d(1900, 0), 0, 0, 0)
+        dp.AddVertexAt(2, New Point2d(1900, 2100), 0, 0, 0) : dp.AddVertexAt(3, New Point2d(1000, 2100), 0, 0, 0)
+        dp.Closed = True
+        wall.Items.Add(New Mat_Bang_Dam.ItemSegment With {.Name = "D1", .ItemSegmentType = Mat_Bang_Dam.ItemSegmentType.Door, .T = 200, .Rectangle = New Mat_Bang_Dam.Rectangle(dp)})
+        Dim fl As New Mat_Bang_Dam.FloorSumary
+        fl.Walls.Add(wall)
+        Using f As New frm_Tuong_Khoi_Luong
+            f.Lay_khoi_luong_MB(fl)
+            Assert.Equal(5.622, f.DKL(80).KhoiLuong, 6)
+            Assert.Equal(56.22, f.DKL(81).KhoiLuong, 6)
         End Using
     End Sub
 
