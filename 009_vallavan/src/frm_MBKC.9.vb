@@ -257,7 +257,8 @@ Partial Public Class frm_MBKC
                                 ' using the current culture, so the decimal separator can differ
                                 ' between machines.
                                 Dim str As String = PS & "^" & PL_TRONG & "^" & PL_DAI & "^" & PHIMEP & "^" & SLPLMx & "^" & DaiPLTrongX & "^" & DaiPLDaiX & "^" & DaiPhimepX & "^" & SLPLMy & "^" & DaiPLTrongY & "^" & DaiPLDaiY & "^" & DaiPhimepY & "^" & TlThepPl & "^" & TlThepBtkc & "^" & VLx & "^" & VLy
-                                ' Every pass calls this again with the same point pt.
+                                ' Only the first pass (i, j and k all 0) writes this at pt, and so
+                                ' the quantity polyline below.
                                 If i = 0 AndAlso j = 0 AndAlso k = 0 Then Add_Line_Xdata_MAT_BANG_KET_CAU(0, 0, 1, 0, str, pt.X, pt.Y)
 
                                 ' Lengths are divided by 1000 before the call, so 30300 becomes

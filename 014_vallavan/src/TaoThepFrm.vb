@@ -811,7 +811,6 @@ Partial Public Class TaoThepFrm
         If Not sr.Status = PromptStatus.OK Then Exit Sub
 
         Dim info As New List(Of CauKienInfor)
-        Dim allSteel As New List(Of SteelInfor)
 
         Dim db = doc.Database
         Using tr = db.TransactionManager.StartTransaction()
@@ -833,8 +832,6 @@ Partial Public Class TaoThepFrm
                 If st.CauKien Is Nothing OrElse st.CauKien = "" Then st.CauKien = "Khong biet ten"
 
                 Dim lo = info.FirstOrDefault(Function(x) x.TenCK = st.CauKien)
-
-                allSteel.Add(st)
 
                 If lo Is Nothing Then
                     lo = New CauKienInfor With {

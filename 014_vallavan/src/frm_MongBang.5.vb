@@ -50,7 +50,6 @@ Partial Public Class frm_MongBang
                             ByVal KhoangCachX As Integer)
         ' A failing statement raises an error, so the transaction is disposed without reaching
         ' Commit.
-        On Error GoTo 0
         Using adTrans As Transaction = acCurDb.TransactionManager.StartTransaction()
             Dim acBT As BlockTable
             acBT = adTrans.GetObject(acCurDb.BlockTableId, _
@@ -170,7 +169,6 @@ Partial Public Class frm_MongBang
                                    ByVal KhoangCachY As Integer,
                                    ByVal SoLuongX As Integer,
                                    ByVal KhoangCachX As Integer)
-        On Error GoTo 0
         Using adTrans As Transaction = acCurDb.TransactionManager.StartTransaction()
             Dim acBT As BlockTable
             acBT = adTrans.GetObject(acCurDb.BlockTableId, _

@@ -20,7 +20,6 @@ Module mdl_thang_thep_bim
         ' Draws an open six-vertex bar shape and attaches its data. Any exception, including one
         ' from a missing active document, is passed on to the caller. The transaction is then
         ' disposed without Commit, so neither the polyline nor its data is kept.
-        Try
             Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
             Dim db As Database = doc.Database
             Using trans As Transaction = db.TransactionManager.StartTransaction()
@@ -74,15 +73,11 @@ Module mdl_thang_thep_bim
                 ' its data.
                 trans.Commit()
             End Using
-        Catch ex As System.Exception
-            Throw
-        End Try
 
     End Sub
     '*****************▼day thep 5 canh hinh vuong******************
     Sub AddPL5_2_bim(ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer, ByVal x3 As Integer, ByVal y3 As Integer, ByVal x4 As Integer, ByVal y4 As Integer, ByVal x5 As Integer, ByVal y5 As Integer, ByVal lays As String, ByVal x0 As Integer, ByVal y0 As Integer, ByVal TEN_CK As String, ByVal LOAI_BIM As String, ByVal SO_HIEU As String, ByVal DUONG_KINH As Integer, ByVal SOLUONG_CK As Integer, ByVal SOLUONG As Integer, ByVal L1 As Integer, ByVal L2 As Integer)
         ' Same steps as AddPL6_4_bim with five vertices. Failures reach the caller the same way.
-        Try
             Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
             Dim db As Database = doc.Database
             Using trans As Transaction = db.TransactionManager.StartTransaction()
@@ -122,15 +117,11 @@ Module mdl_thang_thep_bim
                 End With
                 trans.Commit()
             End Using
-        Catch ex As System.Exception
-            Throw
-        End Try
     End Sub
     '*****************▼day thep 7 canh hinh vuong******************
     Sub AddPL7_4_bim(ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer, ByVal x3 As Integer, ByVal y3 As Integer, ByVal x4 As Integer, ByVal y4 As Integer, ByVal x5 As Integer, ByVal y5 As Integer, ByVal x6 As Integer, ByVal y6 As Integer, ByVal x7 As Integer, ByVal y7 As Integer, ByVal lays As String, ByVal x0 As Integer, ByVal y0 As Integer, ByVal TEN_CK As String, ByVal LOAI_BIM As String, ByVal SO_HIEU As String, ByVal DUONG_KINH As Integer, ByVal SOLUONG_CK As Integer, ByVal SOLUONG As Integer, ByVal L1 As Integer, ByVal L2 As Integer, ByVal L3 As Integer, ByVal L4 As Integer)
         ' Same steps as AddPL6_4_bim with seven vertices and four segment lengths. Failures
         ' reach the caller the same way.
-        Try
             Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
             Dim db As Database = doc.Database
             Using trans As Transaction = db.TransactionManager.StartTransaction()
@@ -174,15 +165,11 @@ Module mdl_thang_thep_bim
                 End With
                 trans.Commit()
             End Using
-        Catch ex As System.Exception
-            Throw
-        End Try
     End Sub
     '*****************▼day thep 4 canh hinh vuong******************
     Sub AddPL4_bim(ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer, ByVal x3 As Integer, ByVal y3 As Integer, ByVal x4 As Integer, ByVal y4 As Integer, ByVal lays As String, ByVal x0 As Integer, ByVal y0 As Integer, ByVal TEN_CK As String, ByVal LOAI_BIM As String, ByVal SO_HIEU As String, ByVal DUONG_KINH As Integer, ByVal SOLUONG_CK As Integer, ByVal SOLUONG As Integer, ByVal L1 As Integer, ByVal L2 As Integer, ByVal L3 As Integer)
         ' Same steps as AddPL6_4_bim with four vertices and three segment lengths. Failures
         ' reach the caller the same way.
-        Try
             Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
             Dim db As Database = doc.Database
             Using trans As Transaction = db.TransactionManager.StartTransaction()
@@ -222,15 +209,11 @@ Module mdl_thang_thep_bim
                 End With
                 trans.Commit()
             End Using
-        Catch ex As System.Exception
-            Throw
-        End Try
     End Sub
     '*****************▼day thep 2 canh hinh vuong******************
     Sub AddPL2_bim(ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer, ByVal lays As String, ByVal x0 As Integer, ByVal y0 As Integer, ByVal TEN_CK As String, ByVal LOAI_BIM As String, ByVal SO_HIEU As String, ByVal DUONG_KINH As Integer, ByVal SOLUONG_CK As Integer, ByVal SOLUONG As Integer, ByVal L2 As Integer)
         ' Draws a straight two-vertex bar. Only L2 is stored, and it alone is the raw length.
         ' Failures reach the caller the same way as in the other bar shapes.
-        Try
             Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
             Dim db As Database = doc.Database
             Using trans As Transaction = db.TransactionManager.StartTransaction()
@@ -267,16 +250,12 @@ Module mdl_thang_thep_bim
                 End With
                 trans.Commit()
             End Using
-        Catch ex As System.Exception
-            Throw
-        End Try
     End Sub
 
     '*****************▼day thep 2 canh hinh vuong******************
     Sub AddPL2_4_bim(ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer, ByVal x3 As Integer, ByVal y3 As Integer, ByVal x4 As Integer, ByVal y4 As Integer, ByVal lays As String, ByVal x0 As Integer, ByVal y0 As Integer, ByVal TEN_CK As String, ByVal LOAI_BIM As String, ByVal SO_HIEU As String, ByVal DUONG_KINH As Integer, ByVal SOLUONG_CK As Integer, ByVal SOLUONG As Integer, ByVal L2 As Integer)
         ' Four vertices are drawn, but only L2 is stored and used as the raw length. Failures
         ' reach the caller the same way as in the other bar shapes.
-        Try
             Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
             Dim db As Database = doc.Database
             Using trans As Transaction = db.TransactionManager.StartTransaction()
@@ -314,9 +293,6 @@ Module mdl_thang_thep_bim
                 End With
                 trans.Commit()
             End Using
-        Catch ex As System.Exception
-            Throw
-        End Try
     End Sub
     '*****************▼day dai bim******************
     Sub Dai_bim(ByVal x1 As Integer, ByVal y1 As Integer, ByVal x3 As Integer, ByVal y3 As Integer, ByVal lays As String, ByVal daypoly As Integer, ByVal Lopbv As Double, ByVal x0 As Integer, ByVal y0 As Integer, ByVal TEN_CK As String, ByVal LOAI_BIM As String, ByVal SO_HIEU As String, ByVal DUONG_KINH As Integer, ByVal SOLUONG_CK As Integer, ByVal SOLUONG As Integer, ByVal L1 As Integer, ByVal L2 As Integer, ByVal M As Integer)

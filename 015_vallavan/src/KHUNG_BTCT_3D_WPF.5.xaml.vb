@@ -192,11 +192,10 @@ Partial Public Class KHUNG_BTCT_3D_WPF
                         End If
 
                         ' Tính vị trí trên CAD
-                        ' Grid columns whose X or Y axis id is not found in the grid are skipped.
-                        If Not col.UseAbsolutePos AndAlso
-                            (Not _grid.AxesX.Any(Function(ax) ax.Id = col.AxisIdEnd) OrElse
-                             Not _grid.AxesY.Any(Function(ax) ax.Id = col.AxisIdStart)) Then Continue For ' Bỏ qua nếu không có trục giao
-                        Dim pos = GetFoundationPos(col, _grid, origin)
+                        Dim found = GetFoundationPos(col, _grid, origin)
+                        ' Nothing means the grid has no X or Y axis with the column's id.
+                        If Not found.HasValue Then Continue For ' Bỏ qua nếu không có trục giao
+                        Dim pos = found.Value
 
                         ' Tên hiển thị: dùng _pilecapListForm nếu có, không thì fallback theo key
                         ' OBL: dùng sequential naming thay vì key
@@ -244,7 +243,7 @@ Partial Public Class KHUNG_BTCT_3D_WPF
     ' ─────────────────────────────────────────────────────────────────
     ' Helper: calculate foundation center position in AutoCAD coordinates
     ' ─────────────────────────────────────────────────────────────────
-    Private Shared Function GetFoundationPos(mem As Member, grid As GridSystem, origin As Point3d) As Point3d
+    Private Shared Function GetFoundationPos(mem As Member, grid As GridSystem, origin As Point3d) As Point3d?
         If mem.UseAbsolutePos Then
             ' Free-placed members use the oblique transform whenever the grid has any grid lines.
             Return If(grid.GridLines.Count > 0,
@@ -256,7 +255,7 @@ Partial Public Class KHUNG_BTCT_3D_WPF
         Dim yAxis = grid.AxesY.FirstOrDefault(Function(ax) ax.Id = mem.AxisIdStart)
 
         If xAxis Is Nothing OrElse yAxis Is Nothing Then
-            Return Point3d.Origin
+            Return Nothing
         End If
 
         ' AxisIdEnd is looked up among the X axes and AxisIdStart among the Y axes. The Y-axis

@@ -336,8 +336,8 @@ Public Class frmConfig_san
 
     ''' <summary>
     ''' OK copies every box into its SYS_ global, saves the config file, writes the stirrup-note and
-    ''' option choices under REGEDIT_MD, then closes. Every numeric box must hold numeric text here.
-    ''' The boxes are checked first, and on empty or non-numeric text nothing is assigned or saved.
+    ''' option choices under REGEDIT_MD, then closes. The boxes are checked first, and on empty or
+    ''' non-numeric text nothing is assigned or saved.
     ''' </summary>
     Private Sub butOK_Click(sender As Object, e As EventArgs) Handles butOK.Click
         For Each t As TextBox In {txtLov_top, txtLov_Bottom, txtLoc_top, txtLoc_bottom, txtLod_top, txtLod_bottom, txtLo_Add, txtTypical_Conke_Fi, txtTypical_Conke_A, txtTypical_Bar_Top_Fi, txtTypical_Bar_Top_Len, txtTypical_Bar_Mid_Fi, txtTypical_Bar_Mid_A, txtTypical_Bar_Mid_Len, txtTypical_Bar_Mid_Stirrup_Fi, txtTypical_Bar_Mid_Stirrup_A, txtTypical_STI_Sub_Fi, txtTypical_STI_Sub_A, txtTypical_Bar_Bottom_Div, txtTypical_Bar_Div_Top_1, txtTypical_Bar_Div_Top_2, txtTypical_Bar_Div_Top_3, txtTypical_HoopL, txtTK_Chieu_dai_noi_chong, txtMISC_Draw_Scale, txtMISC_Ao, txtTypical_Bar_Mid_H}

@@ -143,9 +143,7 @@ Public Class Cmd_SF
         ' Xác định tên thuộc tính field theo loại đối tượng
         Dim fieldName As String = Nothing
         ' The property name given to GetField is the same for all supported text types.
-        If TypeOf ent Is DBText OrElse TypeOf ent Is AttributeReference Then
-            fieldName = "TEXT"
-        ElseIf TypeOf ent Is MText Then
+        If TypeOf ent Is DBText OrElse TypeOf ent Is AttributeReference OrElse TypeOf ent Is MText Then
             fieldName = "TEXT"
         End If
 

@@ -217,7 +217,7 @@ Module HelpPFD
                 .D_Fi = fm
                 ' Math.Round rounds halves to even. Example: h = 1200, no basement floor and am =
                 ' 300 give round(1100 / 300) - 1 = 4 - 1 = 3 layers. When h - 100 -
-                ' basement_floor_thick is below 1.5 * am, the count is 0 or less.
+                ' basement_floor_thick is below 1.5 * am, the count is 0 or less and no entry is added.
                 ' Draw_Section_Rebar_Mid_Ex computes the same count and must stay in step.
                 .E_SL = Math.Round((h - 100 - basement_floor_thick) / am) - 1
                 .F_L1 = lx - vunglap

@@ -145,9 +145,8 @@ Module AutoSF
         Dim result As New List(Of ObjectId)
         Dim propName As String = Nothing
         If TypeOf ent Is DBText OrElse
-       TypeOf ent Is AttributeReference Then
-            propName = "TEXT"
-        ElseIf TypeOf ent Is MText Then
+       TypeOf ent Is AttributeReference OrElse
+       TypeOf ent Is MText Then
             propName = "TEXT"
         End If
         If propName Is Nothing Then Return result

@@ -20,7 +20,6 @@ Module mdl_thang_thep_bim
         'L1 là đoạn thẳng đứng thứ nhất
         'L2 là đoạn nghiêng
         'L3 là đoạn thẳng đứng thứ 2
-        Try
             Dim doc_0 As Document = Core.Application.DocumentManager.MdiActiveDocument
             Dim db_0 As Database = doc_0.Database
             ' Change Poly from Closed to Open:
@@ -78,9 +77,6 @@ Module mdl_thang_thep_bim
 
                 trans_0.Commit()
             End Using
-        Catch ex As Exception
-            Throw
-        End Try
     End Sub
     ''' <summary>
     ''' Draws a five-vertex open bar whose length counts only L1 and L2. Failures are passed on as
@@ -89,7 +85,6 @@ Module mdl_thang_thep_bim
     Public Sub AddPL5_2_bim(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double, ByVal x3 As Double, ByVal y3 As Double, ByVal x4 As Double, ByVal y4 As Double, ByVal x5 As Double, ByVal y5 As Double, ByVal lays As String, ByVal x0 As Double, ByVal y0 As Double, TEN_CK As String, LOAI_BIM As String, SO_HIEU As String, DUONG_KINH As Double, SOLUONG_CK As Double, SOLUONG As Double, L1 As Double, L2 As Double)
         'L1 là đoạn thẳng đứng thứ nhất
         'L2 là đoạn nghiêng
-        Try
             Dim doc_0 As Document = Core.Application.DocumentManager.MdiActiveDocument
             Dim db_0 As Database = doc_0.Database
             ' Change Poly from Closed to Open:
@@ -134,9 +129,6 @@ Module mdl_thang_thep_bim
 
                 trans_0.Commit()
             End Using
-        Catch ex As Exception
-            Throw
-        End Try
     End Sub
     ''' <summary>
     ''' Draws a seven-vertex open bar whose DAI is L1 + L2 + L3 + L4 before adjustment. Failures are
@@ -148,7 +140,6 @@ Module mdl_thang_thep_bim
 
         'L3 là đoạn thẳng đứng thứ 2
         'L4 là doạn mũ
-        Try
             Dim doc_0 As Document = Core.Application.DocumentManager.MdiActiveDocument
             Dim db_0 As Database = doc_0.Database
             ' Change Poly from Closed to Open:
@@ -196,9 +187,6 @@ Module mdl_thang_thep_bim
 
                 trans_0.Commit()
             End Using
-        Catch ex As Exception
-            Throw
-        End Try
     End Sub
     ''' <summary>
     ''' Draws a four-vertex open bar with the same L1 + L2 + L3 length as AddPL6_4_bim. Only the
@@ -208,7 +196,6 @@ Module mdl_thang_thep_bim
         'L1 là đoạn thẳng đứng thứ nhất
         'L2 là đoạn nghiêng
         'L3 là đoạn thẳng đứng thứ 2
-        Try
             Dim doc_0 As Document = Core.Application.DocumentManager.MdiActiveDocument
             Dim db_0 As Database = doc_0.Database
             ' Change Poly from Closed to Open:
@@ -253,9 +240,6 @@ Module mdl_thang_thep_bim
 
                 trans_0.Commit()
             End Using
-        Catch ex As Exception
-            Throw
-        End Try
     End Sub
     ''' <summary>
     ''' Draws a two-vertex straight bar whose length is L2 alone.
@@ -263,7 +247,6 @@ Module mdl_thang_thep_bim
     Public Sub AddPL2_bim(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double, ByVal lays As String, ByVal x0 As Double, ByVal y0 As Double, TEN_CK As String, LOAI_BIM As String, SO_HIEU As String, DUONG_KINH As Double, SOLUONG_CK As Double, SOLUONG As Double, L2 As Double)
         'L2 là đoạn nghiêng
 
-        Try
             Dim doc_0 As Document = Core.Application.DocumentManager.MdiActiveDocument
             Dim db_0 As Database = doc_0.Database
 
@@ -305,9 +288,6 @@ Module mdl_thang_thep_bim
 
                 trans_0.Commit()
             End Using
-        Catch ex As Exception
-            Throw
-        End Try
     End Sub
     ''' <summary>
     ''' Four vertices are drawn, but only L2 enters DAI, whatever the drawn segments measure.
@@ -315,7 +295,6 @@ Module mdl_thang_thep_bim
     Public Sub AddPL2_4_bim(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double, ByVal x3 As Double, ByVal y3 As Double, ByVal x4 As Double, ByVal y4 As Double, ByVal lays As String, ByVal x0 As Double, ByVal y0 As Double, TEN_CK As String, LOAI_BIM As String, SO_HIEU As String, DUONG_KINH As Double, SOLUONG_CK As Double, SOLUONG As Double, L2 As Double)
         'L2 là đoạn nghiêng
 
-        Try
             Dim doc_0 As Document = Core.Application.DocumentManager.MdiActiveDocument
             Dim db_0 As Database = doc_0.Database
 
@@ -359,9 +338,6 @@ Module mdl_thang_thep_bim
 
                 trans_0.Commit()
             End Using
-        Catch ex As Exception
-            Throw
-        End Try
     End Sub
     ''' <summary>
     ''' Draws a closed stirrup inside the rectangle (x1, y1)-(x3, y3), with straight legs inset by

@@ -972,14 +972,10 @@ Module molDraw_ORG
         ' The steps below add a sign and pad to exactly three decimals. Worked: 2.5 becomes
         ' "+2.5", then "+2.500". 3 becomes "+3", then "+3.000". -1.25 becomes "-1.250".
         If EL >= 0 Then
-            If EL >= 1 Then
+            If Microsoft.VisualBasic.Left(__Text, 1) = "." Then
+                __Text = "+0" & __Text
+            ElseIf EL > 0 Then
                 __Text = "+" & __Text
-            Else
-                If Microsoft.VisualBasic.Left(__Text, 1) = "." Then
-                    __Text = "+0" & __Text
-                ElseIf EL > 0 Then
-                    __Text = "+" & __Text
-                End If
             End If
             ' Each check looks at where the "." sits counting from the right. One digit after it
             ' gets "00" and two digits get "0". No "." among the last four characters means a

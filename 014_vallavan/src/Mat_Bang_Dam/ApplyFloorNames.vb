@@ -16,7 +16,6 @@ Module ApplyFloorNames
         Dim ids = EDs.Select(acCurEd)
         ' On an empty selection, Floorsum keeps its previous Boundaries and LTS.
         If ids.Count = 0 Then Exit Sub
-        Dim objs As New DBObjectCollection
         Floorsum.Boundaries = New List(Of Curve)
         Dim bcids = New List(Of ObjectId)
         Floorsum.LTS = New List(Of Rectangle)
@@ -40,13 +39,7 @@ Module ApplyFloorNames
                         ' ends.
                         Floorsum.LTS.Add(New Rectangle(TryCast(ent.Clone, Curve)))
                     End If
-                    If ent.GetXDataForApplication("MIVELIA.MBD.BEA") IsNot Nothing Then Continue For 'Bỏ qua các kích thước đã gán (BEA=Bang Em Am -XDATA-)
-                    objs.Add(ent.Clone)
                 Next
-                For Each o As DBObject In objs
-                    o.Dispose()
-                Next
-                objs.Dispose()
                 ''''''''''CHƠI ĐƯỜNG BIÊN
                 CheckOverrides.CheckOverride(bcids, False, True, True)
                 For Each bmid In bcids

@@ -102,14 +102,8 @@ Module BeamInforExtensions
         IdResult = curSpace.AppendEntity(pl)
         tr.AddNewlyCreatedDBObject(pl, True)
 
-        Dim hat = New Hatch()
+        Dim hat = AddHatchs.NewHatch(pl.ObjectId, tr, curSpace)
         hat.SetLayer("LA.KHAC")
-        curSpace.AppendEntity(hat)
-        tr.AddNewlyCreatedDBObject(hat, True)
-        hat.SetHatchPattern(HatchPatternType.PreDefined, "SOLID")
-        hat.Associative = True
-        hat.AppendLoop(HatchLoopTypes.Outermost, New ObjectIdCollection(New ObjectId() {pl.ObjectId}))
-        hat.EvaluateHatch(True)
         hat.AddXdata("MIVELIA.MBD.HAT", pl.ObjectId)
         ids.Add(hat.ObjectId)
       Next

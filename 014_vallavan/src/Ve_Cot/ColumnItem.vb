@@ -48,6 +48,7 @@ Public Class ColumnItem
         SYS_Current_Column_ID = Column_ID
         ' Column IDs start at 1 while list indexes start at 0.
         FRMS.frmMain.lstColumn.SelectedIndex = Column_ID - 1
+        If tbMain.ContextMenuStrip IsNot Nothing Then tbMain.ContextMenuStrip.Dispose()
         If e.Button = Windows.Forms.MouseButtons.Right Then
             Dim contMenu = New ContextMenuStrip
             Dim bNewPlan = New ToolStripMenuItem("Dự án mới")
@@ -87,13 +88,11 @@ Public Class ColumnItem
 
                 End If
             End If
-            If tbMain.ContextMenuStrip IsNot Nothing Then tbMain.ContextMenuStrip.Dispose()
             tbMain.ContextMenuStrip = contMenu
             tbMain.BackColor = SystemColors.Highlight
 
         Else
             ' Clearing the menu keeps a stale right-click menu from opening after a left click.
-            If tbMain.ContextMenuStrip IsNot Nothing Then tbMain.ContextMenuStrip.Dispose()
             tbMain.ContextMenuStrip = Nothing
 
             FRMS.frmMain.ShowColumnDetail()

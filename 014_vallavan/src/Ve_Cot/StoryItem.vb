@@ -73,6 +73,7 @@ Public Class StoryItem
         ' Set before any menu is built, because the menu handlers read this global rather than
         ' Story_ID.
         SYS_Current_GStory_ID = Story_ID
+        If tbMain.ContextMenuStrip IsNot Nothing Then tbMain.ContextMenuStrip.Dispose()
 
         If e.Button = Windows.Forms.MouseButtons.Right Then
             ' The menu is rebuilt on every right press, so its items follow the current story
@@ -99,11 +100,9 @@ Public Class StoryItem
             End If
 
             tbMain.BackColor = SystemColors.Highlight
-            If tbMain.ContextMenuStrip IsNot Nothing Then tbMain.ContextMenuStrip.Dispose()
             tbMain.ContextMenuStrip = menu
         Else
             ' Drop the menu from an earlier right press so a left click does not bring it back.
-            If tbMain.ContextMenuStrip IsNot Nothing Then tbMain.ContextMenuStrip.Dispose()
             tbMain.ContextMenuStrip = Nothing
             FRMS.frmMain.frmStory_Mod.Relist_Story_Table(SYS_Current_GStory_ID - 1)
             FRMS.frmMain.frmStory_Mod.ShowDialog()

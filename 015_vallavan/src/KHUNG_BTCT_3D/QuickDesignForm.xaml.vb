@@ -444,10 +444,14 @@ Namespace KHUNG_BTCT_3D
                 If molSYS_VAR.Span_List(i).B_Section.A_B = 0D Then molSYS_VAR.Span_List(i).B_Section.A_B = iq
                 If molSYS_VAR.Span_List(i).B_Section.B_H = 0D Then molSYS_VAR.Span_List(i).B_Section.B_H = ig
                 If molSYS_VAR.Span_List(i).B_Section.C_Dx = 0D Then molSYS_VAR.Span_List(i).B_Section.C_Dx = iq / 2D
-                If molSYS_VAR.Span_List(i).C_Slab.A_Left.B_Hf = 0D Then molSYS_VAR.Span_List(i).C_Slab.A_Left.A_Enable = True
-                If molSYS_VAR.Span_List(i).C_Slab.A_Left.B_Hf = 0D Then molSYS_VAR.Span_List(i).C_Slab.A_Left.B_Hf = 100D
-                If molSYS_VAR.Span_List(i).C_Slab.B_Right.B_Hf = 0D Then molSYS_VAR.Span_List(i).C_Slab.B_Right.A_Enable = True
-                If molSYS_VAR.Span_List(i).C_Slab.B_Right.B_Hf = 0D Then molSYS_VAR.Span_List(i).C_Slab.B_Right.B_Hf = 100D
+                If molSYS_VAR.Span_List(i).C_Slab.A_Left.B_Hf = 0D Then
+                    molSYS_VAR.Span_List(i).C_Slab.A_Left.A_Enable = True
+                    molSYS_VAR.Span_List(i).C_Slab.A_Left.B_Hf = 100D
+                End If
+                If molSYS_VAR.Span_List(i).C_Slab.B_Right.B_Hf = 0D Then
+                    molSYS_VAR.Span_List(i).C_Slab.B_Right.A_Enable = True
+                    molSYS_VAR.Span_List(i).C_Slab.B_Right.B_Hf = 100D
+                End If
                 If molSYS_VAR.Span_List(i).E_BarCapacity_ID = 0 Then molSYS_VAR.Span_List(i).E_BarCapacity_ID = 1
 
                 ' Stirrup_List(i).B_Fi = 0 → trường đang ở giá trị mặc định → gán default

@@ -26,9 +26,8 @@ Public Class DamThuHoiPaletteSet
 
 
     Private Sub OnDocumentClosing(sender As Object, e As Autodesk.AutoCAD.ApplicationServices.DocumentCollectionEventArgs)
-        ' Records the current visibility and reapplies it.
+        ' Records the current visibility.
         wasVisible = Me.Visible
-        Me.Visible = wasVisible
     End Sub
     Private Sub OnDocumentActivated(sender As Object, e As DocumentCollectionEventArgs)
 

@@ -489,11 +489,9 @@ Public Class EtabsExportService
     ' ═══════════════════════════════════════════════════════════
 
     ''' <summary>
-    ''' Gán tải tường lên các Frame ETABS của dầm đỡ (đã lưu trong EtabsFrameNames).
+    ''' Gán tải tường lên các Frame ETABS của dầm đỡ (đã lưu trong EtabsFrameNames), theo mẫu tải wallLoadPattern.
     ''' </summary>
-    Private Shared wallLoadPattern As String = "DW"
-
-    Public Shared Sub ExportWallLoadsOnBeams(mySapModel As cSapModel, wallLoads As List(Of WallLoadResult), ByRef successCnt As Integer, ByRef failCnt As Integer, ByRef debugInfo As String)
+    Public Shared Sub ExportWallLoadsOnBeams(mySapModel As cSapModel, wallLoads As List(Of WallLoadResult), wallLoadPattern As String, ByRef successCnt As Integer, ByRef failCnt As Integer, ByRef debugInfo As String)
         If wallLoads Is Nothing OrElse wallLoads.Count = 0 Then Return
         Dim sbFail As New StringBuilder()
 
@@ -546,7 +544,6 @@ Public Class EtabsExportService
         ret = mySapModel.LoadPatterns.Add(config.DL, eLoadPatternType.Dead, 1.0, True)
         ret = mySapModel.LoadPatterns.Add(config.SDL, eLoadPatternType.SuperDead, 0.0, True)
         ret = mySapModel.LoadPatterns.Add(config.DW, eLoadPatternType.SuperDead, 0.0, True)
-        wallLoadPattern = config.DW
         ret = mySapModel.LoadPatterns.Add(config.LL1, eLoadPatternType.Live, 0.0, True)
         ret = mySapModel.LoadPatterns.Add(config.LL2, eLoadPatternType.Live, 0.0, True)
         ret = mySapModel.LoadPatterns.Add(config.WXL, eLoadPatternType.Wind, 0.0, True)
@@ -772,7 +769,7 @@ Public Class EtabsExportService
             Dim wlDebug As String = ""
             ' This runs after ExportLoadCombinations because the load is assigned to a pattern
             ' created there.
-            ExportWallLoadsOnBeams(mySapModel, buffer.WallLoads, wlSucc, wlFail, wlDebug)
+            ExportWallLoadsOnBeams(mySapModel, buffer.WallLoads, buffer.LoadConfig.DW, wlSucc, wlFail, wlDebug)
             sb.AppendLine($"✅ Tải tường: {buffer.WallLoads.Count} lược gán được tạo ra.")
             For Each w In buffer.WallLoads
                 sb.AppendLine($"   + Tường [{w.WallName}]: Dày={w.Thickness}mm, Cao={w.HeightNet}mm, Cửa={w.DoorWindowRatio:P2} → Load={w.LoadPerMeter} kN/m")

@@ -374,10 +374,14 @@ Partial Public Class BeamSteelDesignForm
 
         ' 'Load Slab thi khai norlazo cac bien theo nhap tren thanh can ben trai phai
         ' A slab side with no thickness yet has never been set, so it takes the default (on, 100).
-        If molSYS_VAR.Span_List(idx).C_Slab.A_Left.B_Hf = 0 Then molSYS_VAR.Span_List(idx).C_Slab.A_Left.A_Enable = True ' Default Set slab= True
-        If molSYS_VAR.Span_List(idx).C_Slab.B_Right.B_Hf = 0 Then molSYS_VAR.Span_List(idx).C_Slab.B_Right.A_Enable = True ' Default Set slab= True
-        If molSYS_VAR.Span_List(idx).C_Slab.A_Left.B_Hf = 0 Then molSYS_VAR.Span_List(idx).C_Slab.A_Left.B_Hf = 100D ' Neu gia tri ban dau tren file excel chua khai norlazo bang 0
-        If molSYS_VAR.Span_List(idx).C_Slab.B_Right.B_Hf = 0 Then molSYS_VAR.Span_List(idx).C_Slab.B_Right.B_Hf = 100D ' Neu gia tri ban dau tren file excel chua khai norlazo bang 0
+        If molSYS_VAR.Span_List(idx).C_Slab.A_Left.B_Hf = 0 Then
+            molSYS_VAR.Span_List(idx).C_Slab.A_Left.A_Enable = True ' Default Set slab= True
+            molSYS_VAR.Span_List(idx).C_Slab.A_Left.B_Hf = 100D ' Neu gia tri ban dau tren file excel chua khai norlazo bang 0
+        End If
+        If molSYS_VAR.Span_List(idx).C_Slab.B_Right.B_Hf = 0 Then
+            molSYS_VAR.Span_List(idx).C_Slab.B_Right.A_Enable = True ' Default Set slab= True
+            molSYS_VAR.Span_List(idx).C_Slab.B_Right.B_Hf = 100D ' Neu gia tri ban dau tren file excel chua khai norlazo bang 0
+        End If
 
         ' The index follows the stored flags: 0 none, 1 left, 2 right, 3 both; the guard is
         ' still on, so the slab handler does not run here.
@@ -420,10 +424,14 @@ Partial Public Class BeamSteelDesignForm
             If molSYS_VAR.Span_List(i).B_Section.C_Dx = 0 Then molSYS_VAR.Span_List(i).B_Section.C_Dx = secB / 2D
             ' Like length and section, the slab settings and the bar capacity ID take defaults
             ' only where still unset (slab thickness 0, capacity ID 0), so existing spans keep them.
-            If molSYS_VAR.Span_List(i).C_Slab.A_Left.B_Hf = 0 Then molSYS_VAR.Span_List(i).C_Slab.A_Left.A_Enable = True 'Mac dinh Sàn = True
-            If molSYS_VAR.Span_List(i).C_Slab.A_Left.B_Hf = 0 Then molSYS_VAR.Span_List(i).C_Slab.A_Left.B_Hf = 100D  ' Mac dinh chieu dai sàn = 100
-            If molSYS_VAR.Span_List(i).C_Slab.B_Right.B_Hf = 0 Then molSYS_VAR.Span_List(i).C_Slab.B_Right.A_Enable = True  'Mac dinh Sàn = True
-            If molSYS_VAR.Span_List(i).C_Slab.B_Right.B_Hf = 0 Then molSYS_VAR.Span_List(i).C_Slab.B_Right.B_Hf = 100D   ' Mac dinh chieu dai sàn = 100
+            If molSYS_VAR.Span_List(i).C_Slab.A_Left.B_Hf = 0 Then
+                molSYS_VAR.Span_List(i).C_Slab.A_Left.A_Enable = True 'Mac dinh Sàn = True
+                molSYS_VAR.Span_List(i).C_Slab.A_Left.B_Hf = 100D  ' Mac dinh chieu dai sàn = 100
+            End If
+            If molSYS_VAR.Span_List(i).C_Slab.B_Right.B_Hf = 0 Then
+                molSYS_VAR.Span_List(i).C_Slab.B_Right.A_Enable = True  'Mac dinh Sàn = True
+                molSYS_VAR.Span_List(i).C_Slab.B_Right.B_Hf = 100D   ' Mac dinh chieu dai sàn = 100
+            End If
             If molSYS_VAR.Span_List(i).E_BarCapacity_ID = 0 Then molSYS_VAR.Span_List(i).E_BarCapacity_ID = 1       ' Set ID mac dinh là 1 (Tuong ung la bo tri 3 thanh)
             ' Stirrup defaults are applied only where no diameter is set yet, so stirrups on
             ' existing spans are kept.

@@ -40,11 +40,10 @@ Namespace KHUNG_BTCT_3D
                 If mem.StoryId <> storyId Then Continue For
                 ' Chỉ vẽ nếu kích thước hợp lệ
                 If mem.B < 1 OrElse mem.H < 1 Then Continue For
+                Dim found = GetColumnPos(mem, grid, origin)
                 ' Quan trọng: Bỏ qua nếu không tìm thấy trục giao (vị trí không xác định)
-                If Not mem.UseAbsolutePos AndAlso
-                    (Not grid.AxesX.Any(Function(ga) ga.Id = mem.AxisIdStart) OrElse
-                     Not grid.AxesY.Any(Function(ga) ga.Id = mem.AxisIdEnd)) Then Continue For
-                Dim pos = GetColumnPos(mem, grid, origin)
+                If Not found.HasValue Then Continue For
+                Dim pos = found.Value
                 Dim w = mem.H
                 Dim h = mem.B
                 Dim ofX = mem.OffsetB1y
@@ -123,15 +122,15 @@ Namespace KHUNG_BTCT_3D
         End Sub
         ''' <summary>
         ''' AxisIdStart is looked up among the X axes and AxisIdEnd among the Y axes. A missing axis
-        ''' returns Origin; the caller skips such members before asking.
+        ''' returns Nothing, and the caller skips the member.
         ''' </summary>
-        Private Function GetColumnPos(mem As Member, grid As GridSystem, origin As Point3d) As Point3d
+        Private Function GetColumnPos(mem As Member, grid As GridSystem, origin As Point3d) As Point3d?
             If mem.UseAbsolutePos Then
                 Return ExportHelper.ToAcadObl(mem.PosX1, mem.PosY1, origin)
             Else
                 Dim axX = grid.AxesX.FirstOrDefault(Function(ga) ga.Id = mem.AxisIdStart)
                 Dim axY = grid.AxesY.FirstOrDefault(Function(ga) ga.Id = mem.AxisIdEnd)
-                If axX Is Nothing OrElse axY Is Nothing Then Return Point3d.Origin
+                If axX Is Nothing OrElse axY Is Nothing Then Return Nothing
                 Return ExportHelper.ToAcad(axY.Coordinate, axX.Coordinate, origin)
             End If
         End Function

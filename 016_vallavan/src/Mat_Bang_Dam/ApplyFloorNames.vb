@@ -21,7 +21,6 @@ Public Module ApplyFloorNames
         If ids.Count = 0 Then ids = ed.Select()
         If ids.Count = 0 Then Return
 
-        Dim cooset As New DBObjectCollection
         ' Boundaries and LTS are rebuilt on every call.
         Floorsum.Boundaries = New List(Of Curve)
         Dim titletexts As New List(Of ObjectId)
@@ -42,13 +41,7 @@ Public Module ApplyFloorNames
                 ' bmids is only appended to, never cleared, so ids from earlier calls stay in it.
                 If TypeOf ent Is RotatedDimension AndAlso ent.GetXDataForApplication("MIVELIA.MBD.BEA") IsNot Nothing Then bmids.Add(id)
                 If TypeOf ent Is Curve AndAlso ent.GetXDataForApplication("MIVELIA.MBD.LT") IsNot Nothing Then Floorsum.LTS.Add(New Rectangle(TryCast(ent.Clone, Curve)))
-                If ent.GetXDataForApplication("MIVELIA.MBD.BEA") IsNot Nothing Then Continue For
-                cooset.Add(TryCast(ent.Clone, DBObject))
             Next
-            For Each o As DBObject In cooset
-                o.Dispose()
-            Next
-            cooset.Dispose()
 
             If GetAll AndAlso bounds.Count > 0 Then
                 bounds = Curves.BreakInSets(bounds, 1)

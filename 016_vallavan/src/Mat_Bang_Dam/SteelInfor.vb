@@ -103,7 +103,6 @@ Public Class SteelInfor
         Key = Block.Replace(".", "_")
         Name = Block
         SH = If(br.Attribute("SH", Nothing) <> "", br.Attribute("SH", Nothing), br.Attribute("KHT", Nothing))
-        DK = duongKinhVal.ToString
         ' Bars over the span D1 + D2 at spacing daf, plus one. Example: 1000 / 200 gives 5 + 1 =
         ' 6.
         SL1 = CStr(CDbl(Math.Ceiling((D1 + D2) / daf).ToString) + 1)

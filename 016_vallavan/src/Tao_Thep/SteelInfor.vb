@@ -66,7 +66,6 @@ Public Class SteelInfor
         Me.Key = Block.Replace(".", "_") : Me.Name = Block
         ' An empty SH falls back to KHT.
         Me.SH = If(br.Attribute("SH", Nothing) <> "", br.Attribute("SH", Nothing), br.Attribute("KHT", Nothing))
-        Me.DK = diameter.ToString
         Me.SL1 = Math.Ceiling((D1 + D2) / bc).ToString
         ' Total count is bars per member times member count. Non-numeric text counts as 0.
         Me.SLA = (ToDouble(SL1, 0) * ToDouble(SoluongCK, 0)).ToString

@@ -82,6 +82,7 @@ Public Class StoryItem
     Private Sub tbMain_MouseDown(sender As Object, e As MouseEventArgs)
         ' Set before branching so the menu handlers and the storey editor act on this storey.
         SYS_Current_GStory_ID = Story_ID
+        If tbMain.ContextMenuStrip IsNot Nothing Then tbMain.ContextMenuStrip.Dispose()
         If e.Button = Windows.Forms.MouseButtons.Right Then
             Dim Menu As New ContextMenuStrip
             Dim defText = New ToolStripMenuItem("Dự án mới")
@@ -106,11 +107,9 @@ Public Class StoryItem
             End If
             ' The highlight stays until MouseLeave restores the designer's background color.
             tbMain.BackColor = SystemColors.Highlight
-            If tbMain.ContextMenuStrip IsNot Nothing Then tbMain.ContextMenuStrip.Dispose()
             tbMain.ContextMenuStrip = Menu
         Else
             ' Cleared so the menu from an earlier right click does not stay attached.
-            If tbMain.ContextMenuStrip IsNot Nothing Then tbMain.ContextMenuStrip.Dispose()
             tbMain.ContextMenuStrip = Nothing
             FRMS.frmMain.frmStory_Mod.Relist_Story_Table(SYS_Current_GStory_ID - 1)
             FRMS.frmMain.frmStory_Mod.ShowDialog()
