@@ -57,17 +57,6 @@ Namespace KHUNG_BTCT_3D
                 Dim yMax = yMin + h
                 Dim colPl = Mat_Bang_Dam.Curves.FromExtents(New Point3d(xMin, yMin, 0), New Point3d(xMax, yMax, 0))
                 SetLayer(colPl, LA_BT) : colPl.Closed = True
-                Dim info As New ColumnInfor
-                info.Name = mem.Name
-                info.B = w : info.H = h : info.Left = effectiveOfY : info.Bottom = effectiveOfX
-                info.Position = pos : info.Height = storyHeight
-                info.Prefix = "C" : info.Circle = False : info.Save(colPl)
-                btr.AppendEntity(colPl) : tr.AddNewlyCreatedDBObject(colPl, True)
-                ' The hatch needs the polyline's ObjectId, so the polyline must be appended first.
-                Dim hat = AddHatchs.NewHatch(colPl.ObjectId, tr, btr, "SOLID", 256, 1, 0)
-                SetLayer(hat, LA_KHAC) : AddXdata(hat, "MIVELIA.VHH.HAT", colPl.ObjectId)
-                hatchIds.Add(hat.ObjectId)
-
                 ' Đánh số cột nếu chưa có (tự động theo thứ tự)
                 Dim colName = mem.Name
                 ' Unlike beams, columns are auto-named only when grid lines exist; there is no
@@ -78,6 +67,16 @@ Namespace KHUNG_BTCT_3D
                     colCounters(mem.StoryId) += 1
                     colName = "C" & prefixStr & "-" & colCounters(mem.StoryId)
                 End If
+                Dim info As New ColumnInfor
+                info.Name = colName
+                info.B = w : info.H = h : info.Left = effectiveOfY : info.Bottom = effectiveOfX
+                info.Position = pos : info.Height = storyHeight
+                info.Prefix = "C" : info.Circle = False : info.Save(colPl)
+                btr.AppendEntity(colPl) : tr.AddNewlyCreatedDBObject(colPl, True)
+                ' The hatch needs the polyline's ObjectId, so the polyline must be appended first.
+                Dim hat = AddHatchs.NewHatch(colPl.ObjectId, tr, btr, "SOLID", 256, 1, 0)
+                SetLayer(hat, LA_KHAC) : AddXdata(hat, "MIVELIA.VHH.HAT", colPl.ObjectId)
+                hatchIds.Add(hat.ObjectId)
 
                 ' Thêm multileader hiển thị tên cột
                 Dim colCenter = New Point3d((xMin + xMax) / 2, (yMin + yMax) / 2, 0)
