@@ -228,20 +228,17 @@ Module ExportEtabsModule
             NumberRecords = grid.GridLines.Count
         Else
             ' Mode: AxesX / AxesY
-            ' Coordinates are exported relative to the first axis of each direction.
-            Dim originX = If(grid.AxesX.Count > 0, grid.AxesX(0).Coordinate, 0.0)
-            Dim originY = If(grid.AxesY.Count > 0, grid.AxesY(0).Coordinate, 0.0)
-
+            ' Coordinates are exported as absolute values, matching frames and slabs.
             ' Cartesian: Export X and Y direction axes
             ' X direction
             For i As Integer = 0 To grid.AxesX.Count - 1
-                Dim xVal As String = (grid.AxesX(i).Coordinate - originX).ToString("0.##")
+                Dim xVal As String = grid.AxesX(i).Coordinate.ToString("0.##")
                 ListData.AddRange(New String() {"G1", "X (Cartesian)", grid.AxesX(i).Name, xVal, "", "", "", "", "", "End", "Yes"})
             Next
 
             ' Y direction
             For i As Integer = 0 To grid.AxesY.Count - 1
-                Dim yVal As String = (grid.AxesY(i).Coordinate - originY).ToString("0.##")
+                Dim yVal As String = grid.AxesY(i).Coordinate.ToString("0.##")
                 ListData.AddRange(New String() {"G1", "Y (Cartesian)", grid.AxesY(i).Name, yVal, "", "", "", "", "", "Start", "Yes"})
             Next
             NumberRecords = grid.AxesX.Count + grid.AxesY.Count
