@@ -372,7 +372,8 @@ Namespace KHUNG_BTCT_3D
                 ' no stirrups in either direction. When a design exists, its stirrup lists are
                 ' read directly at this point.
                 If (steelData Is Nothing OrElse Not steelData.HasDesign OrElse
-                    (steelData.StirrupsX.Count = 0 AndAlso steelData.StirrupsY.Count = 0)) Then
+                    ((steelData.StirrupsX Is Nothing OrElse steelData.StirrupsX.Count = 0) AndAlso
+                     (steelData.StirrupsY Is Nothing OrElse steelData.StirrupsY.Count = 0))) Then
                     ' The call takes only the two indexes, so the section and bars it works from
                     ' must already be stored in the shared list at (colIdx, idx). That is why prop
                     ' is written first.
