@@ -438,7 +438,7 @@ Namespace KHUNG_BTCT_3D
         ''' </summary>
         Private Shared Function BuildSubStirrupItems(count As Integer, nBars As Integer, Optional startLabel As Integer = 1) As List(Of SteelStirrupItem)
             Dim items As New List(Of SteelStirrupItem)
-            If count <= 0 Then Return items
+            If count <= 0 OrElse nBars < 3 Then Return items
             ' Sub-stirrup positions span bar index 2 .. nBars-1
             Dim rangeStart As Integer = 2
             Dim rangeEnd As Integer = nBars - 1
@@ -452,9 +452,6 @@ Namespace KHUNG_BTCT_3D
                     ' 2+Round(1.5)=4 and 5. AwayFromZero sends the .5 case upward.
                     barIdx = rangeStart + CInt(Math.Round(CDbl(rangeEnd - rangeStart) * CDbl(iBar - 1) / (count - 1), MidpointRounding.AwayFromZero))
                 End If
-                ' Max is applied last, so the index is never below 2, even when nBars is 2 and the
-                ' range is empty.
-                barIdx = Math.Max(rangeStart, Math.Min(rangeEnd, barIdx))
                 items.Add(New SteelStirrupItem With {
                     .TypeId = 2,
                     .BarId1 = barIdx,

@@ -387,13 +387,13 @@ Public Class SteelColumnDetailForm
     End Sub
 
     ''' <summary>
-    ''' Bar indices are clamped to 2..nBars-1, so the two corner bars never get a tie. For example,
+    ''' Bar indices stay within 2..nBars-1, so the two corner bars never get a tie. For example,
     ''' nBars 6 and count 3 give 2, 4, 5 (3.5 rounds away from zero), and count 1 gives (2 + 5) \ 2
     ''' = 3.
     ''' </summary>
     Private Shared Function BuildSubStirrupItems(count As Integer, nBars As Integer, Optional startLabel As Integer = 1) As List(Of SteelStirrupItem)
         Dim result As New List(Of SteelStirrupItem)
-        If count <= 0 Then Return result
+        If count <= 0 OrElse nBars < 3 Then Return result
 
         Dim xMin = 2
         Dim xMax = nBars - 1
@@ -404,7 +404,6 @@ Public Class SteelColumnDetailForm
             Else
                 barIndex = xMin + CInt(Math.Round(CDbl(xMax - xMin) * (i - 1) / (count - 1), MidpointRounding.AwayFromZero))
             End If
-            barIndex = Math.Max(xMin, Math.Min(xMax, barIndex))
             result.Add(New SteelStirrupItem With {
                 .TypeId  = 2,
                 .BarId1  = barIndex,
