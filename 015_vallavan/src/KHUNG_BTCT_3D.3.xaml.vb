@@ -226,9 +226,7 @@ Partial Public Class KHUNG_BTCT_3D_WPF
         ' Cập nhật Giao diện toàn hệ thống và Chạy vẽ 3D
         RefreshAllGrids()
         Send3DModel(True)
-        ' These counts are grid lines per direction, taken before equal positions are merged into
-        ' axes.
-        SetStatus($"✓ Đã lấy {tempGL.Count} đường trục từ lớp [{layerDisplay}] — {xLines.Count} trục X, {yLines.Count} trục Y")
+        SetStatus($"✓ Đã lấy {tempGL.Count} đường trục từ lớp [{layerDisplay}] — {rawXPos2.Count} trục X, {rawYPos2.Count} trục Y")
     End Sub
     Private Function LineIntersect2D(x1 As Double, y1 As Double, x2 As Double, y2 As Double,
                                      x3 As Double, y3 As Double, x4 As Double, y4 As Double,

@@ -234,10 +234,9 @@ Partial Public Class KHUNG_BTCT_3D_WPF
         AutoGenerateMembers()
         RefreshAllGrids()
         Send3DModel(True)
-        ' These counts are segments, not distinct axes, so two segments on one axis are counted
-        ' twice.
+        ' The first count is segments; the X/Y counts are distinct axes after merging.
         SetStatus("✓ Đã lấy " & _grid.GridLines.Count & " đường trục từ lớp [" & layerDisplay & "] — " &
-             sortedPosX.Count & " trục X, " & sortedPosY.Count & " trục Y")
+             uniqueX.Count & " trục X, " & uniqueY.Count & " trục Y")
     End Sub
 
 
