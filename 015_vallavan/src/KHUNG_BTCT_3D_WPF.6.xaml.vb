@@ -204,6 +204,7 @@ Partial Public Class KHUNG_BTCT_3D_WPF
     Private Sub SubdivideSlabsByFreehandBeams()
         ' Lọc dầm dạng free-absolute hoạt động
         Dim freeBeams = _members.Members.Where(Function(m) m.IsActive AndAlso m.Type = MemberType.Beam AndAlso m.UseAbsolutePos AndAlso m.B > 0 AndAlso
+                                                          Not If(m.Id, "").StartsWith("BGL_", System.StringComparison.Ordinal) AndAlso
                                                           Math.Sqrt((m.PosX2 - m.PosX1) ^ 2 + (m.PosY2 - m.PosY1) ^ 2) > 10).ToList()
         If freeBeams.Count = 0 Then Return
 

@@ -226,6 +226,7 @@ Partial Public Class KHUNG_BTCT_3D_WPF
             m.Type = KHUNG_BTCT_3D.MemberType.Beam AndAlso
             m.UseAbsolutePos AndAlso
             m.B > 0 AndAlso
+            Not If(m.Id, "").StartsWith("BGL_", System.StringComparison.Ordinal) AndAlso
             Math.Sqrt((m.PosX2 - m.PosX1) ^ 2 + (m.PosY2 - m.PosY1) ^ 2) > 10
         ).ToList()
 
