@@ -20,6 +20,7 @@ Module KH_TyLe_Be3D
             KC1 = tyle * 0.025
             Dim acDoc As Document = Core.Application.DocumentManager.MdiActiveDocument
             Dim acCurDb As Database = acDoc.Database
+            Using trAll As Transaction = acCurDb.TransactionManager.StartTransaction()
             Using tr As Transaction = acCurDb.TransactionManager.StartTransaction()
                 Dim acBlkTbl As BlockTable
                 acBlkTbl = tr.GetObject(acCurDb.BlockTableId, OpenMode.ForRead)
@@ -55,9 +56,9 @@ Module KH_TyLe_Be3D
                 acBlkTblRec.AppendEntity(XEM)
                 tr.AddNewlyCreatedDBObject(XEM, True)
 
-                ' The geometry is committed on its own, before the text. If the text transaction
-                ' below throws, the line, tick and circle stay in model space without caption or
-                ' number.
+                ' The geometry is committed on its own, before the text, inside the outer
+                ' transaction. If the text transaction below throws, the outer one is not
+                ' committed, so the line, tick and circle are rolled back as well.
                 tr.Commit()
             End Using
 
@@ -75,8 +76,8 @@ Module KH_TyLe_Be3D
                 ' circle's edge and is left-aligned, so it grows toward the tick.
                 acDBText.Position = New Point3d(x1 - 530 * KC1 + x0, y1 + 20 * KC1 + y0, 0)
                 ' The STEXT lookup throws if the drawing has no text style of that name. Control
-                ' then jumps to the Catch, and the geometry from the first transaction is left
-                ' behind.
+                ' then jumps to the Catch, and the geometry from the first transaction is rolled
+                ' back with the outer transaction.
                 SET_TEXT_STYLE(acDBText, acTextStyleTbl("STEXT"))
                 ' Height is set after the style call, so the caption height is always 2.5 * tyle
                 ' whatever that call sets.
@@ -103,6 +104,8 @@ Module KH_TyLe_Be3D
                 tr.AddNewlyCreatedDBObject(acDBText1, True)
                 tr.Commit()
             End Using
+            trAll.Commit()
+            End Using
         Catch ex As Exception
             ' Any failure in either transaction ends here. The exception details are discarded and
             ' only this fixed message is shown.
@@ -118,6 +121,7 @@ Module KH_TyLe_Be3D
             KC1 = tyle * 0.025
             Dim acDoc As Document = Core.Application.DocumentManager.MdiActiveDocument
             Dim acCurDb As Database = acDoc.Database
+            Using trAll As Transaction = acCurDb.TransactionManager.StartTransaction()
             Using tr As Transaction = acCurDb.TransactionManager.StartTransaction()
                 Dim acBlkTbl As BlockTable
                 acBlkTbl = tr.GetObject(acCurDb.BlockTableId, OpenMode.ForRead)
@@ -182,6 +186,8 @@ Module KH_TyLe_Be3D
                 acBlkTblRec.AppendEntity(acDBText1)
                 tr.AddNewlyCreatedDBObject(acDBText1, True)
                 tr.Commit()
+            End Using
+            trAll.Commit()
             End Using
         Catch ex As Exception
             MsgBox("Err Addline", vbExclamation, "Thông báo!")
