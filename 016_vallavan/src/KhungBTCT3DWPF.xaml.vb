@@ -27,10 +27,10 @@ Partial Public Class KHUNG_BTCT_3D_WPF
         ' Đếm tuần tự — Cột: "C{tần}-{n}"
         Dim colMap As New Dictionary(Of String, Integer)
         Dim colIdx = 0
-        ' Every member on the storey passes this filter, beams included. The beam loops below give
-        ' beams their final D names, so they must stay after this one. Order is by X axis index,
+        ' Beams on the storey are left out of this filter. The beam loops below give
+        ' beams their D names. Order is by X axis index,
         ' then by Y axis index.
-        For Each m As Member In _members.Members.Where(Function(m_) HF2(m_).Z.Equals(storyZ.Id)).OrderBy(Function(m_) _grid.AxesX.FindIndex(Function(a) a.Id = m_.IDaxisX)).ThenBy(Function(m_) _grid.AxesY.FindIndex(Function(a) a.Id = m_.IDaxisY))
+        For Each m As Member In _members.Members.Where(Function(m_) m_.IsBeam = False AndAlso HF2(m_).Z.Equals(storyZ.Id)).OrderBy(Function(m_) _grid.AxesX.FindIndex(Function(a) a.Id = m_.IDaxisX)).ThenBy(Function(m_) _grid.AxesY.FindIndex(Function(a) a.Id = m_.IDaxisY))
             Dim key = $"{m.B}|{m.H}|{storyZ.StoryHeight}"
             ' A repeated section and storey height reuse the first number, and a new key takes the
             ' next one. For example, on storey "T3" two 300×300 columns become C3-1 and a 300×400
