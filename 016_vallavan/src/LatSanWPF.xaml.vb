@@ -77,7 +77,7 @@ Partial Public Class LatSanWPF : Inherits System.Windows.Controls.UserControl
                                                   Sole, Sole1, cbChieuDayMach, cbAskPick, cbAskDirection}
         AssignSaveAndGetSettings(j, Panel_in_place.Defs.AppName, Me.GetType.Name)
 
-        AddHandler cbAStyle.SelectionChanged, Sub(s1, e1)
+        Dim onStyleChanged As SelectionChangedEventHandler = Sub(s1, e1)
                                                   Dim type As ArrangeStyle = GetCurrentType()
 
 
@@ -101,6 +101,8 @@ Partial Public Class LatSanWPF : Inherits System.Windows.Controls.UserControl
                                                   End If
 
                                               End Sub
+        AddHandler cbAStyle.SelectionChanged, onStyleChanged
+        onStyleChanged(cbAStyle, Nothing)
 
     End Sub
 
