@@ -15,14 +15,14 @@ Partial Public Class Main_be
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Holds the tank code set by Hien_An_Anh1. It stays 0 until a three- or two-compartment choice
-    ''' has matched, and it keeps its last value otherwise.
+    ''' Holds the tank code set by Hien_An_Anh1. It stays 0 until a choice has matched, and it
+    ''' keeps its last value otherwise.
     ''' </summary>
     Public LOAI_BE As Decimal
     ''' <summary>
     ''' Shows exactly one of the eight preview pictures for the chosen compartment and reinforcement
-    ''' pair. For the three- and two-compartment tanks it also sets LOAI_BE to 1 through 6; for
-    ''' example, two compartments with one layer gives 6.
+    ''' pair. It also sets LOAI_BE to 1 through 8; for example, two compartments with one layer
+    ''' gives 6.
     ''' </summary>
     Public Sub Hien_An_Anh1()
 
@@ -98,6 +98,7 @@ Partial Public Class Main_be
             Pic_be_2_ngan_2.Visible = False
             Pic_be_1_ngan.Visible = True
             Pic_be_1_ngan_1.Visible = False
+            LOAI_BE = 7
         ElseIf RDO_be_1_ngan.Checked = True And RDO_co_thep_1_lop.Checked = True Then
             Pic_be_3_ngan1.Visible = False
             Pic_be_3_ngan2.Visible = False
@@ -107,6 +108,7 @@ Partial Public Class Main_be
             Pic_be_2_ngan_2.Visible = False
             Pic_be_1_ngan.Visible = False
             Pic_be_1_ngan_1.Visible = True
+            LOAI_BE = 8
         End If
     End Sub
 

@@ -181,6 +181,7 @@ Partial Public Class Main_be
             Pic_be_2_ngan_2.Visible = False
             Pic_be_1_ngan.Visible = True
             Pic_be_1_ngan_1.Visible = False
+            LOAI_BE = 7
         ElseIf RDO_be_1_ngan.Checked = True And RDO_co_thep_1_lop.Checked = True Then
             Pic_be_3_ngan1.Visible = False
             Pic_be_3_ngan2.Visible = False
@@ -190,6 +191,7 @@ Partial Public Class Main_be
             Pic_be_2_ngan_2.Visible = False
             Pic_be_1_ngan.Visible = False
             Pic_be_1_ngan_1.Visible = True
+            LOAI_BE = 8
         End If
     End Sub
 
