@@ -5,10 +5,11 @@ Partial Public Class Main_be
     Inherits System.Windows.Forms.Form
 
     Public Sub ve_ky_hieu()
-        ' Any failing step, such as a cancelled point pick, is skipped and the next call still
-        ' runs, so pt may keep an earlier value.
+        ' Any failing drawing step is skipped and the next call still runs; a failed or
+        ' cancelled point pick ends the command.
         On Error Resume Next
         ChonDiemChen(Point3d.Origin, pt)
+        If Err.Number <> 0 OrElse SYS_GET_OUT2 Then Exit Sub
         ' All eight calls share every argument except the first three, and all anchor at the
         ' picked pt.
         KHT_tren_trai_1(0, 0, 0, KieuLa("DIM"), 70, ip, "1", 70, 0.7, KieuLa("TEXT"), pt.X, pt.Y)

@@ -12,6 +12,7 @@ Partial Public Class Main_be
         Dim p As Autodesk.AutoCAD.Geometry.Point3d
         p = Autodesk.AutoCAD.Geometry.Point3d.Origin
         ChonDiemChen(p, pt, {"Chọn vị trí đặt mặt cắt dầm..."})
+        If Err.Number <> 0 OrElse SYS_GET_OUT2 Then Exit Sub
         ' "%%c" is AutoCAD's diameter code, so the text shows a diameter sign, 12,
         ' ky_hieu_rai_thep_MD, then 200.
         KHT_tren_trai_1(0, 0, 0, LA_DIM, caochu_MD, "%%c" & 12 & ky_hieu_rai_thep_MD & 200, "1", caochu_MD, 0.7, LA_TEXT, pt.X, pt.Y)

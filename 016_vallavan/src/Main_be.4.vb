@@ -8,10 +8,11 @@ Partial Public Class Main_be
     ''' variants.
     ''' </summary>
     Public Sub ve_ky_hieu()
-        ' An error in any step is skipped and the next step still runs with whatever pt holds.
+        ' An error in a drawing step is skipped and the next step still runs; a failed pick ends the command.
         On Error Resume Next
 
         ChonDiemChen(Point3d.Origin, pt, "Chọn vị trí đặt mặt cắt dầm...")
+        If Err.Number <> 0 OrElse SYS_GET_OUT2 Then Exit Sub
 
         ' AutoCAD renders %%c as the diameter sign, so the label reads like ⌀12, then the spacing
         ' symbol, then 200. Offsets rise by 1000 or 2000 per call so the marks don't overlap.
