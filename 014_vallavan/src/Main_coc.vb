@@ -48,6 +48,7 @@ Partial Public Class Main_coc
     Public Sub Ve_coc_ep()
         Dim a As New Main_coc
         Application.ShowModalDialog(a)
+        a.Dispose()
     End Sub
 
     Private Sub btnVe_Click(sender As Object, e As EventArgs) Handles btnVe.Click

@@ -14,9 +14,10 @@ Partial Public Class Main_coc
     <CommandMethod("VCE_VALLAVAN")> Public Sub Ve_coc_ep()
 
 
-        Dim frm_coc As Main_coc = New Main_coc
+        Using frm_coc As Main_coc = New Main_coc
 
-        Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(frm_coc)
+            Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(frm_coc)
+        End Using
 
     End Sub
 
