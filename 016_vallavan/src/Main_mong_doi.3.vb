@@ -16,6 +16,7 @@ Partial Public Class Main_mong_doi
         Dim abc As Main_mong_doi
         abc = New Main_mong_doi()
         Application.ShowModalDialog(abc)
+        abc.Dispose()
 
     End Sub
 #Region "Lazing"
