@@ -348,17 +348,16 @@ Partial Public Class Main_mong_doi
             If thep_duoi_x.Checked = False Then
                 AddPL4(x_mc1 + 70, y_mc1 + 60, x_mc1 + 30, y_mc1 + 30, x_mc2 - 30, y_mc2 + 30, x_mc2 - 70, y_mc2 + 60, "LA.TC", 0, False, x_goc_mc, y_goc_mc + 30)
                 Dim SL_thep_tren_x_A As Decimal
-                ' This bar count is only for the section drawing and uses a fixed pitch of 200.
-                ' Length 2400 gives 2240 / 200 + 1 = 12.2, kept as a fraction because the variable
-                ' is Decimal.
-                SL_thep_tren_x_A = (X1 + X2 + X3 + X4 + X5 - 160) / 200 + 1
+                ' This bar count is for the section drawing, as many as the schedule counts:
+                ' total length / bar-2 spacing + 1, rounded.
+                SL_thep_tren_x_A = Math.Round((X1 + X2 + X3 + X4 + X5) / a_Y2 + 1, 0)
                 Hacth_Array2(x_mc1 + 80, y_mc1 + 45, 15, "LA.TC", "LA.TC", SL_thep_tren_x_A, 0, X1 + X2 + X3 + X4 + X5 - 160, 0, x_goc_mc, y_goc_mc)
                 KHT_duoi_phai_1(x_mc1 + 80, y_mc1 + 45, 0, "LA.DIM", caochu, str_x1, "1", caochu, 0.7, "LA.TEXT", x_goc_mc, y_goc_mc)
                 KHT_tren_trai_1(x_mc2 - 180, y_mc2 + 60, 0, "LA.DIM", caochu, str_y2, "2", caochu, 0.7, "LA.TEXT", x_goc_mc, y_goc_mc)
             Else
                 AddPL4(x_mc1 + 70, y_mc1 + 60, x_mc1 + 30, y_mc1 + 30, x_mc2 - 30, y_mc2 + 30, x_mc2 - 70, y_mc2 + 60, "LA.TC", 0, False, x_goc_mc, y_goc_mc)
                 Dim SL_thep_tren_x_A As Decimal
-                SL_thep_tren_x_A = (X1 + X2 + X3 + X4 + X5 - 160) / 200 + 1
+                SL_thep_tren_x_A = Math.Round((X1 + X2 + X3 + X4 + X5) / a_Y2 + 1, 0)
                 Hacth_Array2(x_mc1 + 80, y_mc1 + 45, 15, "LA.TC", "LA.TC", SL_thep_tren_x_A, 0, X1 + X2 + X3 + X4 + X5 - 160, 0, x_goc_mc, y_goc_mc)
                 KHT_duoi_phai_1(x_mc1 + 80, y_mc1 + 45, 0, "LA.DIM", caochu, str_x1, "1", caochu, 0.7, "LA.TEXT", x_goc_mc, y_goc_mc)
                 KHT_tren_trai_1(x_mc2 - 180, y_mc2 + 30, 0, "LA.DIM", caochu, str_y2, "2", caochu, 0.7, "LA.TEXT", x_goc_mc, y_goc_mc)

@@ -361,9 +361,9 @@ Partial Public Class Main_mong_doi
                 If (thep_duoi_x.Checked = False) Then
                     AddPL4(toadoCT + 70, toadoCTy + 60, toadoCT + 30, toadoCTy + 30, toadocx1 - 30, toadocy1 + 30, toadocx1 - 70, toadocy1 + 60, LA_TC(), 0, False, goc_X, goc_Y + 30, Nothing)
 
-                    ' Bar-2 dots go at 200 spacing over the length less 80 at each end, with no
-                    ' rounding. Example: length 3000 gives (3000 - 160) / 200 + 1 = 15.2.
-                    Dim sl_mg As Decimal = ((X1 + X2 + X3 + X4 + X5) - 160) / 200 + 1
+                    ' Bar-2 dots spread over the length less 80 at each end, as many as the
+                    ' schedule counts: total length / bar-2 spacing + 1, rounded.
+                    Dim sl_mg As Decimal = Math.Round(((X1 + X2 + X3 + X4 + X5) / a_y2) + 1, 0)
 
 
                     Hacth_Array2(toadoCT + 80, toadoCTy + 45, 15, LA_TC(), LA_TC(), sl_mg, 0, (X1 + X2 + X3 + X4 + X5) - 160, 0, goc_X, goc_Y)
@@ -373,7 +373,7 @@ Partial Public Class Main_mong_doi
                     KHT_tren_trai_1(toadocx1 - 180, toadocy1 + 60, 0, LA_DIM(), caochu_MD(), A1_T1_1, "1", caochu_MD(), 0.7, LA_TEXT(), goc_X, goc_Y)
                 Else
                     AddPL4(toadoCT + 70, toadoCTy + 60, toadoCT + 30, toadoCTy + 30, toadocx1 - 30, toadocy1 + 30, toadocx1 - 70, toadocy1 + 60, LA_TC(), 0, False, goc_X, goc_Y, Nothing)
-                    Dim sl_mn As Decimal = ((X1 + X2 + X3 + X4 + X5) - 160) / 200 + 1
+                    Dim sl_mn As Decimal = Math.Round(((X1 + X2 + X3 + X4 + X5) / a_y2) + 1, 0)
 
 
                     Hacth_Array2(toadoCT + 80, toadoCTy + 45, 15, LA_TC(), LA_TC(), sl_mn, 0, (X1 + X2 + X3 + X4 + X5) - 160, 0, goc_X, goc_Y)

@@ -373,17 +373,17 @@ Partial Public Class Main_mong_doi
                 NetCatY(pk7tx, pk7ty, pk8tx, pk8ty, LA_KHAC(), 30, ptpx, ptpy)
                 ' When unchecked, the bar-2 line is raised by 30 and label 1 sits at +60. When
                 ' checked, the line stays on the base offset and label 1 sits at +30. The bar
-                ' count is the same either way: (length - 160) / 200 + 1. Example: (2800 -
-                ' 160) / 200 + 1 = 14.2, passed unrounded.
+                ' count is the same either way and matches the schedule: total length / mark 2
+                ' spacing + 1, rounded.
                 If Not thep_duoi_x.Checked Then
                     AddPL4(pk1tx + 70, pk1ty + 60, pk1tx + 30, pk1ty + 30, pk2tx - 30, pk2ty + 30, pk2tx - 70, pk2ty + 60, LA_TC(), 0, False, ptpx, ptpy + 30)
-                    Dim sl_thanh1 As Decimal = CDec((lx_F + lx_BT + lx_G + ly_F + ly_BT - 160) / 200 + 1)
+                    Dim sl_thanh1 As Decimal = CDec(Round(pk2dax / DEM_DCfb + 1, 0))
                     Hacth_Array2(pk1tx + 80, pk1ty + 45, 15, LA_TC(), LA_TC(), sl_thanh1, 0, lx_F + lx_BT + lx_G + ly_F + ly_BT - 160, 0, ptpx, ptpy)
                     KHT_duoi_phai_1(pk1tx + 80, pk1ty + 45, 0, LA_DIM(), caochu_MD(), kh_thep2, "2", caochu_MD(), 0.7, LA_TEXT(), ptpx, ptpy)
                     KHT_tren_trai_1(pk2tx - 180, pk2ty + 60, 0, LA_DIM(), caochu_MD(), kh_thep1, "1", caochu_MD(), 0.7, LA_TEXT(), ptpx, ptpy)
                 Else
                     AddPL4(pk1tx + 70, pk1ty + 60, pk1tx + 30, pk1ty + 30, pk2tx - 30, pk2ty + 30, pk2tx - 70, pk2ty + 60, LA_TC(), 0, False, ptpx, ptpy)
-                    Dim sl_thanh2 As Decimal = CDec((lx_F + lx_BT + lx_G + ly_F + ly_BT - 160) / 200 + 1)
+                    Dim sl_thanh2 As Decimal = CDec(Round(pk2dax / DEM_DCfb + 1, 0))
                     Hacth_Array2(pk1tx + 80, pk1ty + 45, 15, LA_TC(), LA_TC(), sl_thanh2, 0, lx_F + lx_BT + lx_G + ly_F + ly_BT - 160, 0, ptpx, ptpy)
                     KHT_duoi_phai_1(pk1tx + 80, pk1ty + 45, 0, LA_DIM(), caochu_MD(), kh_thep2, "2", caochu_MD(), 0.7, LA_TEXT(), ptpx, ptpy)
                     KHT_tren_trai_1(pk2tx - 180, pk2ty + 30, 0, LA_DIM(), caochu_MD(), kh_thep1, "1", caochu_MD(), 0.7, LA_TEXT(), ptpx, ptpy)
