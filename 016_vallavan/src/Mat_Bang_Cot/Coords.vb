@@ -5,8 +5,8 @@ Imports Autodesk.AutoCAD.Geometry
 Namespace Mat_Bang_Cot
 Module Coords
     ''' <summary>
-    ''' Returns the point halfway from MaxPoint to MinPoint. Direction and distance come from the
-    ''' planar angle and the 3D length, and Z is taken from MaxPoint.
+    ''' Returns the point halfway from MaxPoint to MinPoint. Direction and distance are measured in
+    ''' 3D, so Z is halfway as well.
     ''' </summary>
     Public Function Center(ext As Extents3d) As Point3d
         Return MidPointTo(ext.MaxPoint, ext.MinPoint)
@@ -50,7 +50,7 @@ Module Coords
     ''' p1.
     ''' </summary>
     <System.Runtime.CompilerServices.Extension> Public Function MidPointTo(p1 As Point3d, p2 As Point3d, Optional param As Double = 0.5) As Point3d
-        Return Coords.Polar(p1, p2, param * p1.DistanceTo(p2))
+        Return p1 + p1.GetVectorTo(p2) * param
     End Function
 
     ''' <summary>
@@ -232,6 +232,9 @@ Module Coords
                                                                 ' are skipped.
                                                                 If Not pts.Contains(curvePt) Then pts.Add(curvePt)
                                                             Next
+                                                        Next
+                                                        For Each dbo As DBObject In DbCollection
+                                                            dbo.Dispose()
                                                         Next
                                                     Else
                                                         Dim ent = TryCast(obj, Entity)

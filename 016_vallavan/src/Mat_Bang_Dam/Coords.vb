@@ -403,7 +403,6 @@ Module Coords
                     v.Position = pts(i)
                 Next
                 If pts.Count > ids.Count Then
-                    Dim btr As BlockTableRecord = TryCast(tr.GetObject(Autodesk.AutoCAD.DatabaseServices.HostApplicationServices.WorkingDatabase.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
                     For i As Integer = ids.Count To pts.Count - 1
                         Dim vertex As Vertex2d = New Vertex2d(pts(i), 0, 0, 0, 0)
                         btr.AppendEntity(vertex)
@@ -434,7 +433,6 @@ Module Coords
                         v.Erase(True)
                     Next
                 Else
-                    Dim btr As BlockTableRecord = TryCast(tr.GetObject(Autodesk.AutoCAD.DatabaseServices.HostApplicationServices.WorkingDatabase.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
                     For i As Integer = ids.Count To pts.Count - 1
                         Dim vertex As PolylineVertex3d = New PolylineVertex3d(pts(i))
                         btr.AppendEntity(vertex)
