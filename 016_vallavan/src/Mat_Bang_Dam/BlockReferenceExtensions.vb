@@ -20,7 +20,7 @@ Namespace Mat_Bang_Dam
             Using tr As Transaction = _db.TransactionManager.StartTransaction
                 ' Empty side database with no document, so the template is read without being
                 ' opened in the editor.
-                Dim db As New Database(False, True)
+                Using db As New Database(False, True)
                 db.ReadDwgFile(dwgpath, FileShare.Read, True, "")
                 Using acTrans As Transaction = db.TransactionManager.StartTransaction
                     ' Each category has its own Try, so an AutoCAD error with layers still lets
@@ -98,6 +98,7 @@ Namespace Mat_Bang_Dam
                 End Using
                 ' Reads in any remaining objects and releases the template file.
                 db.CloseInput(True)
+                End Using
                 tr.Commit()
             End Using
         End Sub
@@ -199,7 +200,7 @@ Namespace Mat_Bang_Dam
                     If attref Is Nothing OrElse attref.IsConstant = True Then
                         Continue For
                     End If
-                    For i = 0 To tagandvalue.Length - 1 - 1
+                    For i = 0 To tagandvalue.Length - 1 - 1 Step 2
                         Dim tag As String = tagandvalue(i)
                         If attref.Tag.ToUpper = tag.ToUpper Then
                             attref.TextString = tagandvalue(i + 1)
@@ -243,7 +244,7 @@ Namespace Mat_Bang_Dam
                         Catch ex As System.Exception
                             ' A failed set is printed and the remaining properties are still
                             ' tried.
-                            EDs.Princ("SetPros Error at: " & pp.PropertyName & " " + value & " " & ex.Message, "")
+                            EDs.Princ("SetPros Error at: " & pp.PropertyName & " " & Convert.ToString(value) & " " & ex.Message, "")
                         End Try
                     End If
                 Next
@@ -265,7 +266,7 @@ Namespace Mat_Bang_Dam
         Public Function StringProperty(ByVal br As BlockReference, ByVal pros As String, Optional ByVal value As String = "") As String
             Dim d As String = value
             Try
-                d = [Property](br, pros)
+                d = If([Property](br, pros), d)
             Catch
             End Try
             Return d

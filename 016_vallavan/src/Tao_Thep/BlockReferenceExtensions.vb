@@ -19,7 +19,7 @@ Namespace Tao_Thep
             Using tr As Transaction = db.TransactionManager.StartTransaction
                 ' The template is opened without a document and without default contents, so its
                 ' tables hold only what the file defines.
-                Dim dbSource As Database = New Database(False, True)
+                Using dbSource As Database = New Database(False, True)
                 ' The file is opened with FileShare.Read so other programs can still read the
                 ' template while it is open here.
                 dbSource.ReadDwgFile(dwgpath, FileShare.Read, True, "")
@@ -105,6 +105,7 @@ Namespace Tao_Thep
                 End Using
                 ' The template is released here, after its transaction has ended.
                 dbSource.CloseInput(True)
+                End Using
                 tr.Commit()
             End Using
         End Sub
@@ -218,7 +219,7 @@ Namespace Tao_Thep
                     ' definition.
                     If attRef Is Nothing OrElse attRef.IsConstant Then
                     Else
-                        For t As Integer = 0 To tagandvalue.Length - 1 - 1
+                        For t As Integer = 0 To tagandvalue.Length - 1 - 1 Step 2
                             Dim tag As String = tagandvalue(t)
                             If attRef.Tag.ToUpper() = tag.ToUpper Then
                                 attRef.TextString = tagandvalue(t + 1)
@@ -266,7 +267,7 @@ Namespace Tao_Thep
 
                         End If
                     Catch ex As System.Exception
-                        EDs.Princ("SetPros Error at: " & pro.PropertyName & " " + value & " " & ex.Message, "")
+                        EDs.Princ("SetPros Error at: " & pro.PropertyName & " " & Convert.ToString(value) & " " & ex.Message, "")
                     End Try
 
                 Next
@@ -294,7 +295,7 @@ Namespace Tao_Thep
         Public Function StringProperty(br As BlockReference, pros As String, Optional value As String = "") As String
             StringProperty = value
             Try
-                StringProperty = [Property](br, pros)
+                StringProperty = If([Property](br, pros), value)
             Catch ex As System.Exception
             End Try
 
