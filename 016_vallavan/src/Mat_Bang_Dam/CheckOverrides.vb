@@ -47,6 +47,7 @@ Module CheckOverrides
             Dim objects As New List(Of Entity)
             Dim points As New List(Of Point3d)
             For Each cv As Curve In cvs
+                If cv.IsErased Then Continue For
                 ' The cheap endpoint-distance filter runs before the overlap test. Curves already
                 ' erased in this loop are skipped as partners.
                 Dim cvji = cvs.Where(Function(x) Not x.IsErased AndAlso (
@@ -140,7 +141,7 @@ Module CheckOverrides
         If TypeOf cv Is Line Then Return True
         Dim ps = cv.GetParameterAtPoint(cv.StartPoint)
         Dim pe = cv.EndParam
-        For p As Integer = CInt(Math.Floor(ps)) To CInt(pe - 1)
+        For p As Integer = CInt(Math.Ceiling(ps)) To CInt(pe - 1)
             If cv.GetPointAtParameter(p).MinDist(othercv) > tol Then Return False
             If cv.GetPointAtParameter(0.5 + p).MinDist(othercv) > tol Then Return False
         Next
