@@ -9,7 +9,7 @@ Module CloneObjects
         Dim d As Object = Activator.CreateInstance(GetType(T))
         For Each NewProp As PropertyInfo In S.GetType.GetProperties
             For Each p As PropertyInfo In d.GetType.GetProperties
-                If p.Name <> NewProp.Name Then Continue For
+                If p.Name <> NewProp.Name OrElse p.GetSetMethod Is Nothing Then Continue For
                 p.GetSetMethod.Invoke(d, {NewProp.GetGetMethod.Invoke(S, Nothing)})
             Next
         Next
