@@ -195,7 +195,7 @@ Partial Public Module CmdTaoMatCatDams
                     Next
                     If lstGrid.Count > 0 Then
                         lst.Add(MatCatDam.CreateDimension(acDoc, New Point3d(pInsert.X + 700, lstGrid(0).Position.Y, 0), New Point3d(pInsert.X + 700, lstGrid(lstGrid.Count - 1).Position.Y, 0), New Point3d(pInsert.X + 950, lstGrid(0).Position.Y, 0), layer, height, Math.PI / 2))
-                        Dim textGrid As DBText = MatCatDam.CreatText(acDoc, "%%UMẶT CẮT " & SectionName & "-" & SectionName, 150, New Point3d(pInsert.X + 700 + 700 + 120, (lstGrid(0).Position.Y + lstGrid(lstGrid.Count - 1).Position.Y) / 2, 0), 0.7, 256, LA_TEXT, AttachmentPoint.BottomCenter)
+                        Dim textGrid As DBText = MatCatDam.CreatText(acDoc, "%%UMẶT CẮT " & SectionName & "-" & SectionName, 1.5 * height, New Point3d(pInsert.X + 700 + 700 + 120, (lstGrid(0).Position.Y + lstGrid(lstGrid.Count - 1).Position.Y) / 2, 0), 0.7, 256, LA_TEXT, AttachmentPoint.BottomCenter)
                         textGrid.Rotation = Math.PI / 2
                         lst.Add(textGrid)
                     End If
