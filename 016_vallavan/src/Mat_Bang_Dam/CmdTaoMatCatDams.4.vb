@@ -316,6 +316,10 @@ Partial Public Module CmdTaoMatCatDams
                                                              {"X.LD.DotTopSteels.numBenPhai.DiQua2net", i, "st:" & stR.SteelInfor.SH & " Buoc=" & stR.SteelInfor.Buoc})
 
                                                 Next
+                                                If n1 = 0 Then
+                                                    ptCot1 = New Point3d(listPointCot(1).X + 25 + disCot2 * Math.Ceiling(dktruc / 2) - disCot2 / 2, pInsertTop.Y - stR.Level - 35, 0)
+                                                    pcotOld = disCot2 / 2
+                                                End If
                                             End If
                                             ents.AddRange(listPolyDouColumn)
                                             ' In this split layout the anchor moves back by two
@@ -439,8 +443,9 @@ Partial Public Module CmdTaoMatCatDams
                             listGridLevel = listGridLevel.OrderBy(Function(p) p.Position.X).ToList
                             ' The outermost grid crossings are replaced by the bar ends, and each
                             ' keeps its own level, so the bar starts and stops exactly at listPoi.
-                            ' This needs at least one crossing in listGridLevel; an empty list
-                            ' throws at index 0, and the Catch ends the run.
+                            ' When no boundary is crossed, the bar ends are used at the region's
+                            ' own level.
+                            If listGridLevel.Count = 0 Then listGridLevel.AddRange({New GridInfor(listPoi(0), levelDam), New GridInfor(listPoi(1), levelDam)})
                             listGridLevel(0) = New GridInfor(listPoi(0), listGridLevel(0).Level)
                             listGridLevel(listGridLevel.Count - 1) = New GridInfor(listPoi(1), listGridLevel(listGridLevel.Count - 1).Level)
                             'Cấu trúc cung đầu truc
@@ -746,6 +751,7 @@ Partial Public Module CmdTaoMatCatDams
                                             ' faces as in the X branch.
                                             Dim n1 = Math.Round(((dktruc * d1) / (d1 + d2)))
                                             Dim n2 = dktruc - n1
+                                            If n1 > 0 Then
                                             For i As Integer = 0 To CInt(n1)
                                                 Dim disCot1 = (Math.Abs(listPoi(0).Y - listPointCot(0).Y) - 25 - 10) * 1 / n1
                                                 Dim plTron = MatCatDam.MakeDonut(acDoc, New Point2d(pInsertTop.X + 35 + stR.Level, listPoi(0).Y + 10 + disCot1 * i), 0, 10)
@@ -757,7 +763,9 @@ Partial Public Module CmdTaoMatCatDams
                                                 ptCot1 = New Point3d(pInsertTop.X + stR.Level + 35, listPoi(0).Y + 10 + disCot1 * Math.Ceiling(dktruc / 2) - disCot1 / 2, 0)
                                                 pcotOld = disCot1 / 2
                                             Next
+                                            End If
 
+                                            If n2 > 0 Then
                                             For i As Integer = 0 To CInt(n2)
                                                 Dim disCot2 = (Math.Abs(listPoi(1).Y - listPointCot(1).Y) - 25 - 10) * 1 / n2
                                                 Dim plTron = MatCatDam.MakeDonut(acDoc, New Point2d(pInsertTop.X + 35 + stR.Level, listPointCot(1).Y + 25 + disCot2 * i), 0, 10)
@@ -765,7 +773,12 @@ Partial Public Module CmdTaoMatCatDams
                                                 plTron.TransformBy(Matrix3d.Displacement(vBackTop))
                                                 AddXdata(plTron, "PRC.Temp.Donut",
                                                          {"Y.LD.DotTopSteels.numBenPhai.DiQua2net", i, "st:" & stR.SteelInfor.SH & " Buoc=" & stR.SteelInfor.Buoc})
+                                                If n1 = 0 Then
+                                                    ptCot1 = New Point3d(pInsertTop.X + stR.Level + 35, listPointCot(1).Y + 25 + disCot2 * Math.Ceiling(dktruc / 2) - disCot2 / 2, 0)
+                                                    pcotOld = disCot2 / 2
+                                                End If
                                             Next
+                                            End If
                                             ents.AddRange(listPolyDouColumn)
                                             If dktruc > 3 Then ptCot1 = ptCot1.Move(0, -2 * pcotOld, 0)
                                             Dim ghichu = GhiChuThepTop2(acDoc, ptCot1, stR, height, pcotOld, False)
@@ -873,7 +886,8 @@ Partial Public Module CmdTaoMatCatDams
                             Dim threshold As Double = stR.Thickness
                             Dim levelDam = stR.Level
 
-                            listGridLevel = listGridLevel.OrderBy(Function(p) p.Position.X).ToList
+                            listGridLevel = listGridLevel.OrderBy(Function(p) p.Position.Y).ToList
+                            If listGridLevel.Count = 0 Then listGridLevel.AddRange({New GridInfor(listPoi(0), levelDam), New GridInfor(listPoi(1), levelDam)})
                             listGridLevel(0) = New GridInfor(listPoi(0), listGridLevel(0).Level)
                             listGridLevel(listGridLevel.Count - 1) = New GridInfor(listPoi(1), listGridLevel(listGridLevel.Count - 1).Level)
                             'Cấu trúc cung đầu truc
