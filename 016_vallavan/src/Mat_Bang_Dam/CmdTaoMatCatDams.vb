@@ -51,6 +51,10 @@ Partial Module CmdTaoMatCatDams
                 ' The plan whose IsUp equals ln.center.inDia becomes the reference for slabs,
                 ' beams and grids. If both match, the top plan wins because it comes first.
                 Dim planL = lstt.FirstOrDefault(Function(x) x.IsUp = ln.center.inDia)
+                If planL Is Nothing Then
+                    System.Windows.MessageBox.Show("Không xác định được mặt bằng thép tại vị trí đã chọn. Vui lòng kiểm tra lại!", "Chương trình Mặt bằng dầm")
+                    Return
+                End If
                 DrawMCD(ln, planL, plan, plan1, lstt, height, SectionName)
             Else
                 Dim lstt = GetPlans(ed, Nothing)
