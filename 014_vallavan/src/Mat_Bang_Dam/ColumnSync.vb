@@ -97,10 +97,10 @@ Public Module ColumnSync
                     ' the first is used.
                     Dim pa = newCols.FirstOrDefault(Function(x) Coords.Inside(x.Key, EDs.CoordinatesFull(ent.Bounds.Value)))
 
-                    ' FirstOrDefault gives a default pair when nothing matches, so the same test
-                    ' is repeated before pa is used. An unmatched old column is still erased but
+                    ' FirstOrDefault gives a default pair when nothing matches, so its id is checked and
+                    ' the same test is repeated before pa is used. An unmatched old column is still erased but
                     ' gets no replacement.
-                    If Coords.Inside(pa.Key, EDs.CoordinatesFull(ent.Bounds.Value)) Then
+                    If pa.Value <> ObjectId.Null AndAlso Coords.Inside(pa.Key, EDs.CoordinatesFull(ent.Bounds.Value)) Then
                         If dictxt.ContainsKey(cL0.ObjectId) Then
                             dictxt(cL0.ObjectId).TextString = cl.FullName
                             Xdatas.AddXdata(dictxt(cL0.ObjectId), "MIVELIA.VHH.COL.TXT", {pa.Value, pa.Key, pa.Key})

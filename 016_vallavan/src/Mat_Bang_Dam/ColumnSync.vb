@@ -94,7 +94,7 @@ Module ColumnSync
 
                         ' Containment is tested again, so a column with no new column inside its
                         ' region gets no detailing.
-                        If Coords.Inside(Kv.Key, vung) Then
+                        If Kv.Value <> ObjectId.Null AndAlso Coords.Inside(Kv.Key, vung) Then
                             If TXTs.ContainsKey(cl0.ObjectId) Then
                                 TXTs(cl0.ObjectId).TextString = cl.FullName
                                 Xdatas.AddXdata(TXTs(cl0.ObjectId), "MIVELIA.VHH.COL.TXT", Kv.Value, Kv.Key, Kv.Key)
