@@ -405,9 +405,8 @@ Module Coords
                 If pts.Count > ids.Count Then
                     For i As Integer = ids.Count To pts.Count - 1
                         Dim vertex As Vertex2d = New Vertex2d(pts(i), 0, 0, 0, 0)
-                        btr.AppendEntity(vertex)
-                        tr.AddNewlyCreatedDBObject(vertex, True)
                         pl.AppendVertex(vertex)
+                        tr.AddNewlyCreatedDBObject(vertex, True)
                     Next
                 Else
                     For i As Integer = pts.Count To ids.Count - 1
@@ -435,9 +434,8 @@ Module Coords
                 Else
                     For i As Integer = ids.Count To pts.Count - 1
                         Dim vertex As PolylineVertex3d = New PolylineVertex3d(pts(i))
-                        btr.AppendEntity(vertex)
-                        tr.AddNewlyCreatedDBObject(vertex, True)
                         pl.AppendVertex(vertex)
+                        tr.AddNewlyCreatedDBObject(vertex, True)
                     Next
                 End If
             ' At least two points are required, and any points after the second are ignored.
@@ -447,7 +445,7 @@ Module Coords
                 ln.EndPoint = pts(1)
             Case TypeOf obj Is Circle
                 Dim c = TryCast(obj, Circle)
-                pts.Add(c.Center)
+                c.Center = pts(0)
             Case TypeOf obj Is Entity
                 Dim ent = TryCast(obj, Entity)
                 Dim ext As Extents3d = ent.GeometricExtents
