@@ -4,8 +4,8 @@ Imports Autodesk.AutoCAD.Geometry
 Namespace Mat_Bang_Dam
 Module DrawColumnsFromEtabs
     Public Sub DrawColumns(fls As List(Of SanEtabsWPF))
-        ' Any exception ends the command silently. The outer transaction then disposes without
-        ' Commit, so none of the storeys drawn so far are kept.
+        ' Any exception ends the command with its message. The outer transaction then disposes
+        ' without Commit, so none of the storeys drawn so far are kept.
         Try
             If fls Is Nothing OrElse fls.Count = 0 Then Exit Sub
             Dim pts = DrawItems.GetLocationForDraw(fls)
@@ -36,6 +36,7 @@ Module DrawColumnsFromEtabs
                 End Using
             End Using
         Catch ex As Exception
+            EDs.WriteLine("DrawColumns: " & ex.Message, "")
         End Try
     End Sub
     Public Function GenerateColumns(cls As List(Of ColumnInfor), m3d As Matrix3d) As List(Of ObjectId)
@@ -133,13 +134,19 @@ Module DrawColumnsFromEtabs
                                        .Position = New Point3d(0.1 * cl.Left, cl.H + 0.1 * cl.Left, 0),
                                        .Rotation = Math.PI / 4
                                        }
+        dBText.Dispose()
         Dim l As New Line(New Point3d(cl.B, cl.H, 0), New Point3d(cl.B + 0.5 * cl.Left, cl.H + 0.5 * cl.Left, 0)) With {.ColorIndex = 251}
+        l.Dispose()
         l = New Line(New Point3d(0, cl.H, 0), New Point3d(0.5 * cl.Left, cl.H + 0.5 * cl.Left, 0)) With {.ColorIndex = 251}
+        l.Dispose()
         l = New Line(New Point3d(cl.B, 0, 0), New Point3d(cl.B + 0.5 * cl.Left, 0.5 * cl.Left, 0)) With {.ColorIndex = 251}
+        l.Dispose()
         l = New Line(New Point3d(0.5 * cl.Left, cl.H + 0.5 * cl.Left, 0),
                      New Point3d(cl.B + 0.5 * cl.Left, cl.H + 0.5 * cl.Left, 0)) With {.ColorIndex = 251}
+        l.Dispose()
         l = New Line(New Point3d(cl.B + 0.5 * cl.Left, 0.5 * cl.Left, 0),
                      New Point3d(cl.B + 0.5 * cl.Left, cl.H + 0.5 * cl.Left, 0)) With {.ColorIndex = 251}
+        l.Dispose()
         Return cms
     End Function
 

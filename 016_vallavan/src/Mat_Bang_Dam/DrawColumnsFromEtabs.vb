@@ -42,6 +42,7 @@ Namespace Mat_Bang_Dam
 					End Using
 				End Using
 			Catch ex As Exception
+				WriteLine($"DrawColumns: {ex.Message}")
 			End Try
 		End Sub
 
@@ -150,18 +151,24 @@ Namespace Mat_Bang_Dam
 				.TextString = $"{cl.Left.ToString("C0.00")}"}
 			dbTxt.Position = New Point3d(0.1 * cl.Left, cl.H + 0.1 * cl.Left, 0.0)
 			dbTxt.Rotation = Math.PI / 4
+			dbTxt.Dispose()
 			Dim l As New Line(New Point3d(cl.B, cl.H, 0), New Point3d(cl.B + 0.5 * cl.Left, cl.H + 0.5 * cl.Left, 0))
 			l.ColorIndex = 251
+			l.Dispose()
 			l = New Line(New Point3d(0, cl.H, 0), New Point3d(0.5 * cl.Left, cl.H + 0.5 * cl.Left, 0))
 			l.ColorIndex = 251
+			l.Dispose()
 			l = New Line(New Point3d(cl.B, 0, 0), New Point3d(cl.B + 0.5 * cl.Left, 0 + 0.5 * cl.Left, 0))
 			l.ColorIndex = 251
+			l.Dispose()
 			l = New Line(New Point3d(0.5 * cl.Left, cl.H + 0.5 * cl.Left, 0),
 				   New Point3d(cl.B + 0.5 * cl.Left, cl.H + 0.5 * cl.Left, 0))
 			l.ColorIndex = 251
+			l.Dispose()
 			l = New Line(New Point3d(cl.B + 0.5 * cl.Left, 0 + 0.5 * cl.Left, 0),
 				   New Point3d(cl.B + 0.5 * cl.Left, cl.H + 0.5 * cl.Left, 0))
 			l.ColorIndex = 251
+			l.Dispose()
 			Return res
 		End Function
 
