@@ -206,10 +206,10 @@ Module DrawGridsFromEtabs
                                     Else
                                         p_end = dxc_f.StartPoint
                                     End If
-                                    ' This pass moves the end vertex instead of adding one, so the
-                                    ' chain keeps two vertices. The second pass below appends a
-                                    ' vertex for each piece.
-                                    pl1.RemoveVertexAt(pl1.NumberOfVertices - 1)
+                                    ' When both segments at the joint are straight, this pass moves
+                                    ' the end vertex instead of adding one. The second pass below
+                                    ' appends a vertex for each piece.
+                                    If blg2 = 0 AndAlso pl1.GetBulgeAt(pl1.NumberOfVertices - 2) = 0 Then pl1.RemoveVertexAt(pl1.NumberOfVertices - 1)
                                     pl1.AddVertexAt(pl1.NumberOfVertices, p_end.Convert2d(pl), 0, 0, 0)
                                     cvs.Remove(dxc_f)
                                     dxc_f.Dispose()

@@ -236,9 +236,9 @@ Module DrawGridsFromEtabs
                                     eCurve = cv.StartPoint
                                 End If
 
-                                ' The forward pass replaces the last vertex instead of adding one,
-                                ' so the polyline keeps its vertex count as it grows that way.
-                                pl.RemoveVertexAt(pl.NumberOfVertices - 1)
+                                ' When both segments at the joint are straight, the forward pass
+                                ' replaces the last vertex instead of adding one.
+                                If bg = 0 AndAlso pl.GetBulgeAt(pl.NumberOfVertices - 2) = 0 Then pl.RemoveVertexAt(pl.NumberOfVertices - 1)
                                 pl.AddVertexAt(pl.NumberOfVertices, eCurve.Convert2d(plane), 0, 0, 0)
 
                                 cvs.Remove(cv)
