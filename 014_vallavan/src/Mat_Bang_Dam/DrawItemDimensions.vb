@@ -39,11 +39,12 @@ Module DrawItems
     End Function
     Function GetExtends(wpf As SanEtabsWPF) As Extents3d
         GetExtends = New Extents3d
+        Dim started As Boolean = False
 
         If Not wpf.FLS.Grids Is Nothing AndAlso wpf.FLS.Grids.Any Then
             For Each bo In wpf.FLS.Grids
-                GetExtends.AddPoint(bo.P01)
-                GetExtends.AddPoint(bo.P02)
+                AddExt(GetExtends, started, bo.P01)
+                AddExt(GetExtends, started, bo.P02)
             Next
         End If
         ' Beams and columns are added only when the grids give a box with no width or height
@@ -52,19 +53,27 @@ Module DrawItems
             EDs.Princ("GetExtends: e3d=" & GetExtends.ToString & " - W/H=" & GetExtends.Width & "/" & GetExtends.Height, "")
             If Not wpf.FLS.Beams Is Nothing Then
                 For Each bo In wpf.FLS.Beams
-                    GetExtends.AddPoint(bo.P01)
-                    GetExtends.AddPoint(bo.P02)
+                    AddExt(GetExtends, started, bo.P01)
+                    AddExt(GetExtends, started, bo.P02)
                 Next
             End If
             If Not wpf.FLS.Columns Is Nothing Then
                 For Each bo In wpf.FLS.Columns
-                    GetExtends.AddPoint(bo.Location)
+                    AddExt(GetExtends, started, bo.Location)
                 Next
             End If
         End If
         dy = 10000 + GetExtends.Height
 
     End Function
+    Private Sub AddExt(ByRef e3d As Extents3d, ByRef started As Boolean, p As Point3d)
+        If started Then
+            e3d.AddPoint(p)
+        Else
+            e3d = New Extents3d(p, p)
+            started = True
+        End If
+    End Sub
 End Module
 Public Class ePoint
     Public Property UniqueName As String

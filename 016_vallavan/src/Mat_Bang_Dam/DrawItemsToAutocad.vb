@@ -56,11 +56,12 @@ Namespace Mat_Bang_Dam
         Public Function GetExtends(wpf As SanEtabsWPF) As Extents3d
 
             Dim e3d As Extents3d = New Extents3d
+            Dim started As Boolean = False
 
             If wpf.FLS.Grids IsNot Nothing AndAlso wpf.FLS.Grids.Any Then
                 For Each itm In wpf.FLS.Grids
-                    e3d.AddPoint(itm.P01)
-                    e3d.AddPoint(itm.P02)
+                    AddExt(e3d, started, itm.P01)
+                    AddExt(e3d, started, itm.P02)
 
                 Next
 
@@ -74,8 +75,8 @@ Namespace Mat_Bang_Dam
 
                 If wpf.FLS.Beams IsNot Nothing Then
                     For Each itm In wpf.FLS.Beams
-                        e3d.AddPoint(itm.P01)
-                        e3d.AddPoint(itm.P02)
+                        AddExt(e3d, started, itm.P01)
+                        AddExt(e3d, started, itm.P02)
 
                     Next
 
@@ -83,7 +84,7 @@ Namespace Mat_Bang_Dam
 
                 If wpf.FLS.Columns IsNot Nothing Then
                     For Each itm In wpf.FLS.Columns
-                        e3d.AddPoint(itm.Location)
+                        AddExt(e3d, started, itm.Location)
                     Next
 
                 End If
@@ -96,6 +97,15 @@ Namespace Mat_Bang_Dam
             Return e3d
 
         End Function
+
+        Private Sub AddExt(ByRef e3d As Extents3d, ByRef started As Boolean, p As Point3d)
+            If started Then
+                e3d.AddPoint(p)
+            Else
+                e3d = New Extents3d(p, p)
+                started = True
+            End If
+        End Sub
 
     End Module
 
