@@ -96,6 +96,9 @@ Module DrawMBGMOffsets
                 Next
                 t.Commit()
             End Using
+            For Each cv As Curve In cvs
+                cv.Dispose()
+            Next
 
 
             '>> Lưu data for grips 
@@ -128,6 +131,9 @@ Module DrawMBGMOffsets
 
 
             cvs = FindCenterLinesGM(ocs)
+            For Each oc In ocs
+                If Not cvs.Contains(oc) Then oc.Dispose()
+            Next
             ' >> Luu dl lên mat bang dam 
             t.Commit()
         End Using
