@@ -81,6 +81,9 @@ Module DrawMBGMOffsets1
                 Next
                 trans.Commit()
             End Using
+            For Each c In lpt
+                If c IsNot Nothing Then c.Dispose()
+            Next
             ' This runs after the commit, so the dimensions it receives are already in the
             ' database.
             GMApply1.GM_apply1(idss, False)
@@ -103,6 +106,9 @@ Module DrawMBGMOffsets1
                 pl.AddXdata("MIVELIA.GM.GRI", "MIVELIA.GM.GRI")
             Next
             lps = FindCenterLinesMB1(mcvs)
+            For Each c In mcvs
+                If c IsNot Nothing AndAlso Not lps.Contains(c) Then c.Dispose()
+            Next
             tr.Commit()
         End Using
         Return lps
@@ -120,6 +126,9 @@ Module DrawMBGMOffsets1
                 dba.ColorIndex = 30
                 selectedLines.Add(dba)
             End If
+        Next
+        For Each dba In dbs
+            If dba IsNot Nothing AndAlso Not selectedLines.Contains(dba) AndAlso Not mcvs.Contains(dba) Then dba.Dispose()
         Next
         Return selectedLines
     End Function
