@@ -85,6 +85,9 @@ Module DrawMBMBOffsets
                     ' here.
                     idcols.Add([dim].ToDatabase(tr, btr))
                 Next
+                For Each pc As Curve In plss
+                    pc.Dispose()
+                Next
 
                 tr.Commit()
             End Using
@@ -115,6 +118,9 @@ Module DrawMBMBOffsets
             Next
 
             re = FindCenterLinesMB(mcvs)
+            For Each cv As Curve In mcvs
+                If Not re.Contains(cv) Then cv.Dispose()
+            Next
             tr.Commit()
         End Using
 
@@ -145,6 +151,10 @@ Module DrawMBMBOffsets
             Else
                 Continue For
             End If
+        Next
+        For Each c In dbs
+            Dim piece = TryCast(c, Curve)
+            If piece IsNot Nothing AndAlso Not re.Contains(piece) AndAlso Not mcvs.Contains(piece) Then piece.Dispose()
         Next
 
         Return re
