@@ -60,6 +60,9 @@ Module DrawMBMBOffsets1
                 Next
                 tx.Commit()
             End Using
+            For Each pc As Curve In mcvs
+                pc.Dispose()
+            Next
             ' Runs after the commit so the new dimensions already exist in the database.
             MB_apply1(lowerIds, False)
         End Using
@@ -84,6 +87,9 @@ Module DrawMBMBOffsets1
                 AddXdata(c, "MIVELIA.FOU.GRI", New Object() {"MIVELIA.FOU.GRI"})
             Next
             lst = FindCenterLinesMB1(lcCurves)
+            For Each lc As Curve In lcCurves
+                If lc IsNot Nothing AndAlso Not lst.Contains(lc) Then lc.Dispose()
+            Next
 
             tx.Commit()
         End Using
@@ -104,6 +110,9 @@ Module DrawMBMBOffsets1
 
             End If
 
+        Next
+        For Each d As Curve In dbs
+            If Not Res.Contains(d) AndAlso Not mcvs.Contains(d) Then d.Dispose()
         Next
         Return Res
     End Function
