@@ -45,12 +45,15 @@ Partial Module ExportKLMB
         Dim nf As String = "0.00#"
         Dim nf00 As String = "0.###"
         Dim nf0000 As String = "0.####"
-        ' The number format copies Excel's own decimal separator. System separators are switched
-        ' off next and restored only at the end of the method. No Try/Finally wraps this, so an
-        ' exception on the way leaves them off and leaves alerts and screen updating disabled.
-        Dim culNF As String = nf.Replace(".", app.DecimalSeparator)
+        ' The number format keeps the "." decimal point that NumberFormat expects. System
+        ' separators are switched off next and restored only at the end of the method. No
+        ' Try/Finally wraps this, so an exception on the way leaves them off and leaves alerts and
+        ' screen updating disabled.
+        Dim culNF As String = nf
         Dim udSysSeparate = app.UseSystemSeparators
         app.UseSystemSeparators = False
+        Dim oldCulture As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
+        System.Threading.Thread.CurrentThread.CurrentCulture = System.Globalization.CultureInfo.InvariantCulture
 
         Princ("Export: NumberFormat=" & culNF, "")
 
@@ -276,14 +279,14 @@ Partial Module ExportKLMB
             Dim wpf = wpfs(ind)
 
             r += 1
-            ws.Cells(r, 5).Value2 = "=" & wpf.Count & "*((" & wpf.GetBT.ToString(nf00) & "+" & wpf.L.ToString(nf00) & "+" & wpf.GetBP.ToString(nf00) & ")*0.1)"
+            ws.Cells(r, 5).Value2 = "=" & wpf.Count & "*((" & wpf.GetBT.ToString(nf00) & "+" & wpf.L.ToString(nf00) & "+" & wpf.GetBP.ToString(nf00) & ")*" & wpf.W.ToString(nf00) & "*0.1)"
             ws.Cells(r, 5).NumberFormat = culNF
             Dim vo As Double = CDouble(ws.Cells(r, 5).Value2, 0)
             vos.Add(vo)
 
             ws.Cells(r, 5).Value2 = ""
 
-            ws.Cells(r, 3).Value2 = wpf.Name & ": " & wpf.Count & "*(" & GetBTLBP(wpf, nf00, "(", ")") & "*0.1) = " & vo.ToString(nf0000)
+            ws.Cells(r, 3).Value2 = wpf.Name & ": " & wpf.Count & "*(" & GetBTLBP(wpf, nf00, "(", ")") & "*" & wpf.W.ToString(nf00) & "*0.1) = " & vo.ToString(nf0000)
             ws.Cells(r, 3).WrapText = True
         Next
 
@@ -475,7 +478,7 @@ Partial Module ExportKLMB
                 wpf.BT.ToString(nf00) & "+" & wpf.L.ToString(nf00) & "+" & wpf.BP.ToString(nf00) & ")+" &
                 wpf.L.ToString(nf00) & ")*(" &
                 wpf.W.ToString(nf00) & "+" & wpf.B.ToString(nf00) & ")+" &
-                wpf.L.ToString(nf00) & "+" & wpf.B.ToString(nf00) & ")"
+                wpf.L.ToString(nf00) & "*" & wpf.B.ToString(nf00) & ")"
             ws.Cells(r, 5).NumberFormat = culNF
             Dim vo As Double = CDouble(ws.Cells(r, 5).Value2, 0)
             vos.Add(vo)
@@ -484,7 +487,7 @@ Partial Module ExportKLMB
 
             ws.Cells(r, 3).Value2 = wpf.Name & ": " & wpf.Count & "*" & wpf.H2.ToString(nf00) & "/6*(" & GetBTLBP(wpf, nf00, "(", ")") & "*" & wpf.W.ToString(nf00) & "+(" &
                 GetBTLBP(wpf, nf00, "(", ")") & "+" & wpf.L.ToString(nf00) & ")*(" & wpf.W.ToString(nf00) & "+" & wpf.B.ToString(nf00) & ")+" &
-                wpf.L.ToString(nf00) & "+" & wpf.B.ToString(nf00) & ") = " & vo.ToString(nf0000)
+                wpf.L.ToString(nf00) & "*" & wpf.B.ToString(nf00) & ") = " & vo.ToString(nf0000)
             ws.Cells(r, 3).WrapText = True
         Next
 
@@ -551,6 +554,7 @@ Partial Module ExportKLMB
         ' Restores the separator setting saved at the start before alerts and screen updating are
         ' turned back on.
         app.UseSystemSeparators = udSysSeparate
+        System.Threading.Thread.CurrentThread.CurrentCulture = oldCulture
         app.DisplayAlerts = True
         app.ScreenUpdating = True
 

@@ -49,13 +49,14 @@ Partial Module ExportKLMBGM
         Dim fm01 As String = "0.00#"
         Dim fm02 As String = "0.###"
         Dim fm03 As String = "0.####"
-        ' The format string uses Excel's own decimal separator, read before UseSystemSeparators is
-        ' changed below.
-        Dim f0 As String = fm01.Replace(".", xls.DecimalSeparator)
+        ' The format string keeps the "." decimal point that NumberFormat expects.
+        Dim f0 As String = fm01
         Dim UseSysSep As Boolean = xls.UseSystemSeparators 'Số 'THẬP PHÂN' được phép dùng dấu chấm hoặc phẩy
         ' The user's separator setting is saved in UseSysSep and must be restored before
         ' returning.
         xls.UseSystemSeparators = False
+        Dim oldCulture As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
+        System.Threading.Thread.CurrentThread.CurrentCulture = System.Globalization.CultureInfo.InvariantCulture
         Princ("Export: NumberFormat=" & f0, "")
         Dim row As Integer = 1
         Dim col As Integer = 1
@@ -457,6 +458,7 @@ Partial Module ExportKLMBGM
         ' Restores the separator setting saved at the start. This must stay after the last number
         ' written.
         xls.UseSystemSeparators = UseSysSep
+        System.Threading.Thread.CurrentThread.CurrentCulture = oldCulture
         xls.DisplayAlerts = True
         xls.ScreenUpdating = True
 
