@@ -257,13 +257,13 @@ Partial Module ExportKLMBGM
         For i As Integer = 0 To wpfs.Count - 1
             Dim wpf As GiangMong = wpfs.Item(i)
             row += 1
-            ' For example, Count=2 with a length of 5 gives 2*(5*0.1) = 1 m3.
-            oSheet.Cells(row, 5).Value2 = "=" & wpf.Count & "*((" & wpf.GetBT.ToString(fm02) & "+" & wpf.L.ToString(fm02) & "+" & wpf.GetBP.ToString(fm02) & ")*0.1)"
+            ' For example, Count=2 with a length of 5 and W=0.8 gives 2*(5*0.8*0.1) = 0.8 m3.
+            oSheet.Cells(row, 5).Value2 = "=" & wpf.Count & "*((" & wpf.GetBT.ToString(fm02) & "+" & wpf.L.ToString(fm02) & "+" & wpf.GetBP.ToString(fm02) & ")*" & wpf.W.ToString(fm02) & "*0.1)"
             oSheet.Cells(row, 5).NumberFormat = f0
             Dim val0 As Double = CDouble(oSheet.Cells(row, 5).Value2, 0)
             xs1.Add(val0)
             oSheet.Cells(row, 5).Value2 = ""
-            oSheet.Cells(row, 3).Value2 = wpf.Name & ": " & wpf.Count & "*(" & GetBTLBP(wpf, fm02, "(", ")") & "*0.1) = " & val0.ToString(fm03)
+            oSheet.Cells(row, 3).Value2 = wpf.Name & ": " & wpf.Count & "*(" & GetBTLBP(wpf, fm02, "(", ")") & "*" & wpf.W.ToString(fm02) & "*0.1) = " & val0.ToString(fm03)
             oSheet.Cells(row, 3).WrapText = True
         Next
         oSheet.Cells(r1, 5).Value2 = "=sum(" & String.Join(",", xs1.Select(Function(x) x.ToString(fm02))) & ")"
@@ -405,12 +405,12 @@ Partial Module ExportKLMBGM
         For i As Integer = 0 To wpfs.Count - 1
             Dim wpf As GiangMong = wpfs.Item(i)
             row += 1
-            oSheet.Cells(row, 5).Value2 = "=" & wpf.Count & "*" & wpf.H2.ToString(fm02) & "/6*((" & wpf.BT.ToString(fm02) & "+" & wpf.L.ToString(fm02) & "+" & wpf.BP.ToString(fm02) & ")*" & wpf.W.ToString(fm02) & "+((" & wpf.BT.ToString(fm02) & "+" & wpf.L.ToString(fm02) & "+" & wpf.BP.ToString(fm02) & ")+" & wpf.L.ToString(fm02) & ")*(" & wpf.W.ToString(fm02) & "+" & wpf.B.ToString(fm02) & ")+" & wpf.L.ToString(fm02) & "+" & wpf.B.ToString(fm02) & ")"
+            oSheet.Cells(row, 5).Value2 = "=" & wpf.Count & "*" & wpf.H2.ToString(fm02) & "/6*((" & wpf.BT.ToString(fm02) & "+" & wpf.L.ToString(fm02) & "+" & wpf.BP.ToString(fm02) & ")*" & wpf.W.ToString(fm02) & "+((" & wpf.BT.ToString(fm02) & "+" & wpf.L.ToString(fm02) & "+" & wpf.BP.ToString(fm02) & ")+" & wpf.L.ToString(fm02) & ")*(" & wpf.W.ToString(fm02) & "+" & wpf.B.ToString(fm02) & ")+" & wpf.L.ToString(fm02) & "*" & wpf.B.ToString(fm02) & ")"
             oSheet.Cells(row, 5).NumberFormat = f0
             Dim val0 As Double = CDouble(oSheet.Cells(row, 5).Value2, 0)
             xs1.Add(val0)
             oSheet.Cells(row, 5).Value2 = ""
-            oSheet.Cells(row, 3).Value2 = wpf.Name & ": " & wpf.Count & "*" & wpf.H2.ToString(fm02) & "/6*(" & GetBTLBP(wpf, fm02, "(", ")") & "*" & wpf.W.ToString(fm02) & "+(" & GetBTLBP(wpf, fm02, "(", ")") & "+" & wpf.L.ToString(fm02) & ")*(" & wpf.W.ToString(fm02) & "+" & wpf.B.ToString(fm02) & ")+" & wpf.L.ToString(fm02) & "+" & wpf.B.ToString(fm02) & ") = " & val0.ToString(fm03)
+            oSheet.Cells(row, 3).Value2 = wpf.Name & ": " & wpf.Count & "*" & wpf.H2.ToString(fm02) & "/6*(" & GetBTLBP(wpf, fm02, "(", ")") & "*" & wpf.W.ToString(fm02) & "+(" & GetBTLBP(wpf, fm02, "(", ")") & "+" & wpf.L.ToString(fm02) & ")*(" & wpf.W.ToString(fm02) & "+" & wpf.B.ToString(fm02) & ")+" & wpf.L.ToString(fm02) & "*" & wpf.B.ToString(fm02) & ") = " & val0.ToString(fm03)
             oSheet.Cells(row, 3).WrapText = True
         Next
         row += 1
