@@ -251,10 +251,16 @@ Module ExportKLTuong
             abc = 1
             For Each obj As FloorInfor In fls.LanhTos
                 If obj.Rectangle.HasValue Then
+                    Dim dai As Double = obj.Rectangle.Dai
+                    Dim rong As Double = obj.Rectangle.Rong
+                    Dim cao As Double = obj.Thickness / 1000.0
+                    Dim t As Double = If(obj.ItemSegment IsNot Nothing, obj.ItemSegment.T / 1000.0, 0)
+                    Dim area As Double = If(obj.HasWall, obj.Count * dai * (2 * (cao - t)), obj.Count * dai * (rong + (2 * (cao - t))))
                     resultLists.Add(New List(Of String) From {abc.ToString, obj.Name,
                   obj.Count.ToString, (obj.Rectangle.Dai * 1000).ToString(format1),
                   (obj.Rectangle.Rong * 1000).ToString(format1),
-                  obj.Thickness.ToString(format1)}
+                  obj.Thickness.ToString(format1),
+                  (area).ToString(format2)}
                            )
                 Else
                     Dim area As Double = If(obj.Region.IsNN, obj.Region.Area, obj.Area)
