@@ -20,7 +20,7 @@ Public Module ExtensionMethod
             If lstPLs.Count <= 3 Then Return Nothing
             ' When no reference line is passed, the longest exploded segment sets the parallel
             ' direction.
-            If ln Is Nothing Then ln = lstPLs.OrderBy(Function(x) Curves.Length(x)).LastOrDefault
+            If ln Is Nothing Then ln = TryCast(lstPLs.OrderBy(Function(x) Curves.Length(x)).LastOrDefault, Line)
             If ln Is Nothing Then Return Nothing
             ' A segment counts as part of the outline's length when its direction is parallel to
             ' the reference line within this tolerance; every other segment is treated as an end
@@ -211,7 +211,7 @@ Public Module ExtensionMethod
                 Dim entity As Entity = TryCast(obj, Entity)
                 ' Entities are reopened by ObjectId, so only database-resident, non-erased
                 ' entities move. Items that are not entities are ignored.
-                If entity IsNot Nothing AndAlso Not entity.ObjectId.IsErased Then
+                If entity IsNot Nothing AndAlso Not entity.ObjectId.IsNull AndAlso Not entity.ObjectId.IsErased Then
                     Dim ent As Entity = TryCast(trans.GetObject(entity.ObjectId, OpenMode.ForWrite), Entity)
                     ' The displacement runs from point1 to point2, so swapping the two points
                     ' moves the objects the opposite way.
@@ -235,7 +235,7 @@ Public Module ExtensionMethod
             Dim blkTblModel As BlockTableRecord = TryCast(trans.GetObject(blkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite), BlockTableRecord)
             For Each obj In entities
                 Dim entity As Entity = TryCast(obj, Entity)
-                If entity IsNot Nothing Then
+                If entity IsNot Nothing AndAlso Not entity.ObjectId.IsNull AndAlso Not entity.ObjectId.IsErased Then
                     Dim ent As Entity = TryCast(trans.GetObject(entity.ObjectId, OpenMode.ForWrite), Entity)
                     ' Each entity scales about point, so a scaleVal of 2 doubles every distance
                     ' from that point.
