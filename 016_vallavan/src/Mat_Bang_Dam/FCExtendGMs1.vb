@@ -57,7 +57,7 @@ Namespace Mat_Bang_Dam
                     If ent.GetXDataForApplication(dimApp) IsNot Nothing AndAlso dim1 IsNot Nothing Then
                     ElseIf ent.GetXDataForApplication(miaApp) IsNot Nothing AndAlso dbc IsNot Nothing Then
                         ' Opened for write here because the same transaction extends it later.
-                        ent.UpgradeOpen()
+                        If Not ent.IsWriteEnabled Then ent.UpgradeOpen()
                         dbs_extend.Add(dbc)
                         ' Adding a line already in allmias would count it twice at its ends. Its
                         ' ends would then look connected and it would never be extended.
@@ -128,7 +128,7 @@ Namespace Mat_Bang_Dam
                         If TimGiaoCat.ToList(cets1).Any(Function(x) TimGiaoCat.MinDist(x, dba, False) < dExtend AndAlso TimGiaoCat.MinDist(x, dbj, False) < dExtend) Then
                             ' An empty strip list is passed, so this pass never checks strip
                             ' crossings.
-                            ExtendNotCrossing(dba, dbj, Point3dExtensions.Near(p1, cets1), New List(Of Tuple(Of Curve, Double)))
+                            ExtendNotCrossing(dba, dbj, Point3dExtensions.Near(p1, TimGiaoCat.ToList(cets1).Where(Function(x) TimGiaoCat.MinDist(x, dba, False) < dExtend AndAlso TimGiaoCat.MinDist(x, dbj, False) < dExtend).ToList), New List(Of Tuple(Of Curve, Double)))
                         Else
                             ' With no crossing near both lines, dba is stretched only to dbj's
                             ' near end. That happens only when both gaps measure alike within 0.1
@@ -155,7 +155,7 @@ Namespace Mat_Bang_Dam
                     If dbj IsNot Nothing AndAlso TimGiaoCat.MinDist(p2, dbj, False) < dExtend Then
                         Dim cets1 = Curves.Intersects(dba, dbj, Intersect.ExtendBoth)
                         If TimGiaoCat.ToList(cets1).Any(Function(x) TimGiaoCat.MinDist(x, dba, False) < dExtend AndAlso TimGiaoCat.MinDist(x, dbj, False) < dExtend) Then
-                            ExtendNotCrossing(dba, dbj, Point3dExtensions.Near(p2, cets1), New List(Of Tuple(Of Curve, Double)))
+                            ExtendNotCrossing(dba, dbj, Point3dExtensions.Near(p2, TimGiaoCat.ToList(cets1).Where(Function(x) TimGiaoCat.MinDist(x, dba, False) < dExtend AndAlso TimGiaoCat.MinDist(x, dbj, False) < dExtend).ToList), New List(Of Tuple(Of Curve, Double)))
                         Else
                             Dim ptj = Coords.Near(p2, dbj.StartPoint, dbj.EndPoint)
                             If Maths.Eq(TimGiaoCat.MinDist(ptj, dba, False), TimGiaoCat.MinDist(p2, dbj, False), 0.1) AndAlso
@@ -187,6 +187,8 @@ Namespace Mat_Bang_Dam
                 MCRTryExtendMB(_c1, p)
                 MCRTryExtendMB(_c2, p)
             End If
+            c1.Dispose()
+            c2.Dispose()
         End Sub
         ''' <summary>
         ''' Samples three points from the middle of c1. For a length of 10 these are at 5, 5.1 and

@@ -50,7 +50,7 @@ Module FCExtends
                 xd = e.GetXDataForApplication("MIVELIA.MBD.BEA.MIA")
                 If xd IsNot Nothing AndAlso cv IsNot Nothing Then
                     ' These curves may be extended later, so they are opened for write.
-                    e.UpgradeOpen()
+                    If Not e.IsWriteEnabled Then e.UpgradeOpen()
                     cMias.Add(cv)
                     ' With find_outside false, allmias is empty, so every picked axis goes into
                     ' the comparison set.
@@ -145,7 +145,7 @@ Module FCExtends
                     If ptsnew.Any() Then
                         ' An empty beam list means this pass does no crossing check before
                         ' extending.
-                        ExtendNotCrossing(c, cnear, Point3dExtensions.Near(sp, pt1), New List(Of BeamInfor))
+                        ExtendNotCrossing(c, cnear, ptsnew.OrderBy(Function(x) sp.DistanceTo(x)).First(), New List(Of BeamInfor))
                     Else
                         Dim np = Coords.Near(sp, cnear.StartPoint, cnear.EndPoint())
                         ' There is no crossing point even when extended, so both curves must lie
@@ -168,7 +168,7 @@ Module FCExtends
                     Dim pt1 = Curves.Intersects(c, cnear, Intersect.ExtendBoth)
                     Dim ptsnew = TimGiaoCat.ToList(pt1).Where(Function(x) TimGiaoCat.MinDist(x, c, False) < 1000 AndAlso TimGiaoCat.MinDist(x, cnear, False) < 1000)
                     If ptsnew.Any() Then
-                        ExtendNotCrossing(c, cnear, Point3dExtensions.Near(ep, pt1), New List(Of BeamInfor))
+                        ExtendNotCrossing(c, cnear, ptsnew.OrderBy(Function(x) ep.DistanceTo(x)).First(), New List(Of BeamInfor))
                     Else
                         Dim np = Coords.Near(ep, cnear.StartPoint, cnear.EndPoint())
                         If Maths.Eq(TimGiaoCat.MinDist(np, c, False), TimGiaoCat.MinDist(ep, cnear, False), 0.1) AndAlso
@@ -197,6 +197,8 @@ Module FCExtends
             MCRTryExtend(_c1, p)
             MCRTryExtend(_c2, p)
         End If
+        newc1.Dispose()
+        newc2.Dispose()
     End Sub
     Public Function MatchCurve(c1 As Curve, parent As Curve, Optional delta As Double = 0.1, Optional tol As Double = 0.001) As Boolean
 
