@@ -171,6 +171,7 @@ Module GMApply
                 Dim gm As GiangMong = GiangMong.ReadFrom(rd)
                 list.Add(gm)
 
+                Dim usedcls As New List(Of Line)
                 For Each p In New List(Of Point3d) From {rd.XLine1Point, rd.XLine2Point}
                     ' An endpoint within 3 units of another beam dimension's endpoint is a joint,
                     ' not an open end, so it gets no end line.
@@ -178,7 +179,7 @@ Module GMApply
                     ' Reuses this beam's tagged end line within 500 of the endpoint, so running
                     ' again moves it instead of adding a duplicate.
                     Dim cl = allcls.FirstOrDefault(Function(x) x IsNot Nothing AndAlso
-                        x.MidPoint.Dist2d(p) < 500 AndAlso
+                        Not usedcls.Contains(x) AndAlso x.MidPoint.Dist2d(p) < 500 AndAlso
                         (x.IDNth(1, "MIVELIA.MBD.GM.FIL") = gm.ObjectId OrElse x.IDNth(2, "MIVELIA.MBD.GM.FIL") = gm.ObjectId))
                     If cl Is Nothing Then
                         ' Runs from the point on the left edge nearest the endpoint to the nearest
@@ -194,6 +195,7 @@ Module GMApply
                         cl.StartPoint = p.Near(gm.CLeft.StartPoint, gm.CLeft.EndPoint)
                         cl.EndPoint = p.Near(gm.CRight.StartPoint, gm.CRight.EndPoint)
                     End If
+                    usedcls.Add(cl)
                 Next
 
             Next

@@ -142,6 +142,7 @@ Module GMApply1
                 If rd Is Nothing OrElse rd.Measurement < 10 Then Continue For
                 Dim bi = GiangMong.ReadFrom(rd)
                 bis.Add(bi)
+                Dim usedfils As New List(Of Line)
                 For Each p In New List(Of Point3d) From {rd.XLine1Point, rd.XLine2Point}
                     ' An end within 3 units of another dimension's extension point joins another
                     ' beam, so it gets no closing line. Dimensions under 10 are not in rds and
@@ -151,7 +152,7 @@ Module GMApply1
                     End If
                     ' Reuses a closing line tagged with this beam in its first or second xdata id
                     ' whose midpoint is within 1500 of the end. Only the first match is moved.
-                    Dim fil = fils.FirstOrDefault(Function(x) x IsNot Nothing AndAlso x.MidPoint.Dist2d(p) < 1500 AndAlso (x.IDNth(1, "MIVELIA.MBD.GM.FIL1") = bi.ObjectId OrElse x.IDNth(2, "MIVELIA.MBD.GM.FIL1") = bi.ObjectId))
+                    Dim fil = fils.FirstOrDefault(Function(x) x IsNot Nothing AndAlso Not usedfils.Contains(x) AndAlso x.MidPoint.Dist2d(p) < 1500 AndAlso (x.IDNth(1, "MIVELIA.MBD.GM.FIL1") = bi.ObjectId OrElse x.IDNth(2, "MIVELIA.MBD.GM.FIL1") = bi.ObjectId))
                     If fil Is Nothing Then
                         ' The closing line runs between the points Near gives on the beam's left
                         ' and right edges at this end.
@@ -164,6 +165,7 @@ Module GMApply1
                         fil.StartPoint = p.Near(bi.BLeft.StartPoint, bi.BLeft.EndPoint)
                         fil.EndPoint = p.Near(bi.BRight.StartPoint, bi.BRight.EndPoint)
                     End If
+                    usedfils.Add(fil)
                 Next
             Next
             tr.Commit()
