@@ -143,7 +143,7 @@ Namespace Mat_Bang_Dam
 
                         Dim isHi As Boolean = Not beam.H.Eq(beamd.H, 0.1) OrElse Not beam.B.Eq(beamd.B, 0.1)
 
-                        resault = Not (beam.B.Eq(beamd.B, 0.1) AndAlso beam.Dx.Eq(beamd.Dx, 0.1) AndAlso beam.W.Eq(beamd.W, 0.1) AndAlso beam.DWx.Eq(beamd.DWx, 0.1)) _
+                        resault = resault OrElse Not (beam.B.Eq(beamd.B, 0.1) AndAlso beam.Dx.Eq(beamd.Dx, 0.1) AndAlso beam.W.Eq(beamd.W, 0.1) AndAlso beam.DWx.Eq(beamd.DWx, 0.1)) _
                             OrElse Not beam.LoaiMong.Equals(beamd.LoaiMong)
 
                         ' A value of 1 or less means "not given", so the existing value is kept.
@@ -159,7 +159,7 @@ Namespace Mat_Bang_Dam
                         ' For example, B=300, Dx=100, Dimtsz=2.5 and Dimscale=100 give 200 + 125 =
                         ' 325. The dimension line is set this far from the midpoint, square to the
                         ' XLine1→XLine2 direction.
-                        Dim offset As Double = beam.B - beam.Dx + 0.5 * RD.Dimtsz * RD.Dimscale
+                        Dim offset As Double = beamd.B - beam.Dx + 0.5 * RD.Dimtsz * RD.Dimscale
                         RD.DimLinePoint = RD.XLine1Point.MidPointTo(RD.XLine2Point, 0.5).Polar(RD.XLine1Point.GetAngleTo((RD.XLine2Point)) + Math.PI / 2, offset)
                         ' A non-empty prefix box replaces the beam name.
                         If MyCommands._EditGMWPF.tbTienToKhac.Text <> "" Then
