@@ -235,8 +235,8 @@ Public Class Giao4DExportManager
                     md.WidthY = dy * 0.001
                     md.HeightZ = dz * 0.001
 
-                    ' The shape code picks the geometry in the page. Purlins and formwork keep an
-                    ' empty Shape and are drawn as boxes.
+                    ' The shape code picks the geometry in the page. Braces, purlins and formwork
+                    ' keep an empty Shape and are drawn as boxes.
                     Select Case typeKey
                         Case "base_jack"
                             md.Shape = "base"
@@ -245,7 +245,7 @@ Public Class Giao4DExportManager
                         Case "column"
                             md.Shape = "cyl"
                         Case "brace"
-                            md.Shape = "cyl"
+                            md.Shape = ""
                             ' Running length is the longer plan side of the un-rotated box. A 3000
                             ' × 48 mm brace gives 3.0 m. The vertical extent does not enter.
                             md.Length = Math.Max(dx, dy) * 0.001
@@ -420,7 +420,7 @@ Public Class Giao4DExportManager
         If layerName.Contains("XAGO_PHU") Then Return "purlin_sub"
         If layerName.Contains("VAN_SAN") Then Return "formwork_slab"
         If layerName.Contains("VAN_DAY") Then Return "formwork_bot"
-        If layerName.Contains("VAN_THANH") Then Return ""
+        If layerName.Contains("VAN_THANH") Then Return "formwork_side"
         Return ""
     End Function
 
