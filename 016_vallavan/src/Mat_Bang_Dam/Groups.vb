@@ -25,9 +25,13 @@ Public Module Groups
             Return grp.Bounds.Value
         Else
             ext = New Extents3d()
+            Dim found As Boolean = False
             For Each entId As ObjectId In grp.GetAllEntityIds()
                 Dim ent As Entity = CType(entId.GetObject(OpenMode.ForRead), Entity)
-                If ent.Bounds.HasValue Then ext.AddExtents(ent.GeometricExtents)
+                If ent.Bounds.HasValue Then
+                    If found Then ext.AddExtents(ent.GeometricExtents) Else ext = ent.GeometricExtents
+                    found = True
+                End If
             Next
             Return ext
         End If
