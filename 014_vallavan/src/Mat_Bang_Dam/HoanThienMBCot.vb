@@ -47,7 +47,7 @@ Public Module HoanThienMBCot
                     End If
                 Next
                 For Each id In Ids
-                    Dim c As Curve = TryCast(tr.GetObject(id, OpenMode.ForWrite), Curve)
+                    Dim c As Curve = TryCast(tr.GetObject(id, OpenMode.ForRead), Curve)
                     If c Is Nothing Then Continue For
                     ' Selected curves without the column XData are taken as grid lines, and their
                     ' intersections are the snap targets.

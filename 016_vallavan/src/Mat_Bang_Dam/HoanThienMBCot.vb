@@ -42,7 +42,7 @@ Public Module HoanThienMBCot
                 Next
                 'Find lines
                 For Each id In lines
-                    Dim cv = TryCast(tr.GetObject(id, OpenMode.ForWrite), Curve)
+                    Dim cv = TryCast(tr.GetObject(id, OpenMode.ForRead), Curve)
                     If cv Is Nothing Then Continue For
                     ' Column outlines are left out so that their edges add no false grid
                     ' intersections.
