@@ -34,6 +34,7 @@ Module InsertAtPoints
                     rs.AddIfs(InsertSteelBlocks.InsertSteel(i, plan, Xname, False, Nothing, Nothing))
                 Next
             Catch ex As Exception
+                Curs.Editor.WriteMessage(vbLf & ex.Message)
             End Try
         End Using
         Return rs
