@@ -160,7 +160,7 @@ Public Module InsertSteelBlocks
         tangent = steelCv.GetFirstDerivative(midPt)
         ' Tangent is turned to point upward so the parallel tests do not depend on curve
         ' direction.
-        If tangent.Y < 0 Then tangent = tangent.RotateBy(PI, Vector3d.XAxis)
+        If tangent.Y < 0 Then tangent = tangent.Negate()
 
 
         ' midPt→endPt runs along the chord, oriented upward. IsLeft splits the edges into left and
