@@ -176,7 +176,7 @@ Module InsertSteelsAuto
             ' Candidates are edges parallel to c within 0.1 whose start lies 100 to 500 from c,
             ' with midpoints close enough to overlap. For lengths 2000 and 1000, the midpoints
             ' must be within 0.51 × 3000 = 1530.
-            Dim kqs = plan.Edges.Union(DBObjectCollections.ToList(Of Curve)(DBObjectCollections.ToList(Curves.Explode(plan.Boundary)))).Where(Function(x) x.MidPoint.Dist2d(c.MidPoint) < 0.51 * (x.Length + c.Length) AndAlso x.StartPoint.GetVectorTo(x.EndPoint).IsParallelTo(c.StartPoint.GetVectorTo(c.EndPoint), New Tolerance(0.1, 0.1)) AndAlso Maths.Inside(TimGiaoCat.MinDist(x.StartPoint, c, True), 100, 500)).Where(Function(x) Maths.Eq(TimGiaoCat.MinDist(x.MidPoint, c, True), TimGiaoCat.MinDist(x.MidPoint, c, True), 0.1))
+            Dim kqs = plan.Edges.Union(DBObjectCollections.ToList(Of Curve)(DBObjectCollections.ToList(Curves.Explode(plan.Boundary)))).Where(Function(x) x.MidPoint.Dist2d(c.MidPoint) < 0.51 * (x.Length + c.Length) AndAlso x.StartPoint.GetVectorTo(x.EndPoint).IsParallelTo(c.StartPoint.GetVectorTo(c.EndPoint), New Tolerance(0.1, 0.1)) AndAlso Maths.Inside(TimGiaoCat.MinDist(x.StartPoint, c, True), 100, 500)).Where(Function(x) Maths.Eq(TimGiaoCat.MinDist(x.StartPoint, c, True), TimGiaoCat.MinDist(x.EndPoint, c, True), 0.1))
             If kqs.Any Then
                 Dim nhom = kqs.FirstOrDefault
                 ' Both ends of c are projected onto the matched edge's extended line, so the new
