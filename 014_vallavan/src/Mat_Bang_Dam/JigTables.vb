@@ -82,7 +82,7 @@ Module JigTables
             collen.Add(0)
         Next
         For row As Integer = 0 To rows - 1
-            If stt Then arrLines(row) = If(row = 0, "STT" & vbTab, row.ToString("00") & vbTab) & arrLines(row)
+            If stt AndAlso Not (title <> "" AndAlso row = 0) Then arrLines(row) = If(row = If(title <> "", 1, 0), "STT" & vbTab, (row - If(title <> "", 1, 0)).ToString("00") & vbTab) & arrLines(row)
             Dim arr = arrLines(row).Split({vbTab}, StringSplitOptions.None)
             If row = mergerow Then ctable.Rows(row).Height = 6 * textsize
             Dim col As Integer = 0
@@ -344,8 +344,8 @@ Module JigTables
         Next
         ListHeader_ColPos.Insert(0, 0)
         ' sort is a column index counted with the number column; 0 or out of range skips sorting.
-        ' Row 0 stays as header and column 0 is never swapped, so the numbers stay in order after
-        ' sorting.
+        ' Row 0 stays as header and, with stt on, column 0 is never swapped, so the numbers stay in
+        ' order after sorting.
         If sort > 0 AndAlso sort < cols Then
             For row As Integer = 1 To rows - 1 - 1
                 ' Rows with no text in the sort column keep their place.
@@ -355,7 +355,7 @@ Module JigTables
                     ' Plain string comparison, so numbers sort as text: 10 comes before 9. Equal
                     ' keys are swapped too.
                     If String.Compare(ArrTexts(row, sort).TextString, ArrTexts(row2, sort).TextString) >= 0 Then
-                        For col As Integer = 1 To cols - 1
+                        For col As Integer = If(stt, 1, 0) To cols - 1
                             Dim o As DBText = ArrTexts(row, col)
                             ArrTexts(row, col) = ArrTexts(row2, col)
                             ArrTexts(row2, col) = o
@@ -426,7 +426,7 @@ Module JigTables
         Dim ed As Editor = doc.Editor
         Dim btr As BlockTableRecord = TryCast(tr.GetObject(HostApplicationServices.WorkingDatabase.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
         Dim collection As New DBObjectCollection
-        Dim arrLines = $"{header}{vbLf}{contents}".Split({vbLf}, StringSplitOptions.None)
+        Dim arrLines = $"{If(header <> "", header & vbLf, "")}{contents}".Split({vbLf}, StringSplitOptions.None)
         Dim arrLine = If(header <> "", header.Split({vbTab}, StringSplitOptions.None), arrLines(0).Split({vbTab}, StringSplitOptions.None))
         Dim rows As Integer = arrLines.Length
         Dim cols As Integer = arrLine.Length + 1

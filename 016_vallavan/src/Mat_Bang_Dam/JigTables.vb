@@ -51,7 +51,11 @@ Module JigTables
                         Dim curv As Curve = TryCast(ent, Curve)
                         ' Only curves (the grid lines) count toward the extents, so the title text
                         ' above the top line lies outside LastTableExtents3d.
-                        If IsNN(curv) Then LastTableExtents3d.AddExtents(curv.Bounds.Value)
+                        If IsNN(curv) Then
+                            Dim ext = LastTableExtents3d
+                            ext.AddExtents(curv.Bounds.Value)
+                            LastTableExtents3d = ext
+                        End If
                     Next
                     trans.Commit()
                 End Using
@@ -94,7 +98,7 @@ Module JigTables
         For i As Int32 = 0 To cols - 1 : dcs.Add(0) : Next
         For r As Int32 = 0 To rows - 1
 
-            If stt Then contents_splits(r) = (If(r = 0, "STT" & vbTab, r.ToString("00") & vbTab)) & contents_splits(r)
+            If stt AndAlso Not (title <> "" AndAlso r = 0) Then contents_splits(r) = (If(r = If(title <> "", 1, 0), "STT" & vbTab, (r - If(title <> "", 1, 0)).ToString("00") & vbTab)) & contents_splits(r)
             Dim contents_vals = contents_splits(r).Split(vbTab)
             If r = title_row_index Then tbl.Rows(r).Height = 6 * texth
             For c As Int32 = 0 To cols - 1
@@ -395,10 +399,10 @@ Module JigTables
                 For n As Int32 = r + 1 To contents_rows - 1
                     If dbtxt_array(n, sort) Is Nothing Then Continue For
                     If String.Compare(dbtxt_array(r, sort).TextString, dbtxt_array(n, sort).TextString) >= 0 Then
-                        ' The loop starts at column 1, so column 0 is never swapped and the STT
-                        ' numbers stay in order 01, 02… after sorting. Each swap moves all other
-                        ' cells of the row together.
-                        For k As Int32 = 1 To contents_cols_auto_len - 1
+                        ' With stt on the loop starts at column 1, so column 0 is never swapped and
+                        ' the STT numbers stay in order 01, 02… after sorting. Each swap moves all
+                        ' other cells of the row together.
+                        For k As Int32 = If(stt, 1, 0) To contents_cols_auto_len - 1
                             Dim c = dbtxt_array(r, k)
                             dbtxt_array(r, k) = dbtxt_array(n, k)
                             dbtxt_array(n, k) = c
@@ -481,7 +485,7 @@ Module JigTables
 
         Dim cac_o As DBObjectCollection = New DBObjectCollection
 
-        Dim splits_row = (header & vbLf & contents).Split(vbLf)
+        Dim splits_row = (If(header <> "", header & vbLf, "") & contents).Split(vbLf)
         Dim splits_col = If(header <> "", header.Split(vbTab), splits_row(0).Split(vbTab))
         Dim row = splits_row.Length
         Dim col = splits_col.Length + 1
