@@ -21,6 +21,7 @@ Module Jigs
         Dim opt As New JigPromptPointOptions(pm)
         ' No base point is set, so no rubber-band line is drawn from an anchor.
         opt.UseBasePoint = False
+        If kword <> "" Then opt.Keywords.Add(kword)
         opt.UserInputControls = (UserInputControls.NullResponseAccepted Or
                                   UserInputControls.Accept3dCoordinates)
         Dim myjig As New CopyJig(source, opt)
@@ -51,6 +52,7 @@ Module Jigs
         opt.BasePoint = basePoint
         opt.UseBasePoint = True
         opt.Cursor = CursorType.RectangularCursor
+        If kword <> "" Then opt.Keywords.Add(kword)
         opt.UserInputControls = (UserInputControls.NullResponseAccepted Or
                                   UserInputControls.Accept3dCoordinates)
 
