@@ -71,6 +71,7 @@ Module MBCve3D
                 ' The path rises by thick from the section centroid, e.g. z 0 to 3000.
                 Dim ln = New Line(pc, pc.Move(0, 0, thick))
                 Dim sd = NewSolid3d(ln, mb, sext, tr, btr, color1)
+                If sd IsNot Nothing Then sds.Add(sd)
 
             Next
             If draw Then
@@ -121,12 +122,21 @@ Module MBCve3D
 
     Function GetSection(mb As ColumnInfor) As Region
         Dim cs = Curves.Explode(mb.Curve)
-        Dim r1 = Region.CreateFromCurves(cs)
-        If r1 IsNot Nothing AndAlso r1.Count > 0 Then
-            ' The largest region is the outer outline, so inner loops are ignored.
-            Dim r2 = r1.OfType(Of Region).OrderBy(Function(x) -x.Area).FirstOrDefault
-            Return r2
-        End If
+        Try
+            Dim r1 = Region.CreateFromCurves(cs)
+            If r1 IsNot Nothing AndAlso r1.Count > 0 Then
+                ' The largest region is the outer outline, so inner loops are ignored.
+                Dim r2 = r1.OfType(Of Region).OrderBy(Function(x) -x.Area).FirstOrDefault
+                For Each o As DBObject In r1
+                    If o IsNot r2 Then o.Dispose()
+                Next
+                Return r2
+            End If
+        Finally
+            For Each o As DBObject In cs
+                If o.ObjectId.IsNull Then o.Dispose()
+            Next
+        End Try
         Return Nothing
     End Function
 
