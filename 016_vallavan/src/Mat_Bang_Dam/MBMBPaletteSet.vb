@@ -69,6 +69,7 @@ Public Class MBMBPaletteSet
             End If
 
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
+            EDs.Princ("Autodesk.AutoCAD.Runtime.Exception ex" & ex.Message, "")
         End Try
     End Sub
 End Class
