@@ -18,7 +18,7 @@ Namespace Mat_Bang_Dam
                 Dim btr As BlockTableRecord = TryCast(tr.GetObject(db.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
                 ' Thickness comes from the first beam's Thick, with a floor of 10, so a Thick of 8
                 ' still builds a 10-thick slab.
-                Dim sanDayTot As Double = allBeams.FirstOrDefault().Thick
+                Dim sanDayTot As Double = If(allBeams.Any, allBeams.First().Thick, 0)
                 If sanDayTot < 10 Then sanDayTot = 10
                 For Each ln In plan.EdgeBoundaries
                     Dim section = GetSection(ln)
@@ -29,6 +29,7 @@ Namespace Mat_Bang_Dam
                         Dim toaDoDay = centroid.Move(0, 0, -sanDayTot)
                         Dim edgeBoundDown As Line = New Line(toaDoDay, centroid)
                         Dim solid = NewSolid3d(edgeBoundDown, ln.ObjectId, section, tr, btr, cl1)
+                        If solid IsNot Nothing Then kq.Add(solid)
 
                     End If
                 Next
@@ -51,6 +52,7 @@ Namespace Mat_Bang_Dam
                         Dim toaDoPh As Point3d = centroid.Move(0, 0, -zbeam)
                         Dim edgeBoundDown As Line = New Line(toaDoDay, toaDoPh)
                         Dim solid = NewSolid3d(edgeBoundDown, ln.ObjectId, section, tr, btr, cl4)
+                        If solid IsNot Nothing Then kq.Add(solid)
 
                     End If
                 Next
@@ -164,6 +166,7 @@ Namespace Mat_Bang_Dam
                         Dim toaDoDay = centroid.Move(0, 0, -sanDayTot)
                         Dim edgeBoundDown As Line = New Line(toaDoDay, centroid)
                         Dim solid = NewSolid3d(edgeBoundDown, ln.ObjectId, section, tr, btr, 5)
+                        If solid IsNot Nothing Then kq.Add(solid)
 
                     End If
                 Next
@@ -174,6 +177,7 @@ Namespace Mat_Bang_Dam
                         Dim toaDoDay = centroid.Move(0, 0, -sanDayTot)
                         Dim edgeBoundDown As Line = New Line(toaDoDay, centroid)
                         Dim solid = NewSolid3d(edgeBoundDown, ln.ObjectId, section, tr, btr, 5)
+                        If solid IsNot Nothing Then kq.Add(solid)
 
                     End If
                 Next
@@ -196,6 +200,7 @@ Namespace Mat_Bang_Dam
                         Dim toaDoDay = centroid.Move(0, 0, -sanDayTot)
                         Dim edgeBoundDown As Line = New Line(toaDoDay, centroid)
                         Dim solid = NewSolid3d(edgeBoundDown, fl.ObjectId, section, tr, btr, 5)
+                        If solid IsNot Nothing Then kq.Add(solid)
 
                     End If
                 Next
@@ -228,6 +233,7 @@ Namespace Mat_Bang_Dam
                         Dim toaDoDay = centroid.Move(0, 0, -sanDayTot)
                         Dim edgeBoundDown As Line = New Line(toaDoDay, centroid)
                         Dim solid = NewSolid3d(edgeBoundDown, fl.ObjectId, section, tr, btr, 5)
+                        If solid IsNot Nothing Then kq.Add(solid)
 
                     End If
                 Next
