@@ -227,7 +227,7 @@ Module MCRSyncs
 
                     ' A Dx of "varies" keeps the beam's own value.
                     If beam.Dx <> btb.Dx AndAlso Not beam.Dx.Any("varies") Then btb.Dx = beam.Dx
-                    Dim deltaGap = beam.B - beam.Dx + 0.5 * rd.Dimtsz * rd.Dimscale
+                    Dim deltaGap = btb.B - btb.Dx + 0.5 * rd.Dimtsz * rd.Dimscale
                     ' The dimension line is placed perpendicular to the measured span at its
                     ' midpoint. With points (0,0) and (1000,0) it goes to (500, deltaGap).
                     rd.DimLinePoint = rd.XLine1Point.MidPointTo(rd.XLine2Point, 0.5).Polar(rd.XLine1Point.GetAngleTo(rd.XLine2Point) + Math.PI / 2, deltaGap)
