@@ -84,11 +84,11 @@ Module Make3dMongThang
 					' The pedestal spans from -Hdm up to the outline's own elevation.
 					ln2 = New Line(m32.Move(0, 0, -_e.Hdm), m32)
 					Dim sd2 As Solid3d = NewSolid3d(ln2, _e.Curve.ObjectId, rg2, tr, btr, 3)
-					If sd1 IsNot Nothing Then
+					If sd1 IsNot Nothing AndAlso sd2 IsNot Nothing Then
 						sd1.BooleanOperation(BooleanOperationType.BoolUnite, sd2)
 						' The pedestal is already in the database, so it is erased once merged.
 						sd2.Erase()
-					Else
+					ElseIf sd1 Is Nothing Then
 						sd1 = sd2
 					End If
 
@@ -101,7 +101,9 @@ Module Make3dMongThang
 							Dim rg1 = ToRegion(_e.Curve)
 							Dim f1 = TryCast(rg1.Clone, Region)
 							rgo.BooleanOperation(BooleanOperationType.BoolIntersect, f1)
+							f1.Dispose()
 							f1 = TryCast(rg1.Clone, Region)
+							rg1.Dispose()
 							' The loft spans the gap between the pedestal bottom at -Hdm and the
 							' base top at -(Hdm+H1), e.g. -1000 to -1300.
 							f1.TransformBy(Matrix3d.Displacement(New Geometry.Vector3d(0, 0, -_e.Hdm - _e.H1)))
@@ -109,6 +111,8 @@ Module Make3dMongThang
 							Dim loft = New Solid3d
 							Dim ln3 = New Line(New Geometry.Point3d(0, 0, -_e.Hdm - _e.H1), New Geometry.Point3d(0, 0, -_e.Hdm))
 							loft.CreateLoftedSolid({rgo, f1}, {}, Nothing, New LoftOptions)
+							rgo.Dispose()
+							f1.Dispose()
 							If sd1 IsNot Nothing Then
 								sd1.BooleanOperation(BooleanOperationType.BoolUnite, loft)
 							Else
@@ -128,6 +132,7 @@ Module Make3dMongThang
 						pb = ln2.EndPoint
 					End If
 					Xdatas.AddXdata(sd1, "MIVELIA.MBD.MongDonInfor.3DSOLID", {_e.Curve.ObjectId, pa, pb})
+					kq.Add(sd1)
 					' Drawing units are mm while QTO values are in metres, e.g. 1500 becomes 1.5.
 					Dim b = _e.B * 0.001
 					Dim hx = _e.H * 0.001
