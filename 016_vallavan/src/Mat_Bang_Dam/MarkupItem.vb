@@ -86,6 +86,10 @@ Public Class MarkupItem
             ents.Add(txt)
         Next
         Dim extx = Tao_Thep.DBObjectCollectionExtensions.GetExtents(ents)
+        For Each ent In ents
+            ent.TransformBy(Geometry.Matrix3d.Displacement(pos - Geometry.Point3d.Origin))
+        Next
+        m_mrkers.AddRange(ents)
         Return
     End Sub
     Public Sub New(ents As List(Of DatabaseServices.Entity), pos As Geometry.Point3d, Optional vscale As Double = 0.01, Optional min As Double = -1, Optional max As Double = -1)
@@ -97,6 +101,7 @@ Public Class MarkupItem
             ' Scales the caller's entities in place about pos; vscale 0.01 shrinks them to one
             ' hundredth.
             ent.TransformBy(Geometry.Matrix3d.Scaling(s, pos))
+            m_mrkers.Add(ent)
         Next
     End Sub
     Public Sub New(Coordinates As List(Of Geometry.Point3d), Optional vscale As Double = 0.01, Optional min As Double = -1, Optional max As Double = -1)
@@ -107,6 +112,7 @@ Public Class MarkupItem
         For Each cen In Coordinates
             Dim circ As New DatabaseServices.Circle(cen, Geometry.Vector3d.ZAxis, s)
             circ.Color = Color
+            m_mrkers.Add(circ)
         Next
     End Sub
     Public ReadOnly Property HasEntity As Boolean
