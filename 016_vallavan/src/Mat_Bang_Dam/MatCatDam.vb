@@ -17,11 +17,10 @@ Public Class MatCatDam
             Dim db As Database = doc.Database
             Dim ed As Editor = doc.Editor
 
-            ' The jig is kept in the shared field, so it stays reachable after this call. Each
-            ' call replaces the previous one.
-            jigger = New MoveDrawJig(doc, objectIdCollection, pStart, message)
-
             Using tr As Transaction = db.TransactionManager.StartTransaction()
+                ' The jig is kept in the shared field, so it stays reachable after this call. Each
+                ' call replaces the previous one.
+                jigger = New MoveDrawJig(doc, objectIdCollection, pStart, message)
                 Dim res As PromptResult = Application.DocumentManager.MdiActiveDocument.Editor.Drag(jigger)
                 If res.Status = PromptStatus.OK Then
                     ' The move is applied only when the drag was accepted. On any other status the
@@ -457,6 +456,7 @@ Public Class MatCatDam
                 pline.SetDatabaseDefaults()
                 pline.AddVertexAt(index, item, 0, 0, 0) '<< autocad hỏi thêm chỗ này 
                 'setup
+                index += 1
                 Continue For
             Next
             pline.Closed = closed
@@ -656,7 +656,7 @@ Public Class MatCatDam
         Using tr = db.TransactionManager.StartTransaction()
             'Open the Group dictionary
 
-            Dim dict = DirectCast(tr.GetObject(db.GroupDictionaryId, OpenMode.ForWrite), DBDictionary)
+            Dim dict = DirectCast(tr.GetObject(db.GroupDictionaryId, OpenMode.ForRead), DBDictionary)
 
             'Create our new group
             Dim acGroup As Group = New Group(nameGroup, True)
@@ -693,7 +693,7 @@ Public Class MatCatDam
             Dim CurrentUCSMatrix = doc.Editor.CurrentUserCoordinateSystem
             Dim CurrentUCS = CurrentUCSMatrix.CoordinateSystem3d
             For Each item In listObject
-                Dim ent1 = TryCast(tr.GetObject(item.ObjectId, OpenMode.ForWrite), Entity)
+                Dim ent1 = If(checkExistsOb, TryCast(tr.GetObject(item.ObjectId, OpenMode.ForWrite), Entity), item)
                 Dim TMW = Matrix3d.Rotation(angle, CurrentUCS.Zaxis, pointOrigin)
                 ent1.TransformBy(TMW)
                 ' With checkExistsOb True, the entities are rotated in place, and their ids come
