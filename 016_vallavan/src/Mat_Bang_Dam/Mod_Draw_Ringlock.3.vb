@@ -79,23 +79,22 @@ Partial Public Module Mod_Draw_Ringlock
 
                                 If MyCommands._GiaoRinglockWPF IsNot Nothing Then
                                     Dim tbCao As System.Windows.Controls.TextBox = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbCaoDam"), System.Windows.Controls.TextBox)
-                                    ' Double.TryParse sets the value to 0 when the text does not
-                                    ' parse, so a bad entry replaces the default instead of
-                                    ' keeping it.
-                                    If tbCao IsNot Nothing Then Double.TryParse(tbCao.Text, dmCao)
+                                    ' The value is only replaced when the text parses, so a bad
+                                    ' entry keeps the default.
+                                    If tbCao IsNot Nothing AndAlso Double.TryParse(tbCao.Text, Nothing) Then dmCao = Double.Parse(tbCao.Text)
 
                                     Dim tbRong As System.Windows.Controls.TextBox = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbRongDam"), System.Windows.Controls.TextBox)
-                                    If tbRong IsNot Nothing Then Double.TryParse(tbRong.Text, dmRong)
+                                    If tbRong IsNot Nothing AndAlso Double.TryParse(tbRong.Text, Nothing) Then dmRong = Double.Parse(tbRong.Text)
 
                                     Dim tbXg As System.Windows.Controls.TextBox = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbDaiXGChinhDam"), System.Windows.Controls.TextBox)
-                                    If tbXg IsNot Nothing Then Double.TryParse(tbXg.Text, dmXg)
+                                    If tbXg IsNot Nothing AndAlso Double.TryParse(tbXg.Text, Nothing) Then dmXg = Double.Parse(tbXg.Text)
 
                                     Dim tbKcXg As System.Windows.Controls.TextBox = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbKCXGPhuDam"), System.Windows.Controls.TextBox)
-                                    If tbKcXg IsNot Nothing Then Double.TryParse(tbKcXg.Text, dmKcXg)
+                                    If tbKcXg IsNot Nothing AndAlso Double.TryParse(tbKcXg.Text, Nothing) Then dmKcXg = Double.Parse(tbKcXg.Text)
 
                                     Dim cbXaGoDam As System.Windows.Controls.ComboBox = TryCast(MyCommands._GiaoRinglockWPF.FindName("cbXaGoDam"), System.Windows.Controls.ComboBox)
                                     ' SelectedIndex is -1 when nothing is selected.
-                                    If cbXaGoDam IsNot Nothing Then dmXg_Go = cbXaGoDam.SelectedIndex
+                                    If cbXaGoDam IsNot Nothing AndAlso cbXaGoDam.SelectedIndex >= 0 Then dmXg_Go = cbXaGoDam.SelectedIndex
                                 End If
 
                                 dmXData = z.BuildXDataString(dmCao, dmKcXg, dmXg_Go, New String() {dmRong.ToString(), dmXg.ToString()})
@@ -478,7 +477,7 @@ Partial Public Module Mod_Draw_Ringlock
         Dim spanIdx As Integer = 0
         ' With levels 0, 1200, 2400, a value of 600 gives 0 and 1800 gives 1. A value of 3000 is
         ' held to the last gap, 1.
-        While spanIdx + 1 < levels.Count AndAlso val > levels(spanIdx + 1)
+        While spanIdx + 2 < levels.Count AndAlso val > levels(spanIdx + 1)
             spanIdx += 1
         End While
         Return spanIdx

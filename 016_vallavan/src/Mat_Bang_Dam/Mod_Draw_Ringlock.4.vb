@@ -29,16 +29,15 @@ Partial Public Module Mod_Draw_Ringlock
 
             If MyCommands._GiaoRinglockWPF IsNot Nothing Then
                 Dim txtChieuDai = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbDaiXGChinhDam"), TextBox)
-                ' When the text does not parse, TryParse sets the variable to 0, so a bad entry
-                ' replaces the default with 0 rather than keeping it. The same applies to the two
-                ' fields below.
-                If txtChieuDai IsNot Nothing Then Double.TryParse(txtChieuDai.Text, ringDamWidth)
+                ' The value is only replaced when the text parses, so a bad entry keeps the
+                ' default. The same applies to the two fields below.
+                If txtChieuDai IsNot Nothing AndAlso Double.TryParse(txtChieuDai.Text, Nothing) Then ringDamWidth = Double.Parse(txtChieuDai.Text)
 
                 Dim txtRong = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbRongDam"), TextBox)
-                If txtRong IsNot Nothing Then Double.TryParse(txtRong.Text, rongDamVung)
+                If txtRong IsNot Nothing AndAlso Double.TryParse(txtRong.Text, Nothing) Then rongDamVung = Double.Parse(txtRong.Text)
 
                 Dim txtKC = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbKCXGPhuDam"), TextBox)
-                If txtKC IsNot Nothing Then Double.TryParse(txtKC.Text, khoangCachXG_Phu)
+                If txtKC IsNot Nothing AndAlso Double.TryParse(txtKC.Text, Nothing) Then khoangCachXG_Phu = Double.Parse(txtKC.Text)
 
                 Dim txtXaGoKhoSan = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbXaGoKhoSan"), TextBox)
                 If txtXaGoKhoSan IsNot Nothing Then purlinLengths = txtXaGoKhoSan.Text
