@@ -132,9 +132,9 @@ Partial Public Module Mod_Draw_Ringlock
                             End If
                         End If
 
-                        ' When a polyline has fewer than two vertices, both points keep their
-                        ' initial value, so the polyline is skipped.
-                        If pS.Equals(Nothing) OrElse pE.Equals(Nothing) Then Continue For
+                        ' When a polyline has fewer than two vertices, it has no first segment,
+                        ' so the polyline is skipped.
+                        If Not (TypeOf ent Is Line OrElse (TypeOf ent Is Polyline AndAlso CType(ent, Polyline).NumberOfVertices >= 2)) Then Continue For
 
                         ' 3. Lọc riêng cho Đường Thẳng (Pline) Này: Tìm Các Tim Ringlock mọc trên Nó
                         Dim clonedNodes As New List(Of Point3d)
@@ -231,11 +231,12 @@ Partial Public Module Mod_Draw_Ringlock
                         Dim miniEnd As Double = centerY + rongDamVung / 2.0
                         Dim cascadeDistances As New List(Of Double)
 
-                        ' The step must be positive, because this loop has no other exit. Example:
+                        ' A step that is not positive gives only the two edges. Example:
                         ' centerY 0, width 300, step 200 gives -150 and 50. Since 50 is more than
                         ' 1 mm short of 150, the next check adds 150.
                         Do While miniStart <= miniEnd
                             cascadeDistances.Add(miniStart)
+                            If khoangCachXG_Phu <= 0 Then Exit Do
                             miniStart += khoangCachXG_Phu ' step between secondary purlins
                         Loop
                         If cascadeDistances.Count > 0 AndAlso Math.Abs(cascadeDistances.Last() - miniEnd) > 1.0 Then
