@@ -60,24 +60,24 @@ Partial Public Module Mod_Draw_Ringlock
             ' Đọc Palette GIÁO WPF trực tiếp
             If MyCommands._GiaoRinglockWPF IsNot Nothing Then
                 Dim tbGiaoSan = TryCast(MyCommands._GiaoRinglockWPF.FindName("daysan_giao_Ringlock"), System.Windows.Controls.TextBox)
-                ' Double.TryParse writes 0 when it fails. A blank or non-numeric box therefore
-                ' replaces the default with 0 rather than keeping it. The same applies to every
-                ' TryParse on the XData fields below.
-                If tbGiaoSan IsNot Nothing Then Double.TryParse(tbGiaoSan.Text, b_xa_go)
+                ' A box is read only when its text parses, so a blank or non-numeric box keeps
+                ' the value before it. Each TryParse on the XData fields below writes 0 when it
+                ' fails.
+                If tbGiaoSan IsNot Nothing AndAlso Double.TryParse(tbGiaoSan.Text, Nothing) Then b_xa_go = Double.Parse(tbGiaoSan.Text)
                 If is_dam Then
                     Dim tbDamDay = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbCaoDam"), System.Windows.Controls.TextBox)
-                    If tbDamDay IsNot Nothing Then Double.TryParse(tbDamDay.Text, b_van)
+                    If tbDamDay IsNot Nothing AndAlso Double.TryParse(tbDamDay.Text, Nothing) Then b_van = Double.Parse(tbDamDay.Text)
                 End If
             End If
 
             If MyCommands._GiaoRinglockWPF IsNot Nothing Then
                 If is_dam Then
                     Dim tbDamRong = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbRongDam"), System.Windows.Controls.TextBox)
-                    If tbDamRong IsNot Nothing Then Double.TryParse(tbDamRong.Text, b_dam)
+                    If tbDamRong IsNot Nothing AndAlso Double.TryParse(tbDamRong.Text, Nothing) Then b_dam = Double.Parse(tbDamRong.Text)
                     Dim tbDamAcChinh = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbDaiXGChinhDam"), System.Windows.Controls.TextBox)
-                    If tbDamAcChinh IsNot Nothing Then Double.TryParse(tbDamAcChinh.Text, l_xa_go_chinh)
+                    If tbDamAcChinh IsNot Nothing AndAlso Double.TryParse(tbDamAcChinh.Text, Nothing) Then l_xa_go_chinh = Double.Parse(tbDamAcChinh.Text)
                     Dim tbKcPhu = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbKCXGPhuDam"), System.Windows.Controls.TextBox)
-                    If tbKcPhu IsNot Nothing Then Double.TryParse(tbKcPhu.Text, kc_xa_go_phu)
+                    If tbKcPhu IsNot Nothing AndAlso Double.TryParse(tbKcPhu.Text, Nothing) Then kc_xa_go_phu = Double.Parse(tbKcPhu.Text)
                     Dim cbXaGoDam = TryCast(MyCommands._GiaoRinglockWPF.FindName("cbXaGoDam"), System.Windows.Controls.ComboBox)
                     If cbXaGoDam IsNot Nothing Then
                         ' Index 0 means one main purlin and index 1 means two. No selection gives
@@ -86,7 +86,7 @@ Partial Public Module Mod_Draw_Ringlock
                     End If
                 Else
                     Dim tbKcPhu = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbKCXGPhuSan"), System.Windows.Controls.TextBox)
-                    If tbKcPhu IsNot Nothing Then Double.TryParse(tbKcPhu.Text, kc_xa_go_phu)
+                    If tbKcPhu IsNot Nothing AndAlso Double.TryParse(tbKcPhu.Text, Nothing) Then kc_xa_go_phu = Double.Parse(tbKcPhu.Text)
                     Dim cbXaGoLoaiChinhSan = TryCast(MyCommands._GiaoRinglockWPF.FindName("cbXaGoLoaiChinhSan"), System.Windows.Controls.ComboBox)
                     If cbXaGoLoaiChinhSan IsNot Nothing Then
                         so_xa_go = If(cbXaGoLoaiChinhSan.SelectedIndex > -1, cbXaGoLoaiChinhSan.SelectedIndex + 1, 1)
@@ -568,7 +568,7 @@ Partial Public Module Mod_Draw_Ringlock
                                 End Try
                             End If
                             If currDim >= x_dam_phai - 50 Then Exit While
-                            If currDim < x_dam_phai - 50 AndAlso currDim + kc_xa_go_phu >= x_dam_phai - 50 Then
+                            If currDim < x_dam_phai - 50 AndAlso (kc_xa_go_phu <= 0 OrElse currDim + kc_xa_go_phu >= x_dam_phai - 50) Then
                                 currDim = x_dam_phai - 50
                             Else
                                 currDim += kc_xa_go_phu
@@ -605,7 +605,7 @@ Partial Public Module Mod_Draw_Ringlock
                                 End Try
                             End If
                             If currDim >= x2_kich - 50 Then Exit While
-                            If currDim < x2_kich - 50 AndAlso currDim + kc_xa_go_phu >= x2_kich - 50 Then
+                            If currDim < x2_kich - 50 AndAlso (kc_xa_go_phu <= 0 OrElse currDim + kc_xa_go_phu >= x2_kich - 50) Then
                                 currDim = x2_kich - 50
                             Else
                                 currDim += kc_xa_go_phu
