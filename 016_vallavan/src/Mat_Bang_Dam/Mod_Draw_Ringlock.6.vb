@@ -37,12 +37,13 @@ Partial Public Module Mod_Draw_Ringlock
     End Function
     ''' <summary>
     ''' The hatch is put into the database before its loop is added, because a loop built from
-    ''' ObjectIds needs a database-resident hatch. An AutoCAD error is ignored, and the hatch
-    ''' already added stays in the transaction.
+    ''' ObjectIds needs a database-resident hatch. On an AutoCAD error the hatch already added
+    ''' is erased and the error is written to the command line.
     ''' </summary>
     Private Sub CreateHatch(btr As BlockTableRecord, tr As Transaction, bndId As ObjectId, patName As String, scale As Double, color As Short)
+        Dim hat As Hatch = Nothing
         Try
-            Dim hat As New Hatch
+            hat = New Hatch
             btr.AppendEntity(hat)
             tr.AddNewlyCreatedDBObject(hat, True)
             hat.SetDatabaseDefaults()
@@ -55,6 +56,8 @@ Partial Public Module Mod_Draw_Ringlock
             hat.AppendLoop(HatchLoopTypes.Default, orgIds)
             hat.EvaluateHatch(True)
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
+            If hat IsNot Nothing AndAlso Not hat.ObjectId.IsNull AndAlso Not hat.IsErased Then hat.Erase()
+            AcadApp.DocumentManager.MdiActiveDocument.Editor.WriteMessage(vbLf & "Không tạo được hatch: " & ex.Message)
         End Try
     End Sub
 
@@ -252,8 +255,8 @@ Partial Public Module Mod_Draw_Ringlock
             Dim row As Integer = 2
             For Each item In BOMWindowData.CurrentParams
                 bomTable.Cells(row, 0).TextString = item.STT.ToString() : bomTable.Cells(row, 1).TextString = If(item.TenVatTu, "") : bomTable.Cells(row, 2).TextString = If(item.DonVi, "")
-                ' "N0" shows whole numbers only, so a cut length of 12.35 appears as 12.
-                bomTable.Cells(row, 3).TextString = item.SoLuong.ToString("N0") : bomTable.Cells(row, 4).TextString = If(item.GhiChu, "") : row += 1
+                ' Up to two decimals are shown, so a cut length of 12.35 appears as 12.35.
+                bomTable.Cells(row, 3).TextString = item.SoLuong.ToString("#,##0.##") : bomTable.Cells(row, 4).TextString = If(item.GhiChu, "") : row += 1
             Next
             For r As Integer = 0 To rowCount - 1
                 For c As Integer = 0 To 4
