@@ -63,9 +63,15 @@ Partial Public Module Mod_Draw_Ringlock
                         Dim items = kvp.Value
                         If tbl IsNot Nothing AndAlso items.Count > 0 Then
                             Dim pt As Point3d = tbl.Position
-                            ' Two tables at the same position share one key. The second Add
-                            ' throws, the empty Catch swallows it, and that table is skipped.
-                            itemsCollectToShow.Add(pt, items)
+                            ' Two tables at the same position share one key, so their items
+                            ' are merged into one new list.
+                            If itemsCollectToShow.ContainsKey(pt) Then
+                                Dim merged As New List(Of BOMItem)(itemsCollectToShow(pt))
+                                merged.AddRange(items)
+                                itemsCollectToShow(pt) = merged
+                            Else
+                                itemsCollectToShow.Add(pt, items)
+                            End If
                         End If
                     Catch
                     End Try
