@@ -186,7 +186,7 @@ Partial Public Module Mod_Draw_Ringlock
                             End If
                         End If
                     ElseIf bName.StartsWith("VK_") Then
-                        addBom.Invoke("Ván khuôn " & bName.Replace("VK_", ""), 1.0, "Tấm", id)
+                        addBom.Invoke("Ván khuôn " & System.Text.RegularExpressions.Regex.Replace(bName.Replace("VK_", ""), "_\d+$", ""), 1.0, "Tấm", id)
                     ElseIf bName.Contains("DACHINH") OrElse bName.Contains("DAPHU") OrElse bName.Contains("H50X") OrElse bName.Contains("XGC-") OrElse bName.Contains("XGP-") Then
                         addBom.Invoke("Xà Gồ " & bName, 1.0, "Cây", id)
                     End If

@@ -217,8 +217,8 @@ Namespace Mat_Bang_Dam
 
                                         Dim vanBlockName As String
                                         If isRect Then
-                                            ' Rectangular pieces are named only by their rounded
-                                            ' size, so pieces of equal size share one definition.
+                                            ' Rectangular pieces are named by their rounded size,
+                                            ' so pieces of equal size and outline share one definition.
                                             vanBlockName = String.Format("VK_{0}x{1}", Math.Round(L), Math.Round(W))
                                         Else
                                             ' Với tấm nhỏ, để tiện tính toán áp lực/tôn tấm, ta tag tấm diện tích này là 1 block riêng biệt
@@ -229,13 +229,14 @@ Namespace Mat_Bang_Dam
                                         ' === TẠO BLOCK TẤM VÁN & CHÈN ===
                                         Dim verified As ObjectId
                                         Dim bt = DirectCast(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)
-                                        ' An existing definition is reused as it stands, so all
-                                        ' later pieces with the same name show the geometry of the
-                                        ' first piece that created it.
+                                        ' An existing definition is reused as it stands. A
+                                        ' rectangular piece first takes a name whose stored outline
+                                        ' matches its own.
+                                        If isRect Then vanBlockName = ResolveVanBlockName(tr, bt, vanBlockName, New Point2d(extBB.MinPoint.X, extBB.MinPoint.Y), New Point2d(extBB.MaxPoint.X, extBB.MaxPoint.Y))
                                         If bt.Has(vanBlockName) Then
                                             verified = bt(vanBlockName)
                                         Else
-                                            bt.UpgradeOpen()
+                                            If Not bt.IsWriteEnabled Then bt.UpgradeOpen()
                                             Dim btrVan As New BlockTableRecord()
                                             btrVan.Name = vanBlockName
                                             verified = bt.Add(btrVan)
@@ -322,16 +323,23 @@ Namespace Mat_Bang_Dam
 
                                         vClone.Dispose()
                                     End If
+                                    regionIntersect.Dispose()
+                                    regionVan.Dispose()
                                 End If
+                                vPolyLocal.Dispose()
                                 curY += coH
                             End While
                             curX += coW
                         End While
+                        regionSan.Dispose()
                     Next
                     ' A single commit covers every slab. An AutoCAD exception before this point
                     ' drops all pieces from this run.
                     tr.Commit()
                 End Using
+                For Each hole As Polyline In listLoThungCloned
+                    hole.Dispose()
+                Next
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
                 ed.WriteMessage(vbLf & "Lỗi rải ván sàn: " & ex.Message)
             End Try
@@ -371,19 +379,19 @@ Namespace Mat_Bang_Dam
                 Dim daiVanTinh As Double
 
                 ' Đọc hệ C-nem / Ringlock từ tab Giàn giáo.
+                Dim tmpVal As Double
                 If MyCommands._GiaoNemWPF IsNot Nothing Then
-                    ' Double.TryParse writes 0 when the text does not parse, so a bad entry gives
-                    ' 0 here rather than the default of 300 or 500. The C-nem panel takes priority
-                    ' whenever it exists.
-                    Double.TryParse(MyCommands._GiaoNemWPF.tbRongDam.Text, rongC)
-                    Double.TryParse(MyCommands._GiaoNemWPF.tbCaoDam.Text, caoXuong)
+                    ' Text that does not parse leaves the default of 300 or 500 in place. The
+                    ' C-nem panel takes priority whenever it exists.
+                    If Double.TryParse(MyCommands._GiaoNemWPF.tbRongDam.Text, tmpVal) Then rongC = tmpVal
+                    If Double.TryParse(MyCommands._GiaoNemWPF.tbCaoDam.Text, tmpVal) Then caoXuong = tmpVal
                 ElseIf MyCommands._GiaoRinglockWPF IsNot Nothing Then
-                    Double.TryParse(MyCommands._GiaoRinglockWPF.tbRongDam.Text, rongC)
-                    Double.TryParse(MyCommands._GiaoRinglockWPF.tbCaoDam.Text, caoXuong)
+                    If Double.TryParse(MyCommands._GiaoRinglockWPF.tbRongDam.Text, tmpVal) Then rongC = tmpVal
+                    If Double.TryParse(MyCommands._GiaoRinglockWPF.tbCaoDam.Text, tmpVal) Then caoXuong = tmpVal
                 End If
 
                 If MyCommands._CaiDatGiaoWPF IsNot Nothing AndAlso MyCommands._CaiDatGiaoWPF.tbDayVan IsNot Nothing Then
-                    Double.TryParse(MyCommands._CaiDatGiaoWPF.tbDayVan.Text, dayPlywood)
+                    If Double.TryParse(MyCommands._CaiDatGiaoWPF.tbDayVan.Text, tmpVal) Then dayPlywood = tmpVal
                 End If
 
                 ' ====================================================================================================
@@ -538,11 +546,12 @@ Namespace Mat_Bang_Dam
         ''' để hỗ trợ AutoDim Label đọc được Width = Kích thước L chuẩn.
         ''' </summary>
         Private Function EnsureVanKhuonBlock(ByVal db As Database, ByVal tr As Transaction, ByVal blkName As String, ByVal L As Double, ByVal W As Double, ByVal clr As Integer) As ObjectId
-            ' A name that already exists returns the stored definition without any size
-            ' comparison.
+            ' A name that already exists returns the stored definition when its outline matches;
+            ' otherwise a suffixed name is used.
             Dim bt = DirectCast(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)
+            blkName = ResolveVanBlockName(tr, bt, blkName, New Point2d(-L / 2, -W / 2), New Point2d(L / 2, W / 2))
             If bt.Has(blkName) Then Return bt(blkName)
-            bt.UpgradeOpen()
+            If Not bt.IsWriteEnabled Then bt.UpgradeOpen()
             Dim btr As New BlockTableRecord() With {.Name = blkName}
             Dim btrId = bt.Add(btr)
             tr.AddNewlyCreatedDBObject(btr, True)
@@ -569,6 +578,26 @@ Namespace Mat_Bang_Dam
             btr.AppendEntity(ln2)
             tr.AddNewlyCreatedDBObject(ln2, True)
             Return btrId
+        End Function
+
+        Private Function ResolveVanBlockName(tr As Transaction, bt As BlockTable, baseName As String, minPt As Point2d, maxPt As Point2d) As String
+            Dim name As String = baseName
+            Dim n As Integer = 1
+            While bt.Has(name)
+                Dim btr = DirectCast(tr.GetObject(bt(name), OpenMode.ForRead), BlockTableRecord)
+                Dim ext As New Extents3d()
+                Dim coExt As Boolean = False
+                For Each id As ObjectId In btr
+                    Dim e = TryCast(tr.GetObject(id, OpenMode.ForRead), Entity)
+                    If e Is Nothing Then Continue For
+                    If coExt Then ext.AddExtents(e.GeometricExtents) Else ext = e.GeometricExtents
+                    coExt = True
+                Next
+                If coExt AndAlso Math.Abs(ext.MinPoint.X - minPt.X) < 1.0 AndAlso Math.Abs(ext.MinPoint.Y - minPt.Y) < 1.0 AndAlso Math.Abs(ext.MaxPoint.X - maxPt.X) < 1.0 AndAlso Math.Abs(ext.MaxPoint.Y - maxPt.Y) < 1.0 Then Return name
+                n += 1
+                name = baseName & "_" & n.ToString()
+            End While
+            Return name
         End Function
 
         ''' <summary>
@@ -606,7 +635,7 @@ Namespace Mat_Bang_Dam
             End If
 
             ' The block is drawn centred on its origin with pLen along X. If the name already
-            ' exists, that definition is returned without any size check.
+            ' exists with another outline, a suffixed name is used instead.
             Dim verifiedBtrId As ObjectId = EnsureVanKhuonBlock(db, tr, blkName, pLen, visualW, clr)
 
             Dim br As New BlockReference(Point3d.Origin, verifiedBtrId)
