@@ -64,7 +64,7 @@ Partial Public Module Mod_Draw_Wedge
                             ' Only lightweight polylines become holes. Other picks are dropped
                             ' without XData and are not counted in the message.
                             If TypeOf holeEnt Is Polyline Then
-                                danhSachLoThung.Add(CType(holeEnt, Polyline))
+                                danhSachLoThung.Add(CType(holeEnt.Clone(), Polyline))
                                 ' Tu dong gan XData ZW_HOLE
                                 Call ZoneData.AttachHoleXData(holeEnt, ptr, doc.Database)
                             End If
@@ -132,9 +132,9 @@ Partial Public Module Mod_Draw_Wedge
 
                             If MyCommands._GiaoNemWPF IsNot Nothing Then
                                 ' Double.TryParse writes 0 to its target when parsing fails, so a
-                                ' non-numeric entry gives 0 here, not the 150 or 350 default.
-                                If MyCommands._GiaoNemWPF.daysan_giao_nem IsNot Nothing Then Double.TryParse(MyCommands._GiaoNemWPF.daysan_giao_nem.Text, dt)
-                                If MyCommands._GiaoNemWPF.tbKCXGPhuSan IsNot Nothing Then Double.TryParse(MyCommands._GiaoNemWPF.tbKCXGPhuSan.Text, xa)
+                                ' non-numeric entry is set back to the 150 or 350 default.
+                                If MyCommands._GiaoNemWPF.daysan_giao_nem IsNot Nothing AndAlso Not Double.TryParse(MyCommands._GiaoNemWPF.daysan_giao_nem.Text, dt) Then dt = 150.0
+                                If MyCommands._GiaoNemWPF.tbKCXGPhuSan IsNot Nothing AndAlso Not Double.TryParse(MyCommands._GiaoNemWPF.tbKCXGPhuSan.Text, xa) Then xa = 350.0
                                 ' SelectedIndex is -1 when nothing is selected in the combo box,
                                 ' and that value is passed on unchanged.
                                 If MyCommands._GiaoNemWPF.cbXaGoLoaiChinhSan IsNot Nothing Then lx = MyCommands._GiaoNemWPF.cbXaGoLoaiChinhSan.SelectedIndex
@@ -267,12 +267,12 @@ Partial Public Module Mod_Draw_Wedge
                                             ' A bar is placed only when the next node is also
                                             ' inside the outline, so no bar spans a notch in the
                                             ' slab edge.
-                                            If ScaffoldHelper.IsPointInPolygon(nextUPt, solidEnt) Then Call ScaffoldHelper.InsertWedgeBarBlock(grFinalStepsU(iu), nodePt, nextUPt, finalAngleChinh, ZoneData.SanNemXDataRegAppName, wedgeZoneXData)
+                                            If ScaffoldHelper.IsPointInPolygon(nextUPt, solidEnt) AndAlso Not danhSachLoThung.Any(Function(h) ScaffoldHelper.IsPointInPolygon(nextUPt, h) OrElse ScaffoldHelper.LineIntersectsPolygon(nodePt, nextUPt, h)) Then Call ScaffoldHelper.InsertWedgeBarBlock(grFinalStepsU(iu), nodePt, nextUPt, finalAngleChinh, ZoneData.SanNemXDataRegAppName, wedgeZoneXData)
                                         End If
                                         If iv < gridVLines.Count - 1 Then
                                             Dim nextVW As Point3d = finalOrigin + finalDir * gridULines(iu) + finalPerpDir * gridVLines(iv + 1)
                                             Dim nextVPt As New Point3d(nextVW.X, nextVW.Y, 0.0)
-                                            If ScaffoldHelper.IsPointInPolygon(nextVPt, solidEnt) Then Call ScaffoldHelper.InsertWedgeBarBlock(grFinalStepsV(iv), nodePt, nextVPt, finalAngleCon, ZoneData.SanNemXDataRegAppName, wedgeZoneXData)
+                                            If ScaffoldHelper.IsPointInPolygon(nextVPt, solidEnt) AndAlso Not danhSachLoThung.Any(Function(h) ScaffoldHelper.IsPointInPolygon(nextVPt, h) OrElse ScaffoldHelper.LineIntersectsPolygon(nodePt, nextVPt, h)) Then Call ScaffoldHelper.InsertWedgeBarBlock(grFinalStepsV(iv), nodePt, nextVPt, finalAngleCon, ZoneData.SanNemXDataRegAppName, wedgeZoneXData)
                                         End If
                                     End If
                                 Next

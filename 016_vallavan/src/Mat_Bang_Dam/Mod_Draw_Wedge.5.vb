@@ -91,7 +91,7 @@ Partial Public Module Mod_Draw_Wedge
                         ' Polylines tagged with hole XData are openings and are never laid as slab
                         ' areas. Every other Polyline or Line is treated as a slab outline.
                         If TypeOf ent Is Polyline AndAlso ZoneData.HasHoleXData(ent) Then
-                            colPolyHole.Add(CType(ent, Polyline))
+                            colPolyHole.Add(CType(ent.Clone(), Polyline))
                         Else
                             colLines.Add(selRes.Value(i).ObjectId)
                         End If
