@@ -354,7 +354,7 @@ Partial Public Module Mod_Draw_Wedge
                 bestAxis = If(dp < da, anglePerp, angleParal)
             Else
                 ' Ep vao cac goc thang hoac tru tim
-                bestAxis = (Math.Truncate((dirToObj + PI / 2.0) / (PI / 2.0) + 0.5)) * (PI / 2.0)
+                bestAxis = (Math.Truncate(dirToObj / (PI / 2.0) + 0.5)) * (PI / 2.0)
             End If
 
             Dim nx As Double = Math.Cos(bestAxis)
