@@ -143,7 +143,7 @@ Namespace Mat_Bang_Dam
                     segAngle = _NormalizeAngle(targetAngle - Math.PI / 2)
                 Else
                     ' Phương án 2: Khóa theo click (Ghim trục vuông 90 độ)
-                    targetAngle = Math.Truncate(((userOutAngle + Math.PI / 2) / (Math.PI / 2)) + 0.5) * (Math.PI / 2)
+                    targetAngle = Math.Truncate((userOutAngle / (Math.PI / 2)) + 0.5) * (Math.PI / 2)
                     segAngle = _NormalizeAngle(targetAngle - Math.PI / 2)
                 End If
 
