@@ -67,16 +67,16 @@ Partial Public Module Mod_Draw_Wedge
             Dim kc_TabString As String = "6000, 4000, 3000, 2000, 1000"
 
             If Not (MyCommands._GiaoNemWPF Is Nothing) Then
-                Double.TryParse(MyCommands._GiaoNemWPF.tbDaiXGChinhDam.Text, xgcLen)
-                Double.TryParse(MyCommands._GiaoNemWPF.tbRongDam.Text, kcxg)
-                Double.TryParse(MyCommands._GiaoNemWPF.tbKCXGPhuDam.Text, rongDiTuong)
+                If Not Double.TryParse(MyCommands._GiaoNemWPF.tbDaiXGChinhDam.Text, xgcLen) Then xgcLen = 1500.0
+                If Not Double.TryParse(MyCommands._GiaoNemWPF.tbRongDam.Text, kcxg) Then kcxg = 300.0
+                If Not Double.TryParse(MyCommands._GiaoNemWPF.tbKCXGPhuDam.Text, rongDiTuong) Then rongDiTuong = 150.0
                 ' Index 0 means one row and index 1 means two rows. Nothing selected falls back to
                 ' 2, and only the value 2 adds the second row.
                 soHangXG = If(MyCommands._GiaoNemWPF.cbXaGoDam.SelectedIndex > -1, MyCommands._GiaoNemWPF.cbXaGoDam.SelectedIndex + 1, 2)
                 kc_TabString = MyCommands._GiaoNemWPF.tbXaGoKhoSan.Text
             End If
             ' A zero or negative step would never advance currentV in the station loop below, so
-            ' it is forced back to 150. A failed TryParse also writes 0 into its target.
+            ' it is forced back to 150.
             If rongDiTuong <= 0 Then rongDiTuong = 150.0
 
             ' Định nghĩa trục và cấu trúc xà gồ

@@ -39,22 +39,26 @@ Partial Public Module Mod_Draw_Wedge
 
             ' Doc tu Giao Palette UI (uu tien)
             If MyCommands._GiaoNemWPF IsNot Nothing Then
-                ' Double.TryParse writes 0 when the text is not a number, so an empty or bad field
-                ' replaces the default with 0 instead of keeping it. It parses in the current
-                ' culture. The same holds for every TryParse below, including the XData fields.
-                If MyCommands._GiaoNemWPF.daysan_giao_nem IsNot Nothing Then Double.TryParse(MyCommands._GiaoNemWPF.daysan_giao_nem.Text, h_da_giao)
-                If is_dam AndAlso MyCommands._GiaoNemWPF.tbCaoDam IsNot Nothing Then Double.TryParse(MyCommands._GiaoNemWPF.tbCaoDam.Text, h_giao)
+                ' A field is read only when its text is a number, so an empty or bad field keeps
+                ' the default. It parses in the current culture. Double.TryParse on the XData
+                ' fields further below writes 0 when the text is not a number.
+                Dim v_pal As Double
+                If MyCommands._GiaoNemWPF.daysan_giao_nem IsNot Nothing AndAlso Double.TryParse(MyCommands._GiaoNemWPF.daysan_giao_nem.Text, v_pal) Then h_da_giao = v_pal
+                If is_dam AndAlso MyCommands._GiaoNemWPF.tbCaoDam IsNot Nothing AndAlso Double.TryParse(MyCommands._GiaoNemWPF.tbCaoDam.Text, v_pal) Then h_giao = v_pal
             End If
+            ' In beam mode the stack height is computed from h_da_giao, so it takes the beam depth.
+            If is_dam Then h_da_giao = h_giao
             If MyCommands._GiaoNemWPF IsNot Nothing Then
+                Dim v_pal As Double
                 If is_dam Then
-                    Double.TryParse(MyCommands._GiaoNemWPF.tbKCXGPhuDam.Text, kc_xg)
-                    Double.TryParse(MyCommands._GiaoNemWPF.tbRongDam.Text, w_giao)
-                    Double.TryParse(MyCommands._GiaoNemWPF.tbDaiXGChinhDam.Text, len_xgchinh)
+                    If Double.TryParse(MyCommands._GiaoNemWPF.tbKCXGPhuDam.Text, v_pal) Then kc_xg = v_pal
+                    If Double.TryParse(MyCommands._GiaoNemWPF.tbRongDam.Text, v_pal) Then w_giao = v_pal
+                    If Double.TryParse(MyCommands._GiaoNemWPF.tbDaiXGChinhDam.Text, v_pal) Then len_xgchinh = v_pal
                     ' The selected index plus 1 is the number of main bearers. When nothing is
                     ' selected, the count is 1.
                     qty_xgchinh = If(MyCommands._GiaoNemWPF.cbXaGoDam.SelectedIndex > -1, MyCommands._GiaoNemWPF.cbXaGoDam.SelectedIndex + 1, 1)
                 Else
-                    Double.TryParse(MyCommands._GiaoNemWPF.tbKCXGPhuSan.Text, kc_xg)
+                    If Double.TryParse(MyCommands._GiaoNemWPF.tbKCXGPhuSan.Text, v_pal) Then kc_xg = v_pal
                     qty_xgchinh = If(MyCommands._GiaoNemWPF.cbXaGoLoaiChinhSan.SelectedIndex > -1, MyCommands._GiaoNemWPF.cbXaGoLoaiChinhSan.SelectedIndex + 1, 1)
                 End If
                 If MyCommands._GiaoNemWPF.cbCatSanTheo IsNot Nothing Then
@@ -574,7 +578,7 @@ Partial Public Module Mod_Draw_Wedge
                             ' Joists start at the left face and step by kc_xg. The last one is
                             ' pulled in to end - 50 so that it ends flush with the right face. For
                             ' example, width 300 and spacing 350 put joists at 0 and 250, and the
-                            ' loop then exits. The loop moves forward only when kc_xg is positive.
+                            ' loop then exits. When kc_xg is not positive, the next joist is the last.
                             While giao_dar <= giaoDamNext
                                 Dim trGiao = CType(trThang.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)
                                 If trGiao.Has("MCXGP-50x50") Then
@@ -622,7 +626,7 @@ Partial Public Module Mod_Draw_Wedge
                                 ' loop once the flush last joist has been placed.
                                 If giao_dar >= giaoDamNext - 50 Then
                                     giao_dar = giaoDamNext + 100
-                                ElseIf giao_dar + kc_xg >= giaoDamNext - 50 Then
+                                ElseIf kc_xg <= 0 OrElse giao_dar + kc_xg >= giaoDamNext - 50 Then
                                     giao_dar = giaoDamNext - 50
                                 Else
                                     ' Chay binh thuong theo buoc
@@ -718,7 +722,7 @@ Partial Public Module Mod_Draw_Wedge
 
                                 If giao_curr >= giaoNext - 50 Then
                                     giao_curr = giaoNext + 100
-                                ElseIf giao_curr + kc_xg >= giaoNext - 50 Then
+                                ElseIf kc_xg <= 0 OrElse giao_curr + kc_xg >= giaoNext - 50 Then
                                     giao_curr = giaoNext - 50
                                 Else
                                     giao_curr += kc_xg
