@@ -24,7 +24,7 @@ Namespace Mat_Bang_Dam
         ''' record is missing or has fewer than 9 entries.
         ''' </summary>
         Public Shared Function ReadFrom(ByVal c As Autodesk.AutoCAD.DatabaseServices.Curve) As MongDonInfor
-            Dim rb = c.GetXDataForApplication(XName)
+            Using rb = c.GetXDataForApplication(XName)
             If rb IsNot Nothing Then
                 Dim objects = rb.AsArray()
                 If objects.Length < 9 Then Return Nothing
@@ -43,6 +43,7 @@ Namespace Mat_Bang_Dam
                 Res.Curve = c
                 Return Res
             End If
+            End Using
             Return Nothing
         End Function
     End Class
