@@ -56,7 +56,7 @@ Namespace Mat_Bang_Dam
                         ' A filler is reused only if its midpoint lies within 500 of this end and
                         ' its first or second tagged id is this beam, so a rerun moves existing
                         ' lines instead of duplicating them.
-                        Dim fcv = fils.FirstOrDefault(Function(x) Not x Is Nothing AndAlso x.MidPoint.Dist2d(i) < 500 AndAlso (IDNth(x, 1, "MIVELIA.MBD.BEA.FIL") = ix OrElse IDNth(x, 2, "MIVELIA.MBD.BEA.FIL") = ix))
+                        Dim fcv = fils.Where(Function(x) Not x Is Nothing AndAlso x.MidPoint.Dist2d(i) < 500 AndAlso (IDNth(x, 1, "MIVELIA.MBD.BEA.FIL") = ix OrElse IDNth(x, 2, "MIVELIA.MBD.BEA.FIL") = ix)).OrderBy(Function(x) x.MidPoint.Dist2d(i)).FirstOrDefault()
                         If fcv Is Nothing Then
                             fcv = New acDb.Line(Near(i, bif.CLeft.StartPoint, bif.CLeft.EndPoint), Near(i, bif.CRight.StartPoint, bif.CRight.EndPoint))
                             SetLayer(fcv, "LA.BT") : fcv.ColorIndex = 256

@@ -54,11 +54,12 @@ Module NoiDauDamConsole
                                     (x.XLine1Point.Dist2d(p) < 3) OrElse (x.XLine2Point.Dist2d(p) < 3))) Then Continue For
                     ' An existing closing line is reused only if its xdata holds this dimension as
                     ' the first or second ID and its midpoint lies within 500 of the end.
-                    Dim ffcv = ffcvs.FirstOrDefault(
+                    Dim ffcv = ffcvs.Where(
                                     Function(x) x IsNot Nothing AndAlso
                                     Curves.MidPoint(x).Dist2d(p) < 500 AndAlso (
                                         Xdatas.IDNth(x, 1, "MIVELIA.MBD.BEA.FIL") = id1 OrElse
-                                        Xdatas.IDNth(x, 2, "MIVELIA.MBD.BEA.FIL") = id1))
+                                        Xdatas.IDNth(x, 2, "MIVELIA.MBD.BEA.FIL") = id1)).OrderBy(
+                                    Function(x) Curves.MidPoint(x).Dist2d(p)).FirstOrDefault()
                     If ffcv Is Nothing Then
                         ffcv = New Line(Coords.Near(p, brStartEnd.CLeft.StartPoint, brStartEnd.CLeft.EndPoint),
                                     Coords.Near(p, brStartEnd.CRight.StartPoint, brStartEnd.CRight.EndPoint))
