@@ -56,7 +56,7 @@ Public Module Point3dExtensions
 
     <System.Runtime.CompilerServices.Extension>
     Public Function Center(ext As Extents3d) As Point3d
-        Return Point3dExtensions.MidPointTo(ext.MaxPoint, ext.MinPoint, 0.5)
+        Return New Point3d((ext.MinPoint.X + ext.MaxPoint.X) / 2, (ext.MinPoint.Y + ext.MaxPoint.Y) / 2, (ext.MinPoint.Z + ext.MaxPoint.Z) / 2)
     End Function
 
     ''' <summary>
