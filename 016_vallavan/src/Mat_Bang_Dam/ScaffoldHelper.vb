@@ -844,7 +844,7 @@ Public Module ScaffoldHelper
 
             ' 2. Block MCXGC-50x100
             If Not bt.Has("MCXGC-50x100") Then
-                bt.UpgradeOpen()
+                If Not bt.IsWriteEnabled Then bt.UpgradeOpen()
                 Dim btr As New BlockTableRecord With {.Name = "MCXGC-50x100"}
                 bt.Add(btr)
                 tr.AddNewlyCreatedDBObject(btr, True)
