@@ -54,8 +54,12 @@ Module Tbls
                 db.LoadLineTypeFile(def, tempFile)
                 ' Xóa file tạm nếu không cần
                 id = Tbls.Search(db, def, TBType.LineType)
-                File.Delete(tempFile)
             Catch
+            Finally
+                Try
+                    File.Delete(tempFile)
+                Catch
+                End Try
             End Try
         End If
 
@@ -238,7 +242,7 @@ Module Tbls
     Public Function GetAllBlock(filepath As String) As List(Of String)
         Dim result As New List(Of String)
         If Not File.Exists(filepath) Then Return result
-        Dim db As New Database(False, True)
+        Using db As New Database(False, True)
 
         Dim tempPath As String = TryReadFile(db, filepath)
         ' Tạo một đối tượng BlockTableRecord để lưu trữ các khối
@@ -272,6 +276,7 @@ Module Tbls
         If File.Exists(tempPath) Then
             File.Delete(tempPath)
         End If
+        End Using
         Return result
     End Function
     ''' <summary>
@@ -420,7 +425,7 @@ Module Tbls
 
         Dim db = HostApplicationServices.WorkingDatabase
         Using trans As Transaction = db.TransactionManager.StartTransaction()
-            Dim sourceDb As New Database(False, True)
+            Using sourceDb As New Database(False, True)
             ' No temporary-copy fallback here, so a drawing that cannot be read throws out of this
             ' method.
             sourceDb.ReadDwgFile(dwgpath, System.IO.FileShare.Read, True, "")
@@ -523,6 +528,7 @@ Module Tbls
             End Using
 
             sourceDb.CloseInput(True)
+            End Using
             ' Kết thúc transaction
             trans.Commit()
         End Using
@@ -781,7 +787,7 @@ Module Tbls
                     Dim acLyrTblRec As LayerTableRecord = New LayerTableRecord()
                     ' Assign the layer the ACI color and a name
                     acLyrTblRec.Name = layername
-                    acLyrTblRec.Color = Color.FromColorIndex(ColorMethod.ByAci, colorIndex)
+                    If colorIndex <> 0 Then acLyrTblRec.Color = Color.FromColorIndex(ColorMethod.ByAci, colorIndex)
                     acLyrTblRec.IsPlottable = isplottable
                     ' This lookup may load the linetype from acad.lin. When it is still missing,
                     ' the new layer keeps its default linetype.
