@@ -273,6 +273,7 @@ Module ThepMienTren
                     Dim lx_notHasHole = New Line(pbotleft, pupright)
                     If Not plan.Holes.Any(Function(x) Coords.Inside(Curves.MidPoint(lx_notHasHole), Curves.Coordinates(x))) Then
                         steelRects.Add(New SteelRectangle(lx_notHasHole, 0.5 * Point3dExtensions.Dist2d(p0, p1), -1))
+                        lx_notHasHole = TryCast(lx_notHasHole.Clone, Line)
                         ExtendToBoundaries50(lx_notHasHole, plan, 500, Intersect.ExtendThis)
                         EDs.Princ($"   lx={EDs.ToXY(lx_notHasHole)}", "")
                         lx_notHasHole.ColorIndex = 3
