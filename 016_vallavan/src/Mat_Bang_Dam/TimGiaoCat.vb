@@ -10,6 +10,7 @@ Module TimGiaoCat
             For j As Integer = i + 1 To dbs.Count - 1
                 Dim e As Curve = TryCast(dbs(i), Curve)
                 Dim other As Curve = TryCast(dbs(j), Curve)
+                If e Is Nothing OrElse other Is Nothing Then Continue For
                 For Each pt As Point3d In IntersectWithTol(e, other, tol)
                     ' A point shared by several pairs is kept only once, compared within tol.
                     If Not Contains(pts, pt, tol) Then pts.Add(pt)
