@@ -152,7 +152,7 @@ Namespace Mat_bang_dam
                         Next
 
                         Dim indexAll = True
-                        If steels.Count > 0 Then
+                        If steels.Count > 0 OrElse CT6 IsNot Nothing Then
                             ' OrderBy is stable, so bars with the same plan centroid keep the
                             ' order of the level sort. SH is the 1-based position in this list.
                             steels = steels.OrderBy(Function(x) x.PlanCentroid.X).ThenBy(Function(x) x.PlanCentroid.Y).ToList
@@ -227,7 +227,7 @@ Namespace Mat_bang_dam
                                             ' Two successive lengths that are equal to 5 decimals
                                             ' become one row with count 2, and the second step is
                                             ' skipped.
-                                            If _i < _n AndAlso SteelInfor.Round(st.Min + _i * _h, 5) = SteelInfor.Round(st.Min + (1 + _i) * _h, 5) Then
+                                            If _i + 1 < _n AndAlso SteelInfor.Round(st.Min + _i * _h, 5) = SteelInfor.Round(st.Min + (1 + _i) * _h, 5) Then
                                                 .SL1 = "2"
                                                 .SLA = "2"
                                                 _i += 1
@@ -252,7 +252,8 @@ Namespace Mat_bang_dam
                         ts.Commit()
                     End Using
                 Catch ex As Exception
-
+                    EDs.WriteLine(vbLf & "Error: " & ex.Message, "")
+                    Return New List(Of CauKienInfor)
                 End Try
             End Using
             Return result.ConvertToList
@@ -521,7 +522,7 @@ Namespace Mat_bang_dam
                         tr.Commit()
                     End Using
                 Catch ex As Exception
-
+                    EDs.WriteLine(vbLf & "Error: " & ex.Message, "")
                 End Try
             End Using
         End Sub

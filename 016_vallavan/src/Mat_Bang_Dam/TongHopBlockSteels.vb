@@ -122,7 +122,7 @@ Module TongHopBlockSteels
                     Next
                     Dim T_SH_uont As Boolean = False
 
-                    If _Steels.Count > 0 Then
+                    If _Steels.Count > 0 OrElse thepLoai IsNot Nothing Then
                         ' Numbers follow the plan centroid, ordered by X then Y. A merged set
                         ' takes its position from the bar that started it.
                         _Steels = _Steels.OrderBy(Function(x) x.PlanCentroid.X).ThenBy(Function(x) x.PlanCentroid.Y).ToList
@@ -139,7 +139,7 @@ Module TongHopBlockSteels
                             Next
                         Next
                         ' thepLoai is appended only inside this branch and after numbering, so it
-                        ' gets no new SH. It is left out when no other bar exists.
+                        ' gets no new SH. It is appended even when no other bar exists.
                         If thepLoai IsNot Nothing Then
                             ' Diameters below 10 use the TH.3 block.
                             If thepLoai.DK.ToDouble < 10 Then thepLoai.Block = "TH.3"
@@ -184,8 +184,8 @@ Module TongHopBlockSteels
                                     s.SLA = "1"
                                     ' When this length and the next round to the same multiple of
                                     ' 5, they become one row with quantity 2 and the next step is
-                                    ' skipped. The i < SL test keeps the pair inside the set.
-                                    If i < SL AndAlso SteelInfor.Round(st.Min + i * L2, 5.0) = SteelInfor.Round(st.Min + (1 + i) * L2, 5.0) Then
+                                    ' skipped. The i + 1 < SL test keeps the pair inside the set.
+                                    If i + 1 < SL AndAlso SteelInfor.Round(st.Min + i * L2, 5.0) = SteelInfor.Round(st.Min + (1 + i) * L2, 5.0) Then
                                         s.SL1 = "2"
                                         s.SLA = "2"
                                         i += 1
@@ -207,10 +207,12 @@ Module TongHopBlockSteels
                     Next
 
                     ' An exception skips Commit, so KHT edits are rolled back when the transaction
-                    ' is disposed, yet the bars gathered so far are still returned.
+                    ' is disposed, and an empty list is returned.
                     tr.Commit()
                 End Using
             Catch ex As Exception
+                EDs.WriteLine(vbLf & "Error: " & ex.Message)
+                Return New List(Of CauKienInfor)
 
             End Try
         End Using
@@ -459,6 +461,7 @@ Module TongHopBlockSteels
                     tr.Commit()
                 End Using
             Catch ex As Exception
+                EDs.WriteLine(vbLf & "Error: " & ex.Message)
 
             End Try
 
