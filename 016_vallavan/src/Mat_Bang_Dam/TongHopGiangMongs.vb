@@ -179,7 +179,7 @@ Module TongHopGiangMongs
                             k.isCount = True
                             ' gu gathers the dimensions of every matched run so that all of them
                             ' get the new name.
-                            gu.Add(k.BMS)
+                            gu.AddRange(k.BMS)
                         Next
                         Princ("matchgr=" & CStr(matchgr.Count) & " " & CStr(bms.Count))
                         Dim name = bms(0).Name
@@ -264,7 +264,7 @@ Module TongHopGiangMongs
         ' The entity list must not be empty, since Average of an empty sequence throws, and every
         ' entity needs Bounds.
         Dim aver_h_text = Aggregate x In mtxts Into Average(x.Bounds.Value.MaxPoint.Y - x.Bounds.Value.MinPoint.Y)
-        Dim aver_w_text = Aggregate x In mtxts Into Average(x.Bounds.Value.MaxPoint.Y - x.Bounds.Value.MinPoint.Y)
+        Dim aver_w_text = Aggregate x In mtxts Into Average(x.Bounds.Value.MaxPoint.X - x.Bounds.Value.MinPoint.X)
         ' Orders by column on max X, then top to bottom on min Y, with coordinates bucketed by
         ' RoundPercent.
         Return mtxts.OrderBy(Function(x) RoundPercent(x.Bounds.Value.MaxPoint.X, 0.5 * aver_w_text)).ThenBy(Function(x) -RoundPercent(x.Bounds.Value.MinPoint.Y, 0.5 * aver_h_text)).ToList
