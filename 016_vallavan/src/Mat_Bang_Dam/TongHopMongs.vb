@@ -35,7 +35,7 @@ Module TongHopMongs
                                     OrElse Coords.Dist2d(x.P01, MBR.P02) < tolerance _
                                        OrElse Coords.Dist2d(x.P02, MBR.P01) < tolerance _
                                           OrElse Coords.Dist2d(x.P02, MBR.P02) < tolerance) _
-                                             AndAlso Not x.P01.GetVectorTo(x.P01).IsParallelTo(MBR.P01.GetVectorTo(MBR.P02), New Tolerance(0.1, 0.1))).ToList
+                                             AndAlso Not x.P01.GetVectorTo(x.P02).IsParallelTo(MBR.P01.GetVectorTo(MBR.P02), New Tolerance(0.1, 0.1))).ToList
 
                 Dim p02 = Coords.Near(MB.P01.MidPointTo(MB.P02), MBR.P01, MBR.P02)
                 Dim pfar = Coords.Far(p02, MBR.P01, MBR.P02)
@@ -168,7 +168,7 @@ Module TongHopMongs
                                                                                                AndAlso Maths.Eq(x.P01.Y, x.P02.Y, 3) AndAlso x.Eq(beam)).ToList)
 
                         Dim listMW = allBMS.Where(Function(x) Maths.Eq(x.P01.Y, x.P02.Y, 3) AndAlso Maths.Eq(TimGiaoCat.MinDist(lineBM0, x.P01), 0, 3) AndAlso Maths.Eq(TimGiaoCat.MinDist(lineBM0, x.P02), 0, 3)).ToList
-                        listMW.ForEach(Function(x) x.isCount = True)
+                        listMW.ForEach(Sub(x) x.isCount = True)
 
 
                         ' P01 and P02 are set from the corners of the joined line, so they do not
@@ -206,7 +206,7 @@ Module TongHopMongs
                                                                                                AndAlso Maths.Eq(x.P01.X, x.P02.X, 50) AndAlso x.Eq(beam)).ToList)
 
                         Dim listMW = allBMS.Where(Function(x) Maths.Eq(TimGiaoCat.MinDist(lineBM0, x.P01), 0, 3) AndAlso Maths.Eq(TimGiaoCat.MinDist(lineBM0, x.P02), 0, 3)).ToList
-                        listMW.ForEach(Function(x) x.isCount = True)
+                        listMW.ForEach(Sub(x) x.isCount = True)
 
 
                         Dim mw As New MongBang With {
@@ -239,7 +239,7 @@ Module TongHopMongs
                                                                                                 AndAlso Not Maths.Eq(x.P01.Y, x.P02.Y, 50) AndAlso Not Maths.Eq(x.P01.X, x.P02.X, 50) AndAlso x.Eq(beam)).ToList)
 
                         Dim listMW = allBMS.Where(Function(x) Maths.Eq(TimGiaoCat.MinDist(lineBM0, x.P01), 0, 3) AndAlso Maths.Eq(TimGiaoCat.MinDist(lineBM0, x.P02), 0, 3)).ToList
-                        listMW.ForEach(Function(x) x.isCount = True)
+                        listMW.ForEach(Sub(x) x.isCount = True)
 
 
                         Dim mw As New MongBang With {
@@ -286,7 +286,7 @@ Module TongHopMongs
                         ' and length lists, an equal first piece, and equal connections at both
                         ' ends.
                         Dim matchgr = gr.Where(Function(x) Not x.isCount AndAlso Maths.Eq(x.Line.Length, bm.Line.Length, 3) AndAlso x.Name = bm.Name AndAlso x.BList = bm.BList AndAlso x.HList = bm.HList AndAlso x.LList = bm.LList _
-                                                AndAlso x.BMS(0).Eq(bm.BMS(0)) AndAlso (bm.MV1 Is Nothing AndAlso x.MV1 Is Nothing OrElse bm.MV1.Eq(x.MV1)) AndAlso (bm.MV2 Is Nothing AndAlso x.MV2 Is Nothing OrElse bm.MV2.Eq(x.MV2))).ToList
+                                                AndAlso x.BMS(0).Eq(bm.BMS(0)) AndAlso (bm.MV1 Is Nothing AndAlso x.MV1 Is Nothing OrElse bm.MV1 IsNot Nothing AndAlso x.MV1 IsNot Nothing AndAlso bm.MV1.Eq(x.MV1)) AndAlso (bm.MV2 Is Nothing AndAlso x.MV2 Is Nothing OrElse bm.MV2 IsNot Nothing AndAlso x.MV2 IsNot Nothing AndAlso bm.MV2.Eq(x.MV2))).ToList
 
 
                         Dim allBMS1 = matchgr.FirstOrDefault.BMS
@@ -298,7 +298,7 @@ Module TongHopMongs
                             ' Marking every match stops the outer loop from numbering a group
                             ' again.
                             bm1.isCount = True
-                            rd1s.Add(bm1.BMS)
+                            rd1s.AddRange(bm1.BMS)
                         Next
                         Princ("matchgr=" & matchgr.Count & " " & allBMS1.Count)
                         If allBMS1.Count = 0 Then Continue For
