@@ -65,7 +65,7 @@ Module UTCrossingGM1
                 gmis.Add(gmi)
                 breakers.Add(TryCast(gmi.Curve.Clone(), Line))
                 breakers.Add(TryCast(gmi.CLeft.Clone(), Line))
-                breakers.Add(TryCast(gmi.CLeft.Clone(), Line))
+                breakers.Add(TryCast(gmi.CRight.Clone(), Line))
             End If
         Next
 
