@@ -61,7 +61,7 @@ Module UTCrossingMB1
                 mbs.Add(mb)
                 cvBreaks.Add(TryCast(mb.Curve.Clone, Line))
                 cvBreaks.Add(TryCast(mb.CLeft.Clone, Line))
-                cvBreaks.Add(TryCast(mb.CLeft.Clone, Line))
+                cvBreaks.Add(TryCast(mb.CRight.Clone, Line))
             End If
         Next
         For Each cv In cvs
@@ -71,6 +71,9 @@ Module UTCrossingMB1
             Dim cvs_breaked = cv.BreakByPoints(pts)
             ' An unbroken curve keeps its original id and is not erased.
             If cvs_breaked.Count = 1 Then
+                For Each pc In cvs_breaked
+                    If pc IsNot cv AndAlso pc.ObjectId.IsNull Then pc.Dispose()
+                Next
                 ents.Add(cv.ObjectId)
                 Continue For
             End If
@@ -83,9 +86,15 @@ Module UTCrossingMB1
                 Dim cvmax = cvs_breaked.OrderBy(Function(x) x.Length).LastOrDefault
                 ents.Add(cvmax.ToDatabase(tr, btr))
             End If
+            For Each pc In cvs_breaked
+                If pc IsNot cv AndAlso pc.ObjectId.IsNull Then pc.Dispose()
+            Next
 
             ' The original is erased only after its replacement is added to the database.
             cv.Erase(True)
+        Next
+        For Each o As DBObject In cvBreaks
+            If o IsNot Nothing Then o.Dispose()
         Next
         Return ents.Where(Function(x) Not x.IsErased()).ToList
     End Function
