@@ -132,8 +132,8 @@ Module VeGiangMong
 
         ' col fills the rows parameter and rows fills the cols parameter, so rows here is the
         ' number of beams per line. With total = 7 that is 4 per line and 10 lines per page. The
-        ' page step (2000) is smaller than the line step (2500).
-        PickLocation = CalculateLocation(p0, n, col, rows, spaceX, spaceY, 2000)
+        ' page step is one full page of lines (col × spaceY).
+        PickLocation = CalculateLocation(p0, n, col, rows, spaceX, spaceY, col * spaceY)
         Dim bv As Double = bv_thep()
         'Vẽ giằng móng
         Dim ghi_chu As String
@@ -526,8 +526,8 @@ Module VeGiangMong
                 Dim tl As Decimal = Math.Round(dai_dam * dai_ngam * d ^ 2, 2)
                 s.Add(New SteelInfor() With {.Block = "TH.2", .SH = 1, .SL1 = ThanhSo1, .DK = ThanhSo1D,
                                              .SLA = sl1 * ThanhSo1,
-                                             .DAI = Length - 2 * 25, .TongChieuDai = (Length - 2 * 25) * ThanhSo1,
-                                             .TrongLuong = tl, .TL = tl, .L2 = Length - 2 * 25})
+                                             .DAI = dai_ngang, .TongChieuDai = dai_ngang * ThanhSo1,
+                                             .TrongLuong = tl, .TL = tl, .L2 = dai_ngang})
 
                 Dim dai_bo As Decimal = B0 - 2 * bv
                 Dim moc1 As Decimal = Moc(ThanhSo2D)
@@ -646,7 +646,7 @@ Module VeGiangMong
                                                  .DK = ThanhSo2D,
                                                  .SLA = sl1 * sl6,
                                                  .DAI = dai_cat5,
-                                                 .TongChieuDai = sl6 * sl1,
+                                                 .TongChieuDai = dai_cat5 * sl_c5,
                                                  .TrongLuong = Math.Round(dai_dam5 * dai_ngam * (d5 ^ 2), 2),
                                                  .TL = Math.Round(dai_dam5 * dai_ngam * (d5 ^ 2), 2), .L1 = dai_bo5,
                                                  .L2 = dai_ngang5, .M = moc5})
