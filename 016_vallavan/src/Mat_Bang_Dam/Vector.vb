@@ -25,7 +25,7 @@ Public Class Vector
     End Operator
 
     Public Shared Operator -(ByVal h1 As Vector, ByVal h2 As Double) As Vector
-        Return New Vector(h1.X * h2, h1.Y * h2)
+        Return New Vector(h1.X - h2, h1.Y - h2)
     End Operator
 
     Public Shared Operator *(ByVal h2 As Double, ByVal h1 As Vector) As Vector

@@ -24,7 +24,7 @@ Public Class Vector
     End Operator
 
     Public Shared Operator -(h1 As Vector, h2 As Double) As Vector
-        Return New Vector(h1.X * h2, h1.Y * h2)
+        Return New Vector(h1.X - h2, h1.Y - h2)
     End Operator
 
     Public Shared Operator *(h2 As Double, h1 As Vector) As Vector
