@@ -1,3 +1,4 @@
+Imports System.Globalization
 Imports System.Windows.Media.Media3D
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Internal
@@ -16,14 +17,16 @@ Module XuatDuToanExts
         xls.StandardFont = "Times New Roman"
         xls.StandardFontSize = 12
         ' Excel's separators are switched to "." and "," while formulas are written, because
-        ' number literals are spliced into formula text. They are put back only after the last
-        ' formula is written, so keep new formula writes above that restore.
+        ' number literals are spliced into formula text. They are put back after the last
+        ' formula is written, or when the export fails, so keep new formula writes above that
+        ' restore.
         Dim old_UseSystem = xls.UseSystemSeparators
         Dim old_DecimalSeparator = xls.DecimalSeparator
         Dim old_ThousandsSeparator = xls.ThousandsSeparator
         xls.DecimalSeparator = "."
         xls.ThousandsSeparator = ","
         xls.UseSystemSeparators = False
+        Try
         Dim xlSheet As Microsoft.Office.Interop.Excel.Worksheet = wb.Worksheets(1)
         xlSheet.Name = "Khoi luong"
         Dim u = 1, v = 1
@@ -97,12 +100,14 @@ Module XuatDuToanExts
 
                 v += 1
                 ' This is the fallback when there are no measured sides. Curve area in mm² is
-                ' turned into m² (3,000,000 becomes 3) and multiplied by count and the Cao column.
-                xlSheet.Cells(v, 3 + u).Value2 = $"=r[0]c[3]&""*""&{(wallPiece.Rectangle.Curve.Area * 0.001 * 0.001).ToString(oo)}&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
+                ' turned into m² (3,000,000 becomes 3) and multiplied by count and the thickness in
+                ' the Rộng column.
+                xlSheet.Cells(v, 3 + u).Value2 = $"=r[0]c[3]&""*""&{(wallPiece.Rectangle.Curve.Area * 0.001 * 0.001).ToString(oo, CultureInfo.InvariantCulture)}&""*""&r[0]c[5]&"" = ""&r[0]c[7]"
                 xlSheet.Cells(v, 3 + u).WrapText = True
                 xlSheet.Cells(v, 5 + u).Value2 = "Tường"
                 xlSheet.Cells(v, 6 + u).Value2 = wall.Count
-                xlSheet.Cells(v, 10 + u).Value2 = $"=r[0]c[-4]*r[0]c[-1]*{(wallPiece.Rectangle.Curve.Area * 0.001 * 0.001).ToString(oo)}"
+                xlSheet.Cells(v, 8 + u).Value2 = wallPiece.T.ToString(oo, CultureInfo.InvariantCulture)
+                xlSheet.Cells(v, 10 + u).Value2 = $"=r[0]c[-4]*r[0]c[-2]*{(wallPiece.Rectangle.Curve.Area * 0.001 * 0.001).ToString(oo, CultureInfo.InvariantCulture)}"
                 xlSheet.Cells(v, 10 + u).NumberFormat = oNumberFormat
                 If wallPiece.Rectangle IsNot Nothing AndAlso wallPiece.Rectangle.HasValue Then
                     ' Relative references point at F count, G Dài, H Rộng, I Cao and J Cộng, so
@@ -110,9 +115,8 @@ Module XuatDuToanExts
                     xlSheet.Cells(v, 3 + u).Value2 = "=r[0]c[3]&""*""&r[0]c[4]&""*""&r[0]c[5]&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
                     ' ToString(oo) rounds each dimension to two decimals before it reaches the
                     ' sheet, so totals are computed from the rounded values.
-                    xlSheet.Cells(v, 7 + u).Value2 = wallPiece.Rectangle.Dai.ToString(oo)
-                    xlSheet.Cells(v, 8 + u).Value2 = wallPiece.T.ToString(oo)
-                    xlSheet.Cells(v, 9 + u).Value2 = wallPiece.Rectangle.Rong.ToString(oo)
+                    xlSheet.Cells(v, 7 + u).Value2 = wallPiece.Rectangle.Dai.ToString(oo, CultureInfo.InvariantCulture)
+                    xlSheet.Cells(v, 9 + u).Value2 = wallPiece.Rectangle.Rong.ToString(oo, CultureInfo.InvariantCulture)
                     xlSheet.Cells(v, 10 + u).Value2 = "=r[0]c[-4]*r[0]c[-3]*r[0]c[-2]*r[0]c[-1]"
                 End If
 
@@ -126,15 +130,15 @@ Module XuatDuToanExts
                         v += 1
                         ' All columns on one wall piece share a single row. Their lengths are
                         ' written as one sum, and the piece height H is used.
-                        Dim joinedString = String.Join("+", wcItems.Select(Function(x) x.Rectangle.Dai.ToString(oo)))
+                        Dim joinedString = String.Join("+", wcItems.Select(Function(x) x.Rectangle.Dai.ToString(oo, CultureInfo.InvariantCulture)))
                         xlSheet.Cells(v, 3 + u).Value2 = $"=r[0]c[3]&""*({joinedString})*""&r[0]c[5]&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
                         xlSheet.Cells(v, 3 + u).WrapText = True
                         xlSheet.Cells(v, 5 + u).Value2 = ExportKLTuong.WhatType(grWItem.Key)
                         ' A negative count turns the row into a deduction from the wall total.
                         xlSheet.Cells(v, 6 + u).Value2 = -wall.Count
                         xlSheet.Cells(v, 7 + u).Value2 = $"={joinedString}"
-                        xlSheet.Cells(v, 8 + u).Value2 = wallPiece.T.ToString(oo)
-                        xlSheet.Cells(v, 9 + u).Value2 = wallPiece.H.ToString(oo)
+                        xlSheet.Cells(v, 8 + u).Value2 = wallPiece.T.ToString(oo, CultureInfo.InvariantCulture)
+                        xlSheet.Cells(v, 9 + u).Value2 = wallPiece.H.ToString(oo, CultureInfo.InvariantCulture)
                         xlSheet.Cells(v, 10 + u).Value2 = "=r[0]c[-4]*r[0]c[-3]*r[0]c[-2]*r[0]c[-1]"
                         xlSheet.Cells(v, 10 + u).NumberFormat = oNumberFormat
                         Continue For
@@ -142,19 +146,19 @@ Module XuatDuToanExts
 
                     For Each wcItem In wcItems
                         v += 1
-                        xlSheet.Cells(v, 3 + u).Value2 = $"=r[0]c[3]&""*""&{(wcItem.Rectangle.Curve.Area * 0.001 * 0.001).ToString(oo)}&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
+                        xlSheet.Cells(v, 3 + u).Value2 = $"=r[0]c[3]&""*""&{(wcItem.Rectangle.Curve.Area * 0.001 * 0.001).ToString(oo, CultureInfo.InvariantCulture)}&""*""&r[0]c[5]&"" = ""&r[0]c[7]"
                         xlSheet.Cells(v, 3 + u).WrapText = True
                         ' A number is appended only when a type has more than one item on this
                         ' piece.
                         xlSheet.Cells(v, 5 + u).Value2 = $"{ExportKLTuong.WhatType(wcItem.ItemSegmentType)}{If(wcItems.Count = 1, "", $" {wcItems.IndexOf(wcItem) + 1}")}"
                         xlSheet.Cells(v, 6 + u).Value2 = -wall.Count
-                        xlSheet.Cells(v, 10 + u).Value2 = $"=r[0]c[-4]*r[0]c[-1]*{(wcItem.Rectangle.Curve.Area * 0.001 * 0.001).ToString(oo)}"
+                        xlSheet.Cells(v, 8 + u).Value2 = wallPiece.T.ToString(oo, CultureInfo.InvariantCulture)
+                        xlSheet.Cells(v, 10 + u).Value2 = $"=r[0]c[-4]*r[0]c[-2]*{(wcItem.Rectangle.Curve.Area * 0.001 * 0.001).ToString(oo, CultureInfo.InvariantCulture)}"
                         xlSheet.Cells(v, 10 + u).NumberFormat = oNumberFormat
                         If wcItem.Rectangle IsNot Nothing AndAlso wcItem.Rectangle.HasValue Then
                             xlSheet.Cells(v, 3 + u).Value2 = "=r[0]c[3]&""*""&r[0]c[4]&""*""&r[0]c[6]&""*""&r[0]c[5]&"" = ""&r[0]c[7]"
-                            xlSheet.Cells(v, 7 + u).Value2 = wcItem.Rectangle.Dai.ToString(oo)
-                            xlSheet.Cells(v, 8 + u).Value2 = wallPiece.T.ToString(oo)
-                            xlSheet.Cells(v, 9 + u).Value2 = wcItem.Rectangle.Rong.ToString(oo)
+                            xlSheet.Cells(v, 7 + u).Value2 = wcItem.Rectangle.Dai.ToString(oo, CultureInfo.InvariantCulture)
+                            xlSheet.Cells(v, 9 + u).Value2 = wcItem.Rectangle.Rong.ToString(oo, CultureInfo.InvariantCulture)
                             ' The absolute A1 addresses of this opening's Dài and Rộng cells are
                             ' kept on the item. The plastering section links to them, so the
                             ' masonry section must run first.
@@ -200,18 +204,18 @@ Module XuatDuToanExts
                 xlSheet.Cells(v, 5 + u).Value2 = $"Trục {wall.Name}"
 
                 v += 1
-                xlSheet.Cells(v, 3 + u).Value2 = $"=r[0]c[3]&""*""&{(wallPiece.Rectangle.Curve.Area * 0.001 * 0.001).ToString(oo)}&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
+                xlSheet.Cells(v, 3 + u).Value2 = $"=r[0]c[3]&""*""&{(wallPiece.Rectangle.Curve.Area * 0.001 * 0.001).ToString(oo, CultureInfo.InvariantCulture)}&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
                 xlSheet.Cells(v, 3 + u).WrapText = True
                 xlSheet.Cells(v, 5 + u).Value2 = "Tường"
                 ' Plaster counts both faces of the wall, so the count is doubled. Thickness is
                 ' left out of the product.
                 xlSheet.Cells(v, 6 + u).Value2 = 2 * wall.Count
-                xlSheet.Cells(v, 10 + u).Value2 = $"=r[0]c[-4]*r[0]c[-1]*{(wallPiece.Rectangle.Curve.Area * 0.001 * 0.001).ToString(oo)}"
+                xlSheet.Cells(v, 10 + u).Value2 = $"=r[0]c[-4]*r[0]c[-1]*{(wallPiece.Rectangle.Curve.Area * 0.001 * 0.001).ToString(oo, CultureInfo.InvariantCulture)}"
                 xlSheet.Cells(v, 10 + u).NumberFormat = oNumberFormat
                 If wallPiece.Rectangle IsNot Nothing AndAlso wallPiece.Rectangle.HasValue Then
                     xlSheet.Cells(v, 3 + u).Value2 = "=r[0]c[3]&""*""&r[0]c[4]&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
-                    xlSheet.Cells(v, 7 + u).Value2 = wallPiece.Rectangle.Dai.ToString(oo)
-                    xlSheet.Cells(v, 9 + u).Value2 = wallPiece.Rectangle.Rong.ToString(oo)
+                    xlSheet.Cells(v, 7 + u).Value2 = wallPiece.Rectangle.Dai.ToString(oo, CultureInfo.InvariantCulture)
+                    xlSheet.Cells(v, 9 + u).Value2 = wallPiece.Rectangle.Rong.ToString(oo, CultureInfo.InvariantCulture)
                     xlSheet.Cells(v, 10 + u).Value2 = "=r[0]c[-4]*r[0]c[-3]*r[0]c[-1]"
                 End If
 
@@ -229,12 +233,12 @@ Module XuatDuToanExts
                     Dim listRongAddress As New List(Of String)
                     For Each wcItem In wcItems
                         v += 1
-                        xlSheet.Cells(v, 3 + u).Value2 = $"=r[0]c[3]&""*""&{(wcItem.Rectangle.Curve.Area * 0.001 * 0.001).ToString(oo)}&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
+                        xlSheet.Cells(v, 3 + u).Value2 = $"=r[0]c[3]&""*""&{(wcItem.Rectangle.Curve.Area * 0.001 * 0.001).ToString(oo, CultureInfo.InvariantCulture)}&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
                         xlSheet.Cells(v, 3 + u).WrapText = True
                         xlSheet.Cells(v, 5 + u).Value2 = $"{ExportKLTuong.WhatType(wcItem.ItemSegmentType)}{If(wcItems.Count = 1, "", $" {wcItems.IndexOf(wcItem) + 1}")}"
                         ' Openings are deducted from both plastered faces.
                         xlSheet.Cells(v, 6 + u).Value2 = -2 * wall.Count
-                        xlSheet.Cells(v, 10 + u).Value2 = $"=r[0]c[-4]*r[0]c[-1]*{(wcItem.Rectangle.Curve.Area * 0.001 * 0.001).ToString(oo)}"
+                        xlSheet.Cells(v, 10 + u).Value2 = $"=r[0]c[-4]*r[0]c[-1]*{(wcItem.Rectangle.Curve.Area * 0.001 * 0.001).ToString(oo, CultureInfo.InvariantCulture)}"
                         If wcItem.Rectangle IsNot Nothing AndAlso wcItem.Rectangle.HasValue Then
                             xlSheet.Cells(v, 3 + u).Value2 = "=r[0]c[3]&""*""&r[0]c[4]&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
                             ' Dimensions link back to the masonry cells, so an edit there flows
@@ -245,7 +249,7 @@ Module XuatDuToanExts
                             ' listRongAddress collects their shown values. Each door adds both its
                             ' Dài and its Rộng.
                             listDaiAddress.AddRange({wcItem.DaiAddress, wcItem.RongAddress})
-                            listRongAddress.AddRange({wcItem.Rectangle.Dai.ToString(oo), wcItem.Rectangle.Rong.ToString(oo)})
+                            listRongAddress.AddRange({wcItem.Rectangle.Dai.ToString(oo, CultureInfo.InvariantCulture), wcItem.Rectangle.Rong.ToString(oo, CultureInfo.InvariantCulture)})
 
                             If wcItem.ItemSegmentType = ItemSegmentType.Door Then
                                 xlSheet.Cells(v, 9 + u).Font.Color = Microsoft.Office.Interop.Excel.XlRgbColor.rgbBlue
@@ -254,7 +258,7 @@ Module XuatDuToanExts
                         End If
                         xlSheet.Cells(v, 10 + u).NumberFormat = oNumberFormat
                     Next
-                    If grWItem.Key = ItemSegmentType.Door Then
+                    If grWItem.Key = ItemSegmentType.Door AndAlso listDaiAddress.Count > 0 Then
                         v += 1
                         ' Door reveal length is the sum of Dài + Rộng per door, times both faces
                         ' and the wall thickness. Example: one 0.9 x 2.2 door, T 0.2, wall.Count 1
@@ -264,7 +268,7 @@ Module XuatDuToanExts
                         xlSheet.Cells(v, 5 + u).Value2 = "Cạnh cửa"
                         xlSheet.Cells(v, 6 + u).Value2 = 2 * wall.Count
                         xlSheet.Cells(v, 7 + u).Value2 = $"={String.Join("+", listDaiAddress)}"
-                        xlSheet.Cells(v, 9 + u).Value2 = wallPiece.T.ToString(oo)
+                        xlSheet.Cells(v, 9 + u).Value2 = wallPiece.T.ToString(oo, CultureInfo.InvariantCulture)
                         xlSheet.Cells(v, 10 + u).Value2 = "=r[0]c[-4]*r[0]c[-3]*r[0]c[-1]"
                         xlSheet.Cells(v, 10 + u).NumberFormat = oNumberFormat
                     End If
@@ -293,8 +297,16 @@ Module XuatDuToanExts
         xlSheet.Rows(4).RowHeight = 28
         ' Tự động giãn cách dòng
         xlSheet.Rows.AutoFit()
-        ' The workbook is only shown to the user. Nothing here saves or closes it.
+        ' On success the workbook is only shown to the user. Nothing then saves or closes it.
         xls.Visible = True
+        Catch
+            xls.DecimalSeparator = old_DecimalSeparator
+            xls.ThousandsSeparator = old_ThousandsSeparator
+            xls.UseSystemSeparators = old_UseSystem
+            wb.Close(False)
+            xls.Quit()
+            Throw
+        End Try
     End Sub
 End Module
 End Namespace
