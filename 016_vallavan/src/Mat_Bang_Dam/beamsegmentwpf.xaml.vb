@@ -47,9 +47,9 @@ Public Class BeamSegmentWPF
         Dim pr2 = ed.GetPoint(p1Opt2)
         If pr2.Status <> PromptStatus.OK Then Exit Sub
         Dim pe = pr2.Value.ToWCS
-        ' The text is rounded to 2 decimals for comparison with the label, e.g. 2500.004 gives
+        ' The text is rounded to 1 decimal for comparison with the label, e.g. 2500.004 gives
         ' "2500".
-        Dim newL = Math.Round(ps.Dist2d(pe), 2).ToString
+        Dim newL = Math.Round(ps.Dist2d(pe), 1).ToString
         ' Picks of 1 unit or less, or an unchanged rounded length, ask nothing.
         If ps.Dist2d(pe) > 1 AndAlso newL <> lbLength.Content.ToString Then
             Dim mbx = MessageBox.Show("Bạn có muốn cập nhật chiều dài đoạn: L." & STT.Content & " " & lbLength.Content & " -> " & newL, "Chương trình Mặt bằng dầm", MessageBoxButton.YesNoCancel)
