@@ -36,6 +36,7 @@ Public Module cmd3DGiao
 
             ' --- ĐỌC THAM SỐ TỰ ĐỘNG TỪ UI ---
             Dim hasSavedParams As Boolean = False
+            Dim v_tmp As Double
             ' Defaults are overridden in turn by the zone, the palette, beam XData and slab XData.
             If MyCommands._CaiDatGiaoWPF IsNot Nothing AndAlso MyCommands._CaiDatGiaoWPF.Zone IsNot Nothing Then
                 Dim zone As ZoneData = MyCommands._CaiDatGiaoWPF.Zone
@@ -51,18 +52,18 @@ Public Module cmd3DGiao
                 ' The Ringlock palette takes precedence. The wedge palette is read only when the
                 ' Ringlock one is not open.
                 Dim txtSan = TryCast(MyCommands._GiaoRinglockWPF.FindName("daysan_giao_Ringlock"), System.Windows.Controls.TextBox)
-                If txtSan IsNot Nothing Then Double.TryParse(txtSan.Text, H_giao)
+                If txtSan IsNot Nothing AndAlso Double.TryParse(txtSan.Text, v_tmp) Then H_giao = v_tmp
             ElseIf MyCommands._GiaoNemWPF IsNot Nothing Then
-                If MyCommands._GiaoNemWPF.daysan_giao_nem IsNot Nothing Then Double.TryParse(MyCommands._GiaoNemWPF.daysan_giao_nem.Text, H_giao)
+                If MyCommands._GiaoNemWPF.daysan_giao_nem IsNot Nothing AndAlso Double.TryParse(MyCommands._GiaoNemWPF.daysan_giao_nem.Text, v_tmp) Then H_giao = v_tmp
             End If
 
             ' Đọc TextBox Rộng Dầm (W_dam) từ Palette
             If MyCommands._GiaoRinglockWPF IsNot Nothing Then
                 Dim txtWDam = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbRongDam"), System.Windows.Controls.TextBox)
-                If txtWDam IsNot Nothing Then Double.TryParse(txtWDam.Text, W_dam)
+                If txtWDam IsNot Nothing AndAlso Double.TryParse(txtWDam.Text, v_tmp) Then W_dam = v_tmp
             ElseIf MyCommands._GiaoNemWPF IsNot Nothing Then
                 Dim txtWDam2 = TryCast(MyCommands._GiaoNemWPF.FindName("tbRongDam"), System.Windows.Controls.TextBox)
-                If txtWDam2 IsNot Nothing Then Double.TryParse(txtWDam2.Text, W_dam)
+                If txtWDam2 IsNot Nothing AndAlso Double.TryParse(txtWDam2.Text, v_tmp) Then W_dam = v_tmp
             End If
 
             ed.WriteMessage(vbLf & ">> TAO 3D GIAO: Quét chọn các ô sàn / dầm (norlazo gồm giáo + xà gồ)...")
@@ -123,12 +124,12 @@ Public Module cmd3DGiao
                         If bName.Contains("GIAONEMGN") OrElse bName.Contains("RINGGN") Then
                             ' The first number in the name is taken as the brace length.
                             Dim lenStr As String = System.Text.RegularExpressions.Regex.Match(bName, "\d+").Value
-                            Dim len As Double = 900 : Double.TryParse(lenStr, len)
+                            Dim len As Double : If Not Double.TryParse(lenStr, len) Then len = 900
                             giao_Ngang.Add(New Tuple(Of Point3d, Double, Double, Boolean)(br.Position, br.Rotation, len, False))
                         ElseIf bName.Contains("RINGGC") Then
                             ' Giàn Giáo Ringlock CHÉO
                             Dim lenStr As String = System.Text.RegularExpressions.Regex.Match(bName, "\d+").Value
-                            Dim len As Double = 900 : Double.TryParse(lenStr, len)
+                            Dim len As Double : If Not Double.TryParse(lenStr, len) Then len = 900
                             giao_Ngang.Add(New Tuple(Of Point3d, Double, Double, Boolean)(br.Position, br.Rotation, len, True))
                         End If
 
@@ -212,14 +213,15 @@ Public Module cmd3DGiao
             If Not hasSavedParams Then
                 If MyCommands._GiaoRinglockWPF IsNot Nothing Then
                     Dim txtDam = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbCaoDam"), System.Windows.Controls.TextBox)
-                    If txtDam IsNot Nothing Then Double.TryParse(txtDam.Text, H_xago_chinh)
+                    If txtDam IsNot Nothing AndAlso Double.TryParse(txtDam.Text, v_tmp) Then H_xago_chinh = v_tmp
                 ElseIf MyCommands._GiaoNemWPF IsNot Nothing Then
-                    If MyCommands._GiaoNemWPF.tbCaoDam IsNot Nothing Then Double.TryParse(MyCommands._GiaoNemWPF.tbCaoDam.Text, H_xago_chinh)
+                    If MyCommands._GiaoNemWPF.tbCaoDam IsNot Nothing AndAlso Double.TryParse(MyCommands._GiaoNemWPF.tbCaoDam.Text, v_tmp) Then H_xago_chinh = v_tmp
                 End If
                 ed.WriteMessage(vbLf & String.Format(">> 3D: Fallback - đọc H_dam={0} từ Palette.", H_xago_chinh))
             End If
 
             ' Xác định nút chống nằm dưới dầm
+            Using tr_b As Transaction = db.TransactionManager.StartTransaction()
             For Each chongInf In _chongGiao
                 Dim chongPos As Point3d = chongInf.Item1
                 Dim blockName As String = chongInf.Item2
@@ -233,7 +235,7 @@ Public Module cmd3DGiao
                         ' A curve that cannot give a closest point is skipped, and the prop is
                         ' tested against the remaining beams.
                         Try
-                            Dim pt = b.GetClosestPointTo(chongPos, False)
+                            Dim pt = CType(tr_b.GetObject(b.ObjectId, OpenMode.ForRead), Curve).GetClosestPointTo(chongPos, False)
                             Dim d_giao As Double = chongPos.DistanceTo(pt)
                             Dim maxReach = W_dam / 2 + 300
                             If d_giao < maxReach Then
@@ -246,6 +248,8 @@ Public Module cmd3DGiao
                 End If
                 giao_Nut_Chong.Add(New Tuple(Of Point3d, Boolean)(chongPos, isConsole))
             Next
+            tr_b.Commit()
+            End Using
 
             ' Nothing is drawn without props, and that includes purlins and forms.
             If giao_Nut_Chong.Count = 0 Then
@@ -255,6 +259,7 @@ Public Module cmd3DGiao
 
             Dim numNganh As Integer = giao_Ngang.Where(Function(ngang) ngang.Item4 = False).Count
             Dim numCheo As Integer = giao_Ngang.Where(Function(ngang) ngang.Item4 = True).Count
+            Dim soVanDaTao As Integer = 0
             ed.WriteMessage(vbLf & String.Format(">> Tìm thấy {0} nút chống, {1} giằng ngang, {2} giằng chéo, {3} xà gồ.",
                             giao_Nut_Chong.Count, numNganh, numCheo, _xagoData.Count))
 
@@ -588,8 +593,9 @@ Public Module cmd3DGiao
                 Next
 
                 ' --- STEP 4: VẼ VÁN KHUÔN (CHÈN THẲNG SOLID) ---
-                For Each vk In _vanKhuons
+                For Each vkSel In _vanKhuons
                     Try
+                        Dim vk As BlockReference = CType(tr.GetObject(vkSel.ObjectId, OpenMode.ForRead), BlockReference)
                         ' Lấy mã ván (VD_San, VD_Dam) từ XData
                         Dim rbVK = vk.XData
                         Dim vdName As String = ""
@@ -714,15 +720,17 @@ Public Module cmd3DGiao
                         btr_model.AppendEntity(s3d)
                         tr.AddNewlyCreatedDBObject(s3d, True)
                         localFace.Dispose()
+                        soVanDaTao += 1
 
-                    Catch
+                    Catch exVK As System.Exception
                         ' Bỏ qua ván vẽ lỗi
+                        ed.WriteMessage(vbLf & "[LOI] Không tạo được tấm ván: " & exVK.Message)
                     End Try
                 Next
 
                 tr.Commit()
             End Using
-            ed.WriteMessage(vbLf & String.Format(">> ĐÃ TẠO 3D BẰNG BLOCK THÀNH CÔNG! ({0} cột, {1} giằng ngang, {2} giằng chéo, {3} xà gồ, {4} tấm ván)", giao_Nut_Chong.Count, numNganh, numCheo, _xagoData.Count, _vanKhuons.Count))
+            ed.WriteMessage(vbLf & String.Format(">> ĐÃ TẠO 3D BẰNG BLOCK THÀNH CÔNG! ({0} cột, {1} giằng ngang, {2} giằng chéo, {3} xà gồ, {4} tấm ván)", giao_Nut_Chong.Count, numNganh, numCheo, _xagoData.Count, soVanDaTao))
         Catch ex As System.Exception
             ed.WriteMessage(String.Format("{0}[ERROR_3D_GIAO]: {1}", vbLf, ex.Message))
         End Try
