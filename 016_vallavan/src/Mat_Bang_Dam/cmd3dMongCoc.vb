@@ -121,6 +121,9 @@ Module cmd3dMongCoc
                     Dim rgs As List(Of Region) = rgs1.OrderBy(Function(x) x.Centroid3d.Z).ToList()
                     Dim rg1 As Region = rgs.FirstOrDefault()
                     Dim pt As Point3d = rg1.Centroid3d
+                    For Each x As Region In rgs
+                        x.Dispose()
+                    Next
                     sld3d.TransformBy(Matrix3d.Displacement(pt.GetVectorTo(ln.StartPoint)))
 
                 End If
