@@ -192,9 +192,8 @@ Module cmd3dThangBo
                         Dim a1 As New Line(sto.Curve.EndPoint, sto.Curve.EndPoint.Move(sto.B1))
                         dam3d1 = NewSolid3d(a1, sto.Curve.ObjectId, cl1, tr, btr, color)
 
-                        lst3Get.Add(dam3d1)
-
                         If dam3d1 IsNot Nothing Then
+                            lst3Get.Add(dam3d1)
                             dam3d1.TransformBy(Matrix3d.Displacement(dam3d1.Bounds.Value.MaxPoint.GetVectorTo(a1.EndPoint.Move(, , sto.H1))))
                         End If
                     End If
@@ -219,7 +218,7 @@ Module cmd3dThangBo
                 If sto.Loai > 1 AndAlso sec IsNot Nothing Then
 
                     Dim cl2 = Make3dMongThang.ToRegion(sec)
-                    cl2.TransformBy(Matrix3d.Rotation(Math.PI / 2, Vector3d.XAxis, movePnt))
+                    cl2?.TransformBy(Matrix3d.Rotation(Math.PI / 2, Vector3d.XAxis, movePnt))
 
                     Dim aline = New Line(sto.Curve.EndPoint, sto.Curve.EndPoint.Move(, -B1Mid))
                     lst3dBT = NewSolid3d(aline, sto.Curve.ObjectId, cl2, tr, btr, color)
@@ -238,7 +237,7 @@ Module cmd3dThangBo
                 Dim lst3dCT As Solid3d = Nothing
                 If sto.Loai > 1 AndAlso sec2 IsNot Nothing Then
                     Dim cl2 = Make3dMongThang.ToRegion(sec2)
-                    cl2.TransformBy(Matrix3d.Rotation(Math.PI / 2, Vector3d.XAxis, movePnt))
+                    cl2?.TransformBy(Matrix3d.Rotation(Math.PI / 2, Vector3d.XAxis, movePnt))
                     Dim aline As Line
                     If sec Is Nothing Then
                         ' Without a Mid section, the Mid1 sweep covers the full L3.
@@ -276,17 +275,25 @@ Module cmd3dThangBo
                         ocl3d.BooleanOperation(BooleanOperationType.BoolIntersect, bcl3d)
 
                         If ocl3d IsNot Nothing Then
-                            Dim cls = Curves.Explode(ocl3d).OfType(Of Entity)().OrderBy(Function(x) x.Bounds.Value.Center.X)
+                            Dim cls = Curves.Explode(ocl3d).OfType(Of Entity)().OrderBy(Function(x) x.Bounds.Value.Center.X).ToList()
                             Dim ocl = cls.LastOrDefault()
                             Dim ocl1 = TryCast(ocl, Curve)
                             Dim ocl2 = If(TypeOf ocl Is Region, TryCast(ocl, Region), If(ocl1 IsNot Nothing, Make3dMongThang.ToRegion(ocl1), Nothing))
                             If ocl2 IsNot Nothing Then
                                 Dim aline = New Line(sto.Curve.EndPoint.Move(sto.B1), sto.Curve.EndPoint.Move(sto.B1 + sto.B2))
                                 Dim lst2d = NewSolid3d(aline, sto.Curve.ObjectId, ocl2, tr, btr, color)
-                                lst2d.TransformBy(Matrix3d.Displacement(lst2d.Bounds.Value.MaxPoint.GetVectorTo(aline.EndPoint.Move(, , sto.H1))))
-                                lst3Get.Insert(0, lst2d)
+                                If lst2d IsNot Nothing Then
+                                    lst2d.TransformBy(Matrix3d.Displacement(lst2d.Bounds.Value.MaxPoint.GetVectorTo(aline.EndPoint.Move(, , sto.H1))))
+                                    lst3Get.Insert(0, lst2d)
+                                End If
                             End If
+                            For Each item In cls
+                                If item IsNot ocl2 Then item.Dispose()
+                            Next
+                            If ocl2 IsNot Nothing AndAlso ocl2.ObjectId.IsNull Then ocl2.Dispose()
                         End If
+                        ocl3d?.Dispose()
+                        bcl3d?.Dispose()
 
                     End If
 
@@ -306,6 +313,7 @@ Module cmd3dThangBo
                             solid.Erase(True)
                         Next
                     End If
+                    If lst3Get.Count > 0 Then result.Add(lst3Get(0))
                 End If
 
 
