@@ -58,6 +58,7 @@ Public Module cmdDimcotExts
         For Each br In brs
             If dB.Contains(br) Then Continue For
             Dim gr As New List(Of BlockReference) From {br}
+            dB.Add(br)
             ' Grouping is transitive: a block joins if it lies near any block already in the
             ' group.
             Dim current As List(Of BlockReference) = brs.Except(dB).Where(Function(x) gr.Any(Function(x1) x.Position.DistanceTo(x1.Position) < distance)).ToList
