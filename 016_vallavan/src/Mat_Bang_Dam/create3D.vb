@@ -271,7 +271,7 @@ Module create3D
                 Next
             End If
             '__________
-            intersections_top.Add(TrimByXY(s3ds, soggdUnion))
+            intersections_top.AddRange(TrimByXY(s3ds, soggdUnion))
             soggdUnion = Nothing
             If s3ggd1 IsNot Nothing AndAlso s3ggd1.MassProperties.Volume > 1 Then
                 For Each kvp In s3ss
@@ -279,7 +279,7 @@ Module create3D
                 Next
             End If
             '__________
-            intersections_bot.Add(TrimByXY(s3ss, soggdUnion))
+            intersections_bot.AddRange(TrimByXY(s3ss, soggdUnion))
             '_________
             If drawsolid Then intersections_top.ToDatabase(tr, btr)
             If drawsolid Then intersections_bot.ToDatabase(tr, btr)
@@ -398,11 +398,9 @@ Module create3D
         vec = vec.RotateBy(Math.PI / 2, Vector3d.ZAxis)
         vec1 = vec.GetNormal
         '_________________Get Outside
-        If centroid.Dist2d(point + vec1) < centroid.Dist2d(point - vec1) Then
-            Call New Line(point, point + vec1 * 100).ToDatabase
+        If centroid.Dist2d(point + vec1) > centroid.Dist2d(point - vec1) Then
             Return New Plane(point, vec1)
         Else
-            Call New Line(point, point - vec1 * 100).ToDatabase
             Return New Plane(point, -vec1)
         End If
     End Function
@@ -416,9 +414,9 @@ Module create3D
         Try
             Dim reg As Region = Nothing
             Dim regs = Region.CreateFromCurves(traces.ToCollection).ToList.ToList(Of Region)(Nothing)
-            ' Only when the traces form more than one region is the largest one used. Otherwise,
+            ' Only when the traces form at least one region is the largest one used. Otherwise,
             ' or on any error, the result is Nothing.
-            If regs.Count > 1 Then
+            If regs.Count > 0 Then
                 regs = regs.OrderBy(Function(x) x.Area).ToList
                 reg = regs.LastOrDefault
                 '______
