@@ -131,7 +131,7 @@ Module createGM3D
 
                                     ' If the other beam's section fails, a copy of this beam's
                                     ' section is swept instead.
-                                    Dim tru2 As Solid3d = If(rg1 IsNot Nothing, NewSolid3d(ln1, dif, rg1, tr, btr, color), NewSolid3d(ln1, dif, TryCast(rg0.Clone, Region), tr, btr, color))
+                                    Dim tru2 As Solid3d = If(rg1 IsNot Nothing, NewSolid3d(ln1, mb, rg1, tr, btr, color), NewSolid3d(ln1, mb, TryCast(rg0.Clone, Region), tr, btr, color))
 
                                     If tru2 IsNot Nothing Then
                                         ' Clones are extended and intersected so the originals
@@ -197,7 +197,7 @@ Module createGM3D
 
                                     Dim rg1 As Region = GetSection(mb, _Hd, H1, H2, False, _box1)
 
-                                    Dim tru2 As Solid3d = If(rg1 IsNot Nothing, NewSolid3d(_box1, dif, rg1, tr, btr, color), NewSolid3d(_box1, dif, TryCast(rg0.Clone, Region), tr, btr, color))
+                                    Dim tru2 As Solid3d = If(rg1 IsNot Nothing, NewSolid3d(_box1, mb, rg1, tr, btr, color), NewSolid3d(_box1, mb, TryCast(rg0.Clone, Region), tr, btr, color))
 
                                     If tru2 IsNot Nothing Then
                                         Dim s2d As Solid3d = TryCast(boxMIA.Clone, Solid3d)
@@ -246,10 +246,12 @@ Module createGM3D
             End If
 
             ' Without a commit the transaction is aborted, so nothing that NewSolid3d or
-            ' ToDatabase added stays in the drawing. Results reach the caller only through the
-            ' ByRef collections.
+            ' ToDatabase added stays in the drawing. Results reach the caller through the
+            ' ByRef collections and the returned list.
             If drawsolid Then tr.Commit() Else tr.Dispose()
         End Using
+        intersections.AddRange(intersections_top)
+        intersections.AddRange(intersections_bot)
         Return intersections
     End Function
     <Runtime.CompilerServices.Extension>
@@ -332,9 +334,9 @@ Module createGM3D
         Try
             Dim rg0 As Region = Nothing
             Dim rgs = DBObjectCollections.ToList(Of Region)(DBObjectCollections.ToList(Region.CreateFromCurves(DBObjectCollections.ToCollection(traces))), Nothing)
-            ' An outline is built only when the curves form more than one region, and the largest
+            ' An outline is built when the curves form at least one region, and the largest
             ' of them is used.
-            If rgs.Count > 1 Then
+            If rgs.Count > 0 Then
                 rgs = rgs.OrderBy(Function(x) x.Area).ToList
                 rg0 = rgs.LastOrDefault
                 Dim objs = TryCombine(Curves.Explode(rg0), False, 0.01)
@@ -350,9 +352,9 @@ Module createGM3D
 
                     Dim ln As Line
                     If top Then
-                        ' The sweep length is Hd - H1 - H2 for the top outline, and a path of 1 or
+                        ' The sweep length is Hd - H2 for the top outline, and a path of 1 or
                         ' less gives Nothing.
-                        ln = New Line(pt, pt.Move(0, 0, -(Hd - H1 - H2)))
+                        ln = New Line(pt, pt.Move(0, 0, -(Hd - H2)))
                     Else
                         ' For example, Hd = 850 sweeps the lower outline from 0 down to -850.
                         ln = New Line(pt.Move(0, 0, -(Hd - H1 - H2)), pt.Move(0, 0, -Hd))
