@@ -16,7 +16,7 @@ Namespace Mat_Bang_Dam
             p = Path.GetDirectoryName(p)
             ' GetDirectoryName normally returns no trailing backslash, so the subfolder is
             ' appended here.
-            If p.Substring(p.Length - 1) <> "\" Then p &= "\Beams\"
+            If p.Substring(p.Length - 1) <> "\" Then p &= "\Beams\" Else p &= "Beams\"
             Dim di As New IO.DirectoryInfo(p)
             ' The Beams folder must exist, otherwise GetFiles throws.
             Dim ff() As FileInfo = di.GetFiles("*.txt")

@@ -11,7 +11,7 @@ Module ImportBeams
         Dim pa = Reflection.Assembly.GetExecutingAssembly.Location
         pa = System.IO.Path.GetDirectoryName(pa)
         Dim ss = pa.Substring(pa.Length - 1) = "\"
-        If Not ss Then pa = pa & "\Beams\"
+        If Not ss Then pa = pa & "\Beams\" Else pa = pa & "Beams\"
 
         ' A missing folder makes GetFiles throw.
         Dim di = New DirectoryInfo(pa)
