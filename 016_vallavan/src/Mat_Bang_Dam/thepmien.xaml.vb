@@ -66,6 +66,7 @@ Public Class ThepMien
                 ' 1000.
                 InsertSteelBlocks.InsertSteel(line1, "XMBMT", MyCommands.thepmien.DMT.Text, MyCommands.thepmien.tbMMT.Text, 0.5 * pt1.Dist2d(pt2), 0.5 * pt1.Dist2d(pt2), "THEP-LOAI 4", True, -0.25)
             Catch ex As Exception
+                ed.WriteMessage(vbLf & ex.Message)
             End Try
         End Using
     End Sub
