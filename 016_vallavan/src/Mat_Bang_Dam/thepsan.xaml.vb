@@ -102,6 +102,7 @@ Namespace Mat_Bang_Dam
                 FileOpen(F, lfn, Microsoft.VisualBasic.OpenMode.Random, OpenAccess.Write, OpenShare.Default, Len(SYS_Work_Log))
                 FilePut(F, SYS_Work_Log, 1)
                 FileClose(F)
+            Catch ex As IO.IOException
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
 
             End Try
@@ -186,6 +187,7 @@ Namespace Mat_Bang_Dam
                 FileOpen(F, lfn, Microsoft.VisualBasic.OpenMode.Random, OpenAccess.Write, OpenShare.Default, Len(SYS_Work_Log))
                 FilePut(F, SYS_Work_Log, 1)
                 FileClose(F)
+            Catch ex As IO.IOException
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
 
             End Try
