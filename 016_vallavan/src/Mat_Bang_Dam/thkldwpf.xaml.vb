@@ -74,6 +74,9 @@ Public Class THKLDamWPF : Inherits System.Windows.Controls.UserControl
             If bis.Any AndAlso Goals.Children.Count > 0 Then
                 For Each kl As KLDamWPF In Goals.Children
                     kl.FLS.Beams = bis
+                    For Each oldRow In kl.Goals.Children.OfType(Of BeamInforWPF)().ToList()
+                        kl.Goals.Children.Remove(oldRow)
+                    Next
                     For Each bi In kl.FLS.Beams
                         ' Row numbers start at 1, so the third beam in the list is numbered 3.
                         Dim wf = New BeamInforWPF(bi, kl.FLS.Beams.IndexOf(bi) + 1)
