@@ -86,6 +86,7 @@ Partial Public Class THKLTuong2WPF
             Next
             ExportKLTuong_Old.ExportOld(_All_KLTuong2.Select(Function(x) x.FLS).ToList())
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "Chương trình Mặt bằng dầm")
         End Try
 
     End Sub
