@@ -165,7 +165,12 @@ Friend Module DimKhoangCachVoids
                             lstmias = Curves.Explode(line2).ToList(Of Curve)
                         End If
                     End If
+                    If Not rgs.Contains(rg1) Then rg1.Dispose()
+                    rg2.Dispose()
                 End If
+                For Each r As Region In rgs
+                    r.Dispose()
+                Next
             End If
             ' Without a boundary, walls are chained by direction. Horizontal ones come first, then
             ' vertical ones, each within 30. isCount marks walls already joined into a run.
