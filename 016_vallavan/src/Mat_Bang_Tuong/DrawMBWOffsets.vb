@@ -95,7 +95,7 @@ Module DrawMBWOffsets
         ' With update off, a lintel is not applied to the chosen curves. A new closed lintel
         ' outline is added over each door or window curve, and that curve itself is left as it is.
         If cl.ItemSegmentType = ItemSegmentType.Melronia AndAlso Not update Then
-            Dim ids2 = Mat_Bang_Dam.EDs.SelectAll(ed, 0, "*Line", 8, ITEM.Layers.Item(ItemSegmentType.Door) & "," & ITEM.Layers.Item(ItemSegmentType.Window))
+            Dim ids2 = Mat_Bang_Dam.EDs.SelectAll(ed, 0, "*Text,*DIMENSION", 8, ITEM.Layers.Item(ItemSegmentType.Door) & "," & ITEM.Layers.Item(ItemSegmentType.Window))
             Dim offset = 100.0
             If ToDouble(MyCommands._TaoCKWPF.tbOffsetLT.Text, 0) >= 0 Then offset = ToDouble(MyCommands._TaoCKWPF.tbOffsetLT.Text, 0)
             Using Doc.LockDocument()
