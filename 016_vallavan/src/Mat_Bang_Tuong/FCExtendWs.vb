@@ -178,13 +178,15 @@ Module FCExtendWs
             MCRTryExtendMB(_c1, p)
             MCRTryExtendMB(_c2, p)
         End If
+        If c1 IsNot Nothing Then c1.Dispose()
+        If c2 IsNot Nothing Then c2.Dispose()
     End Sub
 
 #Region "MCR-Rewrite"
     Private Function MatchCurveMB(ByVal c1 As Curve, ByVal parent As Curve, Optional ByVal delta As Double = 0.1, Optional ByVal tol As Double = 0.001) As Boolean
         Return TimGiaoCat.MinDist(c1.GetPointAtDist(Curves.Length(c1) * 0.5), parent, False) < tol AndAlso
                TimGiaoCat.MinDist(c1.GetPointAtDist(Curves.Length(c1) * 0.5 + delta), parent, False) < tol AndAlso
-               TimGiaoCat.MinDist(c1.GetPointAtDist(Curves.Length(c1) * 0.5 + delta), parent, False) < tol
+               TimGiaoCat.MinDist(c1.GetPointAtDist(Curves.Length(c1) * 0.5 + 2 * delta), parent, False) < tol
     End Function
 
     Private Sub MCRTryExtendMB(ByVal cv As Curve, ByVal p As Point3d)
