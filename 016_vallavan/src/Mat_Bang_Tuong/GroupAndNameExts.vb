@@ -180,6 +180,7 @@ Module GroupAndNameExts
 							flr.LTArea = flr.Curve.Area
 							flr.Area = flr.Curve.Area
 							If (flr.Region Is Nothing) Then
+								flr.LTArea = 0
 								Continue For
 							End If
 							For Each lt As Rectangle In lts.Where(Function(ByVal x As Rectangle)
@@ -329,7 +330,7 @@ Module GroupAndNameExts
 						' Items merge when the trimmed name matches and B and H are each within
 						' 0.1.
 						Dim itm As ItemSegment = clis.FirstOrDefault(Function(ByVal x As ItemSegment)
-							Return x.Name = v.Name.Trim AndAlso x.B.Eq(v.B, 0.1) AndAlso x.H.Eq(v.H, 0.1)
+							Return x.Name = If(v.Name, "").Trim AndAlso x.B.Eq(v.B, 0.1) AndAlso x.H.Eq(v.H, 0.1)
 						End Function)
 						If (itm IsNot Nothing) Then
 							itm.Count += 1
