@@ -45,12 +45,13 @@ Public Function ChenCuaMatBang(seg0 As Mat_Bang_Dam.ItemSegment, Optional Mid As
     Dim atrs As New List(Of AttributeReference)
 
     Dim brOK = CType(br.Clone, BlockReference)
-    If brOK Is Nothing Then Return PromptStatus.Error
+    If brOK Is Nothing Then br.Dispose() : Return PromptStatus.Error
+    brOK.Dispose()
 
     Dim op2 As New JigPromptPointOptions(If(Defs.vie, vbLf & "Xác định điểm đầu", vbLf & "Specify first point"))
     op2.Keywords.Add("Center") : op2.Keywords.Add("Left") : op2.Keywords.Add("Right")
     op2.UserInputControls = UserInputControls.Accept3dCoordinates
-    op2.UserInputControls = UserInputControls.NullResponseAccepted
+    op2.UserInputControls = op2.UserInputControls Or UserInputControls.NullResponseAccepted
 
     ' Preview sized from seg0 through GetBrJig.
     Dim br00 As BlockReference = GetBrJig(br, seg0)
@@ -132,7 +133,7 @@ Public Function ChenCuaMatBang(seg0 As Mat_Bang_Dam.ItemSegment, Optional Mid As
                 brOK.Position = pt
                 Dim rest As PromptStatus = GetSecondPoint(brOK, seg, pt)
                 ' A cancelled second point returns its status at once.
-                If rest <> PromptStatus.OK Then Return rest
+                If rest <> PromptStatus.OK Then brOK.Dispose() : br.Dispose() : Return rest
 
                 If seg0.BlockName.Any("sổ", "so") Then
                     brOK.BlockTransform = br00.BlockTransform
@@ -155,6 +156,7 @@ Public Function ChenCuaMatBang(seg0 As Mat_Bang_Dam.ItemSegment, Optional Mid As
 
     End While
 
+    br.Dispose()
     Return PromptStatus.OK
 
 End Function
@@ -179,7 +181,7 @@ Public Function GetSecondPoint(br As BlockReference, seg As Mat_Bang_Dam.ItemSeg
     pop.Cursor = CursorType.RubberBand
 
     pop.UserInputControls = UserInputControls.Accept3dCoordinates
-    pop.UserInputControls = UserInputControls.NullResponseAccepted
+    pop.UserInputControls = pop.UserInputControls Or UserInputControls.NullResponseAccepted
 
     Dim br2Jig As BlockReference = GetBrJig(br, seg)
     Dim jig As New JigSecondPoint(br2Jig, pop)
@@ -215,7 +217,7 @@ Public Function GetThirdPoint(br As BlockReference, c0 As WallInfor, seg As Mat_
     op2.Cursor = CursorType.RubberBand
 
     op2.UserInputControls = UserInputControls.Accept3dCoordinates
-    op2.UserInputControls = UserInputControls.NullResponseAccepted
+    op2.UserInputControls = op2.UserInputControls Or UserInputControls.NullResponseAccepted
 
     Dim brclone As BlockReference = GetBrJig(br, seg)
     Dim jig As New JigThirdPoint(brclone, op2, seg, _mid, _left, _right)
