@@ -73,9 +73,10 @@ Dim needtoclose As Boolean = False
 
 Sub DrawPLine(geo As GraphicsInterface.WorldGeometry, ParamArray pts() As Point3d)
 
-    Dim pline As Polyline = FromVertexs(pts)
-    pline.ColorIndex = 9
-    geo.Draw(pline)
+    Using pline As Polyline = FromVertexs(pts)
+        pline.ColorIndex = 9
+        geo.Draw(pline)
+    End Using
 
 End Sub
 
