@@ -102,7 +102,7 @@ Public Class SteelInfor
         If Me.RealName.Any("THEP-LOAI 1") Then
             DAI = L2
             DAI = Hieu_Chinh_Chieu_Daitk(CDec(DAI), CDec(DK.ToDouble())).ToString()
-            DT = L2
+            DT = DAI
         ElseIf Me.RealName.Any("THEP-LOAI 2") Then
             DAI = Round(L1.ToDouble() + L2.ToDouble() + L3.ToDouble(), 1).ToString
             DAI = Hieu_Chinh_Chieu_Daitk(CDec(DAI), CDec(DK.ToDouble())).ToString()

@@ -136,7 +136,7 @@ Public Class SteelInfor
         If RealName.Any({"THEP-LOAI 1"}) Then
             DAI = L2
             DAI = Hieu_Chinh_Chieu_Daitk(DAI, DK.ToDouble(0)).ToString
-            DT = L2
+            DT = DAI
         ElseIf RealName.Any({"THEP-LOAI 2"}) Then
             DAI = Round(L1.ToDouble(0) + L2.ToDouble(0) + L3.ToDouble(0), 1).ToString
             DAI = Hieu_Chinh_Chieu_Daitk(DAI, DK.ToDouble(0)).ToString
