@@ -132,10 +132,13 @@ Partial Public Class Main_mong_bang
     Public Sub newbitmap(ByVal pic As PictureBox)
         Try
             bmp = New Bitmap(pic.Width, pic.Height)
+            If g IsNot Nothing Then g.Dispose()
             g = Graphics.FromImage(bmp)
             Dim rec As New Rectangle(0, 0, pic.Width, pic.Height)
             g.SmoothingMode = SmoothingMode.AntiAlias
+            Dim oldImage As System.Drawing.Image = pic.Image
             pic.Image = bmp
+            If oldImage IsNot Nothing AndAlso oldImage IsNot bmp Then oldImage.Dispose()
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
 
         End Try

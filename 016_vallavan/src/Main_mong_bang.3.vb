@@ -170,10 +170,13 @@ Partial Public Class Main_mong_bang
         Try
             ' This sets the bmp and g fields that later drawing calls use.
             bmp = New Bitmap(pic.Width, pic.Height)
+            If g IsNot Nothing Then g.Dispose()
             g = Graphics.FromImage(bmp)
             Dim rectF1 As New Rectangle(0, 0, pic.Width, pic.Height)
             g.SmoothingMode = SmoothingMode.AntiAlias
+            Dim oldImage As System.Drawing.Image = pic.Image
             pic.Image = bmp
+            If oldImage IsNot Nothing AndAlso oldImage IsNot bmp Then oldImage.Dispose()
         Catch ex As Exception
 
         End Try
