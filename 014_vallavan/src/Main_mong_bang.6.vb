@@ -68,9 +68,8 @@ Partial Public Class Main_mong_bang
 
     Private Sub btn_Get_data_Click(sender As System.Object, e As System.EventArgs) Handles btn_Get_data.Click
         ' When the table is empty this adds the origin row, so Relist_Axis_X takes its append
-        ' branch; otherwise it also appends a row built from the text boxes if the span is
-        ' numeric.
-        Call THEM_TRUC_X()
+        ' branch.
+        If Liv_MB.Items.Count = 0 Then Call THEM_TRUC_X()
         Dim Point_Arr As New ArrayList
         ' The form hides so the user can pick in the drawing; a true SYS_GET_OUT after picking
         ' skips all processing.

@@ -58,11 +58,11 @@ Partial Public Class Main_mong_bang
     End Sub
 
     ''' <summary>
-    ''' Calls THEM_TRUC_X first so the list already has a row before the picked spans are appended;
+    ''' Calls THEM_TRUC_X when the list is empty so it has a row before the picked spans are appended;
     ''' Relist_Axis_X only adds spans when the list is not empty.
     ''' </summary>
     Private Sub btn_Get_data_Click(sender As Object, e As EventArgs) Handles btn_Get_data.Click
-        THEM_TRUC_X()
+        If Me.Liv_MB.Items.Count = 0 Then THEM_TRUC_X()
 
         Dim TList As New ArrayList
         SYS_GET_OUT = False
@@ -328,6 +328,7 @@ Partial Public Class Main_mong_bang
 
     Private Sub Liv_MB_SelectedIndexChanged(sender As Object, e As EventArgs) Handles Liv_MB.SelectedIndexChanged
         Dim listView As ListView = DirectCast(sender, ListView)
+        If listView.FocusedItem Is Nothing Then Return
         Dim _SelectedIndex As Integer = listView.FocusedItem.Index
 
         If (_SelectedIndex < 0) Then Return
