@@ -100,6 +100,7 @@ Partial Public Class Main_mong_bang
             If Lech_PHAI1.Checked OrElse Lech_2_ben.Checked Then txt_Trai.Text = txt_MepTraiDenTim.Text
             If Lech_TRAI1.Checked OrElse Lech_2_ben.Checked Then txt_Phai.Text = txt_MepTraiDenTim.Text
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As InvalidCastException
         End Try
     End Sub
 
