@@ -156,6 +156,7 @@ Partial Public Class PilecapListForm
     Private Sub btnThietKe_Click(sender As Object, e As RoutedEventArgs)
         Dim item = TryCast(DirectCast(sender, Button).Tag, PilecapQueueItem)
         If item Is Nothing Then Return
+        dgQueue.SelectedItem = item
         ' Remembered so that a later LoadAllColumns with no preSelectColKey reselects this row.
         _currentColKey = item.ColKey
         _khungForm.OpenPilecapDetailForm(item.ColKey, item.DisplayName)

@@ -178,8 +178,9 @@ Namespace KHUNG_BTCT_3D
             Dim btn = CType(sender, Button)
             Dim item = TryCast(btn.Tag, PilecapQueueItem)
             If item Is Nothing Then Return
-            ' The row button sets the current key without changing the grid selection, so the
-            ' current key can point to a row other than the highlighted one.
+            ' The row button also selects its row, so the name and quantity boxes show the
+            ' values of the row whose key is current.
+            dgQueue.SelectedItem = item
             _currentColKey = item.ColKey
             _khungForm.OpenPilecapDetailForm(item.ColKey, item.DisplayName)
         End Sub
