@@ -130,6 +130,15 @@ Partial Public Class SteelColumnListForm
             _steelAllCols(colKey) = New Dictionary(Of String, SteelColumnStoryData)
         End If
         RefreshStoryRows(colKey)
+        RefreshSourceState(colKey)
+    End Sub
+
+    Private Sub RefreshSourceState(colKey As String)
+        Dim queueItem = _queue.FirstOrDefault(Function(q) q.ColKey = colKey)
+        Dim colHasDesign As Boolean = _steelAllCols.ContainsKey(colKey) AndAlso _steelAllCols(colKey).Values.Any(Function(sd) sd.HasDesign)
+        btnApplyDesign.IsEnabled = colHasDesign
+        txtSourceColName.Text = If(colHasDesign, If(queueItem IsNot Nothing, queueItem.DisplayName, colKey), "(chưa bố trí)")
+        txtSourceColName.Foreground = New SolidColorBrush(If(colHasDesign, Color.FromRgb(240, 165, 0), Color.FromRgb(138, 155, 176)))
     End Sub
 
     Private Sub RefreshStoryRows(colKey As String)
@@ -218,8 +227,7 @@ Partial Public Class SteelColumnListForm
         If String.IsNullOrEmpty(_currentColKey) Then Return
         Dim sourceDict = If(_steelAllCols.ContainsKey(_currentColKey),
                             _steelAllCols(_currentColKey), Nothing)
-        ' Guard repeats the button state, because LoadColumn can change the current column without
-        ' updating btnApplyDesign.
+        ' Guard repeats the button state.
         If sourceDict Is Nothing OrElse Not sourceDict.Values.Any(Function(sd) sd.HasDesign) Then Return
         ' Tên cột nguồn: ưu tiên lấy từ Queue (tên thực tế), không lấy từ txtColKey
         Dim sourceItem = _queue.FirstOrDefault(Function(q) q.ColKey = _currentColKey)
@@ -398,6 +406,7 @@ Partial Public Class SteelColumnListForm
             vm.TrangThai = "✓ Đã bố trí"
             dgStories.Items.Refresh()
             RefreshQueueStatus()
+            RefreshSourceState(vm.ColKey)
         End If
     End Sub
 

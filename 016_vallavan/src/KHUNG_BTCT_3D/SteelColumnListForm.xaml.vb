@@ -147,6 +147,18 @@ Partial Public Class SteelColumnListForm
         End If
 
         RefreshStoryRows(colKey)
+        RefreshSourceState(colKey)
+    End Sub
+
+    ' ── RefreshSourceState ───────────────────────────────────────────
+    Private Sub RefreshSourceState(colKey As String)
+        Dim qItem = _queue.FirstOrDefault(Function(q) q.ColKey = colKey)
+        Dim hasDes = _steelAllCols.ContainsKey(colKey) AndAlso
+                     _steelAllCols(colKey).Values.Any(Function(sd) sd.HasDesign)
+        btnApplyDesign.IsEnabled = hasDes
+        txtSourceColName.Text = If(hasDes, If(qItem IsNot Nothing, qItem.DisplayName, colKey), "(chưa bố trí)")
+        txtSourceColName.Foreground = New SolidColorBrush(
+            If(hasDes, System.Windows.Media.Color.FromRgb(&HF0, &HA5, &H0), System.Windows.Media.Color.FromRgb(&H8A, &H9B, &HB0)))
     End Sub
 
     ' ── RefreshStoryRows ─────────────────────────────────────────────
@@ -255,7 +267,7 @@ Partial Public Class SteelColumnListForm
         If _steelAllCols.ContainsKey(sourceColKey) Then
             sourceSteel = _steelAllCols(sourceColKey)
         End If
-        ' Re-checked here because the button state set on selection can be stale after edits.
+        ' Re-checked here as well as by the button state.
         If sourceSteel Is Nothing OrElse Not sourceSteel.Values.Any(Function(sd) sd.HasDesign) Then
             Return
         End If
@@ -471,6 +483,7 @@ Partial Public Class SteelColumnListForm
             row.TrangThai = "✓ Đã bố trí"
             dgStories.Items.Refresh()
             RefreshQueueStatus()
+            RefreshSourceState(row.ColKey)
         End If
     End Sub
 
