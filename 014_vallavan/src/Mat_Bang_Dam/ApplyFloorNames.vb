@@ -78,7 +78,7 @@ Module ApplyFloorNames
                             fls = fls.OrderBy(Function(x) x.Area).ToList
                             curFloor = fls.LastOrDefault
                             curFloor.ColorIndex = 30
-                            If txtTodatabase Then curFloor.ToDatabase(trans, spaceBr)
+                            If plTodatabase Then curFloor.ToDatabase(trans, spaceBr)
                             ' Nothing is returned when the region cannot become one curve or fewer
                             ' than 2 vertices remain, and naming is then skipped.
                             Floorsum.Curve = RemoveStraight(ToCurve(curFloor))
@@ -147,6 +147,9 @@ Module ApplyFloorNames
                                 Next
                             End If
                         End If
+                        For Each rs In fls
+                            If rs.ObjectId.IsNull Then rs.Dispose()
+                        Next
                     End If
                 Catch ex As Exception
                     acCurEd.WriteMessage(vbLf & ex.Message)

@@ -97,9 +97,11 @@ Public Module ApplyFloorNames
                 Dim acs3x As New List(Of FloorInfor)
 
                 If Floorsum.Boundaries.Count > 0 Then
+                    Dim regs As List(Of Autodesk.AutoCAD.DatabaseServices.Region) = Nothing
                     Try
 
                         Dim acs3 = Autodesk.AutoCAD.DatabaseServices.Region.CreateFromCurves(Floorsum.Boundaries.ToCollection).ToList.ToList(Of Autodesk.AutoCAD.DatabaseServices.Region)()
+                        regs = acs3
 
                         ' The largest region is taken as the outer slab outline and every other
                         ' region as a panel. A single region means there are no panels, so nothing
@@ -108,7 +110,7 @@ Public Module ApplyFloorNames
                             acs3 = acs3.OrderBy(Function(x) x.Area).ToList
                             Dim acfirst As Autodesk.AutoCAD.DatabaseServices.Region = acs3.LastOrDefault
                             acfirst.ColorIndex = 30
-                            If txtTodatabase Then
+                            If plTodatabase Then
                                 acfirst.ToDatabase(tr, btr)
                             End If
                             Floorsum.Curve = RemoveStraight(ToCurve(acfirst))
@@ -149,6 +151,13 @@ Public Module ApplyFloorNames
 
                         End If
                     Catch ex As Exception
+                        acs3x.Clear()
+                    Finally
+                        If regs IsNot Nothing Then
+                            For Each r In regs
+                                If r.ObjectId.IsNull Then r.Dispose()
+                            Next
+                        End If
                     End Try
 
                     ' If the region step named nothing, the boundary curves are joined directly
@@ -160,7 +169,7 @@ Public Module ApplyFloorNames
                             acs3 = acs3.OrderBy(Function(x) x.Area).ToList
                             Dim acfirst As Curve = acs3.LastOrDefault
                             acfirst.ColorIndex = 30
-                            If txtTodatabase Then
+                            If plTodatabase Then
                                 acfirst.ToDatabase(tr, btr)
                             End If
 
