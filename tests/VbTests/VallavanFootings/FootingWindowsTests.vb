@@ -189,6 +189,24 @@ Public Class FootingWindowsTests
         Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString = "%%UMẶT CẮT A-A")
     End Sub
 
+    ' The double footing's section A-A shows its bottom bars (mark 2, here at 150 along the 2800 footing)
+    ' as dots in one row, as many as its bar schedule counts: 2800 / 150 + 1, rounded, 20.
+    <Fact>
+    Public Sub MOD_section_shows_as_many_bottom_bars_as_the_schedule_counts()
+        Ui.OnShown(Of Main_mong_doi)(
+            Sub(f)
+                Fill(f, "txt_X1", "500", "txt_X2", "400", "txt_X3", "1000", "txt_X4", "400", "txt_X5", "500",
+                     "txt_Y1", "700", "txt_Y2", "400", "txt_Y3", "700", "txt_a_Y2", "150")
+                Host.AddAnswers({"1000,2000"})
+                f.VE_MONGDOI()
+                f.Close()
+            End Sub)
+        Call New Main_mong_doi().Ve_mong_doi()
+
+        Dim rows = Ents(Of Hatch)().Where(Function(h) h.Layer = LA_TC()).GroupBy(Function(h) Math.Round(h.GeometricExtents.MinPoint.Y, 3)).Select(Function(g) g.Count()).ToList()
+        Assert.Equal(20, rows.Max())
+    End Sub
+
     ' A double footing flush with its left column (X1 = 0): only on that side does the ring round the
     ' columns meet the column face; on the three other sides it stays 50 outside them.
     <Fact>

@@ -218,6 +218,25 @@ Public Class Frame3dTests
         Assert.Equal(New Point3d(200, 150, 0), col.GeometricExtents.MaxPoint)
     End Sub
 
+    ' A column without a name on a plan drawn from grid lines is numbered by its story (C1-1 on T1):
+    ' the number its label shows is the name the column outline carries for the plan tools.
+    <Fact>
+    Public Sub Frame_column_plan_stores_the_generated_name_it_shows()
+        Dim grid As New KHUNG_BTCT_3D.GridSystem()
+        grid.AxesX.Add(New KHUNG_BTCT_3D.GridAxis With {.Id = "X1", .Name = "1"})
+        grid.AxesY.Add(New KHUNG_BTCT_3D.GridAxis With {.Id = "Y1", .Name = "A"})
+        grid.AxesZ.Add(New KHUNG_BTCT_3D.GridAxis With {.Id = "Z1", .Name = "T1", .StoryHeight = 3600})
+        grid.GridLines.Add(New KHUNG_BTCT_3D.GridLine With {.Id = "GL_0", .X2 = 6000})
+        Dim members As New KHUNG_BTCT_3D.MemberCollection()
+        members.Members.Add(New KHUNG_BTCT_3D.Member With {.Id = "C_Z1_X1_Y1", .Name = "", .Type = KHUNG_BTCT_3D.MemberType.Column,
+            .B = 300, .H = 400, .OffsetB1 = 150, .OffsetB1y = 200, .StoryId = "Z1", .AxisIdStart = "X1", .AxisIdEnd = "Y1"})
+        mdl_setup_sxcad.Khoi_Tao_sxcad()
+        KHUNG_BTCT_3D.ExportHelper.ExportColumnsOnly(grid, members, grid.AxesZ(0), Point3d.Origin, 100, Db(), drawDim:=False)
+        Dim col = Ents(Of Polyline)().Single(Function(pl) pl.GetXDataForApplication(ColumnInfor.XName) IsNot Nothing)
+        Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString = "C1-1")
+        Assert.Equal("C1-1", CStr(col.GetXDataForApplication(ColumnInfor.XName).AsArray()(1).Value))
+    End Sub
+
     ' The frame's pile caps go to the pile-cap program as its project file: what File_Open_Ex reads
     ' back is the cap, its piles and its column, field by field.
     <Fact>

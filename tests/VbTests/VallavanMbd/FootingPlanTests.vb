@@ -59,6 +59,31 @@ Public Class FootingPlanTests
         Assert.Equal({"0,-100 6100,-100", "0,200 5800,200", "5800,200 5800,4000", "6100,-100 6100,4000"}, Outlines(Db(), GiangMong.XMIA))
     End Sub
 
+    ' Run again (Cập nhật), a tie beam shorter than 500 keeps one end line at each of its two open
+    ' ends: each end line of the first run is moved to its own end.
+    <Fact>
+    Public Sub GM_apply_run_again_keeps_an_end_line_at_each_end_of_a_short_tie_beam()
+        Draw("layer " & vallavan.mdl_setup_sxcad.LA_BT())
+        Dim gm As New GiangMong With {.Name = "GM1", .B = 300, .H = 500, .Dx = 100, .W = 300, .DWx = 100, .LoaiMong = "Không xây"}
+        Dim a = Strip(Db(), New Point3d(0, 0, 0), New Point3d(400, 0, 0), AddressOf gm.SaveTo)
+        GMApply.GM_apply(New ObjectIdCollection({a}), False)
+        GMApply.GM_apply(New ObjectIdCollection({a}), False)
+        Assert.Equal({"0,200 0,-100", "400,200 400,-100"}, Outlines(Db(), GiangMong.XFIL))
+    End Sub
+
+    ' UT_CrossingTrimMB1 (MB_apply1's trim): a strip line broken at a crossing keeps its longest piece
+    ' that meets none of the footing's lines (axis and both edges, 200 either side); the longer piece
+    ' here crosses the right edge (y -200), so the shorter one is kept.
+    <Fact>
+    Public Sub MB1_crossing_trim_drops_the_piece_crossing_the_right_edge()
+        Draw("layer " & vallavan.mdl_setup_sxcad.LA_BT())
+        Dim a = Footing(Db(), New Point3d(0, 0, 0), New Point3d(6000, 0, 0))
+        Dim v = Add(New Line(New Point3d(3000, -700, 0), New Point3d(3000, -50, 0)) With {.Layer = vallavan.mdl_setup_sxcad.LA_BT()})
+        Dim h = Add(New Line(New Point3d(2000, -500, 0), New Point3d(4000, -500, 0)) With {.Layer = vallavan.mdl_setup_sxcad.LA_BT()})
+        UTCrossingMB1.UT_CrossingTrimMB1(New List(Of ObjectId) From {a, v, h})
+        Assert.Equal({"3000,-700 3000,-500"}, Segments(Ents(Of Line)().Where(Function(l) l.StartPoint.X = 3000 AndAlso l.EndPoint.X = 3000)))
+    End Sub
+
     ' MDMake3d: an isolated footing (2000 x 1800; base 500 thick, slope 300, pedestal 400 x 400 rising
     ' 1000 to the outline's level) becomes one solid, from 1800 down up to the pedestal's top.
     <Fact>

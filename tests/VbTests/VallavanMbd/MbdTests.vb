@@ -85,6 +85,36 @@ Public Class MbdTests
         Dim ws = CType(Xl.Application.Running.ActiveWorkbook.Worksheets(1), Xl.Worksheet)
         Dim labels = Enumerable.Range(1, 40).Select(Function(r) CStr(CType(ws.Cells(r, 5), Xl.Range).Value2)).ToList()
         Assert.Equal(2, labels.Where(Function(l) l = "Cửa").Count())
+        ' A wall of the axis is no opening: it is not deducted (negative count) from its own volume or plaster.
+        Assert.DoesNotContain(Enumerable.Range(1, 40), Function(r) labels(r - 1) = "Tường" AndAlso Val(CType(ws.Cells(r, 6), Xl.Range).Value2) < 0)
         Xl.Application.Running.Quit()
+    End Sub
+
+    ' MCR_apply ends by closing each free end of the beams with a line across the beam (NoiDauDamConsole), and a
+    ' second run refits those lines: a console 400 long (200 wide) keeps one line at each end, at x 0 and 400.
+    <Fact>
+    Public Sub Console_end_lines_stay_one_at_each_end_on_a_second_run()
+        Dim docs = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager
+        docs.MdiActiveDocument = Autodesk.AutoCAD.ApplicationServices.DocumentCollectionExtension.Add(docs, "")
+        Dim rd As New RotatedDimension(0, Point3d.Origin, New Point3d(400, 0, 0), New Point3d(0, 500, 0), "", ObjectId.Null)
+        Using tr = Db().TransactionManager.StartTransaction()
+            CType(tr.GetObject(Db().CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord).AppendEntity(rd)
+            tr.AddNewlyCreatedDBObject(rd, True)
+            Call New vallavan.Mat_Bang_Dam.BeamInfor With {.Name = "D1", .B = 200, .H = 300, .Dx = "100", .Position = Point3d.Origin}.SaveTo(rd)
+            tr.Commit()
+        End Using
+        vallavan.Mat_Bang_Dam.NoiDauDamConsole.FillTheConsole({rd.ObjectId}.ToList())
+        vallavan.Mat_Bang_Dam.NoiDauDamConsole.FillTheConsole({rd.ObjectId}.ToList())
+        Dim ends = Host.SpaceEntities(Db()).OfType(Of Line)().Where(Function(l) l.GetXDataForApplication("MIVELIA.MBD.BEA.FIL") IsNot Nothing)
+        Assert.Equal({0.0, 400.0}, ends.Select(Function(l) Math.Round(l.StartPoint.X, 6)).OrderBy(Function(x) x).ToArray())
+    End Sub
+
+    ' The overlap check of the floor take-off (CheckOverrides, from ReadNamedFloors) takes a curve lying on another as
+    ' a duplicate: an arc from 30 to 150 degrees lies on its copy and on a longer arc.
+    <Fact>
+    Public Sub IsLieOn_finds_an_arc_lying_on_another()
+        Dim arc = Function(a1 As Double, a2 As Double) New Arc(Point3d.Origin, 1000, a1 * Math.PI / 180, a2 * Math.PI / 180)
+        Assert.True(vallavan.Mat_Bang_Dam.CheckOverrides.IsLieOn(arc(30, 150), arc(30, 150), 3))
+        Assert.True(vallavan.Mat_Bang_Dam.CheckOverrides.IsLieOn(arc(30, 150), arc(0, 180), 3))
     End Sub
 End Class
