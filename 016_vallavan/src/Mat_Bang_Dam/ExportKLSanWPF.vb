@@ -636,17 +636,19 @@ Module ExportKLSanWPF
                 ws.Cells(row, 3).Value2 = "=r[0]c[2]&"":"""
                 ws.Cells(row, 5).Value2 = w.FLS.Name
                 For Each cl As ColumnInfor In w.FLS.Columns.OrderBy(Function(x) x.Name)
+                    Dim hCl As Double = cl.Height
+                    If w.cCaoCot.IsChecked Then hCl = If(ToDouble(w.tbChieuCaoCot.Text, 0) < 10, ToDouble(w.tbChieuCaoCot.Text, 0) * 1000, ToDouble(w.tbChieuCaoCot.Text, 0))
                     row = row + 1
                     ws.Cells(row, 3).WrapText = True
                     ws.Cells(row, 5).Value2 = cl.Name
                     ws.Cells(row, 6).Value2 = cl.Count
                     ws.Cells(row, 10).Value2 = (cl.Curve.Area * 0.001 * 0.001).ToString(emn)
                     ws.Cells(row, 10).NumberFormat = "0.00#"
-                    ws.Cells(row, 3).Value2 = "=r[0]c[3]&""*2*(""&r[0]c[4]&""+""&r[0]c[5]&"")*""&r[0]c[6]&"" = ""&r[0]c[7]"
+                    ws.Cells(row, 3).Value2 = If(cl.Circle, "=r[0]c[3]&""*""&r[0]c[4]&""*""&3.14&""*""&r[0]c[6]&"" = ""&r[0]c[7]", "=r[0]c[3]&""*2*(""&r[0]c[4]&""+""&r[0]c[5]&"")*""&r[0]c[6]&"" = ""&r[0]c[7]")
                     ws.Cells(row, 7).Value2 = cl.B * 0.001
-                    ws.Cells(row, 8).Value2 = cl.H * 0.001
-                    ws.Cells(row, 9).Value2 = "=" & cl.Height * 0.001
-                    ws.Cells(row, 10).Value2 = "=r[0]c[-4]*2*(r[0]c[-3]+r[0]c[-2])*r[0]c[-1]"
+                    ws.Cells(row, 8).Value2 = If(cl.Circle, "", CObj(cl.H * 0.001))
+                    ws.Cells(row, 9).Value2 = "=" & hCl * 0.001
+                    ws.Cells(row, 10).Value2 = If(cl.Circle, "=r[0]c[-4]*(r[0]c[-3]*3.14)*r[0]c[-1]", "=r[0]c[-4]*2*(r[0]c[-3]+r[0]c[-2])*r[0]c[-1]")
                 Next
                 ws.Cells(rLasGroupe - 1, 11).Value2 = "=sum(r[2]c[-1]:r[" & (1 + row - rLasGroupe).ToString & "]c[-1])"
                 row = row + 1
