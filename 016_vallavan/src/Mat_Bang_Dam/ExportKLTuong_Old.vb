@@ -138,25 +138,25 @@ Module ExportKLTuong_Old
                 SHEET.Cells(Row, 3 + Col).Font.Italic = True
                 SHEET.Cells(Row, 5 + Col).Value2 = $"Trục {wp.Name}"
                 Row += 1
-                SHEET.Cells(Row, 3 + Col).Value2 = $"=r[0]c[3]&""*""&{(If(w.Rectangle Is Nothing, 0, w.Rectangle.Curve.Area) * 0.001 * 0.001).ToString(ERO, CultureInfo.InvariantCulture)}&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
+                SHEET.Cells(Row, 3 + Col).Value2 = $"=r[0]c[3]&""*""&{(If(w.Rectangle Is Nothing, 0, w.Rectangle.Curve.Area) * 0.001 * 0.001).ToString(ERO, CultureInfo.InvariantCulture)}&""*""&r[0]c[5]&"" = ""&r[0]c[7]"
                 SHEET.Cells(Row, 3 + Col).WrapText = True
                 SHEET.Cells(Row, 5 + Col).Value2 = "Tường"
                 SHEET.Cells(Row, 6 + Col).Value2 = wp.Count ' Sl
-                ' Without a rectangle, volume is count * height * drawn area, with the area fixed
+                SHEET.Cells(Row, 8 + Col).Value2 = w.T.ToString(ERO, CultureInfo.InvariantCulture)
+                ' Without a rectangle, volume is count * thickness * drawn area, with the area fixed
                 ' as a number. When a rectangle exists, the next block replaces this with F*G*H*I:
                 ' length, wall thickness and height.
-                SHEET.Cells(Row, 10 + Col).Value2 = $"=r[0]c[-4]*r[0]c[-1]*{(If(w.Rectangle Is Nothing, 0, w.Rectangle.Curve.Area) * 0.001 * 0.001).ToString(ERO, CultureInfo.InvariantCulture)}"
+                SHEET.Cells(Row, 10 + Col).Value2 = $"=r[0]c[-4]*r[0]c[-2]*{(If(w.Rectangle Is Nothing, 0, w.Rectangle.Curve.Area) * 0.001 * 0.001).ToString(ERO, CultureInfo.InvariantCulture)}"
                 SHEET.Cells(Row, 10 + Col).NumberFormat = NumberFormat
                 If w.Rectangle IsNot Nothing AndAlso w.Rectangle.HasValue Then
                     SHEET.Cells(Row, 3 + Col).Value2 = $"=r[0]c[3]&""*""&r[0]c[4]&""*""&r[0]c[5]&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
                     SHEET.Cells(Row, 7 + Col).Value2 = w.Rectangle.Dai.ToString(ERO, CultureInfo.InvariantCulture)
-                    SHEET.Cells(Row, 8 + Col).Value2 = w.T.ToString(ERO, CultureInfo.InvariantCulture)
                     SHEET.Cells(Row, 9 + Col).Value2 = w.Rectangle.Rong.ToString(ERO, CultureInfo.InvariantCulture)
                     SHEET.Cells(Row, 10 + Col).Value2 = $"=r[0]c[-4]*r[0]c[-3]*r[0]c[-2]*r[0]c[-1]"
                 End If
                 isFirst = False
                 ' Windows are left out here, so they are never deducted from the brick volume.
-                Dim columns_Inside As List(Of ItemSegment) = wp.Items.Where(Function(x) x.ItemSegmentType <> ItemSegmentType.Window AndAlso InsertSteelBlocks.InsideP(x.P01.MidPointTo(x.P02, 0.5), w.P01, w.P02, 1)).ToList
+                Dim columns_Inside As List(Of ItemSegment) = wp.Items.Where(Function(x) x.ItemSegmentType <> ItemSegmentType.Wall AndAlso x.ItemSegmentType <> ItemSegmentType.Window AndAlso InsertSteelBlocks.InsideP(x.P01.MidPointTo(x.P02, 0.5), w.P01, w.P02, 1)).ToList
                 For Each GroupT In columns_Inside.GroupBy(Function(x) x.ItemSegmentType)
                     Dim ListGroup As List(Of ItemSegment) = GroupT.ToList
                     If GroupT.Key = ItemSegmentType.Column Then
@@ -182,19 +182,19 @@ Module ExportKLTuong_Old
                     Else
                         For Each itemS In GroupT
                             Row += 1
-                            SHEET.Cells(Row, 3 + Col).Value2 = $"=r[0]c[3]&""*""&{(If(itemS.Rectangle Is Nothing, 0, itemS.Rectangle.Curve.Area) * 0.001 * 0.001).ToString(ERO, CultureInfo.InvariantCulture)}&""*""&r[0]c[6]&"" = ""&r[0]c[7]"
+                            SHEET.Cells(Row, 3 + Col).Value2 = $"=r[0]c[3]&""*""&{(If(itemS.Rectangle Is Nothing, 0, itemS.Rectangle.Curve.Area) * 0.001 * 0.001).ToString(ERO, CultureInfo.InvariantCulture)}&""*""&r[0]c[5]&"" = ""&r[0]c[7]"
                             SHEET.Cells(Row, 3 + Col).WrapText = True
                             ' Numbering is added only when the group holds more than one item, for
                             ' example "Cửa 1" and "Cửa 2".
                             SHEET.Cells(Row, 5 + Col).Value2 = $"{WhatType(itemS.ItemSegmentType)}{If(ListGroup.Count = 1, "", $" {1 + ListGroup.IndexOf(itemS)}")}"
                             SHEET.Cells(Row, 6 + Col).Value2 = -wp.Count
+                            SHEET.Cells(Row, 8 + Col).Value2 = w.T.ToString(ERO, CultureInfo.InvariantCulture)
                             ' Sl
-                            SHEET.Cells(Row, 10 + Col).Value2 = $"=r[0]c[-4]*r[0]c[-1]*{(If(itemS.Rectangle Is Nothing, 0, itemS.Rectangle.Curve.Area) * 0.001 * 0.001).ToString(ERO, CultureInfo.InvariantCulture)}"
+                            SHEET.Cells(Row, 10 + Col).Value2 = $"=r[0]c[-4]*r[0]c[-2]*{(If(itemS.Rectangle Is Nothing, 0, itemS.Rectangle.Curve.Area) * 0.001 * 0.001).ToString(ERO, CultureInfo.InvariantCulture)}"
                             SHEET.Cells(Row, 10 + Col).NumberFormat = NumberFormat
                             If itemS.Rectangle IsNot Nothing AndAlso itemS.Rectangle.HasValue Then
                                 SHEET.Cells(Row, 3 + Col).Value2 = $"=r[0]c[3]&""*""&r[0]c[4]&""*""&r[0]c[6]&""*""&r[0]c[5]&"" = ""&r[0]c[7]"
                                 SHEET.Cells(Row, 7 + Col).Value2 = itemS.Rectangle.Dai.ToString(ERO, CultureInfo.InvariantCulture)
-                                SHEET.Cells(Row, 8 + Col).Value2 = w.T.ToString(ERO, CultureInfo.InvariantCulture)
                                 SHEET.Cells(Row, 9 + Col).Value2 = itemS.Rectangle.Rong.ToString(ERO, CultureInfo.InvariantCulture)
                                 ' Absolute A1 addresses of this opening's length and height cells
                                 ' are kept on the item so the plastering section can link to them
@@ -262,7 +262,7 @@ Module ExportKLTuong_Old
                     SHEET.Cells(Row, 10 + Col).Value2 = $"=r[0]c[-4]*r[0]c[-3]*r[0]c[-1]"
                 End If
                 isFirst = False
-                Dim columns_Inside As List(Of ItemSegment) = wp.Items.Where(Function(x) x.ItemSegmentType <> ItemSegmentType.Window AndAlso InsertSteelBlocks.InsideP(x.P01.MidPointTo(x.P02, 0.5), w.P01, w.P02, 1)).ToList
+                Dim columns_Inside As List(Of ItemSegment) = wp.Items.Where(Function(x) x.ItemSegmentType <> ItemSegmentType.Wall AndAlso x.ItemSegmentType <> ItemSegmentType.Window AndAlso InsertSteelBlocks.InsideP(x.P01.MidPointTo(x.P02, 0.5), w.P01, w.P02, 1)).ToList
                 For Each GroupT In columns_Inside.GroupBy(Function(x) x.ItemSegmentType)
                     ' Columns are not deducted from plastering. Only the other groups are
                     ' processed.
@@ -297,7 +297,7 @@ Module ExportKLTuong_Old
                             End If
                             SHEET.Cells(Row, 10 + Col).NumberFormat = NumberFormat
                         Next
-                        If GroupT.Key = ItemSegmentType.Door Then
+                        If GroupT.Key = ItemSegmentType.Door AndAlso ListAddress.Count > 0 Then
                             Row += 1
                             ' Door reveals: the text lists each door's length and height, and
                             ' column G sums the linked cells. For example, two 0.9 x 2.1 doors
