@@ -114,7 +114,7 @@ Module TongHopDams
                                                Not Maths.Eq(x.P01.X, x.P02.X, thick)).ToList())
                             Dim p1 = GetUpperLeft(ln.StartPoint, ln.EndPoint)
                             Dim p2 = GetLowerRight(ln.StartPoint, ln.EndPoint)
-                            Dim bms = g.Where(Function(x) Not Maths.Eq(x.P01.Y, x.P02.Y, 0.1) AndAlso
+                            Dim bms = g.Where(Function(x) Not Maths.Eq(x.P01.Y, x.P02.Y, thick) AndAlso
                                        Not Maths.Eq(x.P01.X, x.P02.X, thick) AndAlso
                                        Maths.Eq(TimGiaoCat.MinDist(ln, x.P01, False), 0, 3) AndAlso
                                        Maths.Eq(TimGiaoCat.MinDist(ln, x.P02, False), 0, 3)).OrderBy(Function(x) x.P01.MidPointTo(x.P02, 0.5).Dist2d(p1)).ToList()
@@ -309,6 +309,9 @@ Module TongHopDams
                     Catch ex As Exception
 
                     End Try
+                    For Each o As DBObject In col
+                        o.Dispose()
+                    Next
                     ' Nothing changes unless the lines form at least two regions.
                     If rgs.Count > 1 Then
                         rgs = rgs.OrderBy(Function(x) x.Area).ToList
@@ -316,7 +319,7 @@ Module TongHopDams
                         Dim cover = rgs.LastOrDefault
                         Dim exploded = Curves.Explode(cover)
                         Dim comb = TryCombine(exploded, False, 0.01)
-                        lineP = TryCast(comb(0), Curve)
+                        lineP = If(comb.Count > 0, TryCast(comb(0), Curve), Nothing)
                         If comb.Count > 0 AndAlso lineP IsNot Nothing Then
                             ' Added to the drawing only so GetPlans can take its ObjectId; it is
                             ' erased again below.
@@ -348,8 +351,19 @@ Module TongHopDams
                             ' drawing.
                             lineP.Erase(True)
                         End If
+                        For Each o In exploded
+                            Dim dbo = TryCast(o, DBObject)
+                            If dbo IsNot Nothing AndAlso dbo IsNot lineP AndAlso Not dbo.IsDisposed Then dbo.Dispose()
+                        Next
+                        For Each o In comb
+                            Dim dbo = TryCast(o, DBObject)
+                            If dbo IsNot Nothing AndAlso dbo IsNot lineP AndAlso Not dbo.IsDisposed Then dbo.Dispose()
+                        Next
 
                     End If
+                    For Each rg In rgs
+                        rg.Dispose()
+                    Next
                 End If
                 tr.Commit()
             End Using
