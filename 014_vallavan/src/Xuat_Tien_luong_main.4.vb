@@ -160,7 +160,6 @@ Partial Public Class Xuat_Tien_luong_main
                 End If
             Next
         End Using
-        Return Nothing
 Loi_du_lieu:
         Return Nothing
     End Function
@@ -279,7 +278,6 @@ Loi_du_lieu:
                 End If
             Next
         End Using
-        Return Nothing
 Loi_du_lieu:
         Return Nothing
     End Function

@@ -332,14 +332,15 @@ Public Class frm_main_so_TTBVv
                 Using tr2 As Transaction = db.TransactionManager.StartTransaction()
                     For Each i As ObjectId In ids
                         Dim dText As DBText = tr2.GetObject(i, OpenMode.ForWrite)
+                        Dim textCopy As New DBText With {.TextString = dText.TextString, .Position = dText.Position}
 
                         ' Texts on the names layer go to DBTexts_STT, and everything else goes to
                         ' dBtexts_DR. If both sample texts share one layer, every text lands in
                         ' DBTexts_STT and the table has no rows.
                         If dText IsNot Nothing AndAlso dText.Layer = layerSTT Then
-                            DBTexts_STT.Add(New DBText With {.TextString = dText.TextString, .Position = dText.Position})
+                            DBTexts_STT.Add(textCopy)
                         Else
-                            dBtexts_DR.Add(New DBText With {.TextString = dText.TextString, .Position = dText.Position})
+                            dBtexts_DR.Add(textCopy)
                         End If
                     Next
 

@@ -104,10 +104,7 @@ Module mdl_gan_thep_polyline
         acPoly.AddVertexAt(3, New Point2d((x4) + x0, (y4 + y0)), 0, 0, 0)
 
         'Set start-end width of the polyline
-        For i As Integer = 0 To 3
-          acPoly.SetStartWidthAt(i, daypoly)
-          acPoly.SetEndWidthAt(i, daypoly)
-        Next
+        acPoly.ConstantWidth = daypoly
         acPoly.Layer = lays
         acPoly.Closed = KhepKin
         'Add the new object to the block table record and the transaction

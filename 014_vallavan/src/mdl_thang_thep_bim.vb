@@ -296,9 +296,9 @@ Module mdl_thang_thep_bim
     End Sub
     '*****************▼day dai bim******************
     Sub Dai_bim(ByVal x1 As Integer, ByVal y1 As Integer, ByVal x3 As Integer, ByVal y3 As Integer, ByVal lays As String, ByVal daypoly As Integer, ByVal Lopbv As Double, ByVal x0 As Integer, ByVal y0 As Integer, ByVal TEN_CK As String, ByVal LOAI_BIM As String, ByVal SO_HIEU As String, ByVal DUONG_KINH As Integer, ByVal SOLUONG_CK As Integer, ByVal SOLUONG As Integer, ByVal L1 As Integer, ByVal L2 As Integer, ByVal M As Integer)
-        ' Draws a closed stirrup with rounded corners offset by (x0, y0). This routine has no Try,
-        ' but as in the bar shapes any exception reaches the caller. The transaction is then
-        ' disposed without Commit and nothing is added.
+        ' Draws a closed stirrup with rounded corners offset by (x0, y0). As in the bar shapes,
+        ' any exception reaches the caller. The transaction is then disposed without Commit and
+        ' nothing is added.
         Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = doc.Database
         Using trans As Transaction = db.TransactionManager.StartTransaction()

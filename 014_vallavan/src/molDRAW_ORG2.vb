@@ -76,9 +76,8 @@ Module molDRAW_ORG2
         ' DuplicateRecordCloning.Replace overwrites same-named block definitions already in the
         ' drawing, so edits to Template.dwg reach existing drawings on the next load.
         TemplateDB.WblockCloneObjects(blkObjIdCol, acCurDb.BlockTableId, idMap, DuplicateRecordCloning.Replace, False)
-        ' TemplateDB is disposed only after the clone has finished. If anything above throws, this
-        ' line is not reached.
-        TemplateDB.Dispose()  '---Giai phong Template
+        ' TemplateDB is disposed by the Using block, after the clone has finished, also when
+        ' anything above throws.
 
 
         ' SYS_GET_OUT2 is reset to False only after the blocks have been copied.

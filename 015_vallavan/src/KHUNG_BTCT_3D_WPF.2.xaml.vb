@@ -234,7 +234,7 @@ Partial Public Class KHUNG_BTCT_3D_WPF
             MessageBox.Show("Trục Y '" & _newXName & "' đã tồn tại. Vui lòng đặt tên khác.", "Trùng tên", MessageBoxButton.OK, MessageBoxImage.Exclamation) : Return
         End If
         _editingAxisX.Spacing = _xSpacing
-        _editingAxisX.Name = If((txt_Xname.Text.Trim() = ""), _editingAxisX.Name, txt_Xname.Text.Trim())
+        _editingAxisX.Name = If((_newXName = ""), _editingAxisX.Name, _newXName)
         _editingAxisX.SectionB = CDblSafe(txt_XBeamB.Text, 300)
         _editingAxisX.SectionH = CDblSafe(txt_XBeamH.Text, 500)
         ' Renaming also changes the Id, because Id follows the name.
@@ -378,7 +378,7 @@ Partial Public Class KHUNG_BTCT_3D_WPF
             MessageBox.Show("Trục X '" & _newYName & "' đã tồn tại. Vui lòng đặt tên khác.", "Trùng tên", MessageBoxButton.OK, MessageBoxImage.Exclamation) : Return
         End If
         _editingAxisY.Spacing = _ySpacing
-        _editingAxisY.Name = If((txt_Yname.Text.Trim() = ""), _editingAxisY.Name, txt_Yname.Text.Trim())
+        _editingAxisY.Name = If((_newYName = ""), _editingAxisY.Name, _newYName)
         _editingAxisY.SectionB = CDblSafe(txt_YBeamB.Text, 300)
         _editingAxisY.SectionH = CDblSafe(txt_YBeamH.Text, 500)
         _editingAxisY.Id = _editingAxisY.Name

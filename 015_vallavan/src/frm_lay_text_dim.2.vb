@@ -188,8 +188,7 @@ Partial Public Class frm_lay_text_dim
 
         cbxTextStyle0Font.Items.Clear()
         cbxTextStyleOfDim.Items.Clear()
-        For Each acTextName As String In listTextstyle
-            Dim Textstyle As String = acTextName
+        For Each Textstyle As String In listTextstyle
 
             cbxTextStyle0.Items.Add(Textstyle)
             cbxTextStyle1.Items.Add(Textstyle)
@@ -207,8 +206,7 @@ Partial Public Class frm_lay_text_dim
         cbxDimStyle0.Items.Clear()
         cbxDimStyle1.Items.Clear()
         cbxDimStyle_Mod.Items.Clear()
-        For Each acDimName As String In listDimstyle
-            Dim Dimstyle As String = acDimName
+        For Each Dimstyle As String In listDimstyle
 
             cbxDimStyle0.Items.Add(Dimstyle)
             cbxDimStyle1.Items.Add(Dimstyle)

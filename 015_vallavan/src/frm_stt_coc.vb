@@ -128,7 +128,6 @@ Public Class frm_stt_coc
                         Continue While
                     End If
                     Dim lstbl As New List(Of BlockReference)
-                    Using tr As Transaction = db.TransactionManager.StartTransaction()
                         For Each objId As ObjectId In IdArray
                             ' Lấy đối tượng block
                             Dim blRef As BlockReference = trPile.GetObject(objId, OpenMode.ForRead)
@@ -140,8 +139,6 @@ Public Class frm_stt_coc
                                 End If
                             End If
                         Next
-                        tr.Commit()
-                    End Using
                     ' The second OrderBy replaces the first as the main key. The result runs by X
                     ' ascending, and because the sort is stable, equal X values keep Y descending.
                     lstbl = lstbl.OrderByDescending(Function(t) t.Position.Y).OrderBy(Function(c) c.Position.X).ToList()
@@ -187,7 +184,6 @@ Public Class frm_stt_coc
                         Continue While
                     End If
                     Dim lstbl As New List(Of BlockReference)
-                    Using tr As Transaction = db.TransactionManager.StartTransaction()
                         For Each objId As ObjectId In IdArray
                             ' Lấy đối tượng block
                             Dim blRef As BlockReference = trPile.GetObject(objId, OpenMode.ForRead)
@@ -197,8 +193,6 @@ Public Class frm_stt_coc
                                 End If
                             End If
                         Next
-                        tr.Commit()
-                    End Using
                     ' The result runs by Y descending, and equal Y values keep X ascending from
                     ' the first sort.
                     lstbl = lstbl.OrderBy(Function(t) t.Position.X).OrderByDescending(Function(c) c.Position.Y).ToList()
@@ -238,7 +232,6 @@ Public Class frm_stt_coc
                     Exit Sub
                 End If
 
-                Using tr As Transaction = db.TransactionManager.StartTransaction()
                     For Each objId As ObjectId In IdArray
                         ' Lấy đối tượng block
                         Dim blRef As BlockReference = trPile.GetObject(objId, OpenMode.ForRead)
@@ -248,8 +241,6 @@ Public Class frm_stt_coc
                             End If
                         End If
                     Next
-                    tr.Commit()
-                End Using
 
                 If iSortOption = 0 Then
                 ElseIf iSortOption = 1 Then

@@ -181,7 +181,7 @@ Partial Public Class KHUNG_BTCT_3D_WPF
             Exit Sub
         End If
         _editingAxisX.Spacing = spacing
-        _editingAxisX.Name = If(txt_Xname.Text.Trim() = "", _editingAxisX.Name, txt_Xname.Text.Trim())
+        _editingAxisX.Name = If(newName = "", _editingAxisX.Name, newName)
         _editingAxisX.SectionB = CDblSafe(txt_XBeamB.Text, 300)
         _editingAxisX.SectionH = CDblSafe(txt_XBeamH.Text, 500)
         ' Id is kept equal to the new name. Members are regenerated below so they pick up the new
@@ -318,7 +318,7 @@ Partial Public Class KHUNG_BTCT_3D_WPF
             Exit Sub
         End If
         _editingAxisY.Spacing = spacing
-        _editingAxisY.Name = If(txt_Yname.Text.Trim() = "", _editingAxisY.Name, txt_Yname.Text.Trim())
+        _editingAxisY.Name = If(newName = "", _editingAxisY.Name, newName)
         _editingAxisY.SectionB = CDblSafe(txt_YBeamB.Text, 300)
         _editingAxisY.SectionH = CDblSafe(txt_YBeamH.Text, 500)
         _editingAxisY.Id = _editingAxisY.Name

@@ -176,7 +176,7 @@ Partial Public Class Main_mong_bang
             g.SmoothingMode = SmoothingMode.AntiAlias
             Dim oldImage As System.Drawing.Image = pic.Image
             pic.Image = bmp
-            If oldImage IsNot Nothing AndAlso oldImage IsNot bmp Then oldImage.Dispose()
+            If oldImage IsNot Nothing Then oldImage.Dispose()
         Catch ex As Exception
 
         End Try

@@ -64,6 +64,7 @@ Public Class frmStory_Mod
         End If
         '--kiem tra cao do
         Dim h_cao_do As Decimal = Val(txtLevel.Text)
+        If Data_Story_Num >= 1 Then h_cao_do = Data_Story_List(Data_Story_Num).C_Level + (h_tang / 1000)
         '--Kiem tra du lieu xong
         '-------- them du lieu
         Data_Story_Num += 1
@@ -72,7 +73,6 @@ Public Class frmStory_Mod
         Data_Story_List(Data_Story_Num).A_Label = story_name
         Data_Story_List(Data_Story_Num).B_Height = h_tang
         Data_Story_List(Data_Story_Num).C_Level = h_cao_do
-        If Data_Story_Num > 1 Then Data_Story_List(Data_Story_Num).C_Level = Data_Story_List(Data_Story_Num - 1).C_Level + (Data_Story_List(Data_Story_Num).B_Height / 1000)
         Relist_Story_Table()
     End Sub
     ''' <summary>

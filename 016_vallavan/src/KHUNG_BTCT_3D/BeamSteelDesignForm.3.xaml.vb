@@ -313,26 +313,7 @@ Partial Public Class BeamSteelDesignForm
         Dim i As Integer = cboMBB_ENode.SelectedIndex ' 0-based
 
 
-        ' ── RULE A: ENode phai lon hon SNode ────────────────────────────────
-        If i <= j Then
-            MessageBox.Show("Gối cuối phải lớn hơn gối đầu.", "Lỗi", MessageBoxButton.OK, MessageBoxImage.Warning)
-            Exit Sub
-        End If
-
-        ' ── RULE B: Canh norlazo trung thep dau co trong cung khoang ───────────
-        Dim k As Integer
-        ' Two node ranges share at least one span exactly when SNode < i and ENode > j. Bars may
-        ' only touch at a support. With an existing bar 0→2, a new bar 2→3 is accepted because 2 >
-        ' 2 fails, and a new bar 1→3 is refused.
-        For k = 1 To molSYS_VAR.Bar_Main_Bottom_Num
-            With molSYS_VAR.Bar_Main_Bottom_List(k)
-                If .D_SNode < i AndAlso .E_ENode > j Then
-                    MessageBox.Show($"Nhịp {j + 1}→{i} đã có thép chính đáy (Φ{.B_Fi}×{.C_Quantity}). Xóa hoặc điều chỉnh nhịp trước khi thêm.",
-                                    "Trùng thép đáy", MessageBoxButton.OK, MessageBoxImage.Warning)
-                    Exit Sub
-                End If
-            End With
-        Next
+        If Not MBB_NhipHopLe(j, i, 0, "thêm") Then Exit Sub
 
         Dim qty As Integer = 1
         If Not Integer.TryParse(cboMBB_Quantity.SelectedItem?.ToString(), qty) Then qty = 1
@@ -361,6 +342,34 @@ Partial Public Class BeamSteelDesignForm
         End If
     End Sub
 
+    ''' <summary>
+    ''' Rules A and B for a main bottom bar from node j to node i, shared by add and edit. The bar
+    ''' numbered skip (0 when adding) is left out of the overlap test; viec ends the overlap message.
+    ''' </summary>
+    Private Function MBB_NhipHopLe(j As Integer, i As Integer, skip As Integer, viec As String) As Boolean
+        ' ── RULE A: ENode phai lon hon SNode ────────────────────────────────
+        If i <= j Then
+            MessageBox.Show("Gối cuối phải lớn hơn gối đầu.", "Lỗi", MessageBoxButton.OK, MessageBoxImage.Warning)
+            Return False
+        End If
+
+        ' ── RULE B: Canh norlazo trung thep dau co trong cung khoang ───────────
+        ' Two node ranges share at least one span exactly when SNode < i and ENode > j. Bars may
+        ' only touch at a support. With an existing bar 0→2, a new bar 2→3 is accepted because 2 >
+        ' 2 fails, and a new bar 1→3 is refused.
+        For k As Integer = 1 To molSYS_VAR.Bar_Main_Bottom_Num
+            If k = skip Then Continue For
+            With molSYS_VAR.Bar_Main_Bottom_List(k)
+                If .D_SNode < i AndAlso .E_ENode > j Then
+                    MessageBox.Show($"Nhịp {j + 1}→{i} đã có thép chính đáy (Φ{.B_Fi}×{.C_Quantity}). Xóa hoặc điều chỉnh nhịp trước khi {viec}.",
+                                    "Trùng thép đáy", MessageBoxButton.OK, MessageBoxImage.Warning)
+                    Return False
+                End If
+            End With
+        Next
+        Return True
+    End Function
+
     Private Sub butMBB_AddReActive_Click(sender As Object, e As RoutedEventArgs)
         ReList_MBB_All()
     End Sub
@@ -372,20 +381,8 @@ Partial Public Class BeamSteelDesignForm
 
         Dim j As Integer = cboMBB_SNode.SelectedIndex
         Dim i As Integer = cboMBB_ENode.SelectedIndex
-        If i <= j Then
-            MessageBox.Show("Gối cuối phải lớn hơn gối đầu.", "Lỗi", MessageBoxButton.OK, MessageBoxImage.Warning)
-            Exit Sub
-        End If
-        For k As Integer = 1 To molSYS_VAR.Bar_Main_Bottom_Num
-            If k = vi Then Continue For
-            With molSYS_VAR.Bar_Main_Bottom_List(k)
-                If .D_SNode < i AndAlso .E_ENode > j Then
-                    MessageBox.Show($"Nhịp {j + 1}→{i} đã có thép chính đáy (Φ{.B_Fi}×{.C_Quantity}). Xóa hoặc điều chỉnh nhịp trước khi sửa.",
-                                    "Trùng thép đáy", MessageBoxButton.OK, MessageBoxImage.Warning)
-                    Exit Sub
-                End If
-            End With
-        Next
+        ' The bar being edited is left out of the overlap test.
+        If Not MBB_NhipHopLe(j, i, vi, "sửa") Then Exit Sub
 
         molSYS_VAR.Bar_Main_Bottom_List(vi).B_Fi = CInt(cboMBB_Fi.SelectedItem)
         molSYS_VAR.Bar_Main_Bottom_List(vi).D_SNode = cboMBB_SNode.SelectedIndex

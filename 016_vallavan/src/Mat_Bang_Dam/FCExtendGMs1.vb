@@ -125,10 +125,11 @@ Namespace Mat_Bang_Dam
                                  .OrderBy(Function(x) TimGiaoCat.MinDist(x, p1, False)).FirstOrDefault
                     If dbj IsNot Nothing AndAlso TimGiaoCat.MinDist(p1, dbj, False) < dExtend Then
                         Dim cets1 = Curves.Intersects(dba, dbj, Intersect.ExtendBoth)
-                        If TimGiaoCat.ToList(cets1).Any(Function(x) TimGiaoCat.MinDist(x, dba, False) < dExtend AndAlso TimGiaoCat.MinDist(x, dbj, False) < dExtend) Then
+                        Dim ptsnew = TimGiaoCat.ToList(cets1).Where(Function(x) TimGiaoCat.MinDist(x, dba, False) < dExtend AndAlso TimGiaoCat.MinDist(x, dbj, False) < dExtend).ToList
+                        If ptsnew.Any Then
                             ' An empty strip list is passed, so this pass never checks strip
                             ' crossings.
-                            ExtendNotCrossing(dba, dbj, Point3dExtensions.Near(p1, TimGiaoCat.ToList(cets1).Where(Function(x) TimGiaoCat.MinDist(x, dba, False) < dExtend AndAlso TimGiaoCat.MinDist(x, dbj, False) < dExtend).ToList), New List(Of Tuple(Of Curve, Double)))
+                            ExtendNotCrossing(dba, dbj, Point3dExtensions.Near(p1, ptsnew), New List(Of Tuple(Of Curve, Double)))
                         Else
                             ' With no crossing near both lines, dba is stretched only to dbj's
                             ' near end. That happens only when both gaps measure alike within 0.1
@@ -154,8 +155,9 @@ Namespace Mat_Bang_Dam
                                  .OrderBy(Function(x) TimGiaoCat.MinDist(x, p2, False)).FirstOrDefault
                     If dbj IsNot Nothing AndAlso TimGiaoCat.MinDist(p2, dbj, False) < dExtend Then
                         Dim cets1 = Curves.Intersects(dba, dbj, Intersect.ExtendBoth)
-                        If TimGiaoCat.ToList(cets1).Any(Function(x) TimGiaoCat.MinDist(x, dba, False) < dExtend AndAlso TimGiaoCat.MinDist(x, dbj, False) < dExtend) Then
-                            ExtendNotCrossing(dba, dbj, Point3dExtensions.Near(p2, TimGiaoCat.ToList(cets1).Where(Function(x) TimGiaoCat.MinDist(x, dba, False) < dExtend AndAlso TimGiaoCat.MinDist(x, dbj, False) < dExtend).ToList), New List(Of Tuple(Of Curve, Double)))
+                        Dim ptsnew = TimGiaoCat.ToList(cets1).Where(Function(x) TimGiaoCat.MinDist(x, dba, False) < dExtend AndAlso TimGiaoCat.MinDist(x, dbj, False) < dExtend).ToList
+                        If ptsnew.Any Then
+                            ExtendNotCrossing(dba, dbj, Point3dExtensions.Near(p2, ptsnew), New List(Of Tuple(Of Curve, Double)))
                         Else
                             Dim ptj = Coords.Near(p2, dbj.StartPoint, dbj.EndPoint)
                             If Maths.Eq(TimGiaoCat.MinDist(ptj, dba, False), TimGiaoCat.MinDist(p2, dbj, False), 0.1) AndAlso

@@ -145,7 +145,7 @@ Module FCExtends
                     If ptsnew.Any() Then
                         ' An empty beam list means this pass does no crossing check before
                         ' extending.
-                        ExtendNotCrossing(c, cnear, ptsnew.OrderBy(Function(x) sp.DistanceTo(x)).First(), New List(Of BeamInfor))
+                        ExtendNotCrossing(c, cnear, Point3dExtensions.Near(sp, ptsnew.ToList()), New List(Of BeamInfor))
                     Else
                         Dim np = Coords.Near(sp, cnear.StartPoint, cnear.EndPoint())
                         ' There is no crossing point even when extended, so both curves must lie
@@ -168,7 +168,7 @@ Module FCExtends
                     Dim pt1 = Curves.Intersects(c, cnear, Intersect.ExtendBoth)
                     Dim ptsnew = TimGiaoCat.ToList(pt1).Where(Function(x) TimGiaoCat.MinDist(x, c, False) < 1000 AndAlso TimGiaoCat.MinDist(x, cnear, False) < 1000)
                     If ptsnew.Any() Then
-                        ExtendNotCrossing(c, cnear, ptsnew.OrderBy(Function(x) ep.DistanceTo(x)).First(), New List(Of BeamInfor))
+                        ExtendNotCrossing(c, cnear, Point3dExtensions.Near(ep, ptsnew.ToList()), New List(Of BeamInfor))
                     Else
                         Dim np = Coords.Near(ep, cnear.StartPoint, cnear.EndPoint())
                         If Maths.Eq(TimGiaoCat.MinDist(np, c, False), TimGiaoCat.MinDist(ep, cnear, False), 0.1) AndAlso

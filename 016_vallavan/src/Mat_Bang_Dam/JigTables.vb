@@ -96,9 +96,11 @@ Module JigTables
         ' Values
         Dim dcs As New DoubleCollection
         For i As Int32 = 0 To cols - 1 : dcs.Add(0) : Next
+        ' The STT column starts below the title row, when there is one.
+        Dim stt_first_row As Int32 = If(title <> "", 1, 0)
         For r As Int32 = 0 To rows - 1
 
-            If stt AndAlso Not (title <> "" AndAlso r = 0) Then contents_splits(r) = (If(r = If(title <> "", 1, 0), "STT" & vbTab, (r - If(title <> "", 1, 0)).ToString("00") & vbTab)) & contents_splits(r)
+            If stt AndAlso r >= stt_first_row Then contents_splits(r) = (If(r = stt_first_row, "STT" & vbTab, (r - stt_first_row).ToString("00") & vbTab)) & contents_splits(r)
             Dim contents_vals = contents_splits(r).Split(vbTab)
             If r = title_row_index Then tbl.Rows(r).Height = 6 * texth
             For c As Int32 = 0 To cols - 1

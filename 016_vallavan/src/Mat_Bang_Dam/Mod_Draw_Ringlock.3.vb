@@ -81,16 +81,16 @@ Partial Public Module Mod_Draw_Ringlock
                                     Dim tbCao As System.Windows.Controls.TextBox = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbCaoDam"), System.Windows.Controls.TextBox)
                                     ' The value is only replaced when the text parses, so a bad
                                     ' entry keeps the default.
-                                    If tbCao IsNot Nothing AndAlso Double.TryParse(tbCao.Text, Nothing) Then dmCao = Double.Parse(tbCao.Text)
+                                    If tbCao IsNot Nothing Then dmCao = ToDouble(tbCao.Text, dmCao)
 
                                     Dim tbRong As System.Windows.Controls.TextBox = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbRongDam"), System.Windows.Controls.TextBox)
-                                    If tbRong IsNot Nothing AndAlso Double.TryParse(tbRong.Text, Nothing) Then dmRong = Double.Parse(tbRong.Text)
+                                    If tbRong IsNot Nothing Then dmRong = ToDouble(tbRong.Text, dmRong)
 
                                     Dim tbXg As System.Windows.Controls.TextBox = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbDaiXGChinhDam"), System.Windows.Controls.TextBox)
-                                    If tbXg IsNot Nothing AndAlso Double.TryParse(tbXg.Text, Nothing) Then dmXg = Double.Parse(tbXg.Text)
+                                    If tbXg IsNot Nothing Then dmXg = ToDouble(tbXg.Text, dmXg)
 
                                     Dim tbKcXg As System.Windows.Controls.TextBox = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbKCXGPhuDam"), System.Windows.Controls.TextBox)
-                                    If tbKcXg IsNot Nothing AndAlso Double.TryParse(tbKcXg.Text, Nothing) Then dmKcXg = Double.Parse(tbKcXg.Text)
+                                    If tbKcXg IsNot Nothing Then dmKcXg = ToDouble(tbKcXg.Text, dmKcXg)
 
                                     Dim cbXaGoDam As System.Windows.Controls.ComboBox = TryCast(MyCommands._GiaoRinglockWPF.FindName("cbXaGoDam"), System.Windows.Controls.ComboBox)
                                     ' SelectedIndex is -1 when nothing is selected.

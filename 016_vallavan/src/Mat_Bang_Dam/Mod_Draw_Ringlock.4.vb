@@ -31,13 +31,13 @@ Partial Public Module Mod_Draw_Ringlock
                 Dim txtChieuDai = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbDaiXGChinhDam"), TextBox)
                 ' The value is only replaced when the text parses, so a bad entry keeps the
                 ' default. The same applies to the two fields below.
-                If txtChieuDai IsNot Nothing AndAlso Double.TryParse(txtChieuDai.Text, Nothing) Then ringDamWidth = Double.Parse(txtChieuDai.Text)
+                If txtChieuDai IsNot Nothing Then ringDamWidth = ToDouble(txtChieuDai.Text, ringDamWidth)
 
                 Dim txtRong = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbRongDam"), TextBox)
-                If txtRong IsNot Nothing AndAlso Double.TryParse(txtRong.Text, Nothing) Then rongDamVung = Double.Parse(txtRong.Text)
+                If txtRong IsNot Nothing Then rongDamVung = ToDouble(txtRong.Text, rongDamVung)
 
                 Dim txtKC = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbKCXGPhuDam"), TextBox)
-                If txtKC IsNot Nothing AndAlso Double.TryParse(txtKC.Text, Nothing) Then khoangCachXG_Phu = Double.Parse(txtKC.Text)
+                If txtKC IsNot Nothing Then khoangCachXG_Phu = ToDouble(txtKC.Text, khoangCachXG_Phu)
 
                 Dim txtXaGoKhoSan = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbXaGoKhoSan"), TextBox)
                 If txtXaGoKhoSan IsNot Nothing Then purlinLengths = txtXaGoKhoSan.Text

@@ -63,21 +63,21 @@ Partial Public Module Mod_Draw_Ringlock
                 ' A box is read only when its text parses, so a blank or non-numeric box keeps
                 ' the value before it. Each TryParse on the XData fields below writes 0 when it
                 ' fails.
-                If tbGiaoSan IsNot Nothing AndAlso Double.TryParse(tbGiaoSan.Text, Nothing) Then b_xa_go = Double.Parse(tbGiaoSan.Text)
+                If tbGiaoSan IsNot Nothing Then b_xa_go = ToDouble(tbGiaoSan.Text, b_xa_go)
                 If is_dam Then
                     Dim tbDamDay = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbCaoDam"), System.Windows.Controls.TextBox)
-                    If tbDamDay IsNot Nothing AndAlso Double.TryParse(tbDamDay.Text, Nothing) Then b_van = Double.Parse(tbDamDay.Text)
+                    If tbDamDay IsNot Nothing Then b_van = ToDouble(tbDamDay.Text, b_van)
                 End If
             End If
 
             If MyCommands._GiaoRinglockWPF IsNot Nothing Then
                 If is_dam Then
                     Dim tbDamRong = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbRongDam"), System.Windows.Controls.TextBox)
-                    If tbDamRong IsNot Nothing AndAlso Double.TryParse(tbDamRong.Text, Nothing) Then b_dam = Double.Parse(tbDamRong.Text)
+                    If tbDamRong IsNot Nothing Then b_dam = ToDouble(tbDamRong.Text, b_dam)
                     Dim tbDamAcChinh = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbDaiXGChinhDam"), System.Windows.Controls.TextBox)
-                    If tbDamAcChinh IsNot Nothing AndAlso Double.TryParse(tbDamAcChinh.Text, Nothing) Then l_xa_go_chinh = Double.Parse(tbDamAcChinh.Text)
+                    If tbDamAcChinh IsNot Nothing Then l_xa_go_chinh = ToDouble(tbDamAcChinh.Text, l_xa_go_chinh)
                     Dim tbKcPhu = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbKCXGPhuDam"), System.Windows.Controls.TextBox)
-                    If tbKcPhu IsNot Nothing AndAlso Double.TryParse(tbKcPhu.Text, Nothing) Then kc_xa_go_phu = Double.Parse(tbKcPhu.Text)
+                    If tbKcPhu IsNot Nothing Then kc_xa_go_phu = ToDouble(tbKcPhu.Text, kc_xa_go_phu)
                     Dim cbXaGoDam = TryCast(MyCommands._GiaoRinglockWPF.FindName("cbXaGoDam"), System.Windows.Controls.ComboBox)
                     If cbXaGoDam IsNot Nothing Then
                         ' Index 0 means one main purlin and index 1 means two. No selection gives
@@ -86,7 +86,7 @@ Partial Public Module Mod_Draw_Ringlock
                     End If
                 Else
                     Dim tbKcPhu = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbKCXGPhuSan"), System.Windows.Controls.TextBox)
-                    If tbKcPhu IsNot Nothing AndAlso Double.TryParse(tbKcPhu.Text, Nothing) Then kc_xa_go_phu = Double.Parse(tbKcPhu.Text)
+                    If tbKcPhu IsNot Nothing Then kc_xa_go_phu = ToDouble(tbKcPhu.Text, kc_xa_go_phu)
                     Dim cbXaGoLoaiChinhSan = TryCast(MyCommands._GiaoRinglockWPF.FindName("cbXaGoLoaiChinhSan"), System.Windows.Controls.ComboBox)
                     If cbXaGoLoaiChinhSan IsNot Nothing Then
                         so_xa_go = If(cbXaGoLoaiChinhSan.SelectedIndex > -1, cbXaGoLoaiChinhSan.SelectedIndex + 1, 1)

@@ -379,19 +379,18 @@ Namespace Mat_Bang_Dam
                 Dim daiVanTinh As Double
 
                 ' Đọc hệ C-nem / Ringlock từ tab Giàn giáo.
-                Dim tmpVal As Double
                 If MyCommands._GiaoNemWPF IsNot Nothing Then
                     ' Text that does not parse leaves the default of 300 or 500 in place. The
                     ' C-nem panel takes priority whenever it exists.
-                    If Double.TryParse(MyCommands._GiaoNemWPF.tbRongDam.Text, tmpVal) Then rongC = tmpVal
-                    If Double.TryParse(MyCommands._GiaoNemWPF.tbCaoDam.Text, tmpVal) Then caoXuong = tmpVal
+                    rongC = ToDouble(MyCommands._GiaoNemWPF.tbRongDam.Text, rongC)
+                    caoXuong = ToDouble(MyCommands._GiaoNemWPF.tbCaoDam.Text, caoXuong)
                 ElseIf MyCommands._GiaoRinglockWPF IsNot Nothing Then
-                    If Double.TryParse(MyCommands._GiaoRinglockWPF.tbRongDam.Text, tmpVal) Then rongC = tmpVal
-                    If Double.TryParse(MyCommands._GiaoRinglockWPF.tbCaoDam.Text, tmpVal) Then caoXuong = tmpVal
+                    rongC = ToDouble(MyCommands._GiaoRinglockWPF.tbRongDam.Text, rongC)
+                    caoXuong = ToDouble(MyCommands._GiaoRinglockWPF.tbCaoDam.Text, caoXuong)
                 End If
 
                 If MyCommands._CaiDatGiaoWPF IsNot Nothing AndAlso MyCommands._CaiDatGiaoWPF.tbDayVan IsNot Nothing Then
-                    If Double.TryParse(MyCommands._CaiDatGiaoWPF.tbDayVan.Text, tmpVal) Then dayPlywood = tmpVal
+                    dayPlywood = ToDouble(MyCommands._CaiDatGiaoWPF.tbDayVan.Text, dayPlywood)
                 End If
 
                 ' ====================================================================================================

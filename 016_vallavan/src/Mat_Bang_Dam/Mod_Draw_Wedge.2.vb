@@ -131,10 +131,9 @@ Partial Public Module Mod_Draw_Wedge
                             Dim lx As Integer = 0     ' Mặc định loại xà gồ chính
 
                             If MyCommands._GiaoNemWPF IsNot Nothing Then
-                                ' Double.TryParse writes 0 to its target when parsing fails, so a
-                                ' non-numeric entry is set back to the 150 or 350 default.
-                                If MyCommands._GiaoNemWPF.daysan_giao_nem IsNot Nothing AndAlso Not Double.TryParse(MyCommands._GiaoNemWPF.daysan_giao_nem.Text, dt) Then dt = 150.0
-                                If MyCommands._GiaoNemWPF.tbKCXGPhuSan IsNot Nothing AndAlso Not Double.TryParse(MyCommands._GiaoNemWPF.tbKCXGPhuSan.Text, xa) Then xa = 350.0
+                                ' A non-numeric entry keeps the 150 or 350 default.
+                                If MyCommands._GiaoNemWPF.daysan_giao_nem IsNot Nothing Then dt = ToDouble(MyCommands._GiaoNemWPF.daysan_giao_nem.Text, dt)
+                                If MyCommands._GiaoNemWPF.tbKCXGPhuSan IsNot Nothing Then xa = ToDouble(MyCommands._GiaoNemWPF.tbKCXGPhuSan.Text, xa)
                                 ' SelectedIndex is -1 when nothing is selected in the combo box,
                                 ' and that value is passed on unchanged.
                                 If MyCommands._GiaoNemWPF.cbXaGoLoaiChinhSan IsNot Nothing Then lx = MyCommands._GiaoNemWPF.cbXaGoLoaiChinhSan.SelectedIndex

@@ -89,10 +89,10 @@ Partial Public Module Mod_Draw_Wedge
                             Dim lPhu As Double = 350
                             Dim vX As Integer = 0
                             If MyCommands._GiaoNemWPF IsNot Nothing Then
-                                If MyCommands._GiaoNemWPF.tbCaoDam IsNot Nothing AndAlso Not Double.TryParse(MyCommands._GiaoNemWPF.tbCaoDam.Text, hDam) Then hDam = 500
-                                If MyCommands._GiaoNemWPF.tbRongDam IsNot Nothing AndAlso Not Double.TryParse(MyCommands._GiaoNemWPF.tbRongDam.Text, wDam) Then wDam = 300
-                                If MyCommands._GiaoNemWPF.tbDaiXGChinhDam IsNot Nothing AndAlso Not Double.TryParse(MyCommands._GiaoNemWPF.tbDaiXGChinhDam.Text, lDai) Then lDai = 1500
-                                If MyCommands._GiaoNemWPF.tbKCXGPhuDam IsNot Nothing AndAlso Not Double.TryParse(MyCommands._GiaoNemWPF.tbKCXGPhuDam.Text, lPhu) Then lPhu = 350
+                                If MyCommands._GiaoNemWPF.tbCaoDam IsNot Nothing Then hDam = ToDouble(MyCommands._GiaoNemWPF.tbCaoDam.Text, hDam)
+                                If MyCommands._GiaoNemWPF.tbRongDam IsNot Nothing Then wDam = ToDouble(MyCommands._GiaoNemWPF.tbRongDam.Text, wDam)
+                                If MyCommands._GiaoNemWPF.tbDaiXGChinhDam IsNot Nothing Then lDai = ToDouble(MyCommands._GiaoNemWPF.tbDaiXGChinhDam.Text, lDai)
+                                If MyCommands._GiaoNemWPF.tbKCXGPhuDam IsNot Nothing Then lPhu = ToDouble(MyCommands._GiaoNemWPF.tbKCXGPhuDam.Text, lPhu)
                                 If MyCommands._GiaoNemWPF.cbXaGoDam IsNot Nothing Then vX = MyCommands._GiaoNemWPF.cbXaGoDam.SelectedIndex
                             End If
                             xData = bd.BuildXDataString(hDam, lPhu, vX, {wDam.ToString(), lDai.ToString()})

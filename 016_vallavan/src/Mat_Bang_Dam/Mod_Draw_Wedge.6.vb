@@ -67,9 +67,9 @@ Partial Public Module Mod_Draw_Wedge
             Dim kc_TabString As String = "6000, 4000, 3000, 2000, 1000"
 
             If Not (MyCommands._GiaoNemWPF Is Nothing) Then
-                If Not Double.TryParse(MyCommands._GiaoNemWPF.tbDaiXGChinhDam.Text, xgcLen) Then xgcLen = 1500.0
-                If Not Double.TryParse(MyCommands._GiaoNemWPF.tbRongDam.Text, kcxg) Then kcxg = 300.0
-                If Not Double.TryParse(MyCommands._GiaoNemWPF.tbKCXGPhuDam.Text, rongDiTuong) Then rongDiTuong = 150.0
+                xgcLen = ToDouble(MyCommands._GiaoNemWPF.tbDaiXGChinhDam.Text, xgcLen)
+                kcxg = ToDouble(MyCommands._GiaoNemWPF.tbRongDam.Text, kcxg)
+                rongDiTuong = ToDouble(MyCommands._GiaoNemWPF.tbKCXGPhuDam.Text, rongDiTuong)
                 ' Index 0 means one row and index 1 means two rows. Nothing selected falls back to
                 ' 2, and only the value 2 adds the second row.
                 soHangXG = If(MyCommands._GiaoNemWPF.cbXaGoDam.SelectedIndex > -1, MyCommands._GiaoNemWPF.cbXaGoDam.SelectedIndex + 1, 2)

@@ -42,23 +42,21 @@ Partial Public Module Mod_Draw_Wedge
                 ' A field is read only when its text is a number, so an empty or bad field keeps
                 ' the default. It parses in the current culture. Double.TryParse on the XData
                 ' fields further below writes 0 when the text is not a number.
-                Dim v_pal As Double
-                If MyCommands._GiaoNemWPF.daysan_giao_nem IsNot Nothing AndAlso Double.TryParse(MyCommands._GiaoNemWPF.daysan_giao_nem.Text, v_pal) Then h_da_giao = v_pal
-                If is_dam AndAlso MyCommands._GiaoNemWPF.tbCaoDam IsNot Nothing AndAlso Double.TryParse(MyCommands._GiaoNemWPF.tbCaoDam.Text, v_pal) Then h_giao = v_pal
+                If MyCommands._GiaoNemWPF.daysan_giao_nem IsNot Nothing Then h_da_giao = ToDouble(MyCommands._GiaoNemWPF.daysan_giao_nem.Text, h_da_giao)
+                If is_dam AndAlso MyCommands._GiaoNemWPF.tbCaoDam IsNot Nothing Then h_giao = ToDouble(MyCommands._GiaoNemWPF.tbCaoDam.Text, h_giao)
             End If
             ' In beam mode the stack height is computed from h_da_giao, so it takes the beam depth.
             If is_dam Then h_da_giao = h_giao
             If MyCommands._GiaoNemWPF IsNot Nothing Then
-                Dim v_pal As Double
                 If is_dam Then
-                    If Double.TryParse(MyCommands._GiaoNemWPF.tbKCXGPhuDam.Text, v_pal) Then kc_xg = v_pal
-                    If Double.TryParse(MyCommands._GiaoNemWPF.tbRongDam.Text, v_pal) Then w_giao = v_pal
-                    If Double.TryParse(MyCommands._GiaoNemWPF.tbDaiXGChinhDam.Text, v_pal) Then len_xgchinh = v_pal
+                    kc_xg = ToDouble(MyCommands._GiaoNemWPF.tbKCXGPhuDam.Text, kc_xg)
+                    w_giao = ToDouble(MyCommands._GiaoNemWPF.tbRongDam.Text, w_giao)
+                    len_xgchinh = ToDouble(MyCommands._GiaoNemWPF.tbDaiXGChinhDam.Text, len_xgchinh)
                     ' The selected index plus 1 is the number of main bearers. When nothing is
                     ' selected, the count is 1.
                     qty_xgchinh = If(MyCommands._GiaoNemWPF.cbXaGoDam.SelectedIndex > -1, MyCommands._GiaoNemWPF.cbXaGoDam.SelectedIndex + 1, 1)
                 Else
-                    If Double.TryParse(MyCommands._GiaoNemWPF.tbKCXGPhuSan.Text, v_pal) Then kc_xg = v_pal
+                    kc_xg = ToDouble(MyCommands._GiaoNemWPF.tbKCXGPhuSan.Text, kc_xg)
                     qty_xgchinh = If(MyCommands._GiaoNemWPF.cbXaGoLoaiChinhSan.SelectedIndex > -1, MyCommands._GiaoNemWPF.cbXaGoLoaiChinhSan.SelectedIndex + 1, 1)
                 End If
                 If MyCommands._GiaoNemWPF.cbCatSanTheo IsNot Nothing Then

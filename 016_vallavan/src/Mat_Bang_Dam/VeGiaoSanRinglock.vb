@@ -24,8 +24,8 @@ Partial Public Module Mod_Draw_Ringlock
             Dim pal = MyCommands._GiaoRinglockWPF
             If pal IsNot Nothing Then
                 If Not String.IsNullOrEmpty(pal.cbBuocGiao.Text) Then uiText = pal.cbBuocGiao.Text
-                If Not Double.TryParse(pal.daysan_giao_Ringlock.Text, daySan) Then daySan = 150
-                If Not Double.TryParse(pal.tbKCXGPhuSan.Text, kcXgPhu) Then kcXgPhu = 350
+                daySan = ToDouble(pal.daysan_giao_Ringlock.Text, daySan)
+                kcXgPhu = ToDouble(pal.tbKCXGPhuSan.Text, kcXgPhu)
                 loaiXg = pal.cbXaGoLoaiChinhSan.SelectedIndex
             End If
             If MyCommands._CaiDatGiaoWPF IsNot Nothing AndAlso MyCommands._CaiDatGiaoWPF.Zone IsNot Nothing Then

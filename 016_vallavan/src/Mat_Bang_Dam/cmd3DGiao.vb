@@ -36,7 +36,6 @@ Public Module cmd3DGiao
 
             ' --- ĐỌC THAM SỐ TỰ ĐỘNG TỪ UI ---
             Dim hasSavedParams As Boolean = False
-            Dim v_tmp As Double
             ' Defaults are overridden in turn by the zone, the palette, beam XData and slab XData.
             If MyCommands._CaiDatGiaoWPF IsNot Nothing AndAlso MyCommands._CaiDatGiaoWPF.Zone IsNot Nothing Then
                 Dim zone As ZoneData = MyCommands._CaiDatGiaoWPF.Zone
@@ -52,18 +51,18 @@ Public Module cmd3DGiao
                 ' The Ringlock palette takes precedence. The wedge palette is read only when the
                 ' Ringlock one is not open.
                 Dim txtSan = TryCast(MyCommands._GiaoRinglockWPF.FindName("daysan_giao_Ringlock"), System.Windows.Controls.TextBox)
-                If txtSan IsNot Nothing AndAlso Double.TryParse(txtSan.Text, v_tmp) Then H_giao = v_tmp
+                If txtSan IsNot Nothing Then H_giao = ToDouble(txtSan.Text, H_giao)
             ElseIf MyCommands._GiaoNemWPF IsNot Nothing Then
-                If MyCommands._GiaoNemWPF.daysan_giao_nem IsNot Nothing AndAlso Double.TryParse(MyCommands._GiaoNemWPF.daysan_giao_nem.Text, v_tmp) Then H_giao = v_tmp
+                If MyCommands._GiaoNemWPF.daysan_giao_nem IsNot Nothing Then H_giao = ToDouble(MyCommands._GiaoNemWPF.daysan_giao_nem.Text, H_giao)
             End If
 
             ' Đọc TextBox Rộng Dầm (W_dam) từ Palette
             If MyCommands._GiaoRinglockWPF IsNot Nothing Then
                 Dim txtWDam = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbRongDam"), System.Windows.Controls.TextBox)
-                If txtWDam IsNot Nothing AndAlso Double.TryParse(txtWDam.Text, v_tmp) Then W_dam = v_tmp
+                If txtWDam IsNot Nothing Then W_dam = ToDouble(txtWDam.Text, W_dam)
             ElseIf MyCommands._GiaoNemWPF IsNot Nothing Then
                 Dim txtWDam2 = TryCast(MyCommands._GiaoNemWPF.FindName("tbRongDam"), System.Windows.Controls.TextBox)
-                If txtWDam2 IsNot Nothing AndAlso Double.TryParse(txtWDam2.Text, v_tmp) Then W_dam = v_tmp
+                If txtWDam2 IsNot Nothing Then W_dam = ToDouble(txtWDam2.Text, W_dam)
             End If
 
             ed.WriteMessage(vbLf & ">> TAO 3D GIAO: Quét chọn các ô sàn / dầm (norlazo gồm giáo + xà gồ)...")
@@ -124,12 +123,12 @@ Public Module cmd3DGiao
                         If bName.Contains("GIAONEMGN") OrElse bName.Contains("RINGGN") Then
                             ' The first number in the name is taken as the brace length.
                             Dim lenStr As String = System.Text.RegularExpressions.Regex.Match(bName, "\d+").Value
-                            Dim len As Double : If Not Double.TryParse(lenStr, len) Then len = 900
+                            Dim len As Double = ToDouble(lenStr, 900)
                             giao_Ngang.Add(New Tuple(Of Point3d, Double, Double, Boolean)(br.Position, br.Rotation, len, False))
                         ElseIf bName.Contains("RINGGC") Then
                             ' Giàn Giáo Ringlock CHÉO
                             Dim lenStr As String = System.Text.RegularExpressions.Regex.Match(bName, "\d+").Value
-                            Dim len As Double : If Not Double.TryParse(lenStr, len) Then len = 900
+                            Dim len As Double = ToDouble(lenStr, 900)
                             giao_Ngang.Add(New Tuple(Of Point3d, Double, Double, Boolean)(br.Position, br.Rotation, len, True))
                         End If
 
@@ -213,9 +212,9 @@ Public Module cmd3DGiao
             If Not hasSavedParams Then
                 If MyCommands._GiaoRinglockWPF IsNot Nothing Then
                     Dim txtDam = TryCast(MyCommands._GiaoRinglockWPF.FindName("tbCaoDam"), System.Windows.Controls.TextBox)
-                    If txtDam IsNot Nothing AndAlso Double.TryParse(txtDam.Text, v_tmp) Then H_xago_chinh = v_tmp
+                    If txtDam IsNot Nothing Then H_xago_chinh = ToDouble(txtDam.Text, H_xago_chinh)
                 ElseIf MyCommands._GiaoNemWPF IsNot Nothing Then
-                    If MyCommands._GiaoNemWPF.tbCaoDam IsNot Nothing AndAlso Double.TryParse(MyCommands._GiaoNemWPF.tbCaoDam.Text, v_tmp) Then H_xago_chinh = v_tmp
+                    If MyCommands._GiaoNemWPF.tbCaoDam IsNot Nothing Then H_xago_chinh = ToDouble(MyCommands._GiaoNemWPF.tbCaoDam.Text, H_xago_chinh)
                 End If
                 ed.WriteMessage(vbLf & String.Format(">> 3D: Fallback - đọc H_dam={0} từ Palette.", H_xago_chinh))
             End If

@@ -200,20 +200,28 @@ Public Class Frame3dTests
         Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString.EndsWith("CỘT TẦNG T1"))
     End Sub
 
-    ' The same plan with the base point at the world origin: the column on the first axes X1 / Y1
-    ' (both at 0) stands at the origin and is drawn like any other.
-    <Fact>
-    Public Sub Frame_column_plan_draws_the_column_on_the_first_axes_at_the_world_origin()
+    ' The same plan of story T1 with a single column (300 x 400) named Name on the first axes X1 / Y1
+    ' (both at 0), the base point at the world origin; WithGridLine adds one grid line (GL_0, to 6000).
+    ' Returns the column's outline.
+    Private Shared Function FirstAxesColumnPlan(Name As String, Optional WithGridLine As Boolean = False) As Polyline
         Dim grid As New KHUNG_BTCT_3D.GridSystem()
         grid.AxesX.Add(New KHUNG_BTCT_3D.GridAxis With {.Id = "X1", .Name = "1"})
         grid.AxesY.Add(New KHUNG_BTCT_3D.GridAxis With {.Id = "Y1", .Name = "A"})
         grid.AxesZ.Add(New KHUNG_BTCT_3D.GridAxis With {.Id = "Z1", .Name = "T1", .StoryHeight = 3600})
+        If WithGridLine Then grid.GridLines.Add(New KHUNG_BTCT_3D.GridLine With {.Id = "GL_0", .X2 = 6000})
         Dim members As New KHUNG_BTCT_3D.MemberCollection()
-        members.Members.Add(New KHUNG_BTCT_3D.Member With {.Id = "C_Z1_X1_Y1", .Name = "C1", .Type = KHUNG_BTCT_3D.MemberType.Column,
+        members.Members.Add(New KHUNG_BTCT_3D.Member With {.Id = "C_Z1_X1_Y1", .Name = Name, .Type = KHUNG_BTCT_3D.MemberType.Column,
             .B = 300, .H = 400, .OffsetB1 = 150, .OffsetB1y = 200, .StoryId = "Z1", .AxisIdStart = "X1", .AxisIdEnd = "Y1"})
         mdl_setup_sxcad.Khoi_Tao_sxcad()
         KHUNG_BTCT_3D.ExportHelper.ExportColumnsOnly(grid, members, grid.AxesZ(0), Point3d.Origin, 100, Db(), drawDim:=False)
-        Dim col = Ents(Of Polyline)().Single(Function(pl) pl.GetXDataForApplication(ColumnInfor.XName) IsNot Nothing)
+        Return Ents(Of Polyline)().Single(Function(pl) pl.GetXDataForApplication(ColumnInfor.XName) IsNot Nothing)
+    End Function
+
+    ' With the base point at the world origin, the column on the first axes X1 / Y1 (both at 0)
+    ' stands at the origin and is drawn like any other.
+    <Fact>
+    Public Sub Frame_column_plan_draws_the_column_on_the_first_axes_at_the_world_origin()
+        Dim col = FirstAxesColumnPlan("C1")
         Assert.Equal(New Point3d(-200, -150, 0), col.GeometricExtents.MinPoint)
         Assert.Equal(New Point3d(200, 150, 0), col.GeometricExtents.MaxPoint)
     End Sub
@@ -222,17 +230,7 @@ Public Class Frame3dTests
     ' the number its label shows is the name the column outline carries for the plan tools.
     <Fact>
     Public Sub Frame_column_plan_stores_the_generated_name_it_shows()
-        Dim grid As New KHUNG_BTCT_3D.GridSystem()
-        grid.AxesX.Add(New KHUNG_BTCT_3D.GridAxis With {.Id = "X1", .Name = "1"})
-        grid.AxesY.Add(New KHUNG_BTCT_3D.GridAxis With {.Id = "Y1", .Name = "A"})
-        grid.AxesZ.Add(New KHUNG_BTCT_3D.GridAxis With {.Id = "Z1", .Name = "T1", .StoryHeight = 3600})
-        grid.GridLines.Add(New KHUNG_BTCT_3D.GridLine With {.Id = "GL_0", .X2 = 6000})
-        Dim members As New KHUNG_BTCT_3D.MemberCollection()
-        members.Members.Add(New KHUNG_BTCT_3D.Member With {.Id = "C_Z1_X1_Y1", .Name = "", .Type = KHUNG_BTCT_3D.MemberType.Column,
-            .B = 300, .H = 400, .OffsetB1 = 150, .OffsetB1y = 200, .StoryId = "Z1", .AxisIdStart = "X1", .AxisIdEnd = "Y1"})
-        mdl_setup_sxcad.Khoi_Tao_sxcad()
-        KHUNG_BTCT_3D.ExportHelper.ExportColumnsOnly(grid, members, grid.AxesZ(0), Point3d.Origin, 100, Db(), drawDim:=False)
-        Dim col = Ents(Of Polyline)().Single(Function(pl) pl.GetXDataForApplication(ColumnInfor.XName) IsNot Nothing)
+        Dim col = FirstAxesColumnPlan("", WithGridLine:=True)
         Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString = "C1-1")
         Assert.Equal("C1-1", CStr(col.GetXDataForApplication(ColumnInfor.XName).AsArray()(1).Value))
     End Sub

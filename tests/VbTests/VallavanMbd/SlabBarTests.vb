@@ -8,7 +8,7 @@ Imports vallavan.Mat_Bang_Dam
 <Collection("vallavan")>
 Public Class SlabBarTests
 
-    Private Shared Function Rect(x1 As Double, y1 As Double, x2 As Double, y2 As Double) As Polyline
+    Friend Shared Function Rect(x1 As Double, y1 As Double, x2 As Double, y2 As Double) As Polyline
         Dim pl As New Polyline()
         For Each p In {New Point2d(x1, y1), New Point2d(x2, y1), New Point2d(x2, y2), New Point2d(x1, y2)}
             pl.AddVertexAt(pl.NumberOfVertices, p, 0, 0, 0)

@@ -106,14 +106,14 @@ Public Class ColumnTests
     ' there keeps its section on the upper stories.
     <Fact>
     Public Sub Plan_columns_appended_keep_the_upper_stories_of_the_columns_before()
-        Ve_Cot.molSYS_VAR.Data_Story_Num = 3 : Ve_Cot.molSYS_VAR.Data_Story_Group_Num = 1 : Ve_Cot.molSYS_VAR.Data_Column_Num = 1
-        ReDim Ve_Cot.molSYS_VAR.Data_Column_List(1), Ve_Cot.molSYS_VAR.Data_Column_Properties_List(1, 3)
-        ReDim Ve_Cot.molSYS_VAR.Data_Column_Stirrup_X_List(1, 3, 100), Ve_Cot.molSYS_VAR.Data_Column_Stirrup_Y_List(1, 3, 100)
-        Ve_Cot.molSYS_VAR.Data_Column_List(1).A_Label = "C1"
-        Ve_Cot.molSYS_VAR.Data_Column_Properties_List(1, 3).B_Section.A_Cx = 500
+        VC.Data_Story_Num = 3 : VC.Data_Story_Group_Num = 1 : VC.Data_Column_Num = 1
+        ReDim VC.Data_Column_List(1), VC.Data_Column_Properties_List(1, 3)
+        ReDim VC.Data_Column_Stirrup_X_List(1, 3, 100), VC.Data_Column_Stirrup_Y_List(1, 3, 100)
+        VC.Data_Column_List(1).A_Label = "C1"
+        VC.Data_Column_Properties_List(1, 3).B_Section.A_Cx = 500
         Ve_Cot.modReadColumnInfors.Project_Read_ColumnInfor(New List(Of ColumnInfor) From {New ColumnInfor With {.Name = "C2", .B = 300, .H = 300}}, 3, 1)
-        Assert.Equal(2, Ve_Cot.molSYS_VAR.Data_Column_Num)
-        Assert.Equal(500D, Ve_Cot.molSYS_VAR.Data_Column_Properties_List(1, 3).B_Section.A_Cx)
+        Assert.Equal(2, VC.Data_Column_Num)
+        Assert.Equal(500D, VC.Data_Column_Properties_List(1, 3).B_Section.A_Cx)
     End Sub
 
     ' TKCNEW's steel schedule: a column over story T1 and a story group T2 to T4, all 3600 high but T3 of 3000, gets a row

@@ -160,17 +160,9 @@ Public Class TankDrawingTests
     Public Sub Wall_quantities_take_a_door_off_a_two_piece_wall_once()
         Dim wall As New Mat_Bang_Dam.ItemSegment With {.Name = "T1", .B = 200, .L = 10000}
         For Each x0 In {0, 5000}
-            Dim pl As New Polyline()
-            pl.AddVertexAt(0, New Point2d(x0, 0), 0, 0, 0) : pl.AddVertexAt(1, New Point2d(x0 + 5000, 0), 0, 0, 0)
-            pl.AddVertexAt(2, New Point2d(x0 + 5000, 3000), 0, 0, 0) : pl.AddVertexAt(3, New Point2d(x0, 3000), 0, 0, 0)
-            pl.Closed = True
-            wall.Items.Add(New Mat_Bang_Dam.ItemSegment With {.Name = "T1", .ItemSegmentType = Mat_Bang_Dam.ItemSegmentType.Wall, .T = 0.2, .Rectangle = New Mat_Bang_Dam.Rectangle(pl)})
+            wall.Items.Add(New Mat_Bang_Dam.ItemSegment With {.Name = "T1", .ItemSegmentType = Mat_Bang_Dam.ItemSegmentType.Wall, .T = 0.2, .Rectangle = New Mat_Bang_Dam.Rectangle(SlabBarTests.Rect(x0, 0, x0 + 5000, 3000))})
         Next
-        Dim dp As New Polyline()
-        dp.AddVertexAt(0, New Point2d(1000, 0), 0, 0, 0) : dp.AddVertexAt(1, New Point2d(1900, 0), 0, 0, 0)
-        dp.AddVertexAt(2, New Point2d(1900, 2100), 0, 0, 0) : dp.AddVertexAt(3, New Point2d(1000, 2100), 0, 0, 0)
-        dp.Closed = True
-        wall.Items.Add(New Mat_Bang_Dam.ItemSegment With {.Name = "D1", .ItemSegmentType = Mat_Bang_Dam.ItemSegmentType.Door, .T = 200, .Rectangle = New Mat_Bang_Dam.Rectangle(dp)})
+        wall.Items.Add(New Mat_Bang_Dam.ItemSegment With {.Name = "D1", .ItemSegmentType = Mat_Bang_Dam.ItemSegmentType.Door, .T = 200, .Rectangle = New Mat_Bang_Dam.Rectangle(SlabBarTests.Rect(1000, 0, 1900, 2100))})
         Dim fl As New Mat_Bang_Dam.FloorSumary
         fl.Walls.Add(wall)
         Using f As New frm_Tuong_Khoi_Luong
