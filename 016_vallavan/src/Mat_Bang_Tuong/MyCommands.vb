@@ -226,7 +226,7 @@ Public Class MyCommands
                     Dim hei As Double = 0
                     Dim dbsec1 As New List(Of Curve)
                     For Each door1 In items.Items.Where(Function(x) x.ItemSegmentType = ItemSegmentType.Door OrElse x.ItemSegmentType = ItemSegmentType.Window)
-                        If Curves.IntersectP(sw.Line, selection, Intersect.OnBothOperands) Then
+                        If Curves.IntersectP(door1.Line, selection, Intersect.OnBothOperands) Then
                             ' Sill and head levels in millimetres, e.g. E 0.9 and H 1.2 give 900
                             ' and 2100.
                             pos = door1.E * 1000
@@ -250,7 +250,7 @@ Public Class MyCommands
                                 End If
                                 ' Subtracts the opening from the wall rectangle. Pieces with an
                                 ' area above 1 become the hatch boundaries for this wall.
-                                If hei < sw.H - 1 Then
+                                If pos < sw.H - 1 Then
                                     Dim ext2 As Polyline = Curves.FromExtents(near0 + side * pos, far0 + side * hei)
                                     Dim reg4 = ext.ToRegion
                                     Dim reg3 = ext2.ToRegion
@@ -516,6 +516,7 @@ Public Class MyCommands
                 createW3D.DrawW3d(ss, True)
                 MBDve3D.MoveByStories(ed, hasStory, sb, idSolid, False, False, False, Nothing)
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                ed.WriteMessage(vbLf & ex.Message)
             End Try
         End Using
     End Sub
