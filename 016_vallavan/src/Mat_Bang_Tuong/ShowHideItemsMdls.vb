@@ -9,16 +9,24 @@ Module ShowHideItemsMdls
   Public Const Layer As String = "vallaVan.MBT.ConnectLine"
 
   ''' <summary>
-  ''' Deletes every line or polyline on an item layer or the connector layer that carries xdata
-  ''' under Xname.
+  ''' Deletes every connector line on an item layer or the connector layer, that is every line that
+  ''' carries xdata under Xname with the segment type Other.
   ''' </summary>
   Friend Sub HideObjects()
     Dim layers = Mat_Bang_Dam.ItemSegment.Layers.Values.ToList()
     layers.Add(Layer)
-    Dim cons = Mat_Bang_Dam.EDs.SelectAll(EDs.ED, 0, "*Line", 8, String.Join(",", layers), -3, 1001, Xname)
+    Dim cons = Mat_Bang_Dam.EDs.SelectAll(EDs.ED, 0, "LINE", 8, String.Join(",", layers), -3, 1001, Xname)
     If cons.Count = 0 Then Return
     Using Curs.Document.LockDocument
-      cons.Delete
+      Using oTrans = Curs.Start(Nothing)
+        For Each id As ObjectId In cons
+          Dim ent = TryCast(oTrans.GetObject(id, OpenMode.ForWrite, False, True), Entity)
+          If ent.IsNN AndAlso Convert.ToString(Mat_Bang_Dam.Xdatas.Nth(ent, 1, Xname)) = Mat_Bang_Dam.ItemSegmentType.Other.ToString Then
+            ent.Erase()
+          End If
+        Next
+        oTrans.Commit()
+      End Using
     End Using
   End Sub
 
