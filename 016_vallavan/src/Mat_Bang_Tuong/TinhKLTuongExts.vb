@@ -202,7 +202,7 @@ Namespace Mat_Bang_Tuong
             Return FloorInf1
         End Function
         Public Function ToFloorInfor(FLSLine As ItemSegment, FLSLineObjectId As ObjectId, Optional name As String = "S", Optional prefix As String = "S", Optional h As Double = 0) As mat_bang_dam.FloorInfor
-            Dim FloorInf1 = ToFloorInfor(FLSLine.Curve, FLSLineObjectId, name, FLSLine.Prefix, h)
+            Dim FloorInf1 = ToFloorInfor(FLSLine.Curve, FLSLineObjectId, name, If(String.IsNullOrEmpty(FLSLine.Prefix), prefix, FLSLine.Prefix), h)
 
             FloorInf1.ItemSegment = FLSLine
             FloorInf1.HasWall = FLSLine.HasWall
