@@ -37,7 +37,7 @@ Namespace Mat_Bang_Tuong
 
                         ' Beams group by name, with B and H within 0.1; the first item of a group
                         ' holds the count, ids and member list.
-                        Dim fitem = iss.FirstOrDefault(Function(x) x.Name = item.Name.Trim AndAlso Maths.Eq(x.B, item.B, 0.1) AndAlso Maths.Eq(x.H, item.H, 0.1))
+                        Dim fitem = iss.FirstOrDefault(Function(x) x.Name.Trim = item.Name.Trim AndAlso Maths.Eq(x.B, item.B, 0.1) AndAlso Maths.Eq(x.H, item.H, 0.1))
                         If Not fitem Is Nothing Then
                             fitem.Count += 1
                             fitem.Items.Add(item)
