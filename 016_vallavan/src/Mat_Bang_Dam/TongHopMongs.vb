@@ -395,11 +395,11 @@ Module TongHopMongs
         Return Math.Round(Math.Round(d / [step]) * [step], dec)
     End Function
     ''' <summary>
-    ''' Orders entities by right edge in half-height bands, then from top to bottom. An empty list
+    ''' Orders entities by right edge in half-width bands, then from top to bottom. An empty list
     ''' throws in Average.
     ''' </summary>
     Function Sort(mtxts As List(Of Entity)) As List(Of Entity)
-        Dim averagestepX As Double = mtxts.Average(Function(x) x.Bounds.Value.MaxPoint.Y - x.Bounds.Value.MinPoint.Y)
+        Dim averagestepX As Double = mtxts.Average(Function(x) x.Bounds.Value.MaxPoint.X - x.Bounds.Value.MinPoint.X)
         Dim averagestepY As Double = mtxts.Average(Function(x) x.Bounds.Value.MaxPoint.Y - x.Bounds.Value.MinPoint.Y)
         Return mtxts.OrderBy(Function(x) RoundPercent(x.Bounds.Value.MaxPoint.X, 0.5 * averagestepX, 5)).ThenBy(Function(y) -RoundPercent(y.Bounds.Value.MinPoint.Y, 0.5 * averagestepY, 5)).ToList
     End Function

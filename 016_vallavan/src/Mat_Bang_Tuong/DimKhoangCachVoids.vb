@@ -41,7 +41,7 @@ Friend Module DimKhoangCachVoids
             Dim allbeams As New List(Of WallInfor)
             Dim cmb As New Extents3d
             For Each id In ids
-                Dim ent As Entity = TryCast(tr.GetObject(id, OpenMode.ForWrite), Entity)
+                Dim ent As Entity = TryCast(tr.GetObject(id, OpenMode.ForWrite, False, True), Entity)
                 ' Entities with no bounds are left out of the combined extents and out of every
                 ' list below.
                 If ent Is Nothing OrElse ent.Bounds Is Nothing Then

@@ -47,7 +47,7 @@ Module TongHopTuongs
             Dim db As Database = doc.Database
             Using trans As Transaction = db.TransactionManager.StartTransaction()
                 For Each id As ObjectId In dims
-                    Dim [dim] As RotatedDimension = TryCast(trans.GetObject(id, OpenMode.ForWrite), RotatedDimension)
+                    Dim [dim] As RotatedDimension = TryCast(trans.GetObject(id, OpenMode.ForWrite, False, True), RotatedDimension)
 
                     If [dim] Is Nothing OrElse [dim].Bounds Is Nothing Then
                         Continue For
@@ -175,13 +175,13 @@ Module TongHopTuongs
                 Dim lnCurs As New List(Of Curve)
                 Dim dics As New Dictionary(Of Curve, WallInfor)
                 For Each id As ObjectId In dims
-                    Dim rd As RotatedDimension = TryCast(trans.GetObject(id, OpenMode.ForWrite), RotatedDimension)
+                    Dim rd As RotatedDimension = TryCast(trans.GetObject(id, OpenMode.ForWrite, False, True), RotatedDimension)
                     If rd IsNot Nothing AndAlso rd.Measurement > 1 Then rds.Add(rd)
                 Next
                 Dim walls00 As New List(Of WallInfor)
                 Dim walls01 As New List(Of WallInfor)
                 For Each id As ObjectId In ids
-                    Dim en As Entity = TryCast(trans.GetObject(id, OpenMode.ForWrite), Entity)
+                    Dim en As Entity = TryCast(trans.GetObject(id, OpenMode.ForWrite, False, True), Entity)
                     If en Is Nothing OrElse en.Bounds Is Nothing Then
                         Continue For
                     Else
@@ -339,7 +339,7 @@ Module TongHopTuongs
                                 ' Marks the whole group so later walls in this list do not form it
                                 ' again.
                                 x.isCount = True
-                                gr.Add(x.BMS)
+                                gr.AddRange(x.BMS)
                             Next
                             EDs.Princ("matchgr=" & wallsX.Count & " " & bms.Count, "")
                             Dim name = bms(0).Name
@@ -465,7 +465,7 @@ Module TongHopTuongs
     ''' </summary>
     Function Sort(mtxts As List(Of Entity)) As List(Of Entity)
         Dim h0 = mtxts.Average(Function(x) x.Bounds.Value.MaxPoint.Y - x.Bounds.Value.MinPoint.Y)
-        Dim w0 = mtxts.Average(Function(x) x.Bounds.Value.MaxPoint.Y - x.Bounds.Value.MinPoint.Y)
+        Dim w0 = mtxts.Average(Function(x) x.Bounds.Value.MaxPoint.X - x.Bounds.Value.MinPoint.X)
         Return mtxts.OrderBy(Function(x) RoundPercent(x.Bounds.Value.MaxPoint.X, 0.5 * w0, 5)).ThenBy(Function(x) -RoundPercent(x.Bounds.Value.MinPoint.Y, 0.5 * h0, 5)).ToList()
     End Function
 
