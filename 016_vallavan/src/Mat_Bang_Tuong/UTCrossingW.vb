@@ -87,10 +87,17 @@ Module UTCrossingW
             ' keeps the piece of 7, and the original is erased.
             Dim r As Curve = pieces.OrderBy(Function(x) x.Length).LastOrDefault
             results.Add(r.ToDatabase(tr, btr))
+            For Each p As Curve In pieces.Where(Function(x) x IsNot r)
+                p.Dispose()
+            Next
             cv.Erase(True)
 
         Next
 
+
+        For Each bl As Curve In BREAK_LINES
+            bl?.Dispose()
+        Next
 
         ' Drops IDs erased during trimming.
         Return results.Where(Function(x) Not x.IsErased).ToList
