@@ -139,16 +139,15 @@ Module WSyncs
                 If RD IsNot Nothing Then
                     Dim BC As WallInfor = WallInfor.ReadFrom(RD)
                     Dim CHANGE_LINE As Boolean = Not (beam.H.Eq(BC.H, 0.1) AndAlso (beam.B.Eq(BC.B, 0.1)))
-                    ' OK is set again for each dimension, so the value returned follows the last
-                    ' dimension in IDS.
-                    OK = Not (beam.B.Eq(BC.B, 0.1) AndAlso beam.Dx.Eq(BC.Dx, 0.1))
+                    ' OK stays true once any dimension in IDS reports a change.
+                    OK = OK OrElse Not (beam.B.Eq(BC.B, 0.1) AndAlso beam.Dx.Eq(BC.Dx, 0.1))
                     ' A value of 1 or less in beam means "unchanged" and keeps the stored value.
                     If beam.B > 1 Then BC.B = beam.B
                     If beam.H > 1 Then BC.H = beam.H
                     ' Dx is always copied, even when it is 0.
                     If beam.Dx <> BC.Dx Then BC.Dx = beam.Dx 'important
                     ' For example, B=200, Dx=50, Dimtsz=2.5 and Dimscale=100 give 150 + 125 = 275.
-                    Dim moi As Double = beam.B - beam.Dx + 0.5 * RD.Dimtsz * RD.Dimscale ' distance from dim to wall
+                    Dim moi As Double = BC.B - BC.Dx + 0.5 * RD.Dimtsz * RD.Dimscale ' distance from dim to wall
                     RD.DimLinePoint = RD.XLine1Point.MidPointTo(RD.XLine2Point, 0.5).Polar(RD.XLine1Point.GetAngleTo(RD.XLine2Point) + PI / 2, moi)
 
                     ' An empty prefix box keeps the existing name.
