@@ -114,7 +114,8 @@ Namespace Mat_Bang_Tuong
                             MyCommands._ShopTuongWPF.HuyDangSua()
                         End If
                     End If
-                Catch
+                Catch ex As System.Exception
+                    WriteLine("TUONG Doc_ImpliedSelectionChanged: " & ex.ToString, "")
                 End Try
 
                 ' ---------------------------------------------------------
@@ -148,7 +149,8 @@ Namespace Mat_Bang_Tuong
                             MyCommands._CauKienWPF.HuyDangSuaCK()
                         End If
                     End If
-                Catch
+                Catch ex As System.Exception
+                    WriteLine("TUONG Doc_ImpliedSelectionChanged: " & ex.ToString, "")
                 End Try
 
                 ' ---------------------------------------------------------
@@ -179,9 +181,9 @@ Namespace Mat_Bang_Tuong
                                         If infow.H > 1 Then
                                             Dim item = New Mat_Bang_Dam.ItemSegment With {.B = infow.B, .Name = infow.Name, .H = infow.H, .Prefix = infow.Prefix}
                                             If curve.IsNN Then
-                                                infow.P01 = curve.StartPoint
-                                                infow.P02 = curve.EndPoint
-                                                infow.RealLength = CDbl(Curves.Length(curve))
+                                                item.P01 = curve.StartPoint
+                                                item.P02 = curve.EndPoint
+                                                item.L = CDbl(Curves.Length(curve))
                                             End If
                                             itemlist.Add(item)
                                             MyCommands._TaoCKWPF.ItemSelectedSet.Add(objId)
