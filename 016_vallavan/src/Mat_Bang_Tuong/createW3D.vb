@@ -227,11 +227,17 @@ Module createW3D
                             kvp.Key.BooleanOperation(BooleanOperationType.BoolSubtract, TryCast(col1.Solid3d.Clone, Solid3d))
                             ' A wall left below volume 1 by a column is erased, and later loops
                             ' skip erased walls.
-                            If kvp.Key.MassProperties.Volume < 1 Then kvp.Key.Erase(True)
+                            If kvp.Key.MassProperties.Volume < 1 Then
+                                kvp.Key.Erase(True)
+                                Exit For
+                            End If
                         Next
                     Next
                 End If
-                intersections_top.Add(TrimByXY(s3ds, outside))
+                For Each k In s3ds.Keys.Where(Function(x) x.IsErased).ToList()
+                    s3ds.Remove(k)
+                Next
+                intersections_top.AddRange(TrimByXY(s3ds, outside))
                 outside = Nothing
 
                 If drawsolid Then
@@ -280,7 +286,7 @@ Module createW3D
                             seg.T = Math.Max(10, seg.T)
                             Dim s = New Solid3d
                             s.CreateSweptSolid(reg1, New Line(Point3d.Origin, Point3d.Origin + seg.T * Vector3d.ZAxis), New SweepOptions)
-                            s.TransformBy(Matrix3d.Displacement(s.MassProperties.Centroid.GetVectorTo(reg1.Centroid.Move(0, 0, seg.E + 0.5 * seg.H))))
+                            s.TransformBy(Matrix3d.Displacement(s.MassProperties.Centroid.GetVectorTo(reg1.Centroid.Move(0, 0, seg.E + 0.5 * seg.T))))
                             seg.Solid3d = s
                             seg.Solid3d.AddXdata("MIVELIA.PRC.3DSOLID", seg.ItemSegmentType.ToString)
                             seg.Solid3d.SetLayer(ItemSegment.Layers(seg.ItemSegmentType))
