@@ -278,6 +278,7 @@ Public Class ModelRebarCmd
                                                 btr.AppendEntity(cyclinder2)
                                                 tr.AddNewlyCreatedDBObject(cyclinder2, True)
                                             Next
+                                            cylinder.Dispose()
 
                                         End If
                                     End If
@@ -494,6 +495,8 @@ Public Class ModelRebarCmd
         Dim cylinder As New Solid3d
         Dim profile As New Circle(polyline.StartPoint, normal, radius)
         cylinder.CreateSweptSolid(profile, polyline, sweepBuider.ToSweepOptions)
+        profile.Dispose()
+        polyline.Dispose()
         cylinder.ColorIndex = 4
         Xdatas.AddXdata(cylinder, "MIVELIA.MBD.MongDonInfor.3DSOLID", {"MIVELIA.MBD.MongDonInfor.3DSOLID"})
         Return cylinder
@@ -525,6 +528,8 @@ Public Class ModelRebarCmd
         Dim normal = cpolyline.EndPoint - cpolyline.StartPoint
         Dim profile As New Circle(cpolyline.EndPoint, normal.GetNormal, radius)
         cylinder.CreateSweptSolid(profile, cpolyline, sweepBuider.ToSweepOptions)
+        profile.Dispose()
+        cpolyline.Dispose()
         cylinder.ColorIndex = 4
         Xdatas.AddXdata(cylinder, "MIVELIA.MBD.MongDonInfor.3DSOLID", {"MIVELIA.MBD.MongDonInfor.3DSOLID"})
         Return cylinder
