@@ -18,6 +18,7 @@ Namespace ModelRebarFoundation
                     Dim rb As ResultBuffer = ent.GetXDataForApplication(sAppName)
                     If rb IsNot Nothing Then
                         xdObjects.Add(id)
+                        rb.Dispose()
                     End If
                 End If
             Next
@@ -38,6 +39,7 @@ Namespace ModelRebarFoundation
                     For Each tv As TypedValue In rb
                         output.Add(tv)
                     Next
+                    rb.Dispose()
                 End If
             End If
             Return output
