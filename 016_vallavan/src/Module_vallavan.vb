@@ -44,6 +44,7 @@ Module Module_vallavan
             ' --- Method 2 fallback ---
             mdl_vallavan_chung.OpenShell(url)
         End Try
+        psi.Dispose()
     End Sub
 #End Region
 
