@@ -375,11 +375,10 @@ Partial Public Class Mong_bang_new
             Dim mongBang = SYS_LIST_MB.FirstOrDefault(Function(x) x.TenCK = txtTenCauKien.Text)
             If mongBang IsNot Nothing AndAlso selectedIndex < mongBang.DanhSachTruc.Count Then
                 Dim d = mongBang.DanhSachTruc(selectedIndex)
-                ' Val reads the leading number and ignores the rest. For example, "300mm" gives
-                ' 300, and text with no leading number gives 0.
-                d.RongCCotX = Val(txt_RongXcc.Text)
-                d.RongCCotY = Val(txt_RongYcc.Text)
-                d.CaoCCot = Val(txt_CaoHcc.Text)
+                ' Read with the current culture, as Sua_CC above reads them.
+                d.RongCCotX = CDbl(txt_RongXcc.Text)
+                d.RongCCotY = CDbl(txt_RongYcc.Text)
+                d.CaoCCot = CDbl(txt_CaoHcc.Text)
                 ' Writes d back so the change holds even when the list element is a value type.
                 mongBang.DanhSachTruc(selectedIndex) = d
             End If

@@ -521,9 +521,9 @@ Partial Public Class Mong_bang_new
                     Dim row As DanhSachInfo = mb.DanhSachTruc(index)
 
                     ' 4. Thay đổi giá trị thuộc tính mới với giá trị trên TextBox
-                    row.RongCCotX = Val(txt_RongXcc.Text)
-                    row.RongCCotY = Val(txt_RongYcc.Text)
-                    row.CaoCCot = Val(txt_CaoHcc.Text)
+                    row.RongCCotX = CDbl(txt_RongXcc.Text)
+                    row.RongCCotY = CDbl(txt_RongYcc.Text)
+                    row.CaoCCot = CDbl(txt_CaoHcc.Text)
 
                     ' 5. Gán ngược lại vào List 
                     ' Với class: không cần vì đã thay đổi giá trị thuộc tính
