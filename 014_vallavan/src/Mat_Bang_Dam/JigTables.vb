@@ -139,8 +139,8 @@ Module JigTables
         Dim arrLines = $"{If(header <> "", header & vbLf, "")}{contents}".Split({vbLf}, StringSplitOptions.None)
         Dim arrLine = If(header <> "", header.Split({vbTab}, StringSplitOptions.None), arrLines(0).Split({vbTab}, StringSplitOptions.None))
         Dim rows As Integer = arrLines.Length
-        ' One column more than the header fields, to leave room for the row number column.
-        Dim cols As Integer = arrLine.Length + 1
+        ' With stt, one column more than the header fields, to leave room for the row number column.
+        Dim cols As Integer = arrLine.Length + If(stt, 1, 0)
         Dim ArrTexts(rows - 1, cols - 1) As DBText
         Dim ColCollen As New DoubleCollection()
         Dim ListHeader_ColPos As New DoubleCollection()
@@ -293,7 +293,7 @@ Module JigTables
         Dim arrLines = $"{If(header <> "", header & vbLf, "")}{contents}".Split({vbLf}, StringSplitOptions.None)
         Dim arrLine = If(header <> "", header.Split({vbTab}, StringSplitOptions.None), arrLines(0).Split({vbTab}, StringSplitOptions.None))
         Dim rows As Integer = arrLines.Length
-        Dim cols As Integer = arrLine.Length + 1
+        Dim cols As Integer = arrLine.Length + If(stt, 1, 0)
         Dim ArrTexts(rows - 1, cols - 1) As DBText
         Dim ColCollen As New DoubleCollection()
         Dim ListHeader_ColPos As New DoubleCollection()

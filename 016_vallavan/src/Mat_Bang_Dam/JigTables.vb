@@ -150,9 +150,9 @@ Module JigTables
         If Not String.IsNullOrEmpty(header) AndAlso xdatas.IsNN Then xdatas.Insert(0, Nothing)
         Dim contents_cols = If(header <> "", header.Split(vbTab), contents_splits(0).Split(vbTab))
         Dim contents_rows = contents_splits.Length
-        ' One column more than the header count, to hold the STT numbers. Values beyond this count
-        ' are skipped.
-        Dim contents_cols_auto_len = contents_cols.Length + 1
+        ' When stt is set, one column more than the header count holds the STT numbers. Values
+        ' beyond this count are skipped.
+        Dim contents_cols_auto_len = contents_cols.Length + If(stt, 1, 0)
 
         Dim dbtxt_array(contents_rows - 1, contents_cols_auto_len - 1) As DBText
         Dim clx As New DoubleCollection
@@ -333,7 +333,7 @@ Module JigTables
         Dim contents_splits = ((If(header <> "", header & vbLf, "") & contents).Split(vbLf))
         Dim contents_cols = If(header <> "", header.Split(vbTab), contents_splits(0).Split(vbTab))
         Dim contents_rows = contents_splits.Length
-        Dim contents_cols_auto_len = contents_cols.Length + 1
+        Dim contents_cols_auto_len = contents_cols.Length + If(stt, 1, 0)
 
         Dim dbtxt_array(contents_rows - 1, contents_cols_auto_len - 1) As DBText
         Dim clx As New DoubleCollection

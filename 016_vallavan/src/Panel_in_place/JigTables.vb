@@ -70,8 +70,8 @@ Module JigTables
 
         Dim entiArray = If(header <> "", header.Split(vbTab), lns(0).Split(vbTab))
         Dim lnCount = lns.Length
-        ' One extra column holds the STT numbering. Cells past this count are dropped.
-        Dim entiCount = entiArray.Length + 1
+        ' When stt is set, one extra column holds the STT numbering. Cells past this count are dropped.
+        Dim entiCount = entiArray.Length + If(stt, 1, 0)
         Dim ents(lnCount - 1, entiCount - 1) As DBText
         Dim ewidth As New DoubleCollection()
         Dim wtr As New DoubleCollection()
@@ -228,9 +228,10 @@ Module JigTables
                 If cvs.Count <= i Then Continue For
                 Dim c = cvs(i)
                 If Not (IsNN(c) AndAlso c.Bounds.Value.Height() > 1 AndAlso c.Area > MinArea) Then Continue For
-                ' Curve i belongs to content line i, which is table row i + 1 after the header
-                ' row. It is centred in column 2.
-                c.TransformBy(Matrix3d.Displacement(c.MiddleCenter.GetVectorTo(New Point3d(pt.X + wtr(2) + 0.5 * ewidth(2), pt.Y - vCollect(i + 1) - 0.5 * hCollect(i + 1), 0))))
+                ' Curve i belongs to content line i, which is table row i + 1 when there is a
+                ' header row, and row i otherwise. It is centred in column 2.
+                Dim r = If(header <> "", i + 1, i)
+                c.TransformBy(Matrix3d.Displacement(c.MiddleCenter.GetVectorTo(New Point3d(pt.X + wtr(2) + 0.5 * ewidth(2), pt.Y - vCollect(r) - 0.5 * hCollect(r), 0))))
                 Dim sc = (5 * hi) / mx
                 c.TransformBy(Matrix3d.Scaling(5 * hi / mx, c.MiddleCenter))
                 rtn.Add(c)
