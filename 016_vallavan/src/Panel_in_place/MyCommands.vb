@@ -137,8 +137,8 @@ Namespace Panel_in_place
                 cmt = ""
                 If lst_CutOuts.Count > 0 Then
                     ' The table height comes from the palette text box, with 0 when the text is
-                    ' not a number.
-                    JigTables.tbChieuCao = ToDouble(_LatSanWPF.tbChieuCaoText.Text, 0)
+                    ' not a number, and the palette's default 100 when the palette was never opened.
+                    JigTables.tbChieuCao = If(_LatSanWPF IsNot Nothing, ToDouble(_LatSanWPF.tbChieuCaoText.Text, 0), 100)
                     ' The application name has to be registered in the drawing before xdata under
                     ' it can be attached.
                     Xdatas.AddRegApp("vallaVan.MBT.Connect")
@@ -163,7 +163,7 @@ Namespace Panel_in_place
                         ' The clipboard gets the same tab-separated text, so it pastes into a
                         ' spreadsheet as columns.
                         System.Windows.Clipboard.SetText(cm)
-                    Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                    Catch ex As System.Runtime.InteropServices.ExternalException
 
                     End Try
                 End If
@@ -383,8 +383,8 @@ boundary_done:
             Dim H As Double = Regs.Get("vallaVan\\PIP", "Height", 0.6, Nothing)
             Dim W As Double = Regs.Get("vallaVan\\PIP", "Width", 0.6, Nothing)
             ' A coloured copy of the outline is drawn as a guide while the first panel and
-            ' direction are picked. It is deleted after the layout is committed, or when a large
-            ' count is declined.
+            ' direction are picked. It is deleted after the layout is committed, or when a prompt
+            ' is cancelled or a large count is declined.
             Dim outline2 As Curve = TryCast(outline.Clone, Curve)
             Tbls.SetLayer(outline2, "MIVELIA.PIP.BOUNDARY")
             outline2.ColorIndex = 30
@@ -395,7 +395,10 @@ boundary_done:
 
             ' request a message before asking pick
             If _LatSanWPF.IsNN AndAlso Not _LatSanWPF.cbAskDirection Is Nothing AndAlso _LatSanWPF.cbAskDirection.Text.IsTrue Then
-                If MsgBox("Pick chọn viên đầu tiên và hướng", MsgBoxStyle.YesNoCancel, Defs.Caption) <> MsgBoxResult.Yes Then Exit Sub
+                If MsgBox("Pick chọn viên đầu tiên và hướng", MsgBoxStyle.YesNoCancel, Defs.Caption) <> MsgBoxResult.Yes Then
+                    Utils.Delete(tmpEnt)
+                    Exit Sub
+                End If
             End If
             Dim pPtOpts2 As New PromptPointOptions(vbLf & "Specify base point: ")
             Vars.AddKword(pPtOpts2.Keywords, PIPkwords, False)
@@ -406,12 +409,14 @@ boundary_done:
             pPtRes2 = ed.GetPoint(pPtOpts2)
             While pPtRes2.Status = PromptStatus.Keyword
                 If Not KwordVoid(pPtRes2.StringResult) Then
+                    Utils.Delete(tmpEnt)
                     Exit Sub
                 Else
                     pPtRes2 = ed.GetPoint(pPtOpts2)
                 End If
             End While
             If pPtRes2.Status <> PromptStatus.OK Then
+                Utils.Delete(tmpEnt)
                 Exit Sub
             End If
             startPT = pPtRes2.Value.ToWCS
@@ -421,6 +426,7 @@ boundary_done:
             pPtOpts2.BasePoint = startPT.ToWCS
             pPtRes2 = ed.GetPoint(pPtOpts2)
             If pPtRes2.Status <> PromptStatus.OK Then
+                Utils.Delete(tmpEnt)
                 Exit Sub
             End If
             endPT = pPtRes2.Value.ToWCS

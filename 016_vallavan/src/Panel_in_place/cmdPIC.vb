@@ -61,7 +61,7 @@ Module cmdPIC
                                     x.Curve.Area < 0.999 * (w * h) Then
                                 Dim t = New DBText()
                                 ' The height is clamped to at least 1.
-                                t.Height = Math.Max(1, MyCommands._LatSanWPF.tbChieuCaoText.Text.ToDouble(100))
+                                t.Height = Math.Max(1, If(MyCommands._LatSanWPF IsNot Nothing, MyCommands._LatSanWPF.tbChieuCaoText.Text.ToDouble(100), 100))
                                 t.TextString = V
                                 t.Position = x.Curve.MiddleCenter
                                 t.HorizontalMode = TextHorizontalMode.TextCenter
