@@ -104,9 +104,9 @@ Module PIPExts
 
         For Each hole In _holes
             Dim tempoffregion = If(_VerticalOff > 0.00001,
-                                         hole.GetFirstOffset(0.5 * _VerticalOff).ToRegionSimple(),
+                                         If(hole.GetFirstOffset(0.5 * _VerticalOff), hole).ToRegionSimple(),
                                          hole.ToRegionSimple())
-            lastFullRegion.BooleanOperation(BooleanOperationType.BoolSubtract, tempoffregion)
+            If tempoffregion IsNot Nothing Then lastFullRegion.BooleanOperation(BooleanOperationType.BoolSubtract, tempoffregion)
         Next
         Dim curs As New DBObjectCollection
         Dim i As Integer = 0
@@ -118,7 +118,9 @@ Module PIPExts
             Dim tmpregion As Region = pl.ToRegionSimple
             ' The outline is cloned so lastFullRegion stays intact for the next panel's
             ' intersection.
-            tmpregion.BooleanOperation(BooleanOperationType.BoolIntersect, TryCast(lastFullRegion.Clone, Region))
+            Using cloneRegion As Region = TryCast(lastFullRegion.Clone, Region)
+                tmpregion.BooleanOperation(BooleanOperationType.BoolIntersect, cloneRegion)
+            End Using
             ' Between 0.1% and 99.9% of the nominal area the panel is a cut piece; above that it
             ' is full, and below it is dropped. Example: width 0.6 + offset 0.01 gives 0.61 x 0.61
             ' = 0.3721, so full needs more than about 0.3717.
