@@ -62,7 +62,7 @@ Public Class PanelInPlace
         Dim pltt As Polyline = Nothing
         ' The factor allows for rounding, so a piece that exactly fills the free area is still
         ' tried. With w = h = 0.6 the limit is 0.36000000004 rather than 0.36.
-        If TotalArea + pl.Area < w * h * 1.0000000001 Then
+        If Margin IsNot Nothing AndAlso MarginOffset IsNot Nothing AndAlso TotalArea + pl.Area < w * h * 1.0000000001 Then
             Dim plines As List(Of Polyline) = RotateInMargin(Margin, pl)
             For Each candidate As Polyline In plines
                 If ((candidate.MiddleCenter.Inside(MarginOffset.Bounds.Value)) AndAlso (Not Curves.IntersectP(candidate, MarginOffset, Intersect.OnBothOperands))) Then
