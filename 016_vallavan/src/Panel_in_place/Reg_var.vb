@@ -60,7 +60,7 @@ Namespace Panel_in_place
             AddKword(o.Keywords, kwords)
             ' The stored answer may not be in kwords, so it is added to keep the default a valid
             ' keyword.
-            If Not kwords.Contains(Regs.[Get](path, kname, value)) Then o.Keywords.Add(Regs.[Get](path, kname, value))
+            If Array.IndexOf(kwords.Split(" "c), Regs.[Get](path, kname, value)) < 0 Then o.Keywords.Add(Regs.[Get](path, kname, value))
             o.Keywords.Default = Regs.[Get](path, kname, value)
             Dim r As PromptResult = ed.GetKeywords(o)
             ' Only an OK answer is saved; a cancel leaves the stored value as it was.
