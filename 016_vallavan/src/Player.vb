@@ -5,7 +5,7 @@ Imports Autodesk.AutoCAD.GraphicsInterface
 Public Class Player
 
     Public Property PositionX As Double = 0
-    ' PositionY is used as the bottom of the player's bounds
+    ' PositionY is the figure's origin: its shoes reach 10 below it and its sign 13 above
     Public Property PositionY As Double = 0
     Public Property VelocityY As Double = 0
 
@@ -215,8 +215,8 @@ Public Class Player
             ' Derive the player's bounds from a fixed box
             ' around the current position
             Dim ext As New Extents3d(
-                New Point3d(PositionX - 5, PositionY, 0),
-                New Point3d(PositionX + 5, PositionY + 15, 0)
+                New Point3d(PositionX - 7, PositionY - 10, 0),
+                New Point3d(PositionX + 7, PositionY + 13, 0)
               )
             Return ext
         End Get
