@@ -50,6 +50,7 @@ Public Class Regs
         If reg.Readobject(kname) Is Nothing OrElse Not Integer.TryParse(reg.Readobject(kname).ToString, ret) Then
             reg.Write(kname, If(value, 1, 0))
         End If
+        If reg.Readobject(kname) Is Nothing Then Return value
         Return Convert.ToInt16(reg.Readobject(kname)) = 1
     End Function
     Public Shared Function SetDateTime(path As String, kname As String) As DateTime
@@ -126,14 +127,15 @@ Public Class Regs
         Function Readobject(KeyName As String) As Object
             ' When BaseRegistryKey is Nothing or the subkey is missing, this returns Nothing,
             ' which callers treat as an absent value.
-            Dim sk1 As Microsoft.Win32.RegistryKey = Me.BaseRegistryKey?.OpenSubKey(Me.SubKey)
-            If sk1 Is Nothing Then Return Nothing
-            Try
-                Return sk1.GetValue(KeyName.ToUpper)
-            Catch e As Exception
-                ShowErrorMessage(e, "Reading registry " & KeyName.ToUpper())
-                Return Nothing
-            End Try
+            Using sk1 As Microsoft.Win32.RegistryKey = Me.BaseRegistryKey?.OpenSubKey(Me.SubKey)
+                If sk1 Is Nothing Then Return Nothing
+                Try
+                    Return sk1.GetValue(KeyName.ToUpper)
+                Catch e As Exception
+                    ShowErrorMessage(e, "Reading registry " & KeyName.ToUpper())
+                    Return Nothing
+                End Try
+            End Using
         End Function
         ''' <summary>
         ''' write a new subkey value
@@ -145,8 +147,9 @@ Public Class Regs
                 Dim rk As Microsoft.Win32.RegistryKey = Me.BaseRegistryKey
                 If rk Is Nothing Then Return False
                 ' CreateSubKey makes any missing part of the path before the value is set.
-                Dim sk1 As Microsoft.Win32.RegistryKey = rk.CreateSubKey(Me.SubKey)
-                sk1.SetValue(KeyName.ToUpper, Value)
+                Using sk1 As Microsoft.Win32.RegistryKey = rk.CreateSubKey(Me.SubKey)
+                    sk1.SetValue(KeyName.ToUpper, Value)
+                End Using
                 Return True
             Catch e As Exception
                 ShowErrorMessage(e, "Writing registry " & KeyName.ToUpper())
