@@ -87,6 +87,7 @@ Module ShopThepExts
                             If a1.Visible Then
                                 Dim txt As New DBText
                                 CopyTxtProsTo(a1, txt, db, br)
+                                If Not isUnity Then txt.TransformBy(mtx)
                                 dbos.Add(txt)
                             End If
                         End If
@@ -139,6 +140,7 @@ Module ShopThepExts
         Return dbos
     End Function
     Public Sub CopyTxtProsTo(Of T As DBText)(attRef As T, txt As DBText, db As Database, Optional br As BlockReference = Nothing)
+        txt.SetDatabaseDefaults()
         txt.SetPropertiesFrom(attRef)
         ' Text on layer "0" takes the block reference's layer, the same way layer-0 block contents
         ' display.
@@ -149,7 +151,6 @@ Module ShopThepExts
         txt.HorizontalMode = attRef.HorizontalMode
         txt.Position = attRef.Position
         txt.Rotation = attRef.Rotation
-        txt.SetDatabaseDefaults()
         txt.AdjustAlignment(If(db, HostApplicationServices.WorkingDatabase))
         ' Moves the text so its middle centre lands on the source's, whatever the alignment.
         txt.TransformBy(Matrix3d.Displacement(txt.MiddleCenter.GetVectorTo(attRef.MiddleCenter)))
