@@ -232,6 +232,8 @@ Namespace Shop_Thep_BatKy
 
                     ' --- Sub-4: Trien khai (unfold) steels to sheet layout ---
                     DrawTrienKhai(segments, tr, btr)
+                    ' A bar left outside the database means the placement drag was cancelled.
+                    If segments.Any(Function(s) s.Curve IsNot Nothing AndAlso s.Curve.ObjectId.IsNull) Then Exit Sub
 
                     ' --- Draw annotations ---
                     CreateAnnotations(segments, tr, btr)
