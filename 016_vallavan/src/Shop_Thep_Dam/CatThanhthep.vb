@@ -357,6 +357,8 @@ TiepTuc:
             dbtext.Position = New Point3d(vitri0, dbtext.Position.Y, 0)
             Tbls.SetLayer(dbtext, mdl_setup_sxcad.LA_DEF())
             dbtext.ToDatabase(Nothing, Nothing, -1)
+        Else
+            dbtext.Dispose()
         End If
         ' Trả về vị trí tọa độ X để tính cắt
         cacvitri.Add(vitri0)
