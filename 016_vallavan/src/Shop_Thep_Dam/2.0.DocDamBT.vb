@@ -8,9 +8,9 @@ Module DocThongTinDamExts
   Public Function GetDamBT(xacdinhgoi As Boolean) As DamBT
     ' A non-positive or sub-1 value falls back to 11.7, which the next line turns into 11700.
     If CutSteelJig.MaxSteel < 1 Then CutSteelJig.MaxSteel = 11.7
-    ' Values under 12 are taken as metres and scaled to millimetres, so 11.7 becomes 11700. Larger
+    ' Values up to 12 are taken as metres and scaled to millimetres, so 11.7 becomes 11700. Larger
     ' values are left as they are.
-    If CutSteelJig.MaxSteel < 12 Then CutSteelJig.MaxSteel *= 1000
+    If CutSteelJig.MaxSteel <= 12 Then CutSteelJig.MaxSteel *= 1000
 
     Dim doc = Acap.DocumentManager.MdiActiveDocument
     Dim db = doc.Database

@@ -113,9 +113,9 @@ Partial Module AnalyzerLayers
                 st.SteelItem = If(Not IsNN(st.PointProfiles) OrElse Not st.PointProfiles.Any, New SteelItem(), st.PointProfiles.OrderBy(Function(x) x.Diameters.Count).FirstOrDefault.Diameters.FirstOrDefault)
                 st.SteelItem.Update(st.SteelInfor, st.Suffix)
 
-                ' MaxSteel below 12 is read as metres and scaled, e.g. 11.7 becomes 11700; larger
+                ' MaxSteel up to 12 is read as metres and scaled, e.g. 11.7 becomes 11700; larger
                 ' values are taken as length units directly.
-                If NoiSole AndAlso Curves.Length(st.Curve) > If(CutSteelJig.MaxSteel < 12, 1000.0# * CutSteelJig.MaxSteel, CutSteelJig.MaxSteel) AndAlso st.SteelItem.SL > 1 Then
+                If NoiSole AndAlso Curves.Length(st.Curve) > If(CutSteelJig.MaxSteel <= 12, 1000.0# * CutSteelJig.MaxSteel, CutSteelJig.MaxSteel) AndAlso st.SteelItem.SL > 1 Then
                     ' AndAlso binds tighter than OrElse, so halving happens when (the 50% option
                     ' is ticked and SL >= 2) or when SL = 2.
                     If MyCommands._ShopThepSettingsWPF.cCatThep50.IsChecked.GetValueOrDefault(False) = True AndAlso st.SteelItem.SL >= 2 OrElse st.SteelItem.SL = 2 Then

@@ -20,9 +20,9 @@ Module CatThepSanMdl
         Khoi_Tao_Dim_Style_Htext(cao_chu)
         Dim dimStyleName = SYS_DIMSTYLE_SXC & cao_chu
         ' MaxSteel is normalised to millimetres. A value under 1 is replaced by 11.7, and any
-        ' value under 12 is read as metres, so 11.7 becomes 11700.
+        ' value up to 12 is read as metres, so 11.7 becomes 11700.
         If CutSteelJig.MaxSteel < 1.0 Then CutSteelJig.MaxSteel = 11.7
-        If CutSteelJig.MaxSteel < 12 Then CutSteelJig.MaxSteel *= 1000
+        If CutSteelJig.MaxSteel <= 12 Then CutSteelJig.MaxSteel *= 1000
         Dim doc As Document = Core.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = doc.Database
         Dim ed As Editor = doc.Editor
@@ -34,7 +34,7 @@ Module CatThepSanMdl
         Dim SteelRegions = GetSteelRegions(idsBlockThep)
         ' A region is dropped here only when it is both thinner than 8 and shorter than MaxSteel.
         ' The loop below applies a stricter either-or test, but only to block-based regions.
-        SteelRegions.RemoveAll(Function(x) CDbl(x.SteelInfor.DK) < 8 AndAlso CDbl(x.SteelInfor.DAI) < CutSteelJig.MaxSteel)
+        SteelRegions.RemoveAll(Function(x) Mat_Bang_Dam.Maths.CDouble(x.SteelInfor.DK, 0) < 8 AndAlso Mat_Bang_Dam.Maths.CDouble(x.SteelInfor.DAI, 0) < CutSteelJig.MaxSteel)
         If SteelRegions.Count = 0 Then Exit Sub
         Dim IsUp As Boolean = True
         Dim AskIsUp As Boolean = False
@@ -238,13 +238,14 @@ Module CatThepSanMdl
 
                         ' Originals are erased only when the diameter is at least 8 and DAI is
                         ' strictly greater than MaxSteel, so a bar exactly MaxSteel long is kept.
-                        ' Selected entities that are not curves are erased whatever their data.
+                        ' Selected entities that are not curves are erased only when they are
+                        ' block-based regions that were cut above.
                         If Mat_Bang_Dam.Maths.CDouble(steelInfor01.DK, 0) >= 8 AndAlso Mat_Bang_Dam.Maths.CDouble(steelInfor01.DAI, 0) > CutSteelJig.MaxSteel Then
                             XoaGhiChu(id01, tr, btr1, ownerkeys)
                             cv.Erase(True)
                         End If
                     Else
-                        ent.Erase(True)
+                        If SteelRegions.Any(Function(r) r.ObjectId = id01) Then ent.Erase(True)
                     End If
                 Next
 
@@ -637,7 +638,7 @@ Module CatThepSanMdl
 
     Public Sub DimThanhThep(segCurve As Curve, dam As DamBT, tr As Transaction, btr As BlockTableRecord)
 
-        Dim norlazoVeThep As Double = Mat_Bang_Dam.Maths.CDouble(MyCommands._ShopThepSanWPF.NorlazoVeThep.Text, 25)
+        Dim norlazoVeThep As Double = If(IsNN(MyCommands._ShopThepSanWPF), Mat_Bang_Dam.Maths.CDouble(MyCommands._ShopThepSanWPF.NorlazoVeThep.Text, 25), 25)
         Dim db = Curs.Database
         Dim cao_chu = cao_chu_ghi_chu_thep()
         Khoi_Tao_Dim_Style_Htext(cao_chu)

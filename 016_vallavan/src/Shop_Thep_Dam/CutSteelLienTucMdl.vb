@@ -105,10 +105,10 @@ Module CutSteelLienTucMdl
         Dim htext As Double = cao_chu_ghi_chu_thep()
         Khoi_Tao_Dim_Style_Htext(CInt(htext))
         Dim style As String = mdl_setup_sxcad.SYS_DIMSTYLE_SXC & htext
-        ' The order matters. Zero or unset first becomes 11.7, and then any value below 12 is read
+        ' The order matters. Zero or unset first becomes 11.7, and then any value up to 12 is read
         ' as metres. For example, 11.7 becomes 11700.
         If CutSteelJig.MaxSteel < 1 Then CutSteelJig.MaxSteel = 11.7
-        If CutSteelJig.MaxSteel < 12 Then CutSteelJig.MaxSteel = CutSteelJig.MaxSteel * 1000
+        If CutSteelJig.MaxSteel <= 12 Then CutSteelJig.MaxSteel = CutSteelJig.MaxSteel * 1000
         Dim db As Database = Curs.Database
         Dim ed As Editor = Curs.Editor
 

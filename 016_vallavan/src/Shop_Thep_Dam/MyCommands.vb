@@ -265,10 +265,10 @@ Public Class MyCommands
 
 
         If CutSteelJig.MaxSteel < 1 Then CutSteelJig.MaxSteel = 11.7
-        ' Values below 12 are taken as metres and turned into millimetres, so 11.7 becomes 11700.
-        ' Values of 12 or more are kept as they are. A value below 1 first falls back to 11.7, so
+        ' Values up to 12 are taken as metres and turned into millimetres, so 11.7 becomes 11700.
+        ' Values above 12 are kept as they are. A value below 1 first falls back to 11.7, so
         ' it also ends as 11700.
-        If CutSteelJig.MaxSteel < 12 Then CutSteelJig.MaxSteel = CutSteelJig.MaxSteel * 1000
+        If CutSteelJig.MaxSteel <= 12 Then CutSteelJig.MaxSteel = CutSteelJig.MaxSteel * 1000
 
         Dim doc = Acad.DocumentManager.MdiActiveDocument
         Dim acDb = doc.Database

@@ -161,11 +161,11 @@ Public Module AnalyzerLayersGiang
                 s4.SteelItem = If(s4.PointProfiles.IsNN AndAlso s4.PointProfiles.Any,
                 s4.PointProfiles.OrderBy(Function(x) x.Diameters.Count).FirstOrDefault.Diameters.FirstOrDefault, New SteelItem)
                 s4.SteelItem.Update(s4.SteelInfor, s4.Suffix)
-                ' MaxSteel values below 12 are taken as metres and scaled by 1000; larger values
+                ' MaxSteel values up to 12 are taken as metres and scaled by 1000; larger values
                 ' are used as given. For example, 11.7 and 11700 both give a limit of 11700. A bar
                 ' is split only when lap splicing (NoiSole) is on, it is longer than the limit and
                 ' it has more than one piece.
-                If AnalyzerLayers.NoiSole AndAlso s4.Curve.Length > If(CutSteelJig.MaxSteel < 12, 1000 * CutSteelJig.MaxSteel, CutSteelJig.MaxSteel) AndAlso s4.SteelItem.SL > 1 Then
+                If AnalyzerLayers.NoiSole AndAlso s4.Curve.Length > If(CutSteelJig.MaxSteel <= 12, 1000 * CutSteelJig.MaxSteel, CutSteelJig.MaxSteel) AndAlso s4.SteelItem.SL > 1 Then
                     ' And binds tighter than OrElse. A two-way split happens when the 50% cut
                     ' option is checked and SL is at least 2, or when SL is exactly 2. Otherwise
                     ' an SL above 2 is split three ways.

@@ -35,10 +35,10 @@ Public Module CutSteelAutoGiang
         Khoi_Tao_Dim_Style_Htext(cao_chu)
         Dim sDimStyle As String = SYS_DIMSTYLE_SXC & cao_chu
 
-        ' MaxSteel below 1 falls back to 11.7. Values below 12 are taken as metres and scaled, so
+        ' MaxSteel below 1 falls back to 11.7. Values up to 12 are taken as metres and scaled, so
         ' 11.7 becomes 11700 drawing units.
         If CutSteelJig.MaxSteel < 1 Then CutSteelJig.MaxSteel = 11.7
-        If CutSteelJig.MaxSteel < 12 Then CutSteelJig.MaxSteel = CutSteelJig.MaxSteel * 1000
+        If CutSteelJig.MaxSteel <= 12 Then CutSteelJig.MaxSteel = CutSteelJig.MaxSteel * 1000
 
         Dim doc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim db = doc.Database
