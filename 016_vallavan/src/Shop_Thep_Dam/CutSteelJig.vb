@@ -177,6 +177,7 @@ Namespace Shop_Thep_Dam
             ' Example: 1234 / 50 = 24.68, which rounds to 25, giving 1250.
             Dis = CInt(Dis / 50) * 50
             If Dis > 11700 Then Dis = 11700
+            If Dis > p.Length Then Dis = p.Length
             ' The cursor is snapped to the rounded point on the bar. The next sample is compared
             ' against this snapped point.
             _currentPoint = p.GetPointAtDist(Dis)
@@ -233,6 +234,7 @@ Namespace Shop_Thep_Dam
                 txt2.Height = 250
                 txt2.ColorIndex = 3
                 txt2.WidthFactor = 1
+                txt2.Rotation = vt.AngleOnPlane(New Plane())
                 _markers.Add(txt1)
                 _markers.Add(txt2)
 
