@@ -161,8 +161,8 @@ Public Class DamBT
         Dim lscot As New List(Of Goi)
 
         For Each n In lsNhip
-            If n.Goitrai.IsNN AndAlso n.Goitrai.IsCot Then lscot.Add(n.Goitrai)
-            If n.Goiphai.IsNN AndAlso n.Goiphai.IsCot Then lscot.Add(n.Goiphai)
+            If n.Goitrai.IsNN AndAlso n.Goitrai.IsCot AndAlso Not lscot.Contains(n.Goitrai) Then lscot.Add(n.Goitrai)
+            If n.Goiphai.IsNN AndAlso n.Goiphai.IsCot AndAlso Not lscot.Contains(n.Goiphai) Then lscot.Add(n.Goiphai)
         Next
 
         ' Goi covers every vertical curve, while Gois keeps only the column supports.

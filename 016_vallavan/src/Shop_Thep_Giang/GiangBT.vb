@@ -207,11 +207,11 @@ Public Class GiangBT
         cacnhip = cacnhip.OrderBy(Function(l) l.StartPoint.X).ToList
         Dim listgoi As New List(Of Goi)
         For Each sss In cacnhip
-            ' A column shared by two adjacent spans is added once for each span.
-            If sss.Goitrai.IsNN AndAlso sss.Goitrai.IsCot Then
+            ' A column shared by two adjacent spans is added once.
+            If sss.Goitrai.IsNN AndAlso sss.Goitrai.IsCot AndAlso Not listgoi.Contains(sss.Goitrai) Then
                 listgoi.Add(sss.Goitrai)
             End If
-            If sss.Goiphai.IsNN AndAlso sss.Goiphai.IsCot Then
+            If sss.Goiphai.IsNN AndAlso sss.Goiphai.IsCot AndAlso Not listgoi.Contains(sss.Goiphai) Then
                 listgoi.Add(sss.Goiphai)
             End If
         Next
