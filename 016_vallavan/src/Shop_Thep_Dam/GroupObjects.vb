@@ -97,6 +97,8 @@ Partial Public Module GroupObjects
                 linedir.EndPoint = currGroup.LastOrDefault.MiddleCenter
                 done.AddRange(currGroup)
                 groupObjects.Add(linedir, currGroup)
+            Else
+                linedir.Dispose()
             End If
         Next
 
