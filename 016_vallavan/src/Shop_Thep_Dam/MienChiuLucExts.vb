@@ -60,7 +60,7 @@ Module MienChiuLucExts
                 ' between them.
                 Dim goi As Goi = gois.FirstOrDefault(Function(x) Maths.Eq(x.Extents.MinPoint.X, mien(i).End) AndAlso Maths.Eq(x.Extents.MaxPoint.X, n.Start))
                 If IsNN(goi) Then
-                    mien(i).End = mien(i + 1).End
+                    mien(i).End = If(i + 1 = mien.Count - 1, Extents.MaxPoint.X, mien(i + 1).End)
                     remove.Add(n)
                     ' Skips the absorbed span so it is neither added nor merged again.
                     i += 1
@@ -199,7 +199,7 @@ Module MienChiuLucExts
             ' The narrowest gap (n0 to n0+1) stays open and gaps at odd offsets from it are
             ' bridged. With 8 supports and n0 = 3, the bridged pairs are (0,1), (2,3), (4,5) and
             ' (6,7), and 3–4 stays open.
-            If n0 > 1 Then
+            If n0 > 0 Then
                 For k As Integer = 0 To n0 - 1
                     If ((n0 - k) Mod 2) = 1 Then
                         lx.Add(New Line(ls(k).Bounds.Value.MaxPoint, ls(k + 1).Bounds.Value.MaxPoint))
