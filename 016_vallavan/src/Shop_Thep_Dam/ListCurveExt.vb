@@ -121,6 +121,8 @@ Public Module ListCurveExt
             Dim near = plines.Where(Function(it) it.IsConnectTo(pl, lech).HasValue).ToList()
             While near.Any
                 For Each item In near
+                    ' A piece that an earlier join left unconnected stays in the list.
+                    If Not item.IsConnectTo(pl, lech).HasValue Then Continue For
                     pl.JoinPolyline(item)
                     plines.Remove(item)
                 Next

@@ -78,10 +78,11 @@ Module PolylineExtensions
             ' start. pline2's vertices then continue on from pline1's last vertex.
             ReverseByPoint(pline1, connectPoint.Value, False)
             ReverseByPoint(pline2, connectPoint.Value)
+            pline1.SetBulgeAt(pline1.NumberOfVertices - 1, pline2.GetBulgeAt(0))
+            For i = 1 To pline2.NumberOfVertices - 1
+                pline1.AddVertexAt(pline1.NumberOfVertices, pline2.GetPoint2dAt(i), pline2.GetBulgeAt(i), 0, 0)
+            Next
         End If
-        For i = 0 To pline2.NumberOfVertices - 1
-            pline1.AddVertexAt(pline1.NumberOfVertices, pline2.GetPoint2dAt(i), pline2.GetBulgeAt(i), 0, 0)
-        Next
     End Sub
 End Module
 End Namespace
