@@ -19,8 +19,12 @@ Public Class ShopThepPaletteSet
         Try
             Dim doc As Document = TryCast(sender, Document)
             If doc Is Nothing Then Return
-            MyCommands._ShopThepWPF.SelectedSet = New List(Of ObjectId)()
-            MyCommands._ShopThepWPF.ItemSelectedSet = New List(Of ObjectId)()
+            Dim selectedIds As New List(Of ObjectId)()
+            Dim itemSelectedIds As New List(Of ObjectId)()
+            If MyCommands._ShopThepWPF IsNot Nothing Then
+                MyCommands._ShopThepWPF.SelectedSet = selectedIds
+                MyCommands._ShopThepWPF.ItemSelectedSet = itemSelectedIds
+            End If
             Dim psr As PromptSelectionResult = Nothing
             Try
                 psr = doc.Editor.SelectImplied()
@@ -44,7 +48,7 @@ Public Class ShopThepPaletteSet
                         If ent.GetXDataForApplication("vallaVan.MBT.BEA") IsNot Nothing Then
                             If rd IsNot Nothing Then
                                 If wi.H > 1 Then
-                                    MyCommands._ShopThepWPF.SelectedSet.Add(id)
+                                    selectedIds.Add(id)
                                     wallInfors.Add(wi)
                                 End If
                             Else
@@ -54,7 +58,7 @@ Public Class ShopThepPaletteSet
                                     seg.Name = wi.Name
                                     seg.H = wi.H
                                     itemSegments.Add(seg)
-                                    MyCommands._ShopThepWPF.ItemSelectedSet.Add(id)
+                                    itemSelectedIds.Add(id)
                                 End If
                             End If
 
@@ -63,7 +67,7 @@ Public Class ShopThepPaletteSet
                             Dim seg As Mat_Bang_Dam.ItemSegment = Mat_Bang_Dam.ItemSegment.ReadFrom(ent)
                             ' Kept if any one of B, H or T exceeds 1.
                             If (seg.B > 1 OrElse seg.H > 1) OrElse seg.T > 1 Then
-                                MyCommands._ShopThepWPF.ItemSelectedSet.Add(id)
+                                itemSelectedIds.Add(id)
                                 itemSegments.Add(seg)
                             End If
                         End If
@@ -74,6 +78,8 @@ Public Class ShopThepPaletteSet
                     ' --- BẮT ĐẦU LOGIC MỚI ĐỂ MỞ PALETTE ---
                     If (MyCommands._ShopThepWPF Is Nothing) Then
                         MyCommands.ShopThep_VALLAVAN_cmd()
+                        MyCommands._ShopThepWPF.SelectedSet = selectedIds
+                        MyCommands._ShopThepWPF.ItemSelectedSet = itemSelectedIds
                     End If
                     ' Only the first match of each kind is loaded. When both kinds are present,
                     ' the item segment is read last.
