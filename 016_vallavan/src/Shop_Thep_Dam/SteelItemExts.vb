@@ -228,8 +228,8 @@ Public Module SteelItemExts
             ' at the same X within 0.1 and above it, so text reads left to right or bottom to top.
             If cvsp.X > methep.X Or Maths.Eq(cvsp.X, methep.X, 0.1) And cvsp.Y > methep.Y Then
                 '----Doi cho ---
-                cvsp = methep
-                methep = p1
+                methep = cvsp
+                cvsp = p2
             End If
 
             ' chuyen huong goc neu ghi chu thep huong len
@@ -380,12 +380,15 @@ Public Module SteelItemExts
             Dim cvp = cv.GetPointAtDist(0.5 * Length(cv))
 
             ' The anchor is the curve point nearest the top centre of the bounding box, with the
-            ' second point 1 unit further. Curves 1 unit wide or less keep the midpoint.
+            ' second point 1 unit further. Curves 1 unit wide or less keep the midpoint, with the
+            ' second point 10 units further, clamped to the curve end.
             If (cv.Bounds.Value.Width > 1) Then
                 Dim menu_vai_dit = New Point3d(0.5 * cv.Bounds.Value.MinPoint.X + 0.5 * cv.Bounds.Value.MaxPoint.X,
                                            cv.Bounds.Value.MaxPoint.Y, 0)
                 cvp = cv.GetClosestPointTo(menu_vai_dit, False)
                 fa = Math.Min(cv.GetDistAtPoint(cvp) + 1, Length(cv))
+            Else
+                fa = Math.Min(Length(cv), fa + 10)
             End If
 
             Dim cvsp = cvp
