@@ -119,9 +119,11 @@ Public Module TaoGhiChuDuoiShop
 
             ' Dời tâm vòng tròn ra ngoài
             Dim wx2 = tx2.Bounds.Value.Width
+            tx2.Dispose()
             Dim tx3 As DBText = TryCast(tx0.Clone, DBText)
             tx3.Rotation = 0
             Dim hy2 = If(tx3.Bounds.HasValue, tx3.Bounds.Value.Width, 2 * cir.Radius)
+            tx3.Dispose()
             ' The gap is the larger of the radius and half the mark width, plus half a text
             ' height, so the mark never touches the quantity text.
             Dim dx = Math.Max(cir.Radius, hy2 / 2) + 0.5 * ha
