@@ -42,7 +42,7 @@ Module cmdAddSteelManual
             pnr = ed.GetNestedEntity(pno)
         Loop
         If pnr.Status <> PromptStatus.OK Then Return Nothing
-        pr = pnr.PickedPoint.ToWCS
+        pr = pnr.PickedPoint.ToWCS.TransformBy(pnr.Transform.Inverse())
         Dim ent As Entity = CType(If(pnr.ObjectId.ObjectClass.Name.Any({"mtext"}),
                                      CType(Clone(Of MText)(pnr.ObjectId), Object),
                                      CType(Clone(Of DBText)(pnr.ObjectId), Object)),
@@ -167,6 +167,7 @@ Module cmdAddSteelManual
                 Dim btr As BlockTableRecord = TryCast(tr.GetObject(db.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
                 Dim curves As New List(Of Entity)
                 Dim dic_start_resultbufers = New Dictionary(Of Curve, ResultBuffer)
+                Dim dic_sub_curves = New Dictionary(Of Curve, List(Of Curve))
                 ' Every selected entity is erased, whether or not it is a curve. Only curves
                 ' contribute pieces and notes.
                 For Each id In ids
@@ -189,6 +190,7 @@ Module cmdAddSteelManual
                                 Dim rs = XoaGhiChu(cd_curve, tr, btr, pids_filter)
                                 ' Add throws if the same curve id appears twice in ids.
                                 dic_start_resultbufers.Add(cd_curve, rs)
+                                dic_sub_curves.Add(cd_curve, subCurves)
                             End If
 
 
@@ -206,9 +208,9 @@ Module cmdAddSteelManual
                         pline.ColorIndex = 256
                         FindMatchSteel(cl, pline)
                         cl.SaveTo(pline)
-                        Dim rs As ResultBuffer = If(dic_start_resultbufers.ContainsKey(CType(pline, Curve)), dic_start_resultbufers.Item(pline), Nothing)
-                        ' The lookup uses the joined curve as the key, and gives Nothing when no
-                        ' entry matches.
+                        Dim rs As ResultBuffer = FindGhiChu(pline, dic_start_resultbufers, dic_sub_curves)
+                        ' The lookup matches the joined curve to a source curve with note data whose
+                        ' pieces lie on it, and gives Nothing when no entry matches.
                         Dim idNew As ObjectId = pline.ToDatabase(tr, btr)
                         ' Tao ghi chu ()
                         SteelItemExts.TaoGhiChu_Shop_Dam(cl, pline, tr, btr, rs, True)
@@ -238,6 +240,7 @@ Module cmdAddSteelManual
                 Dim btr As BlockTableRecord = TryCast(tr.GetObject(db.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
                 Dim curves As New List(Of Entity)
                 Dim dic_start_resultbufers = New Dictionary(Of Curve, ResultBuffer)
+                Dim dic_sub_curves = New Dictionary(Of Curve, List(Of Curve))
                 For Each id In ids
                     Dim ent As Entity = tr.GetObject(id, OpenMode.ForWrite, False, True)
                     If ent.IsNN Then
@@ -256,6 +259,7 @@ Module cmdAddSteelManual
                                 Next
                                 Dim rs = XoaGhiChu(cd_curve, tr, btr, pids_filter)
                                 dic_start_resultbufers.Add(cd_curve, rs)
+                                dic_sub_curves.Add(cd_curve, subCurves)
                             End If
 
 
@@ -271,7 +275,7 @@ Module cmdAddSteelManual
                         pline.ColorIndex = 256
                         FindMatchSteel(cl, pline)
                         cl.SaveTo(pline)
-                        Dim rs As ResultBuffer = If(dic_start_resultbufers.ContainsKey(CType(pline, Curve)), dic_start_resultbufers.Item(pline), Nothing)
+                        Dim rs As ResultBuffer = FindGhiChu(pline, dic_start_resultbufers, dic_sub_curves)
                         Dim idNew As ObjectId = pline.ToDatabase(tr, btr)
                         ' Tao ghi chu ()
                         SteelItemExts.TaoGhiChu_Pline_TaoThep(cl, pline, tr, btr, rs, False)
@@ -283,6 +287,17 @@ Module cmdAddSteelManual
 
         End Using
     End Sub
+
+    Private Function FindGhiChu(pline As Curve, dic As Dictionary(Of Curve, ResultBuffer), subs As Dictionary(Of Curve, List(Of Curve))) As ResultBuffer
+        For Each kv In subs
+            If dic(kv.Key) Is Nothing Then Continue For
+            For Each subCurve As Curve In kv.Value
+                Dim pm As Point3d = subCurve.GetPointAtDist(subCurve.Length / 2)
+                If pline.GetClosestPointTo(pm, False).DistanceTo(pm) <= 0.01 Then Return dic(kv.Key)
+            Next
+        Next
+        Return Nothing
+    End Function
 
 End Module
 End Namespace
