@@ -492,6 +492,7 @@ Public Class MyCommands
                                                           segments)
                         Dim sd = 0
                         For Each ps In catMotGois
+                            sd = 0
                             ' The bar is found by the position of ps in catMotGois. The cut result
                             ' must therefore have no more entries than giongToans, and each entry
                             ' must line up with the bar at the same index.
@@ -548,8 +549,7 @@ Public Class MyCommands
                                         rt.ToDatabase(tr, btr)
                                     End If
                                 End If
-                                ' sd counts pieces across every bar of this group and is not reset
-                                ' for each bar.
+                                ' sd counts the pieces of this bar.
                                 If sxBasic.VbLanguageExts.IsNN(dambtchinh) AndAlso (sd = 0 OrElse sd >= ps.Count - 1) Then
                                     CatThepSanMdl.DimThanhThep(puli, dambtchinh, tr, btr)
                                 End If
@@ -631,6 +631,7 @@ Public Class MyCommands
                         Dim catMotGois1 = CatThanhthep.CatthanhthepDuoi(giongToans1, mienDuois, steelItems, CInt(CutSteelJig.OverLapSteel), segments)
                         Dim sd = 0
                         For Each ps In catMotGois1
+                            sd = 0
                             Dim rs = plst.FirstOrDefault(Function(x) AnalyzerSteels.MinDist(x.Position, giongToans1(catMotGois1.IndexOf(ps)), False) < x.Tolerance)
                             Dim ft = If(rs Is Nothing OrElse rs.SteelInfor Is Nothing, "", rs.SteelInfor.SH)
                             Dim rsSH = ft.IncrementAlphaNumericString()

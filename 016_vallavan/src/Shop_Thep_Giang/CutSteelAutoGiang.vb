@@ -233,13 +233,14 @@ Public Module CutSteelAutoGiang
                         Dim lsts = CatThanhthep.CatthanhthepTren(mlwp, Mienluc_Tren, listitems, CutSteelJig.OverLapSteel, listItemBT)
                         Dim index As Integer = 0
                         For Each lst In lsts
+                            index = 0
                             ' The profile is found through the bar at the same index as this piece
                             ' list.
                             Dim pfs As PointProfile = PointProfiles.FirstOrDefault(Function(pp) pp.Position.MinDist(mlwp(lsts.IndexOf(lst)), False) < pp.Tolerance)
-                            Dim sl1 = pfs.SteelInfor.SH
+                            Dim sl1 = pfs?.SteelInfor.SH
                             ' The first piece gets the incremented mark, and each later piece
                             ' increments again.
-                            Dim sl1_inc As String = sl1.IncrementAlphaNumericString
+                            Dim sl1_inc As String = If(pfs.IsNN, sl1.IncrementAlphaNumericString, Nothing)
                             For Each pl In lst
                                 pl.SetPropertiesFrom(mbt)
                                 pl.SetLayer("LA.TC")
@@ -287,7 +288,7 @@ Public Module CutSteelAutoGiang
 
                                 If giangbt.IsNN AndAlso (index = 0 OrElse index >= lst.Count - 1) Then CatThepSanMdl.DimThanhThep(pl, giangbt, Tx, btr)
                                 index += 1
-                                sl1_inc = sl1_inc.IncrementAlphaNumericString
+                                If pfs.IsNN Then sl1_inc = sl1_inc.IncrementAlphaNumericString
                             Next
                         Next
                     Next
@@ -345,9 +346,10 @@ Public Module CutSteelAutoGiang
                         Dim lsts = CatThanhthep.CatthanhthepDuoi(mlwp, Mienluc_Duoi, listitems, CutSteelJig.OverLapSteel, listItemBT)
                         Dim index As Integer = 0
                         For Each lst In lsts
+                            index = 0
                             Dim pfs As PointProfile = PointProfiles.FirstOrDefault(Function(pp) pp.Position.MinDist(mlwp(lsts.IndexOf(lst)), False) < pp.Tolerance)
-                            Dim sl1 = pfs.SteelInfor.SH
-                            Dim sl1_inc As String = sl1.IncrementAlphaNumericString
+                            Dim sl1 = pfs?.SteelInfor.SH
+                            Dim sl1_inc As String = If(pfs.IsNN, sl1.IncrementAlphaNumericString, Nothing)
                             ' Bottom pieces are handled in order of midpoint X, so marks increase
                             ' from left to right.
                             For Each pl In lst.OrderBy(Function(x) x.MidPoint.X)
@@ -378,7 +380,7 @@ Public Module CutSteelAutoGiang
                                 If giangbt.IsNN AndAlso (index = 0 OrElse index >= lst.Count - 1) Then CatThepSanMdl.DimThanhThep(pl, giangbt, Tx, btr)
 
                                 index += 1
-                                sl1_inc = sl1_inc.IncrementAlphaNumericString
+                                If pfs.IsNN Then sl1_inc = sl1_inc.IncrementAlphaNumericString
                             Next
                         Next
                     Next
