@@ -19,6 +19,7 @@ Partial Public Module BangKhoiLuong
                             ByVal dsTuong As List(Of KLTuongDong), ByVal dsCua As List(Of KLCuaDong),
                             Optional ByVal datLaiTen As Boolean = False) As Integer
         ' 0. Chuẩn bị
+        If sel IsNot Nothing AndAlso sel.Count = 0 Then sel = Nothing
         dsTuong.Clear()
         dsCua.Clear()
 
@@ -214,13 +215,15 @@ Partial Public Module BangKhoiLuong
         ' ================= ĐÁNH SỐ & GOM CỘT =================
         ' sel = Nothing: scan toàn bộ; có sel: chỉ xử lý các đối tượng được chọn.
 
-        Try : CauKienEngine.DanhSoTatCa(db, sel, datLaiTen) : Catch : End Try
+        If sel Is Nothing OrElse sel.Count > 0 Then
+            Try : CauKienEngine.DanhSoTatCa(db, sel, datLaiTen) : Catch : End Try
+        End If
 
         Dim dsCot_Dict As New Dictionary(Of String, KLCotDong)
         Using trc As Transaction = db.TransactionManager.StartTransaction()
             ' Danh sách cột cần xử lý: theo sel hoặc toàn bộ
             Dim dsIdCot As New List(Of ObjectId)()
-            If sel IsNot Nothing AndAlso sel.Count > 0 Then
+            If sel IsNot Nothing Then
                 For Each id As Object In sel
                     Dim objId As ObjectId = CType(id, ObjectId) : dsIdCot.Add(objId)
                 Next
@@ -350,7 +353,7 @@ Partial Public Module BangKhoiLuong
         Using trl As Transaction = db.TransactionManager.StartTransaction()
             ' Thu thập ObjectId cần xử lý
             Dim dsIdLanh As New List(Of ObjectId)()
-            If sel IsNot Nothing AndAlso sel.Count > 0 Then
+            If sel IsNot Nothing Then
                 ' ---- CHẾ ĐỘ 1: Người dùng chọn đối tượng ----
                 For Each id As Object In sel
                     Dim objId As ObjectId = CType(id, ObjectId)
@@ -480,7 +483,7 @@ Partial Public Module BangKhoiLuong
         Using trs As Transaction = db.TransactionManager.StartTransaction()
             ' Danh sách sàn cần xử lý
             Dim dsIdSan As New List(Of ObjectId)()
-            If sel IsNot Nothing AndAlso sel.Count > 0 Then
+            If sel IsNot Nothing Then
                 ' ---- CHẾ ĐỘ 1: có chọn → chỉ xử lý đối tượng được chọn ----
                 For Each id As Object In sel
                     Dim objId As ObjectId = CType(id, ObjectId)
@@ -521,14 +524,18 @@ Partial Public Module BangKhoiLuong
         End Try
 
         ' ================= HOÀN THIỆN =================
-        DsHoanThienGanNhat = ThuThapHoanThien(db, sel)
+        If sel Is Nothing OrElse sel.Count > 0 Then
+            DsHoanThienGanNhat = ThuThapHoanThien(db, sel)
+        Else
+            DsHoanThienGanNhat = New List(Of KLHoanThienDong)()
+        End If
 
         ' ================= TƯỜNG KHÁC =================
 
         Using trt As Transaction = db.TransactionManager.StartTransaction()
             ' Thu thập ObjectId cần xử lý
             Dim dsIdTree As New List(Of ObjectId)()
-            If sel IsNot Nothing AndAlso sel.Count > 0 Then
+            If sel IsNot Nothing Then
                 For Each id As Object In sel
                     Dim objId As ObjectId = CType(id, ObjectId) : dsIdTree.Add(objId)
                 Next
