@@ -143,7 +143,7 @@ Partial Public Module BangKhoiLuong
                     SC(rowIdx, 0, tt, False)       ' STT
                     SC(rowIdx, 1, tenSec, True)   ' Ký hiệu (text trái)
                     For ki = 0 To cols.Length - 1
-                        SC(rowIdx, 2 + ki, cols(ki), False)
+                        SC(rowIdx, 3 + ki, cols(ki), False)
                     Next
                 End Sub
             ' The section counter is advanced only for sections that are present, so the numbering
