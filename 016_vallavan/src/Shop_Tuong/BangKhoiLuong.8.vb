@@ -1022,9 +1022,9 @@ Partial Public Module BangKhoiLuong
                 ws.Cells(ketThucTable, 16).Formula = "=SUM(P7:P" & ketThucSTS & ")" & If(truKhac, "-L" & ketThucTable, "")
                 ws.Cells(ketThucTable, 17).Formula = "=SUM(Q7:Q" & ketThucSTS & ")" & If(truKhac, "-M" & ketThucTable, "")
                 ws.Cells(ketThucTable, 18).Formula = "=SUM(R7:R" & ketThucSTS & ")" & If(truKhac, "-N" & ketThucTable, "")
-            ElseIf soBaseDyHT > 0 Then
-                ' Without walls there is no wall plaster to deduct from, so the finishing plaster
-                ' totals are plain sums.
+            ElseIf soBaseDyHT + soBaseDyCTV > 0 Then
+                ' Without walls there is no wall plaster to deduct from, so the finishing and
+                ' column plaster totals are plain sums.
                 ws.Cells(ketThucTable, 17).Formula = "=SUM(Q7:Q" & ketThucSTS & ")"
                 ws.Cells(ketThucTable, 18).Formula = "=SUM(R7:R" & ketThucSTS & ")"
             End If
