@@ -178,9 +178,9 @@ Public Class CauKienCommands
             If pG.Status <> PromptStatus.OK Then Return
             dsG.Add(pG.Value)
             Do
-                Dim nhacG = If(dsG.Count >= 2, "Điểm tiếp theo [Enter = Kết thúc / C = Khép kín]",
+                Dim nhacG = If(dsG.Count >= 3, "Điểm tiếp theo [Enter = Kết thúc / C = Khép kín]",
                                            "Điểm tiếp theo (Enter = Kết thúc)")
-                Dim jigG As New CkVeJig(dsG, nhacG, dsG.Count >= 2)
+                Dim jigG As New CkVeJig(dsG, nhacG, dsG.Count >= 3)
                 Dim kqG = ed.Drag(jigG)
                 If kqG.Status = PromptStatus.OK Then
                     dsG.Add(jigG.DiemMoi)
@@ -241,9 +241,9 @@ Public Class CauKienCommands
             If p0.Status <> PromptStatus.OK Then Return
             ds.Add(p0.Value)
             Do
-                Dim nhac = If(ds.Count >= 2, "Điểm tiếp theo [Enter = Kết thúc / C = Khép kín]",
+                Dim nhac = If(ds.Count >= 3, "Điểm tiếp theo [Enter = Kết thúc / C = Khép kín]",
                                          "Điểm tiếp theo (Enter = Kết thúc)")
-                Dim jig As New CkVeJig(ds, nhac, ds.Count >= 2)
+                Dim jig As New CkVeJig(ds, nhac, ds.Count >= 3)
                 Dim kq = ed.Drag(jig)
                 If kq.Status = PromptStatus.OK Then
                     ds.Add(jig.DiemMoi)
@@ -1587,14 +1587,15 @@ Public Class CauKienCommands
     End Sub
 
     ' Block của cột/vách dùng RIÊNG cho một cây (copy-on-write) để đục lỗ —
-    ' tránh đục 1 chỗ mà mọi cây dùng chung block đều bị đục. Chỉ 1 cây thì
-    ' dùng luôn block hiện tại (mở quyền ghi).
+    ' tránh đục 1 chỗ mà mọi cây dùng chung block đều bị đục. Chỉ 1 cây và
+    ' block không đặt tên theo kích thước thì dùng luôn block hiện tại (mở quyền ghi).
     Private Shared Function TachDinhNghiaRieng(db As Database, tr As Transaction, br As BlockReference,
                                                btr As BlockTableRecord) As BlockTableRecord
         ' More than one direct insert means other columns would be drilled too, so the definition
-        ' is copied for this insert only. ChenBlockCot makes one definition per size, so a second
-        ' column of the same size triggers this.
-        If btr.GetBlockReferenceIds(True, False).Count > 1 Then
+        ' is copied for this insert only. ChenBlockCot makes one definition per size and reuses it
+        ' for later columns, so a size-named definition is always copied as well.
+        If btr.GetBlockReferenceIds(True, False).Count > 1 OrElse
+           (btr.Name.StartsWith("SXC_CKCOT_", StringComparison.Ordinal) AndAlso btr.Name.Substring(10).Contains("X")) Then
             Dim bt = DirectCast(tr.GetObject(db.BlockTableId, OpenMode.ForWrite), BlockTable)
             ' The new name is SXC_CKCOT_ followed by 8 upper-case hex digits taken from a new
             ' GUID.
@@ -1611,7 +1612,7 @@ Public Class CauKienCommands
             br.BlockTableRecord = cop.ObjectId
             Return cop
         Else
-            ' A single insert edits its definition in place, opened for write here.
+            ' A single insert of a definition of its own edits it in place, opened for write here.
             btr.UpgradeOpen()
             Return btr
         End If
@@ -2041,8 +2042,8 @@ Public Class CauKienCommands
             Dim po As New JigPromptPointOptions(vbLf & _nhac)
             po.UserInputControls = UserInputControls.Accept3dCoordinates Or UserInputControls.NullResponseAccepted
             po.BasePoint = _pts(_pts.Count - 1) : po.UseBasePoint = True
-            ' C is offered only when the caller allows closing, which callers do from the second
-            ' point on.
+            ' C is offered only when the caller allows closing: beams and ties once 3 points are
+            ' picked, other outlines once 2 are.
             If _choKin Then po.Keywords.Add("C")
             Dim r = prompts.AcquirePoint(po)
             ' Both a keyword and Enter return Cancel, so Drag does not add a point. Callers read
