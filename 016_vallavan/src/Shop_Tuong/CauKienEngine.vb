@@ -198,8 +198,8 @@ Public Module CauKienEngine
         Dim br0 As BlockReference = TryCast(tr.GetObject(brId, OpenMode.ForRead), BlockReference)
         If br0 Is Nothing OrElse d Is Nothing Then Return
         Dim ws As WallSettings = WallSettings.Current
-        ' This handle string is the key written into every tag of this column, as "CKTAG|handle"
-        ' or "CKOPTAG|handle|opId".
+        ' This handle string is the key written into every tag of this column, as the separate
+        ' strings CKTAG, handle or CKOPTAG, handle, opId.
         Dim h As String = br0.Handle.ToString()
         Dim bt As BlockTable = DirectCast(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)
         Dim ms As BlockTableRecord = DirectCast(tr.GetObject(bt(BlockTableRecord.ModelSpace),
@@ -241,7 +241,8 @@ Public Module CauKienEngine
                             e.UpgradeOpen()
                             e.XData = New ResultBuffer(
                                 New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), APP_CK),
-                                New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), TAG_COT & "|" & h))
+                                New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), TAG_COT),
+                                New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), h))
                         Catch : End Try
                     End If
                     cotTrung = brE
@@ -260,7 +261,9 @@ Public Module CauKienEngine
                             e.UpgradeOpen()
                             e.XData = New ResultBuffer(
                                 New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), APP_CK),
-                                New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), TAG_LO & "|" & h & "|" & opId))
+                                New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), TAG_LO),
+                                New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), h),
+                                New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), opId))
                         Catch : End Try
                     End If
                     ' Matching is done through IdHieuLuc below. An entry still left in this map
