@@ -45,9 +45,11 @@ Public Class KiemTraCommands
                     Dim xd = ent.GetXDataForApplication(settings.AppName)
                     If xd Is Nothing Then Continue For
                     Dim codes As New List(Of String)
-                    For Each tv In xd.AsArray()
-                        If tv.TypeCode = 1000 Then codes.Add(CStr(tv.Value))
-                    Next
+                    Using xd
+                        For Each tv In xd.AsArray()
+                            If tv.TypeCode = 1000 Then codes.Add(CStr(tv.Value))
+                        Next
+                    End Using
                     If codes.Count = 0 Then Continue For
                     ' An entity that passes this test but is not a Polyline with readable WallData
                     ' is dropped. It is counted neither as a wall nor as a derived item.
