@@ -93,7 +93,7 @@ Namespace Shop_Tuong
         End Function
 
         Public Sub Save(ByVal list As List(Of WallMaterial))
-            ' On a write failure the error is swallowed and Items keeps its previous contents.
+            ' On a write failure the error is passed on and Items keeps its previous contents.
             Try
                 Dim lines As New List(Of String)
                 For Each m In list
@@ -111,6 +111,7 @@ Namespace Shop_Tuong
                 ' upper-cased), not the caller's list objects.
                 _items = Load()
             Catch
+                Throw
             End Try
         End Sub
     End Module
@@ -192,6 +193,7 @@ Namespace Shop_Tuong
                 ' Reloads so Items matches the trimmed, sanitised file contents.
                 _items = Load()
             Catch
+                Throw
             End Try
         End Sub
     End Module

@@ -121,7 +121,7 @@ Public Module LoaiCauKienStore
     End Function
 
     Public Sub Save(list As List(Of LoaiCauKien))
-        ' A failed write is swallowed and Items keeps its previous contents.
+        ' A failed write is passed on to the caller and Items keeps its previous contents.
         Try
             Dim lines As New List(Of String)
             For Each ck As LoaiCauKien In list
@@ -136,6 +136,7 @@ Public Module LoaiCauKienStore
             ' what a later Load returns.
             _items = Load()
         Catch
+            Throw
         End Try
     End Sub
 End Module

@@ -88,6 +88,7 @@ Public Module DoorTypeStore
             ' skipped rows. If the write fails, Items keeps its old contents.
             _items = Load()
         Catch
+            Throw
         End Try
     End Sub
 End Module
