@@ -146,9 +146,14 @@ Public Module Shop3DEngine
                                             pl.GetPointAtDist(m0), pl.GetPointAtDist(m1),
                                             wd.Width / 2.0 + 2.0, lm.DoorHeight,
                                             zDay + lm.SillHeight)
-                                        If hop IsNot Nothing Then _
-                                            s3.BooleanOperation(BooleanOperationType.BoolSubtract,
-                                                                hop)
+                                        If hop IsNot Nothing Then
+                                            Try
+                                                s3.BooleanOperation(BooleanOperationType.BoolSubtract,
+                                                                    hop)
+                                            Finally
+                                                hop.Dispose()
+                                            End Try
+                                        End If
                                     Catch
                                     End Try
                                 Next
@@ -317,8 +322,13 @@ Public Module Shop3DEngine
                         Dim day As Double = lo.DistAlong + 500.0
                         Dim hopL As Solid3d = HopTheoDoan(ha, hb, day,
                             lo.DoorHeight, zCot + lo.SillHeight)
-                        If hopL IsNot Nothing Then _
-                            s3c.BooleanOperation(BooleanOperationType.BoolSubtract, hopL)
+                        If hopL IsNot Nothing Then
+                            Try
+                                s3c.BooleanOperation(BooleanOperationType.BoolSubtract, hopL)
+                            Finally
+                                hopL.Dispose()
+                            End Try
+                        End If
                     Catch
                     End Try
                 Next
@@ -509,11 +519,14 @@ Public Module Shop3DEngine
             ' The subtraction runs on clones, so a failure leaves both solids as they were. The
             ' kept solid is never changed.
             Dim t As Solid3d = CType(sa.Clone(), Solid3d)
+            Dim tb As Solid3d = CType(sb.Clone(), Solid3d)
             Try
                 t.BooleanOperation(BooleanOperationType.BoolSubtract,
-                                   CType(sb.Clone(), Solid3d))
+                                   tb)
             Catch
                 t.Dispose() : Return
+            Finally
+                tb.Dispose()
             End Try
             Dim quaMong As Boolean = False
             Try
