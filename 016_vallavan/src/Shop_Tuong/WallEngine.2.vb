@@ -124,6 +124,8 @@ Partial Public Module WallEngine
             End If
 
             Dim cells As New Point3dCollection()
+            ' A closed wall is also split at its start point, so a range touching either end is cut off the loop.
+            If src.Closed AndAlso (a <= 0.01 OrElse b >= totalLen - 0.01) Then cells.Add(src.StartPoint)
             If a > 0.01 Then cells.Add(src.GetPointAtDist(a))
             If b < totalLen - 0.01 Then cells.Add(src.GetPointAtDist(b))
 

@@ -368,7 +368,9 @@ namespace Autodesk.AutoCAD.DatabaseServices
                 return r;
             }
             var cuts = new List<double> { StartParam }; cuts.AddRange(ps); cuts.Add(EndParam);
-            if (Closed && this is Polyline && ps.Count > 0)
+            // a split at the start (or end) of a closed polyline cuts it there, so no piece wraps around
+            bool atStart = parameters.Cast<double>().Any(p => p <= StartParam + 1e-9 || p >= EndParam - 1e-9);
+            if (Closed && this is Polyline && ps.Count > 0 && !atStart)
             {
                 // a closed polyline splits into pieces that wrap around its start
                 for (int i = 0; i < ps.Count - 1; i++) r.Add(SubCurve(ps[i], ps[i + 1]));
