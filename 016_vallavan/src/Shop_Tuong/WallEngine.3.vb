@@ -323,12 +323,11 @@ Namespace Shop_Tuong
                     col = center.GetOffsetCurves(d)
                     For Each obj As DBObject In col
                         Dim pl As Polyline = TryCast(obj, Polyline)
-                        ' Polylines are assigned in the order found across both offsets: the first
-                        ' goes to plPlus and the second to plMinus, whichever distance produced
-                        ' them; any more are disposed.
-                        If pl IsNot Nothing AndAlso plPlus Is Nothing Then
+                        ' The first polyline of the +half offset goes to plPlus and the first of
+                        ' the -half offset to plMinus; any more are disposed.
+                        If pl IsNot Nothing AndAlso d = half AndAlso plPlus Is Nothing Then
                             plPlus = pl
-                        ElseIf pl IsNot Nothing AndAlso plMinus Is Nothing Then
+                        ElseIf pl IsNot Nothing AndAlso d <> half AndAlso plMinus Is Nothing Then
                             plMinus = pl
                         Else
                             obj.Dispose()
