@@ -265,6 +265,7 @@ Partial Public Module WallEngine
             ' list.
             GhiLaiWallData(tr, centerId, data)
         Catch
+            Throw
         End Try
     End Sub
     ' Kiem tra tim da bi chop miter chua: diem giao Plus/Minus o dau/cuoi
