@@ -210,7 +210,7 @@ Public Module CauKienEngine
         Dim xoa As New List(Of ObjectId)            ' xóa tag sai / dư
         Dim tagValid As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)  ' Id các lỗ mở còn tồn tại
         For Each op As WallOpening In DocLoMo(tr, brId)
-            If op.Id.Length > 0 Then tagValid.Add(op.Id)
+            tagValid.Add(op.IdHieuLuc())
         Next
         For Each idr As ObjectId In ms
             Dim e As Entity = TryCast(tr.GetObject(idr, OpenMode.ForRead), Entity)

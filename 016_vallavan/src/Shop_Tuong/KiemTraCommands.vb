@@ -103,7 +103,7 @@ Public Class KiemTraCommands
                     If wKey.Length = 0 Then Continue For
                     Dim okId As Boolean = False
                     For Each op In dataById(wKey).Openings
-                        If String.Equals(op.Id, idCua, StringComparison.OrdinalIgnoreCase) Then okId = True : Exit For
+                        If String.Equals(op.IdHieuLuc(), idCua, StringComparison.OrdinalIgnoreCase) Then okId = True : Exit For
                     Next
                     If Not okId Then
                         failB += 1

@@ -89,8 +89,8 @@ Partial Public Module WallEngine
 
     Private Function CoCuaId(data As WallData, oid As String) As Boolean
         For Each op In data.Openings
-            ' The comparison ignores case and uses op.Id.
-            If String.Equals(op.Id, oid, StringComparison.OrdinalIgnoreCase) Then Return True
+            ' The comparison ignores case and uses the effective id.
+            If String.Equals(op.IdHieuLuc(), oid, StringComparison.OrdinalIgnoreCase) Then Return True
         Next
         Return False
     End Function
