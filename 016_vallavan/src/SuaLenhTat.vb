@@ -17,6 +17,8 @@ Public Class SuaLenhTat
                 ' Only the last comment line before a defun is kept. One semicolon is stripped, so
                 ' ";; Copy" becomes "; Copy".
                 lastComment = trimmedLine.Substring(1).Trim
+            ElseIf trimmedLine <> "" AndAlso Not trimmedLine.StartsWith("(defun c:") Then
+                lastComment = ""
             End If
             If trimmedLine.StartsWith("(defun c:") Then
                 Dim cmdCode As String = ""
