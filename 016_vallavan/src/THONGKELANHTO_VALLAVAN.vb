@@ -19,7 +19,7 @@ Public Module THONGKELANHTO_VALLAVAN
     ''' three priced rows (formwork, steel, concrete) and one detail row per group. If the user
     ''' cancels the selection, nothing changes, including the tab selection.
     ''' </summary>
-    Public Sub tong_hop_kl_LT(ByVal txt_gia_tri As String, Data123 As DataGridView, TabControl1 As TabControl)
+    Public Sub tong_hop_kl_LT(ByRef txt_gia_tri As String, Data123 As DataGridView, TabControl1 As TabControl)
         'Lấy khối lượng lanh tô theo tên
         Dim doc As Document = Core.Application.DocumentManager.MdiActiveDocument
         Dim ed As Editor = doc.Editor
@@ -302,6 +302,7 @@ Public Module THONGKELANHTO_VALLAVAN
                     ' Height 150 and an offset of 200 to the right of the bounding-box centre are
                     ' in drawing units.
                     text.Height = 150
+                    text.TextString = If(ToStr(NHL.lt_Loai_LT, 2) = 3, "LOV-", "LT-") & Lanhtos_gop.IndexOf(NHL) + 1
                     text.Layer = LA_TEXT()
                     text.Position = New Point3d(0.5 * (cv.Bounds.Value.MaxPoint.X + cv.Bounds.Value.MinPoint.X) + 200, 0.5 * (cv.Bounds.Value.MaxPoint.Y + cv.Bounds.Value.MinPoint.Y), 0)
                     currentBlockTable.AppendEntity(text)
