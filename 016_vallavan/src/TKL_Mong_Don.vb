@@ -310,8 +310,8 @@ Public Class TKL_Mong_Don
                                                                                                                                                                                                           End Function), "MÓNG ĐƠN")
         End If
 
-        ' When dd6 > 0, the sand bed row uses slot 8.
-        If dd6 > 0 Then
+        ' When dd6 > 0 and there are no piles, the sand bed row uses slot 8.
+        If dd6 > 0 AndAlso dd1 <= 0 Then
             mdll_TKL.ThemHangMuc(ls, _stt, 8, 139, tenCV_maHieu, tenCV, tenCV_donVi, tenCV_donGia, DKL, arrMongDon, Function(m) m.TenCK, Function(m) m.DemCats, Function(m) CDbl(m.DemCat), New Func(Of Mong_Don_New, List(Of String))(Function(m)
                                                                                                                                                                                                               Return New List(Of String) From {m.TenCK, m.SLMong, m.Xm.ToString(Fm), m.Ym.ToString(Fm), (m.Hdm + m.Hcm + m.Hcom).ToString(Fm)}
                                                                                                                                                                                                           End Function), "MÓNG ĐƠN")
