@@ -1035,6 +1035,9 @@ Partial Public Class frm_Tuong_Khoi_Luong
                     s = New List(Of String) From {"", ""}
                     tongc -= wbs1
                     s.Add(ExportKLTuong.WhatType(ItemSegmentType.SanBT) & " Trừ đáy dầm: -" & wbs1 & " = -" & wbs1)
+                    s.Add("") : s.Add("") : s.Add("") : s.Add("")
+                    s.Add("Trừ đáy dầm:") : s.Add("-" & wbs1)
+                    s.Add("") : s.Add("") : s.Add("")
                     Data.Add(s)
                     wbs1 = 0
                 End If

@@ -26,6 +26,7 @@ Public Class TKL_Tuong
     Private Class TangTuongInfo
         Public TenTang As String
         Public Floor As FloorSumary
+        Public DaDoiDonVi As Boolean
     End Class
 
     ''' <summary>
@@ -116,14 +117,17 @@ Public Class TKL_Tuong
                         For Each w In t.Items
                             ' B and L are converted from millimetres to metres in place on the
                             ' stored FloorSumary objects. Every run reprocesses all floors in
-                            ' DsTang, so the > 1 guard keeps a second pass from scaling them
+                            ' DsTang, so DaDoiDonVi keeps a second pass from scaling them
                             ' again: 220 becomes 0.22, and 0.22 is then left as it is. Values of 1
                             ' or less are taken to be metres already.
-                            If w.B > 1 Then w.B *= 0.001
-                            If w.L > 1 Then w.L *= 0.001
+                            If Not TangData.DaDoiDonVi Then
+                                If w.B > 1 Then w.B *= 0.001
+                                If w.L > 1 Then w.L *= 0.001
+                            End If
                         Next
                     End If
                 Next
+                TangData.DaDoiDonVi = True
 
                 Dim SelectedDoors As New List(Of ItemSegment)
                 Dim selectedDoorWindow As New List(Of ItemSegment)
@@ -179,7 +183,7 @@ Public Class TKL_Tuong
                         SelectedDoors.AddRange(t.Items)
                         ' Deductions for this wall segment are the items of the same wall run that
                         ' InsideP places within the segment d.P01–d.P02.
-                        Dim remDdW As List(Of ItemSegment) = t.Items.Where(Function(x) x.ItemSegmentType <> 0 AndAlso InsertSteelBlocks.InsideP(mdl_ve.MidPointTo(x.P01, x.P01, 0.5), d.P01, d.P02, 1)).ToList
+                        Dim remDdW As List(Of ItemSegment) = t.Items.Where(Function(x) x.ItemSegmentType <> 0 AndAlso InsertSteelBlocks.InsideP(mdl_ve.MidPointTo(x.P01, x.P02, 0.5), d.P01, d.P02, 1)).ToList
                         For Each rdww In remDdW.GroupBy(Function(x) x.ItemSegmentType)
                             If rdww.Key = ItemSegmentType.Column Then
                                 ' Columns in one wall segment are grouped by their P01–P02 length,
@@ -354,7 +358,7 @@ Public Class TKL_Tuong
                             met.Add($"{d.Rectangle.Rong.ToString(dformat)}")
                             listMat.Add(met)
 
-                            Dim remDdW As List(Of ItemSegment) = t.Items.Where(Function(x) x.ItemSegmentType <> 0 AndAlso InsertSteelBlocks.InsideP(mdl_ve.MidPointTo(x.P01, x.P01, 0.5), d.P01, d.P02, 1)).ToList
+                            Dim remDdW As List(Of ItemSegment) = t.Items.Where(Function(x) x.ItemSegmentType <> 0 AndAlso InsertSteelBlocks.InsideP(mdl_ve.MidPointTo(x.P01, x.P02, 0.5), d.P01, d.P02, 1)).ToList
                             For Each rdww In remDdW.GroupBy(Function(x) x.ItemSegmentType)
                                 If rdww.Key = ItemSegmentType.Column Then
                                     For Each gi In rdww.GroupBy(Function(x) Math.Round(x.P01.Dist2d(x.P02), 2))
@@ -979,7 +983,11 @@ Public Class TKL_Tuong
                             met = New List(Of String) From {"", ""}
                             vmat -= tru03daydam
                             met.Add($"{tenTang}{ExportKLTuong.WhatType(ItemSegmentType.SanBT)} Trừ đáy dầm: -{tru03daydam} = -{tru03daydam}")
+                            met.Add("") : met.Add("") : met.Add("") : met.Add("")
+                            met.Add($"Trừ đáy dầm:") : met.Add($"-{tru03daydam}")
+                            met.Add("") : met.Add("") : met.Add("")
                             listMat.Add(met)
+                            tru03daydam = 0
                         End If
                     Next
 
