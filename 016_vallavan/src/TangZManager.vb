@@ -28,8 +28,9 @@ Public Module TangZManager
             
             Return Path.Combine(dataFolder, "TangZManager.txt")
         Catch ex As Exception
-            ' Any failure, such as no write access, yields an empty path, which callers treat as
-            ' "do nothing".
+            ' Any failure, such as no write access, is shown to the user and yields an empty path,
+            ' which callers treat as "do nothing".
+            MessageBox.Show("TangZManager: " & ex.Message)
             Return ""
         End Try
     End Function
@@ -43,13 +44,14 @@ Public Module TangZManager
             If String.IsNullOrEmpty(filePath) Then Return
 
             Dim lines As New List(Of String)()
-            ' A null list throws here, before the file is touched, and the error is swallowed.
+            ' A null list throws here, before the file is touched, and the error is reported.
             For Each item As TangItem In tangList
                 lines.Add($"{item.STT}|{item.HTang}|{item.CaoDo}")
             Next
             ' The file is fully overwritten; an empty list leaves an empty file.
             File.WriteAllLines(filePath, lines)
         Catch ex As Exception
+            MessageBox.Show("TangZManager: " & ex.Message)
         End Try
     End Sub
 
@@ -63,7 +65,7 @@ Public Module TangZManager
 
             Dim lines As New List(Of String)()
             For i As Integer = 0 To livZ.Items.Count - 1
-                ' Every row must have at least three subitems. Otherwise the swallowed exception
+                ' Every row must have at least three subitems. Otherwise the reported exception
                 ' stops the save, and the old file stays unchanged.
                 Dim stt As String = livZ.Items(i).SubItems(0).Text
                 Dim htang As String = livZ.Items(i).SubItems(1).Text
@@ -72,6 +74,7 @@ Public Module TangZManager
             Next
             File.WriteAllLines(filePath, lines)
         Catch ex As Exception
+            MessageBox.Show("TangZManager: " & ex.Message)
         End Try
     End Sub
 
@@ -99,6 +102,7 @@ Public Module TangZManager
                 End If
             Next
         Catch ex As Exception
+            MessageBox.Show("TangZManager: " & ex.Message)
         End Try
         
         Return items
@@ -121,6 +125,7 @@ Public Module TangZManager
                 livZ.Items.Add(lvItem)
             Next
         Catch ex As Exception
+            MessageBox.Show("TangZManager: " & ex.Message)
         End Try
     End Sub
 End Module
