@@ -138,12 +138,13 @@ Public Module CauKienInforExts
                         End If
                         ht += cao
                     Next
-                    ' This is the only commit. An exception before it is caught silently, and the
+                    ' This is the only commit. An exception before it is reported, and the
                     ' transaction is disposed uncommitted, so nothing from this call stays in the
                     ' drawing.
                     tr.Commit()
                 End Using
             Catch ex As Exception
+                vallavan.EDs.WriteLine($"{vbLf}Lỗi: {ex.Message}", "")
             End Try
         End Using
     End Sub
