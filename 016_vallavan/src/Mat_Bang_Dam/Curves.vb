@@ -399,6 +399,9 @@ line1:
                                                                 Next
                                                             End If
                                                         Next
+                                                        For Each dbx As DBObject In dbs
+                                                            dbx.Dispose()
+                                                        Next
                                                     Else
                                                         Dim o3o = TryCast(obj, Entity)
                                                         If o3o IsNot Nothing Then

@@ -116,7 +116,7 @@ Module Coords
     End Function
     <System.Runtime.CompilerServices.Extension()>
     Public Function Center(ext As Extents3d) As Point3d
-        Return MidPointTo(ext.MaxPoint, ext.MinPoint, 0.5)
+        Return ext.MinPoint + (ext.MaxPoint - ext.MinPoint) * 0.5
     End Function
     ''' <summary>
     ''' The direction comes from the XY projection of basepoint to pt, and the result keeps
@@ -322,6 +322,9 @@ Module Coords
                         If Not coords.Contains(point) Then coords.Add(point)
                     Next
                 End If
+            Next
+            For Each dObj As DBObject In rObjs
+                dObj.Dispose()
             Next
             Return coords
         End If
