@@ -33,17 +33,31 @@ Module ShopThepExts
     <System.Runtime.CompilerServices.Extension()>
     Public Function GetExtents(_cvs As List(Of Curve)) As Extents3d
         Dim exts As New Extents3d
-        _cvs.ForEach(Sub(x) exts.AddExtents(x.Bounds.Value))
+        Dim hasAny As Boolean = False
+        _cvs.ForEach(Sub(x)
+                         If hasAny Then
+                             exts.AddExtents(x.Bounds.Value)
+                         Else
+                             exts = x.Bounds.Value
+                             hasAny = True
+                         End If
+                     End Sub)
         Return exts
     End Function
 
     <System.Runtime.CompilerServices.Extension()>
     Public Function GetExtents(_cvs As List(Of ObjectId)) As Extents3d
         Dim exts As New Extents3d
+        Dim hasAny As Boolean = False
         Dim db = HostApplicationServices.WorkingDatabase
         Using tr As Transaction = db.TransactionManager.StartTransaction
             _cvs.ForEach(Sub(x)
-                             exts.AddExtents(TryCast(tr.GetObject(x, OpenMode.ForRead), Entity).Bounds.Value)
+                             If hasAny Then
+                                 exts.AddExtents(TryCast(tr.GetObject(x, OpenMode.ForRead), Entity).Bounds.Value)
+                             Else
+                                 exts = TryCast(tr.GetObject(x, OpenMode.ForRead), Entity).Bounds.Value
+                                 hasAny = True
+                             End If
                          End Sub)
             tr.Commit()
         End Using

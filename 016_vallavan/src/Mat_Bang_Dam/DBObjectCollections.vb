@@ -6,11 +6,17 @@ Module DBObjectCollections
     <Runtime.CompilerServices.Extension()>
     Public Function GetExtents(ByVal dbs As DBObjectCollection) As Extents3d
         Dim exts As Extents3d = New Extents3d
+        Dim hasAny As Boolean = False
         For Each db As DBObject In dbs
             Try
                 Dim dbent = TryCast(db, Entity)
                 If dbent IsNot Nothing AndAlso dbent.Bounds.HasValue Then
-                    exts.AddExtents(dbent.Bounds.Value)
+                    If hasAny Then
+                        exts.AddExtents(dbent.Bounds.Value)
+                    Else
+                        exts = dbent.Bounds.Value
+                        hasAny = True
+                    End If
                 End If
             Catch
             End Try

@@ -424,11 +424,19 @@ Public Module CutSteelAutoGiang
     ''' </summary>
     Private Function GetExtentsFromEntities(ByVal dbs As IEnumerable(Of Entity)) As Extents3d
         Dim Extent3d = New Extents3d
+        Dim hasAny As Boolean = False
         For Each ent In dbs
             Try
                 Dim ent1 = TryCast(ent, Entity)
                 If ent1 Is Nothing Then Continue For
-                If ent1.Bounds.HasValue Then Extent3d.AddExtents(ent1.Bounds.Value)
+                If ent1.Bounds.HasValue Then
+                    If hasAny Then
+                        Extent3d.AddExtents(ent1.Bounds.Value)
+                    Else
+                        Extent3d = ent1.Bounds.Value
+                        hasAny = True
+                    End If
+                End If
             Catch
             End Try
         Next

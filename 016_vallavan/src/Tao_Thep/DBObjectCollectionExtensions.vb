@@ -249,11 +249,17 @@ Namespace Tao_Thep
             ' If no item has bounds, the default Extents3d is returned; items whose bounds throw
             ' are skipped.
             Dim result As New Extents3d
+            Dim hasAny As Boolean = False
             For Each item As DBObject In dbs
                 Try
                     Dim ent As Entity = TryCast(item, Entity)
                     If ent IsNot Nothing AndAlso ent.Bounds.HasValue Then
-                        result.AddExtents(ent.Bounds.Value)
+                        If hasAny Then
+                            result.AddExtents(ent.Bounds.Value)
+                        Else
+                            result = ent.Bounds.Value
+                            hasAny = True
+                        End If
                     End If
                 Catch
                 End Try
@@ -263,11 +269,17 @@ Namespace Tao_Thep
         <Extension()>
         Public Function GetExtents(dbs As DBObjectCollection) As Extents3d
             Dim result As New Extents3d
+            Dim hasAny As Boolean = False
             For Each item As DBObject In dbs
                 Try
                     Dim ent As Entity = TryCast(item, Entity)
                     If ent IsNot Nothing AndAlso ent.Bounds.HasValue Then
-                        result.AddExtents(ent.Bounds.Value)
+                        If hasAny Then
+                            result.AddExtents(ent.Bounds.Value)
+                        Else
+                            result = ent.Bounds.Value
+                            hasAny = True
+                        End If
                     End If
                 Catch
                 End Try
