@@ -24,8 +24,10 @@ Namespace Tao_Thep
                 End Using
             ElseIf btr Is Nothing Then
                 ' With only a transaction, the entity goes into the current space of its own
-                ' database, and the caller must commit tr.
-                btr = TryCast(tr.GetObject(d.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
+                ' database, or of the working database when it has none, and the caller must
+                ' commit tr.
+                Dim db As Database = If(d.Database, HostApplicationServices.WorkingDatabase)
+                btr = TryCast(tr.GetObject(db.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
                 ToDatabase = btr.AppendEntity(TryCast(d, Entity))
                 tr.AddNewlyCreatedDBObject(d, True)
             Else

@@ -354,7 +354,7 @@ Module ThuVien_Scale
                 tr1.Commit()
             End Using
         ElseIf btr Is Nothing Then
-            btr = TryCast(tr.GetObject(d.Database.CurrentSpaceId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite), Autodesk.AutoCAD.DatabaseServices.BlockTableRecord)
+            btr = TryCast(tr.GetObject(If(d.Database, Autodesk.AutoCAD.DatabaseServices.HostApplicationServices.WorkingDatabase).CurrentSpaceId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite), Autodesk.AutoCAD.DatabaseServices.BlockTableRecord)
             obj = btr.AppendEntity(TryCast(d, Autodesk.AutoCAD.DatabaseServices.Entity))
             tr.AddNewlyCreatedDBObject(d, True)
         Else
@@ -961,7 +961,7 @@ Module ThuVien_Scale
                 tr1.Commit()
             End Using
         ElseIf btr Is Nothing Then
-            btr = TryCast(tr.GetObject(d.Database.CurrentSpaceId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite), Autodesk.AutoCAD.DatabaseServices.BlockTableRecord)
+            btr = TryCast(tr.GetObject(If(d.Database, Autodesk.AutoCAD.DatabaseServices.HostApplicationServices.WorkingDatabase).CurrentSpaceId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite), Autodesk.AutoCAD.DatabaseServices.BlockTableRecord)
             obj = btr.AppendEntity(TryCast(d, Autodesk.AutoCAD.DatabaseServices.Entity))
             tr.AddNewlyCreatedDBObject(d, True)
         Else
