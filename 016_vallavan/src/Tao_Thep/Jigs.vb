@@ -23,6 +23,7 @@ Module Jigs
             .UseBasePoint = True,
             .BasePoint = basePoint
         }
+        AddKeywords(jpo, kword)
         Dim jg As New CopyJig(source, jpo)
         Dim prp As PromptResult = ed.Drag(jg)
         If prp.Status = PromptStatus.OK Then
@@ -47,6 +48,7 @@ Module Jigs
         Dim jpo As New JigPromptPointOptions(If(mes = "", vbLf & "Specify a point", mes)) With {
             .UseBasePoint = False
         }
+        AddKeywords(jpo, kword)
         Dim jg As New CopyJig(source, jpo)
         Dim prp As PromptResult = ed.Drag(jg)
         If prp.Status = PromptStatus.OK Then
@@ -59,6 +61,13 @@ Module Jigs
         End If
         Return result
     End Function
+
+    Private Sub AddKeywords(jpo As JigPromptPointOptions, kword As String)
+        If String.IsNullOrEmpty(kword) Then Return
+        For Each k As String In kword.Split(New Char() {" "c}, System.StringSplitOptions.RemoveEmptyEntries)
+            jpo.Keywords.Add(k)
+        Next
+    End Sub
 
 End Module
 End Namespace
