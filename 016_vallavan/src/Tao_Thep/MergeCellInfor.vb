@@ -24,7 +24,7 @@ Public Class MergeCellInfor
                     Dim t = table.FirstOrDefault(Function(x) x.Rpos = irow AndAlso x.Cpos = jcol)
                     t.Used = True
                     If t.TextList.Any Then
-                        textlist.Add(t.TextList)
+                        textlist.AddRange(t.TextList)
                         rot = t.TextList.FirstOrDefault.Rotation
                     End If
                 End If
