@@ -217,13 +217,13 @@ Public Class MyPlugin
                             Using tr = Curs.Start(Nothing)
                                 ' The first flag refuses erased objects and the second opens the
                                 ' entity even on a locked layer.
-                                Dim bref1 As Entity = TryCast(tr.GetObject(bref1IDs, OpenMode.ForWrite, False, True), Entity)
+                                Dim bref1 As Entity = TryCast(tr.GetObject(bref1IDs, OpenMode.ForRead, False, True), Entity)
                                 Dim brefi1 = TryCast(bref1, BlockReference)
                                 Dim cOrg = TryCast(bref1, Curve)
                                 Dim cIns = MIVELIA_Clone.MIVELIA.Clone(Of Curve)(idsKhoi3d, tr, Nothing)
 
                                 '=======Đọc thông tin thép của Block 1
-                                Dim vName1 As String = brefi1.RealName
+                                Dim vName1 As String = If(brefi1 IsNot Nothing, brefi1.RealName, Nothing)
                                 If brefi1 IsNot Nothing Then
                                     If vName1.Any("TH.") Then
                                         bref1IDs = brefi1.ObjectId
@@ -306,13 +306,13 @@ Public Class MyPlugin
                                 Using tr = Curs.Start(Nothing)
                                     Dim cs0 = MIVELIA_Clone.MIVELIA.Clone(Of Curve)(idsKhoi3d, tr, Nothing)
                                     For Each _Id As ObjectId In ids.Skip(1)
-                                        Dim bref1 As Entity = TryCast(tr.GetObject(_Id, OpenMode.ForWrite, False, True), Entity)
+                                        Dim bref1 As Entity = TryCast(tr.GetObject(_Id, OpenMode.ForRead, False, True), Entity)
                                         Dim cOrg = TryCast(bref1, Curve)
                                         If cOrg.IsNN Then
                                             If bref1.GetXDataForApplication("MIVELIA.VHH.TTH") IsNot Nothing Then
-                                                thepInfor1 = SteelInfor.ReadFrom(cOrg)
-                                                If Not String.IsNullOrEmpty(thepInfor1.Block) Then
-                                                    steelInfors.Add(SteelInfor.ReadFrom(cOrg))
+                                                Dim thepInfor2 As SteelInfor = SteelInfor.ReadFrom(cOrg)
+                                                If Not String.IsNullOrEmpty(thepInfor2.Block) Then
+                                                    steelInfors.Add(thepInfor2)
 
                                                 End If
                                             ElseIf bref1.GetXDataForApplication("MIVELIA.HK3.TTH") IsNot Nothing Then
