@@ -195,6 +195,8 @@ Public Class Regs
                 Catch e As Exception
                     ShowErrorMessage(e, "Reading registry " & KeyName.ToUpper())
                     Return Nothing
+                Finally
+                    sk1.Close()
                 End Try
             End If
         End Function
@@ -204,8 +206,9 @@ Public Class Regs
                 Dim rk As RegistryKey = mbaseRegistryKey
                 ' CreateSubKey makes any missing keys on the path. An Integer is stored as a
                 ' DWORD, while other single values are stored as text.
-                Dim sk1 As RegistryKey = rk.CreateSubKey(msubKey)
-                sk1.SetValue(KeyName.ToUpper(), Value)
+                Using sk1 As RegistryKey = rk.CreateSubKey(msubKey)
+                    sk1.SetValue(KeyName.ToUpper(), Value)
+                End Using
                 Return True
             Catch e As Exception
                 ShowErrorMessage(e, "Writing registry " & KeyName.ToUpper())
