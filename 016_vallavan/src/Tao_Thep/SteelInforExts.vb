@@ -136,6 +136,7 @@ Module SteelInforExts
             hb = ToString1(SteelInfor.Hieu_Chinh_Chieu_Daitk(hb, ToDouble(st.DK, 0)), 0)
             Dim mb = Coords.Dist2d(pts(0), pts(1)) - Coords.Dist2d(pts(2), pts(3))
             mb = ToString1(SteelInfor.Hieu_Chinh_Chieu_Daitk(mb, ToDouble(st.DK, 0)), 0)
+            st.M = mb
             st.L1 = Math.Min(hb, wb)
             st.L2 = Math.Max(hb, wb)
             'Mỗi góc sẽ trừ đi đường kính tương ứng với nó
