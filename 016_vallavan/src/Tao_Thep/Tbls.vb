@@ -130,7 +130,12 @@ Module Tbls
     ''' </summary>
     Public Sub SetLayer(ByVal ent As Entity, ByVal kpath As String, ByVal kname As String, ByVal def As String, Optional ByVal createnew As Boolean = True)
         Dim la As String = Regs.Get(kpath, kname, def)
-        SetLayer(ent, la)
+        If createnew Then
+            SetLayer(ent, la)
+        Else
+            Dim idLayer As ObjectId = Search(HostApplicationServices.WorkingDatabase, la, TBType.Layer)
+            If ent IsNot Nothing AndAlso idLayer <> ObjectId.Null Then ent.LayerId = idLayer
+        End If
     End Sub
 
     ''' <summary>
@@ -248,6 +253,7 @@ Module Tbls
         ' CloseInput reads the whole drawing into memory and releases the file, which must happen
         ' before the temporary copy can be deleted.
         acCurDbTmp.CloseInput(True)
+        acCurDbTmp.Dispose()
         ' File.Exists is False for the empty path returned when no copy was made, so nothing is
         ' deleted then.
         If System.IO.File.Exists(tempfile) Then System.IO.File.Delete(tempfile)
@@ -499,6 +505,7 @@ Module Tbls
                 tr1.Commit()
             End Using
             acCurDbTmp.CloseInput(True)
+            acCurDbTmp.Dispose()
             tr.Commit()
         End Using
     End Sub
@@ -821,7 +828,7 @@ Done:
 
     Public Function PreviewIconSave(blkname As String, bmppath As String, kpath As String, kname As String, def As String,
                  Optional suffix As String = "") As Boolean
-        Dim flag As Boolean = True
+        Dim flag As Boolean = False
         Dim filepath As String = Regs.Get(kpath, kname, def)
         If Not System.IO.File.Exists(filepath) Then Return False
 
@@ -853,7 +860,7 @@ Done:
     End Function
 
     Public Function PreviewIconSave(blkname As String, bmppath As String, Optional ByVal suffix As String = "") As Boolean
-        Dim flag As Boolean = True
+        Dim flag As Boolean = False
         Using tr As Transaction = HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction
             Dim bt As BlockTable = TryCast(tr.GetObject(HostApplicationServices.WorkingDatabase.BlockTableId, OpenMode.ForRead), BlockTable)
             If bt.Has(blkname) Then
