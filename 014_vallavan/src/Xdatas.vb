@@ -54,8 +54,9 @@ Module Xdatas
                 ' another app's block.
                 rb.Add(New TypedValue(1000, obj.ToString()))
             ElseIf TypeOf obj Is Integer Then
-                ' 1070 is a 16-bit integer code, so only values in the Short range fit.
-                rb.Add(New TypedValue(1070, obj))
+                ' 1070 is a 16-bit integer code, so only values in the Short range fit; others take
+                ' the 32-bit code 1071.
+                rb.Add(New TypedValue(If(obj < Short.MinValue OrElse obj > Short.MaxValue, 1071, 1070), obj))
             ElseIf TypeOf obj Is Double Then
                 rb.Add(New TypedValue(1040, obj))
             ElseIf TypeOf obj Is Point3d Then

@@ -24,8 +24,8 @@ Module Xdatas
                 Case TypeOf obj Is Guid
                     rb.Add(New TypedValue(DxfCode.ExtendedDataAsciiString, CType(obj, Guid).ToString))
                 Case TypeOf obj Is Integer
-                    ' Stored with a 16-bit code, so values must fit that range.
-                    rb.Add(New TypedValue(DxfCode.ExtendedDataInteger16, obj))
+                    ' Stored with a 16-bit code, or with the 32-bit code (1071) when outside that range.
+                    rb.Add(New TypedValue(If(obj < Short.MinValue OrElse obj > Short.MaxValue, 1071, CType(DxfCode.ExtendedDataInteger16, Integer)), obj))
 
 
                 Case TypeOf obj Is Boolean

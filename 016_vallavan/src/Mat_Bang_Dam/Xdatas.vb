@@ -32,8 +32,9 @@ Module Xdatas
             ElseIf TypeOf o Is Guid Then
                 rb.Add(New TypedValue(1000, o.ToString()))
             ElseIf TypeOf o Is Integer Then
-                ' Code 1070 holds a 16-bit integer, so only values from -32768 to 32767 fit.
-                rb.Add(New TypedValue(1070, o))
+                ' Code 1070 holds a 16-bit integer, so only values from -32768 to 32767 fit; others
+                ' take the 32-bit code 1071.
+                rb.Add(New TypedValue(If(o < Short.MinValue OrElse o > Short.MaxValue, 1071, 1070), o))
             ElseIf TypeOf o Is Double Then
                 rb.Add(New TypedValue(1040, o))
             ElseIf TypeOf o Is Point3d Then

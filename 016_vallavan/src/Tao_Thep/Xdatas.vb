@@ -81,8 +81,9 @@ Module Xdatas
             ElseIf TypeOf obj Is Guid Then
                 tv = New TypedValue(DxfCode.ExtendedDataAsciiString, obj.ToString())
             ElseIf TypeOf obj Is Integer Then
-                ' Integer is written under the 16-bit integer code.
-                tv = New TypedValue(DxfCode.ExtendedDataInteger16, obj)
+                ' Integer is written under the 16-bit integer code, and under the 32-bit code (1071)
+                ' only when it lies outside the 16-bit range.
+                tv = New TypedValue(If(CInt(obj) < Short.MinValue OrElse CInt(obj) > Short.MaxValue, 1071, CType(DxfCode.ExtendedDataInteger16, Integer)), obj)
             ElseIf TypeOf obj Is Double Then
                 tv = New TypedValue(DxfCode.ExtendedDataReal, obj)
             ElseIf TypeOf obj Is Point3d Then
