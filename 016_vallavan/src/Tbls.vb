@@ -16,8 +16,11 @@ Module Tbls
 			' with a .dwg extension and removed after the import.
 			Dim fdwg = GetTempFileName() & ".dwg"
 			IO.File.WriteAllBytes(fdwg, My.Resources.ThuVien)
-			InitialDWG(fdwg)
-			IO.File.Delete(fdwg)
+			Try
+				InitialDWG(fdwg)
+			Finally
+				IO.File.Delete(fdwg)
+			End Try
 		Catch ex As System.Exception
 			Dim dc = DocumentManager.MdiActiveDocument
 			Dim ed = dc.Editor
@@ -130,7 +133,12 @@ Module Tbls
 	End Sub
 	Public Sub SetLayer(ent As Autodesk.AutoCAD.DatabaseServices.Entity, kpath As String, kname As String, def As String, Optional createnew As Boolean = True)
 		Dim newstr As String = Regs.Get(kpath, kname, def)
-		SetLayer(ent, newstr)
+		If createnew Then
+			SetLayer(ent, newstr)
+		Else
+			Dim idlayer = Search(HostApplicationServices.WorkingDatabase, newstr, TBType.Layer)
+			If ent IsNot Nothing AndAlso idlayer <> ObjectId.Null Then ent.LayerId = idlayer
+		End If
 	End Sub
 	''' <summary>
 	''' The layer is created in the working database, not in ent's. If AddLayer returns Null, the
@@ -241,6 +249,7 @@ Module Tbls
 		' CloseInput(True) loads everything and releases the file, so the temp copy can be deleted
 		' next.
 		localDb.CloseInput(True)
+		localDb.Dispose()
 		If File.Exists(templatefiledwg) Then File.Delete(templatefiledwg)
 		Return ret
 	End Function
@@ -402,7 +411,7 @@ Module Tbls
 		If Not File.Exists(filepath) Then Exit Sub
 		Dim curDb As Database = HostApplicationServices.WorkingDatabase
 		Using tr As Transaction = curDb.TransactionManager.StartTransaction
-			Dim localDb As Database = New Database(False, True)
+			Using localDb As Database = New Database(False, True)
 			' The file is read in place, not through TryReadFile, so a file that cannot be opened
 			' throws out of this method.
 			localDb.ReadDwgFile(dwgpath, FileShare.Read, True, "")
@@ -470,6 +479,7 @@ Module Tbls
 				tz.Commit()
 			End Using
 			localDb.CloseInput(True)
+			End Using
 			tr.Commit()
 		End Using
 	End Sub
@@ -549,6 +559,7 @@ Module Tbls
 						End If
 					Next
 				End If
+				blockref.Dispose()
 			End If
 			tr.Commit()
 		End Using
@@ -766,7 +777,9 @@ Module Tbls
 
 					If File.Exists(filename) Then File.Delete(filename)
 					If btr.HasPreviewIcon Then
-						btr.PreviewIcon.Save(filename)
+						Using bmp As Bitmap = btr.PreviewIcon
+							bmp.Save(filename)
+						End Using
 						Return filename
 					Else
 						EDs.Princ("btr.HasPreviewIcon=false", "")
@@ -797,7 +810,9 @@ Module Tbls
 					Dim filename = bmppath & "\" & btr.Name.Replace("*"c, "_"c) & suffix & ".bmp"
 					If File.Exists(filename) Then File.Delete(filename)
 					If btr.HasPreviewIcon Then
-						btr.PreviewIcon.Save(filename)
+						Using bmp As Bitmap = btr.PreviewIcon
+							bmp.Save(filename)
+						End Using
 						ret = True
 					Else
 						EDs.Princ("btr.HasPreviewIcon=false", "")
@@ -824,7 +839,9 @@ Module Tbls
 					Dim filename = bmppath & "\" & btr.Name.Replace("*"c, "_"c) & suffix & ".bmp"
 					If File.Exists(filename) Then File.Delete(filename)
 					If btr.HasPreviewIcon Then
-						btr.PreviewIcon.Save(filename)
+						Using bmp As Bitmap = btr.PreviewIcon
+							bmp.Save(filename)
+						End Using
 						ret = True
 					Else
 						EDs.Princ("btr.HasPreviewIcon=false", "")

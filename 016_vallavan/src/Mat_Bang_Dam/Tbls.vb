@@ -20,9 +20,12 @@ Module Tbls
 
             ' Ghi tài nguyên vào file tạm
             File.WriteAllBytes(tempFile, My.Resources.ThuVien)
-            InitialDWG(tempFile, True, True)
-            ' Xóa file tạm nếu không cần
-            File.Delete(tempFile)
+            Try
+                InitialDWG(tempFile, True, True)
+            Finally
+                ' Xóa file tạm nếu không cần
+                File.Delete(tempFile)
+            End Try
         Catch ex As System.Exception
             Dim doc = Application.DocumentManager.MdiActiveDocument
             Dim ed = doc.Editor
