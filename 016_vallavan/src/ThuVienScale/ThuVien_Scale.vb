@@ -330,8 +330,9 @@ Module ThuVien_Scale
                 IO.File.WriteAllBytes(scr11, My.Resources.Resources.acad)
                 Db.LoadLineTypeFile(def, scr11)
                 obj = Tbls.Search(Db, def, Tbls.TBType.LineType)
-                IO.File.Delete(scr11)
             Catch
+            Finally
+                IO.File.Delete(scr11)
             End Try
         End If
         ' When def still cannot be found, the entity is left unchanged and no error is raised.
@@ -942,8 +943,9 @@ Module ThuVien_Scale
                 IO.File.WriteAllBytes(scr11, My.Resources.Resources.acad)
                 Db.LoadLineTypeFile(def, scr11)
                 obj = Tbls.Search(Db, def, Tbls.TBType.LineType)
-                IO.File.Delete(scr11)
             Catch
+            Finally
+                IO.File.Delete(scr11)
             End Try
         End If
         If obj <> ObjectId.Null Then e.Linetype = def
