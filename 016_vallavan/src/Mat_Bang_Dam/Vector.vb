@@ -49,6 +49,7 @@ Public Class Vector
 
     Public Overrides Function Equals(ByVal obj As Object) As Boolean
         Dim v = CType(obj, Vector)
+        If v Is Nothing Then Return False
         Return Maths.IsZero(X - v.X) AndAlso Maths.IsZero(Y - v.Y)
     End Function
 End Class

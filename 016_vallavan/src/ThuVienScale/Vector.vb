@@ -51,6 +51,7 @@ Public Class Vector
     ''' </summary>
     Public Overrides Function Equals(obj As Object) As Boolean
         Dim a As Vector = DirectCast(obj, Vector)
+        If a Is Nothing Then Return False
         Return ThuVien_Scale.IsZero(X - a.X) AndAlso ThuVien_Scale.IsZero(Y - a.Y)
     End Function
 End Class
