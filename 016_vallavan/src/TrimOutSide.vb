@@ -21,6 +21,7 @@ Module TrimOutSide
         ' empty.
         If offsetCurve Is Nothing Then
             MsgBox("Vui lòng chọn đối tượng Đường norlazo có hình học đơn giản!", MsgBoxStyle.ApplicationModal)
+            If plRegion IsNot Nothing Then plRegion.Dispose()
             Return result
         End If
 
@@ -124,6 +125,8 @@ Module TrimOutSide
             End If
         Next
 
+        If plRegion IsNot Nothing Then plRegion.Dispose()
+        offsetCurve.Dispose()
         Return result
     End Function
 
