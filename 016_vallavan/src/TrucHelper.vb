@@ -83,7 +83,7 @@ Public Module TrucHelper
             ' branch.
             If (i = 0) Then
                 DoDaiTangCuong = thisPos
-                If ds.Count > 1 Then DoDaiVT2 = thisPos + 0.25 * ds(1).L
+                DoDaiVT2 = If(ds.Count > 1, thisPos + 0.25 * ds(1).L, thisPos)
             ElseIf (i = ds.Count - 1) Then
                 DoDaiTangCuong = thisPos - 0.25 * ds(i).L
                 DoDaiVT2 = thisPos
@@ -431,6 +431,15 @@ Public Module TrucHelper
 
         ' Nếu tìm thấy, gán thông tin
         If targetMB IsNot Nothing Then
+            If mdl_MongBangNew.SYS_LIST_MB.Any(Function(m) m IsNot targetMB AndAlso m.TenCK = TenCK_) Then
+                MessageBox.Show("Tên cấu kiện đã tồn tại.", "Thông báo!", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
+            End If
+            If selected <> TenCK_ Then
+                For Each cc In mdl_MongBangNew.SYS_LIST_CC.Where(Function(x) x.Ten_CC.StartsWith(selected & "_CC"))
+                    cc.Ten_CC = TenCK_ & cc.Ten_CC.Substring(selected.Length)
+                Next
+            End If
             targetMB.TenCK = TenCK_
             targetMB.SL = SL_
             targetMB.MepTrai = MepTrai_
@@ -535,8 +544,8 @@ Public Module TrucHelper
         mdl_MongBangNew.SYS_LIST_CC.RemoveAll(Function(c) c.Ten_CC.StartsWith(TenCK_ & "_CC") AndAlso Not currentCCNames.Contains(c.Ten_CC))
 
 
-        ' Same whole-list snapshot as in Them_MB.
-        targetMB.DanhSachCoCot = mdl_MongBangNew.SYS_LIST_CC.ToList()
+        ' Snapshot of this foundation's own stubs only.
+        targetMB.DanhSachCoCot = mdl_MongBangNew.SYS_LIST_CC.Where(Function(c) c.Ten_CC.StartsWith(TenCK_ & "_CC")).ToList()
         ' CẬP NHẬT LẠI LISTBOX
         HienThiDanhSach_MB(libmb)
         HienThiDanhSach_CC(libcc)
