@@ -173,6 +173,7 @@ Public Module Utils
         Dim name As String = If(blkname = "", "NEO" + RandomString(8), blkname)
         ' An invalid name throws here, before the database is touched.
         SymbolUtilityServices.ValidateSymbolName(CStr(name), False)
+        blkname = name
         Dim db As Database = HostApplicationServices.WorkingDatabase
         Using tr As Transaction = db.TransactionManager.StartTransaction()
             Dim bt As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
