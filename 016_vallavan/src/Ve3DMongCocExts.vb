@@ -114,7 +114,7 @@ Module Ve3DMongCocExts
                     If id.ObjectClass.Name.Any("block") Then
                         For Each ent1 As Entity In Curves.Explode(ent)
                             Dim mb = TryCast(ent1, Curve)
-                            If ent1.Bounds.HasValue AndAlso mb.Bounds.HasValue AndAlso ent1.Layer.Equals(LA_DUT) Then
+                            If mb IsNot Nothing AndAlso ent1.Bounds.HasValue AndAlso mb.Bounds.HasValue AndAlso ent1.Layer.Equals(LA_DUT) Then
                                 dayMats.Add(mb)
                             Else
                                 Continue For
@@ -161,6 +161,7 @@ Module Ve3DMongCocExts
                     Dim lnr As New Line(ctr, ctr.Move(0, 0, -mcc.Hdm))
                     s3d = NewSolid3d(lnr, mcc.Curve.ObjectId, rg, tr, btr, Color)
                     If s3d IsNot Nothing Then
+                        rs.Add(s3d)
                         ' The sizes are scaled by 0.001 for the quantity data, for example Lx 1500
                         ' gives 1.5. The solid is moved down by Hcot only after the data is
                         ' written.
@@ -180,6 +181,7 @@ Module Ve3DMongCocExts
                                 Dim lnr As New Line(ctr.Move(0, 0, -mcc.Hdm), ctr.Move(0, 0, -mcc.Hdm - 2000))
                                 Dim s3dCoc = NewSolid3d(lnr, mcc.Curve.ObjectId, rg, tr, btr, 8)
                                 If s3dCoc Is Nothing Then Continue For
+                                rs.Add(s3dCoc)
                                 s3dCoc.SetLayer(LA_BT)
                                 s3dCoc.AddXdata("MIVELIA.MBD.MongCocInfor.3DSOLID", mcc.Curve.ObjectId, lnr.StartPoint, lnr.EndPoint)
                                 s3dCoc.ColorIndex = 8
@@ -198,6 +200,7 @@ Module Ve3DMongCocExts
                     Dim lnr As New Line(ctr.Move(0, 0, CDbl(mcc.Hcot)), ctr)
                     Dim s3dm = NewSolid3d(lnr, Nothing, rg, tr, btr, Color)
                     If s3dm Is Nothing Then Continue For
+                    rs.Add(s3dm)
                     s3dm.SetLayer(LA_BT)
                     s3dm.AddXdata("MIVELIA.MBD.MongCocInfor.3DSOLID", ObjectId.Null, lnr.StartPoint, lnr.EndPoint)
                     s3dm.ColorIndex = Color
