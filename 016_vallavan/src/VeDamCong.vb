@@ -84,6 +84,9 @@ Public Module VeDamCong
                     ' Only the first curve of the offset result is used, and only its copy is
                     ' added to the drawing.
                     Dim offsetCurve As Curve = CType(CType(offsetResult(0), Curve).Clone(), Curve)
+                    For Each o As DBObject In offsetResult
+                        o.Dispose()
+                    Next
                     offsetCurve.Layer = LA_TC()
 
                     ' The bar length is the offset length minus cover at both ends, rounded to
@@ -122,6 +125,9 @@ Public Module VeDamCong
 
                 If offsetResult IsNot Nothing AndAlso offsetResult.Count > 0 Then
                     Dim offsetCurve As Curve = CType(CType(offsetResult(0), Curve).Clone(), Curve)
+                    For Each o As DBObject In offsetResult
+                        o.Dispose()
+                    Next
                     offsetCurve.Layer = LA_TC()
 
                     ' The first SL1 bar gives the top edge and the last one the bottom edge. With
@@ -161,6 +167,9 @@ Public Module VeDamCong
             Dim offsetSide As DBObjectCollection = sourceCurve.GetOffsetCurves(direction * cl.B)
             If offsetSide IsNot Nothing AndAlso offsetSide.Count > 0 Then
                 Dim offsetCurve As Entity = CType(CType(offsetSide(0), Entity).Clone(), Entity)
+                For Each o As DBObject In offsetSide
+                    o.Dispose()
+                Next
                 offsetCurve.Layer = LA_BT()
                 btr.AppendEntity(offsetCurve)
                 tr.AddNewlyCreatedDBObject(offsetCurve, True)
@@ -177,9 +186,11 @@ Public Module VeDamCong
             Call KyHieuFaR1(ptBR.X, ptBR.Y, -150, 50, cl.SL2 & "%%c" & cl.DK2, "2", 0, 0)
 
             'Ký hiệu RDai
-            Dim MidPars As Double = (topCurve.StartParam + topCurve.EndParam) / 2
-            Dim MidPts As Point3d = topCurve.GetPointAtParameter(MidPars)
-            Call KyHieuFaR(MidPts.X, MidPts.Y, 150, 0, "%%c" & cl.DKdai & "a" & cl.adai, "3", 0, 0, -1)
+            If topCurve IsNot Nothing Then
+                Dim MidPars As Double = (topCurve.StartParam + topCurve.EndParam) / 2
+                Dim MidPts As Point3d = topCurve.GetPointAtParameter(MidPars)
+                Call KyHieuFaR(MidPts.X, MidPts.Y, 150, 0, "%%c" & cl.DKdai & "a" & cl.adai, "3", 0, 0, -1)
+            End If
 
             Dim x1, y1, x2, y2 As Double
             Dim ptSC As Point3d = sourceCurve.StartPoint
@@ -360,8 +371,8 @@ Public Module VeDamCong
         Else
             Call KyHieuFaR1(x6 - cl.NorlazoVeThep - PT, y6 - cl.NorlazoVeThep - PT, 150, 0, cl.SL1 & "%%c" & cl.DK1, "1", x0, y0)
             Call KyHieuFaL1(x1 + cl.NorlazoVeThep + PT, y1 + cl.NorlazoVeThep + PT, -150, 0, cl.SL2 & "%%c" & cl.DK2, "2", x0, y0)
-            ' This section labels the stirrup spacing as a fixed 100 instead of adai.
-            Call KyHieuFaL(x1 + cl.NorlazoVeThep, (y1 + y5) / 2, 0, 0, "%%c" & cl.DKdai & "a" & 100, "3", x0, y0, -1)
+            ' This section labels the stirrup spacing as adai.
+            Call KyHieuFaL(x1 + cl.NorlazoVeThep, (y1 + y5) / 2, 0, 0, "%%c" & cl.DKdai & "a" & cl.adai, "3", x0, y0, -1)
 
             Call AddTextSXC(x1 - 200, y1 - 2 * kc2dim() - 3 * caochu_MD, "%%uMẶT CẮT 2-2", caochu_MD * 1.5, LA_TEXT_MC, 0.7, 0, x0, y0, False)
         End If
