@@ -680,11 +680,11 @@ Public Module VeDamNhieuToaDo
                     ' The stirrup label reads as diameter and spacing: DKdai 8 with adai 200 gives
                     ' Ø8a200.
                     KyHieuFaR(MD51_2.X, MD51_2.Y, -300, 0, "%%c" & cl.DKdai & "a" & cl.adai, "5", x_tam_cot, y_tam_cot, -1)
-                    KyHieuFaR(MD51_3.X, MD51_3.Y, -300, 0, "%%c" & cl.DKdai & "a" & cl.adai, "5", x_tam_cot, y_tam_cot, -1)
-                    KyHieuFaL(MD51_4.X, MD51_4.Y, -300, 0, "%%c" & cl.DKdai & "a" & cl.adai, "5", x_tam_cot, y_tam_cot, -1)
+                    KyHieuFaR(MD51_3.X, MD51_3.Y, -300, 0, "%%c" & cl.DKdai & "a" & 100, "5", x_tam_cot, y_tam_cot, -1)
+                    KyHieuFaL(MD51_4.X, MD51_4.Y, -300, 0, "%%c" & cl.DKdai & "a" & 100, "5", x_tam_cot, y_tam_cot, -1)
                     KyHieuFaL(MD51_5.X, MD51_5.Y, -300, 0, "%%c" & cl.DKdai & "a" & cl.adai, "5", x_tam_cot, y_tam_cot, -1)
-                    KyHieuFaR(MD51_6.X, MD51_6.Y, 300, 0, "%%c" & cl.DKdai & "a" & cl.adai, "5", x_tam_cot, y_tam_cot, -1)
-                    KyHieuFaL(MD51_7.X, MD51_7.Y, 300, 0, "%%c" & cl.DKdai & "a" & cl.adai, "5", x_tam_cot, y_tam_cot, -1)
+                    KyHieuFaR(MD51_6.X, MD51_6.Y, 300, 0, "%%c" & cl.DKdai & "a" & 100, "5", x_tam_cot, y_tam_cot, -1)
+                    KyHieuFaL(MD51_7.X, MD51_7.Y, 300, 0, "%%c" & cl.DKdai & "a" & 100, "5", x_tam_cot, y_tam_cot, -1)
                     KyHieuFaL(MD51_8.X, MD51_8.Y, 300, 0, "%%c" & cl.DKdai & "a" & cl.adai, "5", x_tam_cot, y_tam_cot, -1)
 
                     ''ky hieu mat cat
@@ -762,11 +762,11 @@ Public Module VeDamNhieuToaDo
                     AddPlines(LA_KHAC, x_tam_cot, y_tam_cot, {ToaDOTD31.X, ToaDOTD31.Y, ToaDOTD21.X, ToaDOTD21.Y})
                     AddPlines(LA_KHAC, x_tam_cot, y_tam_cot, {ToaDOTD11.X, ToaDOTD11.Y, ToaDOTD21.X, ToaDOTD21.Y})
                     KyHieuFaR(MD51_2.X, MD51_2.Y, 300, 0, "%%c" & cl.DKdai & "a" & cl.adai, "5", x_tam_cot, y_tam_cot, -1)
-                    KyHieuFaR(MD51_3.X, MD51_3.Y, 300, 0, "%%c" & cl.DKdai & "a" & cl.adai, "5", x_tam_cot, y_tam_cot, -1)
-                    KyHieuFaL(MD51_4.X, MD51_4.Y, 300, 0, "%%c" & cl.DKdai & "a" & cl.adai, "5", x_tam_cot, y_tam_cot, -1)
+                    KyHieuFaR(MD51_3.X, MD51_3.Y, 300, 0, "%%c" & cl.DKdai & "a" & 100, "5", x_tam_cot, y_tam_cot, -1)
+                    KyHieuFaL(MD51_4.X, MD51_4.Y, 300, 0, "%%c" & cl.DKdai & "a" & 100, "5", x_tam_cot, y_tam_cot, -1)
                     KyHieuFaL(MD51_5.X, MD51_5.Y, 300, 0, "%%c" & cl.DKdai & "a" & cl.adai, "5", x_tam_cot, y_tam_cot, -1)
-                    KyHieuFaR(MD51_6.X, MD51_6.Y, -300, 0, "%%c" & cl.DKdai & "a" & cl.adai, "5", x_tam_cot, y_tam_cot, -1)
-                    KyHieuFaL(MD51_7.X, MD51_7.Y, -300, 0, "%%c" & cl.DKdai & "a" & cl.adai, "5", x_tam_cot, y_tam_cot, -1)
+                    KyHieuFaR(MD51_6.X, MD51_6.Y, -300, 0, "%%c" & cl.DKdai & "a" & 100, "5", x_tam_cot, y_tam_cot, -1)
+                    KyHieuFaL(MD51_7.X, MD51_7.Y, -300, 0, "%%c" & cl.DKdai & "a" & 100, "5", x_tam_cot, y_tam_cot, -1)
                     KyHieuFaL(MD51_8.X, MD51_8.Y, -300, 0, "%%c" & cl.DKdai & "a" & cl.adai, "5", x_tam_cot, y_tam_cot, -1)
 
                     ''ky hieu mat cat
@@ -1094,13 +1094,13 @@ Public Module VeDamNhieuToaDo
                     Dim toado43 As Point3d = New Point3d(A(26), B(26), 0)
                     RaiThepDai4P(x_tam_cot, y_tam_cot, toado13, toado23, toado43, toado33, cl.adai, "4", cl.TenCK, cl.SoLuongCK, cl.DKdai, cl.B, cl.NorlazoVeThep, 0)
 
-                    KyHieuFaL1(A(11), B(11), 0, 0, cl.SL1 & "%%c" & cl.DK1, "1", x_tam_cot, y_tam_cot)
-                    KyHieuFaR1(A(23), B(23), 0, 0, cl.SL1 & "%%c" & cl.DK1, "1", x_tam_cot, y_tam_cot)
+                    KyHieuFaL1(A(11), B(11), 0, 0, cl.SL1 & "%%c" & cl.DK1, "2", x_tam_cot, y_tam_cot)
+                    KyHieuFaR1(A(23), B(23), 0, 0, cl.SL1 & "%%c" & cl.DK1, "3", x_tam_cot, y_tam_cot)
                     KyHieuFaR1(A(19), B(19), -200, 0, cl.SL1 & "%%c" & cl.DK1, "2", x_tam_cot, y_tam_cot)
-                    KyHieuFaL1(A(24), B(24), 0, 0, cl.SL1 & "%%c" & cl.DK1, "3", x_tam_cot, y_tam_cot)
+                    KyHieuFaL1(A(24), B(24), 0, 0, cl.SL1 & "%%c" & cl.DK1, "1", x_tam_cot, y_tam_cot)
                     If B(2) >= B(1) Then KyHieuFaR1(A(15), B(15), -200, 0, cl.SL1 & "%%c" & cl.DK1, "3", x_tam_cot, y_tam_cot)
                     If B(2) < B(1) Then KyHieuFaL1(A(15), B(15), -200, 0, cl.SL1 & "%%c" & cl.DK1, "3", x_tam_cot, y_tam_cot)
-                    KyHieuFaR1(A(30), B(30), 0, 0, cl.SL1 & "%%c" & cl.DK1, "2", x_tam_cot, y_tam_cot)
+                    KyHieuFaR1(A(30), B(30), 0, 0, cl.SL1 & "%%c" & cl.DK1, "1", x_tam_cot, y_tam_cot)
 
                     'THEP DAI
                     Dim toado_d5 As Point3d = MidPointAB(New Point3d(A(28), B(28), 0), New Point3d(A(31), B(31), 0))
