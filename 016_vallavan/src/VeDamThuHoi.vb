@@ -380,10 +380,10 @@ Public Module VeDamThuHoi
         ' Bar spacing across the width needs SL1 ≥ 2. For example, Bd 220, cover 25 and SL1 = 3
         ' give b1 = 85.
         Dim b1 As Double = (cl.Bd - 2 * cl.NorlazoVeThep) / (cl.SL1 - 1)
-        AddTH9MC_Ar(x0 + y5 + cl.NorlazoVeThep, y0 + cl.Hd - cl.NorlazoVeThep - y5, cl.Hd - 2 * cl.NorlazoVeThep, MD1 - 2 * cl.NorlazoVeThep, cl.Hd - 2 * cl.NorlazoVeThep, cl.Bd - 2 * (cl.NorlazoVeThep + y5), b1, cl.TenCK, cl.SoLuongCK, "1", cl.DK1, 1, "MIVELIA.MBD.TCT.MC")
+        AddTH9MC_Ar(x0 + y5 + cl.NorlazoVeThep, y0 + cl.Hd - cl.NorlazoVeThep - y5, cl.Hd - 2 * cl.NorlazoVeThep, MD1 - 2 * cl.NorlazoVeThep, cl.Hd - 2 * cl.NorlazoVeThep, cl.Bd - 2 * (cl.NorlazoVeThep + y5), b1, cl.TenCK, cl.SoLuongCK, If(MC200, "1", "3"), cl.DK1, 1, "MIVELIA.MBD.TCT.MC")
         ' Same rule for the bottom layer: SL2 must be at least 2.
         Dim b2 As Double = (cl.Bd - 2 * cl.NorlazoVeThep) / (cl.SL2 - 1)
-        AddTH2MC_Ar(x0 + y5 + cl.NorlazoVeThep, y0 + cl.NorlazoVeThep + y5, MD1 - 2 * cl.NorlazoVeThep, cl.Bd - 2 * (cl.NorlazoVeThep + y5), b2, cl.TenCK, cl.SoLuongCK, "2", cl.DK2, 1, "MIVELIA.MBD.TCT.MC")
+        AddTH2MC_Ar(x0 + y5 + cl.NorlazoVeThep, y0 + cl.NorlazoVeThep + y5, MD1 - 2 * cl.NorlazoVeThep, cl.Bd - 2 * (cl.NorlazoVeThep + y5), b2, cl.TenCK, cl.SoLuongCK, If(MC200, "4", "5"), cl.DK2, 1, "MIVELIA.MBD.TCT.MC")
         AddDimSXC(y2a + kc2dim(), y1b, y2a + kc2dim(), y4c, y2a + 2 * kc2dim(), 0, 90, x0, y0, 0)
         AddDimSXC(y2a + kc2dim(), y4c, y3b + kc2dim(), y3, y2a + 2 * kc2dim(), 0, 90, x0, y0, 0)
         If bbt3 > 0 Then
