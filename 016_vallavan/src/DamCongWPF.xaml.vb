@@ -51,6 +51,7 @@ Public Class DamCongWPF
 
     Private Sub ThongKeThep_OnClick(sender As Object, e As RoutedEventArgs)
         Dim ThisDrawing As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        If ThisDrawing Is Nothing Then Exit Sub
 
         ' The trailing space acts as Enter, so the command runs instead of waiting at the command
         ' line.

@@ -177,6 +177,7 @@ Partial Public Class DamMatCatWPF
 
     Private Sub ThongKeThep_OnClick(sender As Object, e As RoutedEventArgs)
         Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        If doc Is Nothing Then Exit Sub
         ' The trailing space ends the command like Enter. The command is queued and runs after
         ' this handler returns, not inside it.
         doc.SendStringToExecute("XTK_SXCAD ", True, False, False)

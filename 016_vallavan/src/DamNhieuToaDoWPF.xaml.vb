@@ -99,6 +99,7 @@ Public Class DamNhieuToaDoWPF
 
 	Private Sub ThongKeThep_OnClick(sender As Object, e As RoutedEventArgs)
 		Dim acDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+		If acDoc Is Nothing Then Exit Sub
 		' The trailing space ends the command the way Enter would, and echoing is turned off.
 		acDoc.SendStringToExecute("XTK_SXCAD ", True, False, False)
 	End Sub

@@ -123,6 +123,7 @@ Public Class DamThuHoiWPF
 
     Private Sub ThongKeThep_OnClick(sender As Object, e As RoutedEventArgs)
         Dim acDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        If acDoc Is Nothing Then Exit Sub
         ' The trailing space ends the command like Enter. The command runs after this handler
         ' returns.
         acDoc.SendStringToExecute("XTK_SXCAD ", True, False, False)

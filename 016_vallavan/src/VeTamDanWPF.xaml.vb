@@ -202,6 +202,7 @@ Public Class VeTamDanWPF
 
     Private Sub ThongKeThep_OnClick(sender As Object, e As RoutedEventArgs)
         Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        If doc Is Nothing Then Exit Sub
         ' The trailing space acts as Enter. The command is queued and runs after this handler
         ' returns, without echo.
         doc.SendStringToExecute("TKS2_SXCAD ", True, False, False)
