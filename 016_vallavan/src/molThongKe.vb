@@ -177,7 +177,7 @@ Partial Module molThongKe
         PL = DK ^ 2 * 0.006165376 * TL
 
 
-        Add_TK_Ex(X, Y, 2, SH, M1, L2, C_Dai_C1, N1, K1, F1, M3, M, N2, K2, F2, DK, C_Dai_HC, SL1, SoCK, TL, PL)
+        Add_TK_Ex(X, Y, 3, SH, M1, L2, C_Dai_C1, N1, K1, F1, M3, M, N2, K2, F2, DK, C_Dai_HC, SL1, SoCK, TL, PL)
     End Sub
     Sub Add_TK_Type4_Ex(X, Y, SH, L2, M, DK, SL1, CK_Num)
         Dim SoCK As Integer = SL1 * CK_Num

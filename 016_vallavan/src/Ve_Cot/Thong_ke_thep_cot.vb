@@ -299,7 +299,7 @@ Module Thong_ke_thep_cot
         Dim DT As Decimal = L2_S * SLA / 1000
         Dim TL As Decimal = DK ^ 2 * 0.006165376 * DT
         Dim Xx As Integer
-        Add_TK_Ex(X, Y, 2, SH, Xx, L2, Xx, Xx, Xx, Xx, Xx, M, Xx, Xx, Xx, DK, L2_S, SL1, SLA, DT, TL)
+        Add_TK_Ex(X, Y, 3, SH, Xx, L2, Xx, Xx, Xx, Xx, Xx, M, Xx, Xx, Xx, DK, L2_S, SL1, SLA, DT, TL)
     End Sub
 
 
@@ -1548,6 +1548,7 @@ ByVal SL1, ByVal CK_Num)
                     Case 40
                         Call Add_TK_Type40_Ex(X + 150, Y, TK_NAME.Trim, F_L1, G_L2, N_R, D_Fi, CK_SL, CK_Num)
                     Case 2
+                        Call Add_TK_Type2_Ex(X + 150, Y, TK_NAME.Trim, G_L2, M_M, D_Fi, CK_SL, CK_Num)
                     Case 4
                     Case 6
                     Case 7
