@@ -247,12 +247,12 @@ Public Class frmColumn_Add
                 SYS_General_Model_Col_Start_ID = Data_Column_Num - n + 1
             End If
         ElseIf AddType = ColumnAddType.Edit Then
-            ' Target is the current column, unless the typed name matches an existing label; then
-            ' the first match is used.
+            ' Target is the current column. A typed name that matches another column's label is
+            ' refused.
             Dim id_col As Integer
             id_col = SYS_Current_Column_ID
             For i = 1 To Data_Column_Num
-                If UCase(Label0) = UCase(Data_Column_List(i).A_Label.Trim) Then id_col = i : Exit For
+                If i <> id_col And UCase(Label0) = UCase(Data_Column_List(i).A_Label.Trim) Then MsgBox("Tên cột đã được sử dụng !", vbInformation + vbOKOnly, "Thông báo!") : txtColumn_Name.SelectAll() : txtColumn_Name.Focus() : Exit Sub
             Next
 
             'Get old story

@@ -483,6 +483,8 @@ Public Class frmMain
     Public Sub EditColumn(ByVal Sel_ID As Integer)
 
         Dim A, i As Integer
+        ' frmColumn_Add writes the edit to SYS_Current_Column_ID.
+        SYS_Current_Column_ID = Sel_ID
 
         With frmColumn_Add
 

@@ -307,14 +307,16 @@ Public Class frmColumn_Add
             ' room for 10 gives a start of 3, showing 3..12.
             If i_Start0 < Data_Column_Num Then SYS_General_Model_Col_Start_ID = Data_Column_Num - i_Start0 + 1
         ElseIf AddType = ColumnAddType.Edit Then
-            ' A column whose name matches the typed name takes the place of the current ID. The
-            ' name lookup ignores case.
+            ' A typed name that matches another column's name is refused. The name lookup ignores
+            ' case.
             Dim Current_Col_ID As Integer = SYS_Current_Column_ID
 
             For Num_Column_Name = 1 To Data_Column_Num
-                If UCase(NewColumn_Name) = UCase(Data_Column_List(Num_Column_Name).A_Label.Trim) Then
-                    Current_Col_ID = Num_Column_Name
-                    Exit For
+                If Num_Column_Name <> Current_Col_ID And UCase(NewColumn_Name) = UCase(Data_Column_List(Num_Column_Name).A_Label.Trim) Then
+                    MsgBox("Tên cột đã được sử dụng !", MsgBoxStyle.Information, "Thông báo!")
+                    txtColumn_Name.SelectAll()
+                    txtColumn_Name.Focus()
+                    Exit Sub
                 End If
             Next
 
