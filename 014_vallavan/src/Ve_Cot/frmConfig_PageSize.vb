@@ -24,7 +24,7 @@ Public Class frmConfig_PageSize
             Exit Sub
         End If
         ' Val reads only a leading number, so "abc" gives 0 and is rejected, while "12x" gives 12.
-        If Val(txtSizeWidth.Text) <= 0 Then
+        If CInt(Val(txtSizeWidth.Text)) <= 0 Then
             MsgBox("Kích thước khổ giấy cần > 0 !", MsgBoxStyle.Information, "Thông báo!")
             txtSizeWidth.SelectAll()
             txtSizeWidth.Focus()
@@ -33,7 +33,7 @@ Public Class frmConfig_PageSize
             Exit Sub
 
         End If
-        If Val(txtSizeHeight.Text) <= 0 Then
+        If CInt(Val(txtSizeHeight.Text)) <= 0 Then
             MsgBox("Kích thước khổ giấy cần > 0 !", MsgBoxStyle.Information, "Thông báo!")
             txtSizeHeight.SelectAll()
             txtSizeHeight.Focus()

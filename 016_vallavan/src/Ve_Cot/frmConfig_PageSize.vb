@@ -27,14 +27,14 @@ Public Class frmConfig_PageSize
         End If
         ' Val reads only a leading number, so "abc" gives 0 and is rejected, while "12mm" gives
         ' 12.
-        If Val(txtSizeWidth.Text) <= 0 Then
+        If CInt(Val(txtSizeWidth.Text)) <= 0 Then
             MsgBox("Kích thước khổ giấy cần > 0 !", vbInformation + vbOKOnly, "Thông báo!")
             txtSizeWidth.SelectAll()
             txtSizeWidth.Focus()
             Check_Done = False
             Exit Sub
         End If
-        If Val(txtSizeHeight.Text) <= 0 Then
+        If CInt(Val(txtSizeHeight.Text)) <= 0 Then
             MsgBox("Kích thước khổ giấy cần > 0 !", vbInformation + vbOKOnly, "Thông báo!")
             txtSizeHeight.SelectAll()
             txtSizeHeight.Focus()
