@@ -779,6 +779,10 @@ Module mdl2
         ' are set on those entities.
         BlockRef.Explode(Entryt)
         SetTextHeight(Entryt)
+        For Each acEnt As Entity In Entryt
+            acBlkTblRec.AppendEntity(acEnt)
+            acTrans.AddNewlyCreatedDBObject(acEnt, True)
+        Next
     End Sub
 
     ''' <summary>
