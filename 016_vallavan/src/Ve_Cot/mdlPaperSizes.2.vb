@@ -31,11 +31,12 @@ Public Module mdlPaperSizes
 
         If sxRead.Text_Find_Line(FilePath, "#0#") Then
             ' A "00" line after the marker leaves the list empty, as cleared above.
-            If sxRead.Text_Read_Line <> "00" Then ' Không phải lần đầu tiên...
+            Dim sCountLine As String = sxRead.Text_Read_Line
+            If sCountLine <> "00" Then ' Không phải lần đầu tiên...
                 Call Clear_Default_Page_Size()
                 ' The file holds the count, then three lines per entry: label, width, height. The
                 ' text lines are converted implicitly to Integer and Double.
-                SYS_Config_Page_Num = sxRead.Text_Read_Line
+                SYS_Config_Page_Num = sCountLine
                 For n As Integer = 1 To SYS_Config_Page_Num
                     With SYS_Config_Page_Size(n)
                         .A_Label = sxRead.Text_Read_Line
