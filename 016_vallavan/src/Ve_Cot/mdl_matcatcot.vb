@@ -230,7 +230,7 @@ Module mdl_matcatcot
                 Xo1 = Xo + bv_thep() + SYS_Bar_Ao2c + (Data_Column_Stirrup_X_List(Col_ID, GStory_ID, Tx).C_Bar_ID_1 - 1) * Bx - SYS_Bar_Ao2c
 
                 ArrTGiua.Add(Xo1)
-                Add_Stickc(Xo1, Line_TopY)
+                Add_Stickc(Xo1, Line_TopY + Hct)
                 ThepGiua = Data_Column_Stirrup_X_List(Col_ID, GStory_ID, Tx).A_Label
             End If
         Next
