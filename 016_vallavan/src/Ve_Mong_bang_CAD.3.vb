@@ -183,10 +183,10 @@ Partial Public Class Ve_Mong_bang_CAD
                         Dim L2d = DanhSachListView(n + 1).ToaDo - DanhSachListView(n + 1).MepTraiDenTimX
                         ' LD is the clear gap between pedestal faces less cover on both sides. For
                         ' example, faces at 400 and 4400 with cover 50 give 3900. With aDai=200
-                        ' that makes ngBang=20 and a spacing of 3900/19 ≈ 205.3, so the end
+                        ' that makes ngBang=21 and a spacing of 3900/20 = 195, so the end
                         ' stirrups sit on the cover lines.
                         LD = L2d - L1d - 2 * bv_thep_mong
-                        Dim ngBang = Math.Ceiling(LD / aDai)
+                        Dim ngBang = If(LD > 0, Math.Ceiling(LD / aDai) + 1, 0)
                         sCD += ngBang
                         Dim khoangCach = LD / (ngBang - 1)
                         For i1 As Integer = 0 To ngBang - 1
