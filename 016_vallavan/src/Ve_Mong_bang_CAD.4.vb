@@ -128,7 +128,7 @@ Partial Public Class Ve_Mong_bang_CAD
         X_Tr8 = X_Tr7
         Y_Tr8 = Y_Tr1
 
-        ' Khaodiem is the baseline for the rows below the section: width dimensions at -3 and -4
+        ' Khaodiem is the baseline for the rows below the section: width dimensions at -4 and -6
         ' kc2dim, the axis mark at -5 and the title at -7. KhoaThep is the baseline for the rows
         ' above the top face.
         Dim Khaodiem As Double = -2 * kc2dim
@@ -147,7 +147,7 @@ Partial Public Class Ve_Mong_bang_CAD
         If B1 > 0 Then
             AddDimSXC(B - B1, Khaodiem - kc2dim, X_Tr8, Khaodiem - kc2dim, 0, Khaodiem - 2 * kc2dim, 0, X1, Y1, 0)
         End If
-        AddDimSXC(X_Tr1, Khaodiem - kc2dim, X_Tr8, Khaodiem - kc2dim, 0, Khaodiem - 3 * kc2dim, 0, X1, Y1, 0)
+        AddDimSXC(X_Tr1, Khaodiem - kc2dim, X_Tr8, Khaodiem - kc2dim, 0, Khaodiem - 4 * kc2dim, 0, X1, Y1, 0)
         ' This skips the piece when that outer width is 0.
         If BeRongMong3 > 0 Then
             AddDimSXC(X_Tr1, KhoaThep, BeRongMong3, KhoaThep, 0, KhoaThep + kc2dim, 0, X1, Y1, 0)
