@@ -250,12 +250,12 @@ Partial Public Class Ve_Mong_bang_CAD
         Dim delta_Ycol = (Yc - 2 * bv - 2 * Kc) / (Delta_YX1_col - 1)
         For i As Integer = 1 To Delta_YX1_col - 2
             Dim ycol = i * delta_Ycol
-            AddTH6MB(x0 + bv + Kc, y0 + bv + Kc + ycol, thep_chan_Cot_MD(), H2, TenCK, SLCauKien, TenFa1, fa, 1, "MIVELIA.MBD.TCT.MC")
+            AddTH6MB(x0 + bv + Kc, y0 + bv + Kc + ycol, thep_chan_Cot_MD(), H1, TenCK, SLCauKien, TenFa1, fa, 1, "MIVELIA.MBD.TCT.MC")
         Next
 
         For i As Integer = 1 To Delta_YX1_col - 2
             Dim ycol = i * delta_Ycol
-            AddTH6MB(x0 + Xc - bv - Kc, y0 + bv + Kc + ycol, thep_chan_Cot_MD(), H2, TenCK, SLCauKien, TenFa1, fa, 1, "MIVELIA.MBD.TCT.MC")
+            AddTH6MB(x0 + Xc - bv - Kc, y0 + bv + Kc + ycol, thep_chan_Cot_MD(), H1, TenCK, SLCauKien, TenFa1, fa, 1, "MIVELIA.MBD.TCT.MC")
         Next
 
         Addline3(bv + Kc, bv + Kc, Xc - bv - Kc, Yc - bv - Kc, LA_TRUC(), "ByLayer", 0, x0, y0)
