@@ -190,6 +190,7 @@ Partial Public Class Ve_Mong_bang_CAD
         If NhaCongNghiep = True Then
             H1 = Hcc + Hm - 2 * bv
             H2 = H1
+            ChuthichH1 = "1."
         Else
             ' When staggered, H2 is one lap longer than H1, so neighbouring bars splice at
             ' different heights.

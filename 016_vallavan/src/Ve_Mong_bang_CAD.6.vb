@@ -61,6 +61,7 @@ Partial Public Class Ve_Mong_bang_CAD
             ' added length, so both lengths are equal.
             L_t1 = Hcc + Hm - bv * 2
             L_t2 = L_t1
+            SoHieu2 = "1."
         Else
             If NoiThepSoLe = 1 Then
                 ' When NoiThepSoLe = 1, L_t2 adds two rounded Neo_thep_MD() * fa lengths where
