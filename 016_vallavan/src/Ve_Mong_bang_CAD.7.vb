@@ -208,9 +208,11 @@ Public Class ve_pic_form_sxcad
 
     ' Vẽ đường thẳng logic
     Public Sub DrawLine(x1 As Double, y1 As Double, x2 As Double, y2 As Double, color As Color, Optional width As Integer = 2)
-        g.DrawLine(New Pen(color, width),
+        Using p As New Pen(color, width)
+            g.DrawLine(p,
                     LogicToScreenX(x1), LogicToScreenY(y1),
                     LogicToScreenX(x2), LogicToScreenY(y2))
+        End Using
     End Sub
 
     Public Sub DrawArrow(x1 As Double, y1 As Double, x2 As Double, y2 As Double, color As Color, texts As String, Optional width As Integer = 1)
@@ -221,6 +223,8 @@ Public Class ve_pic_form_sxcad
         g.DrawLine(pen,
                LogicToScreenX(x1), LogicToScreenY(y1),
                LogicToScreenX(x2), LogicToScreenY(y2))
+        cap.Dispose()
+        pen.Dispose()
         Dim centerX As Double = (x1 + x2) / 2
         ' The label sits 450 logic units above the start point, not above the midpoint height.
         DrawText(texts, x:=centerX, y:=y1 + 450, color:=Color.Cyan, 250)
@@ -229,9 +233,10 @@ Public Class ve_pic_form_sxcad
     ' Vẽ văn bản
     Public Sub DrawText(text As String, x As Double, y As Double, color As Color, Optional fontSize As Single = 250)
         ' The font scales with zoom, kept to at least 1 so a tiny zoom still gives a valid font.
-        Dim font As New Font("Microsoft Sans Serif", CSng(Math.Max(1, fontSize * zoom)), FontStyle.Regular)
-        g.DrawString(text, font, New SolidBrush(color),
+        Using font As New Font("Microsoft Sans Serif", CSng(Math.Max(1, fontSize * zoom)), FontStyle.Regular), brush As New SolidBrush(color)
+            g.DrawString(text, font, brush,
                  CSng(LogicToScreenX(x - fontSize)), CSng(LogicToScreenY(y)))
+        End Using
     End Sub
 
     ' Vẽ hình tròn theo toạ độ logic (D: đường kính tính bằng mm)
@@ -242,15 +247,19 @@ Public Class ve_pic_form_sxcad
         ' radius.
         Dim top = LogicToScreenY(y + radius)
         Dim size = CInt(D * zoom)
-        g.DrawEllipse(New Pen(color, penWidth), left, top, size, size)
+        Using p As New Pen(color, penWidth)
+            g.DrawEllipse(p, left, top, size, size)
+        End Using
         DrawText(texts, x:=x + (D / 4), y:=y + (D / 2), color:=Color.Cyan, 250)
     End Sub
 
     ' Vẽ hình chữ nhật
     Public Sub DrawRect(x As Double, y As Double, width As Double, height As Double, color As Color, Optional penWidth As Integer = 1)
-        g.DrawRectangle(New Pen(color, penWidth),
+        Using p As New Pen(color, penWidth)
+            g.DrawRectangle(p,
                     LogicToScreenX(x), LogicToScreenY(y + height),
                     CInt(width * zoom), CInt(height * zoom))
+        End Using
     End Sub
 
     ' Lưu hình
