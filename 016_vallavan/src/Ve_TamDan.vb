@@ -250,16 +250,18 @@ Module Ve_TamDan
 
             aPick1Part2t = New Point3d(x0 + x4, y0 + y4, 0)
             aPick2Part2t = New Point3d(x0 + x2, y0 + y2, 0)
+            Dim slplt As Double = Math.Ceiling(cl.Ltd / cl.axt) + 1
+            Dim slpbt As Double = Math.Ceiling(cl.Btd / cl.ayt) + 1
 
 
             If cl.chonLoaiThep = 0 Then
-                Call cls_ChenThep.Thep_Thang(aPick1Part2t, aPick2Part2t, cl.TenCK, cl.SoLuongCK, "3", cl.DKx, slpl, cl.NorlazoVeThep, 0, 1)
+                Call cls_ChenThep.Thep_Thang(aPick1Part2t, aPick2Part2t, cl.TenCK, cl.SoLuongCK, "3", cl.DKxt, slplt, cl.NorlazoVeThep, 0, 1)
                 aloaithep = 0
             ElseIf cl.chonLoaiThep = 1 Then
-                Call cls_ChenThep.ChenThepDaiMoc(aPick1t, aPick2t, cl.TenCK, cl.SoLuongCK, "3", cl.DKx, slpl, cl.NorlazoVeThep, 0, 1)
+                Call cls_ChenThep.ChenThepDaiMoc(aPick1t, aPick2t, cl.TenCK, cl.SoLuongCK, "3", cl.DKxt, slplt, cl.NorlazoVeThep, 0, 1)
                 aloaithep = 3
             ElseIf cl.chonLoaiThep = 2 Then
-                Call cls_ChenThep.Thep_HaiDauMoc(aPick1Part2t, aPick2Part2t, cl.TenCK, cl.SoLuongCK, "3", cl.DKx, slpl, cl.NorlazoVeThep, 0, 1)
+                Call cls_ChenThep.Thep_HaiDauMoc(aPick1Part2t, aPick2Part2t, cl.TenCK, cl.SoLuongCK, "3", cl.DKxt, slplt, cl.NorlazoVeThep, 0, 1)
                 aloaithep = 1
             End If
 
@@ -267,7 +269,7 @@ Module Ve_TamDan
             p0t = New Point3d(x0 + x3 - cl.NorlazoVeThep, y0 + y3 - cl.NorlazoVeThep, 0)
             p1t = New Point3d(x0 + x2 + cl.NorlazoVeThep, y0 + y2 - cl.NorlazoVeThep, 0)
 
-            Call cls_ChenThep.Chen_Thep_Doc_Dai(p0t, p1t, cl.TenCK, "4", cl.SoLuongCK, cl.Ltd - 2 * cl.NorlazoVeThep, aloaithep, cl.DKy, 2, slpb, 0, cl.ay, 0, 0, 0, 0, 0, 0, cl.NorlazoVeThep, cl.Htd - 2 * cl.NorlazoVeThep, 10)
+            Call cls_ChenThep.Chen_Thep_Doc_Dai(p0t, p1t, cl.TenCK, "4", cl.SoLuongCK, cl.Ltd - 2 * cl.NorlazoVeThep, aloaithep, cl.DKyt, 2, slpbt, 0, cl.ayt, 0, 0, 0, 0, 0, 0, cl.NorlazoVeThep, cl.Htd - 2 * cl.NorlazoVeThep, 10)
         End If
 
         AddDimSXC(x1, y1 - uv, x1 + 0.5 * cl.Btd, y1 - uv, 0, y1 - 2 * uv, 0, x0, y0, 0)
