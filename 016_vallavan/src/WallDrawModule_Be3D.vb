@@ -1427,7 +1427,7 @@ Module WallDrawModule_Be3D
                     ' Walls drop their own slab breaks, titles, vertical chains and corner labels
                     ' here. Passing extraDimY = −dimDelta moves their base chains down to
                     ' −2·dimDelta, the row used for span dimensions.
-                    allCks.AddRange(DrawWall(designs(i), New Point3d(pt0.X + lx(i), pt0.Y, 0), grid.NorlazoVeThep, grid.TyLeBanVe,
+                    allCks.Add(DrawWall(designs(i), New Point3d(pt0.X + lx(i), pt0.Y, 0), grid.NorlazoVeThep, grid.TyLeBanVe,
                                              skipNetCatDay:=True, skipNetCatNap:=True, skipTitle:=True,
                                              skipVerticalDim:=True, extraDimY:=-dimDelta_M,
                                              skipVatGocLabel:=True))
