@@ -232,7 +232,7 @@ Public Class Xuat_bang_thong_ke_excel
     End Sub
 
     Private Sub pic_vallaVan_MouseEnter(sender As Object, e As EventArgs) Handles pic_vallaVan.MouseEnter
-        initialSize = Pic_facebook.Size
+        initialSize = pic_vallaVan.Size
         ' Grows the icon by 10 percent, so a 50 by 50 box becomes 55 by 55.
         pic_vallaVan.Size += New Size(CInt(pic_vallaVan.Width * 0.1), CInt(pic_vallaVan.Height * 0.1))
     End Sub

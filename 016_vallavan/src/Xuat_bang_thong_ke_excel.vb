@@ -223,7 +223,7 @@ Public Class Xuat_bang_thong_ke_excel
 
     Private Sub pic_vallaVan_MouseEnter(sender As Object, e As EventArgs) Handles pic_vallaVan.MouseEnter
 
-        initialSize = Pic_facebook.Size
+        initialSize = pic_vallaVan.Size
         With pic_vallaVan
             ' This grows the picture by 10% in each direction. For example, 50x50 becomes 55x55.
             ' MouseLeave sets it back to initialSize.
