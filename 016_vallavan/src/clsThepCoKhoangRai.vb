@@ -36,6 +36,7 @@ Public Class clsThepCoKhoangRai
         Dim bid As acCoreDs.ObjectId = Search(db, blkname, TBType.Block)
         If bid = acCoreDs.ObjectId.Null Then
             Khoi_Tao_sxcad()
+            bid = Search(db, blkname, TBType.Block)
         End If
 
         ' Without the block definition nothing is inserted.
@@ -548,6 +549,7 @@ Public Class clsThepCoKhoangRai
                     tr.Commit()
                 End Using
             Catch ex As System.Exception
+                ed.WriteMessage(vbLf & "Lỗi khi thống kê thép: " & ex.Message)
             End Try
         End Using
 
@@ -579,7 +581,7 @@ Public Class clsThepCoKhoangRai
                 For Each id As ObjectId In ms
                     ' Each entity is opened for write; non-blocks and blocks with other names are
                     ' skipped.
-                    Dim br = TryCast(tr.GetObject(id, OpenMode.ForWrite), BlockReference)
+                    Dim br = TryCast(tr.GetObject(id, OpenMode.ForWrite, False, True), BlockReference)
                     If br Is Nothing OrElse Not br.RealName.Any("thep-loai") Then Continue For
 
                     br.SetPros("RANGE", onOff)
