@@ -18,12 +18,17 @@ Public Class cls_chatbot
         ' 2. Chuyển đổi Unicode Escapes (\u0110\u1EA1 -> Đạ)
         ' Ví dụ \u0110 -> Đ
         Try
-            res = Regex.Unescape(res)
+            res = Regex.Replace(res, "\\u([0-9A-Fa-f]{4})", Function(m) ChrW(Convert.ToInt32(m.Groups(1).Value, 16)).ToString())
         Catch
             ' Nếu lỗi Unescape thì bỏ qua
         End Try
 
         Return res
+    End Function
+
+    Private Function UpperMTextContents(contents As String) As String
+        Return Regex.Replace(contents, "(\\(?:[ACcFfHQTWpS][^;]*;|U\+[0-9A-Fa-f]{4}|.)|[{}])|([^\\{}]+)",
+                             Function(m) If(m.Groups(2).Success, m.Value.ToUpper(), m.Value))
     End Function
 
     ''' <summary>
@@ -51,12 +56,12 @@ Public Class cls_chatbot
     End Function
 
     <CommandMethod("DICHE")>
-    Public Async Sub TranslateTextWithAI_E()
+    Public Sub TranslateTextWithAI_E()
         Dim doc = Application.DocumentManager.MdiActiveDocument
         Dim db = doc.Database
         Dim ed = doc.Editor
         ' The document is locked before the selection prompt, and the lock is held for the whole
-        ' loop and all the awaits.
+        ' loop and all the webhook calls.
         Using docLock As DocumentLock = doc.LockDocument()
             Dim filter = New SelectionFilter({New TypedValue(DxfCode.Start, "TEXT,MTEXT")})
             Dim res = ed.GetSelection(filter)
@@ -79,7 +84,7 @@ Public Class cls_chatbot
                             Dim promptContent As String = "Dịch đoạn văn bản kỹ thuật xây dựng này sang tiếng Anh, chỉ trả về nội dung đã dịch không viết gì thêm: " & txt
                             ' The webhook call runs off the AutoCAD thread. Entities are sent one
                             ' at a time in selection order, one request each.
-                            Dim result As String = Await Task.Run(Function() mdl_webhook_chatbot.DichVanBan(promptContent))
+                            Dim result As String = Task.Run(Function() mdl_webhook_chatbot.DichVanBan(promptContent)).Result
                             ' A reply starting with "Lỗi" counts as an error, and the entity is
                             ' left unchanged.
                             If Not result.StartsWith("Lỗi") Then
@@ -107,9 +112,9 @@ Public Class cls_chatbot
         End Using
     End Sub
 
-    ' --- Hàm Dịch văn bản Async ---
+    ' --- Hàm Dịch văn bản ---
     <CommandMethod("DIC_VALLAVAN")>
-    Public Async Sub TranslateTextWithAI_V()
+    Public Sub TranslateTextWithAI_V()
         Dim doc = Application.DocumentManager.MdiActiveDocument
         Dim db = doc.Database
         Dim ed = doc.Editor
@@ -146,7 +151,7 @@ Public Class cls_chatbot
                                                   "Chỉ trả về nội dung đã dịch, không giải thích gì thêm. " &
                                                   $"Nội dung: ""{txt}"""
 
-                        Dim translatedText As String = Await Task.Run(Function() mdl_webhook_chatbot.DichVanBan(promptContent))
+                        Dim translatedText As String = Task.Run(Function() mdl_webhook_chatbot.DichVanBan(promptContent)).Result
 
                         ' --- XỬ LÝ KẾT QUẢ ---
                         Dim finalText = CleanAndConvertToUnicode(translatedText)
@@ -184,7 +189,7 @@ Public Class cls_chatbot
                                 ' ToUpper uses the current culture.
                                 CType(ent, DBText).TextString = If(isUpperCase, finalText.ToUpper(), finalText)
                             ElseIf TypeOf ent Is MText Then
-                                CType(ent, MText).Contents = If(isUpperCase, finalText.ToUpper(), finalText)
+                                CType(ent, MText).Contents = If(isUpperCase, UpperMTextContents(finalText), finalText)
                             End If
                             ed.WriteMessage(vbLf & "Đã dịch thành công: " & finalText)
                         End If
