@@ -157,6 +157,7 @@ Public Class cls_dua_vao_khung
                 blockReferences.Add(ToDatabase(bref, tr, btr), ToDatabase(polylines(i), tr, btr))
 
             Next
+            banref1.Dispose()
             ' Commit before XCLIP, since the command needs the entities in the database.
             tr.Commit()
         End Using

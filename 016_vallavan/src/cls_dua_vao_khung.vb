@@ -160,6 +160,7 @@ Public Class cls_dua_vao_khung
                 blkrf1.TransformBy(m3ds(I))
                 Create_New_Ents.Add(ToDatabase(blkrf1, tr, btr), ToDatabase(pls(I), tr, btr))
             Next
+            blkrf.Dispose()
             tr.Commit()
         End Using
 
