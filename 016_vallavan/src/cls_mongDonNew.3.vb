@@ -253,10 +253,10 @@ Partial Public Class cls_mongDonNew
             End If
 
             'Ve Truc, kich thuoc
-            If d3 > 0 Then AddDimSXC(-k8, -ktra_chieu_dai, 0, -ktra_chieu_dai, 0, -ktra_chieu_dai - kc2dim, 0, x0, y0, 0)
+            If d3 > 0 Then AddDimSXC(-d3, -ktra_chieu_dai, 0, -ktra_chieu_dai, 0, -ktra_chieu_dai - kc2dim, 0, x0, y0, 0)
             If k1 > 0 Then AddDimSXC(0, -ktra_chieu_dai, k1, -ktra_chieu_dai, 0, -ktra_chieu_dai - kc2dim, 0, x0, y0, 0)
             If k1 < L1 + L2 + L3 Then AddDimSXC(k1, -ktra_chieu_dai, L1 + L2 + L3, -ktra_chieu_dai, 0, -ktra_chieu_dai - kc2dim, 0, x0, y0, 0)
-            If d4 > 0 Then AddDimSXC(L1 + L2 + L3, -ktra_chieu_dai, L1 + L2 + L3 + k8, -ktra_chieu_dai, 0, -ktra_chieu_dai - kc2dim, 0, x0, y0, 0)
+            If d4 > 0 Then AddDimSXC(L1 + L2 + L3, -ktra_chieu_dai, L1 + L2 + L3 + d4, -ktra_chieu_dai, 0, -ktra_chieu_dai - kc2dim, 0, x0, y0, 0)
             ' The second row gives the overall length under the chained partial dimensions.
             AddDimSXC(0, -ktra_chieu_dai, L1 + L2 + L3, -ktra_chieu_dai, 0, -ktra_chieu_dai - 2 * kc2dim, 0, x0, y0, 0)
             AddDimSXC(-Chieu_cao_cu_ke, -k8, -Chieu_cao_cu_ke, 0, -Chieu_cao_cu_ke - kc2dim, 0, 90, x0, y0, 0)

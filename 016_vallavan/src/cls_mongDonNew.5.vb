@@ -332,10 +332,10 @@ Partial Public Class cls_mongDonNew
             KyHieuFaL(to_do_x_Nep_Tren_in_plan, to_do_theo_L_Aii_2 + 50, 0, L2 / 2, lot_He_So_Truong_Do + lot_Do_Day_Ban_Dap_Cot & "%%c" & lot_KC_Hai_canh_Bdc, "3", x0, y0)
 
             '----------------------------- dong quy trục -----------------------------
-            If lot_Buoc_Thep_Di_Muc > 0 Then AddDimSXC(-lot_Le_Dat, -C_Au_Truc_2_canh_cot_dai_phu, 0, -C_Au_Truc_2_canh_cot_dai_phu, 0, -C_Au_Truc_2_canh_cot_dai_phu - kc2dim, 0, x0, y0)
+            If lot_Buoc_Thep_Di_Muc > 0 Then AddDimSXC(-lot_Buoc_Thep_Di_Muc, -C_Au_Truc_2_canh_cot_dai_phu, 0, -C_Au_Truc_2_canh_cot_dai_phu, 0, -C_Au_Truc_2_canh_cot_dai_phu - kc2dim, 0, x0, y0)
             If lot_LG2_LC2 < B1 + B2 + B3 Then AddDimSXC(0, -C_Au_Truc_2_canh_cot_dai_phu, B1 + B2 + B3 - lot_LG2_LC2, 0 - C_Au_Truc_2_canh_cot_dai_phu, 0, -C_Au_Truc_2_canh_cot_dai_phu - kc2dim, 0, x0, y0)
             If lot_LG2_LC2 > 0 Then AddDimSXC(B1 + B2 + B3 - lot_LG2_LC2, -C_Au_Truc_2_canh_cot_dai_phu, B1 + B2 + B3, 0 - C_Au_Truc_2_canh_cot_dai_phu, 0, -C_Au_Truc_2_canh_cot_dai_phu - kc2dim, 0, x0, y0)
-            If lot_So_Luong_Thanh_Di_Muc > 0 Then AddDimSXC(B1 + B2 + B3, -C_Au_Truc_2_canh_cot_dai_phu, B1 + B2 + B3 + lot_Le_Dat, 0 - C_Au_Truc_2_canh_cot_dai_phu, 0, -C_Au_Truc_2_canh_cot_dai_phu - kc2dim, 0, x0, y0)
+            If lot_So_Luong_Thanh_Di_Muc > 0 Then AddDimSXC(B1 + B2 + B3, -C_Au_Truc_2_canh_cot_dai_phu, B1 + B2 + B3 + lot_So_Luong_Thanh_Di_Muc, 0 - C_Au_Truc_2_canh_cot_dai_phu, 0, -C_Au_Truc_2_canh_cot_dai_phu - kc2dim, 0, x0, y0)
             ' Overall width, placed one extra kc2dim below the segment chain so the two rows do
             ' not overlap.
             AddDimSXC(0, -C_Au_Truc_2_canh_cot_dai_phu, B1 + B2 + B3, 0 - C_Au_Truc_2_canh_cot_dai_phu, 0, -C_Au_Truc_2_canh_cot_dai_phu - 2 * kc2dim, 0, x0, y0)
