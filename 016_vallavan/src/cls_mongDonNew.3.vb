@@ -189,7 +189,7 @@ Partial Public Class cls_mongDonNew
                 AddTH6CC(x0 + start_x_2, y0, twidth + ChenhCotLap54, c9 + 2 * Khoangcach_truc_rai_daybe_theo_chieu_rong, twidth, c9 + 2 * Khoangcach_truc_rai_daybe_theo_chieu_rong, twidth, chieu_cao_2, "L", TenCK, SLA, n_stringType, k12, 2, "MIVELIA.MBD.TCT.MB")
             Next
 
-            AddTH6CC(x0, y0, twidth_RIGHT + ChenhCotLap54B, c9 + 2 * Khoangcach_truc_rai_daybe_theo_chieu_rong, twidth_RIGHT, c9 + 2 * Khoangcach_truc_rai_daybe_theo_chieu_rong, twidth_RIGHT, If(c10 = 1, chieu_cao_2, chieucao), "R", TenCK, SLA, If(c10 = 1, "3a", "3"), k12, (k11 + 4) / 2, "MIVELIA.MBD.TCT.MB")
+            AddTH6CC(x0, y0, twidth_RIGHT + ChenhCotLap54B, c9 + 2 * Khoangcach_truc_rai_daybe_theo_chieu_rong, twidth_RIGHT, c9 + 2 * Khoangcach_truc_rai_daybe_theo_chieu_rong, twidth_RIGHT, If(c10 = 1, chieu_cao_2, chieucao), "R", TenCK, SLA, n_stringType, k12, (k11 + 4) / 2, "MIVELIA.MBD.TCT.MB")
             Dim soluong_Dai_14 As Double
             If k19 = 1 Then
                 ' Ties cover the height from 150 up to the footing top less cover, or 50 above the

@@ -409,7 +409,7 @@ Partial Public Class cls_mongDonNew
                                                bv_ngang_duoi_cot,
                                                If(1 = NoiThepSoLe, Length_R_G, Length_R), "R",
                                                TenCK, SLDocMDa,
-                                               If(1 = NoiThepSoLe, "3a", "3"),
+                                               text_R,
                                                DKfaC, (SLfaCY + 4) / 2, "MIVELIA.MBD.TCT.MB")
 
 

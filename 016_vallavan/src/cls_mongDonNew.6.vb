@@ -305,7 +305,7 @@ Partial Public Class cls_mongDonNew
                                     KhPhu_Cot_Canh2,
                                     If(NoiThepSoLe = 1, Docot, DoDaicot),
                                    "R",
-                                   TenCK, Ntong, If(NoiThepSoLe = 1, "3a", "3"), DKfaC, SLfaCX / 2, "MIVELIA.MBD.TCT.MB")
+                                   TenCK, Ntong, ChuthichCot3, DKfaC, SLfaCX / 2, "MIVELIA.MBD.TCT.MB")
             '-------------------------------------------- 4 Cốt thép đai ---------------------------------------
             Dim slthepdai_x As Double = 0
             Dim Khoang_Cach_1 As Double = 0
