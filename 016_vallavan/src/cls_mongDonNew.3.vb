@@ -271,7 +271,7 @@ Partial Public Class cls_mongDonNew
 
             AddDimSXC(L1, H1 + H2 + H3 - Chieu_cao_cu_ke, L1 + L2, H1 + H2 + H3 - Chieu_cao_cu_ke, 0, H1 + H2 + H3 - Chieu_cao_cu_ke - kc2dim, 0, x0, y0, 0)
             If k23 > 0 Then
-                HacthHCN(-d3, -k8 - k27, L1 + L2 + L3 + k8, -k8, LA_KHAC, LA_KHAC, "AR-SAND", False, hatch_bt_MD, x0, y0)
+                HacthHCN(-d3, -k8 - k27, L1 + L2 + L3 + d4, -k8, LA_KHAC, LA_KHAC, "AR-SAND", False, hatch_bt_MD, x0, y0)
                 ' Ten piles are spread over one tenth of the blinding span plus one pile diameter
                 ' each, starting at -d3. Each pile is hatched k25 wide, from -686 up to the
                 ' blinding.
@@ -289,7 +289,7 @@ Partial Public Class cls_mongDonNew
 
             End If
             If k28 > 0 Then
-                HacthHCN(-d3, -k8 - caybap_capphoi_cu_ke, L1 + L2 + L3 + k8, -k8, LA_KHAC, LA_KHAC, "AR-SAND", False, hatch_bt_MD, x0, y0)
+                HacthHCN(-d3, -k8 - caybap_capphoi_cu_ke, L1 + L2 + L3 + d4, -k8, LA_KHAC, LA_KHAC, "AR-SAND", False, hatch_bt_MD, x0, y0)
                 KyHieuFaR(L1 + L2 + L3, -k8 - caybap_capphoi_cu_ke / 2, 0, 150, "LỚP CÁT ĐỆM ĐÁY MÓNG", "", x0, y0, -1)
             End If
             ' The title goes below both bottom dimension rows.

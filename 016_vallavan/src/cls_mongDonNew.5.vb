@@ -252,8 +252,8 @@ Partial Public Class cls_mongDonNew
                 chieu_dai_rai_thep_dai = chieu_day_thep_1a_A1
                 Thep_1b_A1 = "3"
             Else
-                ' Mode 1 gives the interior bars (mark 3a) twice the anchorage, while the end bar
-                ' keeps a single anchorage.
+                ' Mode 1 gives the interior bars (mark 3a) twice the anchorage, while the left end
+                ' bar keeps a single anchorage.
                 If lot_Buoc_Ngang_Thep_Cot = 1 Then
                     '===chieu day thanh dai A1
                     chieu_day_thep_1a_A1 = H1 + H2 + H3 + Math.Round(Neo_thep_MD * lot_KC_Hai_canh_Bdc, 0)
@@ -297,7 +297,7 @@ Partial Public Class cls_mongDonNew
                      to_do_x_Nep_duoi_in_plan,
                      lot_kHONG_Norlazo_Nhieu_Kich_Thuoc_DM + 2 * F_Cot,
                      to_do_x_Nep_duoi_in_plan, If(lot_Buoc_Ngang_Thep_Cot = 1, chieu_dai_rai_thep_dai, chieu_day_thep_1a_A1),
-                    "R", TenCK, SLA, If(lot_Buoc_Ngang_Thep_Cot = 1, "3a", "3"), lot_KC_Hai_canh_Bdc, lot_He_So_Truong_Do / 2, "MIVELIA.MBD.TCT.MB")
+                    "R", TenCK, SLA, Thep_1b_A1, lot_KC_Hai_canh_Bdc, lot_He_So_Truong_Do / 2, "MIVELIA.MBD.TCT.MB")
             '------------------------------------Ve_Gia_Cong_thep_Dai_Aii()------------------------------------------------
             Dim So_Luong_Thep_A_ii As Double
 
@@ -380,7 +380,7 @@ Partial Public Class cls_mongDonNew
             If lot_do_dai_thanh_cu > 0 Then
                 ' The bottom sand band is a fixed 686 deep, the same depth used to push the
                 ' dimensions down.
-                Call HacthHCN(-lot_Buoc_Thep_Di_Muc, -lot_Le_Dat - K_C_F_Dai_cau_y, B1 + B2 + B3 + lot_Le_Dat, -lot_Le_Dat, LA_KHAC, LA_KHAC, "AR-SAND", False, hatch_bt_MD, x0, y0)
+                Call HacthHCN(-lot_Buoc_Thep_Di_Muc, -lot_Le_Dat - K_C_F_Dai_cau_y, B1 + B2 + B3 + lot_So_Luong_Thanh_Di_Muc, -lot_Le_Dat, LA_KHAC, LA_KHAC, "AR-SAND", False, hatch_bt_MD, x0, y0)
                 KyHieuFaR(B1 + B2 + B3, -lot_Le_Dat - K_C_F_Dai_cau_y / 2, 0, 150, "LỚP CÁT ĐỆM ĐÁY MÓNG", "", x0, y0)
             End If
 
