@@ -77,7 +77,7 @@ Partial Public Class cls_mongDonNew
 
             Dim khoang_Yd_Bt_dung_1 As Double = Y1
             Dim khoang_Yd_Cotthep_1 As Double = Yccot
-            Dim khoang_Yd_Bt_dung_2 As Double = Xm - Y1 - Yccot
+            Dim khoang_Yd_Bt_dung_2 As Double = Ym - Y1 - Yccot
 
             Dim Hd As Double = Hdm
             Dim Hm As Double = Hcm
