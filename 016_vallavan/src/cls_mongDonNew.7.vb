@@ -100,6 +100,7 @@ Partial Public Class cls_mongDonNew
             If Dbv_A = 1 Then
                 dh = -C3X - 2 * N1 + 10 + H1 + H2 + H3
                 ck = dh
+                kh_thep = "3"
             Else
                 If Dbv_B = 1 Then
                     dh = -C3X - 2 * N1 + 10 + H1 + H2 + H3 + Math.Round(Neo_thep_MD() * BetDay_bv, 0)
@@ -242,7 +243,7 @@ Partial Public Class cls_mongDonNew
                 If MocThep > 0 Then
                     AddTH9_MOC_TuyenTinh(x0, tq - kt2 * a0y, C3X, 0, LL - C3X, 0, H1 - Dx1, "T", LA_TC(), TenCK, SLA, "1", Dp1, nt1, "MIVELIA.MBD.TCT.MB")
                 Else
-                    AddTH2_TuyenTinh(x0, tq - kt2 * a0y, C3X, 0, LL - C3X, 0, "B", TenCK, SLA, "1", Dp1, nt1, "MIVELIA.MBD.TCT.MB")
+                    AddTH2_TuyenTinh(x0, tq - kt2 * a0y, C3X, 0, LL - C3X, 0, "T", TenCK, SLA, "1", Dp1, nt1, "MIVELIA.MBD.TCT.MB")
                 End If
                 kt2 = kt2 + 1
                 If BeDaySuon > 0 Then
