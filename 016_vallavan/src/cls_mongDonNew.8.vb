@@ -93,7 +93,7 @@ Partial Public Class cls_mongDonNew
             '*****************NOI THEP**********************************
             Dim DS As Double
             Dim DS2 As Double
-            Dim LoaiTH3MD As String
+            Dim LoaiTH3MD As String = "3"
             ' Starter-bar length is the total depth less cover, less 2*Lthep, plus 10. A lap of
             ' Neo_thep_MD*DKfaC is added unless NhaCongNghiep is 1.
             If NhaCongNghiep = 1 Then 'neu la nha cong nghiep quyet dinh thep ko noi su dung
