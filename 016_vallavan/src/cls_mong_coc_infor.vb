@@ -20,6 +20,7 @@ Public Class cls_mong_coc_infor
         Dim xData = cv.GetXDataForApplication(APP_XDATA_MONG_COC)
         If xData IsNot Nothing Then
             Dim values() As TypedValue = xData.AsArray()
+            xData.Dispose()
             ' At least 13 values are required; entry 0 is the application name. Shorter records
             ' keep every default. A failed TryParse sets that field to 0.
             If values.Length > 12 Then
