@@ -17,9 +17,11 @@ Public Class cmd_palettes_cut
                     Return Me.Visible = (e.Document IsNot Nothing AndAlso wasVisible)
                 End Function
         AddHandler Application.DocumentManager.DocumentCreated,
-                Function(s As Object, e As DocumentCollectionEventArgs)
-                    Return Me.Visible = wasVisible
-                End Function
+                Sub(s As Object, e As DocumentCollectionEventArgs)
+                    ' Only the first drawing after the last one closed takes back the remembered
+                    ' state: wasVisible is written only when a drawing closes.
+                    If Application.DocumentManager.Count = 1 Then Me.Visible = wasVisible
+                End Sub
 
         AddHandler Application.DocumentManager.DocumentToBeDestroyed,
             Function(s As Object, e As DocumentCollectionEventArgs)
@@ -51,6 +53,7 @@ Public Class MyCommands_stt_coc
         ' Created once and reused; later runs of the command only show it again.
         If _sttCocPaletteSet Is Nothing Then
             _sttCocPaletteSet = New cmd_palettes_cut()
+            _sttCocPaletteSet.AddVisual("STT Cọc", _STTCocWPF)
         End If
         _sttCocPaletteSet.Visible = True
     End Sub
