@@ -22,12 +22,12 @@ Public Class frmConfig_PageSize
             MsgBox("Tên khổ giấy không được để trống !", vbInformation, "Thông báo!")
             txtPageSize.Focus()
             Check_Done = False
-        ElseIf Val(txtSizeWidth.Text) <= 0 Then
+        ElseIf CInt(Val(txtSizeWidth.Text)) <= 0 Then
             MsgBox("Kích thước khổ giấy cần > 0 !", vbInformation, "Thông báo!")
             txtSizeWidth.SelectAll()
             txtSizeWidth.Focus()
             Check_Done = False
-        ElseIf Val(txtSizeHeight.Text) <= 0 Then
+        ElseIf CInt(Val(txtSizeHeight.Text)) <= 0 Then
             MsgBox("Kích thước khổ giấy cần > 0 !", vbInformation, "Thông báo!")
             txtSizeHeight.SelectAll()
             txtSizeHeight.Focus()

@@ -24,7 +24,7 @@ Partial Public Class frmConfig_PageSize
 
         ' Val reads the leading number and gives 0 for non-numeric text, e.g. "210mm" gives 210
         ' and "abc" gives 0.
-        If Val(txtSizeWidth.Text) <= 0 Then
+        If CInt(Val(txtSizeWidth.Text)) <= 0 Then
             MsgBox("Kích thước khổ giấy cần > 0 !", vbInformation + vbOKOnly, "Thông báo!")
             txtSizeWidth.SelectAll()
             txtSizeWidth.Focus()
@@ -33,7 +33,7 @@ Partial Public Class frmConfig_PageSize
         End If
 
 
-        If Val(txtSizeHeight.Text) <= 0 Then
+        If CInt(Val(txtSizeHeight.Text)) <= 0 Then
             MsgBox("Kích thước khổ giấy cần > 0 !", vbInformation + vbOKOnly, "Thông báo!")
             txtSizeHeight.SelectAll()
             txtSizeHeight.Focus()
