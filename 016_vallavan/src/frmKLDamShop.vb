@@ -185,6 +185,7 @@ Public Class frmKLDamShop
         bang_tong_hop.AddRange(bang_khoi_luong)
         DuToan.TaiFileDinhMuc.UpdateDM(DM_BT_DAM, tong_KL_dam, "PHẦN DẦM", bang_khoi_luong.Select(Function(x) String.Join("", x)).ToList)
 
+        stt += 1
         'Me chi phi thep dam
         'Chỗ này Me chi phí thép sàn, được lưu đầu bảng thống kê chi phí/Lưu bên file định mức sàn
         id = 66
