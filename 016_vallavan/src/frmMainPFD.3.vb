@@ -149,6 +149,7 @@ Partial Public Class frmMainPFD
     Private Sub butGEO_Select_Beam_Up_Click(sender As Object, e As EventArgs) Handles butGEO_Select_Beam_Up.Click
         ' Hidden so the user can click in the drawing.
         Me.Hide()
+        Try
         ' Cleared first so a cancel left over from an earlier pick does not end this one. After
         ' each pick, a True value jumps to 100, which leaves the fields unchanged and shows the
         ' form again.
@@ -175,12 +176,15 @@ Partial Public Class frmMainPFD
         ' button sets only the lower one.
         txtGEO_Beam_BD.Text = bbb
         txtGEO_Beam_XD.Text = xxx
+        Catch ex As Exception
+        End Try
 100:
         Me.Show()
     End Sub
 
     Private Sub butGEO_Select_Beam_Down_Click(sender As Object, e As EventArgs) Handles butGEO_Select_Beam_Down.Click
         Me.Hide()
+        Try
         SYS_GET_OUT2 = False
         Dim p1 As Point3d = Get_Point2("" + vbLf + "Click cạnh trái của đài cọc: ")
         If SYS_GET_OUT2 = True Then GoTo 100
@@ -194,12 +198,15 @@ Partial Public Class frmMainPFD
         Dim xxx As Decimal = -lx / 2 + Math.Round((p3.X + p2.X) / 2 - p1.X)
         txtGEO_Beam_BD.Text = bbb
         txtGEO_Beam_XD.Text = xxx
+        Catch ex As Exception
+        End Try
 100:
         Me.Show()
     End Sub
 
     Private Sub butGEO_Select_Beam_Left_Click(sender As Object, e As EventArgs) Handles butGEO_Select_Beam_Left.Click
         Me.Hide()
+        Try
         SYS_GET_OUT2 = False
         Dim p1 As Point3d = Get_Point2("" + vbLf + "Click cạnh dưới của đài cọc: ")
         If SYS_GET_OUT2 = True Then GoTo 100
@@ -219,12 +226,15 @@ Partial Public Class frmMainPFD
         ' A left pick is copied to the right beam as well.
         txtGEO_Beam_BR.Text = bbb
         txtGEO_Beam_YR.Text = yyy
+        Catch ex As Exception
+        End Try
 100:
         Me.Show()
     End Sub
 
     Private Sub butGEO_Select_Beam_Right_Click(sender As Object, e As EventArgs) Handles butGEO_Select_Beam_Right.Click
         Me.Hide()
+        Try
         SYS_GET_OUT2 = False
         Dim p1 As Point3d = Get_Point2("" + vbLf + "Click cạnh dưới của đài cọc: ")
         If SYS_GET_OUT2 = True Then GoTo 100
@@ -238,6 +248,8 @@ Partial Public Class frmMainPFD
         Dim yyy As Decimal = -ly / 2 + Math.Round((p3.Y + p2.Y) / 2 - p1.Y)
         txtGEO_Beam_BR.Text = bbb
         txtGEO_Beam_YR.Text = yyy
+        Catch ex As Exception
+        End Try
 100:
         Me.Show()
     End Sub
