@@ -94,6 +94,7 @@ Partial Public Class frmMainPFD
     Private Sub btn_XuatMatCat_Click(sender As Object, e As EventArgs) Handles btn_XuatMatCat.Click
         If Me.lstCOL_col.Items.Count = 0 Then
             NorlazoLoi("Chưa có thông tin cột, Xem lại Tab 'Thông tin cột'")
+            Exit Sub
         End If
         Dim x As New Active_main
         ' If Kiem_Tra_Ban_Quyen99 is False, the Active_main dialog is shown modally and nothing is
