@@ -28,6 +28,10 @@ Partial Public Class frmMainPFD
         If System.IO.File.Exists(Dir_Temp) Then
             stArray = System.IO.File.ReadAllLines(Dir_Temp)
         End If
+        If Data_Pilecap_Table.Rows.Count = 0 OrElse Data_Column_Table.Rows.Count = 0 Then
+            MsgBox("Không có dữ liệu Pilecap hoặc Column → Không thể vẽ!")
+            Return
+        End If
 
 
         Dim dai_mong As Integer = Data_Pilecap_Table.Rows(0).Item("slck_dai_mong")
@@ -165,10 +169,6 @@ Partial Public Class frmMainPFD
                 tr.Commit()
             End If
 
-            If Data_Pilecap_Table.Rows.Count = 0 OrElse Data_Column_Table.Rows.Count = 0 Then
-                MsgBox("Không có dữ liệu Pilecap hoặc Column → Không thể vẽ!")
-                Return
-            End If
             If objId.IsNull Then
                 MsgBox("Tạo khối thất bại: So_canh = " & so_canh & ", Phuong_Ve = " & phuong_ve)
                 Return

@@ -19,6 +19,11 @@ Partial Public Class frmMainPFD
             datas = File.ReadAllLines(filePath)
         End If
 
+        If molSYS_VAR2.Data_Pilecap_Table.Rows.Count = 0 OrElse molSYS_VAR2.Data_Column_Table.Rows.Count = 0 Then
+            MsgBox("Không có dữ liệu Pilecap hoặc Column → Không thể vẽ!")
+            Exit Sub
+        End If
+
         Dim slck As Integer = Data_Pilecap_Table.Rows(0)("slck_dai_mong")
         Dim lbMongCoc As String = Data_Pilecap_Table.Rows(0)("label")
 
@@ -163,11 +168,6 @@ Partial Public Class frmMainPFD
                 ' Commit runs only when a solid was made. Otherwise End Using discards the
                 ' transaction.
                 tr.Commit()
-            End If
-
-            If molSYS_VAR2.Data_Pilecap_Table.Rows.Count = 0 OrElse molSYS_VAR2.Data_Column_Table.Rows.Count = 0 Then
-                MsgBox("Không có dữ liệu Pilecap hoặc Column → Không thể vẽ!")
-                Exit Sub
             End If
 
             ' The message shows both values, since either one being outside the handled cases
@@ -421,7 +421,7 @@ Partial Public Class frmMainPFD
             Call GRAPHIC_Draw_Model()
             Dim filePath As String = File_Save_Temp()
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "Thông báo !")
         End Try
     End Sub
 
