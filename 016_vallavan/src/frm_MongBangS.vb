@@ -87,8 +87,8 @@ Public Class frm_MongBangS
                            ByVal txt_TrucMB As TextBox,
                             ByVal TenCK As String)
 
-        ' Any exception, such as a non-numeric span reaching Decimal.Parse, ends the edit
-        ' silently, so the stored list is then not rebuilt.
+        ' A span that is not a number is refused before the row changes. Any other exception
+        ' ends the edit with a message, so the stored list is then not rebuilt.
         Try
             ' Kiểm tra xem có dòng nào đang được chọn không
             If Liv_MB.FocusedItem Is Nothing Then
@@ -96,6 +96,12 @@ Public Class frm_MongBangS
                 Exit Sub
             End If
 
+
+            Dim nhip As Decimal
+            If Not Decimal.TryParse(txt_L_phu.Text.Trim(), nhip) Then
+                MessageBox.Show("Chiều dài nhịp không hợp lệ.")
+                Exit Sub
+            End If
 
             Dim index As Integer = Liv_MB.FocusedItem.Index
             ' --- Bước 1: Cập nhật các giá trị trong ListView's Item đang chọn ---
@@ -117,7 +123,7 @@ Public Class frm_MongBangS
 
             ' The stored spans are rebuilt from every row, so their order and numbers always match
             ' the list. Val turns text it cannot read into 0.
-            aityCK.DanhSachTruc.Clear() ' Xóa tất cả các item cũ
+            Dim dsMoi As New List(Of DanhSachInfo)
 
             ' Lặp lại qua tất cả các item trong ListView đã được cập nhật và thêm lại vào List một cách nhất quán
             For Each lvItem As ListViewItem In Liv_MB.Items
@@ -130,11 +136,16 @@ Public Class frm_MongBangS
                     .RongCCotY = Val(lvItem.SubItems(5).Text),
                     .CaoCCot = Val(lvItem.SubItems(6).Text)
                 }
+                dsMoi.Add(nInfo)
+            Next
+
+            aityCK.DanhSachTruc.Clear() ' Xóa tất cả các item cũ
+            For Each nInfo As DanhSachInfo In dsMoi
                 aityCK.DanhSachTruc.Add(nInfo)
             Next
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
 
         End Try
     End Sub
@@ -169,7 +180,7 @@ Public Class frm_MongBangS
             Dim aityCK = SYS_LIST_MB.FirstOrDefault(Function(x) x.TenCK = TenCK)
             If aityCK Is Nothing Then Exit Sub
 
-            aityCK.DanhSachTruc.Clear() ' Xóa tất cả các item cũ
+            Dim dsMoi As New List(Of DanhSachInfo)
 
             ' Lặp lại qua tất cả các item trong ListView đã được cập nhật và thêm lại vào List một cách nhất quán
             For Each lvItem As ListViewItem In Liv_MB.Items
@@ -182,11 +193,16 @@ Public Class frm_MongBangS
                     .RongCCotY = Val(lvItem.SubItems(5).Text),
                     .CaoCCot = Val(lvItem.SubItems(6).Text)
                 }
+                dsMoi.Add(nInfo)
+            Next
+
+            aityCK.DanhSachTruc.Clear() ' Xóa tất cả các item cũ
+            For Each nInfo As DanhSachInfo In dsMoi
                 aityCK.DanhSachTruc.Add(nInfo)
             Next
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.ApplicationModal, "Thông báo!")
         End Try
     End Sub
 
@@ -282,14 +298,18 @@ Public Class frm_MongBangS
 
         With Liv_MB
 
-            ' On an empty list only the origin row is added, with no column sizes. Picked spans
-            ' are appended only when rows already exist.
+            ' On an empty list the origin row is added first, with the column sizes. Picked spans
+            ' are then appended.
             If Liv_MB.Items.Count = 0 Then
                 Dim ls10 As New ListViewItem(CStr(Liv_MB.Items.Count + 1))
                 ls10.SubItems.Add(CStr(0))
                 ls10.SubItems.Add(CStr(0))
+                ls10.SubItems.Add(txt_RongXcc.Text)
+                ls10.SubItems.Add(txt_MepTraiDenTim.Text)
+                ls10.SubItems.Add(txt_RongYcc.Text)
+                ls10.SubItems.Add(txt_CaoHcc.Text)
                 Liv_MB.Items.Add(ls10)
-            Else
+            End If
                 ' Spans come from the gaps between sorted axes, truncated by Int, and coordinates
                 ' continue from the spans already listed. With axes 0, 3000 and 7500 after rows
                 ' whose spans total 5000, the rows get span 3000 at 8000 and span 4500 at 12500.
@@ -322,8 +342,6 @@ Public Class frm_MongBangS
                     Liv_MB.Items.Add(ls10)
 
                 Next II
-
-            End If
 
         End With
 
