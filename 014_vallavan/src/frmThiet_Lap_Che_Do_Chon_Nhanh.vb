@@ -39,6 +39,7 @@ Public Class frmThiet_Lap_Che_Do_Chon_Nhanh
         ' Read before the rebuild below, because Items.Clear resets the selection to -1.
         Dim index As Integer = lstLAYER_Axis.SelectedIndex()
         With cboLAYER_AXIS
+            If .SelectedIndex < 0 Then Exit Sub
             Dim i As Integer
             For i = 0 To lstLAYER_Axis.Items.Count - 1
                 ' The row being edited is skipped, so saving an unchanged name is allowed.

@@ -33,6 +33,7 @@ Public Class frmThiet_Lap_Che_Do_Chon_Nhanh
         If lstLAYER_Axis.SelectedIndex < 0 Then Exit Sub
         Dim n_Sel As Integer = lstLAYER_Axis.SelectedIndex
         With cboLAYER_AXIS
+            If .SelectedIndex < 0 Then Exit Sub
             For i = 0 To lstLAYER_Axis.Items.Count - 1
                 ' The selected row itself is skipped, so replacing an entry with the same layer is
                 ' allowed.
