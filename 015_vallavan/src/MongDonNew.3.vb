@@ -260,8 +260,9 @@ Partial Public Class MongDonNew
     ''' </summary>
     Private Sub btn_add_file_Click(sender As Object, e As EventArgs) Handles btn_add_file.Click
         Dim tenck As String = txtName_md.Text
+        Try
         ' Every CDbl below throws on empty or non-numeric text, and nothing is added to the list
-        ' in that case.
+        ' in that case, only a message is shown.
         Dim soluong As Double = CDbl(txtSL_md.Text) ' Chuyển đổi từ chuỗi sang kiểu Double
 
         Dim _LoaiMong As Double
@@ -416,6 +417,9 @@ Partial Public Class MongDonNew
 
         ' Cập nhật ListBox hoặc hiển thị danh sách các đối tượng VMD
         HienThiDanhSach_VMD()
+        Catch ex As InvalidCastException
+            NorlazoLoi("Giá trị nhập vào không hợp lệ!")
+        End Try
 
     End Sub
 

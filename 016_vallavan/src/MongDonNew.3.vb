@@ -190,8 +190,9 @@ Partial Public Class MongDonNew
     ''' </summary>
     Private Sub btn_add_file_Click(sender As Object, e As EventArgs) Handles btn_add_file.Click
         Dim tenMong As String = txtName_md.Text
-        ' Text-to-Double conversions here are implicit and throw on empty or non-numeric text. The
-        ' draw handler instead falls back to 0.
+        Try
+        ' Text-to-Double conversions here are implicit and throw on empty or non-numeric text,
+        ' which is refused with a message below. The draw handler instead falls back to 0.
         Dim SoLuongMong As Double = txtSL_md.Text
         Dim LoaiMong As Double
         LoaiMong = If(rdo_Dung_Tam.Checked, 1, If(rdo_Lech_X.Checked, 2, If(rdo_Lech_Y.Checked, 3, If(rdo_Lech_X_Y.Checked, 4, 0))))
@@ -262,7 +263,7 @@ Partial Public Class MongDonNew
                         While startIdx > 0 AndAlso Char.IsDigit(tenMong(startIdx - 1))
                             startIdx -= 1
                         End While
-                        currentNumberFK = CType(tenMong.Substring(startIdx), Integer)
+                        currentNumberFK = CType(tenMong.Substring(startIdx, i - startIdx + 1), Integer)
                         basePartFK = tenMong.Substring(0, startIdx)
                         Exit For
                     End If
@@ -278,6 +279,9 @@ Partial Public Class MongDonNew
 
         SYS_LIST_VMD_new.Add(new_vmd)
         HienThiDanhSach_VMD()
+        Catch ex As InvalidCastException
+            mdl_ve.NorlazoLoi("Giá trị nhập vào không hợp lệ!")
+        End Try
     End Sub
 
     ''' <summary>
