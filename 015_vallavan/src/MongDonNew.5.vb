@@ -38,6 +38,7 @@ Partial Public Class MongDonNew
         For Each tp1 In allData
             ' Mỗi thành phần nec gồm nhiều giá trị được ngăn cách nhau bởi ký tự $
             DuLieu = tp1.Split(New String() {"$"}, StringSplitOptions.None)
+            If DuLieu.Length < 44 Then Continue For
             Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
             ' Writing to the drawing from a form event needs the document lock.
             Using doc.LockDocument()
@@ -46,12 +47,11 @@ Partial Public Class MongDonNew
 
                 ' Xác định lại điểm chèn với dữ liệu CAD
                 ChonDiemChen(Point3d.Origin, pt, "Chọn vị trí đặt móng...")
-                ' A cancelled pick leaves the whole handler, so the remaining lines are skipped
-                ' and Me.Close is not reached.
-                If SYS_GET_OUT2 Then Exit Sub
+                ' A cancelled pick shows the form again and leaves the whole handler, so the
+                ' remaining lines are skipped and Me.Close is not reached.
+                If SYS_GET_OUT2 Then Me.Show() : Exit Sub
 
-                ' Each line must split into at least 44 "$" fields. A shorter line throws, since
-                ' nothing here catches it.
+                ' Each line must split into at least 44 "$" fields. A shorter line is skipped.
                 cls_mongDonNew.VeMongMD_Open(pt.X, pt.Y, DuLieu(0), DuLieu(1), DuLieu(2), DuLieu(3), DuLieu(4), DuLieu(5), DuLieu(6), DuLieu(7), DuLieu(8), DuLieu(9), DuLieu(10), DuLieu(11), DuLieu(12), DuLieu(13), DuLieu(14), DuLieu(15), DuLieu(16), DuLieu(17), DuLieu(18), DuLieu(19), DuLieu(20), DuLieu(21), DuLieu(22), DuLieu(23), DuLieu(24), DuLieu(25), DuLieu(26), DuLieu(27), DuLieu(28), DuLieu(29), DuLieu(30), DuLieu(31), DuLieu(32), DuLieu(33), DuLieu(34), DuLieu(35), DuLieu(36), DuLieu(37), DuLieu(38), DuLieu(39), DuLieu(40), DuLieu(41), DuLieu(42), DuLieu(43))
                 ' The string field is converted to a number before doubling. Example: field 3 =
                 ' "1500" places this view 3000 units right of the picked point.
@@ -249,7 +249,9 @@ Partial Public Class MongDonNew
             g.DrawArc(Pens.OrangeRed, New Rectangle(pic.Width - 5 - 2 * x, pic.Height - 5 - 2 * y, 2 * x, 2 * y), 0, 90)
             g.DrawArc(Pens.OrangeRed, New Rectangle(5, pic.Height - 5 - 2 * y, 2 * x, 2 * y), 90, 90)
             g.DrawArc(Pens.OrangeRed, New Rectangle(5, pic.Height - 5 - 2 * y, 2 * x, 2 * y), 90, 90)
+            Dim oldImage As Image = pic.Image
             pic.Image = bm
+            If oldImage IsNot Nothing Then oldImage.Dispose()
         Catch ex As Exception
 
         End Try

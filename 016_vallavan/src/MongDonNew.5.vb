@@ -24,9 +24,10 @@ Partial Public Class MongDonNew
             For Each line As String In linesFromFile
 
                 ' Each line holds one footing as 44 "$"-separated fields (0 to 43), and every
-                ' field is passed on, so a line with fewer fields throws here. Fields 3 and 4 are
+                ' field is passed on, so a line with fewer fields is skipped. Fields 3 and 4 are
                 ' also used as numbers to offset the side views by twice their value.
                 Dim values As String() = line.Split(New String() {"$"}, StringSplitOptions.None) ' Chia một chuỗi thành mảng các giá trị dựa trên ký tự phân tách $
+                If values.Length < 44 Then Continue For
                 ' giải mã từng dòng dựa theo cấu trúc dữ liệu đã xuất ra
 
                 Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
@@ -39,9 +40,9 @@ Partial Public Class MongDonNew
                     ' One point is asked for each line of the file, so a file with several
                     ' footings prompts several times.
                     ChonDiemChen(Point3d.Origin, pt, {"Chọn vị trí đặt móng..."})
-                    ' Cancelling the pick leaves the sub at once, skipping the remaining lines and
-                    ' the Me.Close below.
-                    If SYS_GET_OUT2 = True Then Exit Sub
+                    ' Cancelling the pick shows the form again and leaves the sub at once, skipping
+                    ' the remaining lines and the Me.Close below.
+                    If SYS_GET_OUT2 = True Then Me.Show() : Exit Sub
 
                     ' tạo móng đơn
                     cls_mongDonNew.VeMongMD_Open(pt.X, pt.Y, values(0), values(1), values(2), values(3), values(4), values(5), values(6), values(7),
@@ -259,7 +260,9 @@ Partial Public Class MongDonNew
             g.DrawArc(Pens.OrangeRed, New Rectangle(5, pic.Height - 5 - 2 * y, 2 * x, 2 * y), 90, 90)
             g.DrawArc(Pens.OrangeRed, New Rectangle(5, pic.Height - 5 - 2 * y, 2 * x, 2 * y), 90, 90)
 
+            Dim oldImage As Image = pic.Image
             pic.Image = bmp
+            If oldImage IsNot Nothing Then oldImage.Dispose()
         Catch
         End Try
     End Sub
