@@ -252,6 +252,7 @@ Partial Public Class MongDonNew
 
     Private Sub txt_SL_Thep_Cx_Validated(sender As Object, e As EventArgs) Handles txt_SL_Thep_Cx.Validated
         ' Only odd counts are flagged here. Range checks happen in TextChanged.
+        If Not IsNumeric(txt_SL_Thep_Cx.Text) Then Exit Sub
         If CDbl(txt_SL_Thep_Cx.Text) Mod 2 <> 0 Then
             ErrorProvider1.SetError(txt_SL_Thep_Cx, "Số lượng thanh thép một phương theo Cx là số chẵn !")
         Else
