@@ -12,7 +12,6 @@ Partial Public Class MongDonNew
     Public Sub Lay_9Diem_DaiXY()
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
         Dim ed As Editor = doc.Editor
-        Dim ct As Matrix3d = ed.CurrentUserCoordinateSystem
         ' The form is hidden so the user can pick in the drawing. Both exit paths below show it
         ' again.
         Me.Hide()
@@ -32,7 +31,7 @@ Partial Public Class MongDonNew
             ' From the second pick on, the previous point becomes the base point, so a rubber-band
             ' line trails from it.
             If i > 0 Then
-                PTR9.BasePoint = ptUCS(i - 1).TransformBy(ct.Inverse())
+                PTR9.BasePoint = ptUCS(i - 1)
             End If
             Dim ptWCS As PromptPointResult = ed.GetPoint(PTR9)
             ' Cancelling any of the nine prompts shows the form again and returns before any text
@@ -41,11 +40,10 @@ Partial Public Class MongDonNew
                 Me.Show()
                 Exit Sub
             End If
-            ' Editor.GetPoint returns coordinates in the current UCS. Transforming them by the UCS
-            ' matrix stores world coordinates, so every difference below is measured along world X
-            ' and Y.
+            ' Editor.GetPoint returns coordinates in the current UCS, and they are kept so, so every
+            ' difference below is measured along the UCS X and Y.
             ptUCS(i) =
-                 ptWCS.Value.TransformBy(ct)
+                 ptWCS.Value
             ed.WriteMessage(vbLf & "P" & i + 1 & "=" & ptUCS(i).ToString())
 
         Next

@@ -271,7 +271,6 @@ Partial Public Class MongDonNew
     Public Sub Lay_9Diem_DaiXY()
         Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = Application.DocumentManager.MdiActiveDocument
         Dim ed As Editor = doc.Editor
-        Dim ucsMatrix As Matrix3d = ed.CurrentUserCoordinateSystem
         ' The form is hidden so the user can pick in the drawing; both the cancel path and the
         ' normal end show it again.
         Me.Hide()
@@ -295,7 +294,7 @@ Partial Public Class MongDonNew
             ' Nếu có điểm trước → dùng làm neo và hiển thị rubber-band
             If i > 0 Then
                 ' Each prompt draws a rubber band from the previous pick.
-                ppo.BasePoint = ptR(i - 1).TransformBy(ucsMatrix.Inverse())
+                ppo.BasePoint = ptR(i - 1)
             End If
 
             Dim ppr As PromptPointResult = ed.GetPoint(ppo)
@@ -306,8 +305,8 @@ Partial Public Class MongDonNew
                 Exit Sub
             End If
 
-            ' Chuyển sang UCS hiện tại
-            ptR(i) = ppr.Value.TransformBy(ucsMatrix)
+            ' Giữ tọa độ theo UCS hiện tại
+            ptR(i) = ppr.Value
             ed.WriteMessage(vbLf & "P" & i + 1 & "=" & ptR(i).ToString)
         Next
 
