@@ -319,6 +319,7 @@ Module DrawShapes
                     pts.Add(plane_.EvaluatePoint(pt2d.RotateBy(txt.Rotation, Point2d.Origin)))
                 Next
             End If
+            pt.Dispose()
         End If
     End Sub
 End Module

@@ -268,7 +268,7 @@ Module DrawShapes
         txt0.IsMirroredInX = txt0.IsMirroredInX
         txt0.IsMirroredInY = txt0.IsMirroredInY
         txt0.Oblique = txt.Oblique
-        If txt0.Bounds.HasValue = False Then Exit Sub
+        If txt0.Bounds.HasValue = False Then txt0.Dispose() : Exit Sub
 
         Dim pmax As Point3d = txt0.Bounds.Value.MaxPoint
         Dim pts0() As Point2d = {Point2d.Origin, New Point2d(0, pmax.Y), New Point2d(pmax.X, pmax.Y), New Point2d(pmax.X, 0)}
@@ -276,6 +276,7 @@ Module DrawShapes
         For Each pt0 As Point2d In pts0
             pts.Add(pl.EvaluatePoint(pt0.RotateBy(txt.Rotation, Point2d.Origin)))
         Next
+        txt0.Dispose()
     End Sub
 End Module
 End Namespace
