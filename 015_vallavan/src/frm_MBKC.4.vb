@@ -241,7 +241,7 @@ Partial Public Class frm_MBKC
         mystring = New String(CStr(text).Reverse.ToArray)
         prefix = New String(mystring.TakeWhile(Function(n) Not Char.IsNumber(n)).ToArray)
         number = New String(mystring.Skip(prefix.Length).TakeWhile(Function(n) Char.IsNumber(n)).Reverse.ToArray)
-        ZeroDigit = New String(number.TakeWhile(Function(n) n.Equals("0"c)).ToArray)
+        ZeroDigit = New String(number.Substring(0, number.Length - 1).TakeWhile(Function(n) n.Equals("0"c)).ToArray)
         suffix = mystring.Substring(prefix.Length + number.Length)
 
         ' A digit run outside the Integer range makes Integer.Parse throw.

@@ -77,7 +77,7 @@ Module Maths
         Dim tmp As String = New String(text.Reverse.ToArray)
         Dim _text As String = New String((From n In tmp.TakeWhile(Function(n) Char.IsNumber(n) = False) Select n).ToArray)
         Dim number_1 As String = New String((From n In tmp.Skip(_text.Length).TakeWhile(Function(n) Char.IsNumber(n)) Select n).Reverse.ToArray)
-        Dim number_zero As String = New String((From n In number_1 Take While n.Equals("0"c)).ToArray)
+        Dim number_zero As String = New String((From n In number_1.Substring(0, number_1.Length - 1) Take While n.Equals("0"c)).ToArray)
         Dim end_text As String = tmp.Substring(_text.Length + number_1.Length)
 
         ' A digit run beyond Integer range makes Integer.Parse throw.
