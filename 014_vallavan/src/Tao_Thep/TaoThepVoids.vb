@@ -241,7 +241,7 @@ Namespace Tao_Thep
                                 For Each p In theps
                                     p.TransformBy(vecDich)
                                 Next
-                                Dim Lines1 = From s In ck0.Lines Where s.StartPoint.Y < br.Position.Y + 1 AndAlso Eq(s.StartPoint.X, br.Position.X, 0.1)
+                                Dim Lines1 = From s In ck0.Lines Where s.StartPoint.Y < br.Position.Y + 1 AndAlso Eq(s.StartPoint.X, br.Position.X, 0.1) AndAlso s IsNot lnThep
                                 For Each s In Lines1
                                     s.TransformBy(vecDich)
                                 Next

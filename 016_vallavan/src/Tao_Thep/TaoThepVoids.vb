@@ -19,26 +19,27 @@ Namespace Tao_Thep
             ' The library sits in a Data folder beside the add-in assembly, and is written there
             ' from the embedded resource.
             Dim ThuVien = GetPath() & "\Data\TempThep.dwg"
-            ' The whole body runs only when the library file is absent. If it already exists,
-            ' nothing is written or loaded.
+            ' The library is written only when the file is absent, and is loaded whenever it
+            ' exists.
             If Not System.IO.File.Exists(ThuVien) Then
-                If Not System.IO.File.Exists(ThuVien) Then
-                    Try
-                        System.IO.File.WriteAllBytes(ThuVien, My.Resources.ThuVien)
-                    Catch ex As System.Exception
-                        Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
-                        Dim ed As Autodesk.AutoCAD.EditorInput.Editor = doc.Editor
-                        ed.WriteMessage(vbLf & ("Error: " & ex.Message))
-                    End Try
-                End If
-                If System.IO.File.Exists(ThuVien) Then
-                    Try
-                        ThuVien.InitialDWG(True, True, True)
-                    Catch ex As Autodesk.AutoCAD.Runtime.Exception
-                    End Try
-                Else
-                    System.Windows.MessageBox.Show("Thư viện không tồn tại. Vui lòng kiểm tra lại!")
-                End If
+                Try
+                    System.IO.File.WriteAllBytes(ThuVien, My.Resources.ThuVien)
+                Catch ex As System.Exception
+                    Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+                    Dim ed As Autodesk.AutoCAD.EditorInput.Editor = doc.Editor
+                    ed.WriteMessage(vbLf & ("Error: " & ex.Message))
+                End Try
+            End If
+            If System.IO.File.Exists(ThuVien) Then
+                Try
+                    ThuVien.InitialDWG(True, True, True)
+                Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                    Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+                    Dim ed As Autodesk.AutoCAD.EditorInput.Editor = doc.Editor
+                    ed.WriteMessage(vbLf & ("Error: " & ex.Message))
+                End Try
+            Else
+                System.Windows.MessageBox.Show("Thư viện không tồn tại. Vui lòng kiểm tra lại!")
             End If
         End Sub
         Public Sub SaveSteel_Click(ByVal CurrentSteel As SteelInfor, ByVal ObjectId As ObjectId)
@@ -265,7 +266,8 @@ Namespace Tao_Thep
                                     br3.TransformBy(MatrixDifH)
                                 Next
                                 Dim cvs5 = ck0.Lines.Where(Function(x) x.StartPoint.Y < hdk.Position.Y + 1 _
-                                                               AndAlso Maths.Eq(x.StartPoint.X, hdk.Position.X, 0.1))
+                                                               AndAlso Maths.Eq(x.StartPoint.X, hdk.Position.X, 0.1) _
+                                                               AndAlso x IsNot cv2)
                                 For Each cv5 In cvs5
                                     cv5.TransformBy(MatrixDifH)
                                 Next
