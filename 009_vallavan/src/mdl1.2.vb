@@ -408,7 +408,7 @@ Partial Module mdl1
             End If
         Next
         If has_StirrupX_02 Then MyLavel += 1
-        If doingSquare And Not has_StirrupX_02 Then MyLavel -= 1
+        If doingSquare And Not has_StirrupX_02 And has_StirrupY_01 Then MyLavel -= 1
         For i = 1 To Stirrup_Info.G_Sub_Nx
             Dim tmp As STIRRUP_INFOc = Data_Column_Stirrup_X_List(Col_ID, Story_ID, i)
             If tmp.B_Type = 1 Then

@@ -551,7 +551,7 @@ Thoat_Tang_De_Ve_Cuoi:
             End If
         Next i
         If (Chk_Stt_XR) Then A_label += 1
-        If Chk_Stt_Cx_Equal_Cy And Not Chk_Stt_XR Then A_label -= 1
+        If Chk_Stt_Cx_Equal_Cy And Not Chk_Stt_XR And Chk_Stt_Y Then A_label -= 1
         For i = 1 To StrInfo.G_Sub_Nx
             Dim Str_Info_X As STIRRUP_INFOc = Data_Column_Stirrup_X_List(Col_ID, Story_ID, i)
             If Str_Info_X.B_Type = 1 Then

@@ -606,8 +606,8 @@ Find_End_Story_GroupID:
             Bat_Dau_Danh_So_ID = Bat_Dau_Danh_So_ID + 1
         End If
         ' On a square section with no X edge tie, the X middle ties step back one so they
-        ' share the number of the last Y kind.
-        If Cot_Vuong_Goc And Not Stirrup_Main_NoDoc_Exist Then
+        ' share the number of the Y middle ties, when there are any.
+        If Cot_Vuong_Goc And Not Stirrup_Main_NoDoc_Exist And DateSub_Ny_NoDoc_Exist Then
             Bat_Dau_Danh_So_ID = Bat_Dau_Danh_So_ID - 1
         End If
 

@@ -409,7 +409,7 @@ LBD:
             End If
         Next
         If (ChecknA_Phu) Then Label = Label + 1
-        If (ChecknB_SquareSection And ChecknA_Phu = False) Then Label = Label - 1
+        If (ChecknB_SquareSection And ChecknA_Phu = False And ChecknB_Mai) Then Label = Label - 1
         '----GAN NHAN X LE
         For I = 1 To STirrup.G_Sub_Nx
             Dim Data_S As STIRRUP_INFO = Data_Column_Stirrup_X_List(Col_ID, Story_ID, I)
