@@ -127,7 +127,7 @@ Module Draw_Column_Type3s
                         Dim slfax As Double = djur.C_Bar.E_nCx
                         Dim slfay As Double = djur.C_Bar.F_nCy
                         Dim faDai As Double = djur.D_Stirrup.A_Fi_Main
-                        Dim Adai2Dau As Double = Regs.Get("ByDemands\NT\TKC", "aDauCot", 200, Nothing)
+                        Dim Adai2Dau As Double = Regs.Get("ByDemands\NT\TKC", "aDauCot", 100, Nothing)
                         ' When no separate bottom spacing is saved, the bottom uses the end
                         ' spacing read just above.
                         Dim AdaiChan As Double = Regs.Get("ByDemands\NT\TKC", "aChanCot", Adai2Dau, Nothing)
@@ -1048,7 +1048,7 @@ Module Draw_Column_Type3s
             If ST.B_Type = 1 Then
                 Dim X_Thep As Double = X_Trai + bv_thep() + SYS_Bar_Ao2c + (ST.C_Bar_ID_1 - 1) * aX - SYS_Bar_Ao2c
                 ListX1.Add(X_Thep)
-                Call Add_Stickc(X_Thep, Y_Tren)
+                Call Add_Stickc(X_Thep, Y_Tren + Buoc_Y)
                 Label_1 = ST.A_Label
             End If
         Next
