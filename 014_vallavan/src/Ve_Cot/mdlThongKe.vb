@@ -49,7 +49,7 @@ Module mdlThongKe
                 Dim Main_Fi_Upper As Decimal
                 If i2 < Data_Story_Num Then
                     H_Story2 = Data_Story_List(i2 + 1).B_Height
-                    Main_Fi_Upper = Data_Column_Properties_List(i1, GStory_ID + 1).C_Bar.B_Fi_Main
+                    Main_Fi_Upper = Data_Column_Properties_List(i1, Return_Story_Group_ID_by_Story_ID(i2 + 1)).C_Bar.B_Fi_Main
                 End If
                 ' A story starts a new group unless the stories below and above have its height. On
                 ' the top story H_Story2 stays 0, so it always starts one.

@@ -51,7 +51,7 @@ Namespace Ve_Cot
 						HSUP_THIS_STORY = Data_Story_List(j).B_Height
 						If j < Data_Story_Num Then
 							HSUP_NEXT_STORY = Data_Story_List(j + 1).B_Height
-							FI_NEXT_FLOOR = Data_Column_Properties_List(c, i + 1).C_Bar.B_Fi_Main
+							FI_NEXT_FLOOR = Data_Column_Properties_List(c, Return_Story_Group_ID_by_Story_ID(j + 1)).C_Bar.B_Fi_Main
 						End If
 
 
@@ -425,7 +425,7 @@ Namespace Ve_Cot
 						HSUP_THIS_STORY = Data_Story_List(j).B_Height
 						If j < Data_Story_Num Then
 							HSUP_NEXT_STORY = Data_Story_List(j + 1).B_Height
-							FI_NEXT_FLOOR = Data_Column_Properties_List(c, i + 1).C_Bar.B_Fi_Main
+							FI_NEXT_FLOOR = Data_Column_Properties_List(c, Return_Story_Group_ID_by_Story_ID(j + 1)).C_Bar.B_Fi_Main
 						End If
 
 
