@@ -536,14 +536,15 @@ Public Class clsThongKe
                                         ' New mark = starting mark + rank − 1. For example, a
                                         ' start of "5" on blocks at Y 300, 200 and 100 gives 5, 6
                                         ' and 7. Positions are compared after Int, and the first
-                                        ' match wins, so blocks at the same whole Y receive the
-                                        ' same number.
+                                        ' unused match wins, so blocks at the same whole Y take
+                                        ' the next numbers in turn.
                                         For Ic = 1 To Loop_Block
                                             If Int(blkref.Position.Y) = Int(Mang_Cao_Do(Ic)) Then
                                                 ' Val reads only the leading number of the entered
                                                 ' mark. Text without digits starts the numbering
                                                 ' from 0.
                                                 attTk.TextString = Val(SYS_SH) + Ic - 1
+                                                Mang_Cao_Do(Ic) = Decimal.MinValue
                                                 Exit For
                                             End If
                                         Next
@@ -799,6 +800,8 @@ L_1000:
                         Dim weight_D25 As Decimal
                         Dim weight_D28 As Decimal
                         Dim weight_D32 As Decimal
+                        Dim weight_D36 As Decimal
+                        Dim weight_D40 As Decimal
                         If Array_Steel_Info(Iad) = 6 Then
                             weight_D6 = (Math.Round(Array_Steel_Value(Iad), 2)).ToString.Trim
                         ElseIf Array_Steel_Info(Iad) = 8 Then
@@ -823,12 +826,16 @@ L_1000:
                             weight_D28 = (Math.Round(Array_Steel_Value(Iad), 2)).ToString.Trim
                         ElseIf Array_Steel_Info(Iad) = 32 Then
                             weight_D32 = (Math.Round(Array_Steel_Value(Iad), 2)).ToString.Trim
+                        ElseIf Array_Steel_Info(Iad) = 36 Then
+                            weight_D36 = (Math.Round(Array_Steel_Value(Iad), 2)).ToString.Trim
+                        ElseIf Array_Steel_Info(Iad) = 40 Then
+                            weight_D40 = (Math.Round(Array_Steel_Value(Iad), 2)).ToString.Trim
                         End If
-                        ' Groups are 6–10, 12–18 and 20–32. A diameter outside the twelve listed
+                        ' Groups are 6–10, 12–18 and 20–40. A diameter outside the fourteen listed
                         ' is in no group.
                         Press_1 = "Tổng hợp thép D<=10: " & weight_D6 + weight_D8 + weight_D10 & " kg"
                         Press_2 = "Tổng hợp thép D<=18: " & weight_D12 + weight_D14 + weight_D16 + weight_D18 & " kg"
-                        Press_3 = "Tổng hợp thép D>18: " & weight_D20 + weight_D22 + weight_D25 + weight_D28 + weight_D32 & " kg"
+                        Press_3 = "Tổng hợp thép D>18: " & weight_D20 + weight_D22 + weight_D25 + weight_D28 + weight_D32 + weight_D36 + weight_D40 & " kg"
 
                     Next
                     ' The group totals are written once, below the table, starting 500 units under

@@ -536,7 +536,7 @@ Public Class clsThongKe
                         ' Marks are renumbered from SYS_SH down the drawing. The block whose
                         ' whole-number Y matches the c1-th highest Y gets SYS_SH + c1 - 1, so a
                         ' start of 5 over three rows gives 5, 6, 7. Blocks sharing a whole-number
-                        ' Y get the same mark.
+                        ' Y take the next unused matching rank in turn.
                         If Tag5 = "SH" Then
                             If SYS_SH <> "" Then
                                 For c1 = 1 To kt
@@ -544,6 +544,7 @@ Public Class clsThongKe
                                         ' Val reads only the leading digits of SYS_SH, and a mark
                                         ' with no leading digits counts from 0.
                                         Att1.TextString = Val(SYS_SH) + c1 - 1
+                                        Y(c1) = Decimal.MinValue
                                         Exit For
                                     End If
                                 Next
@@ -850,6 +851,8 @@ Thoat1:
                     Dim Thep_25 As Decimal
                     Dim Thep_28 As Decimal
                     Dim Thep_32 As Decimal
+                    Dim Thep_36 As Decimal
+                    Dim Thep_40 As Decimal
 
                     If Dai(ct1) = 6 Then
                         Thep_6 = Math.Round(TL(ct1), 2).ToString.Trim
@@ -875,13 +878,17 @@ Thoat1:
                         Thep_28 = Math.Round(TL(ct1), 2).ToString.Trim
                     ElseIf Dai(ct1) = 32 Then
                         Thep_32 = Math.Round(TL(ct1), 2).ToString.Trim
+                    ElseIf Dai(ct1) = 36 Then
+                        Thep_36 = Math.Round(TL(ct1), 2).ToString.Trim
+                    ElseIf Dai(ct1) = 40 Then
+                        Thep_40 = Math.Round(TL(ct1), 2).ToString.Trim
                     End If
 
                     ' + binds tighter than &, so the weights are added before the text is joined.
-                    ' The groups are Ø6–10, Ø12–18 and Ø20–32.
+                    ' The groups are Ø6–10, Ø12–18 and Ø20–40.
                     Tong_Ded_10 = "Tổng hợp thép D<=10: " & Thep_6 + Thep_8 + Thep_10 & " kg"
                     Tong_Ded_18 = "Tổng hợp thép D<=18: " & Thep_12 + Thep_14 + Thep_16 + Thep_18 & " kg"
-                    Tong_Tren_18 = "Tổng hợp thép D>18: " & Thep_20 + Thep_22 + Thep_25 + Thep_28 + Thep_32 & " kg"
+                    Tong_Tren_18 = "Tổng hợp thép D>18: " & Thep_20 + Thep_22 + Thep_25 + Thep_28 + Thep_32 + Thep_36 + Thep_40 & " kg"
                 Next
 
                 ' The group totals are drawn below the table, 100 units apart, using the strings

@@ -457,10 +457,10 @@ Public Class clsThongKe
                             If Ten1 = "SH" And SYS_SH <> "" Then
                                 For k As Int32 = 1 To sao
                                     ' Positions are compared after Int, so blocks whose Y has the
-                                    ' same whole part get the first matching rank and share a
-                                    ' mark.
+                                    ' same whole part take the next unused matching rank in turn.
                                     If Int(acBlkRef.Position.Y) = CDbl(Int(mang(k))) Then
                                         acAttRef.TextString = Val(SYS_SH) + k - 1
+                                        mang(k) = Decimal.MinValue
                                         Exit For
                                     End If
                                 Next k
@@ -725,7 +725,7 @@ Public Class clsThongKe
                     ' --- LOGIC TỔNG HỢP ĐƯỜNG KÍNH ---
                     Dim tl_làm_tròn As Decimal = Math.Round(tlHienTai, 2)
                     ' Each diameter goes into one of three totals. Diameters not listed, such as
-                    ' 11 or 36, go into none of them. The totals add the two-decimal rounded
+                    ' 11, go into none of them. The totals add the two-decimal rounded
                     ' weights.
                     Select Case dkHienTai
                         Case 6
@@ -756,7 +756,7 @@ Public Class clsThongKe
                             tong_3 = tong_3 + tl_làm_tròn
                         Case 30
                             tong_3 = tong_3 + tl_làm_tròn
-                        Case 32
+                        Case 32, 36, 40
                             tong_3 = tong_3 + tl_làm_tròn
                     End Select
 
