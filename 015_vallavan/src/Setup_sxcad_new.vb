@@ -516,7 +516,7 @@ Public Class Setup_sxcad_new
             ' must describe cmdList(i).
             For i As Integer = 0 To cmdList.Count - 1
                 If i = selectedIndex Then Continue For ' Bỏ qua dòng đang sửa
-                If cmdList(i).Code = newCmdName Then
+                If String.Equals(cmdList(i).Code, newCmdName, StringComparison.OrdinalIgnoreCase) Then
                     isExist = True
                     Exit For
                 End If

@@ -515,9 +515,9 @@ Public Class Setup_sxcad_new
 
             ' Kiểm tra xem newCode có bị trùng với bất kỳ mã nào không
             For i As Integer = 0 To cmdList.Count - 1
-                ' The match is exact and case-sensitive. The selected command itself is skipped,
+                ' The match ignores letter case, as LISP names do. The selected command itself is skipped,
                 ' so saving its unchanged code passes.
-                If i <> selectedIndex AndAlso cmdList(i).Code = newCode Then
+                If i <> selectedIndex AndAlso String.Equals(cmdList(i).Code, newCode, StringComparison.OrdinalIgnoreCase) Then
                     isDuplicated = True
                     Exit For
                 End If
