@@ -39,7 +39,7 @@ Module WPFsExts
 		Dim m As Grid = TryCast(obj.Parent, Grid)
 		' The panel gets the same height as its row.
 		obj.Height = height
-		m.RowDefinitions(Grid.GetRow(obj)).Height = New GridLength(obj.Height)
+		If m IsNot Nothing Then m.RowDefinitions(Grid.GetRow(obj)).Height = New GridLength(obj.Height)
 	End Sub
 
 	<System.Runtime.CompilerServices.Extension()>

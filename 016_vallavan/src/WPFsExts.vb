@@ -38,7 +38,7 @@ Module WPFsExts
         Dim parent = TryCast(obj.Parent, System.Windows.Controls.Grid)
         ' The panel's own height is set first so that the row takes the same fixed height.
         obj.Height = height
-        parent.RowDefinitions.Item(System.Windows.Controls.Grid.GetRow(obj)).Height = New System.Windows.GridLength(obj.Height)
+        If parent IsNot Nothing Then parent.RowDefinitions.Item(System.Windows.Controls.Grid.GetRow(obj)).Height = New System.Windows.GridLength(obj.Height)
     End Sub
 
     <System.Runtime.CompilerServices.Extension()>
