@@ -118,7 +118,7 @@ Public Class cls_ScaleBanVe
                 ' Enter (None) keeps the current scale, and any other non-OK status leaves without
                 ' adding anything.
                 If k.Status <> PromptStatus.OK AndAlso k.Status <> PromptStatus.None Then Exit Sub
-                If Not Maths.Eq(Sc, Math.Max(k.Value, 0.00001), 0.00001) Then
+                If k.Status = PromptStatus.OK AndAlso Not Maths.Eq(Sc, Math.Max(k.Value, 0.00001), 0.00001) Then
                     Sc = Math.Max(k.Value, 0.00001)
                     Regs.Set("vallaVan\vallavan", "DT1.Scale", Sc)
                     ' Rescales from the unscaled set, so factors do not compound. For example, 2
