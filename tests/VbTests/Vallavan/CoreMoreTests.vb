@@ -27,6 +27,19 @@ Public Class CoreMoreTests
         Assert.Contains(frames, Function(x) x.Bounds.Value.MinPoint.IsEqualTo(New Point3d(500, 0, 0)))
     End Sub
 
+    ' SGK_VALLAVAN's Scale keyword answered with Enter keeps the current scale, so the copy comes
+    ' out full size.
+    <Fact>
+    Public Sub SGK_Enter_at_the_scale_prompt_keeps_the_scale()
+        Regs.Set("vallaVan\vallavan", "DT1.Scale", 1.0)
+        Draw("line -50,20 150,20")
+        Host.AddAnswers({"0,0", "100,50", "Scale", "enter", "500,0"})
+
+        cls_ScaleBanVe.Tao_hinhve_chi_tiet_SP()
+
+        Assert.Contains(Ents(Of Line)(), Function(x) Math.Abs(x.Length - 100) < 0.001 AndAlso Math.Min(x.StartPoint.X, x.EndPoint.X) > 499)
+    End Sub
+
     ' A window smaller than one unit is no pick: nothing is drawn.
     <Fact>
     Public Sub SGK_ignores_a_window_thinner_than_one_unit()

@@ -268,4 +268,28 @@ Public Class BeamJobsTests
         Assert.Equal("Dầm có cao độ Y không phù hợp!", Assert.Single(said))
         Assert.Empty(Ents(Of Polyline)())
     End Sub
+
+    ' DamNhieuToaDoWPF's "Vẽ + thống kê" on a three-span beam: the four zones at the two inner supports
+    ' are placed at 100, and their labels say so (the three span zones keep adai 200).
+    <Fact>
+    Public Sub Three_span_beam_labels_the_support_zones_at_100()
+        Setup()
+        Host.AddAnswers({"0,0", "5000,1000", "10000,0", "15000,1000", "0,-5000"})
+        VeDamNhieuToaDo.bwp(New DamNhieuToaDo With {.TenCK = "D3", .SoLuongCK = 1, .H = 350, .B = 220, .Hs = 100, .Bc = 250,
+            .NorlazoVeThep = 25, .SL1 = 3, .DK1 = 18, .SL2 = 3, .DK2 = 18, .DKdai = 6, .adai = 200, .Lneo = 40, .Lnoi = 30, .Dam3Nhip = True})
+        Assert.Equal(4, Texts().Where(Function(t) t = "%%c6a100").Count())
+    End Sub
+
+    ' DamThuHoiWPF's "Vẽ + thống kê": the bars in the two sections carry the marks their leaders show
+    ' (1-1: top 1, bottom 4; 2-2: top 3, bottom 5), so the schedule counts them under those bars.
+    <Fact>
+    Public Sub Raked_beam_sections_mark_their_bars_as_the_leaders_do()
+        Setup()
+        Host.AddAnswers({"0,0"})
+        VeDamThuHoi.bwq(New DamThuHoi With {.TenCK = "DTH", .SoLuongCK = 1, .Hth = 2000, .L1 = 3500, .L2 = 2500, .Hd = 300, .Bd = 220, .Bc = 250,
+            .NorlazoVeThep = 25, .SL1 = 3, .DK1 = 18, .SL2 = 3, .DK2 = 18, .DK3 = 6, .a3 = 200, .Lneo = 40, .Lnoi = 30, .cdmai = 7800})
+        Dim marks = Ents(Of BlockReference)().Where(Function(b) b.Name = "BLOCK.TC").
+            Select(Function(b) vallavan.Mat_Bang_Dam.SteelInfor.ReadFrom(b).SH).Distinct().OrderBy(Function(m) m)
+        Assert.Equal({"1", "3", "4", "5"}, marks)
+    End Sub
 End Class

@@ -92,6 +92,57 @@ Public Class FootingWindowsTests
         Assert.Equal({"MD1", "MD2"}, names)
         Assert.Equal({"Tên móng đã tồn tại."}, said)
     End Sub
+    ' Adding a footing with its neck height box left empty is refused with a message: nothing is kept.
+    <Fact>
+    Public Sub VMD_add_refuses_an_empty_size_with_a_message()
+        Dim said As New List(Of String)
+        Dim names As String() = Nothing
+        Dim failure As Exception = Nothing
+        Ui.OnShown(Of MongDonNew)(
+            Sub(f)
+                FillFooting(f, "4")
+                Fill(f, "txt_Hcom", "")
+                Ui.Answer("OK", said)
+                Try
+                    CType(Ctl(f, "btn_add_file"), Windows.Forms.Button).PerformClick()
+                Catch ex As Exception
+                    failure = ex
+                End Try
+                names = CType(Ctl(f, "lib_list"), Windows.Forms.ListBox).Items.Cast(Of String)().ToArray()
+                f.Close()
+            End Sub)
+        Call New MongDonNew().Ve_Mong_Don()
+
+        Assert.Null(failure)
+        Assert.Empty(names)
+        Assert.Equal({"Giá trị nhập vào không hợp lệ!"}, said)
+    End Sub
+
+    ' "Open File AI" of the footing window, on a file whose first line is blank: the blank line is passed
+    ' over, and the 2000 x 1200 footing of the next line gets its section B-B (2 x 2000 right of the
+    ' picked point) across its 1200 width.
+    <Fact>
+    Public Sub VMD_open_file_draws_section_B_B_across_the_footing_width()
+        Dim file = Path.Combine(Ui.TempFolder(), "mong.txt")
+        IO.File.WriteAllLines(file, {"", "MD9$1$1$2000$1200$400$400$300$300$1250$250$300$1000$600$800$400$50$600$0$50$300$100$0$0$50$0$0$0$25$0$5000$50$30$200$0$4$0$18$6$150$10$10$150$150"})
+        Dim failure As Exception = Nothing
+        Ui.OnShown(Of MongDonNew)(
+            Sub(f)
+                Ui.ChooseFile(file)
+                Host.AddAnswers({"0,0", "0,-10000"})
+                Try
+                    CType(Ctl(f, "ToolStrip1"), Windows.Forms.ToolStrip).Items("TS_OpenAI").PerformClick()
+                Catch ex As Exception
+                    failure = ex
+                End Try
+                If f.Visible Then f.Close()
+            End Sub)
+        Call New MongDonNew().Ve_Mong_Don()
+
+        Assert.Null(failure)
+        Assert.Contains(Ents(Of Polyline)().Where(Function(p) p.Layer = LA_BT()), Function(p) p.GeometricExtents.MinPoint.X = 4000 AndAlso p.GeometricExtents.MaxPoint.X = 5200)
+    End Sub
+
     ' An edge footing (offset in X and Y) stands on the picked point by its corner, its column in that
     ' corner, and its lean concrete keeps its 100 margin only on the two other sides.
     <Fact>

@@ -31,4 +31,16 @@ Public Class ChenThepTests
         Assert.Equal({"TH.14", "600", "400"}, {tie.Block, tie.L1, tie.L2})
     End Sub
 
+    ' VeTamDanWPF's "Vẽ + thống kê" (Ve_TamDan, behind the licence check): in the section of a two-layer
+    ' panel, the top bars 3 and 4 take the top layer's diameter and count (Ø8 a100), not the bottom's.
+    <Fact>
+    Public Sub Panel_section_draws_the_top_bars_of_the_top_layer()
+        Khoi_Tao_sxcad()
+        Ve_TamDan.VeMatCatDan(New VeTamDan With {.TenCK = "TD1", .SoLuongCK = 1, .Btd = 800, .Ltd = 1200, .Htd = 100, .NorlazoVeThep = 25,
+            .DKx = 10, .ax = 200, .DKy = 10, .ay = 200, .DKxt = 8, .axt = 100, .DKyt = 8, .ayt = 100, .cco2lopthep = True, .Tylebanve = 30}, 0, 0)
+        Dim bars = Ents(Of Entity)().Select(Function(e) vallavan.Mat_Bang_Dam.SteelInfor.ReadFrom(e)).Where(Function(i) i IsNot Nothing).ToList()
+        Dim top = bars.Where(Function(i) i.SH = "3" OrElse i.SH = "4").ToList()
+        Assert.NotEmpty(top)
+        Assert.All(top, Sub(i) Assert.Equal("8", i.DK))
+    End Sub
 End Class

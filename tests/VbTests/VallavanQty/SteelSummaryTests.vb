@@ -34,6 +34,14 @@ Public Class SteelSummaryTests
         Assert.Equal({"3", "15.0"}, weights)
         Assert.Equal({"Có 1 Block thống kê bị trùng và đã được loại ra khỏi kết quả!"}, said)
     End Sub
+    ' THT_SXCAD's group totals: Ø36 and Ø40 bars go into the D>18 total with Ø20.
+    <Fact>
+    Public Sub THT_counts_bars_of_36_and_40_in_the_total_over_18()
+        Marks("insert TH.2 0,0 DK=20 TL=10", "insert TH.2 1000,0 DK=36 TL=30", "insert TH.2 2000,0 DK=40 TL=40")
+        Host.AddAnswers({"all", "0,-5000"})
+        Call New clsThongKe().TongHopThep()
+        Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString = "Tổng hợp thép D>18: 80 kg")
+    End Sub
     ' A2E_VALLAVAN: the picked schedule rows (blocks whose attributes hold a bar's values) fill the
     ' window's grid from the top row down, and its Excel button writes the grid to a new workbook.
     <Fact>

@@ -126,6 +126,27 @@ Public Class ShopThepDamTests
         Assert.Equal({"5", "2", "16"}, {item.SH, CStr(item.SL), CStr(item.DK)})
     End Sub
 
+    ' STVeThep_VALLAVAN: a label inside a block placed elsewhere is read the same, in the block's own coordinates.
+    <Fact>
+    Public Sub Picked_label_in_a_placed_block_gives_the_bar_nearer_the_pick()
+        Def("NHAN", "text 0,0 100 2%%c16,3%%c20")
+        Draw("text 0,0 100 5", "insert NHAN 10000,500")
+        AcStandIn.Host.AddAnswers({"pick 1", "pick 2/1 10000,600"})
+        Dim item = cmdAddSteelManual.GetSteelItem(Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor)
+        Assert.Equal({"5", "2", "16"}, {item.SH, CStr(item.SL), CStr(item.DK)})
+    End Sub
+
+    ' The force zones drawn for a beam (DrawMienluc): zones on both sides of a support whose width fills the gap between
+    ' them become one, and the last zone reaches the beam's end even when it is merged.
+    <Fact>
+    Public Sub Zones_merged_across_the_last_support_reach_the_beam_end()
+        Dim zones As New List(Of Mienchiuluc) From {New Mienchiuluc With {.Start = 0, .End = 1000},
+            New Mienchiuluc With {.Start = 1300, .End = 5000}, New Mienchiuluc With {.Start = 5400, .End = 8000}}
+        Dim supports As New List(Of Goi) From {New Goi With {.Extents = New Extents3d(New Point3d(5000, 0, 0), New Point3d(5400, 500, 0))}}
+        Dim merged = MienChiuLucExts.CombineEx0(zones, supports, New Extents3d(New Point3d(-200, 0, 0), New Point3d(8200, 500, 0)))
+        Assert.Equal({"-200-1000", "1300-8200"}, merged.Select(Function(m) $"{m.Start}-{m.End}"))
+    End Sub
+
     ' XTK_SXCAD / DatLaiSoHieuThep_vallaVan: the schedule puts one row block per bar of a member under its header, each
     ' row as high as its shape's label (90 for TH.2), with the bar's values in the row and the member's in the header
     ' (the setup template's blocks, which the schedule loads first).
@@ -170,5 +191,17 @@ Public Class ShopThepDamTests
         Assert.Equal("5", CutSteelLienTucMdl.LaySHLienTuc(st, Pline(New Point2d(0, 500), New Point2d(6000, 500)), name))
         Assert.Equal("6", CutSteelLienTucMdl.LaySHLienTuc(st, Pline(New Point2d(0, 0), New Point2d(7000, 0)), name))
         Assert.Equal("7", name)
+    End Sub
+
+    ' AnalyzerLayer_VALLAVAN reads a block's attributes as texts through ShopThepExts.BurstDBS: each
+    ' text keeps its attribute's layer, which the layer filters look for.
+    <Fact>
+    Public Sub BurstDBS_keeps_the_attribute_layer_on_its_text()
+        Draw("block SH_TAG", "attdef MARK 0,0 100 ""A1"" layer=SH_TEXT", "endblock", "insert SH_TAG 1000,0 MARK=T2")
+        Dim br = Ents(Of BlockReference)().Single()
+
+        Dim txt = vallavan.ShopThepExts.BurstDBS(br).OfType(Of DBText)().Single(Function(x) x.TextString = "T2")
+
+        Assert.Equal("SH_TEXT", txt.Layer)
     End Sub
 End Class

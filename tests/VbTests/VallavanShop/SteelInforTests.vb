@@ -24,6 +24,23 @@ Public Class SteelInforTests
         Assert.Equal("3240", back.DAI)
     End Sub
 
+    ' A drawn stirrup with a hook (TH.14, the template's shape 385 x 50 with a 365 return leg): its hook M
+    ' is the first leg less the height, 20, and counts twice in the cut length: 2 x 50 + 2 x 365 + 2 x 20 = 870.
+    <Fact>
+    Public Sub FindMatchSteel_counts_the_hook_of_a_TH14_stirrup_in_its_length()
+        Dim pl As New Polyline()
+        Dim pts = {New Autodesk.AutoCAD.Geometry.Point2d(0, 0), New Autodesk.AutoCAD.Geometry.Point2d(-385, 0), New Autodesk.AutoCAD.Geometry.Point2d(-385, -50),
+                   New Autodesk.AutoCAD.Geometry.Point2d(-20, -50), New Autodesk.AutoCAD.Geometry.Point2d(-20, 20)}
+        For i = 0 To pts.Length - 1
+            pl.AddVertexAt(i, pts(i), 0, 0, 0)
+        Next
+        Dim st As New vallavan.Tao_Thep.SteelInfor
+        vallavan.Tao_Thep.SteelInforExts.FindMatchSteel(st, pl)
+        Assert.Equal("TH.14", st.Block)
+        Assert.Equal("20", st.M)
+        Assert.Equal("870", st.DAI)
+    End Sub
+
     ' A bar label such as ",2%%c16" (the shop analyzer's text next to a bar) gives count 2 and diameter
     ' 16; the diameter is also the distance within which the label matches a bar.
     <Fact>

@@ -210,4 +210,80 @@ Public Class ShopwallTests
         Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString.Contains("MẶT CẮT A-A"))
         Assert.Contains(boxes, Function(b) b(1) = 3200)
     End Sub
+    ' A 400 x 400 column block C1, 3000 high and plastered outside (CKVE_VALLAVAN's column).
+    Private Shared Function Cot(x As Double) As ObjectId
+        Using tr = Db().TransactionManager.StartTransaction()
+            Dim bt = CType(tr.GetObject(Db().BlockTableId, OpenMode.ForWrite), BlockTable)
+            Dim btr As New BlockTableRecord() : btr.Name = "COT_" & CInt(x)
+            bt.Add(btr) : tr.AddNewlyCreatedDBObject(btr, True)
+            Dim kt As New Polyline()
+            kt.AddVertexAt(0, New Point2d(-200, -200), 0, 0, 0) : kt.AddVertexAt(1, New Point2d(200, -200), 0, 0, 0)
+            kt.AddVertexAt(2, New Point2d(200, 200), 0, 0, 0) : kt.AddVertexAt(3, New Point2d(-200, 200), 0, 0, 0)
+            kt.Closed = True
+            btr.AppendEntity(kt) : tr.AddNewlyCreatedDBObject(kt, True)
+            Dim ms = CType(tr.GetObject(Db().CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
+            Dim br As New BlockReference(New Point3d(x, 0, 0), btr.ObjectId)
+            ms.AppendEntity(br) : tr.AddNewlyCreatedDBObject(br, True)
+            CauKienEngine.GanData(Db(), tr, br, New CauKienData With {.Ten = "C1", .Loai = "CO", .Cao = 3000, .TratMode = "Ngoai"})
+            tr.Commit()
+            Return br.ObjectId
+        End Using
+    End Function
+
+    ' TMOLO_SXCAD on a closed wall (a 6 x 4 m room): the faces break at the door as on an open wall.
+    <Fact>
+    Public Sub Closed_wall_faces_break_at_the_door()
+        Dim tim As New Polyline()
+        tim.AddVertexAt(0, New Point2d(0, 0), 0, 0, 0) : tim.AddVertexAt(1, New Point2d(6000, 0), 0, 0, 0)
+        tim.AddVertexAt(2, New Point2d(6000, 4000), 0, 0, 0) : tim.AddVertexAt(3, New Point2d(0, 4000), 0, 0, 0)
+        tim.Closed = True
+        Dim id = WallEngine.CreateWall(Db(), tim, WallSettings.Current.TaoWallData(), False)
+        Assert.Equal("ok", WallEngine.InsertOpening(Db(), id, New Point3d(1000, 0, 0), New Point3d(1900, 0, 0), "D1", 0, 2200, "D", ""))
+        Dim mat = Ents(Of Polyline)().Where(Function(p) p.Layer = "SXC_TUONG").Select(Function(p) p.Length).OrderBy(Function(l) l).ToList()
+        Assert.Equal({18300.0, 19900.0}, mat)
+    End Sub
+
+    ' TKLEXCEL_SXCAD with a plastered column and no wall: the total row still sums the column's
+    ' outside plaster, 4 x 0.4 x 3 = 4.8 m2.
+    <Fact>
+    Public Sub Excel_total_row_sums_column_plaster_without_walls()
+        Cot(0)
+        Dim ts As New List(Of KLTuongDong), cs As New List(Of KLCuaDong)
+        BangKhoiLuong.ThuThap(Db(), Nothing, ts, cs, False)
+        Dim x = GetType(Xl.Application)
+        Dim loi = ""
+        Dim tep = BangKhoiLuong.XuatExcel(Db(), ts, cs, loi)
+        Assert.Equal("", loi)
+        Dim ws = CType(Xl.Application.Running.ActiveWorkbook.Worksheets(1), Xl.Worksheet)
+        Dim r = Enumerable.Range(1, 30).First(Function(i) CStr(ws.Cells(i, 1).Text) = "CỘNG TỔNG")
+        Assert.Equal(4.8, CDbl(ws.Cells(r, 18).Value), 6)
+        Xl.Application.Running.Quit()
+        File.Delete(tep)
+    End Sub
+
+    ' A column copied with its name tag: the copy takes the tag over, and labelling it again keeps
+    ' that one tag instead of adding a second.
+    <Fact>
+    Public Sub Copied_column_keeps_one_tag()
+        Dim a = Cot(0), b = Cot(20000)
+        Using tr = Db().TransactionManager.StartTransaction()
+            CauKienEngine.DatGhiChuCot(Db(), tr, a, CauKienEngine.DocData(tr, a))
+            tr.Commit()
+        End Using
+        Dim tagA = Ents(Of BlockReference)().Single(Function(t) t.ObjectId <> a AndAlso t.ObjectId <> b)
+        Using tr = Db().TransactionManager.StartTransaction()
+            Dim ms = CType(tr.GetObject(Db().CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
+            Dim ban = CType(tagA.Clone(), Entity)
+            ban.TransformBy(Matrix3d.Displacement(New Vector3d(20000, 0, 0)))
+            ms.AppendEntity(ban) : tr.AddNewlyCreatedDBObject(ban, True)
+            tr.Commit()
+        End Using
+        For lan = 1 To 2
+            Using tr = Db().TransactionManager.StartTransaction()
+                CauKienEngine.DatGhiChuCot(Db(), tr, b, CauKienEngine.DocData(tr, b))
+                tr.Commit()
+            End Using
+        Next
+        Assert.Single(Ents(Of BlockReference)(), Function(t) t.ObjectId <> b AndAlso t.Position.X > 10000)
+    End Sub
 End Class

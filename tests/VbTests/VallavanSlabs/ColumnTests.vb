@@ -140,6 +140,104 @@ Public Class ColumnTests
         Assert.Equal({"C1 (TẦNG T1)", "C1 (TẦNG T2)", "C1 (TẦNG T3)", "C1 (TẦNG T4)"}, Rows.Select(Function(t) t.B_Name.Trim))
     End Sub
 
+    ' A column C1 of 300 x 300 with 2 x 2 bars of Ø18 on story group 1 only, of stories T1 and T2, while group 2 is
+    ' story T3; all stories 3600 high, as TKCNEW's windows leave such a project.
+    Private Shared Sub ColumnOnTheLowerGroup()
+        VC.Data_Story_Num = 3 : VC.Data_Story_Group_Num = 2 : VC.Data_Column_Num = 1
+        ReDim VC.Data_Story_List(3), VC.Data_Story_Group_List(2), VC.Data_Column_List(1), VC.Data_Column_Properties_List(1, 3)
+        ReDim VC.Data_Column_Stirrup_X_List(1, 3, 100), VC.Data_Column_Stirrup_Y_List(1, 3, 100)
+        For i = 1 To 3
+            VC.Data_Story_List(i).A_Label = "T" & i : VC.Data_Story_List(i).B_Height = 3600
+        Next
+        VC.Data_Story_Group_List(1).A_Story_Start = 1 : VC.Data_Story_Group_List(1).B_Story_End = 2
+        VC.Data_Story_Group_List(2).A_Story_Start = 3 : VC.Data_Story_Group_List(2).B_Story_End = 3
+        VC.Data_Column_List(1).A_Label = "C1" : VC.Data_Column_List(1).D_Quantity = 1 : VC.Data_Column_List(1).F_Rectangle = True
+        With VC.Data_Column_Properties_List(1, 1)
+            .A_Exist = True : .B_Section.A_Cx = 300 : .B_Section.B_Cy = 300
+            .C_Bar.B_Fi_Main = 18 : .C_Bar.E_nCx = 2 : .C_Bar.F_nCy = 2 : .D_Stirrup.A_Fi_Main = 8
+        End With
+    End Sub
+
+    ' TKCNEW's steel schedule, bars spliced at the floor: those of T1 run 3600 plus a lap on the Ø18 bars of T2, of the
+    ' same story group, not on those of group 2 (which lacks the column).
+    <Fact>
+    Public Sub The_column_schedule_laps_onto_the_bars_of_the_story_above_in_its_group()
+        ColumnOnTheLowerGroup()
+        Dim Splice = Ve_Cot.mdl6.SYS_Vi_Tri_Noi_Thep
+        Ve_Cot.mdl6.SYS_Vi_Tri_Noi_Thep = Ve_Cot.ViTriNoiThep.ChanCot
+        Ve_Cot.mdlThongKe.Column_Thong_Ke_Collected1()
+        Ve_Cot.mdl6.SYS_Vi_Tri_Noi_Thep = Splice
+        Dim Bars = Ve_Cot.Thong_ke_thep_cot.TK_Listc.Take(Ve_Cot.Thong_ke_thep_cot.TK_Numc + 1).First(Function(t) t.A_Symbol = 2)
+        Assert.Equal(3600 + Ve_Cot.mdl6.SYS_Chieu_Dai_Noi_Thep * 18, CDec(Bars.G_L2))
+    End Sub
+
+    ' TKCNEW's steel schedule draws a crosstie (an X tie of type 2, shape 3), marked 3 to follow the stirrup row "2",
+    ' with the template's shape-3 row TH.4.
+    <Fact>
+    Public Sub The_column_schedule_draws_a_crosstie_with_the_shape_3_row()
+        Khoi_Tao_sxcad()
+        ColumnOnTheLowerGroup()
+        VC.Data_Column_Properties_List(1, 1).D_Stirrup.G_Sub_Nx = 1 : VC.Data_Column_Properties_List(1, 1).D_Stirrup.E_Sub_Fi = 8
+        VC.Data_Column_Stirrup_X_List(1, 1, 1).B_Type = 2 : VC.Data_Column_Stirrup_X_List(1, 1, 1).A_Label = 3
+        Ve_Cot.mdlThongKe.Column_Thong_Ke_Collected1()
+        Ve_Cot.Thong_ke_thep_cot.Draw_Bang_Thong_Ke_Thep_Cot(0, 0)
+        Dim Rows = Ents(Of BlockReference)().Select(Function(b) b.Name).ToList()
+        Assert.Contains("TH.4", Rows)
+        Assert.DoesNotContain("TH.3", Rows)
+    End Sub
+
+    ' TKCNEW's section marks: on a square section whose only ties are middle ties along X, these take mark 4, the first
+    ' free one, not the outer stirrup's 3.
+    <Fact>
+    Public Sub A_square_section_with_only_X_middle_ties_marks_them_4()
+        ReDim VC.Data_Column_Properties_List(1, 1), VC.Data_Column_Stirrup_X_List(1, 1, 100), VC.Data_Column_Stirrup_Y_List(1, 1, 100)
+        With VC.Data_Column_Properties_List(1, 1)
+            .B_Section.A_Cx = 400 : .B_Section.B_Cy = 400 : .D_Stirrup.G_Sub_Nx = 2
+        End With
+        VC.Data_Column_Stirrup_X_List(1, 1, 1).B_Type = 1 : VC.Data_Column_Stirrup_X_List(1, 1, 2).B_Type = 1
+        Ve_Cot.Draw_Column_Type1_ThongThuongs.Draw_Column_Type1_Section_Stirrup_Named(1, 1)
+        Assert.Equal({4, 4}, {VC.Data_Column_Stirrup_X_List(1, 1, 1).A_Label, VC.Data_Column_Stirrup_X_List(1, 1, 2).A_Label})
+    End Sub
+
+    ' TKCNEW's elevation sheets take their frames from template blocks exploded into the drawing: FRAME_BLOCK_1, the
+    ' title frame, leaves its 2400 x 320 outline and no block.
+    <Fact>
+    Public Sub A_sheet_frame_is_exploded_into_the_drawing()
+        Khoi_Tao_sxcad()
+        Ve_Cot.mdl2.Add_Frame_Block_1(0, 0)
+        Assert.Contains(Ents(Of Polyline)(), Function(p) Math.Round(p.Length) = 5440)
+        Assert.Empty(Ents(Of BlockReference)())
+    End Sub
+
+    ' TKCNEW's column editor (Edit from the list, the column tile last clicked being another): a name that another column
+    ' has is refused, and that column keeps its data.
+    <Fact>
+    Public Sub Editing_a_column_refuses_the_name_of_another()
+        ColumnOnTheLowerGroup()
+        Dim Props = VC.Data_Column_Properties_List(1, 1)
+        VC.Data_Column_Num = 2
+        ReDim VC.Data_Column_List(2), VC.Data_Column_Properties_List(2, 3)
+        ReDim VC.Data_Column_Stirrup_X_List(2, 3, 100), VC.Data_Column_Stirrup_Y_List(2, 3, 100)
+        For c = 1 To 2
+            VC.Data_Column_List(c).A_Label = "C" & c : VC.Data_Column_List(c).D_Quantity = 3 * c - 1 : VC.Data_Column_List(c).F_Rectangle = True
+            VC.Data_Column_List(c).B_Story_Start = 1 : VC.Data_Column_List(c).C_Story_End = 1
+            VC.Data_Column_Properties_List(c, 1) = Props
+        Next
+        Ve_Cot.molSYS_VAR.SYS_Current_Column_ID = 2
+        Dim Said As New List(Of String)
+        VbTests.Ui.OnShown(Of Ve_Cot.frmColumn_Add)(Sub(f)
+                                                        f.txtColumn_Name.Text = "C2"
+                                                        VbTests.Ui.Answer("OK", Said)
+                                                        f.bOK.PerformClick()
+                                                        f.Close()
+                                                    End Sub)
+        Using main As New Ve_Cot.frmMain
+            main.EditColumn(1)
+        End Using
+        Assert.Equal({"Tên cột đã được sử dụng !"}, Said)
+        Assert.Equal(("C1", "C2", 5), (VC.Data_Column_List(1).A_Label.Trim, VC.Data_Column_List(2).A_Label.Trim, VC.Data_Column_List(2).D_Quantity))
+    End Sub
+
     ' VCOT1_SXCAD opens the project that ccd.exe saves: its story, group, column, section and stirrup records.
     <Fact>
     Public Sub VCOT1_reads_the_project_ccd_exe_saves()

@@ -129,6 +129,26 @@ Public Class TankDrawingTests
         Assert.Equal({250.0, 3000.0}, {w.B, w.H})
     End Sub
 
+    ' The wall summary of a selection (TongHopTuong, as the wall bill runs it) while another
+    ' dimension of the drawing sits on a locked layer: the wall T1 of 3000 x 200 is still summed.
+    <Fact>
+    Public Sub Wall_summary_passes_a_dimension_on_a_locked_layer()
+        Dim rd As New RotatedDimension(0, Point3d.Origin, New Point3d(3000, 0, 0), New Point3d(0, 300, 0), "", ObjectId.Null)
+        Dim cot = WallInfor.ReadColumn("T1", "200", "3000", "")
+        cot.Prefix = "T"
+        cot.SaveTo(rd)
+        Dim id = Add(rd)
+        Draw("layer KHOA", "dim 0,5000 2000,5000 0,5500 layer=KHOA")
+        Using tr = Db().TransactionManager.StartTransaction()
+            Dim lt = CType(tr.GetObject(Db().LayerTableId, OpenMode.ForRead), LayerTable)
+            CType(tr.GetObject(lt("KHOA"), OpenMode.ForWrite), LayerTableRecord).IsLocked = True
+            tr.Commit()
+        End Using
+        Dim walls = Mat_Bang_Tuong.TongHopTuongs.TongHopTuong({id}.ToList(), False)
+        Assert.Equal("T1", walls.Single().Name)
+        Assert.Equal(3.0, walls.Single().L, 6)
+    End Sub
+
     ' The wall quantity dialog (frm_Tuong_Khoi_Luong, opened with the plan's wall summary): a wall
     ' T1 of 5 x 3 m, 0.2 thick, bills 5 x 3 x 0.2 = 3 m3 of masonry and both faces' plaster.
     <Fact>
