@@ -33,17 +33,31 @@ Module ShopThepExts
     <System.Runtime.CompilerServices.Extension()>
     Public Function GetExtents(_cvs As List(Of Curve)) As Extents3d
         Dim exts As New Extents3d
-        _cvs.ForEach(Sub(x) exts.AddExtents(x.Bounds.Value))
+        Dim hasAny As Boolean = False
+        _cvs.ForEach(Sub(x)
+                         If hasAny Then
+                             exts.AddExtents(x.Bounds.Value)
+                         Else
+                             exts = x.Bounds.Value
+                             hasAny = True
+                         End If
+                     End Sub)
         Return exts
     End Function
 
     <System.Runtime.CompilerServices.Extension()>
     Public Function GetExtents(_cvs As List(Of ObjectId)) As Extents3d
         Dim exts As New Extents3d
+        Dim hasAny As Boolean = False
         Dim db = HostApplicationServices.WorkingDatabase
         Using tr As Transaction = db.TransactionManager.StartTransaction
             _cvs.ForEach(Sub(x)
-                             exts.AddExtents(TryCast(tr.GetObject(x, OpenMode.ForRead), Entity).Bounds.Value)
+                             If hasAny Then
+                                 exts.AddExtents(TryCast(tr.GetObject(x, OpenMode.ForRead), Entity).Bounds.Value)
+                             Else
+                                 exts = TryCast(tr.GetObject(x, OpenMode.ForRead), Entity).Bounds.Value
+                                 hasAny = True
+                             End If
                          End Sub)
             tr.Commit()
         End Using
@@ -87,6 +101,7 @@ Module ShopThepExts
                             If a1.Visible Then
                                 Dim txt As New DBText
                                 CopyTxtProsTo(a1, txt, db, br)
+                                If Not isUnity Then txt.TransformBy(mtx)
                                 dbos.Add(txt)
                             End If
                         End If
@@ -139,6 +154,7 @@ Module ShopThepExts
         Return dbos
     End Function
     Public Sub CopyTxtProsTo(Of T As DBText)(attRef As T, txt As DBText, db As Database, Optional br As BlockReference = Nothing)
+        txt.SetDatabaseDefaults()
         txt.SetPropertiesFrom(attRef)
         ' Text on layer "0" takes the block reference's layer, the same way layer-0 block contents
         ' display.
@@ -149,7 +165,6 @@ Module ShopThepExts
         txt.HorizontalMode = attRef.HorizontalMode
         txt.Position = attRef.Position
         txt.Rotation = attRef.Rotation
-        txt.SetDatabaseDefaults()
         txt.AdjustAlignment(If(db, HostApplicationServices.WorkingDatabase))
         ' Moves the text so its middle centre lands on the source's, whatever the alignment.
         txt.TransformBy(Matrix3d.Displacement(txt.MiddleCenter.GetVectorTo(attRef.MiddleCenter)))

@@ -189,7 +189,7 @@ Partial Public Class cls_mongDonNew
                 AddTH6CC(x0 + start_x_2, y0, twidth + ChenhCotLap54, c9 + 2 * Khoangcach_truc_rai_daybe_theo_chieu_rong, twidth, c9 + 2 * Khoangcach_truc_rai_daybe_theo_chieu_rong, twidth, chieu_cao_2, "L", TenCK, SLA, n_stringType, k12, 2, "MIVELIA.MBD.TCT.MB")
             Next
 
-            AddTH6CC(x0, y0, twidth_RIGHT + ChenhCotLap54B, c9 + 2 * Khoangcach_truc_rai_daybe_theo_chieu_rong, twidth_RIGHT, c9 + 2 * Khoangcach_truc_rai_daybe_theo_chieu_rong, twidth_RIGHT, If(c10 = 1, chieu_cao_2, chieucao), "R", TenCK, SLA, If(c10 = 1, "3a", "3"), k12, (k11 + 4) / 2, "MIVELIA.MBD.TCT.MB")
+            AddTH6CC(x0, y0, twidth_RIGHT + ChenhCotLap54B, c9 + 2 * Khoangcach_truc_rai_daybe_theo_chieu_rong, twidth_RIGHT, c9 + 2 * Khoangcach_truc_rai_daybe_theo_chieu_rong, twidth_RIGHT, If(c10 = 1, chieu_cao_2, chieucao), "R", TenCK, SLA, n_stringType, k12, (k11 + 4) / 2, "MIVELIA.MBD.TCT.MB")
             Dim soluong_Dai_14 As Double
             If k19 = 1 Then
                 ' Ties cover the height from 150 up to the footing top less cover, or 50 above the
@@ -253,10 +253,10 @@ Partial Public Class cls_mongDonNew
             End If
 
             'Ve Truc, kich thuoc
-            If d3 > 0 Then AddDimSXC(-k8, -ktra_chieu_dai, 0, -ktra_chieu_dai, 0, -ktra_chieu_dai - kc2dim, 0, x0, y0, 0)
+            If d3 > 0 Then AddDimSXC(-d3, -ktra_chieu_dai, 0, -ktra_chieu_dai, 0, -ktra_chieu_dai - kc2dim, 0, x0, y0, 0)
             If k1 > 0 Then AddDimSXC(0, -ktra_chieu_dai, k1, -ktra_chieu_dai, 0, -ktra_chieu_dai - kc2dim, 0, x0, y0, 0)
             If k1 < L1 + L2 + L3 Then AddDimSXC(k1, -ktra_chieu_dai, L1 + L2 + L3, -ktra_chieu_dai, 0, -ktra_chieu_dai - kc2dim, 0, x0, y0, 0)
-            If d4 > 0 Then AddDimSXC(L1 + L2 + L3, -ktra_chieu_dai, L1 + L2 + L3 + k8, -ktra_chieu_dai, 0, -ktra_chieu_dai - kc2dim, 0, x0, y0, 0)
+            If d4 > 0 Then AddDimSXC(L1 + L2 + L3, -ktra_chieu_dai, L1 + L2 + L3 + d4, -ktra_chieu_dai, 0, -ktra_chieu_dai - kc2dim, 0, x0, y0, 0)
             ' The second row gives the overall length under the chained partial dimensions.
             AddDimSXC(0, -ktra_chieu_dai, L1 + L2 + L3, -ktra_chieu_dai, 0, -ktra_chieu_dai - 2 * kc2dim, 0, x0, y0, 0)
             AddDimSXC(-Chieu_cao_cu_ke, -k8, -Chieu_cao_cu_ke, 0, -Chieu_cao_cu_ke - kc2dim, 0, 90, x0, y0, 0)
@@ -271,7 +271,7 @@ Partial Public Class cls_mongDonNew
 
             AddDimSXC(L1, H1 + H2 + H3 - Chieu_cao_cu_ke, L1 + L2, H1 + H2 + H3 - Chieu_cao_cu_ke, 0, H1 + H2 + H3 - Chieu_cao_cu_ke - kc2dim, 0, x0, y0, 0)
             If k23 > 0 Then
-                HacthHCN(-d3, -k8 - k27, L1 + L2 + L3 + k8, -k8, LA_KHAC, LA_KHAC, "AR-SAND", False, hatch_bt_MD, x0, y0)
+                HacthHCN(-d3, -k8 - k27, L1 + L2 + L3 + d4, -k8, LA_KHAC, LA_KHAC, "AR-SAND", False, hatch_bt_MD, x0, y0)
                 ' Ten piles are spread over one tenth of the blinding span plus one pile diameter
                 ' each, starting at -d3. Each pile is hatched k25 wide, from -686 up to the
                 ' blinding.
@@ -289,7 +289,7 @@ Partial Public Class cls_mongDonNew
 
             End If
             If k28 > 0 Then
-                HacthHCN(-d3, -k8 - caybap_capphoi_cu_ke, L1 + L2 + L3 + k8, -k8, LA_KHAC, LA_KHAC, "AR-SAND", False, hatch_bt_MD, x0, y0)
+                HacthHCN(-d3, -k8 - caybap_capphoi_cu_ke, L1 + L2 + L3 + d4, -k8, LA_KHAC, LA_KHAC, "AR-SAND", False, hatch_bt_MD, x0, y0)
                 KyHieuFaR(L1 + L2 + L3, -k8 - caybap_capphoi_cu_ke / 2, 0, 150, "LỚP CÁT ĐỆM ĐÁY MÓNG", "", x0, y0, -1)
             End If
             ' The title goes below both bottom dimension rows.

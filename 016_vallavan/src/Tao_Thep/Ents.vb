@@ -24,8 +24,10 @@ Namespace Tao_Thep
                 End Using
             ElseIf btr Is Nothing Then
                 ' With only a transaction, the entity goes into the current space of its own
-                ' database, and the caller must commit tr.
-                btr = TryCast(tr.GetObject(d.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
+                ' database, or of the working database when it has none, and the caller must
+                ' commit tr.
+                Dim db As Database = If(d.Database, HostApplicationServices.WorkingDatabase)
+                btr = TryCast(tr.GetObject(db.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
                 ToDatabase = btr.AppendEntity(TryCast(d, Entity))
                 tr.AddNewlyCreatedDBObject(d, True)
             Else
@@ -75,7 +77,7 @@ Namespace Tao_Thep
             a = TryCast(ent, Arc)
             If a IsNot Nothing Then Return a.Center
             ' Bounds.Value throws when the entity has no extents.
-            Return Coords.MidPointTo(ent.Bounds.Value.MinPoint, ent.Bounds.Value.MaxPoint, 0.5)
+            Return ent.Bounds.Value.MinPoint + (ent.Bounds.Value.MaxPoint - ent.Bounds.Value.MinPoint) * 0.5
         End Function
         ''' <summary>
         ''' Reads when str is Nothing. When str is given, it writes, commits and returns "".

@@ -330,8 +330,9 @@ Module ThuVien_Scale
                 IO.File.WriteAllBytes(scr11, My.Resources.Resources.acad)
                 Db.LoadLineTypeFile(def, scr11)
                 obj = Tbls.Search(Db, def, Tbls.TBType.LineType)
-                IO.File.Delete(scr11)
             Catch
+            Finally
+                IO.File.Delete(scr11)
             End Try
         End If
         ' When def still cannot be found, the entity is left unchanged and no error is raised.
@@ -354,7 +355,7 @@ Module ThuVien_Scale
                 tr1.Commit()
             End Using
         ElseIf btr Is Nothing Then
-            btr = TryCast(tr.GetObject(d.Database.CurrentSpaceId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite), Autodesk.AutoCAD.DatabaseServices.BlockTableRecord)
+            btr = TryCast(tr.GetObject(If(d.Database, Autodesk.AutoCAD.DatabaseServices.HostApplicationServices.WorkingDatabase).CurrentSpaceId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite), Autodesk.AutoCAD.DatabaseServices.BlockTableRecord)
             obj = btr.AppendEntity(TryCast(d, Autodesk.AutoCAD.DatabaseServices.Entity))
             tr.AddNewlyCreatedDBObject(d, True)
         Else
@@ -942,8 +943,9 @@ Module ThuVien_Scale
                 IO.File.WriteAllBytes(scr11, My.Resources.Resources.acad)
                 Db.LoadLineTypeFile(def, scr11)
                 obj = Tbls.Search(Db, def, Tbls.TBType.LineType)
-                IO.File.Delete(scr11)
             Catch
+            Finally
+                IO.File.Delete(scr11)
             End Try
         End If
         If obj <> ObjectId.Null Then e.Linetype = def
@@ -961,7 +963,7 @@ Module ThuVien_Scale
                 tr1.Commit()
             End Using
         ElseIf btr Is Nothing Then
-            btr = TryCast(tr.GetObject(d.Database.CurrentSpaceId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite), Autodesk.AutoCAD.DatabaseServices.BlockTableRecord)
+            btr = TryCast(tr.GetObject(If(d.Database, Autodesk.AutoCAD.DatabaseServices.HostApplicationServices.WorkingDatabase).CurrentSpaceId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite), Autodesk.AutoCAD.DatabaseServices.BlockTableRecord)
             obj = btr.AppendEntity(TryCast(d, Autodesk.AutoCAD.DatabaseServices.Entity))
             tr.AddNewlyCreatedDBObject(d, True)
         Else
