@@ -259,7 +259,7 @@ Partial Public Class TaoThepFrm
             Catch
             End Try
 
-            Dim currentRow As Integer = If(CauKien.Theps.Count = 0, 0, CauKien.Theps.Count)
+            Dim currentRow As Integer = CauKien.Theps.Count
             If CauKien.ChiTietThep IsNot Nothing Then
                 'Them tại vị trí kế tiếp của Thep duoc Activated
                 currentRow = CauKien.Theps.IndexOf(CauKien.ChiTietThep) + 1
@@ -875,10 +875,8 @@ Partial Public Class TaoThepFrm
             Next
             tr.Commit()
         End Using
-        ' Integer names are padded to three digits so 2 sorts before 10.
-        info = info.OrderBy(Function(x)
-                                Return If(IsInteger(x.TenCK), CInt(x.TenCK).ToString("000"), x.TenCK)
-                            End Function).ToList
+        ' InsertIntoForm puts the members in order. Integer marks are padded to three digits so
+        ' 2 sorts before 10.
         For Each lo In info
             lo.Steels = lo.Steels.OrderBy(Function(x)
                                               Return If(IsInteger(x.SH), CInt(x.SH).ToString("000"), x.SH)

@@ -92,15 +92,6 @@ Partial Public Class KHUNG_BTCT_3D_WPF
         Me.Show()
         If SYS_GET_OUT Then Return
 
-        ' This checks picked points. Distinct levels are checked again after rounding, so the
-        ' stories are kept if every point rounds to one level.
-        If pointArray.Count < 2 Then
-            System.Windows.MessageBox.Show(
-                "Cần chọn ít nhất 2 điểm (norlazo gồm cao độ ±0)!",
-                "Thông báo", System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Information)
-            Return
-        End If
-
         Dim lvls As New List(Of Double)()
         For Each obj In pointArray
             Dim pt As Point3d = CType(obj, Point3d)
@@ -111,6 +102,8 @@ Partial Public Class KHUNG_BTCT_3D_WPF
         Next
         ' Sorting makes pick order irrelevant and keeps every height positive.
         lvls.Sort()
+        ' Distinct levels are checked, not picked points, so fewer than 2 points, or points that
+        ' all round to one level, keep the stories as they are.
         If lvls.Count < 2 Then
             System.Windows.MessageBox.Show(
                 "Cần chọn ít nhất 2 điểm (norlazo gồm cao độ ±0)!",

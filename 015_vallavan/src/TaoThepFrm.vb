@@ -220,7 +220,7 @@ Public Class TaoThepFrm
         End Try
         ' Used only when no bar is selected. When one is selected, the new bar goes right after
         ' it.
-        Dim rowIndex As Integer = If(CauKien.Theps.Count = 0, 0, CauKien.Theps.Count)
+        Dim rowIndex As Integer = CauKien.Theps.Count
 
         If CauKien.ChiTietThep IsNot Nothing Then
             rowIndex = CauKien.Theps.IndexOf(CauKien.ChiTietThep) + 1

@@ -50,8 +50,9 @@ Public Class Regs
         If reg.Readobject(kname) Is Nothing OrElse Not Integer.TryParse(reg.Readobject(kname).ToString, ret) Then
             reg.Write(kname, If(value, 1, 0))
         End If
-        If reg.Readobject(kname) Is Nothing Then Return value
-        Return Convert.ToInt16(reg.Readobject(kname)) = 1
+        Dim stored = reg.Readobject(kname)
+        If stored Is Nothing Then Return value
+        Return Convert.ToInt16(stored) = 1
     End Function
     Public Shared Function SetDateTime(path As String, kname As String) As DateTime
         ' The value under kname is read as a file path, with "C:\" written as the default if it is

@@ -32,17 +32,7 @@ Module ShopThepExts
 
     <System.Runtime.CompilerServices.Extension()>
     Public Function GetExtents(_cvs As List(Of Curve)) As Extents3d
-        Dim exts As New Extents3d
-        Dim hasAny As Boolean = False
-        _cvs.ForEach(Sub(x)
-                         If hasAny Then
-                             exts.AddExtents(x.Bounds.Value)
-                         Else
-                             exts = x.Bounds.Value
-                             hasAny = True
-                         End If
-                     End Sub)
-        Return exts
+        Return Shop_Thep_Dam.ListCurveExt.GetExtentsAll(_cvs)
     End Function
 
     <System.Runtime.CompilerServices.Extension()>

@@ -81,8 +81,10 @@ Module JigTables
         For i As Integer = 0 To cols - 1
             collen.Add(0)
         Next
+        ' The STT column starts below the title row, when there is one.
+        Dim sttFirstRow As Integer = If(title <> "", 1, 0)
         For row As Integer = 0 To rows - 1
-            If stt AndAlso Not (title <> "" AndAlso row = 0) Then arrLines(row) = If(row = If(title <> "", 1, 0), "STT" & vbTab, (row - If(title <> "", 1, 0)).ToString("00") & vbTab) & arrLines(row)
+            If stt AndAlso row >= sttFirstRow Then arrLines(row) = If(row = sttFirstRow, "STT" & vbTab, (row - sttFirstRow).ToString("00") & vbTab) & arrLines(row)
             Dim arr = arrLines(row).Split({vbTab}, StringSplitOptions.None)
             If row = mergerow Then ctable.Rows(row).Height = 6 * textsize
             Dim col As Integer = 0

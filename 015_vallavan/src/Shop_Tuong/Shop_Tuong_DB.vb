@@ -94,7 +94,6 @@ Namespace Shop_Tuong
 
         Public Sub Save(ByVal list As List(Of WallMaterial))
             ' On a write failure the error is passed on and Items keeps its previous contents.
-            Try
                 Dim lines As New List(Of String)
                 For Each m In list
                     ' Blank names are dropped here because Load would skip them anyway.
@@ -110,9 +109,6 @@ Namespace Shop_Tuong
                 ' Reloading makes Items hold what round-trips through the file (trimmed, pattern
                 ' upper-cased), not the caller's list objects.
                 _items = Load()
-            Catch
-                Throw
-            End Try
         End Sub
     End Module
 
@@ -182,7 +178,6 @@ Namespace Shop_Tuong
         End Function
 
         Public Sub Save(ByVal list As List(Of DoorType))
-            Try
                 Dim lines As New List(Of String)
                 For Each t In list
                     If t.Name Is Nothing OrElse t.Name.Trim().Length = 0 Then Continue For
@@ -192,9 +187,6 @@ Namespace Shop_Tuong
                 File.WriteAllLines(FilePath(), lines.ToArray())
                 ' Reloads so Items matches the trimmed, sanitised file contents.
                 _items = Load()
-            Catch
-                Throw
-            End Try
         End Sub
     End Module
 

@@ -145,30 +145,6 @@ Namespace Mat_Bang_Dam
 			dbTxt.Position = New Point3d(-0.025 * cl.H, 0.5 * cl.H - 0.5 * (dbTxt.GeometricExtents.MaxPoint.Y - dbTxt.GeometricExtents.MinPoint.Y), 0.0).TransformBy(mvb)
 			dbTxt.Rotation = Math.PI / 2
 			res.Add(dbTxt)
-
-			'dim trai
-			dbTxt = New DBText With {.Height = 0.05 * (cl.B + cl.H),
-				.TextString = $"{cl.Left.ToString("C0.00")}"}
-			dbTxt.Position = New Point3d(0.1 * cl.Left, cl.H + 0.1 * cl.Left, 0.0)
-			dbTxt.Rotation = Math.PI / 4
-			dbTxt.Dispose()
-			Dim l As New Line(New Point3d(cl.B, cl.H, 0), New Point3d(cl.B + 0.5 * cl.Left, cl.H + 0.5 * cl.Left, 0))
-			l.ColorIndex = 251
-			l.Dispose()
-			l = New Line(New Point3d(0, cl.H, 0), New Point3d(0.5 * cl.Left, cl.H + 0.5 * cl.Left, 0))
-			l.ColorIndex = 251
-			l.Dispose()
-			l = New Line(New Point3d(cl.B, 0, 0), New Point3d(cl.B + 0.5 * cl.Left, 0 + 0.5 * cl.Left, 0))
-			l.ColorIndex = 251
-			l.Dispose()
-			l = New Line(New Point3d(0.5 * cl.Left, cl.H + 0.5 * cl.Left, 0),
-				   New Point3d(cl.B + 0.5 * cl.Left, cl.H + 0.5 * cl.Left, 0))
-			l.ColorIndex = 251
-			l.Dispose()
-			l = New Line(New Point3d(cl.B + 0.5 * cl.Left, 0 + 0.5 * cl.Left, 0),
-				   New Point3d(cl.B + 0.5 * cl.Left, cl.H + 0.5 * cl.Left, 0))
-			l.ColorIndex = 251
-			l.Dispose()
 			Return res
 		End Function
 

@@ -320,7 +320,7 @@ Module TongHopDams
                         Dim exploded = Curves.Explode(cover)
                         Dim comb = TryCombine(exploded, False, 0.01)
                         lineP = If(comb.Count > 0, TryCast(comb(0), Curve), Nothing)
-                        If comb.Count > 0 AndAlso lineP IsNot Nothing Then
+                        If lineP IsNot Nothing Then
                             ' Added to the drawing only so GetPlans can take its ObjectId; it is
                             ' erased again below.
                             lineP.ToDatabase(tr, ms)

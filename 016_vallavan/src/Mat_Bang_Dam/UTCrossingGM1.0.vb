@@ -78,9 +78,6 @@ Module UTCrossingGM1
 
             ' One piece means no crossing, so the original curve stays and its id is returned.
             If cvf0.Count = 1 Then
-                For Each pc In cvf0
-                    If pc IsNot cv AndAlso pc.ObjectId.IsNull Then pc.Dispose()
-                Next
                 rtids.Add(cv.ObjectId)
             Else
                 ' The longest piece touching no marker line wins: from pieces of 1200, 3000 and
@@ -93,13 +90,13 @@ Module UTCrossingGM1
                     cvfck = cvf0.OrderBy(Function(x) x.Length).LastOrDefault
                     rtids.Add(cvfck.ToDatabase(tr, btr))
                 End If
-                For Each pc In cvf0
-                    If pc IsNot cv AndAlso pc.ObjectId.IsNull Then pc.Dispose()
-                Next
 
                 ' The original is erased only after its kept piece has been added.
                 cv.Erase(True)
             End If
+            For Each pc In cvf0
+                If pc IsNot cv AndAlso pc.ObjectId.IsNull Then pc.Dispose()
+            Next
         Next
         For Each o As DBObject In breakers
             If o IsNot Nothing Then o.Dispose()

@@ -231,9 +231,8 @@ Namespace Shop_Thep_BatKy
                     Next
 
                     ' --- Sub-4: Trien khai (unfold) steels to sheet layout ---
-                    DrawTrienKhai(segments, tr, btr)
-                    ' A bar left outside the database means the placement drag was cancelled.
-                    If segments.Any(Function(s) s.Curve IsNot Nothing AndAlso s.Curve.ObjectId.IsNull) Then Exit Sub
+                    ' A cancelled placement drag ends the command without annotations or commit.
+                    If Not DrawTrienKhai(segments, tr, btr) Then Exit Sub
 
                     ' --- Draw annotations ---
                     CreateAnnotations(segments, tr, btr)
@@ -648,9 +647,10 @@ Namespace Shop_Thep_BatKy
         ' =============================================================================
         '  Sub-4: DRAW Triển khai - unfold steel segments to sheet layout
         ' =============================================================================
-        Private Sub DrawTrienKhai(segments As List(Of SteelSegment),
-                                   tr As Transaction, btr As BlockTableRecord)
-            If segments.Count = 0 Then Exit Sub
+        ' Returns False only when the placement drag is cancelled.
+        Private Function DrawTrienKhai(segments As List(Of SteelSegment),
+                                   tr As Transaction, btr As BlockTableRecord) As Boolean
+            If segments.Count = 0 Then Return True
 
             ' Calculate center of all curves
             Dim sumX As Double = 0, sumY As Double = 0, sumZ As Double = 0
@@ -661,7 +661,7 @@ Namespace Shop_Thep_BatKy
                 sumX += c.X : sumY += c.Y : sumZ += c.Z
                 cntc += 1
             Next
-            If cntc = 0 Then Exit Sub
+            If cntc = 0 Then Return True
 
             ' The jig base is the mean of segment midpoints. Moving by picked point minus this
             ' centre keeps the bars' relative layout.
@@ -682,7 +682,7 @@ Namespace Shop_Thep_BatKy
             cvs.ForEach(Sub(c) If c IsNot Nothing Then c.Dispose())
 
             ' A cancelled drag adds no bar to the drawing.
-            If rs.Status <> PromptStatus.OK Then Exit Sub
+            If rs.Status <> PromptStatus.OK Then Return False
 
             Dim ptResult = jig.ResultPoint
             Dim moveVec = ptResult - centercode
@@ -715,7 +715,8 @@ Namespace Shop_Thep_BatKy
 
                 seg.MiddleCenter = Mat_Bang_Dam.Curves.MidPoint(seg.Curve)
             Next
-        End Sub
+            Return True
+        End Function
         ' =============================================================================
         '  Sub-5: DRAW Ghi chú - annotation text at segment locations
         ' =============================================================================

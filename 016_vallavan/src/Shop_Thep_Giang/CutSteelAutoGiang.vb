@@ -214,7 +214,7 @@ Public Module CutSteelAutoGiang
                                 ' the last, and between neighbours more than 10 apart. For
                                 ' example, a beam from 0 to 20000 with regions 1000-5000 and
                                 ' 8000-12000 gives 0-1000, 5000-8000 and 12000-20000.
-                                Dim MienlucBoQua = GetExtentsFromEntities(ListMotaLines)
+                                Dim MienlucBoQua = Shop_Thep_Dam.MyCommands.GetExtents(ListMotaLines)
                                 Dim BoQuas As New List(Of Mienchiuluc)
                                 If giangbt.Extents.MinPoint.X < MienlucBoQua.MinPoint.X - 10 Then BoQuas.Add(New Mienchiuluc With {.Start = giangbt.Extents.MinPoint.X, .End = MienlucBoQua.MinPoint.X})
                                 If giangbt.Extents.MaxPoint.X > MienlucBoQua.MaxPoint.X + 10 Then BoQuas.Add(New Mienchiuluc With {.Start = MienlucBoQua.MaxPoint.X, .End = giangbt.Extents.MaxPoint.X})
@@ -324,7 +324,7 @@ Public Module CutSteelAutoGiang
                                 Dim mlcshs = ListMotaLines.Select(Function(x) New Mienchiuluc With {.Start = x.Bounds.Value.MinPoint.X, .End = x.Bounds.Value.MaxPoint.X, .IsMienAm = True}).ToList
                                 Mienluc_Duoi = mlcshs.OrderBy(Function(x) x.Start).ToList
                             Else
-                                Dim MienlucBoQua = GetExtentsFromEntities(ListMotaLines)
+                                Dim MienlucBoQua = Shop_Thep_Dam.MyCommands.GetExtents(ListMotaLines)
 
                                 Dim BoQuas As New List(Of Mienchiuluc)
                                 If giangbt.Extents.MinPoint.X < MienlucBoQua.MinPoint.X - 10 Then BoQuas.Add(New Mienchiuluc With {.Start = giangbt.Extents.MinPoint.X, .End = MienlucBoQua.MinPoint.X})
@@ -416,32 +416,6 @@ Public Module CutSteelAutoGiang
             .Goi = damBT.Goi,
             .Gois = damBT.Gois
         }
-    End Function
-
-    ''' <summary>
-    ''' Entities without bounds, or whose bounds throw, are skipped. Empty input returns a default
-    ''' Extents3d, so callers use it only when at least one entity exists.
-    ''' </summary>
-    Private Function GetExtentsFromEntities(ByVal dbs As IEnumerable(Of Entity)) As Extents3d
-        Dim Extent3d = New Extents3d
-        Dim hasAny As Boolean = False
-        For Each ent In dbs
-            Try
-                Dim ent1 = TryCast(ent, Entity)
-                If ent1 Is Nothing Then Continue For
-                If ent1.Bounds.HasValue Then
-                    If hasAny Then
-                        Extent3d.AddExtents(ent1.Bounds.Value)
-                    Else
-                        Extent3d = ent1.Bounds.Value
-                        hasAny = True
-                    End If
-                End If
-            Catch
-            End Try
-        Next
-
-        Return Extent3d
     End Function
 
 End Module

@@ -239,10 +239,7 @@ Public Module CauKienEngine
                     If datMoi Then
                         Try
                             e.UpgradeOpen()
-                            e.XData = New ResultBuffer(
-                                New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), APP_CK),
-                                New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), TAG_COT),
-                                New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), h))
+                            e.XData = WallEngine.MakeMarkerXData(APP_CK, TAG_COT, h)
                         Catch : End Try
                     End If
                     cotTrung = brE
@@ -259,11 +256,7 @@ Public Module CauKienEngine
                     If datMoi Then
                         Try
                             e.UpgradeOpen()
-                            e.XData = New ResultBuffer(
-                                New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), APP_CK),
-                                New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), TAG_LO),
-                                New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), h),
-                                New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), opId))
+                            e.XData = WallEngine.MakeMarkerXData(APP_CK, TAG_LO, h, opId)
                         Catch : End Try
                     End If
                     ' Matching is done through IdHieuLuc below. An entry still left in this map

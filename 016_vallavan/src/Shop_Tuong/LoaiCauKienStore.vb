@@ -122,7 +122,6 @@ Public Module LoaiCauKienStore
 
     Public Sub Save(list As List(Of LoaiCauKien))
         ' A failed write is passed on to the caller and Items keeps its previous contents.
-        Try
             Dim lines As New List(Of String)
             For Each ck As LoaiCauKien In list
                 ' Nameless entries are dropped, matching Load, which skips blank names.
@@ -135,9 +134,6 @@ Public Module LoaiCauKienStore
             ' Reloading reapplies the clamping, upper-casing and missing defaults, so Items equals
             ' what a later Load returns.
             _items = Load()
-        Catch
-            Throw
-        End Try
     End Sub
 End Module
 End Namespace

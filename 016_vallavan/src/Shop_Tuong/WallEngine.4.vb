@@ -208,7 +208,6 @@ Partial Public Module WallEngine
     ' partner da mat / khong con la tuong, hoac nam xa tim hon width + 5000,
     ' thi tinh lai danh sach Partners theo cac tuong giao that va dong bo 2 chieu.
     Private Sub DamNorlazoPartnersDung(db As Database, tr As Transaction, centerId As ObjectId, data As WallData, center As Polyline)
-        Try
             ' An empty partner list returns at once, so a wall with no partners never gains any
             ' here.
             If data Is Nothing OrElse center Is Nothing OrElse data.Partners.Count = 0 Then Return
@@ -264,9 +263,6 @@ Partial Public Module WallEngine
             ' Written back at once so a later ReadWallData in the same transaction sees the new
             ' list.
             GhiLaiWallData(tr, centerId, data)
-        Catch
-            Throw
-        End Try
     End Sub
     ' Kiem tra tim da bi chop miter chua: diem giao Plus/Minus o dau/cuoi
     ' nam tren tim (sai so 5) thi coi nhu da chop.

@@ -58,7 +58,7 @@ Partial Public Module WallEngine
     ''' The layout is: app name, marker, parent handle, then extra only when it is non-empty.
     ''' Readers must not assume a third string is present.
     ''' </summary>
-    Private Function MakeMarkerXData(ByVal appName As String, ByVal marker As String,
+    Friend Function MakeMarkerXData(ByVal appName As String, ByVal marker As String,
                                      ByVal parentHandle As String, Optional ByVal extra As String = "") As ResultBuffer
         Dim rb As New ResultBuffer()
         rb.Add(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), appName))

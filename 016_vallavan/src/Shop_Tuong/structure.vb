@@ -75,7 +75,6 @@ Public Module DoorTypeStore
     End Function
 
     Public Sub Save(list As List(Of DoorType))
-        Try
             Dim lines As New List(Of String)
             For Each d As DoorType In list
                 If d.Name Is Nothing OrElse d.Name.Trim().Length = 0 Then Continue For
@@ -87,9 +86,6 @@ Public Module DoorTypeStore
             ' Reloading makes Items match what the file parses back to, with trimmed fields and
             ' skipped rows. If the write fails, Items keeps its old contents.
             _items = Load()
-        Catch
-            Throw
-        End Try
     End Sub
 End Module
 

@@ -77,7 +77,7 @@ Namespace Tao_Thep
             a = TryCast(ent, Arc)
             If a IsNot Nothing Then Return a.Center
             ' Bounds.Value throws when the entity has no extents.
-            Return ent.Bounds.Value.MinPoint + (ent.Bounds.Value.MaxPoint - ent.Bounds.Value.MinPoint) * 0.5
+            Return Coords.Center(ent.Bounds.Value)
         End Function
         ''' <summary>
         ''' Reads when str is Nothing. When str is given, it writes, commits and returns "".

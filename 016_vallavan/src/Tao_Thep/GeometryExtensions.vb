@@ -191,7 +191,7 @@ Module GeometryExtensions
 
     <Runtime.CompilerServices.Extension()>
     Public Function Center1(ext As Extents3d) As Point3d
-        Return ext.MinPoint + (ext.MaxPoint - ext.MinPoint) * 0.5
+        Return Coords.Center(ext)
     End Function
     Public Enum ExtentsAlign
         MiddleLeft = 0

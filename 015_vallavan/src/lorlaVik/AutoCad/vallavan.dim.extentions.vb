@@ -214,7 +214,7 @@ Public Module DimExtentions
                     p1 = If(loc = DimLocation.End, ld.EndPoint, ld.StartPoint)
                     ' A pt that is not a Point3d is read as text for the offset length; 0 falls
                     ' back to the same length as the branch above.
-                    Dim l As Double = If(pt Is Nothing, 0.0, Mat_Bang_Dam.Maths.CDouble(pt.ToString, 0))
+                    Dim l As Double = Mat_Bang_Dam.Maths.CDouble(pt, 0)
                     Dim as1 As Vector3d
                     If Maths.Eq(l, 0, 0.000001) Then
                         p2 = Coords.Far(p1, x1, x2)
