@@ -27,12 +27,11 @@ Public Class STTCocWPF
     Private Sub btnSelect_Click(sender As Object, e As RoutedEventArgs)
         Khoi_Tao_sxcad()
         Using EDs.DOC.LockDocument()
-            ' Raw text is stored, and parsing is left to the table command. The settings must be
-            ' stored before the command is queued.
+            ' The settings must be stored before the command is queued.
             sys_STT_COC.txtHeight = txtHeight.Text
             sys_STT_COC.txtDeltaX = txtDeltaX.Text
             sys_STT_COC.txtDeltaY = txtDeltaY.Text
-            sys_STT_COC.cob_lam_tron = cob_lam_tron.Text
+            sys_STT_COC.cob_lam_tron = Val(cob_lam_tron.Text)
             sys_STT_COC.txtPrefix = txtPrefix.Text
             sys_STT_COC.txtSuffix = txtSuffix.Text
             sys_STT_COC.txtNumStart = txtNumStart.Text

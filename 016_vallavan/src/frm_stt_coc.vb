@@ -33,7 +33,7 @@ Public Class frm_stt_coc
             sys_STT_COC.txtHeight = Me.txtHeight.Text
             sys_STT_COC.txtDeltaX = Me.txtDeltaX.Text
             sys_STT_COC.txtDeltaY = Me.txtDeltaY.Text
-            sys_STT_COC.cob_lam_tron = Me.cob_lam_tron.Text
+            sys_STT_COC.cob_lam_tron = Val(Me.cob_lam_tron.Text)
             sys_STT_COC.txtPrefix = Me.txtPrefix.Text
             sys_STT_COC.txtSuffix = Me.txtSuffix.Text
             sys_STT_COC.txtNumStart = Me.txtNumStart.Text
@@ -70,7 +70,7 @@ Public Class frm_stt_coc
             Dim textHeight As Double = sys_STT_COC.txtHeight
             Dim deltaX As Double = sys_STT_COC.txtDeltaX
             Dim deltaY As Double = sys_STT_COC.txtDeltaY
-            Dim cob_lam_tron As Integer = sys_STT_COC.cob_lam_tron
+            Dim cob_lam_tron As Integer = Math.Min(Math.Max(sys_STT_COC.cob_lam_tron, 0), 15)
             Dim prefix As String = sys_STT_COC.txtPrefix
             Dim suffix As String = sys_STT_COC.txtSuffix
             Dim numStart As Integer = sys_STT_COC.txtNumStart
@@ -332,8 +332,8 @@ Ve_Bang_Thong_Ke:
             For Row = 0 To listNumber.Count - 1
                 ' The line under each row lies (Row + 1) row heights below the top edge.
                 AddLine_stt_coc(punto3x, punto3y - SYS_Row_Heigth * (Row + 1) * SYS_Scale, punto3x + 70.0 * SYS_Scale, punto3y - SYS_Row_Heigth * (Row + 1) * SYS_Scale, SYS_Line_Layer)
-                ' Math.Round accepts only 0 to 15 digits, and this combo box lets the user type
-                ' any text. Midpoints round to even: with 0 digits, 12.5 gives 12 and 13.5 gives
+                ' Math.Round accepts only 0 to 15 digits, so cob_lam_tron is held to that range
+                ' above. Midpoints round to even: with 0 digits, 12.5 gives 12 and 13.5 gives
                 ' 14.
                 AddRow_stt_coc(punto3x, punto3y - SYS_Row_Heigth * (Row + 1) * SYS_Scale, CStr(Row + 1), listNumber(Row), CStr(Math.Round(listSP(Row).Position.X / 1, cob_lam_tron)), CStr(Math.Round(listSP(Row).Position.Y / 1, cob_lam_tron)))
             Next
