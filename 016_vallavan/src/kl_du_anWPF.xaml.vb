@@ -164,7 +164,7 @@ Public Class KL_du_anWPF
             ' Cập nhật title
             Me.Title = "Khối lượng dự án — " & Path.GetFileName(ofd.FileName)
 
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             MessageBox.Show("Lỗi mở file: " & ex.Message, "Lỗi")
         End Try
     End Sub
@@ -182,7 +182,7 @@ Public Class KL_du_anWPF
             ' ReadXml can rebuild the same columns.
             dtTongHop.WriteXml(_currentFilePath, System.Data.XmlWriteMode.WriteSchema)
             MessageBox.Show("Đã lưu: " & _currentFilePath, "Thông báo")
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             MessageBox.Show("Lỗi lưu file: " & ex.Message, "Lỗi")
         End Try
     End Sub
@@ -209,7 +209,7 @@ Public Class KL_du_anWPF
             ' Cập nhật title
             Me.Title = "Khối lượng dự án — " & Path.GetFileName(sfd.FileName)
             MessageBox.Show("Đã lưu: " & sfd.FileName, "Thông báo")
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             MessageBox.Show("Lỗi lưu file: " & ex.Message, "Lỗi")
         End Try
     End Sub
@@ -307,6 +307,7 @@ Public Class KL_du_anWPF
                 HienThiTongHop()
                 Me.Show()
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                Me.Show()
                 MessageBox.Show("Lỗi quét Móng đơn: " & ex.Message & vbCrLf & vbCrLf & ex.StackTrace, "Lỗi")
             End Try
         End Using
@@ -358,6 +359,7 @@ Public Class KL_du_anWPF
                 Me.Show()
 
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                Me.Show()
                 MessageBox.Show("Lỗi quét Móng băng: " & ex.Message & vbCrLf & vbCrLf & ex.StackTrace,
                                 "Lỗi")
             End Try
@@ -380,6 +382,7 @@ Public Class KL_du_anWPF
                 HienThiTongHop()
                 Me.Show()
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                Me.Show()
                 MessageBox.Show("Lỗi quét Móng cọc: " & ex.Message & vbCrLf & vbCrLf & ex.StackTrace, "Lỗi")
             End Try
         End Using
@@ -424,6 +427,7 @@ Public Class KL_du_anWPF
                 HienThiTongHop()
                 Me.Show()
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                Me.Show()
                 MessageBox.Show("Lỗi quét Giằng móng: " & ex.Message & vbCrLf & vbCrLf & ex.StackTrace, "Lỗi")
             End Try
         End Using
@@ -457,6 +461,7 @@ Public Class KL_du_anWPF
                 HienThiTongHop()
                 Me.Show()
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                Me.Show()
                 MessageBox.Show("Lỗi quét Cột: " & ex.Message & vbCrLf & vbCrLf & ex.StackTrace, "Lỗi")
             End Try
         End Using
@@ -491,6 +496,7 @@ Public Class KL_du_anWPF
                 HienThiTongHop()
                 Me.Show()
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                Me.Show()
                 MessageBox.Show("Lỗi quét Dầm sàn: " & ex.Message & vbCrLf & vbCrLf & ex.StackTrace, "Lỗi")
             End Try
         End Using
@@ -512,6 +518,7 @@ Public Class KL_du_anWPF
                 HienThiTongHop()
                 Me.Show()
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                Me.Show()
                 MessageBox.Show("Lỗi quét Tường: " & ex.Message & vbCrLf & vbCrLf & ex.StackTrace, "Lỗi")
             End Try
         End Using
@@ -533,6 +540,7 @@ Public Class KL_du_anWPF
                 HienThiTongHop()
                 Me.Show()
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                Me.Show()
                 MessageBox.Show("Lỗi quét Bể tự hoại: " & ex.Message & vbCrLf & vbCrLf & ex.StackTrace, "Lỗi")
             End Try
         End Using
@@ -554,6 +562,7 @@ Public Class KL_du_anWPF
                 HienThiTongHop()
                 Me.Show()
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                Me.Show()
                 MessageBox.Show("Lỗi quét Lanh tô: " & ex.Message & vbCrLf & vbCrLf & ex.StackTrace, "Lỗi")
             End Try
         End Using
@@ -575,6 +584,7 @@ Public Class KL_du_anWPF
                 HienThiTongHop()
                 Me.Show()
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                Me.Show()
                 MessageBox.Show("Lỗi quét Thang bộ: " & ex.Message & vbCrLf & vbCrLf & ex.StackTrace, "Lỗi")
             End Try
         End Using
@@ -1499,7 +1509,7 @@ Public Class KL_du_anWPF
             ' Cập nhật title
             Me.Title = "Khối lượng dự án — " & Path.GetFileName(sfd.FileName)
             MessageBox.Show("Đã lưu: " & sfd.FileName, "Thông báo")
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             MessageBox.Show("Lỗi lưu file: " & ex.Message, "Lỗi")
         End Try
     End Sub
