@@ -13,6 +13,7 @@ Partial Public Class main_Vach_Be
     Sub newbitmap11(ByVal pic1 As PictureBox)
         Try
             Dim bm As Bitmap = New Bitmap(pic1.Width, pic1.Height)
+            If g IsNot Nothing Then g.Dispose()
             g = Graphics.FromImage(bm)
             g.SmoothingMode = SmoothingMode.AntiAlias
             Dim _Ten_V As String = txt_Ten_V.Text
@@ -52,7 +53,7 @@ Partial Public Class main_Vach_Be
             '+
             Dim _TONG_BE_MAT_NGOAI As Decimal = (2 * vd_L) + B_THANH_V
             '+
-            Dim _Tong_BE_MAT_DUOI As Decimal = H_NAP_V + H_DAY_V + (CDD_V - CDN_V)
+            Dim _Tong_BE_MAT_DUOI As Decimal = H_NAP_V + H_DAY_V + CDD_V
             Dim xx As Decimal = pic1.Width - lx
             Dim x2 As Decimal = _TONG_BE_MAT_NGOAI + lx
             ' Worked example: a 430 px picture and B_THANH_V = 200 give xx = 400, x2 = 1630 and
@@ -130,22 +131,24 @@ Partial Public Class main_Vach_Be
                 Dim lineColor1 As Color = Color.Silver
                 ' Orange 5 px traces concrete faces; the silver 2 px edges lie on x = 0 or x = x1,
                 ' where the section is cut off.
-                g.DrawLine(New Pen(lineColor, 5), Points(0), Points(1))
-                g.DrawLine(New Pen(lineColor1, 2), Points(1), Points(2))
-                g.DrawLine(New Pen(lineColor, 5), Points(2), Points(3))
-                g.DrawLine(New Pen(lineColor, 5), Points(3), Points(4))
-                g.DrawLine(New Pen(lineColor, 5), Points(4), Points(5))
-                g.DrawLine(New Pen(lineColor, 5), Points(5), Points(6))
-                g.DrawLine(New Pen(lineColor, 5), Points(6), Points(7))
-                g.DrawLine(New Pen(lineColor1, 2), Points(7), Points(8))
-                g.DrawLine(New Pen(lineColor, 5), Points(8), Points(9))
-                g.DrawLine(New Pen(lineColor1, 2), Points(9), Points(10))
-                g.DrawLine(New Pen(lineColor, 5), Points(10), Points(11))
-                g.DrawLine(New Pen(lineColor, 5), Points(11), Points(12))
-                g.DrawLine(New Pen(lineColor, 5), Points(12), Points(13))
-                g.DrawLine(New Pen(lineColor, 5), Points(13), Points(14))
-                g.DrawLine(New Pen(lineColor, 5), Points(14), Points(15))
-                g.DrawLine(New Pen(lineColor1, 2), Points(15), Points(0))
+                Using pen5 As New Pen(lineColor, 5), pen2 As New Pen(lineColor1, 2)
+                    g.DrawLine(pen5, Points(0), Points(1))
+                    g.DrawLine(pen2, Points(1), Points(2))
+                    g.DrawLine(pen5, Points(2), Points(3))
+                    g.DrawLine(pen5, Points(3), Points(4))
+                    g.DrawLine(pen5, Points(4), Points(5))
+                    g.DrawLine(pen5, Points(5), Points(6))
+                    g.DrawLine(pen5, Points(6), Points(7))
+                    g.DrawLine(pen2, Points(7), Points(8))
+                    g.DrawLine(pen5, Points(8), Points(9))
+                    g.DrawLine(pen2, Points(9), Points(10))
+                    g.DrawLine(pen5, Points(10), Points(11))
+                    g.DrawLine(pen5, Points(11), Points(12))
+                    g.DrawLine(pen5, Points(12), Points(13))
+                    g.DrawLine(pen5, Points(13), Points(14))
+                    g.DrawLine(pen5, Points(14), Points(15))
+                    g.DrawLine(pen2, Points(15), Points(0))
+                End Using
 
                 If chb_THEP_VAT_GOC.Checked Then
                     Dim gocB_THANH_VCol As New Pen(Color.FromArgb(80, 220, 160), 3)
@@ -163,6 +166,7 @@ Partial Public Class main_Vach_Be
                     If V_DAY_NGOAI > 0 Then
                         g.DrawLine(gocB_THANH_VCol, Points(11), Points(12))
                     End If
+                    gocB_THANH_VCol.Dispose()
                 End If
             Else
                 Dim x0 As Decimal = 0 + 0
@@ -215,19 +219,21 @@ Partial Public Class main_Vach_Be
 
                 Dim lineColor As Color = Color.Orange
                 Dim lineColor1 As Color = Color.Silver
-                g.DrawLine(New Pen(lineColor, 5), Points(0), Points(1))
-                g.DrawLine(New Pen(lineColor1, 2), Points(1), Points(2))
-                g.DrawLine(New Pen(lineColor, 5), Points(2), Points(3))
-                g.DrawLine(New Pen(lineColor, 5), Points(3), Points(4))
-                g.DrawLine(New Pen(lineColor, 5), Points(4), Points(5))
-                g.DrawLine(New Pen(lineColor, 5), Points(5), Points(6))
-                g.DrawLine(New Pen(lineColor, 5), Points(6), Points(7))
-                g.DrawLine(New Pen(lineColor1, 2), Points(7), Points(8))
-                g.DrawLine(New Pen(lineColor, 5), Points(8), Points(9))
-                g.DrawLine(New Pen(lineColor, 5), Points(9), Points(10))
-                g.DrawLine(New Pen(lineColor, 5), Points(10), Points(11))
-                g.DrawLine(New Pen(lineColor, 5), Points(11), Points(12))
-                g.DrawLine(New Pen(lineColor, 5), Points(12), Points(0))
+                Using pen5 As New Pen(lineColor, 5), pen2 As New Pen(lineColor1, 2)
+                    g.DrawLine(pen5, Points(0), Points(1))
+                    g.DrawLine(pen2, Points(1), Points(2))
+                    g.DrawLine(pen5, Points(2), Points(3))
+                    g.DrawLine(pen5, Points(3), Points(4))
+                    g.DrawLine(pen5, Points(4), Points(5))
+                    g.DrawLine(pen5, Points(5), Points(6))
+                    g.DrawLine(pen5, Points(6), Points(7))
+                    g.DrawLine(pen2, Points(7), Points(8))
+                    g.DrawLine(pen5, Points(8), Points(9))
+                    g.DrawLine(pen5, Points(9), Points(10))
+                    g.DrawLine(pen5, Points(10), Points(11))
+                    g.DrawLine(pen5, Points(11), Points(12))
+                    g.DrawLine(pen5, Points(12), Points(0))
+                End Using
 
 
                 If chb_THEP_VAT_GOC.Checked Then
@@ -245,10 +251,13 @@ Partial Public Class main_Vach_Be
                             g.DrawLine(gocB_THANH_VCol, Points(10), Points(11))
                         End If
                     End If
+                    gocB_THANH_VCol.Dispose()
                 End If
             End If
 
+            Dim oldImage As System.Drawing.Image = pic1.Image
             pic1.Image = bm
+            If oldImage IsNot Nothing Then oldImage.Dispose()
         Catch ex As System.Exception
         End Try
     End Sub
@@ -313,8 +322,8 @@ Partial Public Class main_Vach_Be
     ''' </summary>
     <CommandMethod("VVB_SXCAD")>
     Public Sub SHOW_VE_VACH_BE()
-        With New main_Vach_Be()
-            .ShowDialog()
-        End With
+        Using frm As New main_Vach_Be()
+            frm.ShowDialog()
+        End Using
     End Sub
 End Class
