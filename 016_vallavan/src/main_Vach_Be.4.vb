@@ -4,10 +4,9 @@ Partial Public Class main_Vach_Be
     Inherits Form
 
     Sub VE_VACH_BE()
-        ' Any statement that throws is skipped and the next one runs. A text box that fails to
-        ' convert to Decimal leaves its variable at 0, and drawing still goes on with that
-        ' value.
-        On Error Resume Next
+        ' Any statement that throws stops the drawing. The message is shown and the form is
+        ' shown again so the input can be corrected.
+        On Error GoTo LoiNhap
         ' The form is hidden so the user can pick the insertion point in the drawing. If
         ' SYS_GET_OUT2 is set after the pick, the form is shown again and nothing is drawn.
         Me.Hide()
@@ -553,5 +552,9 @@ Partial Public Class main_Vach_Be
                 Add_TK_Type_39(PX1, PY1 - 540, 7, 400, 400D, CDec(Math.Round(Math.Sqrt(((XC(3) / ty_le_ban) - (XC(2) / ty_le_ban)) ^ 2 + ((XC(3) / ty_le_ban) - (XC(2) / ty_le_ban)) ^ 2), 0)), FA4_va_V, Math.Round(Math.Round(V_L / FA4_va_Va, 0) + 1, 0), SL)
             End If
         End If
+        Exit Sub
+LoiNhap:
+        MsgBox(Err.Description, MsgBoxStyle.Exclamation)
+        Me.Show()
     End Sub
 End Class
