@@ -12,6 +12,9 @@ Partial Public Class main_coc_khoan_nhoi
         ' RestoreFormSetting.
         Dim main_Cohethongso As New main_coc_khoan_nhoi
         Application.ShowModalDialog(main_Cohethongso)
+        ' A form shown again after a cancelled pick stays open, modeless, and is released when it
+        ' closes; otherwise it is released here.
+        If Not main_Cohethongso.Visible Then main_Cohethongso.Dispose()
     End Sub
 
     Private Sub main_coc_khoan_nhoi_Load(sender As Object, e As EventArgs) Handles MyBase.Load
