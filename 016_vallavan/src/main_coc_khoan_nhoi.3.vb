@@ -649,7 +649,7 @@ Partial Public Class main_coc_khoan_nhoi
             ' is the vertical run between B68 and B69.
             Dim h_ As Decimal = -(B69 - B68)
             Dim D As Decimal = h + h_
-            Dim T0 As Decimal = D * so_luong_CAU_KIEN
+            Dim T0 As Decimal = D * so_luong_CAU_KIEN * sl_thep_11
             Steels_.Add(New SteelInfor() With {
                 .Block = "TH.6",
                     .SH = "1",
@@ -667,7 +667,7 @@ Partial Public Class main_coc_khoan_nhoi
             Dim L As Decimal = 11700
             ' Bar 2 is always one full 11700 bar, whatever the pile length.
             Dim SH_ As Decimal = L
-            Dim T__ As Decimal = SH_ * so_luong_CAU_KIEN
+            Dim T__ As Decimal = SH_ * so_luong_CAU_KIEN * sl_thep_22
             Steels_.Add(New SteelInfor() With {
                 .Block = "TH.2",
                     .SH = "2",
@@ -681,9 +681,9 @@ Partial Public Class main_coc_khoan_nhoi
     .TL = Math.Round((T__ * he_so) * dk_thep_22 ^ 2, 2)
             })
             '///////////
-            Dim L3 As Decimal = (n_thep_phu_ - 2) * 11700 + L_thep_chinh_thang_A_bien_phot
+            Dim L3 As Decimal = Math.Max(0, (n_thep_phu_ - 2) * 11700 + L_thep_chinh_thang_A_bien_phot)
             Dim SH__ As Decimal = L3
-            Dim T As Decimal = SH__ * so_luong_CAU_KIEN
+            Dim T As Decimal = SH__ * so_luong_CAU_KIEN * sl_thep_33
             Steels_.Add(New SteelInfor() With {
                 .Block = "TH.2",
                     .SH = "3",
@@ -746,12 +746,12 @@ Partial Public Class main_coc_khoan_nhoi
             })
 
 
-            ' For bars 1 to 3 the bar count is multiplied in here, because T0, T__ and T hold the
-            ' length of one bar times the member count. For bars 4 and 5 the count is already in
-            ' SLA and SLA_.
-            tt11 = Math.Round(sl_thep_11 * T0 * he_so * dk_thep_11 ^ 2, 2)
-            tt22 = Math.Round(sl_thep_22 * T__ * he_so * dk_thep_22 ^ 2, 2)
-            tt33 = Math.Round(sl_thep_33 * T * he_so * dk_thep_33 ^ 2, 2)
+            ' For bars 1 to 3 the bar count is already in T0, T__ and T, which hold the length of
+            ' one bar times the bar count and the member count. For bars 4 and 5 the count is
+            ' already in SLA and SLA_.
+            tt11 = Math.Round(T0 * he_so * dk_thep_11 ^ 2, 2)
+            tt22 = Math.Round(T__ * he_so * dk_thep_22 ^ 2, 2)
+            tt33 = Math.Round(T * he_so * dk_thep_33 ^ 2, 2)
             tt4 = Math.Round((SLA * he_so) * duong_kinh_dai_xoan_cot_Đai_xoắn ^ 2, 2)
             tt5 = Math.Round((SLA_ * he_so) * duong_kinh_tron ^ 2, 2)
 
