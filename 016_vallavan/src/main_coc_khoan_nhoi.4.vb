@@ -110,7 +110,9 @@ Partial Public Class main_coc_khoan_nhoi
         Dim im_Height As Integer = picDetail.Height
         Dim bm As New Bitmap(im_Width, im_Height)
         Draw_Detail_Section_Ex(bm, sl_Thep, dk_Thep)
+        Dim oldImage As Image = picDetail.Image
         picDetail.Image = bm
+        If oldImage IsNot Nothing Then oldImage.Dispose()
     End Sub
     Public Sub Draw_Detail_Section_Ex(bm As Bitmap, sl_Thep As Integer, dk_Thep As Integer)
         Dim B As Decimal = dk_Thep
