@@ -359,7 +359,7 @@ Public Class frmColumn_Add
     End Sub
 
     Private Sub pic_vallaVan_MouseEnter(sender As Object, e As EventArgs) Handles pic_vallaVan.MouseEnter
-        initialSize = Pic_facebook.Size
+        initialSize = pic_vallaVan.Size
         ' The image grows by 10 percent, so 50 by 50 becomes 55 by 55. MouseLeave restores the
         ' saved size.
         pic_vallaVan.Size += New Size(pic_vallaVan.Width * 0.1, pic_vallaVan.Height * 0.1)

@@ -289,7 +289,7 @@ Public Class frmColumn_Detail
         mdl_vallavan_chung.OpenShell(Module_vallavan.link_YTB)
     End Sub
     Private Sub pic_vallaVan_MouseEnter(sender As Object, e As EventArgs) Handles pic_vallaVan.MouseEnter
-        initialSize = Pic_facebook.Size
+        initialSize = pic_vallaVan.Size
         ' Grows by 10 percent: 45 x 49 becomes 49 x 54, since CInt(4.5) = 4 and CInt(4.9) = 5.
         pic_vallaVan.Size += New Size(CInt(pic_vallaVan.Width * 0.1), CInt(pic_vallaVan.Height * 0.1))
     End Sub
