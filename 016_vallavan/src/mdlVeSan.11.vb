@@ -291,7 +291,11 @@ Partial Module mdlVeSan
         If Draw_Vung_Ve_Y_Max = 0 And Draw_Vung_Ve_Y_Min = 0 Then Draw_Vung_Ve_Y_Min = -100
 
         ' xac dinh ty le ve
-        SYS_GRAPHIC_Draw_Scale_SAN_SAN = Math.Min((Draw_Vung_Ve_XMax - 2 * Draw_Vung_Ve_So_X_SAN) / Draw_Vung_Ve_Xsize, (Draw_Vung_Ve_YMax - 4 * Draw_Vung_Ve_So_Y) / Math.Abs(Draw_Vung_Ve_Y_Max - Draw_Vung_Ve_Y_Min))
+        If Draw_Vung_Ve_Xsize = 0 Then
+            SYS_GRAPHIC_Draw_Scale_SAN_SAN = (Draw_Vung_Ve_YMax - 4 * Draw_Vung_Ve_So_Y) / Math.Abs(Draw_Vung_Ve_Y_Max - Draw_Vung_Ve_Y_Min)
+        Else
+            SYS_GRAPHIC_Draw_Scale_SAN_SAN = Math.Min((Draw_Vung_Ve_XMax - 2 * Draw_Vung_Ve_So_X_SAN) / Draw_Vung_Ve_Xsize, (Draw_Vung_Ve_YMax - 4 * Draw_Vung_Ve_So_Y) / Math.Abs(Draw_Vung_Ve_Y_Max - Draw_Vung_Ve_Y_Min))
+        End If
 
 
         If Data_Section_Axis_Num > 0 And Data_Section_Border_Num > 0 Then
@@ -326,12 +330,14 @@ Partial Module mdlVeSan
         Dim gp As Graphics
         gp = Graphics.FromImage(bm)
         gp.DrawLine(tPen, X1, Y1, X2, Y2)
+        gp.Dispose()
     End Sub
 
     Sub GRAPHIC_Add_Rectangule(ByRef bm As Bitmap, ByVal X1 As Decimal, ByVal Y1 As Decimal, ByVal X2 As Decimal, ByVal Y2 As Decimal, ByVal tPen As Pen)
         Dim gp As Graphics
         gp = Graphics.FromImage(bm)
         gp.DrawRectangle(tPen, Math.Min(X1, X2), Math.Min(Y1, Y2), Math.Abs(X1 - X2), Math.Abs(Y1 - Y2))
+        gp.Dispose()
 
     End Sub
 
@@ -340,6 +346,8 @@ Partial Module mdlVeSan
         Dim g As Graphics
         g = Graphics.FromImage(bm)
         g.DrawString(tText, font, Brushes.White, X, Y)        ' write text
+        g.Dispose()
+        font.Dispose()
     End Sub
 
     Sub GRAPHIC_Add_Axis_Label(ByRef bm As Bitmap, ByVal X As Decimal, ByVal Y As Decimal, ByVal tLabel As String)
@@ -348,6 +356,7 @@ Partial Module mdlVeSan
         ' The 30 px bubble does not change with scale. The label is nudged towards its centre.
         g.FillEllipse(Brushes.Black, X - 15, Y - 15, 30, 30)
         g.DrawEllipse(Pens.Blue, X - 15, Y - 15, 30, 30)
+        g.Dispose()
         GRAPHIC_Add_Text(bm, tLabel, X - 7, Y - 10)
     End Sub
 
@@ -355,6 +364,7 @@ Partial Module mdlVeSan
         Dim gp As Graphics
         gp = Graphics.FromImage(bm)
         gp.DrawEllipse(tPen, Center_X - R, Center_Y - R, 2 * R, 2 * R)
+        gp.Dispose()
     End Sub
 
     Sub GRAPHIC_Add_SNode_SAN(ByVal bm As System.Drawing.Bitmap, ByVal Center_X As Decimal, ByVal Center_Y As Decimal)
