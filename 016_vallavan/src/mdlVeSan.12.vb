@@ -73,9 +73,9 @@ Partial Module mdlVeSan
                 Case 0
                     Y3 = Data_Section_Span_List(i + 1).A_GEO.B_Dy
                     Y4 = Data_Section_Span_List(i + 1).A_GEO.B_Dy - Data_Section_Span_List(i + 1).A_GEO.A_Thick
+                    YTemp2 = Y3
                     YTemp1 = YTemp2
                     Y2 = YTemp2
-                    YTemp2 = Y3
                 Case Data_Section_Span_Num
                     YTemp1 = Data_Section_Span_List(i).A_GEO.B_Dy
                     Y2 = Data_Section_Span_List(i).A_GEO.B_Dy - Data_Section_Span_List(i).A_GEO.A_Thick
