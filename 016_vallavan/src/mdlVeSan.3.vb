@@ -113,6 +113,10 @@ Partial Module mdlVeSan
             SYS_A_Symbol = "a"
             SYS_SLAB_Ao = 30
             SYS_SLAB_Chieu_dai_noi_chong = 30
+            SYS_Config_SAN.A_TextHeight = SYS_Text_Height
+            SYS_Config_SAN.B_A_Symbol = SYS_A_Symbol
+            SYS_Config_SAN.C_Chieu_dai_noi_chong = SYS_SLAB_Chieu_dai_noi_chong
+            SYS_Config_SAN.D_Lop_norlazo_ve = SYS_SLAB_Ao
             SYS_Config_SAN.E_Khoang_cach_thep_cau_tao = 200
         End If
 
@@ -297,8 +301,11 @@ Partial Module mdlVeSan
                 'Thanh dung cua TH truoc
         End Select
 
+        If SYS_Work_Log.G_PHUONG = 1 Then PT2 = New Point3d(PT2.X, PT1.Y, PT1.Z)
+        If SYS_Work_Log.G_PHUONG = 2 Then PT2 = New Point3d(PT1.X, PT2.Y, PT1.Z)
+
         ' The cover here is read from SYS_Config_SAN.D_Lop_norlazo_ve, not from SYS_SLAB_Ao.
-        ' CONFIG_Load copies one into the other only when the file is read.
+        ' CONFIG_Load sets both, from the file or from the defaults.
         Dim l1 As New Line(Polar(PT1, PT2, SYS_Config_SAN.D_Lop_norlazo_ve), Polar(PT2, PT1, SYS_Config_SAN.D_Lop_norlazo_ve))
         Dim l2 As New Line(PT3, PT4)
         ' The label is diameter, symbol and spacing, e.g. 8, "a" and 150 give "8a150". The length
@@ -512,6 +519,9 @@ Partial Module mdlVeSan
             Case Else
                 'Thanh dung cua TH truoc
         End Select
+
+        If SYS_Work_Log.G_PHUONG = 1 Then PT2 = New Point3d(PT2.X, PT1.Y, PT1.Z)
+        If SYS_Work_Log.G_PHUONG = 2 Then PT2 = New Point3d(PT1.X, PT2.Y, PT1.Z)
 
         Dim l1 As New Line(Polar(PT1, PT2, SYS_Config_SAN.D_Lop_norlazo_ve), Polar(PT2, PT1, SYS_Config_SAN.D_Lop_norlazo_ve))
 

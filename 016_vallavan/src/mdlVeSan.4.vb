@@ -148,6 +148,8 @@ Partial Module mdlVeSan
                 qty = Math.Abs(PT3.X - PT4.X) / tA + 1
                 L2 = Math.Abs(PT1.Y - PT2.Y) - (2 * SYS_SLAB_Ao)
         End Select
+        If SYS_Work_Log.G_PHUONG = 1 Then PT2 = New Point3d(PT2.X, PT1.Y, PT1.Z)
+        If SYS_Work_Log.G_PHUONG = 2 Then PT2 = New Point3d(PT1.X, PT2.Y, PT1.Z)
         ' Both ends are placed with D_Lop_norlazo_ve after any swap, so the swap decides which end
         ' each Polar call measures from.
         Dim Line1 As New Line(mdl_ve.Polar(PT1, PT2, SYS_Config_SAN.D_Lop_norlazo_ve), mdl_ve.Polar(PT2, PT1, SYS_Config_SAN.D_Lop_norlazo_ve))

@@ -72,6 +72,9 @@ Partial Module mdlVeSan
                 L_DO_DAI_LONG_THANG_PLOT = Math.Abs(PT1.Y - PT2.Y) - 2 * SYS_SLAB_Ao
         End Select
 
+        If SYS_Work_Log.G_PHUONG = 1 Then PT2 = New Point3d(PT2.X, PT1.Y, PT1.Z)
+        If SYS_Work_Log.G_PHUONG = 2 Then PT2 = New Point3d(PT1.X, PT2.Y, PT1.Z)
+
         Dim P1 As Autodesk.AutoCAD.Geometry.Point3d = mdl_ve.Polar(PT1, PT2, SYS_Config_SAN.D_Lop_norlazo_ve)
         Dim P2 As Autodesk.AutoCAD.Geometry.Point3d = mdl_ve.Polar(PT2, PT1, SYS_Config_SAN.D_Lop_norlazo_ve)
 
