@@ -169,6 +169,7 @@ Partial Module mdlVeSan
         Dim Alpha_Quay_norm# = 0
         ' ''THEP z
         Alpha_Quay_norm = Atan2((Y2 - Y1), (X2 - X1))
+        Alpha_Quay_norm = Xoay_Goc_Ve_Chuan_Quy_Uoc(Alpha_Quay_norm)
 
         Dim PT_L1 As Double = SYS_SLAB_Bar_Leg * SYS_Draw_Scale_SAN_SAN
         Dim pArray As New ArrayList
