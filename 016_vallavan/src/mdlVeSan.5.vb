@@ -105,7 +105,7 @@ Partial Module mdlVeSan
         Add_Circle_SOTHEP_with_XDATA((Xo + SYS_Text_Height * SYS_Draw_Scale_SAN_SAN * Math.Cos(GOC - Math.PI / 2)), (Yo + SYS_Text_Height * SYS_Draw_Scale_SAN_SAN * Math.Sin(GOC - Math.PI / 2)), SYS_Text_Height * SYS_Draw_Scale_SAN_SAN, tCODE)
     End Sub
     Public Sub Return_Bar_List(ByVal acSSet As Autodesk.AutoCAD.EditorInput.SelectionSet)
-        ' Only AutoCAD runtime exceptions are swallowed. Others, such as an array too small, reach
+        ' Only AutoCAD runtime exceptions are caught. Others, such as an array too small, reach
         ' the caller.
         Try
             Dim acDoc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
@@ -135,6 +135,8 @@ Partial Module mdlVeSan
             Return_Bar_List_Ex(Cr_List)
 
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
+            Data_Bar_Num_SAN = 0
+            MsgBox("Không đọc được dữ liệu thép: " & ex.Message, MsgBoxStyle.Exclamation, "Thông báo !")
         End Try
     End Sub
     Public Sub Return_Bar_List_Ex(ByVal acSSet As ArrayList)
@@ -331,6 +333,8 @@ Partial Module mdlVeSan
             Next
 
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
+            Data_Bar_Num_SAN = 0
+            MsgBox("Không đọc được dữ liệu thép: " & ex.Message, MsgBoxStyle.Exclamation, "Thông báo !")
         End Try
 
     End Sub
