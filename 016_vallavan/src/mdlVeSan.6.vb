@@ -292,9 +292,11 @@ Partial Module mdlVeSan
                     ' "K!12@200#5$1500", "!" is at 1 and "@" at 4, so Mid(s, 3, 2) gives "12". The
                     ' markers must appear in the order ! @ # $ % ^, as Hieu_Chinh_Thanh_Thep
                     ' writes them, and the code before "!" must not contain any of them.
-                    tFi = Mat_Bang_Dam.StringExtensions.Mid(Text_Temp, Vitri_Fi + 2, vitri_A - Vitri_Fi - 1)
-                    tA = Mat_Bang_Dam.StringExtensions.Mid(Text_Temp, vitri_A + 2, vitri_Num - vitri_A - 1)
-                    tQuantity = Mat_Bang_Dam.StringExtensions.Mid(Text_Temp, vitri_Num + 2, vitri_L1 - vitri_Num - 1)
+                    If Vitri_Fi >= 0 And vitri_A > Vitri_Fi And vitri_Num > vitri_A And vitri_L1 > vitri_Num Then
+                        tFi = Mat_Bang_Dam.StringExtensions.Mid(Text_Temp, Vitri_Fi + 2, vitri_A - Vitri_Fi - 1)
+                        tA = Mat_Bang_Dam.StringExtensions.Mid(Text_Temp, vitri_A + 2, vitri_Num - vitri_A - 1)
+                        tQuantity = Mat_Bang_Dam.StringExtensions.Mid(Text_Temp, vitri_Num + 2, vitri_L1 - vitri_Num - 1)
+                    End If
 
                     ' Types 1-4 and 9 hold one length, read to the end of the string, and types
                     ' 5-8 hold three. Any other type, including 101, leaves L1, L2, L3 and the
