@@ -363,6 +363,8 @@ Partial Module mdlVeSan
         For I As Integer = 1 To Data_Section_Span_Num - 1
             Dim tDS1 As DATA_SECTION_SPAN_INFO = Data_Section_Span_List(I)
             Dim tDS2 As DATA_SECTION_SPAN_INFO = Data_Section_Span_List(I + 1)
+            Data_Section_Support_List(I).D_Thep_Duoi_Lien_Tuc = False
+            Data_Section_Support_List(I).E_Thep_Tren_Lien_Tuc = False
             '************************************************************************
             If tDS1.A_GEO.B_Dy - tDS1.A_GEO.A_Thick = tDS2.A_GEO.B_Dy - tDS2.A_GEO.A_Thick Then
                 ' The bottom bar runs through when both soffits (B_Dy - A_Thick) are equal. For
