@@ -183,7 +183,7 @@ Partial Module mdlVeSan
                 End If
             Else
                 If (Data_Section_Support_List(i).E_Thep_Tren_Lien_Tuc) Then
-                    GRAPHIC_Add_Line_SAN(bm, x1, y5, x2, y5, Pens.Cyan)
+                    GRAPHIC_Add_Line_SAN(bm, x1, y7, x2, y5, Pens.Cyan)
                 Else
                     If (Data_Section_Span_List(i).C_Bar_Top.A_Type = 2) Or (Data_Section_Span_List(i).C_Bar_Top.A_Type = 4) Or (Data_Section_Span_List(i).C_Bar_Top.A_Type = 5) Then
                         GRAPHIC_Add_Line_SAN(bm, x1, y7, x2 - m_dim_1, y7, Pens.Cyan)

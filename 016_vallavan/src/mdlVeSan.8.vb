@@ -36,9 +36,9 @@ Partial Module mdlVeSan
                     NhoThi = Data_Section_Span_List(IMDX + 1).A_GEO.B_Dy
                     LonThi = Data_Section_Span_List(IMDX + 1).A_GEO.B_Dy - Data_Section_Span_List(IMDX + 1).A_GEO.A_Thick
 
+                    ToaY1M = NhoThi
                     ToaY1L = ToaY1M
                     TOAY2L = ToaY1M
-                    ToaY1M = NhoThi
                 Case Data_Section_Span_Num
                     ToaY1L = Data_Section_Span_List(IMDX).A_GEO.B_Dy
                     TOAY2L = Data_Section_Span_List(IMDX).A_GEO.B_Dy - Data_Section_Span_List(IMDX).A_GEO.A_Thick
@@ -492,9 +492,9 @@ Partial Module mdlVeSan
 
                     ' 4.1/ Ve Goi Tua Doan Mut
                     If Data_Section_Support_List(IMDX).E_Thep_Tren_Lien_Tuc Then
-                        ' Continuous top steel is drawn at the right span's top bar level utY3.
-                        Add_Line_SAN(toaX1, utY3, toaX2, utY3, SYS_L_VTS_STEEL)
-                        Add_Line_SAN(toaX1, utY3, toaX2, utY3, SYS_L_VTS_STEEL)
+                        ' Continuous top steel is one line joining the left span's top bar level utY2 to the
+                        ' right span's utY3.
+                        Add_Line_SAN(toaX1, utY2, toaX2, utY3, SYS_L_VTS_STEEL)
                     Else
                         ' Left-span top bars (types 2, 4, 5) run to Ao1 short of the right face
                         ' and drop to the left slab bottom. Right-span bars (types 2, 3, 5) start
