@@ -83,13 +83,13 @@ Partial Module mdlVeSan
         stPoint = acDoc.Editor.GetPoint(stOptions)
         Do Until stPoint.Status = PromptStatus.None
             acPoint = stPoint.Value
-            tArray.Add(acPoint)
             ' On cancel, the list gathered so far is returned with the flag set, so the caller
             ' decides whether to use it.
             If stPoint.Status = PromptStatus.Cancel Then
                 SYS_GET_OUT_SAN = True
                 Return tArray
             End If
+            tArray.Add(acPoint)
             stPoint = acDoc.Editor.GetPoint(stOptions)
         Loop
         SYS_GET_OUT_SAN = False
@@ -220,7 +220,8 @@ Partial Module mdlVeSan
     End Sub
     ''' <summary>
     ''' Builds the style name from SYS_Draw_Scale_SAN_SAN, so that value must match the one given to
-    ''' Create_Dim_Style_SAN. At scale 50 this edits "SDIM50" and sets Dimtxt to 125.
+    ''' Create_Dim_Style_SAN. At scale 50 this edits "SDIM50" and sets Dimtxt to 2.5, which Dimscale
+    ''' turns into 125 drawing units.
     ''' </summary>
     Public Sub Update_Dim_Style_Theo_Chieu_Cao_Chu_Co_So()
         Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
@@ -232,7 +233,7 @@ Partial Module mdlVeSan
                     Dim acDimRec As DimStyleTableRecord
                     Dim tDimStyle_Name As String = "SDIM" & SYS_Draw_Scale_SAN_SAN
                     acDimRec = tr.GetObject(acDimStyle(tDimStyle_Name), OpenMode.ForWrite)
-                    acDimRec.Dimtxt = SYS_Draw_Scale_SAN_SAN * 2.5
+                    acDimRec.Dimtxt = 2.5
                 Catch ex As System.Exception
                 End Try
                 tr.Commit()
@@ -335,7 +336,7 @@ Partial Module mdlVeSan
                 ' 16-bit value, so XData_Integer should stay within -32768 to 32767.
                 Dim XDATA_BUFFER As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), SYS_XData_App_SAN),
                                                       New TypedValue(CInt(DxfCode.ExtendedDataAsciiString), XData_String),
-                                                          New TypedValue(CInt(DxfCode.ExtendedDataInteger16), XData_Integer))
+                                                          New TypedValue(CInt(DxfCode.ExtendedDataInteger16), CShort(XData_Integer)))
                 acPoly.XData = XDATA_BUFFER
 
                 acBlkTblRec.AppendEntity(acPoly)
