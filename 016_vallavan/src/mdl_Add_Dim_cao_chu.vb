@@ -237,6 +237,7 @@ Module mdl_Add_Dim_cao_chu
 
         Dim acDoc As Document = Core.Application.DocumentManager.MdiActiveDocument
         Dim acCurDb As Database = acDoc.Database
+        EnsureArchTickBlock(acCurDb)
 
         Using acTrans As Transaction = acCurDb.TransactionManager.StartTransaction()
 
@@ -322,6 +323,7 @@ Module mdl_Add_Dim_cao_chu
         Dim Draw_Scale_dim As Integer = 4
         Dim acDoc As Document = Core.Application.DocumentManager.MdiActiveDocument
         Dim acCurDb As Database = acDoc.Database
+        EnsureArchTickBlock(acCurDb)
 
         Using acTrans As Transaction = acCurDb.TransactionManager.StartTransaction()
 
@@ -398,5 +400,20 @@ Module mdl_Add_Dim_cao_chu
             End If
 
         End Using
+    End Sub
+
+    ' Makes sure the architectural tick block exists in the block table, leaving DIMBLK as it was.
+    Private Sub EnsureArchTickBlock(ByVal acCurDb As Database)
+        Using acTr As Transaction = acCurDb.TransactionManager.StartTransaction()
+            Dim bt As BlockTable = acTr.GetObject(acCurDb.BlockTableId, OpenMode.ForRead)
+            If bt.Has("_ArchTick") Then Return
+        End Using
+        Dim oldArrName As String = CStr(Core.Application.GetSystemVariable("DIMBLK"))
+        Core.Application.SetSystemVariable("DIMBLK", "_ArchTick")
+        If oldArrName.Length <> 0 Then
+            Core.Application.SetSystemVariable("DIMBLK", oldArrName)
+        Else
+            Core.Application.SetSystemVariable("DIMBLK", ".")
+        End If
     End Sub
 End Module
