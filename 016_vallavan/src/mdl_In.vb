@@ -155,9 +155,11 @@ Module mdl_In
             SubK.SetValue("LOADER", AppFullPath, Microsoft.Win32.RegistryValueKind.String)
             ' MANAGED set to 1 marks the loader as a .NET assembly.
             SubK.SetValue("MANAGED", 1, Microsoft.Win32.RegistryValueKind.DWord)
+            SubK.Close()
         End If
 
         Reg_App.Close()
+        RegKey.Close()
     End Sub
 
     Public Sub Form_Select_Combo_by_Item_in(ByVal cboCombo As System.Windows.Forms.ComboBox, ByVal tItem As String)
