@@ -199,18 +199,18 @@ Module mdl_MongDonNew
             thep_mds = "Thép cổ cột và thép đế móng: " & SLMong & "*" & Math.Round(NL_thep, 2)
             ' Concrete is the base prism plus the neck prism plus the sloped part. The sloped part
             ' uses the prismoidal formula between the footing plan and the neck enlarged by 0.1 m.
-            BT_md = SLMong * (Xm_m * Ym_m * Hdm_m + Bccot * Bcot * Hcom_m + Hcm_m / 6 * (Xm_m * Ym_m + (Xm_m + (Bccot + 0.1)) * (Ym_m + (Bcot + 0.1)) + (Bccot + 0.1) * (Bcot + 0.1)))
-            BT_mds = SLMong & "*(" & Xm_m & "*" & Ym_m & "*" & Hdm_m & "+" & Bccot & "*" & Bcot & "*" & Hcom_m & "+(" & Hcm_m & "/" & 6 & ")*(" & Xm_m & "*" & Ym_m & "+(" & Xm_m & "+" & Bccot + 0.1 & ")*(" & Ym_m & "+" & Bcot + 0.1 & ")+" & Bccot + 0.1 & "*" & Bcot + 0.1 & "))"
+            BT_md = SLMong * (Xm_m * Ym_m * Hdm_m + Bccot * Bcot * Hcom_m + Hcm_m / 6 * (Xm_m * Ym_m + (Xm_m + (Bcot + 0.1)) * (Ym_m + (Bccot + 0.1)) + (Bccot + 0.1) * (Bcot + 0.1)))
+            BT_mds = SLMong & "*(" & Xm_m & "*" & Ym_m & "*" & Hdm_m & "+" & Bccot & "*" & Bcot & "*" & Hcom_m & "+(" & Hcm_m & "/" & 6 & ")*(" & Xm_m & "*" & Ym_m & "+(" & Xm_m & "+" & Bcot + 0.1 & ")*(" & Ym_m & "+" & Bccot + 0.1 & ")+" & Bccot + 0.1 & "*" & Bcot + 0.1 & "))"
             ' The sand bed plan extends by the lean thickness on each side, and DayDemCat is
             ' converted from mm. The sand bed and CuTram are computed whatever MongDemCat and
             ' MongCuTram hold.
             DemCat = SLMong * (Xm_m + 2 * Lop_btl) * (Ym_m + 2 * Lop_btl) * DayDemCat * 0.001
             DemCats = "Đệm cát " & SLMong & "*" & Xm_m + 2 * Lop_btl & "*" & Ym_m + 2 * Lop_btl & "*" & DayDemCat * 0.001
-            ' The plan area is divided by MatdoCu, multiplied by the length in m, then divided by
-            ' 100. A zero MatdoCu throws at the Decimal assignment, as for the steel. Example: 1.6
-            ' x 1.6 m, MatdoCu = 25 and Lcu = 4000 give 2.56 / 25 * 4 / 100 ≈ 0.0041 per footing.
-            CuTram = SLMong * ((Xm_m + 2 * Lop_btl) * (Ym_m + 2 * Lop_btl) / MatdoCu * Lcu * 0.001) / 100
-            CuTrams = "Cừ tràm L=" & Lcu * 0.001 & "m, ĐK=" & DKcu & "mm, mật độ " & MatdoCu & "Cây/M2: " & SLMong & "*" & "((" & Xm_m + 2 * Lop_btl & "*" & Ym_m + 2 * Lop_btl & "/" & MatdoCu & ")*" & Lcu * 0.001 & ")/" & 100
+            ' The plan area is multiplied by MatdoCu, multiplied by the length in m, then divided
+            ' by 100. Example: 1.6 x 1.6 m, MatdoCu = 25 and Lcu = 4000 give 2.56 * 25 * 4 / 100
+            ' = 2.56 per footing.
+            CuTram = SLMong * ((Xm_m + 2 * Lop_btl) * (Ym_m + 2 * Lop_btl) * MatdoCu * Lcu * 0.001) / 100
+            CuTrams = "Cừ tràm L=" & Lcu * 0.001 & "m, ĐK=" & DKcu & "mm, mật độ " & MatdoCu & "Cây/M2: " & SLMong & "*" & "((" & Xm_m + 2 * Lop_btl & "*" & Ym_m + 2 * Lop_btl & "*" & MatdoCu & ")*" & Lcu * 0.001 & ")/" & 100
         End Sub
         ''' <summary>
         ''' Writes the 44 inputs in constructor order, each followed by "$", so the result ends with
