@@ -14,14 +14,17 @@ Module mdl_Them_sua_xoa
     ''' </summary>
     Public Const SYS_SEPARATOR As String = "$"
     Public Sub SaveDataToFile(filePath As String)
-        Try
-            ' FileMode.Create overwrites any existing file at this path.
-            Using stream As New FileStream(filePath, FileMode.Create)
+            ' The data is written to a temporary file first, which then replaces any existing file at this path.
+            Dim tempPath As String = filePath & ".tmp"
+            Using stream As New FileStream(tempPath, FileMode.Create)
                 Dim serializer As New DataContractSerializer(GetType(List(Of vmd)))
                 serializer.WriteObject(stream, SYS_LIST_VMD)
             End Using
-        Catch ex As Exception
-        End Try
+            If File.Exists(filePath) Then
+                File.Replace(tempPath, filePath, Nothing)
+            Else
+                File.Move(tempPath, filePath)
+            End If
     End Sub
 
     ' Deserialize data from file
