@@ -1137,7 +1137,7 @@ Module mdl_be_phot
                              ByVal LayerText As String, ByVal x0 As Integer, ByVal y0 As Integer)
 
         ' Draws a circle whose rightmost point is (x1, y1), plus two texts turned vertical; no
-        ' leader is drawn. Any failure is caught with no message and nothing is kept. Example: x1
+        ' leader is drawn. Any failure shows a message and nothing is kept. Example: x1
         ' = 0, y1 = 0 and Bankinh = 300 put the circle centre at (-300, 0), the symbol text at
         ' (-150, -100) and the content text at (-36, 100).
         Try
@@ -1204,7 +1204,7 @@ Module mdl_be_phot
                 acTrans.Commit()
             End Using
         Catch ex As System.Exception
-
+            MsgBox("Err KHT_coc_khoan_nhoi", MsgBoxStyle.Exclamation, "Thông báo!")
         End Try
     End Sub
 #End Region
@@ -1415,7 +1415,7 @@ Module mdl_be_phot
     Public Function ghi_chu_truc(ByVal x1 As Integer, ByVal y1 As Integer,
                                  ByVal Bankinh As Integer,
                                  ByVal Layer As String, ByVal x0 As Integer, ByVal y0 As Integer) As Object
-        ' Any failure is caught with no message, and the circle is not kept.
+        ' Any failure shows a message, and the circle is not kept.
         Try
             Dim acDoc As Document = Core.Application.DocumentManager.MdiActiveDocument
             Dim acCurDb As Database = acDoc.Database
@@ -1438,7 +1438,7 @@ Module mdl_be_phot
                 acTrans.Commit()
             End Using
         Catch ex As System.Exception
-
+            MsgBox("Err ghi_chu_truc", MsgBoxStyle.Exclamation, "Thông báo!")
         End Try
     End Function
     ''' <summary>
@@ -1453,7 +1453,7 @@ Module mdl_be_phot
                          ByVal Bankinh_nho As Integer,
                          ByVal Bankinh_lon As Integer,
                          ByVal Layer As String, ByVal x0 As Integer, ByVal y0 As Integer)
-        ' A failure anywhere in the loop is caught with no message, and because Commit is never
+        ' A failure anywhere in the loop shows a message, and because Commit is never
         ' reached none of the circles or fills are kept.
         Try
             Dim acDoc As Document = Core.Application.DocumentManager.MdiActiveDocument
@@ -1512,7 +1512,7 @@ Module mdl_be_phot
                 acTrans.Commit()
             End Using
         Catch ex As System.Exception
-
+            MsgBox("Err Thep_tron", MsgBoxStyle.Exclamation, "Thông báo!")
         End Try
     End Sub
     ''' <summary>
@@ -1558,7 +1558,7 @@ Module mdl_be_phot
                 acTrans.Commit()
             End Using
         Catch ex As System.Exception
-
+            MsgBox("Err Duong_tron_ckn", MsgBoxStyle.Exclamation, "Thông báo!")
         End Try
     End Sub
     ''' <summary>
