@@ -224,8 +224,8 @@ Partial Public Module mdl_class_CauKien
 
             ' Concrete is the base slab, plus the column neck, plus a sloped prismoid whose top is
             ' the neck enlarged by 0.1 m.
-            BT_md = CDec(SLMong * (Xm * Ym * Hdm + Yccot * Xccot * Hcom + (Hcm / 6) * ((Xm * Ym) + ((Xm + (Yccot + 0.1)) * (Ym + (Xccot + 0.1))) + ((Yccot + 0.1) * (Xccot + 0.1)))))
-            BT_mds = SLMong & "*(" & Xm & "*" & Ym & "*" & Hdm & "+" & Yccot & "*" & Xccot & "*" & Hcom & "+" & "(" & Hcm & "/" & 6 & ")*(" & Xm & "*" & Ym & "+" & "(" & Xm & "+" & (Yccot + 0.1) & ")*(" & Ym & "+" & (Xccot + 0.1) & ")+" & (Yccot + 0.1) & "*" & (Xccot + 0.1) & "))"
+            BT_md = CDec(SLMong * (Xm * Ym * Hdm + Yccot * Xccot * Hcom + (Hcm / 6) * ((Xm * Ym) + ((Xm + (Xccot + 0.1)) * (Ym + (Yccot + 0.1))) + ((Yccot + 0.1) * (Xccot + 0.1)))))
+            BT_mds = SLMong & "*(" & Xm & "*" & Ym & "*" & Hdm & "+" & Yccot & "*" & Xccot & "*" & Hcom & "+" & "(" & Hcm & "/" & 6 & ")*(" & Xm & "*" & Ym & "+" & "(" & Xm & "+" & (Xccot + 0.1) & ")*(" & Ym & "+" & (Yccot + 0.1) & ")+" & (Yccot + 0.1) & "*" & (Xccot + 0.1) & "))"
 
             ' The sand cushion is the footing enlarged by btl on each side, times DayDemCat
             ' converted from millimetres.
@@ -300,14 +300,14 @@ Partial Public Module mdl_class_CauKien
             Dim X As Double = Math.Round(Xb + 2 * H_ * 0.58, 2)
             Dim Y As Double = Math.Round(Yb + 2 * H_ * 0.58, 2)
 
-            ' Here H_/6 is not rounded, while the string shows it rounded to 2 decimals.
-            dao_dat_may_md = CDec((0.8) * slmd * (H_ / 6 * ((Xb) * (Yb) + (Xb + X) * (Yb + Y) + (X) * (Y))))
+            ' Here H_/6 is rounded to 2 decimals, as the string shows it.
+            dao_dat_may_md = CDec((0.8) * slmd * (Math.Round(H_ / 6, 2) * ((Xb) * (Yb) + (Xb + X) * (Yb + Y) + (X) * (Y))))
             dao_dat_may_mds = "80%*" & slmd & "*(" & Math.Round(H_ / 6, 2) & "*(" & Xb & "*" & Yb & "+" & "(" & Xb & "+" & X & ")*" & "(" & Yb & "+" & Y & ")+" & X & "*" & Y & "))"
 
-            dao_dat_thucong_md = CDec((0.2) * slmd * (H_ / 6 * ((Xb) * (Yb) + (Xb + X) * (Yb + Y) + (X) * (Y))))
+            dao_dat_thucong_md = CDec((0.2) * slmd * (Math.Round(H_ / 6, 2) * ((Xb) * (Yb) + (Xb + X) * (Yb + Y) + (X) * (Y))))
             dao_dat_thucong_mds = "20%*" & slmd & "*(" & Math.Round(H_ / 6, 2) & "*(" & Xb & "*" & Yb & "+" & "(" & Xb & "+" & X & ")*" & "(" & Yb & "+" & Y & ")+" & X & "*" & Y & "))"
 
-            dap_dat_md = CDec((1 / 3) * slmd * (H_ / 6 * ((Xb) * (Yb) + (Xb + X) * (Yb + Y) + (X) * (Y))))
+            dap_dat_md = CDec((1 / 3) * slmd * (Math.Round(H_ / 6, 2) * ((Xb) * (Yb) + (Xb + X) * (Yb + Y) + (X) * (Y))))
             dap_dat_mds = "1/3*" & slmd & "*(" & Math.Round(H_ / 6, 2) & "*(" & Xb & "*" & Yb & "+(" & Xb & "+" & X & ")*(" & Yb & "+" & Y & ")+" & X & "*" & Y & "))"
 
             VK_lot_md = CDec((slmd * 2) * ((Lx_md + 0.2) + (Ly_md + 0.2)) * btlmd)
