@@ -78,10 +78,10 @@ Partial Public Module mdl_class_CauKien
             thep_mb = thep_mb1 + thep_mb2 + thep_mb3 + thep_mb4 + thep_mb5
             thep_mbs = "Thép cổ cột và thép đế móng: " & thep_mb1 & "+" & thep_mb2 & "+" & thep_mb3 & "+" & thep_mb4 & "+" & thep_mb5
             'BT móng
-            BT_mb = (sl_mb * L_mb * B1_mb * h1_mb + sl_mb * slcc_mb * Cx_mb * Cy_mb * Hcm_mb) + (h2_mb / 6 * (L_mb * B1_mb + (L_mb + (Cx_mb + 0.1)) * (B1_mb + (Cy_mb + 0.1)) + (Cx_mb + 0.1) * (Cy_mb + 0.1)))
+            BT_mb = (sl_mb * L_mb * B1_mb * h1_mb + sl_mb * slcc_mb * Cx_mb * Cy_mb * Hcm_mb) + sl_mb * (h2_mb / 6 * (L_mb * B1_mb + (L_mb + (Cx_mb + 0.1)) * (B1_mb + (Cy_mb + 0.1)) + (Cx_mb + 0.1) * (Cy_mb + 0.1)))
             ' In VB, & binds looser than +, so Cx_mb + 0.1 is summed before it is joined into the
             ' text.
-            BT_mbs = sl_mb & "*" & L_mb & "*" & B1_mb & "*" & h1_mb & "+" & sl_mb * slcc_mb & "*" & Cx_mb & "*" & Cy_mb & "*" & Hcm_mb & "+((" & h2_mb & "/" & 6 & ")*(" & L_mb & "*" & B1_mb & "+(" & L_mb & "+" & Cx_mb + 0.1 & ")*(" & B1_mb & "+" & Cy_mb + 0.1 & ")+" & Cx_mb + 0.1 & "*" & Cy_mb + 0.1 & "))"
+            BT_mbs = sl_mb & "*" & L_mb & "*" & B1_mb & "*" & h1_mb & "+" & sl_mb * slcc_mb & "*" & Cx_mb & "*" & Cy_mb & "*" & Hcm_mb & "+" & sl_mb & "*((" & h2_mb & "/" & 6 & ")*(" & L_mb & "*" & B1_mb & "+(" & L_mb & "+" & Cx_mb + 0.1 & ")*(" & B1_mb & "+" & Cy_mb + 0.1 & ")+" & Cx_mb + 0.1 & "*" & Cy_mb + 0.1 & "))"
         End Sub
 
         ''' <summary>
@@ -132,8 +132,8 @@ Partial Public Module mdl_class_CauKien
                 thep_mbs = "Thép cổ cột và thép đế móng: " & Ham_luong
             End If
             'BT móng
-            BT_mb = (sl_mb * L_mb * B1_mb * h1_mb + sl_mb * slcc_mb * Cx_mb * Cy_mb * Hcm_mb) + (h2_mb / 6 * (L_mb * B1_mb + (L_mb + (Cx_mb + 0.1)) * (B1_mb + (Cy_mb + 0.1)) + (Cx_mb + 0.1) * (Cy_mb + 0.1)))
-            BT_mbs = sl_mb & "*" & L_mb & "*" & B1_mb & "*" & h1_mb & "+" & sl_mb * slcc_mb & "*" & Cx_mb & "*" & Cy_mb & "*" & Hcm_mb & "+((" & h2_mb & "/" & 6 & ")*(" & L_mb & "*" & B1_mb & "+(" & L_mb & "+" & Cx_mb + 0.1 & ")*(" & B1_mb & "+" & Cy_mb + 0.1 & ")+" & Cx_mb + 0.1 & "*" & Cy_mb + 0.1 & "))"
+            BT_mb = (sl_mb * L_mb * B1_mb * h1_mb + sl_mb * slcc_mb * Cx_mb * Cy_mb * Hcm_mb) + sl_mb * (h2_mb / 6 * (L_mb * B1_mb + (L_mb + (Cx_mb + 0.1)) * (B1_mb + (Cy_mb + 0.1)) + (Cx_mb + 0.1) * (Cy_mb + 0.1)))
+            BT_mbs = sl_mb & "*" & L_mb & "*" & B1_mb & "*" & h1_mb & "+" & sl_mb * slcc_mb & "*" & Cx_mb & "*" & Cy_mb & "*" & Hcm_mb & "+" & sl_mb & "*((" & h2_mb & "/" & 6 & ")*(" & L_mb & "*" & B1_mb & "+(" & L_mb & "+" & Cx_mb + 0.1 & ")*(" & B1_mb & "+" & Cy_mb + 0.1 & ")+" & Cx_mb + 0.1 & "*" & Cy_mb + 0.1 & "))"
         End Function
 
     End Class
