@@ -136,8 +136,8 @@ Partial Public Module mdl_class_CauKien
             GDAP = SL * L * (H1 + H2 + 0.1) * (B + 0.2)
             GVK_LOT = SL * 2 * (L + (B + 0.2)) * 0.1
             GBT_LOT = SL * L * (B + 0.2) * 0.1
-            GDAO_Ms = 80 & "*" & SL & "*" & L & "*" & Math.Round(H1 + H2 + 0.1, 2) & "*" & Math.Round(B + 0.2, 2) & "*" & 1.3
-            GDAO_TCs = 20 & "*" & SL & "*" & L & "*" & Math.Round(H1 + H2 + 0.1, 2) & "*" & Math.Round(B + 0.2, 2) & "*" & 1.3
+            GDAO_Ms = "80%*" & SL & "*" & L & "*" & Math.Round(H1 + H2 + 0.1, 2) & "*" & Math.Round(B + 0.2, 2) & "*" & 1.3
+            GDAO_TCs = "20%*" & SL & "*" & L & "*" & Math.Round(H1 + H2 + 0.1, 2) & "*" & Math.Round(B + 0.2, 2) & "*" & 1.3
             GDAPs = SL & "*" & L & "*" & Math.Round(H1 + H2 + 0.1, 2) & "*" & Math.Round(B + 0.2, 2)
             GVK_LOTs = SL & "*" & 2 & "*(" & L & "+" & Math.Round(B + 0.2, 2) & ")*" & 0.1
             GBT_LOTs = SL & "*" & L & "*" & Math.Round(B + 0.2, 2) & "*" & 0.1
@@ -146,8 +146,8 @@ Partial Public Module mdl_class_CauKien
             DAP = SL * L * (H1 + H2 + 0.1) * (0.1 + B1 + B + B2 + 0.1)
             VK_LOT = SL * 2 * (L + (0.1 + B1 + B + B2 + 0.1)) * 0.1
             BT_LOT = SL * L * (0.1 + B1 + B + B2 + 0.1) * 0.1
-            DAO_Ms = 80 & "*" & SL & "*" & L & "*" & Math.Round(H1 + H2 + 0.1, 2) & "*" & Math.Round(0.1 + B1 + B + B2 + 0.1, 2) & "*" & 1.3
-            DAO_TCs = 20 & "*" & SL & "*" & L & "*" & Math.Round(H1 + H2 + 0.1, 2) & "*" & Math.Round(0.1 + B1 + B + B2 + 0.1, 2) & "*" & 1.3
+            DAO_Ms = "80%*" & SL & "*" & L & "*" & Math.Round(H1 + H2 + 0.1, 2) & "*" & Math.Round(0.1 + B1 + B + B2 + 0.1, 2) & "*" & 1.3
+            DAO_TCs = "20%*" & SL & "*" & L & "*" & Math.Round(H1 + H2 + 0.1, 2) & "*" & Math.Round(0.1 + B1 + B + B2 + 0.1, 2) & "*" & 1.3
             DAPs = SL & "*" & L & "*" & Math.Round(H1 + H2 + 0.1, 2) & "*" & Math.Round(0.1 + B1 + B + B2 + 0.1, 2)
             VK_LOTs = SL & "*" & 2 & "*(" & L & "+" & Math.Round(0.1 + B1 + B + B2 + 0.1, 2) & ")*" & 0.1
             BT_LOTs = SL & "*" & L & "*" & Math.Round(0.1 + B1 + B + B2 + 0.1, 2) & "*" & 0.1
