@@ -28,8 +28,8 @@ Partial Public Module mdl_class_CauKien
             ' factor 3.
             xay_h = sl_h * 3 * (L_h + B_h) * H_h * 0.22
             trat_h = sl_h * 3 * (L_h + B_h) * H_h * 2
-            ' This is not multiplied by sl_h, and tam_dan_hs leaves sl_h out the same way.
-            tam_dan_h = L_h * B_h * H_btd
+            ' This is multiplied by sl_h, and tam_dan_hs prints sl_h the same way.
+            tam_dan_h = sl_h * L_h * B_h * H_btd
             ' These locals shadow the fields of the same name, so the fields are written through
             ' Me.
             Dim vk_ham, thep_ham, bt_ham As Decimal
@@ -75,7 +75,7 @@ Partial Public Module mdl_class_CauKien
             'trat
             trat_hs = sl_h & "*" & 3 & "*" & "(" & L_h & "+" & B_h & ")" & "*" & H_h & "*" & 2
             'tam dan
-            tam_dan_hs = L_h & "*" & B_h & "*" & H_btd
+            tam_dan_hs = sl_h & "*" & L_h & "*" & B_h & "*" & H_btd
             'HAM
             vk_hams = vk_ham
             thep_hams = thep_ham
@@ -114,11 +114,11 @@ Partial Public Module mdl_class_CauKien
             Dim thep_chinh As Decimal = TrongLuong_ThepChinh(Soluong_cot, H_cot, SL_Fa_cot, Phi_Fa_cot)
             Dim thep_dai As Decimal = TrongLuong_ThepDai(Soluong_cot, H_cot, X_cot, Y_cot, phi_Fa_cot1, a_Fa_cot1)
             ' Example: one 0.3x0.3 column 3.6 high through one 0.1 slab gives 4.32 - 0.12 = 4.2.
-            VK_Cot = ((Soluong_cot * H_cot * 2 * (X_cot + Y_cot)) - (Soluong_san * H_san * 2 * (X_cot + Y_cot)))
+            VK_Cot = Soluong_cot * ((H_cot * 2 * (X_cot + Y_cot)) - (Soluong_san * H_san * 2 * (X_cot + Y_cot)))
             THEP_Cot = thep_chinh + thep_dai
-            ' Here the slab part is multiplied by Soluong_cot. In VK_Cot it is subtracted once.
+            ' Here the slab part is multiplied by Soluong_cot, as it is in VK_Cot.
             BT_Cot = Soluong_cot * ((H_cot * X_cot * Y_cot) - (Soluong_san * H_san * X_cot * Y_cot))
-            VK_Cots = Soluong_cot & "*" & H_cot & "*" & 2 & "*" & "(" & X_cot & "+" & Y_cot & ")" & "-" & Soluong_san & "*" & H_san & "*" & 2 & "*" & "(" & X_cot & "+" & Y_cot & ")"
+            VK_Cots = Soluong_cot & "*" & "(" & H_cot & "*" & 2 & "*" & "(" & X_cot & "+" & Y_cot & ")" & "-" & Soluong_san & "*" & H_san & "*" & 2 & "*" & "(" & X_cot & "+" & Y_cot & ")" & ")"
             THEP_Cots = "Thép chính, thép đai: " & Draws.ToStr(thep_chinh, 2) & "+" & Draws.ToStr(thep_dai, 2)
             BT_COTs = Soluong_cot & "*" & "(" & H_cot & "*" & X_cot & "*" & Y_cot & "-" & Soluong_san & "*" & H_san & "*" & X_cot & "*" & Y_cot & ")"
         End Sub
@@ -128,9 +128,9 @@ Partial Public Module mdl_class_CauKien
         Public Function KL_COT(LuaChon As Integer, Trong_luong As Decimal, Ham_luong As Decimal)
             Dim thep_chinh As Decimal = TrongLuong_ThepChinh(Soluong_cot, H_cot, SL_Fa_cot, Phi_Fa_cot)
             Dim thep_dai As Decimal = TrongLuong_ThepDai(Soluong_cot, H_cot, X_cot, Y_cot, phi_Fa_cot1, a_Fa_cot1)
-            VK_Cot = ((Soluong_cot * H_cot * 2 * (X_cot + Y_cot)) - (Soluong_san * H_san * 2 * (X_cot + Y_cot)))
+            VK_Cot = Soluong_cot * ((H_cot * 2 * (X_cot + Y_cot)) - (Soluong_san * H_san * 2 * (X_cot + Y_cot)))
             BT_Cot = Soluong_cot * ((H_cot * X_cot * Y_cot) - (Soluong_san * H_san * X_cot * Y_cot))
-            VK_Cots = Soluong_cot & "*" & H_cot & "*" & 2 & "*" & "(" & X_cot & "+" & Y_cot & ")" & "-" & Soluong_san & "*" & H_san & "*" & 2 & "*" & "(" & X_cot & "+" & Y_cot & ")"
+            VK_Cots = Soluong_cot & "*" & "(" & H_cot & "*" & 2 & "*" & "(" & X_cot & "+" & Y_cot & ")" & "-" & Soluong_san & "*" & H_san & "*" & 2 & "*" & "(" & X_cot & "+" & Y_cot & ")" & ")"
             BT_COTs = Soluong_cot & "*" & "(" & H_cot & "*" & X_cot & "*" & Y_cot & "-" & Soluong_san & "*" & H_san & "*" & X_cot & "*" & Y_cot & ")"
             ' 1 uses the computed weight, 2 takes Trong_luong, and 3 takes Ham_luong. Any other
             ' value leaves THEP_Cot and THEP_Cots from the previous call.
