@@ -98,14 +98,14 @@ Partial Public Module mdl_class_CauKien
         End Sub
         Public Sub KL_OP_LAT()
 
-            KL_latwcsan = Tinh_S_latwc_san(So_phong_wc, selected_Loai_cong_trinh)
-            KL_opwcsan = Tinh_S_opwc_san(So_phong_wc, selected_Loai_cong_trinh)
-            KL_latsan = So_san_wc * Tinh_S_lat_san(Dien_tich_san, selected_Loai_cong_trinh) - KL_latwcsan
+            KL_latwcsan = Soluong_khu_vuc * Tinh_S_latwc_san(So_phong_wc, selected_Loai_cong_trinh)
+            KL_opwcsan = Soluong_khu_vuc * Tinh_S_opwc_san(So_phong_wc, selected_Loai_cong_trinh)
+            KL_latsan = Soluong_khu_vuc * (So_san_wc * Tinh_S_lat_san(Dien_tich_san, selected_Loai_cong_trinh) - Tinh_S_latwc_san(So_phong_wc, selected_Loai_cong_trinh))
 
 
             KL_latwcsans = Soluong_khu_vuc & "*" & Tinh_S_latwc_san(So_phong_wc, selected_Loai_cong_trinh)
             KL_opwcsans = Soluong_khu_vuc & "*" & Tinh_S_opwc_san(So_phong_wc, selected_Loai_cong_trinh)
-            KL_latsans = Soluong_khu_vuc & "*" & "((" & So_san_wc & "*" & Tinh_S_lat_san(Dien_tich_san, selected_Loai_cong_trinh) & ")-" & KL_latwcsan & ")"
+            KL_latsans = Soluong_khu_vuc & "*" & "((" & So_san_wc & "*" & Tinh_S_lat_san(Dien_tich_san, selected_Loai_cong_trinh) & ")-" & Tinh_S_latwc_san(So_phong_wc, selected_Loai_cong_trinh) & ")"
 
         End Sub
     End Class
