@@ -26,7 +26,7 @@ Partial Public Module mdl_class_CauKien
             ' already held.
             If LoaiBe = 1 Then
                 xay = sl_be * 2 * ((L1 - B) + (L2 - B)) * H1 * B
-                trat = sl_be * 2 * (L1 + L2) * H1 * 2
+                trat = sl_be * 2 * ((L1 - B) + (L2 - B)) * H1 * 2
                 ' Here L1 - B is computed before joining, so this string shows differences, while
                 ' types 2 to 4 spell out each term.
                 xays = sl_be & "*" & 2 & "*(" & L1 - B & "+" & L2 - B & ")*" & H1 & "*" & B
@@ -43,7 +43,7 @@ Partial Public Module mdl_class_CauKien
                 trats = sl_be & "*(" & 2 & "*(" & L1 & "-" & B & "+" & L2 & "-" & B & ")+" & L2 & "-" & 2 & "*" & B & "+" & L1 & "/" & 2 & "-" & B & ")*" & H1 & "*" & 2
             ElseIf LoaiBe = 4 Then
                 xay = sl_be * 2 * ((L1 - B) + (L2 - B) + (L2 - 2 * B)) * H1 * B
-                trat = sl_be * 2 * (L1 + L2 + (L2 - 2 * B)) * H1 * 2
+                trat = sl_be * 2 * ((L1 - B) + (L2 - B) + (L2 - 2 * B)) * H1 * 2
                 xays = sl_be & "*" & 2 & "*(" & L1 & "-" & B & "+" & L2 & "-" & B & "+" & L2 & "-" & 2 & "*" & B & ")*" & H1 & "*" & B
                 trats = sl_be & "*" & 2 & "*(" & L1 & "-" & B & "+" & L2 & "-" & B & "+" & L2 & "-" & 2 & "*" & B & ")*" & H1 & "*" & 2
             End If
@@ -142,7 +142,7 @@ Partial Public Module mdl_class_CauKien
             Bom_dds = Tong_SL * sl & "*" & cdc - ctn & "*" & 3.14 & "*" & dk_coc / 2 & "*" & dk_coc / 2
             ong_casings = "Tạm tính = " & sl * Tong_SL * 11.7 / 1000
             Theps = sl & "*" & tong_kl_thep & "/" & 1000
-            Coc_nois = sl * Tong_SL & "*" & "50%" & "*" & 8 & "*" & Math.Round((cdc - ctn) / 11.1, 0)
+            Coc_nois = sl * Tong_SL & "*" & "5%" & "*" & 8 & "*" & Math.Round((cdc - ctn) / 11.1, 0)
             Be_tongs = Tong_SL * sl & "*" & cdc - ctn & "*" & 3.14 & "*" & dk_coc / 2 & "*" & dk_coc / 2
             Con_kes = sl * Tong_SL & "*" & 4 & "*" & Math.Round((cdc - ctn) / 2, 0)
             Ong_Theps = Tong_SL * sl & "*" & cdc - ctn & "*" & 4
