@@ -186,9 +186,8 @@ Module mdl_coc_ep
         Dim mDai As Decimal = SYS_TK_Chieu_dai_noi_chong2 * tD
         ' The -1 stops an exact fit from counting one more lap. Example with mDai 800: tL 22600
         ' (11700 + 10900) gives Int(21799 / 10900) = 1 lap, while tL 22601 gives Int(21800 /
-        ' 10900) = 2. For tL up to 11700 and above mDai the count is 0, so the length comes back
-        ' unchanged.
-        Dim Sl As Decimal = Int(((tL - mDai - 1)) / (11700 - mDai))
+        ' 10900) = 2. For tL up to 11700 the count is 0, so the length comes back unchanged.
+        Dim Sl As Decimal = Math.Max(0D, Int(((tL - mDai - 1)) / (11700 - mDai)))
         ' Total extra length for all laps. Example: tL 24000 with mDai 800 gives Int(23199 /
         ' 10900) = 2 laps, so 1600 is added and 25600 is returned.
         Dim mDai2 As Decimal = mDai * Sl
