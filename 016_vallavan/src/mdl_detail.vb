@@ -235,6 +235,7 @@ Module mdl_detail
         ' tCH must stay below 11700, or the divisor is zero or negative. With tCH = 400 and tL =
         ' 25000, Int(24599 / 11300) = 2 splices, so the result is 25800.
         tBoi_so = Int((tL - tCH - 1) / (11700 - tCH))
+        If tBoi_so < 0 Then tBoi_so = 0
         Dim tPhan_du As Decimal
         tPhan_du = tCH * tBoi_so
         Return tL + tPhan_du
