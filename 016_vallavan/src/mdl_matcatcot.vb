@@ -194,7 +194,7 @@ Module mdl_matcatcot
                 ' the type 2 offset.
                 thd_sub_222 = Xo + bv_thep() + SYS_Bar_Ao2c + (CTI22.C_Bar_ID_1 - 1) * dd - SYS_Bar_Ao2c
                 staru222.Add(thd_sub_222)
-                Add_Stickc(thd_sub_222, Stick3sty)
+                Add_Stickc(thd_sub_222, Stick3sty + DYTPS1)
                 x3 = CTI22.A_Label
             End If
         Next
