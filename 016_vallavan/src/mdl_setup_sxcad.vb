@@ -252,10 +252,8 @@ Module mdl_setup_sxcad
         Dim maxRetries As Integer = 5
         Dim delayMs As Integer = 200
 
-        ' Every failure, including the last retry's rethrow, ends in the empty catch below.
-        ' Callers are never told that a save failed, and any in-memory values they changed stay
-        ' changed.
-        Try
+        ' Every failure, including the last retry's rethrow, is passed on to the caller, and any
+        ' in-memory values the caller changed stay changed.
             ' Write to temp file
             For i As Integer = 1 To maxRetries
                 Try
@@ -280,8 +278,6 @@ Module mdl_setup_sxcad
                     System.Threading.Thread.Sleep(delayMs)
                 End Try
             Next
-        Catch ex As Exception
-        End Try
     End Sub
 #End Region
 
@@ -305,20 +301,12 @@ Module mdl_setup_sxcad
                         Dim config = Newtonsoft.Json.JsonConvert.DeserializeObject(Of SxcadTextConfig)(jsonContent)
                         If config IsNot Nothing Then
                             Apply_Text_Config(config)
-                            ' Set only when the JSON deserialized to an object and every CDbl in
-                            ' Apply_Text_Config succeeded. If it stays False, the legacy reader
-                            ' below runs over the same file.
-                            IsConfigLoaded = True
                         End If
                     Catch ex As Exception
                         Log_Error_SXC("Error parsing Text JSON", ex)
                     End Try
-                End If
-
-                ' Legacy Load (if the JSON parse failed)
-                If Not IsConfigLoaded Then
-                    ' Reached when the file is not JSON, when the JSON threw while parsing or
-                    ' applying, or when it deserialized to Nothing.
+                Else
+                    ' Legacy Load (if the file is not JSON)
                     Load_Legacy_Text_Config()
                 End If
             Catch ex As Exception
@@ -695,9 +683,8 @@ Module mdl_setup_sxcad
         Dim datafile As String = dwgpath
         If Not File.Exists(datafile) Then Exit Sub
         Dim db1 As Database = HostApplicationServices.WorkingDatabase
-        Using tr As Transaction = db1.TransactionManager.StartTransaction()
-            ' Side database with no default content and no document, filled by ReadDwgFile.
-            Dim db As New Database(False, True)
+        ' db is a side database with no default content and no document, filled by ReadDwgFile.
+        Using tr As Transaction = db1.TransactionManager.StartTransaction(), db As New Database(False, True)
             ' FileShare.Read lets others read the template while it is open. The empty string is
             ' the password argument.
             db.ReadDwgFile(dwgpath, FileShare.Read, True, "")
