@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Runtime.Serialization
 Imports System.Runtime.Serialization.Formatters.Binary
 Imports vallavan.mdl_Them_sua_xoa
 
@@ -66,15 +67,22 @@ Module mdl_them_sua_xoa_MOD
 
     End Class
     Public SYS_LIST_MOD As List(Of mod1)
+    Private Class ModBinder
+        Inherits SerializationBinder
+        Public Overrides Function BindToType(assemblyName As String, typeName As String) As Type
+            Dim allowed() As Type = {GetType(List(Of mod1)), GetType(mod1), GetType(mod1())}
+            For Each t As Type In allowed
+                If t.FullName = typeName Then Return t
+            Next
+            Throw New SerializationException("Unexpected type: " & typeName)
+        End Function
+    End Class
     ' Ham luu du lieu vao file nhi phan
     Public Sub SaveDataToFile(filePath As String)
-        Try
             Using fs As New FileStream(filePath, FileMode.Create)
                 Dim formatter As New BinaryFormatter()
-                formatter.Serialize(fs, SYS_LIST_VMD)
+                formatter.Serialize(fs, SYS_LIST_MOD)
             End Using
-        Catch ex As Exception
-        End Try
     End Sub
 
     ' Ham doc du lieu tu file nhi phan
@@ -82,7 +90,8 @@ Module mdl_them_sua_xoa_MOD
         Try
             Using fs As New FileStream(filePath, FileMode.Open)
                 Dim formatter As New BinaryFormatter()
-                SYS_LIST_VMD = formatter.Deserialize(fs)
+                formatter.Binder = New ModBinder()
+                SYS_LIST_MOD = formatter.Deserialize(fs)
             End Using
         Catch ex As Exception
         End Try
