@@ -109,10 +109,10 @@ Partial Module mdl_thep_thay_doi_chieu_dai
                         xx02 = x05 - l1 : yy02 = y03
                         BLG = -0.4142112354285
                     ElseIf ToB = "BR" Then
-                        x01 = x2 - l1 : y01 = y1 - MOC + l1
+                        x01 = x2 - l1 : y01 = y2 - MOC + l1
                         x02 = x2 : y02 = y2 - MOC
                         x03 = x02 : y03 = y2 - l1
-                        x04 = x01 : y04 = y1
+                        x04 = x01 : y04 = y2
                         x05 = x1 : y05 = y04
                         xx02 = x05 + l1 : yy02 = y03
                         BLG = +0.4142112354285
@@ -312,8 +312,8 @@ Partial Module mdl_thep_thay_doi_chieu_dai
                     Return
                 End If
                 ' Tính khoảng cách giữa các sợi theo X và Y
-                Dim spacingX As Double = Lx / (SLX - 1)
-                Dim spacingY As Double = Ly / (SLY - 1)
+                Dim spacingX As Double = If(SLX > 1, Lx / (SLX - 1), 0.0)
+                Dim spacingY As Double = If(SLY > 1, Ly / (SLY - 1), 0.0)
                 ' Danh sách các Object ID được tạo
                 Dim createdObjectIds As New List(Of ObjectId)
                 ' Tạo thép theo lưới mảng

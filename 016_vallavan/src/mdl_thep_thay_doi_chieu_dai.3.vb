@@ -33,10 +33,10 @@ Partial Module mdl_thep_thay_doi_chieu_dai
                     Exit Sub
                 End If
 
-                ' SLX and SLY must be at least 2 so the first and last bars land on both ends of
-                ' Lx and Ly. For example, Lx = 3000 with SLX = 4 gives dx = 1000.
-                Dim dx As Double = Lx / (SLX - 1)
-                Dim dy As Double = Ly / (SLY - 1)
+                ' From 2 bars up, the first and last land on both ends of Lx and Ly; a single bar
+                ' sits at x0 or y0. For example, Lx = 3000 with SLX = 4 gives dx = 1000.
+                Dim dx As Double = If(SLX > 1, Lx / (SLX - 1), 0.0)
+                Dim dy As Double = If(SLY > 1, Ly / (SLY - 1), 0.0)
 
                 Dim removalList As New List(Of ObjectId)
 
@@ -170,8 +170,8 @@ Partial Module mdl_thep_thay_doi_chieu_dai
                     MsgBox("Không tìm thấy block BLOCK.TC hoặc BLOCK.TC1!", MsgBoxStyle.Exclamation, "Lỗi")
                     Exit Sub
                 End If
-                Dim dx As Double = Lx / (SLX - 1)
-                Dim dy As Double = Ly / (SLY - 1)
+                Dim dx As Double = If(SLX > 1, Lx / (SLX - 1), 0.0)
+                Dim dy As Double = If(SLY > 1, Ly / (SLY - 1), 0.0)
                 Dim removalList As New List(Of ObjectId)
 
                 For i As Integer = 0 To SLX - 1
@@ -282,8 +282,8 @@ Partial Module mdl_thep_thay_doi_chieu_dai
                     MsgBox("Không tìm thấy block BLOCK.TC hoặc BLOCK.TC1!", MsgBoxStyle.Exclamation, "Lỗi")
                     Exit Sub
                 End If
-                Dim dx As Double = Lx / (SLX - 1)
-                Dim dy As Double = Ly / (SLY - 1)
+                Dim dx As Double = If(SLX > 1, Lx / (SLX - 1), 0.0)
+                Dim dy As Double = If(SLY > 1, Ly / (SLY - 1), 0.0)
                 Dim removalList As New List(Of ObjectId)
 
                 For i As Integer = 0 To SLX - 1
