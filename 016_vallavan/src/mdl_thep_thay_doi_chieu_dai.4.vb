@@ -335,9 +335,9 @@ Partial Module mdl_thep_thay_doi_chieu_dai
                     ' This variant uses Floor, so the spacing is at least A_rai and exactly sLR
                     ' markers are drawn, ends included. Example: L_rai 1000 and A_rai 150 give sLR
                     ' 7 and dL about 166.67, one marker fewer than the Ceiling routines. When
-                    ' L_rai < A_rai, sLR is 1 and dL divides by zero.
+                    ' L_rai < A_rai, sLR is 1 and the single marker sits at x0.
                     Dim sLR As Integer = CInt(Math.Floor(L_rai / A_rai) + 1)
-                    Dim dL As Double = L_rai / (sLR - 1)
+                    Dim dL As Double = If(sLR > 1, L_rai / (sLR - 1), 0)
                     For i As Integer = 0 To sLR - 1
                         Dim dx As Double = x0 + i * dL
                         Dim acBlkRef As New BlockReference(New Autodesk.AutoCAD.Geometry.Point3d(dx, y0, 0), blockId)
