@@ -28,7 +28,7 @@ Partial Module mdl_thep_thay_doi_chieu_dai
         ' is fixed here rather than defaulted as in AddTH41.
         Dim xmb = "MIVELIA.MBD.TCT.MB"
 
-        ' Any exception is swallowed with no message. The transaction is then disposed without
+        ' Any exception shows a message box. The transaction is then disposed without
         ' Commit, so nothing is added to the drawing.
         Try
             Dim doc As Document = Acap.DocumentManager.MdiActiveDocument
@@ -44,7 +44,7 @@ Partial Module mdl_thep_thay_doi_chieu_dai
 
                     ' Each pair is inserted at index 0, so the polyline's vertex order is the
                     ' reverse of xylist. xylist must hold an even count: an odd count reads past
-                    ' the end on the last pair and throws, and the catch below hides that.
+                    ' the end on the last pair and throws, and the catch below reports that.
                     For i As Integer = 0 To xylist.Length - 1 Step 2
                         .AddVertexAt(0,
                                     New Point2d(xylist(i) + x0, xylist(i + 1) + y0),
@@ -86,12 +86,13 @@ Partial Module mdl_thep_thay_doi_chieu_dai
             End Using
 
         Catch ex As Exception
+            MsgBox("Chưa vẽ được thép", MsgBoxStyle.Exclamation, "Err Pline")
         End Try
     End Sub
 
     ''' <summary>
     ''' Draws shape TH.41 from (x1 + x0, y1 + y0): right L2, up L1, a semicircle of radius R across
-    ''' 2R, down L1, then right L2. Unlike the ParamArray versions, a failure shows a message box.
+    ''' 2R, down L1, then right L2. A failure shows a message box.
     ''' </summary>
     Sub AddTH41(ByVal x0 As Double, ByVal y0 As Double,
              ByVal x1 As Double, ByVal y1 As Double,
@@ -240,6 +241,7 @@ Partial Module mdl_thep_thay_doi_chieu_dai
             End Using
 
         Catch ex As Exception
+            MsgBox("Chưa vẽ được thép", MsgBoxStyle.Exclamation, "Err Pline")
         End Try
     End Sub
 
