@@ -210,7 +210,7 @@ Partial Module mdl_thep_thay_doi_chieu_dai
                     ' A_rai = 0 makes the Integer conversion overflow, so the catch shows its
                     ' message and nothing is committed.
                     Dim sLR As Integer = Math.Ceiling(L_rai / A_rai)
-                    Dim dL As Double = L_rai / sLR
+                    Dim dL As Double = If(sLR = 0, 0, L_rai / sLR)
                     For i As Integer = 0 To sLR
                         Dim dx As Double = x0 + i * dL
                         Dim acBlkRef As New BlockReference(New Autodesk.AutoCAD.Geometry.Point3d(dx, y0, 0), blockId)
@@ -262,7 +262,7 @@ Partial Module mdl_thep_thay_doi_chieu_dai
                     ' Same count rule as AddTH9MC_Ar: sLR + 1 markers at a spacing of no more than
                     ' A_rai. The row starts at x0 + x1 and sits at y0 + y1.
                     Dim sLR As Integer = Math.Ceiling(L_rai / A_rai)
-                    Dim dL As Double = L_rai / sLR
+                    Dim dL As Double = If(sLR = 0, 0, L_rai / sLR)
                     For i As Integer = 0 To sLR
                         Dim dx As Double = x0 + x1 + (i) * dL
                         Dim acBlkRef As New BlockReference(New Autodesk.AutoCAD.Geometry.Point3d(dx, y0 + y1, 0), blockId)
@@ -318,7 +318,7 @@ Partial Module mdl_thep_thay_doi_chieu_dai
     ''' </summary>
     Public Function Lay_Vi_Tri_Thep_tron(ByVal x0 As Double, y0 As Double, x1 As Double, y1 As Double, L_rai As Double, A_rai As Double)
         Dim sLR As Integer = Math.Ceiling(L_rai / A_rai)
-        Dim dL As Double = L_rai / sLR
+        Dim dL As Double = If(sLR = 0, 0, L_rai / sLR)
         Return dL
     End Function
 

@@ -324,7 +324,7 @@ Partial Module mdl_thep_thay_doi_chieu_dai
                     ' must be positive, because zero makes the Integer conversion overflow and the
                     ' catch is reached.
                     n = Math.Ceiling(L_rai / A_rai)
-                    Dim hRai As Double = L_rai / n
+                    Dim hRai As Double = If(n = 0, 0, L_rai / n)
                     Dim x_Endpoint As Double
                     For i = 0 To n
                         x_Endpoint = x0 + x1 + i * hRai

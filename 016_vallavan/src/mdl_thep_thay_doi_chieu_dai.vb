@@ -228,9 +228,9 @@ Partial Module mdl_thep_thay_doi_chieu_dai
                     ' the catch shows the message and nothing is drawn.
                     so_L_rai = Math.Ceiling(L_rai / A_rai)
                     Dim Kc As Double
-                    ' An L_rai of zero gives 0/0 here, a NaN spacing, so every symbol position is
-                    ' NaN.
-                    Kc = L_rai / so_L_rai
+                    ' When the count rounds to zero, the spacing is zero, so a single symbol is
+                    ' placed at x0.
+                    Kc = If(so_L_rai = 0, 0, L_rai / so_L_rai)
                     ' The loop runs from 0 to so_L_rai inclusive, so so_L_rai + 1 symbols are
                     ' placed, with one at each end of the run. For example, L_rai = 1000 and A_rai
                     ' = 150 gives 7 spaces, a spacing of 142.86 and 8 symbols from x0 to x0 +
@@ -280,7 +280,7 @@ Partial Module mdl_thep_thay_doi_chieu_dai
                     Dim so_L_rai As Integer
                     so_L_rai = Math.Ceiling(L_rai / A_rai)
                     Dim Kc As Double
-                    Kc = L_rai / so_L_rai
+                    Kc = If(so_L_rai = 0, 0, L_rai / so_L_rai)
                     For i = 0 To so_L_rai
                         Dim x01 As Double
                         x01 = x0 + i * Kc
@@ -328,7 +328,7 @@ Partial Module mdl_thep_thay_doi_chieu_dai
                     Dim so_L_rai As Integer
                     so_L_rai = Math.Ceiling(L_rai / A_rai)
                     Dim Kc As Double
-                    Kc = L_rai / so_L_rai
+                    Kc = If(so_L_rai = 0, 0, L_rai / so_L_rai)
                     For i = 0 To so_L_rai
                         Dim x01 As Double
                         x01 = x0 + i * Kc
@@ -375,7 +375,7 @@ Partial Module mdl_thep_thay_doi_chieu_dai
                     Dim so_L_rai As Integer
                     so_L_rai = Math.Ceiling(L_rai / A_rai)
                     Dim Kc As Double
-                    Kc = L_rai / so_L_rai
+                    Kc = If(so_L_rai = 0, 0, L_rai / so_L_rai)
                     For i = 0 To so_L_rai
                         Dim y01 As Double
                         y01 = y0 + i * Kc
