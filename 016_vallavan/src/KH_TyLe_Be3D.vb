@@ -202,6 +202,7 @@ Module KH_TyLe_Be3D
             KC1 = tyle * 0.025
             Dim acDoc As Document = Core.Application.DocumentManager.MdiActiveDocument
             Dim acCurDb As Database = acDoc.Database
+            Using trAll As Transaction = acCurDb.TransactionManager.StartTransaction()
             Using tr As Transaction = acCurDb.TransactionManager.StartTransaction()
                 Dim acBlkTbl As BlockTable
                 acBlkTbl = tr.GetObject(acCurDb.BlockTableId, OpenMode.ForRead)
@@ -257,6 +258,8 @@ Module KH_TyLe_Be3D
                 tr.AddNewlyCreatedDBObject(acDBText1, True)
                 tr.Commit()
             End Using
+            trAll.Commit()
+            End Using
         Catch ex As Exception
             MsgBox("Err Addline", vbExclamation, "Thông báo!")
         End Try
@@ -270,6 +273,7 @@ Module KH_TyLe_Be3D
             KC1 = tyle * 0.025
             Dim acDoc As Document = Core.Application.DocumentManager.MdiActiveDocument
             Dim acCurDb As Database = acDoc.Database
+            Using trAll As Transaction = acCurDb.TransactionManager.StartTransaction()
             Using tr As Transaction = acCurDb.TransactionManager.StartTransaction()
                 Dim acBlkTbl As BlockTable
                 acBlkTbl = tr.GetObject(acCurDb.BlockTableId, OpenMode.ForRead)
@@ -325,6 +329,8 @@ Module KH_TyLe_Be3D
                 tr.AddNewlyCreatedDBObject(acDBText1, True)
                 tr.Commit()
             End Using
+            trAll.Commit()
+            End Using
         Catch ex As Exception
             MsgBox("Err Addline", vbExclamation, "Thông báo!")
         End Try
@@ -340,6 +346,7 @@ Module KH_TyLe_Be3D
             KC1 = tyle * 0.025
             Dim acDoc As Document = Core.Application.DocumentManager.MdiActiveDocument
             Dim acCurDb As Database = acDoc.Database
+            Using trAll As Transaction = acCurDb.TransactionManager.StartTransaction()
             Using tr As Transaction = acCurDb.TransactionManager.StartTransaction()
                 Dim acBlkTbl As BlockTable
                 acBlkTbl = tr.GetObject(acCurDb.BlockTableId, OpenMode.ForRead)
@@ -413,6 +420,8 @@ Module KH_TyLe_Be3D
                 tr.AddNewlyCreatedDBObject(acDBText1, True)
                 tr.Commit()
             End Using
+            trAll.Commit()
+            End Using
         Catch ex As Exception
             MsgBox("Err Addline", vbExclamation, "Thông báo!")
         End Try
@@ -427,6 +436,7 @@ Module KH_TyLe_Be3D
             KC1 = tyle * 0.025
             Dim acDoc As Document = Core.Application.DocumentManager.MdiActiveDocument
             Dim acCurDb As Database = acDoc.Database
+            Using trAll As Transaction = acCurDb.TransactionManager.StartTransaction()
             Using tr As Transaction = acCurDb.TransactionManager.StartTransaction()
                 Dim acBlkTbl As BlockTable
                 acBlkTbl = tr.GetObject(acCurDb.BlockTableId, OpenMode.ForRead)
@@ -497,6 +507,8 @@ Module KH_TyLe_Be3D
                 tr.AddNewlyCreatedDBObject(acDBText1, True)
                 tr.Commit()
             End Using
+            trAll.Commit()
+            End Using
         Catch ex As Exception
             MsgBox("Err Addline", vbExclamation, "Thông báo!")
         End Try
@@ -511,6 +523,7 @@ Module KH_TyLe_Be3D
             KC1 = tyle * 0.025
             Dim acDoc As Document = Core.Application.DocumentManager.MdiActiveDocument
             Dim acCurDb As Database = acDoc.Database
+            Using trAll As Transaction = acCurDb.TransactionManager.StartTransaction()
             Using tr As Transaction = acCurDb.TransactionManager.StartTransaction()
                 Dim acBlkTbl As BlockTable
                 acBlkTbl = tr.GetObject(acCurDb.BlockTableId, OpenMode.ForRead)
@@ -585,6 +598,8 @@ Module KH_TyLe_Be3D
                 tr.AddNewlyCreatedDBObject(acDBText1, True)
                 tr.Commit()
             End Using
+            trAll.Commit()
+            End Using
         Catch ex As Exception
             MsgBox("Err Addline", vbExclamation, "Thông báo!")
         End Try
@@ -598,6 +613,7 @@ Module KH_TyLe_Be3D
             KC1 = tyle * 0.025
             Dim acDoc As Document = Core.Application.DocumentManager.MdiActiveDocument
             Dim acCurDb As Database = acDoc.Database
+            Using trAll As Transaction = acCurDb.TransactionManager.StartTransaction()
             Using tr As Transaction = acCurDb.TransactionManager.StartTransaction()
                 Dim acBlkTbl As BlockTable
                 acBlkTbl = tr.GetObject(acCurDb.BlockTableId, OpenMode.ForRead)
@@ -667,6 +683,8 @@ Module KH_TyLe_Be3D
                 tr.AddNewlyCreatedDBObject(acDBText1, True)
                 tr.Commit()
             End Using
+            trAll.Commit()
+            End Using
         Catch ex As Exception
             MsgBox("Err Addline", vbExclamation, "Thông báo!")
         End Try
@@ -683,6 +701,7 @@ Module KH_TyLe_Be3D
             KC1 = tyle * 0.025
             Dim acDoc As Document = Core.Application.DocumentManager.MdiActiveDocument
             Dim acCurDb As Database = acDoc.Database
+            Using trAll As Transaction = acCurDb.TransactionManager.StartTransaction()
             Using tr As Transaction = acCurDb.TransactionManager.StartTransaction()
                 Dim acBlkTbl As BlockTable
                 acBlkTbl = tr.GetObject(acCurDb.BlockTableId, OpenMode.ForRead)
@@ -754,6 +773,8 @@ Module KH_TyLe_Be3D
                 tr.AddNewlyCreatedDBObject(acDBText1, True)
                 tr.Commit()
             End Using
+            trAll.Commit()
+            End Using
         Catch ex As Exception
             MsgBox("Err Addline", vbExclamation, "Thông báo!")
         End Try
@@ -767,6 +788,7 @@ Module KH_TyLe_Be3D
             KC1 = tyle * 0.025
             Dim acDoc As Document = Core.Application.DocumentManager.MdiActiveDocument
             Dim acCurDb As Database = acDoc.Database
+            Using trAll As Transaction = acCurDb.TransactionManager.StartTransaction()
             Using tr As Transaction = acCurDb.TransactionManager.StartTransaction()
                 Dim acBlkTbl As BlockTable
                 acBlkTbl = tr.GetObject(acCurDb.BlockTableId, OpenMode.ForRead)
@@ -837,6 +859,8 @@ Module KH_TyLe_Be3D
                 acBlkTblRec.AppendEntity(acDBText1)
                 tr.AddNewlyCreatedDBObject(acDBText1, True)
                 tr.Commit()
+            End Using
+            trAll.Commit()
             End Using
         Catch ex As Exception
             MsgBox("Err Addline", vbExclamation, "Thông báo!")

@@ -403,7 +403,7 @@ Module mdl_Add_Dim_cao_chu
     End Sub
 
     ' Makes sure the architectural tick block exists in the block table, leaving DIMBLK as it was.
-    Private Sub EnsureArchTickBlock(ByVal acCurDb As Database)
+    Friend Sub EnsureArchTickBlock(ByVal acCurDb As Database)
         Using acTr As Transaction = acCurDb.TransactionManager.StartTransaction()
             Dim bt As BlockTable = acTr.GetObject(acCurDb.BlockTableId, OpenMode.ForRead)
             If bt.Has("_ArchTick") Then Return

@@ -15,9 +15,10 @@ Module mdl_vach_be
             Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
             Dim db As Database = doc.Database
 
-            ' Lines and circle are committed here, before any text exists. If the text step then
-            ' throws (for example, the drawing has no "STEXT" style), the geometry stays in the
-            ' drawing without its labels.
+            ' Lines and circle are committed here, before any text exists, inside an outer
+            ' transaction. If the text step then throws (for example, the drawing has no "STEXT"
+            ' style), the outer transaction is not committed and the geometry is undone as well.
+            Using traAll As Transaction = db.TransactionManager.StartTransaction
             Using tra As Transaction = db.TransactionManager.StartTransaction
                 Dim bt As BlockTable = tra.GetObject(db.BlockTableId, OpenMode.ForRead)
                 Dim btr As BlockTableRecord = tra.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
@@ -85,10 +86,12 @@ Module mdl_vach_be
 
                 tra.Commit()
             End Using
+            traAll.Commit()
+            End Using
         Catch ex As Exception
             ' The exception detail is dropped, so every failure in either transaction shows the
-            ' same message. A failure in the second transaction leaves the first one's entities
-            ' committed.
+            ' same message. The first one's entities are kept only when the second one also
+            ' succeeds.
             MsgBox("Err Addline", MsgBoxStyle.Exclamation, "Thông báo!")
         End Try
     End Sub
@@ -102,6 +105,7 @@ Module mdl_vach_be
             Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
             Dim db As Database = doc.Database
 
+            Using traAll As Transaction = db.TransactionManager.StartTransaction
             Using tra As Transaction = db.TransactionManager.StartTransaction
                 Dim bt As BlockTable = tra.GetObject(db.BlockTableId, OpenMode.ForRead)
                 Dim btr As BlockTableRecord = tra.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
@@ -161,6 +165,8 @@ Module mdl_vach_be
 
                 tra.Commit()
             End Using
+            traAll.Commit()
+            End Using
         Catch ex As Exception
             MsgBox("Err Addline", MsgBoxStyle.Exclamation, "Thông báo!")
         End Try
@@ -175,6 +181,7 @@ Module mdl_vach_be
             Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
             Dim db As Database = doc.Database
 
+            Using traAll As Transaction = db.TransactionManager.StartTransaction
             Using tra As Transaction = db.TransactionManager.StartTransaction
                 Dim bt As BlockTable = tra.GetObject(db.BlockTableId, OpenMode.ForRead)
                 Dim btr As BlockTableRecord = tra.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
@@ -226,6 +233,8 @@ Module mdl_vach_be
 
                 tra.Commit()
             End Using
+            traAll.Commit()
+            End Using
         Catch ex As Exception
             MsgBox("Err Addline", MsgBoxStyle.Exclamation, "Thông báo!")
         End Try
@@ -239,6 +248,7 @@ Module mdl_vach_be
             Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
             Dim db As Database = doc.Database
 
+            Using traAll As Transaction = db.TransactionManager.StartTransaction
             Using tra As Transaction = db.TransactionManager.StartTransaction
                 Dim bt As BlockTable = tra.GetObject(db.BlockTableId, OpenMode.ForRead)
                 Dim btr As BlockTableRecord = tra.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
@@ -290,6 +300,8 @@ Module mdl_vach_be
 
                 tra.Commit()
             End Using
+            traAll.Commit()
+            End Using
         Catch ex As Exception
             MsgBox("Err Addline", MsgBoxStyle.Exclamation, "Thông báo!")
         End Try
@@ -304,6 +316,7 @@ Module mdl_vach_be
             Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
             Dim db As Database = doc.Database
 
+            Using traAll As Transaction = db.TransactionManager.StartTransaction
             Using tra As Transaction = db.TransactionManager.StartTransaction
                 Dim bt As BlockTable = tra.GetObject(db.BlockTableId, OpenMode.ForRead)
                 Dim btr As BlockTableRecord = tra.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
@@ -370,6 +383,8 @@ Module mdl_vach_be
 
                 tra.Commit()
             End Using
+            traAll.Commit()
+            End Using
         Catch ex As Exception
             MsgBox("Err Addline", MsgBoxStyle.Exclamation, "Thông báo!")
         End Try
@@ -386,6 +401,7 @@ Module mdl_vach_be
             Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
             Dim db As Database = doc.Database
 
+            Using traAll As Transaction = db.TransactionManager.StartTransaction
             Using tra As Transaction = db.TransactionManager.StartTransaction
                 Dim bt As BlockTable = tra.GetObject(db.BlockTableId, OpenMode.ForRead)
                 Dim btr As BlockTableRecord = tra.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
@@ -448,6 +464,8 @@ Module mdl_vach_be
 
                 tra.Commit()
             End Using
+            traAll.Commit()
+            End Using
         Catch ex As Exception
             MsgBox("Err Addline", MsgBoxStyle.Exclamation, "Thông báo!")
         End Try
@@ -464,6 +482,7 @@ Module mdl_vach_be
             Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
             Dim db As Database = doc.Database
 
+            Using traAll As Transaction = db.TransactionManager.StartTransaction
             Using tra As Transaction = db.TransactionManager.StartTransaction
                 Dim bt As BlockTable = tra.GetObject(db.BlockTableId, OpenMode.ForRead)
                 Dim btr As BlockTableRecord = tra.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
@@ -524,6 +543,8 @@ Module mdl_vach_be
 
                 tra.Commit()
             End Using
+            traAll.Commit()
+            End Using
         Catch ex As Exception
             MsgBox("Err Addline", MsgBoxStyle.Exclamation, "Thông báo!")
         End Try
@@ -539,6 +560,7 @@ Module mdl_vach_be
             Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
             Dim db As Database = doc.Database
 
+            Using traAll As Transaction = db.TransactionManager.StartTransaction
             Using tra As Transaction = db.TransactionManager.StartTransaction
                 Dim bt As BlockTable = tra.GetObject(db.BlockTableId, OpenMode.ForRead)
                 Dim btr As BlockTableRecord = tra.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
@@ -602,6 +624,8 @@ Module mdl_vach_be
 
                 tra.Commit()
             End Using
+            traAll.Commit()
+            End Using
         Catch ex As Exception
             MsgBox("Err Addline", MsgBoxStyle.Exclamation, "Thông báo!")
         End Try
@@ -616,6 +640,7 @@ Module mdl_vach_be
             Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
             Dim db As Database = doc.Database
 
+            Using traAll As Transaction = db.TransactionManager.StartTransaction
             Using tra As Transaction = db.TransactionManager.StartTransaction
                 Dim bt As BlockTable = tra.GetObject(db.BlockTableId, OpenMode.ForRead)
                 Dim btr As BlockTableRecord = tra.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
@@ -675,6 +700,8 @@ Module mdl_vach_be
                 tra.AddNewlyCreatedDBObject(dbTX1, True)
 
                 tra.Commit()
+            End Using
+            traAll.Commit()
             End Using
         Catch ex As Exception
             MsgBox("Err Addline", MsgBoxStyle.Exclamation, "Thông báo!")
@@ -761,6 +788,7 @@ Module mdl_vach_be
         Dim Dim_Style_Name As String = SYS_DIMSTYLE_SXC & Draw_Scale
         Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = doc.Database
+        EnsureArchTickBlock(db)
         Using tra As Autodesk.AutoCAD.DatabaseServices.Transaction = db.TransactionManager.StartTransaction
             Dim bt As BlockTable = tra.GetObject(db.BlockTableId, OpenMode.ForRead)
             Dim btr As BlockTableRecord = tra.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForRead)
@@ -793,8 +821,8 @@ Module mdl_vach_be
                     .Dimalttd = 0
                     .Dimalttz = 13
                     .Dimaltz = 13
-                    ' Item throws unless the block table already holds a _ArchTick block. This
-                    ' code only looks the block up; it never creates it.
+                    ' Item throws unless the block table already holds a _ArchTick block. The
+                    ' EnsureArchTickBlock call above loads it before this lookup.
                     .Dimblk = bt.Item("_ArchTick")
                     .Dimblk1 = bt.Item("_ArchTick")
                     .Dimasz = 50 * Draw_Scale
