@@ -51,7 +51,7 @@ Module mdl_vallavan
                 Next
 
                 ' Remove last point if duplicated
-                If pts.Count > 1 AndAlso pts(0).DistanceTo(pts.Last()) < 10.0 Then
+                If pts.Count > 1 AndAlso pts(0).IsEqualTo(pts.Last()) Then
                     pts.RemoveAt(pts.Count - 1)
                 End If
 
@@ -65,18 +65,19 @@ Module mdl_vallavan
             minY = pts.Min(Function(p) p.Y)
             maxX = pts.Max(Function(p) p.X)
             maxY = pts.Max(Function(p) p.Y)
-            Dim tolerance As Double = 10.0
+            ' Under half the shorter side, so a short side does not give two corners the same point.
+            Dim tolerance As Double = Math.Min(10.0, Math.Min(maxX - minX, maxY - minY) / 2)
 
-            Dim pP1 = pts.FirstOrDefault(Function(p) Math.Abs(p.X - minX) < tolerance AndAlso Math.Abs(p.Y - minY) < tolerance) ' bottom-left
-            Dim pP2 = pts.FirstOrDefault(Function(p) Math.Abs(p.X - minX) < tolerance AndAlso Math.Abs(p.Y - maxY) < tolerance) ' top-left
-            Dim pP3 = pts.FirstOrDefault(Function(p) Math.Abs(p.X - maxX) < tolerance AndAlso Math.Abs(p.Y - maxY) < tolerance) ' top-right
-            Dim pP4 = pts.FirstOrDefault(Function(p) Math.Abs(p.X - maxX) < tolerance AndAlso Math.Abs(p.Y - minY) < tolerance) ' bottom-right
-            If pP1 = Nothing OrElse pP2 = Nothing OrElse pP3 = Nothing OrElse pP4 = Nothing Then Continue For
+            Dim pP1 = pts.FindIndex(Function(p) Math.Abs(p.X - minX) < tolerance AndAlso Math.Abs(p.Y - minY) < tolerance) ' bottom-left
+            Dim pP2 = pts.FindIndex(Function(p) Math.Abs(p.X - minX) < tolerance AndAlso Math.Abs(p.Y - maxY) < tolerance) ' top-left
+            Dim pP3 = pts.FindIndex(Function(p) Math.Abs(p.X - maxX) < tolerance AndAlso Math.Abs(p.Y - maxY) < tolerance) ' top-right
+            Dim pP4 = pts.FindIndex(Function(p) Math.Abs(p.X - maxX) < tolerance AndAlso Math.Abs(p.Y - minY) < tolerance) ' bottom-right
+            If pP1 < 0 OrElse pP2 < 0 OrElse pP3 < 0 OrElse pP4 < 0 Then Continue For
 
-            points.Add(pP1)
-            points.Add(pP2)
-            points.Add(pP3)
-            points.Add(pP4)
+            points.Add(pts(pP1))
+            points.Add(pts(pP2))
+            points.Add(pts(pP3))
+            points.Add(pts(pP4))
             Exit For
         Next
 
