@@ -212,9 +212,9 @@ Partial Module mdl_ve
     ' Lênh vẽ đường thẳng 
     Public Sub Addline(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double, ByVal lays As String)
 
-        ' Under On Error Resume Next a failing statement is skipped and the following ones still
-        ' run.
-        On Error Resume Next
+        ' A failing statement jumps to the handler at the end, which writes the message; nothing
+        ' is committed.
+        On Error GoTo LoiAddline
         Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
 
         Dim acCurDb As Database = acDoc.Database
@@ -241,6 +241,9 @@ Partial Module mdl_ve
 
         End Using
 
+        Exit Sub
+LoiAddline:
+        EDs.WriteLine("Addline: " & Err.Description, "")
     End Sub
     '=============================================================================
     '=============================================================================
@@ -270,7 +273,7 @@ Partial Module mdl_ve
                     acLeader.HasArrowHead = True
                     acLeader.DimensionStyle = acCurDb.Dimstyle
                     ' This assignment replaces the one just above. SDIM25 must exist in the
-                    ' dimension style table, or the indexer throws and the silent Catch drops the
+                    ' dimension style table, or the indexer throws and the Catch drops the
                     ' whole leader.
                     acLeader.DimensionStyle = acDimStyleTbl("SDIM25")
 
@@ -287,13 +290,13 @@ Partial Module mdl_ve
 
             End Using
         Catch ex As Exception
+            EDs.WriteLine("AddLeader3: " & ex.Message, "")
         End Try
 
     End Sub
     '=================================================================================================
     Public Sub AddCircle(ByVal x1 As Integer, ByVal y1 As Integer, ByVal BanKinh As Integer, ByVal LayerStyle As String)
-        ' Failures are swallowed with no message, so the caller cannot tell whether the circle was
-        ' drawn.
+        ' Failures are caught and a message is written, and the exception goes no further.
         Try
             Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
             Dim acCurDb As Database = acDoc.Database
@@ -317,6 +320,7 @@ Partial Module mdl_ve
                 acTrans.Commit()
             End Using
         Catch ex As Exception
+            EDs.WriteLine("AddCircle: " & ex.Message, "")
         End Try
     End Sub
     '=================================================================================================
@@ -375,7 +379,7 @@ Partial Module mdl_ve
                                                ByVal x3 As Integer, ByVal y3 As Integer, ByVal x4 As Integer, ByVal y4 As Integer,
                                                ByVal lays As String, daypoly As Integer)
 
-        On Error Resume Next
+        On Error GoTo LoiPolyline4
         Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
 
         Dim acCurDb As Database = acDoc.Database
@@ -395,8 +399,10 @@ Partial Module mdl_ve
             acPoly.AddVertexAt(1, New Point2d(x2, y2), 0, 0, 0)
             acPoly.AddVertexAt(2, New Point2d(x3, y3), 0, 0, 0)
             acPoly.AddVertexAt(3, New Point2d(x4, y4), 0, 0, 0)
-            acPoly.SetStartWidthAt(3, daypoly)
-            acPoly.SetEndWidthAt(3, daypoly)
+            For i As Integer = 0 To 3
+                acPoly.SetStartWidthAt(i, daypoly)
+                acPoly.SetEndWidthAt(i, daypoly)
+            Next
 
             acPoly.Layer = lays
 
@@ -406,6 +412,9 @@ Partial Module mdl_ve
 
             acTrans.Commit()
         End Using
+        Exit Sub
+LoiPolyline4:
+        EDs.WriteLine("Polyline4_BT: " & Err.Description, "")
     End Sub
     '=================================================================================================
 
