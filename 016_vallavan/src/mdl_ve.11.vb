@@ -25,9 +25,6 @@ Partial Module mdl_ve
             Core.Application.DocumentManager.MdiActiveDocument
 
         Dim db As Database = ansDwg.Database
-        ' With On Error Resume Next a failing statement is skipped and the following steps still
-        ' run, so Commit is still reached with whatever was added around the failure.
-        On Error Resume Next
         Using tr As Transaction = db.TransactionManager.StartTransaction()
             Dim bt As BlockTable
             bt = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
@@ -135,7 +132,6 @@ Partial Module mdl_ve
             Core.Application.DocumentManager.MdiActiveDocument
 
         Dim db As Database = ansDwg.Database
-        On Error Resume Next
         Using tr As Transaction = db.TransactionManager.StartTransaction()
             Dim bt As BlockTable
             bt = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
@@ -246,7 +242,7 @@ Partial Module mdl_ve
     Public Sub Ve_Thep_L(ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer, _
                      ByVal lays As String, ByVal daypoly As Integer, ByVal L As Integer, ByVal M As Integer, _
                      ByVal x0 As Integer, ByVal y0 As Integer)
-        ' On any exception the transaction is disposed without Commit, so nothing is drawn and no
+        ' On any exception the transaction is disposed without Commit, so nothing is drawn and a
         ' message is shown.
         Try
             Using Curs.Document.LockDocument()
@@ -285,7 +281,7 @@ Partial Module mdl_ve
 
             End Using
         Catch ex As System.Exception
-
+            MsgBox("Err Ve_Thep_L", MsgBoxStyle.Exclamation, "Thông báo!")
         End Try
     End Sub
 
@@ -324,7 +320,7 @@ Partial Module mdl_ve
 
             End Using
         Catch ex As System.Exception
-
+            MsgBox("Err Ve_Thep_Thang", MsgBoxStyle.Exclamation, "Thông báo!")
         End Try
     End Sub
 
@@ -367,7 +363,7 @@ Partial Module mdl_ve
 
             End Using
         Catch ex As System.Exception
-
+            MsgBox("Err Thep_dai_xoan", MsgBoxStyle.Exclamation, "Thông báo!")
         End Try
 
     End Sub
