@@ -324,7 +324,7 @@ Partial Module mdl_ve
                 trans.Commit()
             End Using
         Catch ex As System.Exception
-
+            Throw
         End Try
     End Sub
 
