@@ -98,8 +98,9 @@ Partial Module mdl_ve
                 tr.Commit()
             End Using
         Catch ex As Exception
+            EDs.WriteLine("Add Text: " & ex.Message, "")
         End Try
-        ' Returns Nothing if anything above throws, because the exception is swallowed.
+        ' Returns Nothing if anything above throws, because the exception is only reported.
         Return ret1
     End Function
 
@@ -192,10 +193,10 @@ Partial Module mdl_ve
             pPointOpts.BasePoint = pBase
         End If
         Dim pPointRes As PromptPointResult = acDoc.Editor.GetPoint(pPointOpts)
-        ' On Cancel the return value stays at the enum's default, not PromptStatus.Cancel, so
-        ' callers must test SYS_GET_OUT2 instead.
+        ' On Cancel the return value is PromptStatus.Cancel, and SYS_GET_OUT2 is also set.
         If pPointRes.Status = PromptStatus.Cancel Then
             SYS_GET_OUT2 = True
+            ChonDiemChen = PromptStatus.Cancel
         Else
 
             SYS_GET_OUT2 = False
