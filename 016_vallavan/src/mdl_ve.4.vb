@@ -278,7 +278,7 @@ Partial Module mdl_ve
 
                 ' Get our style from the table and set it on the Leader
                 acLeader.DimensionStyle = acDimStyleTbl.Item("SDIM25")
-                acLeader.Layer = LA_DIM()
+                acLeader.Layer = LayerStyle
                 ' Add the new object to Model space and the transaction
                 acBlkTblRec.AppendEntity(acLeader)
                 acTrans.AddNewlyCreatedDBObject(acLeader, True)
