@@ -74,9 +74,8 @@ Partial Module mdl_ve
 
                 ' The offset (x0,y0) is added to all three points before the circle is fitted. The
                 ' Integer sums are then widened to Double.
-                Dim carc3d As New CircularArc3d(New Point3d(x1 + x0, y1 + y0, 0), New Point3d(x2 + x0, y2 + y0, 0), New Point3d(x3 + x0, y3 + y0, 0))
                 Dim acArc As Arc
-                acArc = New Arc(carc3d.Center, carc3d.Radius, carc3d.StartAngle, carc3d.EndAngle)
+                acArc = NewArc(New Point3d(x1 + x0, y1 + y0, 0), New Point3d(x2 + x0, y2 + y0, 0), New Point3d(x3 + x0, y3 + y0, 0))
 
                 acArc.SetDatabaseDefaults()
                 acArc.Layer = LayName
@@ -85,6 +84,7 @@ Partial Module mdl_ve
                 tr.Commit()
             End Using
         Catch ex As Exception
+            MsgBox("Err Arc", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Thông báo!")
         End Try
     End Sub
     '----------------------------------------------------------------------------
@@ -189,7 +189,7 @@ Partial Module mdl_ve
                 myT.Commit()
             End Using
         Catch ex As Exception
-
+            MsgBox("Err Hatch", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Thông báo!")
         End Try
     End Sub
     '----------------------------------------------------------------------------
@@ -228,13 +228,13 @@ Partial Module mdl_ve
                 hObj.Layer = LayerHacth
                 doc.Editor.Regen()
                 acPoly.Erase(XoaPoly)
-                ' This runs before Commit. If NetCatX throws, the empty Catch skips the commit,
+                ' This runs before Commit. If NetCatX throws, the Catch skips the commit,
                 ' and the hatch and boundary are discarded too.
                 Call NetCatX(x1, y1, x3, y1, LA_KHAC, 10, x0, y0)
                 myT.Commit()
             End Using
         Catch ex As Exception
-
+            MsgBox("Err Hatch", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Thông báo!")
         End Try
     End Sub
     '----------------------------------------------------------------------------
@@ -273,7 +273,7 @@ Partial Module mdl_ve
                 myT.Commit()
             End Using
         Catch ex As Exception
-
+            MsgBox("Err Hatch", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Thông báo!")
         End Try
     End Sub
     '----------------------------------------------------------------------------
@@ -302,7 +302,7 @@ Partial Module mdl_ve
                 myT.Commit()
             End Using
         Catch ex As Exception
-
+            MsgBox("Err Pline", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Thông báo!")
         End Try
     End Sub
     '-------------------------------
