@@ -166,9 +166,9 @@ Partial Module mdl_ve
         For k As Integer = CInt(DaiCuoi) To soKhoang
             Dim kc As Double = buoc * k
             Dim diemVuong As Autodesk.AutoCAD.Geometry.Point3d = GetPerpendicularPoint(P1, P2, kc)
-            ' The edge point moves the same absolute distance kc along P3 to P4, not the same
-            ' fraction of it. If P3–P4 is shorter than P1–P2, the last points overshoot P4.
-            Dim diemCanh As Autodesk.AutoCAD.Geometry.Point3d = P3 + (P4 - P3).GetNormal() * kc
+            ' The edge point moves the same fraction of P3 to P4 as kc is of P1 to P2, so the
+            ' last point lands exactly on P4.
+            Dim diemCanh As Autodesk.AutoCAD.Geometry.Point3d = P3 + (P4 - P3) * (kc / chieuDai)
             ' The width passed on is the section width less cover on both faces. For example, Bd =
             ' 300 and BV = 25 give 250.
             mdl_thep_thay_doi_chieu_dai.AddTH14Dai_A(x0, y0, diemCanh.X, diemCanh.Y, diemVuong.X, diemVuong.Y, Bd - 2 * BV, A, TenCK, SLCK, SH, DK, 1, "MIVELIA.MBD.TCT.MC")
