@@ -446,7 +446,15 @@ Module mdll_TKL
         If updateProgress IsNot Nothing Then updateProgress.Invoke("Đang ghi Sheet: Định mức...", 55)
         Dim ws2 = CType(workbook.Worksheets.Add(ws41, missingType, missingType, missingType), Microsoft.Office.Interop.Excel.Worksheet)
         ws2.Name = ("Định mức")
-        GhiSheetDinhMuc(ws2, Nothing)
+        Try
+            GhiSheetDinhMuc(ws2, Nothing)
+        Catch ex As Exception
+            app.ScreenUpdating = True
+            app.DisplayAlerts = True
+            app.Visible = True
+            System.Windows.MessageBox.Show("Lỗi khi ghi Sheet Định mức: " & ex.Message, "Thông báo")
+            Exit Sub
+        End Try
 
         If updateProgress IsNot Nothing Then updateProgress.Invoke("Đang ghi Sheet: Khối lượng...", 65)
         Dim ws3 As Microsoft.Office.Interop.Excel.Worksheet = CType(workbook.Worksheets.Add(ws2, missingType, missingType, missingType), Microsoft.Office.Interop.Excel.Worksheet)
@@ -717,8 +725,8 @@ Module mdll_TKL
     ''' STT | Mã hiệu | Tên công việc | Đơn vị | Mã VT/NC/M | Tên VT/NC/M | ĐV VT/NC/M | Định mức | Hệ số | Loại | Đơn giá | Thành tiền
     ''' </summary>
     Private Sub GhiSheetDinhMuc(ws As Microsoft.Office.Interop.Excel.Worksheet, Optional DGT As List(Of DuToan.DinhMuc) = Nothing)
-        ' Any exception stops the sheet where it stands, with no message. The caller then builds
-        ' the Khối lượng lookups against whatever rows were written.
+        ' Any exception stops the sheet where it stands and is passed on to the caller, which
+        ' then does not build the Khối lượng lookups.
         Try
             ' ---- 1. Đọc dữ liệu định mức từ file ----
             Dim list = DuToan.TaiFileDinhMuc.TaiFile(Nothing)
@@ -860,6 +868,7 @@ Module mdll_TKL
             Next
             bRng.Rows.AutoFit()
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
