@@ -161,8 +161,8 @@ Partial Module molDraw
         '--Draw Label for Top Bar
         Bar_label_X = Xo - B / 2 - 7 * SYS_D_TextH_SM
         ' The line runs from 7 text heights left of the section's left face to the top of the
-        ' leader from Xmax.
-        Call Add_Line(Bar_label_X, Ymin + Yadd, Xmax - 0.5 * Yadd, Ymin + Yadd, LA_KHAC)
+        ' rightmost leader drawn, from Xo in layout 0 and from Xmax otherwise.
+        Call Add_Line(Bar_label_X, Ymin + Yadd, If(Q_BarCapacity_ID = 0, Xo, Xmax) - 0.5 * Yadd, Ymin + Yadd, LA_KHAC)
         ' "%%c" is the AutoCAD text code for the diameter symbol. The text sits just above and
         ' right of the line start.
         Call Add_Text_L_SMText(Bar_label_X + 0.4 * SYS_D_TextH_SM, Ymin + Yadd + 0.32 * SYS_D_TextH_SM, A_Bar.C_Quantity & "%%c" & A_Bar.B_Fi)
