@@ -87,7 +87,7 @@ Partial Module molDRAW_ORG2
                 M_Space.AppendEntity(M_HATCH)
                 M_ATrans.AddNewlyCreatedDBObject(M_HATCH, True)
                 M_HATCH.SetDatabaseDefaults()
-                M_HATCH.SetHatchPattern(HatchPatternType.UserDefined, "AR-CONC")
+                M_HATCH.SetHatchPattern(HatchPatternType.PreDefined, "AR-CONC")
                 M_HATCH.PatternScale = hatch_bt_MD()
                 ' The pattern is set a second time so that the new PatternScale takes effect.
                 M_HATCH.SetHatchPattern(M_HATCH.PatternType, M_HATCH.PatternName)
