@@ -166,8 +166,8 @@ Partial Module molDRAW_ORG2
             Dim _Thep As New Tao_Thep.SteelInfor With {
                 .Block = "TH.6",
                 .L1 = CStr(DT),
-                .L2 = CStr(Y1 + Y2),
-                .DAI = CStr(DT + Y1 + Y2),
+                .L2 = CStr(Math.Abs(Y1 - Y2)),
+                .DAI = CStr(DT + Math.Abs(Y1 - Y2)),
                 .CauKien = TENCK,
                 .SLA = CStr(SLCK * SL),
                 .SH = SH,
@@ -243,9 +243,9 @@ Partial Module molDRAW_ORG2
 
             Dim _Thep As New Tao_Thep.SteelInfor With {
                 .Block = "TH.6",
-                .L1 = CStr(Dx),
+                .L1 = CStr(Math.Abs(Dx)),
                 .L2 = CStr(Math.Abs(Dy)),
-                .DAI = CStr(Dx + Math.Abs(Dy)),
+                .DAI = CStr(Math.Abs(Dx) + Math.Abs(Dy)),
                 .CauKien = TENCK,
                 .SLA = CStr(SLCK * SL),
                 .SH = SH,
