@@ -360,13 +360,12 @@ Partial Module molDRAW_ORG2
         Lap_Lenght = CInt(Data_Pilecap_Table.Rows(0)("lap_lenght"))
         Column_RC_Height = CInt(Data_Pilecap_Table.Rows(0)("ht"))
 
-        ' Matches the elevation lap heights, except that the not-at-bottom branch here adds no
-        ' h_Cocot.
+        ' Matches the elevation lap heights.
         Column_Lap_Length = Lap_Lenght * f_Layer_1 + h_Cocot
         Dim Column_Lap_Length_Layer_2 As Integer = 2 * Lap_Lenght * f_Layer_1 + h_Cocot
         If is_Lap_At_Bottom = False Then
-            Column_Lap_Length = Column_RC_Height / 2 - 5 * f_Layer_1
-            Column_Lap_Length_Layer_2 = Column_RC_Height / 2 + (Lap_Lenght + 5) * f_Layer_1
+            Column_Lap_Length = Column_RC_Height / 2 - 5 * f_Layer_1 + h_Cocot
+            Column_Lap_Length_Layer_2 = Column_RC_Height / 2 + (Lap_Lenght + 5) * f_Layer_1 + h_Cocot
         End If
         '------------------------------------------------
         Dim Rebar_Count As Integer = 2 * no_Thep_x + 2 * no_Thep_y - 4

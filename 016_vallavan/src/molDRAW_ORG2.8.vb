@@ -52,10 +52,10 @@ Partial Module molDRAW_ORG2
         ' h_cocot 500 gives x1 = 1300 and x2 = 2100.
         Dim x1 = lap_lenght * f1 + h_cocot
         Dim x2 = 2 * lap_lenght * f1 + h_cocot
-        ' Without bottom lap both heights start from ht / 2 and differ by (lap_lenght + 10) * f1.
+        ' Without bottom lap both heights start from ht / 2 + h_cocot and differ by (lap_lenght + 10) * f1.
         If lap_at_bottom = False Then
-            x1 = ht / 2 - 5 * f1
-            x2 = ht / 2 + (lap_lenght + 5) * f1
+            x1 = ht / 2 - 5 * f1 + h_cocot
+            x2 = ht / 2 + (lap_lenght + 5) * f1 + h_cocot
         End If
 
         ' One position per perimeter bar, with corners counted once; ncx 4 and ncy 3 give 10.
