@@ -315,17 +315,19 @@ Partial Module molDraw
 			Dim Existed_A_label As Boolean
 			' Only the first label gathered for this point is merged, and only if the stored list
 			' lacks it. This keeps each stored label list free of duplicates.
-			Existed_A_label = False
-			For j = 0 To Section_List(k).C_Bar.A_Top.A_IBar.A_Label.Count - 1
-				' With Option Strict Off, = on ArrayList items is resolved at run time from the
-				' stored values' types.
-				If Section_List(k).C_Bar.A_Top.A_IBar.A_Label(j) = Section_Serial.C_Bar.A_Top.A_IBar.A_Label(0) Then
-					Existed_A_label = True
-					Exit For
+			If Section_Serial.C_Bar.A_Top.A_IBar.A_Label.Count > 0 Then
+				Existed_A_label = False
+				For j = 0 To Section_List(k).C_Bar.A_Top.A_IBar.A_Label.Count - 1
+					' With Option Strict Off, = on ArrayList items is resolved at run time from the
+					' stored values' types.
+					If Section_List(k).C_Bar.A_Top.A_IBar.A_Label(j) = Section_Serial.C_Bar.A_Top.A_IBar.A_Label(0) Then
+						Existed_A_label = True
+						Exit For
+					End If
+				Next j
+				If Not Existed_A_label Then
+					Section_List(k).C_Bar.A_Top.A_IBar.A_Label.Add(Section_Serial.C_Bar.A_Top.A_IBar.A_Label(0))
 				End If
-			Next j
-			If Not Existed_A_label Then
-				Section_List(k).C_Bar.A_Top.A_IBar.A_Label.Add(Section_Serial.C_Bar.A_Top.A_IBar.A_Label(0))
 			End If
 
 			' A group whose quantity stayed 0 found no bar at X and has no label to merge.
@@ -381,15 +383,17 @@ Partial Module molDraw
 				End If
 			End If
 
-			Existed_A_label = False
-			For j = 0 To Section_List(k).C_Bar.B_Bottom.A_IBar.A_Label.Count - 1
-				If Section_List(k).C_Bar.B_Bottom.A_IBar.A_Label(j) = Section_Serial.C_Bar.B_Bottom.A_IBar.A_Label(0) Then
-					Existed_A_label = True
-					Exit For
+			If Section_Serial.C_Bar.B_Bottom.A_IBar.A_Label.Count > 0 Then
+				Existed_A_label = False
+				For j = 0 To Section_List(k).C_Bar.B_Bottom.A_IBar.A_Label.Count - 1
+					If Section_List(k).C_Bar.B_Bottom.A_IBar.A_Label(j) = Section_Serial.C_Bar.B_Bottom.A_IBar.A_Label(0) Then
+						Existed_A_label = True
+						Exit For
+					End If
+				Next j
+				If Not Existed_A_label Then
+					Section_List(k).C_Bar.B_Bottom.A_IBar.A_Label.Add(Section_Serial.C_Bar.B_Bottom.A_IBar.A_Label(0))
 				End If
-			Next j
-			If Not Existed_A_label Then
-				Section_List(k).C_Bar.B_Bottom.A_IBar.A_Label.Add(Section_Serial.C_Bar.B_Bottom.A_IBar.A_Label(0))
 			End If
 
 			If Section_Serial.C_Bar.B_Bottom.B_MBar.C_Quantity > 0 Then
