@@ -121,7 +121,7 @@ Partial Module molDraw
                     Case 4
                         Add_SNode_by_ID_with_Line(X0a, X0b, Y0, R, 4, 10) 'tam1 
                         Add_SNode_by_ID_with_Line(X0a, X0b, Y0, R, 7, 10) 'tam1
-                    Case 9
+                    Case 10
                         Add_SNode_by_ID_with_Line(X0a, X0b, Y0, R, 2, 10) : Add_SNode_by_ID_with_Line(X0a, X0b, Y0, R, 3, 10) : Add_SNode_by_ID_with_Line(X0a, X0b, Y0, R, 4, 10) : Add_SNode_by_ID_with_Line(X0a, X0b, Y0, R, 5, 10) : Add_SNode_by_ID_with_Line(X0a, X0b, Y0, R, 6, 10) : Add_SNode_by_ID_with_Line(X0a, X0b, Y0, R, 7, 10) : Add_SNode_by_ID_with_Line(X0a, X0b, Y0, R, 8, 10) : Add_SNode_by_ID_with_Line(X0a, X0b, Y0, R, 9, 10) 'tam1
                 End Select
             Case 10
