@@ -192,9 +192,9 @@ Partial Module molDraw
                 'chi xet Fibdu chi xet 1 cap moi gia tri
                 Dim tord As Decimal
 
-                ' The length drops to a quarter of the beam when M bars are present; this test
-                ' does not read A_SectionNum.
-                If (.G_Bar_Add_Top_M.C_Quantity > 0) Then
+                ' The length drops to a quarter of the beam when M bars are scheduled, which
+                ' needs two sections.
+                If (.G_Bar_Add_Top_M.C_Quantity > 0 And .A_SectionNum = 2) Then
                     tord = Round_50(.B_L / 4)
                 Else
                     tord = Round_50(.B_L / 3)
