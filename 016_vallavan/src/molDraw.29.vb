@@ -178,7 +178,7 @@ Partial Module molDraw
 
         End Select
         ' The leader row ends at the foot of the last bar's leader.
-        Add_Line(Text_Pos, Yv - B, Xvcuoi - 0.5 * B, Yv - B, LA_KHAC())
+        Add_Line(Text_Pos, Yv - B, If(Q_Capacity = 0, Xo, Xvcuoi) - 0.5 * B, Yv - B, LA_KHAC())
         ' %%c is the AutoCAD control code for the diameter sign. The text sits just above the
         ' line.
         Add_Text_L_SMText(Text_Pos + 0.4 * SYS_D_TextH_SM, Yv - B + 0.32 * SYS_D_TextH_SM, Thep_Goi_Y.C_Quantity & "%%c" & Thep_Goi_Y.B_Fi)

@@ -164,8 +164,8 @@ Partial Module molDraw
 
         End Select
         ' The leader runs from the label anchor left of the section to the top of the rightmost
-        ' tick, so it joins every tick.
-        Add_Line(Xso, Yin + Bar_D, Xax - 0.5 * Bar_D, Yin + Bar_D, LA_KHAC)
+        ' tick, so it joins every tick; QN 0's only tick is the centre one.
+        Add_Line(Xso, Yin + Bar_D, If(QN = 0, Xo, Xax) - 0.5 * Bar_D, Yin + Bar_D, LA_KHAC)
 
         ' "%%c" is the AutoCAD diameter symbol code; the text sits 0.32 text heights above the
         ' leader.
