@@ -58,7 +58,7 @@ Partial Module molDraw
             If Rebar_List(SNode + 1).A_SNode.B_Bottom.E_k = 0 Then
                 Lo_Add = 0
             Else
-                Lo_Add = Lo_Add + SYS_Bar_Lo_Add
+                Lo_Add = SYS_Bar_Lo_Add
             End If
             Lov = SYS_Bar_Lov_Bottom + Lo_Add
             ' Lov counts bar diameters and is multiplied by Fi below. Types 1 and 7 use Loc, 2 and
@@ -224,6 +224,7 @@ Partial Module molDraw
             Else
                 Lo_Add = SYS_Bar_Lo_Add
             End If
+            Lov = SYS_Bar_Lov_Bottom + Lo_Add
             Select Case Support_List(ENode).A_Type
                 Case 1, 7
                     Lov = SYS_Bar_Loc_Bottom + Lo_Add
