@@ -59,8 +59,8 @@ Partial Module molDraw
         ' Limits are moved to base Yo, with SYS_DB_H2 added above and SYS_DB_H3 below.
         Max_Y = Yo + Max_Y + SYS_DB_H2
         Min_Y = Yo + Min_Y - SYS_DB_H3
-        If Min_Y > minY_Bar And minY_Bar = -1 Then
-            Min_Y = minY_Bar - 2 * SYS_Bar_Ao1
+        If Min_Y > Yo + minY_Bar And ylt1 Then
+            Min_Y = Yo + minY_Bar - 2 * SYS_Bar_Ao1
 
         End If
 
