@@ -103,7 +103,7 @@ Partial Module molDraw
         D_Rec_2 = 2000 * molSYS_VAR.SYS_Draw_Scale_factor
         ' The frame is never shorter than 2800 scaled units and grows for deep sections. For
         ' example, with a scale factor of 1 and H = 1200, the height is Max(2800, 3000) = 3000.
-        D_Rec_Height = Math.Max(2800 * molSYS_VAR.SYS_Draw_Scale_factor, 1800 + H)
+        D_Rec_Height = Math.Max(2800 * molSYS_VAR.SYS_Draw_Scale_factor, 1800 * molSYS_VAR.SYS_Draw_Scale_factor + H)
 
         Dim X0 As Decimal
         Dim X1 As Decimal
