@@ -258,7 +258,7 @@ Module molFunc
         '
         If aInfo_trai.C_Dx > aInfo_phai.C_Dx Then Return False
 
-        If aInfo_trai.B_H - aInfo_trai.C_Dx > aInfo_phai.B_H - aInfo_phai.C_Dx Then Return False
+        If aInfo_trai.A_B - aInfo_trai.C_Dx > aInfo_phai.A_B - aInfo_phai.C_Dx Then Return False
 
 
         '
