@@ -42,22 +42,24 @@ End Function
 
 Sub GRAPHIC_Add_Line2(ByRef bm As Bitmap, ByVal X1 As Decimal, ByVal Y1 As Decimal, ByVal X2 As Decimal, ByVal Y2 As Decimal, ByVal tPen As Pen)
     've 1 doan line trong anh bm
-    Dim drawer = Graphics.FromImage(bm)
-    drawer.DrawLine(tPen, X1, Y1, X2, Y2)
+    Using drawer = Graphics.FromImage(bm)
+        drawer.DrawLine(tPen, X1, Y1, X2, Y2)
+    End Using
 End Sub
 
 Sub GRAPHIC_Add_Rectangule(ByRef bm As Bitmap, ByVal X1 As Decimal, ByVal Y1 As Decimal, ByVal X2 As Decimal, ByVal Y2 As Decimal, ByVal tPen As Pen)
     've 1 hinh chu nhat trong anh bm
-    Dim drawer = Graphics.FromImage(bm)
-    ' Min and Abs make the rectangle independent of which corner is passed first.
-    drawer.DrawRectangle(tPen, Math.Min(X1, X2), Math.Min(Y1, Y2), Math.Abs(X1 - X2), Math.Abs(Y1 - Y2))
+    Using drawer = Graphics.FromImage(bm)
+        ' Min and Abs make the rectangle independent of which corner is passed first.
+        drawer.DrawRectangle(tPen, Math.Min(X1, X2), Math.Min(Y1, Y2), Math.Abs(X1 - X2), Math.Abs(Y1 - Y2))
+    End Using
 End Sub
 
 Sub GRAPHIC_Add_Text(ByRef bm As Bitmap, ByVal tText As String, ByVal X As Decimal, ByVal Y As Decimal)
     've 1 doan van ban
-    Dim sysFont As System.Drawing.Font = New System.Drawing.Font("Arial", 12, System.Drawing.FontStyle.Regular)
-    Dim drawer = Graphics.FromImage(bm)
-    drawer.DrawString(tText, sysFont, Brushes.White, X, Y)
+    Using sysFont As System.Drawing.Font = New System.Drawing.Font("Arial", 12, System.Drawing.FontStyle.Regular), drawer = Graphics.FromImage(bm)
+        drawer.DrawString(tText, sysFont, Brushes.White, X, Y)
+    End Using
 End Sub
 
 Sub GRAPHIC_Add_Axis_Label(ByRef bm As Bitmap, ByVal X As Decimal, ByVal Y As Decimal, ByVal tLabel As String)
@@ -87,7 +89,9 @@ Sub GRAPHIC_Clear_Pic(pic As PictureBox)
     Dim h = pic.Height
     ' A new blank bitmap the size of the box replaces the current image.
     Dim bm As New Bitmap(w, h)
+    Dim oldImage = pic.Image
     pic.Image = bm
+    If oldImage IsNot Nothing Then oldImage.Dispose()
 End Sub
 
 Sub GRAPHIC_Draw_Model()
@@ -116,7 +120,9 @@ Sub GRAPHIC_Draw_Model()
 
         ' The image is assigned only after every layer is drawn. If any step throws, the picture
         ' box keeps its previous image.
+        Dim oldImage = frmMain1c.picModel.Image
         frmMain1c.picModel.Image = bm
+        If oldImage IsNot Nothing Then oldImage.Dispose()
 
     Catch ex As Exception
     End Try
@@ -419,7 +425,9 @@ Sub GRAPHIC_Draw_Column_Ex(ByRef bm As Bitmap)
         X = GRAPHIC_Doi_Toa_Do_X(X)
         Y = GRAPHIC_Doi_Toa_Do_Y(Y)
         've o cot voi cac thong tin trong row
-        GRAPHIC_Add_Rectangule(bm, X - Cx / 2, Y - Cy / 2, X + Cx / 2, Y + Cy / 2, New Pen(Color.Cyan, 3))
+        Using colPen As New Pen(Color.Cyan, 3)
+            GRAPHIC_Add_Rectangule(bm, X - Cx / 2, Y - Cy / 2, X + Cx / 2, Y + Cy / 2, colPen)
+        End Using
     Next row
 
     'Ve cot dang chinh sua
@@ -438,7 +446,9 @@ Sub GRAPHIC_Draw_Column_Ex(ByRef bm As Bitmap)
     X = GRAPHIC_Doi_Toa_Do_X(X)
     Y = GRAPHIC_Doi_Toa_Do_Y(Y)
     've o cot voi cac thong tin trong row
-    GRAPHIC_Add_Rectangule(bm, X - Cx_Edit / 2, Y - Cy_Edit / 2, X + Cx_Edit / 2, Y + Cy_Edit / 2, New Pen(Color.Pink, 1))
+    Using editPen As New Pen(Color.Pink, 1)
+        GRAPHIC_Add_Rectangule(bm, X - Cx_Edit / 2, Y - Cy_Edit / 2, X + Cx_Edit / 2, Y + Cy_Edit / 2, editPen)
+    End Using
 
 End Sub
 
