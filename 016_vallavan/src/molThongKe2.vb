@@ -86,7 +86,7 @@ Partial Module molThongKe2
         Dim L2 As Decimal = SYS_TK_Chieu_dai_noi_chong2 * tD
         ' Counts lap splices, where each splice adds L2 of overlap. For example, with L2 = 800 and
         ' tL = 20000, Int(19199 / 10900) = 1 splice, giving 20800.
-        Dim Sd_Noi As Decimal = Int((tL - L2 - 1) / (11700 - L2))
+        Dim Sd_Noi As Decimal = Max(0D, Int((tL - L2 - 1) / (11700 - L2)))
         Dim Chieu_dai_noi As Decimal = L2 * Sd_Noi
         Return tL + Chieu_dai_noi
     End Function
