@@ -116,7 +116,7 @@ Public Class Command
                     ' started directly rather than through the shell.
                     psi.UseShellExecute = False
                     Process.Start(psi)
-                Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                Catch ex As System.Exception
                     MessageBox.Show("Lỗi khi mở Update.exe: " & ex.Message, "Lỗi", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
             End If
@@ -149,7 +149,7 @@ Public Class Command
                 psi.WorkingDirectory = Path.GetDirectoryName(updateExePath) ' Thư mục gốc của sxCAD
                 psi.UseShellExecute = False
                 Process.Start(psi)
-            Catch ex As Autodesk.AutoCAD.Runtime.Exception
+            Catch ex As System.Exception
                 MessageBox.Show("Lỗi khi mở Update.exe: " & ex.Message, "Lỗi", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End If

@@ -44,7 +44,7 @@ Public Class myCommand
             ' Process.Start does not wait, so the command ends while cbd.exe keeps running.
             Process.Start(psi)                 ' Thực hiện chạy
 
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             Application.ShowAlertDialog("Lỗi khi mở cbd.exe: " & ex.Message)
         End Try
     End Sub
