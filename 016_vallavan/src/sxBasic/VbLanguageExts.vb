@@ -6,7 +6,7 @@ Friend Module VbLanguageExts
     End Function
     <System.Runtime.CompilerServices.Extension()>
     Public Function OrE(or1 As Boolean, ParamArray orx() As Boolean) As Boolean
-        Return If(or1 OrElse (orx Is Nothing OrElse Not orx.Any(Function(x) x = False)), True, False)
+        Return If(or1 OrElse (orx IsNot Nothing AndAlso orx.Any(Function(x) x = True)), True, False)
     End Function
     <System.Runtime.CompilerServices.Extension()>
     Public Function AnA(or1 As Boolean, ParamArray orx() As Boolean) As Boolean
