@@ -56,10 +56,10 @@ Public Class test_Lenh_moi
             ' Handle objects in Blocks
             For Each btrId As ObjectId In bt
                 Dim btr As BlockTableRecord = TryCast(tr.GetObject(btrId, OpenMode.ForRead), BlockTableRecord)
-                ' Layouts, model space included, are skipped because model space was handled
-                ' above. Anonymous definitions are reached only through an insert that refers to
-                ' them.
-                If btr IsNot Nothing AndAlso Not btr.IsAnonymous AndAlso Not btr.IsLayout Then
+                ' Model space is skipped because it was handled above; paper space layouts are
+                ' processed here. Other anonymous definitions are reached only through an insert
+                ' that refers to them.
+                If btr IsNot Nothing AndAlso btrId <> modelSpaceBlockTableRecord.ObjectId AndAlso (btr.IsLayout OrElse Not btr.IsAnonymous) Then
                     btr.UpgradeOpen()
 
                     For Each objId As ObjectId In btr
@@ -127,7 +127,8 @@ Public Class test_Lenh_moi
                     ' Recursively process nested blocks
                     Dim nestedBlockRef As BlockReference = DirectCast(ent, BlockReference)
                     ProcessBlockReference(nestedBlockRef, tr, db)
-                ElseIf TypeOf ent Is Dimension Then
+                End If
+                If TypeOf ent Is Dimension Then
                     ' Handle Dimension objects separately
                     Dim dim1 As Dimension = DirectCast(ent, Dimension)
                     If dim1.Color.IsByLayer Then
