@@ -303,6 +303,7 @@ Public Class ThepDaiWPF
         ' highlighting.
         Using Eds.DOC.LockDocument
             Dim selectedEnts As List(Of Global.Autodesk.AutoCAD.DatabaseServices.ObjectId) = New List(Of Global.Autodesk.AutoCAD.DatabaseServices.ObjectId)
+            Dim containerEnts As List(Of Global.Autodesk.AutoCAD.DatabaseServices.ObjectId) = New List(Of Global.Autodesk.AutoCAD.DatabaseServices.ObjectId)
             Dim ed As Global.Autodesk.AutoCAD.EditorInput.Editor = Curs.Editor
 
             Dim nestedEntOptions As New Global.Autodesk.AutoCAD.EditorInput.PromptNestedEntityOptions("Chọn đối tượng Text")
@@ -320,6 +321,7 @@ Public Class ThepDaiWPF
                     selectedEnts.Add(nestedEntRes.ObjectId)
                     Dim listIds = nestedEntRes.GetContainers
                     HighlightEntity(listIds)
+                    containerEnts.AddRange(listIds)
 
                     Dim txt = Tao_Thep.Ents.Textstring(nestedEntRes.ObjectId, Nothing)
                     If Not String.IsNullOrEmpty(txt) Then
@@ -347,6 +349,7 @@ Public Class ThepDaiWPF
 
             End While
             UnhighlightEntity(selectedEnts)
+            UnhighlightEntity(containerEnts)
         End Using
 
 
@@ -413,7 +416,7 @@ Public Class ThepDaiWPF
                     ' 75 give 550 hooked. DAI is set before SaveTo so the stored data includes it.
                     thep.DAI = (2 * (thep.L1.CDouble(0) + thep.L2.CDouble(0) + thep.M.CDouble(0))).ToString("0")
                 Else
-                    thep.DAI = (CDbl(thep.L2) + 2 * CDbl(thep.M)).ToString("0")
+                    thep.DAI = (thep.L2.CDouble(0) + 2 * thep.M.CDouble(0)).ToString("0")
                 End If
                 thep.SaveTo(cvv)
                 id = cvv.ToDatabase(Nothing, Nothing, -1)
