@@ -146,6 +146,10 @@ Public Class DwgDatabase
                 '
                 Dim blkRef As BlockReference = New BlockReference(insPoint, blockDefId)
 
+                'Append block to model space table
+                returnValue = modSpace.AppendEntity(blkRef)
+                myTrans.AddNewlyCreatedDBObject(blkRef, True)
+
                 '
                 'Dynamic parameters
                 '
@@ -226,14 +230,10 @@ Public Class DwgDatabase
                         End If
                         ' Recomputes the alignment point after the text changes, so
                         ' non-left-justified attributes sit correctly.
-                        attrRef.AdjustAlignment(HostApplicationServices.WorkingDatabase)
-                        listOfAttrRef.Add(attrRef) 'Not appending yet until block reference is added to mode space table
+                        attrRef.AdjustAlignment(m_dwgDatabase)
+                        listOfAttrRef.Add(attrRef)
                     End If
                 Next
-
-                'Append block to model space table
-                returnValue = modSpace.AppendEntity(blkRef)
-                myTrans.AddNewlyCreatedDBObject(blkRef, True)
 
                 'Now we add attributes to block reference
                 For Each attrRef As AttributeReference In listOfAttrRef
@@ -257,7 +257,7 @@ Public Class DwgDatabase
                     If dynamicParameterValues.ContainsKey(propDst.PropertyName) Then
                         Dim allowedValues() As Object = propDst.GetAllowedValues
                         Dim idx As Integer = dynamicParameterValues(propDst.PropertyName)
-                        propDst.Value = allowedValues(idx).ToString
+                        propDst.Value = allowedValues(idx)
                     End If
                 Next
 
@@ -422,7 +422,7 @@ Public Class BlockInsertHelper
             '
             'If block defination does not(re-define ) exists, then Import Block
             '
-            ReturnValue = m_dwgFile.ImportBlock(m_blockName, blkFileName)
+            ReturnValue = m_dwgFile.ImportBlock(ResolvePath(), blkFileName)
             If Not ReturnValue Then Return ReturnValue
         End If
 
@@ -446,12 +446,14 @@ Public Class BlockInsertHelper
         ' entity contributes extents.
         Dim returnValue As New Extents3d(New Point3d(0, 0, 0), New Point3d(0, 0, 0))
         If m_blockInstanceId <> ObjectId.Null Then
-            Dim blkRef As BlockReference = TryCast(m_dwgFile.GetEntity(m_blockInstanceId), BlockReference)
             Dim blkDef As DBObjectCollection = New DBObjectCollection
             ' Explode creates new objects that are not added to the database and already carry
             ' the reference's scale and rotation, so the extents are in world coordinates. The
             ' loop at the end disposes these objects.
-            blkRef.Explode(blkDef)
+            Using myTrans As Transaction = m_blockInstanceId.Database.TransactionManager.StartTransaction
+                Dim blkRef As BlockReference = TryCast(m_dwgFile.GetEntity(m_blockInstanceId), BlockReference)
+                blkRef.Explode(blkDef)
+            End Using
             Dim firstEntity As Boolean = True
             For i As Integer = 0 To blkDef.Count - 1 Step 1
                 Dim ent As Entity = TryCast(blkDef(i), Entity)
@@ -493,9 +495,11 @@ Public Class BlockInsertHelper
         ' drawing.
         Dim returnValue As New Extents3d(New Point3d(0, 0, 0), New Point3d(0, 0, 0))
         If blockInstanceId <> ObjectId.Null Then
-            Dim blkRef As BlockReference = TryCast(dwgFile.GetEntity(blockInstanceId), BlockReference)
             Dim blkDef As DBObjectCollection = New DBObjectCollection
-            blkRef.Explode(blkDef)
+            Using myTrans As Transaction = blockInstanceId.Database.TransactionManager.StartTransaction
+                Dim blkRef As BlockReference = TryCast(dwgFile.GetEntity(blockInstanceId), BlockReference)
+                blkRef.Explode(blkDef)
+            End Using
             Dim firstEntity As Boolean = True
             For i As Integer = 0 To blkDef.Count - 1 Step 1
                 Dim ent As Entity = TryCast(blkDef(i), Entity)
