@@ -1305,7 +1305,7 @@ Thoat_Tang_De_Ve_Cuoi:
                         Fi_Chinh_Be_Mid = Data_Column_Properties_List(i, Gi_index + 1).C_Bar.B_Fi_Main
                     End If
                     'Nếu chiều cao tầng trước và sau khác tầng hiện tại thì gán Gi kết luận tạo bảng mới
-                    If Height_GT <> Fi_Chinh_Be_Top Then GiF = True
+                    If Height_GT <> Height_Gi Or Height_Gi <> Fi_Chinh_Be_Top Then GiF = True
                     'Lập bảng thống kê nếu đúng điều kiện bắt đầu và kết thúc bảng thống kê.
                     If GiF Then '-------------------------------------TẠO BẢNG 1;
 
