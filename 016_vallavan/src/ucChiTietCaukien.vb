@@ -66,8 +66,8 @@ Public Class ucChiTietCaukien
 
             ' active last Thep In List
             If Theps.Count > 0 Then
-                ChiTietThep = Theps.LastOrDefault()
-                ActiveThep(ChiTietThep)
+                If ChiTietThep Is ctk Then ChiTietThep = Nothing
+                ActiveThep(Theps.LastOrDefault())
             Else
                 ChiTietThep = Nothing
             End If
