@@ -5,7 +5,7 @@ Partial Public Class Main_coc
 
     Sub VE_COC()
         ' The form stays hidden while a point is picked in the drawing. Show is called again
-        ' only when SYS_GET_OUT2 is set.
+        ' when SYS_GET_OUT2 is set or when an input field cannot be read.
         Call Hide()
         Call ChonDiemChen(Point3d.Origin, pt, "Chọn vị trí đặt bản vẽ cọc...")
 
@@ -53,34 +53,39 @@ Partial Public Class Main_coc
         Dim f_dai_xon_2 As String
         Dim f_dai_xon_3 As String
         ' CDec parses with the current culture. An empty or non-numeric field throws
-        ' InvalidCastException before anything is drawn, and the form is still hidden at that
-        ' point. Decimal keeps the typed scale, so "16.0" appears as 16.0 in the labels.
-        f_sl_coc_than = CDec(txt_sl_coc_than.Text)
-        f_sl_coc_mui = CDec(txt_sl_coc_mui.Text)
-        f_Lc_than = CDec(txt_Lc_than.Text)
-        f_Lc_mui = CDec(txt_Lc_mui.Text)
-        f_Hc_than = CDec(txt_Hc_than.Text)
-        f_Hc_mui = CDec(txt_Hc_mui.Text)
-        f_FA_than = CDec(txt_FA_than.Text)
-        f_FA_mui = CDec(txt_FA_mui.Text)
-        f_SL_FA_than = CDec(txt_SL_FA_than.Text)
-        f_SL_FA_mui = CDec(txt_SL_FA_mui.Text)
-        f_FA_dai_than = CDec(txt_FA_dai_than.Text)
-        f_FA_dai_mui = CDec(txt_FA_dai_mui.Text)
-        f_L1 = CDec(txt_L1.Text)
-        f_A1 = CDec(txt_A1.Text)
-        f_L2 = CDec(txt_L2.Text)
-        f_A2 = CDec(txt_A2.Text)
-        f_L3 = CDec(txt_L3.Text)
-        f_A3 = CDec(txt_A3.Text)
-        f_cao_ma = CDec(txt_cao_ma.Text)
-        f_rong_ma = CDec(txt_rong_ma.Text)
-        f_day_ma = CDec(txt_day_ma.Text)
-        f_dkm = CDec(txt_dkm.Text)
-        f_dai_thep_mui = CDec(txt_dai_thep_mui.Text)
-        f_dai_mui_coc = CDec(txt_dai_mui_coc.Text)
-        f_dkmc = CDec(txt_dkmc.Text)
-        f_so_luoi_thep = CDec(txt_so_luoi_thep.Text)
+        ' InvalidCastException before anything is drawn; the form is then shown again and
+        ' nothing is drawn. Decimal keeps the typed scale, so "16.0" appears as 16.0 in the labels.
+        Try
+            f_sl_coc_than = CDec(txt_sl_coc_than.Text)
+            f_sl_coc_mui = CDec(txt_sl_coc_mui.Text)
+            f_Lc_than = CDec(txt_Lc_than.Text)
+            f_Lc_mui = CDec(txt_Lc_mui.Text)
+            f_Hc_than = CDec(txt_Hc_than.Text)
+            f_Hc_mui = CDec(txt_Hc_mui.Text)
+            f_FA_than = CDec(txt_FA_than.Text)
+            f_FA_mui = CDec(txt_FA_mui.Text)
+            f_SL_FA_than = CDec(txt_SL_FA_than.Text)
+            f_SL_FA_mui = CDec(txt_SL_FA_mui.Text)
+            f_FA_dai_than = CDec(txt_FA_dai_than.Text)
+            f_FA_dai_mui = CDec(txt_FA_dai_mui.Text)
+            f_L1 = CDec(txt_L1.Text)
+            f_A1 = CDec(txt_A1.Text)
+            f_L2 = CDec(txt_L2.Text)
+            f_A2 = CDec(txt_A2.Text)
+            f_L3 = CDec(txt_L3.Text)
+            f_A3 = CDec(txt_A3.Text)
+            f_cao_ma = CDec(txt_cao_ma.Text)
+            f_rong_ma = CDec(txt_rong_ma.Text)
+            f_day_ma = CDec(txt_day_ma.Text)
+            f_dkm = CDec(txt_dkm.Text)
+            f_dai_thep_mui = CDec(txt_dai_thep_mui.Text)
+            f_dai_mui_coc = CDec(txt_dai_mui_coc.Text)
+            f_dkmc = CDec(txt_dkmc.Text)
+            f_so_luoi_thep = CDec(txt_so_luoi_thep.Text)
+        Catch ex As InvalidCastException
+            Call Me.Show()
+            Exit Sub
+        End Try
 
         ' %%c is the AutoCAD code for the diameter sign. For example, 4 bars of 16 give
         ' "4%%c16", displayed as 4 followed by the diameter sign and 16.
@@ -179,7 +184,7 @@ Partial Public Class Main_coc
         ' whole number, with ties going to the even value. For example, L1 = 1000, rong_ma =
         ' 100 and A1 = 200 give 900 / 200 = 4.5, which is stored as 4. An A1 of 0 throws
         ' DivideByZeroException.
-        n_luoi_t1 = (f_L1 - f_rong_ma) / f_A1
+        n_luoi_t1 = Math.Max(1, CInt((f_L1 - f_rong_ma) / f_A1))
         n_luoi_t2 = f_L2 / f_A2
         n_luoi_t3 = f_L3 / f_A3
         Dim sll_luoi_t As Integer
@@ -213,7 +218,7 @@ Partial Public Class Main_coc
             Dim kc_luoi_doc_than As Integer
             ' The spacing drawn is the group length spread evenly over the rounded count, not
             ' A1 itself. With 900 and a count of 4, lines fall every 225. A count that rounds
-            ' to 0 (a group shorter than half of A1) makes this division throw.
+            ' to 0 (a group shorter than half of A1) is taken as 1.
             kc_luoi_doc_than = (f_L1 - f_rong_ma) / n_luoi_t1
             Call Ve_Line_Ar_x(pt_than_11_x, pt_than_11_y, pt_than_2_x, pt_than_2_y, LA_TD, 0, 0, n_luoi_t1, kc_luoi_doc_than, pt.X, pt.Y)
             Dim kc_luoi_doc_than_1 As Integer
@@ -240,7 +245,7 @@ Partial Public Class Main_coc
             Call Ve_Line_Ar_x(pt_than_11_x + f_L1 - f_rong_ma + f_L2 + f_L3 + f_L3, pt_than_11_y, pt_than_2_x + f_L1 - f_rong_ma + f_L2 + f_L3 + f_L3, pt_than_2_y, LA_TD, 0, 0, n_luoi_t5, kc_luoi_doc_than_4, pt.X, pt.Y)
             Dim n_luoi_t6 As Integer
             Dim kc_luoi_doc_than_5 As Integer
-            n_luoi_t6 = (f_L1 - f_rong_ma) / f_A1
+            n_luoi_t6 = Math.Max(1, CInt((f_L1 - f_rong_ma) / f_A1))
             kc_luoi_doc_than_5 = (f_L1 - f_rong_ma) / n_luoi_t6
             ' Only this last group is drawn with count + 1, one more line than its partner at
             ' the start end.
@@ -371,7 +376,7 @@ Partial Public Class Main_coc
         Call Ve_Line_Ar_x(pt_mui_12_x + l_doan_mui_1 + l_doan_mui_2 + l_doan_mui_3 + l_doan_mui_3, pt_mui_12_y, pt_mui_3_x + l_doan_mui_1 + l_doan_mui_2 + l_doan_mui_3 + l_doan_mui_3, pt_mui_3_y, LA_TD, 0, 0, n_luoi_m5, kc_luoi_m5, goc_mui_x, goc_mui_y)
         Dim n_luoi_m6 As Integer
         Dim kc_luoi_m6 As Integer
-        n_luoi_m6 = (l_doan_mui_1 - f_rong_ma) / f_A1
+        n_luoi_m6 = Math.Max(1, CInt((l_doan_mui_1 - f_rong_ma) / f_A1))
         kc_luoi_m6 = (l_doan_mui_1 - f_rong_ma) / n_luoi_m6
         Call Ve_Line_Ar_x(pt_mui_12_x + l_doan_mui_1 + l_doan_mui_2 + l_doan_mui_3 + l_doan_mui_3 + l_doan_mui_2, pt_mui_12_y, pt_mui_3_x + l_doan_mui_1 + l_doan_mui_2 + l_doan_mui_3 + l_doan_mui_3 + l_doan_mui_2, pt_mui_3_y, LA_TD, 0, 0, n_luoi_m6 + 1, kc_luoi_m6, goc_mui_x, goc_mui_y)
 
