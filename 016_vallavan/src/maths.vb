@@ -105,7 +105,7 @@ Module Maths
 
     Function CDouble(ByVal obj As Object, ByVal def As Double) As Double
         ' Nothing or an empty string returns def without parsing.
-        If String.IsNullOrEmpty(obj + "") Then
+        If String.IsNullOrEmpty(obj & "") Then
             Return def
         End If
         Dim tmp As Double = def
