@@ -115,7 +115,7 @@ Partial Module molDraw
 
                 End If
 
-                If Bar_N_K.C_Quantity = 6 Then
+                If Bar_N_K.C_Quantity = 7 Then
                     Call Add_SNode(Xin + Bar_TD, Yin)
                     Add_Line(Xin + Bar_TD, Yin, Xin + Bar_TD - 0.5 * Bar_D, Yin + Bar_D, LA_KHAC)
                     Call Add_SNode(Xin + 2 * Bar_TD, Yin)
@@ -138,7 +138,7 @@ Partial Module molDraw
                     Add_Line(Xin + 5 * Bar_TD, Yin, Xin + 5 * Bar_TD - 0.5 * Bar_D, Yin + Bar_D, LA_KHAC)
 
                 End If
-                If Bar_N_K.C_Quantity = 6 Then
+                If Bar_N_K.C_Quantity = 9 Then
                     Call Add_SNode(Xin + Bar_TD, Yin)
                     Add_Line(Xin + Bar_TD, Yin, Xin + Bar_TD - 0.5 * Bar_D, Yin + Bar_D, LA_KHAC)
 
