@@ -236,16 +236,14 @@ Partial Module molDraw
 
         For Span_Count As Integer = 1 To Span_Num
             Dim C_Dam As Decimal = Span_List(Span_Count).B_Section.A_B
-            Dim PrevSpan_H As Decimal = Span_List(Span_Count - 1).B_Section.B_H
             Dim Span_H As Decimal = Span_List(Span_Count).B_Section.B_H
             Dim Xr As Decimal
-            ' Only a span with the same height as the previous one ends at XL_Node. The last span,
-            ' or any change in height, ends at XR_Node.
+            ' At node Span_Count, as at node 0 above, the deeper of the two spans takes the support:
+            ' a span deeper than the next one ends at XR_Node, any other at XL_Node. The last span
+            ' ends at XR_Node.
             If Span_Count = Span_Num Then
                 Xr = Xo + XR_Node(Span_Count)
-            ElseIf PrevSpan_H > Span_H Then
-                Xr = Xo + XR_Node(Span_Count)
-            ElseIf PrevSpan_H < Span_H Then
+            ElseIf Span_H > Span_List(Span_Count + 1).B_Section.B_H Then
                 Xr = Xo + XR_Node(Span_Count)
             Else
                 Xr = Xo + XL_Node(Span_Count)
