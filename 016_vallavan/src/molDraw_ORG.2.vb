@@ -191,7 +191,7 @@ Module molDraw_ORG
             AddRegAppTableRecord(SYS_XData_App)
             ' Group 1001 names the registered application and must come first. Group 1040 stores
             ' the value as a double.
-            Dim xLine As New ResultBuffer(New TypedValue(1001, SYS_XData_App), New TypedValue(1040, tXData))
+            Dim xLine As New ResultBuffer(New TypedValue(1001, SYS_XData_App), New TypedValue(1040, CDbl(tXData)))
             fLine.XData = xLine
             ' Ghep vao modelspace
             cCurSpace.AppendEntity(fline)
@@ -1329,7 +1329,7 @@ Module molDraw_ORG
                 fPline.AddVertexAt(2, New Point2d(CDbl(Xo + SYS_Bar_Ao2), CDbl(Yo)), 0, 0, 0)
                 fPline.AddVertexAt(3, New Point2d(CDbl(Xo + SYS_Bar_Ao2), CDbl(Yo - H)), 0, 0, 0)
                 fPline.AddVertexAt(4, New Point2d(CDbl(Xo - SYS_Bar_Ao2), CDbl(Yo - H)), 0, 0, 0)
-                fPline.AddVertexAt(5, New Point2d(CDbl(Xo - SYS_Bar_Ao2), CDbl(Yo - H - SYS_Bar_Ao2)), 0, 0, 0)
+                fPline.AddVertexAt(5, New Point2d(CDbl(Xo - SYS_Bar_Ao2), CDbl(Yo - H + SYS_Bar_Ao2)), 0, 0, 0)
                 ' The mirrored shape needs clockwise arcs, hence -1. The leg is at x = Xo +
                 ' SYS_Bar_Ao2.
                 fPline.SetBulgeAt(1, -1)
