@@ -547,7 +547,7 @@ Partial Module molDraw
                                                         Else
                                                             Y3 = Round_50(an_lm * Fi - x_sp + 3 * SYS_Bar_Ao1)
                                                             If bL3_Add_Top = False Or Y3 + L3_Add_Top <=
-                                                               Span_List(ENode).B_Section.B_H - 5 * SYS_Bar_Ao1 Then
+                                                               Span_List(ENode).B_Section.B_H - 6 * SYS_Bar_Ao1 Then
                                                                 X2_Two = XR_Node(ENode) - 4 * SYS_Bar_Ao1
                                                                 .I_Shape.H_Xt2 = XR_Node(ENode) - 4 * SYS_Bar_Ao
                                                                 .I_Shape.J_L2 = Round_50(
@@ -590,7 +590,7 @@ Partial Module molDraw
                                                         Else
                                                             Y3 = Round_50(an_lm * Fi - x_sp + 3 * SYS_Bar_Ao1)
                                                             If bL3_Add_Top = False Or Y3 + L3_Add_Top <=
-                                                               Span_List(ENode).B_Section.B_H - 5 * SYS_Bar_Ao1 Then
+                                                               Span_List(ENode).B_Section.B_H - 6 * SYS_Bar_Ao1 Then
                                                                 X2_Two = XR_Node(ENode) - 4 * SYS_Bar_Ao1
                                                                 .I_Shape.H_Xt2 = XR_Node(ENode) - 4 * SYS_Bar_Ao
                                                                 .I_Shape.J_L2 = Round_50(an_lm * Fi - x_sp + 3 * SYS_Bar_Ao)
@@ -701,14 +701,14 @@ Partial Module molDraw
                                     Else
                                         Select Case Support_List(SNode).A_Type
                                             Case 1, 2, 7
-                                                If x_sp >= an_lm * Fi + 4 * SYS_Bar_Ao1 Then
+                                                If x_sp >= an_lm * Fi + 3 * SYS_Bar_Ao1 Then
                                                     X1_Mid = XR_Node(SNode) - an_lm * Fi
                                                     .I_Shape.A_Type = 1
                                                     .I_Shape.B_X1 = X1_Mid
                                                     .I_Shape.G_Xt1 = X1_Mid
                                                 Else
                                                     Y3 = Round_50(an_lm * Fi - x_sp + SYS_Bar_Ao1)
-                                                    If bL1_Add_Top = False Or Y3 + L1_Add_Top <= Span_List(ENode).B_Section.B_H - 5 * SYS_Bar_Ao1 Then
+                                                    If bL1_Add_Top = False Or Y3 + L1_Add_Top <= Span_List(SNode + 1).B_Section.B_H - 5 * SYS_Bar_Ao1 Then
                                                         ' Layer-3 tiers place the hook at 3, 4, 5 and then 6
                                                         ' SYS_Bar_Ao1 from XL_Node, with limits of B_H less
                                                         ' 5, 6 and 7 SYS_Bar_Ao1. The last tier is again
@@ -719,14 +719,14 @@ Partial Module molDraw
                                                     Else
                                                         Y3 = Round_50(an_lm * Fi - x_sp +
                                                                       2 * SYS_Bar_Ao1)
-                                                        If bL2_Add_Top = False Or Y3 + L2_Add_Top <= Span_List(ENode).B_Section.B_H - 6 * SYS_Bar_Ao1 Then
+                                                        If bL2_Add_Top = False Or Y3 + L2_Add_Top <= Span_List(SNode + 1).B_Section.B_H - 6 * SYS_Bar_Ao1 Then
                                                             X1_Mid = XL_Node(SNode) + 4 * SYS_Bar_Ao1
                                                             .I_Shape.G_Xt1 = XL_Node(SNode) + 4 * SYS_Bar_Ao
                                                             .I_Shape.I_L1 = Round_50(an_lm * Fi - x_sp + 2 * SYS_Bar_Ao)
                                                         Else
                                                             Y3 = Round_50(
                                                                 an_lm * Fi - x_sp + 3 * SYS_Bar_Ao1)
-                                                            If bL3_Add_Top = False Or Y3 + L3_Add_Top <= Span_List(ENode).B_Section.B_H - 7 * SYS_Bar_Ao1 Then
+                                                            If bL3_Add_Top = False Or Y3 + L3_Add_Top <= Span_List(SNode + 1).B_Section.B_H - 7 * SYS_Bar_Ao1 Then
                                                                 X1_Mid = XL_Node(SNode) + 5 * SYS_Bar_Ao1
                                                                 .I_Shape.G_Xt1 = XL_Node(SNode) + 5 * SYS_Bar_Ao
                                                                 .I_Shape.I_L1 = Round_50(an_lm * Fi - x_sp +
@@ -755,19 +755,19 @@ Partial Module molDraw
                                                     .I_Shape.G_Xt1 = X1_Mid
                                                 Else
                                                     Y3 = Round_50(an_lm * Fi - x_sp + SYS_Bar_Ao1)
-                                                    If bL1_Add_Top = False Or Y3 + L1_Add_Top <= Span_List(ENode).B_Section.B_H - 5 * SYS_Bar_Ao1 Then
+                                                    If bL1_Add_Top = False Or Y3 + L1_Add_Top <= Span_List(SNode + 1).B_Section.B_H - 5 * SYS_Bar_Ao1 Then
                                                         X1_Mid = XL_Node(SNode) + 3 * SYS_Bar_Ao1 '----(Line 2 - 7)----
                                                         .I_Shape.G_Xt1 = XL_Node(SNode) + 3 * SYS_Bar_Ao
                                                         .I_Shape.I_L1 = Round_50(an_lm * Fi - x_sp + SYS_Bar_Ao)
                                                     Else
                                                         Y3 = Round_50(an_lm * Fi - x_sp + 2 * SYS_Bar_Ao1)
-                                                        If bL2_Add_Top = False Or Y3 + L2_Add_Top <= Span_List(ENode).B_Section.B_H - 6 * SYS_Bar_Ao1 Then
+                                                        If bL2_Add_Top = False Or Y3 + L2_Add_Top <= Span_List(SNode + 1).B_Section.B_H - 6 * SYS_Bar_Ao1 Then
                                                             X1_Mid = XL_Node(SNode) + 4 * SYS_Bar_Ao1
                                                             .I_Shape.G_Xt1 = XL_Node(SNode) + 4 * SYS_Bar_Ao
                                                             .I_Shape.I_L1 = Round_50(an_lm * Fi - x_sp + 2 * SYS_Bar_Ao)
                                                         Else
                                                             Y3 = Round_50(an_lm * Fi - x_sp + 3 * SYS_Bar_Ao1)
-                                                            If bL3_Add_Top = False Or Y3 + L3_Add_Top <= Span_List(ENode).B_Section.B_H - 7 * SYS_Bar_Ao1 Then
+                                                            If bL3_Add_Top = False Or Y3 + L3_Add_Top <= Span_List(SNode + 1).B_Section.B_H - 7 * SYS_Bar_Ao1 Then
                                                                 X1_Mid = XL_Node(SNode) + 5 * SYS_Bar_Ao1
                                                                 .I_Shape.G_Xt1 = XL_Node(SNode) + 5 * SYS_Bar_Ao
                                                                 .I_Shape.I_L1 = Round_50(an_lm * Fi - x_sp + 3 * SYS_Bar_Ao)
