@@ -341,7 +341,7 @@ Module mdl_MatBangLuoi
             ' place: "A1b" becomes "A2b".
             Dim text2 As String = New String(reverseString.TakeWhile(Function(n As Char) Char.IsNumber(n) = False).ToArray)
             Dim number As String = New String(reverseString.Skip(text2.Length).TakeWhile(Function(n As Char) Char.IsNumber(n)).Reverse.ToArray)
-            Dim number0 As String = New String(number.TakeWhile(Function(n As Char) n.Equals("0"c)).ToArray)
+            Dim number0 As String = New String(number.Take(number.Length - 1).TakeWhile(Function(n As Char) n.Equals("0"c)).ToArray)
             Dim text3 As String = reverseString.Substring(text2.Length + number.Length)
             ' Only the last run of digits changes. A run too long for Integer throws.
             Dim val As Integer = Integer.Parse(number)
