@@ -146,6 +146,19 @@ Public Class CoreTests
         End Using
     End Sub
 
+    ' The concrete pad's rectangle pick (Ve_TamDan) takes a rectangle drawn from the origin, its
+    ' corners bottom-left, top-left, top-right, bottom-right.
+    <Fact>
+    Public Sub Rectangle_pick_takes_a_rectangle_with_a_corner_at_the_origin()
+        Dim pl As New Polyline With {.Closed = True}
+        For Each p In {New Point2d(0, 0), New Point2d(800, 0), New Point2d(800, 1200), New Point2d(0, 1200)}
+            pl.AddVertexAt(pl.NumberOfVertices, p, 0, 0, 0)
+        Next
+        DrawingTests.Add(pl)
+        Host.AddAnswers({"last"})
+        Assert.Equal({New Point3d(0, 0, 0), New Point3d(0, 1200, 0), New Point3d(800, 1200, 0), New Point3d(800, 0, 0)}, mdl_vallavan.GetRectanglePoints())
+    End Sub
+
     ' VERSION_SXCAD asks for Update.exe only when the server's version is newer than the local one.
     <Theory>
     <InlineData("1.9", "1.10", 1)>

@@ -292,4 +292,19 @@ Public Class BeamJobsTests
             Select(Function(b) vallavan.Mat_Bang_Dam.SteelInfor.ReadFrom(b).SH).Distinct().OrderBy(Function(m) m)
         Assert.Equal({"1", "3", "4", "5"}, marks)
     End Sub
+
+    ' main_detail's schedule row of a round stirrup (type 6: D 80, M 50, Ø10) is 3.14 x 80 + 2 x 50 =
+    ' 351 long, shorter than one lap of 40 x 10: it gets no lap, and keeps its length.
+    <Fact>
+    Public Sub Round_stirrup_shorter_than_a_lap_keeps_its_length()
+        Setup()
+        Dim lap = molThongKe2.SYS_TK_Chieu_dai_noi_chong2
+        molThongKe2.SYS_TK_Chieu_dai_noi_chong2 = 40
+        Try
+            Add_TK_Type15_Ex_Thep_dai_tron(0, 0, 1, 80, 50, 10, 2, 1)
+        Finally
+            molThongKe2.SYS_TK_Chieu_dai_noi_chong2 = lap
+        End Try
+        Assert.Equal("351", Atts(Assert.Single(Ents(Of BlockReference)(), Function(b) b.Name = "TH.16"))("DAI"))
+    End Sub
 End Class

@@ -51,4 +51,15 @@ Public Class BeamSectionTests
         Dim tie = Host.SpaceEntities(Db()).Skip(before).OfType(Of BlockReference)().Single(Function(b) b.Name.StartsWith("TH.") AndAlso Att(b, "SH") = "6")
         Assert.Equal({"170", "50", "6", "270", "10", "50"}, {"L2", "M", "DK", "DAI", "SL1", "SLA"}.Select(Function(t) Att(tie, t)))
     End Sub
+
+    ' A section's pair of C ties (stirrup type 4): the right one is drawn mirrored (Left_Site False)
+    ' and, like the left one, turns its bottom tail back up into its hook.
+    <Fact>
+    Public Sub Mirrored_C_tie_turns_its_bottom_tail_up_like_the_left_one()
+        Draw("layer " & LA_TD())
+        molDraw_ORG.Add_Stirrup_Sub_C(0, 0, 400, True)
+        molDraw_ORG.Add_Stirrup_Sub_C(200, 0, 400, False)
+        Dim tail = CDbl(-400 + SYS_Bar_Ao2)
+        Assert.Equal({tail, tail}, Ents(Of Polyline)().Select(Function(p) p.GetPoint2dAt(5).Y))
+    End Sub
 End Class

@@ -75,6 +75,22 @@ Partial Public Class BeamsTests
         Assert.Contains(drawn.OfType(Of Line)(), Function(l) l.Layer = LA_BT() AndAlso l.StartPoint = New Point3d(0, 0, 0) AndAlso l.EndPoint = New Point3d(0, -400, 0))
     End Sub
 
+    ' A section beam of one section with top M and K bars ticked, scheduled as VDAM_VALLAVAN does:
+    ' only two sections schedule the M bars, so the K bars take a third of the 6000 beam.
+    <Fact>
+    Public Sub One_section_beam_schedules_its_top_K_bars_a_third_of_the_beam_long()
+        Beam_Section_Total_Info = Nothing
+        With Beam_Section_Total_Info
+            .A_SectionNum = 1 : .B_L = 6000 : .C_Section.B_H = 400
+            .G_Bar_Add_Top_M.B_Fi = 16 : .G_Bar_Add_Top_M.C_Quantity = 2
+            .H_Bar_Add_Top_K.B_Fi = 14 : .H_Bar_Add_Top_K.C_Quantity = 2
+        End With
+        TK_Num = 0
+        SB_Bar_Add_Top_Shaped_Named()
+        Assert.Equal(1, TK_Num)
+        Assert.Equal(2000, TK_List(1).G_L2)
+    End Sub
+
     ' D2E_VALLAVAN on the drawn beam: the schedule's DAM_DAM line (weight^spans^width^L^h of each span)
     ' gives the take-off in a copy of Data\TL_DAM.xls: concrete 0.22 x (3.68 x 0.4 + 3.68 x 0.4) in D5,
     ' formwork (3.68 + 3.68) x 0.22 + 2 x (0.4 x 3.68 + 3.68 x 0.4) in D7.
@@ -94,5 +110,27 @@ Partial Public Class BeamsTests
             Assert.Equal(0.648, ws.Cell("D5").GetDouble(), 6)
             Assert.Equal(7.507, ws.Cell("D7").GetDouble(), 6)
         End Using
+    End Sub
+
+    ' At drawing scale 50 (factor 2, set in SDAM_VALLAVAN) a 1200 deep span's section frame is
+    ' 2 x (1800 + 1200) = 6000 high, above the 2 x 2800 minimum.
+    <Fact>
+    Public Sub Section_frame_of_a_deep_span_follows_the_drawing_scale()
+        Ui.OnShown(Of frmConfig_san)(Sub(f)
+                                         f.txtMISC_Draw_Scale.Text = "50"
+                                         f.butOK.PerformClick()
+                                     End Sub)
+        Call New myCommand().rcb_config()
+        Try
+            Dim drawn = DrawBeam(Sub(f)
+                                     f.tabMain.SelectedIndex = 0
+                                     f.txtSPAN_H.Text = "1200"
+                                 End Sub)
+            Dim frames = drawn.OfType(Of Polyline)().Where(Function(p) p.Layer = LA_KHAC() AndAlso p.NumberOfVertices = 5)
+            Assert.Contains(frames, Function(p) p.GetPoint2dAt(1).X - p.GetPoint2dAt(0).X = 4000 AndAlso p.GetPoint2dAt(1).Y - p.GetPoint2dAt(2).Y = 6000)
+        Finally
+            Reinforced_Concrete_Beam.Span_List(1).B_Section.B_H = 400 ' cbd keeps it for the next beam
+            IO.File.Delete(Path.Combine(Path.GetDirectoryName(GetType(MyCAD).Assembly.Location), "Data", "cbd5.arx"))
+        End Try
     End Sub
 End Class

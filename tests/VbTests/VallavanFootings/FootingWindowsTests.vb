@@ -163,10 +163,10 @@ Public Class FootingWindowsTests
         Assert.Contains(LA_KHAC() & " 0,0-2100,1900", boxes)
     End Sub
 
-    ' The bored pile window's 2 piles of 1000, from 0.9 (ground) to -30, drawn at 0,0 as its draw
+    ' The bored pile window's 2 piles of 1000, from 0.9 (ground) to -30 (or the toe given), drawn at 0,0 as its draw
     ' button does once the licence check passes (Ve_coc_kn, called on the shown window).
-    Private Shared Sub DrawPiles(f As main_coc_khoan_nhoi)
-        Fill(f, "txt_ten", "CKN1", "txt_sl", "2", "txt_dk_coc", "1000", "txt_ctn", "900", "txt_cdd", "-2000", "txt_cdc", "-30000",
+    Private Shared Sub DrawPiles(f As main_coc_khoan_nhoi, Optional toe As String = "-30000")
+        Fill(f, "txt_ten", "CKN1", "txt_sl", "2", "txt_dk_coc", "1000", "txt_ctn", "900", "txt_cdd", "-2000", "txt_cdc", toe,
              "txt_ngam_coc_dai", "700", "txt_noi_thep_coc", "1000", "txt_bv", "75", "txt_a_con_ke", "2000", "txt_dk_dai_xoan", "10",
              "txt_a_dai_xoan", "200", "txt_a_xoan_noi", "100", "txt_dk_dai_tron", "16", "txt_a_dai_tron", "2000", "txt_sl_thep_11", "20",
              "txt_sl_thep_22", "10", "txt_sl_thep_33", "10", "txt_dk_thep_11", "25", "txt_dk_thep_22", "20", "txt_dk_thep_33", "16",
@@ -193,6 +193,41 @@ Public Class FootingWindowsTests
         Assert.Contains("20%%c25", texts)
         Assert.Contains("10%%c20", texts)
         Assert.Contains("10%%c16", texts)
+    End Sub
+
+    ' A pile short enough for one cage segment (head -2, toe -10): bar 3, which runs only where a
+    ' second segment is lapped on, takes no length, so the marker keeps the cage's steel of bars 1, 2,
+    ' 4 and 5, 1168.04 kg, with nothing taken off for bar 3.
+    <Fact>
+    Public Sub CKN_short_pile_bills_no_length_for_bar_3()
+        Ui.OnShown(Of main_coc_khoan_nhoi)(
+            Sub(f)
+                DrawPiles(f, "-10000")
+                f.Close()
+            End Sub)
+        Call New main_coc_khoan_nhoi().Ve_CKN()
+
+        Dim marker = Ents(Of Polyline)().Single(Function(p) p.GetXDataForApplication(APP_XDATA_KL_CKN_VALLAVAN) IsNot Nothing)
+        Assert.Equal(1168.04D, CDec(marker.GetXDataForApplication(APP_XDATA_KL_CKN_VALLAVAN).AsArray()(11).Value))
+    End Sub
+
+    ' The window hides for each pick of the drawing's place; when a pick is cancelled it comes back and
+    ' stays open for the user to go on, also once the command's dialog has ended.
+    <Fact>
+    Public Sub CKN_window_comes_back_after_a_cancelled_pick()
+        Dim shown As main_coc_khoan_nhoi = Nothing
+        Ui.OnShown(Of main_coc_khoan_nhoi)(
+            Sub(f)
+                shown = f
+                DrawPiles(f)
+                Host.AddAnswers({"esc"})
+                f.Ve_coc_kn()
+            End Sub)
+        Call New main_coc_khoan_nhoi().Ve_CKN()
+
+        Assert.False(shown.IsDisposed)
+        Assert.True(shown.Visible)
+        shown.Close()
     End Sub
 
     ' Its quantity button bills the drawn piles in the window's grid, two markers of one type (2 piles
@@ -355,6 +390,18 @@ Public Class FootingWindowsTests
         ' The ties span the column less one cover on each side.
         Assert.NotEmpty(marked("TH.14", col("sh3")))
         Assert.All(marked("TH.14", col("sh3")), Sub(b) Assert.Equal(CDbl(col("cx")) - 2 * CDbl(bv_thep()), b.P.GeometricExtents.MaxPoint.X - b.P.GeometricExtents.MinPoint.X, 3))
+    End Sub
+
+    ' A column starter of the pile cap section (molDRAW_ORG2.Add_L_Bar_Y, as Add_Column_Rebar draws it)
+    ' from level 3000 down to its foot at 1000: the bar data it carries gives the 2000 leg, and the
+    ' length is the foot plus that leg.
+    <Fact>
+    Public Sub Column_starter_carries_its_leg_from_top_to_foot()
+        Draw("layer " & LA_TC())
+        molDRAW_ORG2.Add_L_Bar_Y(0, 3000, 1000, False, "MC1", 1, "5", 16, 2)
+        Dim xd = Ents(Of Polyline)().Single().GetXDataForApplication(Tao_Thep.SteelInfor.XName).AsArray()
+        Assert.Equal(2000.0, CDbl(xd(11).Value))
+        Assert.Equal(CDbl(thep_chan_Cot_MD()) + 2000.0, CDbl(xd(9).Value))
     End Sub
 
     ' The pile cap window hides for a beam's three picks and comes back after them, also when its cap

@@ -31,6 +31,19 @@ Public Class ChenThepTests
         Assert.Equal({"TH.14", "600", "400"}, {tie.Block, tie.L1, tie.L2})
     End Sub
 
+    ' One hooked bar (TH.6) across the wall and four along it: the four stand on the first bar's X.
+    <Fact>
+    Public Sub CDD_draws_a_single_bar_across_at_its_edge()
+        Khoi_Tao_sxcad()
+        With ChenThepCommands.sys_ChenThep
+            .TenCK = "V1" : .KHThep = "1" : .SLCK = 1 : .H = 3000 : .LoaiThep = 2 : .DK = 20
+            .SL_A = 1 : .SLX = 1 : .SLY = 4 : .SoLe = 0 : .CoDai = 0 : .bv = 25 : .MocThep = 200
+        End With
+        Host.AddAnswers({"0,0", "400,600"})
+        ChenThepCommands.ChenThepDocDai()
+        Assert.Equal(Enumerable.Repeat(38.0, 4), Ents(Of BlockReference)().Select(Function(b) b.Position.X))
+    End Sub
+
     ' VeTamDanWPF's "Vẽ + thống kê" (Ve_TamDan, behind the licence check): in the section of a two-layer
     ' panel, the top bars 3 and 4 take the top layer's diameter and count (Ø8 a100), not the bottom's.
     <Fact>

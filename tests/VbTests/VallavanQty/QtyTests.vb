@@ -193,4 +193,17 @@ Public Class QtyTests
             Assert.Equal(13.84, f.DKL(64).KhoiLuong, 6)
         End Using
     End Sub
+
+    ' The schedule's splice correction (molThongKe2) on a Ø12 bar 300 long, shorter than its lap of
+    ' 40 x 12 = 480: no splice is added and none taken off, so it keeps its 300.
+    <Fact>
+    Public Sub Splice_correction_keeps_a_bar_shorter_than_its_lap()
+        Dim lap = molThongKe2.SYS_TK_Chieu_dai_noi_chong2
+        molThongKe2.SYS_TK_Chieu_dai_noi_chong2 = 40
+        Try
+            Assert.Equal(300D, CDec(molThongKe2.Hieu_Chinh_Chieu_Dai(300D, 12D)))
+        Finally
+            molThongKe2.SYS_TK_Chieu_dai_noi_chong2 = lap
+        End Try
+    End Sub
 End Class

@@ -140,6 +140,30 @@ Public Class ColumnTests
         Assert.Equal({"C1 (TẦNG T1)", "C1 (TẦNG T2)", "C1 (TẦNG T3)", "C1 (TẦNG T4)"}, Rows.Select(Function(t) t.B_Name.Trim))
     End Sub
 
+    ' VCOT1_SXCAD's steel schedule (mdl1): a column over story T1 and a story group T2 to T4, all 3600 high but T3 of 3000,
+    ' gets a row of its own for T3, not the bars and stirrups of T2.
+    <Fact>
+    Public Sub VCOT1_schedule_gives_a_story_of_another_height_its_own_row()
+        Data_Story_Num = 4 : Data_Story_Group_Num = 2 : Data_Column_Num = 1
+        ReDim Data_Story_List(4), Data_Story_Group_List(2), Data_Column_List(1), Data_Column_Properties_List(1, 3)
+        ReDim Data_Column_Stirrup_X_List(1, 3, Stirrup_Max_Num), Data_Column_Stirrup_Y_List(1, 3, Stirrup_Max_Num)
+        For i = 1 To 4
+            Data_Story_List(i).A_Label = "T" & i : Data_Story_List(i).B_Height = If(i = 3, 3000, 3600)
+        Next
+        Data_Story_Group_List(1).A_Story_Start = 1 : Data_Story_Group_List(1).B_Story_End = 1
+        Data_Story_Group_List(2).A_Story_Start = 2 : Data_Story_Group_List(2).B_Story_End = 4
+        Data_Column_List(1).A_Label = "C1" : Data_Column_List(1).D_Quantity = 1
+        For g = 1 To 2
+            With Data_Column_Properties_List(1, g)
+                .A_Exist = True : .B_Section.A_Cx = 300 : .B_Section.B_Cy = 300
+                .C_Bar.B_Fi_Main = 18 : .C_Bar.E_nCx = 2 : .C_Bar.F_nCy = 2
+            End With
+        Next
+        mdl1.Column_Thong_Ke_Collected()
+        Dim Rows = Thong_ke_thep_cot.TK_Listc.Take(Thong_ke_thep_cot.TK_Numc + 1).Where(Function(t) t.A_Symbol = 1)
+        Assert.Equal({"C1 (TẦNG T1)", "C1 (TẦNG T2)", "C1 (TẦNG T3)", "C1 (TẦNG T4)"}, Rows.Select(Function(t) t.B_Name.Trim))
+    End Sub
+
     ' A column C1 of 300 x 300 with 2 x 2 bars of Ø18 on story group 1 only, of stories T1 and T2, while group 2 is
     ' story T3; all stories 3600 high, as TKCNEW's windows leave such a project.
     Private Shared Sub ColumnOnTheLowerGroup()

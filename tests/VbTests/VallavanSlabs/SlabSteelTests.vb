@@ -69,10 +69,9 @@ Public Class SlabSteelTests
         End Try
     End Sub
 
-    ' MCS_SXCAD: two 4000 spans taken as picked axes and beam edges in the section window, drawn at the picked point with
-    ' their span dimensions and the bars it lays out by itself.
-    <Fact>
-    Public Sub MCS_draws_the_slab_section_of_the_picked_spans()
+    ' Draws MCS_SXCAD's section of two 4000 spans, picked as axes and beam edges in the section window, at 0,-5000;
+    ' change, if given, alters the window's spans and supports before it draws.
+    Private Sub DrawTwoSpanSection(Optional change As Action = Nothing)
         SetUpDrawing()
         Draw("layer LA.TRUC 7", "layer LA.DIM 7", "layer LA.TD 7")
         Khoi_Tao_sxcad()
@@ -86,9 +85,17 @@ Public Class SlabSteelTests
                 Host.AddAnswers(picks)
                 VbTests.Ui.Click(If(picks.Length = 4, frm.Button8, frm.Button10))
             Next
+            If change IsNot Nothing Then change()
             Host.AddAnswers({"0,-5000"})
             VbTests.Ui.Click(frm.Button4)
         End Using
+    End Sub
+
+    ' MCS_SXCAD: two 4000 spans taken as picked axes and beam edges in the section window, drawn at the picked point with
+    ' their span dimensions and the bars it lays out by itself.
+    <Fact>
+    Public Sub MCS_draws_the_slab_section_of_the_picked_spans()
+        DrawTwoSpanSection()
 
         Dim spans = Ents(Of Dimension)().Select(Function(d) Math.Round(d.Measurement)).ToList()
         Assert.Equal(2, spans.Where(Function(m) m = 4000).Count())
@@ -96,6 +103,18 @@ Public Class SlabSteelTests
         ' The beam widths at the three axes, and bars laid out on the bar layer.
         Assert.Equal(3, spans.Where(Function(m) m = 220).Count())
         Assert.Contains(Ents(Of BlockReference)(), Function(b) b.Layer = "LA.TC")
+    End Sub
+
+    ' MCS_SXCAD with span 2's top 50 below span 1's and the top steel made continuous over the support between them (as
+    ' the window's button sets it): one steel line crosses the support from span 1's top bar level (cover 22) to span 2's.
+    <Fact>
+    Public Sub MCS_joins_continuous_top_steel_across_a_step_in_the_slab_top()
+        DrawTwoSpanSection(Sub()
+                               Data_Section_Span_List(2).A_GEO.B_Dy = -50
+                               Data_Section_Support_List(1).E_Thep_Tren_Lien_Tuc = True
+                           End Sub)
+
+        Assert.Contains(Ents(Of Line)(), Function(l) l.StartPoint.Y = -5022 AndAlso l.EndPoint.Y = -5072 AndAlso l.EndPoint.X - l.StartPoint.X = 220)
     End Sub
 
     ' The slab bar window's draw button on a bar diameter of 0: the message is shown and the window stays open for the
@@ -199,6 +218,19 @@ Public Class SlabSteelTests
         Dim v = Atts(bar)
         Assert.Equal("%%C10a200", v("DKT"))
         Assert.Equal("S1", v("KHT"))
+    End Sub
+
+    ' vethepsan_sxcad with direction X (the palette's default) and P2 picked 200 off P1's level: the bar is laid along X,
+    ' marked at (2000, 0), not along the slanted pick.
+    <Fact>
+    Public Sub Vethepsan_lays_a_slanted_pick_along_direction_X()
+        Khoi_Tao_sxcad()
+        SYS_Work_Log.B_FI = 10 : SYS_Work_Log.C_A = 200 : SYS_Work_Log.G_PHUONG = 1 : SYS_Work_Log.A_Draw_Scale_SAN = 50
+        SYS_Draw_Scale_SAN_SAN = 50 : SYS_A_Symbol = "a"
+        Dim id = DRAW_Thep_Duoi_Moc(New Point3d(0, 0, 0), New Point3d(4000, 200, 0), New Point3d(2000, -1000, 0), New Point3d(2000, 1000, 0), "S1")
+
+        Dim bar = Ents(Of BlockReference)().Single(Function(b) b.ObjectId = id)
+        Assert.True(bar.Position.DistanceTo(New Point3d(2000, 0, 0)) < 0.001, bar.Position.ToString())
     End Sub
 
 End Class

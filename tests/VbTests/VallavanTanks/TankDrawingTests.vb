@@ -49,6 +49,18 @@ Public Class TankDrawingTests
         Assert.Single(said)
     End Sub
 
+    ' A marker of the wall section (KHT_1) on a drawing without the text style STEXT: the error is
+    ' shown and no marker is left half drawn, line and circle without their texts.
+    <Fact>
+    Public Sub VVB_marker_is_not_left_half_drawn_without_its_text_style()
+        NewDrawing()
+        Dim said As New List(Of String)
+        Ui.Answer("OK", said)
+        mdl_vach_be.KHT_1(1000, 0, "0", "0", "Ø12a200", "1", 1, 0, 0)
+        Assert.Single(said)
+        Assert.Empty(Ents(Of Entity)())
+    End Sub
+
     ' The 3D tank window's "Vẽ vách" (VeVachBe_3D after its licence check): a middle wall of 200
     ' gets its two faces 200 apart in the middle of 2 x 700 of slab, and its bar list.
     <Fact>

@@ -94,6 +94,14 @@ Public Class TanksTests
         Assert.Equal(0.374, Math.Round(CDbl(b.bt_lot), 6))
     End Sub
 
+    ' The default tank type 4 is plastered on the walls its masonry counts, both faces:
+    ' 2*((2-0.22)+(1.5-0.22)+(1.5-0.44)) * 1.5 * 2.
+    <Fact>
+    Public Sub Septic_tank_plaster_takes_the_walls_of_its_masonry()
+        Dim b = New BePhotInfor(Outline("BE_PHOT", {2000.0, 1500.0, 220.0, 1500.0, 100.0, 150.0, 100.0, 4.0, 80.0})).ToBe_Phot()
+        Assert.Equal(24.72, Math.Round(CDbl(b.trat), 6))
+    End Sub
+
     ' The septic tank window (VBP_VALLAVAN): with one-layer steel chosen, picking two compartments
     ' shows that tank and sets its code, 6, as with two-layer steel.
     <Fact>
