@@ -72,6 +72,9 @@ Partial Module mdlVeSan
                 L_DO_DAI_LONG_THANG_PLOT = Math.Abs(PT1.Y - PT2.Y) - 2 * SYS_SLAB_Ao
         End Select
 
+        If SYS_Work_Log.G_PHUONG = 1 Then PT2 = New Point3d(PT2.X, PT1.Y, PT1.Z)
+        If SYS_Work_Log.G_PHUONG = 2 Then PT2 = New Point3d(PT1.X, PT2.Y, PT1.Z)
+
         Dim P1 As Autodesk.AutoCAD.Geometry.Point3d = mdl_ve.Polar(PT1, PT2, SYS_Config_SAN.D_Lop_norlazo_ve)
         Dim P2 As Autodesk.AutoCAD.Geometry.Point3d = mdl_ve.Polar(PT2, PT1, SYS_Config_SAN.D_Lop_norlazo_ve)
 
@@ -102,7 +105,7 @@ Partial Module mdlVeSan
         Add_Circle_SOTHEP_with_XDATA((Xo + SYS_Text_Height * SYS_Draw_Scale_SAN_SAN * Math.Cos(GOC - Math.PI / 2)), (Yo + SYS_Text_Height * SYS_Draw_Scale_SAN_SAN * Math.Sin(GOC - Math.PI / 2)), SYS_Text_Height * SYS_Draw_Scale_SAN_SAN, tCODE)
     End Sub
     Public Sub Return_Bar_List(ByVal acSSet As Autodesk.AutoCAD.EditorInput.SelectionSet)
-        ' Only AutoCAD runtime exceptions are swallowed. Others, such as an array too small, reach
+        ' Only AutoCAD runtime exceptions are caught. Others, such as an array too small, reach
         ' the caller.
         Try
             Dim acDoc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
@@ -132,6 +135,8 @@ Partial Module mdlVeSan
             Return_Bar_List_Ex(Cr_List)
 
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
+            Data_Bar_Num_SAN = 0
+            MsgBox("Không đọc được dữ liệu thép: " & ex.Message, MsgBoxStyle.Exclamation, "Thông báo !")
         End Try
     End Sub
     Public Sub Return_Bar_List_Ex(ByVal acSSet As ArrayList)
@@ -328,6 +333,8 @@ Partial Module mdlVeSan
             Next
 
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
+            Data_Bar_Num_SAN = 0
+            MsgBox("Không đọc được dữ liệu thép: " & ex.Message, MsgBoxStyle.Exclamation, "Thông báo !")
         End Try
 
     End Sub
