@@ -42,10 +42,11 @@ Module ShopThepExts
         Dim db = HostApplicationServices.WorkingDatabase
         Using tr As Transaction = db.TransactionManager.StartTransaction
             _cvs.ForEach(Sub(x)
+                             Dim bounds = TryCast(tr.GetObject(x, OpenMode.ForRead), Entity).Bounds.Value
                              If hasAny Then
-                                 exts.AddExtents(TryCast(tr.GetObject(x, OpenMode.ForRead), Entity).Bounds.Value)
+                                 exts.AddExtents(bounds)
                              Else
-                                 exts = TryCast(tr.GetObject(x, OpenMode.ForRead), Entity).Bounds.Value
+                                 exts = bounds
                                  hasAny = True
                              End If
                          End Sub)

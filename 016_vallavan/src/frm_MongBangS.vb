@@ -123,26 +123,11 @@ Public Class frm_MongBangS
 
             ' The stored spans are rebuilt from every row, so their order and numbers always match
             ' the list. Val turns text it cannot read into 0.
-            Dim dsMoi As New List(Of DanhSachInfo)
-
             ' Lặp lại qua tất cả các item trong ListView đã được cập nhật và thêm lại vào List một cách nhất quán
-            For Each lvItem As ListViewItem In Liv_MB.Items
-                Dim nInfo As New DanhSachInfo() With {
-                    .STT = Val(lvItem.SubItems(0).Text),
-                    .L = Val(lvItem.SubItems(1).Text),
-                    .ToaDo = Val(lvItem.SubItems(2).Text),
-                    .RongCCotX = Val(lvItem.SubItems(3).Text),
-                    .MepTraiDenTimX = Val(lvItem.SubItems(4).Text),
-                    .RongCCotY = Val(lvItem.SubItems(5).Text),
-                    .CaoCCot = Val(lvItem.SubItems(6).Text)
-                }
-                dsMoi.Add(nInfo)
-            Next
+            Dim dsMoi As List(Of DanhSachInfo) = ChuyenListViewThanhDanhSach(Liv_MB)
 
             aityCK.DanhSachTruc.Clear() ' Xóa tất cả các item cũ
-            For Each nInfo As DanhSachInfo In dsMoi
-                aityCK.DanhSachTruc.Add(nInfo)
-            Next
+            aityCK.DanhSachTruc.AddRange(dsMoi)
 
         Catch ex As Exception
             MessageBox.Show(ex.Message)
@@ -180,26 +165,11 @@ Public Class frm_MongBangS
             Dim aityCK = SYS_LIST_MB.FirstOrDefault(Function(x) x.TenCK = TenCK)
             If aityCK Is Nothing Then Exit Sub
 
-            Dim dsMoi As New List(Of DanhSachInfo)
-
             ' Lặp lại qua tất cả các item trong ListView đã được cập nhật và thêm lại vào List một cách nhất quán
-            For Each lvItem As ListViewItem In Liv_MB.Items
-                Dim nInfo As New DanhSachInfo() With {
-                    .STT = Val(lvItem.SubItems(0).Text),
-                    .L = Val(lvItem.SubItems(1).Text),
-                    .ToaDo = Val(lvItem.SubItems(2).Text),
-                    .RongCCotX = Val(lvItem.SubItems(3).Text),
-                    .MepTraiDenTimX = Val(lvItem.SubItems(4).Text),
-                    .RongCCotY = Val(lvItem.SubItems(5).Text),
-                    .CaoCCot = Val(lvItem.SubItems(6).Text)
-                }
-                dsMoi.Add(nInfo)
-            Next
+            Dim dsMoi As List(Of DanhSachInfo) = ChuyenListViewThanhDanhSach(Liv_MB)
 
             aityCK.DanhSachTruc.Clear() ' Xóa tất cả các item cũ
-            For Each nInfo As DanhSachInfo In dsMoi
-                aityCK.DanhSachTruc.Add(nInfo)
-            Next
+            aityCK.DanhSachTruc.AddRange(dsMoi)
 
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.ApplicationModal, "Thông báo!")

@@ -442,16 +442,24 @@ Public Class BlockInsertHelper
     'Get Extents of the Block
     '
     Public Function GetExtents() As Extents3d
-        ' Returned unchanged, as a zero-size box at the origin, when the id is Null or no
-        ' entity contributes extents.
+        Return GetExtents(m_dwgFile, m_blockInstanceId)
+    End Function
+
+    '
+    'Get Extents of the Block
+    '
+    Public Shared Function GetExtents(ByVal dwgFile As DwgDatabase, ByVal blockInstanceId As ObjectId) As Extents3d
+        ' Measures any reference given by id in the given drawing; the instance method measures
+        ' the inserted one. Returned unchanged, as a zero-size box at the origin, when the id is
+        ' Null or no entity contributes extents.
         Dim returnValue As New Extents3d(New Point3d(0, 0, 0), New Point3d(0, 0, 0))
-        If m_blockInstanceId <> ObjectId.Null Then
+        If blockInstanceId <> ObjectId.Null Then
             Dim blkDef As DBObjectCollection = New DBObjectCollection
             ' Explode creates new objects that are not added to the database and already carry
             ' the reference's scale and rotation, so the extents are in world coordinates. The
             ' loop at the end disposes these objects.
-            Using myTrans As Transaction = m_blockInstanceId.Database.TransactionManager.StartTransaction
-                Dim blkRef As BlockReference = TryCast(m_dwgFile.GetEntity(m_blockInstanceId), BlockReference)
+            Using myTrans As Transaction = blockInstanceId.Database.TransactionManager.StartTransaction
+                Dim blkRef As BlockReference = TryCast(dwgFile.GetEntity(blockInstanceId), BlockReference)
                 blkRef.Explode(blkDef)
             End Using
             Dim firstEntity As Boolean = True
@@ -472,46 +480,6 @@ Public Class BlockInsertHelper
                         ' The first entity sets the box instead of adding to it, so the origin
                         ' is not pulled in. A block spanning (100,100)-(200,150) would
                         ' otherwise grow to reach (0,0).
-                        returnValue.Set(ent.GeometricExtents.MinPoint, ent.GeometricExtents.MaxPoint)
-                        firstEntity = False
-                    Else
-                        returnValue.AddExtents(ent.GeometricExtents)
-                    End If
-                Catch
-                End Try
-            Next
-            For Each ent As DBObject In blkDef
-                ent.Dispose()
-            Next
-        End If
-        Return returnValue
-    End Function
-
-    '
-    'Get Extents of the Block
-    '
-    Public Shared Function GetExtents(ByVal dwgFile As DwgDatabase, ByVal blockInstanceId As ObjectId) As Extents3d
-        ' Same measurement as the instance method, for any reference given by id in the given
-        ' drawing.
-        Dim returnValue As New Extents3d(New Point3d(0, 0, 0), New Point3d(0, 0, 0))
-        If blockInstanceId <> ObjectId.Null Then
-            Dim blkDef As DBObjectCollection = New DBObjectCollection
-            Using myTrans As Transaction = blockInstanceId.Database.TransactionManager.StartTransaction
-                Dim blkRef As BlockReference = TryCast(dwgFile.GetEntity(blockInstanceId), BlockReference)
-                blkRef.Explode(blkDef)
-            End Using
-            Dim firstEntity As Boolean = True
-            For i As Integer = 0 To blkDef.Count - 1 Step 1
-                Dim ent As Entity = TryCast(blkDef(i), Entity)
-
-                If TypeOf ent Is DBText OrElse TypeOf ent Is MText Then
-                    Continue For
-                End If
-                If Not ent.Visible Then
-                    Continue For
-                End If
-                Try
-                    If firstEntity Then
                         returnValue.Set(ent.GeometricExtents.MinPoint, ent.GeometricExtents.MaxPoint)
                         firstEntity = False
                     Else

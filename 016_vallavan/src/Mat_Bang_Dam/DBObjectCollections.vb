@@ -5,23 +5,7 @@ Namespace Mat_Bang_Dam
 Module DBObjectCollections
     <Runtime.CompilerServices.Extension()>
     Public Function GetExtents(ByVal dbs As DBObjectCollection) As Extents3d
-        Dim exts As Extents3d = New Extents3d
-        Dim hasAny As Boolean = False
-        For Each db As DBObject In dbs
-            Try
-                Dim dbent = TryCast(db, Entity)
-                If dbent IsNot Nothing AndAlso dbent.Bounds.HasValue Then
-                    If hasAny Then
-                        exts.AddExtents(dbent.Bounds.Value)
-                    Else
-                        exts = dbent.Bounds.Value
-                        hasAny = True
-                    End If
-                End If
-            Catch
-            End Try
-        Next
-        Return exts
+        Return Tao_Thep.DBObjectCollectionExtensions.GetExtents(dbs)
     End Function
     <Runtime.CompilerServices.Extension()>
     Public Function ToList(Of T As DBObject)(ByVal dbs As DBObjectCollection, Optional ByVal predicate As Func(Of T, Boolean) = Nothing) As List(Of T)

@@ -490,9 +490,8 @@ Public Class MyCommands
                         Dim catMotGois = CatThanhthep.CatthanhthepTren(giongToans, mienTrens,
                                                           steelItems, CInt(CutSteelJig.OverLapSteel),
                                                           segments)
-                        Dim sd = 0
                         For Each ps In catMotGois
-                            sd = 0
+                            Dim sd = 0
                             ' The bar is found by the position of ps in catMotGois. The cut result
                             ' must therefore have no more entries than giongToans, and each entry
                             ' must line up with the bar at the same index.
@@ -629,9 +628,8 @@ Public Class MyCommands
                         End If
                         'tách thanh thép
                         Dim catMotGois1 = CatThanhthep.CatthanhthepDuoi(giongToans1, mienDuois, steelItems, CInt(CutSteelJig.OverLapSteel), segments)
-                        Dim sd = 0
                         For Each ps In catMotGois1
-                            sd = 0
+                            Dim sd = 0
                             Dim rs = plst.FirstOrDefault(Function(x) AnalyzerSteels.MinDist(x.Position, giongToans1(catMotGois1.IndexOf(ps)), False) < x.Tolerance)
                             Dim ft = If(rs Is Nothing OrElse rs.SteelInfor Is Nothing, "", rs.SteelInfor.SH)
                             Dim rsSH = ft.IncrementAlphaNumericString()

@@ -101,10 +101,7 @@ Public Class KiemTraCommands
                     Dim idCua = CStr(xd(3))
                     Dim wKey = TimGanNhat(tr, plById, xd(0), 5500.0)
                     If wKey.Length = 0 Then Continue For
-                    Dim okId As Boolean = False
-                    For Each op In dataById(wKey).Openings
-                        If String.Equals(op.IdHieuLuc(), idCua, StringComparison.OrdinalIgnoreCase) Then okId = True : Exit For
-                    Next
+                    Dim okId As Boolean = WallEngine.CoCuaId(dataById(wKey), idCua)
                     If Not okId Then
                         failB += 1
                         InLoi(ed, "B", "Tag cửa Id '" & idCua & "' không khớp cửa nào của tường '" & TenTuong(dataById, wKey) & "'", plById, wKey)

@@ -87,7 +87,7 @@ Partial Public Module WallEngine
         Return CStr(CInt(op.DoorHeight))
     End Function
 
-    Private Function CoCuaId(data As WallData, oid As String) As Boolean
+    Friend Function CoCuaId(data As WallData, oid As String) As Boolean
         For Each op In data.Openings
             ' The comparison ignores case and uses the effective id.
             If String.Equals(op.IdHieuLuc(), oid, StringComparison.OrdinalIgnoreCase) Then Return True

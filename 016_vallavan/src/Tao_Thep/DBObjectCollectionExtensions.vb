@@ -268,23 +268,7 @@ Namespace Tao_Thep
         End Function
         <Extension()>
         Public Function GetExtents(dbs As DBObjectCollection) As Extents3d
-            Dim result As New Extents3d
-            Dim hasAny As Boolean = False
-            For Each item As DBObject In dbs
-                Try
-                    Dim ent As Entity = TryCast(item, Entity)
-                    If ent IsNot Nothing AndAlso ent.Bounds.HasValue Then
-                        If hasAny Then
-                            result.AddExtents(ent.Bounds.Value)
-                        Else
-                            result = ent.Bounds.Value
-                            hasAny = True
-                        End If
-                    End If
-                Catch
-                End Try
-            Next
-            Return result
+            Return GetExtents(dbs.OfType(Of Entity)())
         End Function
         <Extension()>
         Public Function LonelyPoints(dbs As DBObjectCollection, Optional tol As Double = 0.001) As Point3dCollection

@@ -150,11 +150,7 @@ Public Class CoreTests
     ' corners bottom-left, top-left, top-right, bottom-right.
     <Fact>
     Public Sub Rectangle_pick_takes_a_rectangle_with_a_corner_at_the_origin()
-        Dim pl As New Polyline With {.Closed = True}
-        For Each p In {New Point2d(0, 0), New Point2d(800, 0), New Point2d(800, 1200), New Point2d(0, 1200)}
-            pl.AddVertexAt(pl.NumberOfVertices, p, 0, 0, 0)
-        Next
-        DrawingTests.Add(pl)
+        DrawingTests.Add(SlabBarTests.Rect(0, 0, 800, 1200))
         Host.AddAnswers({"last"})
         Assert.Equal({New Point3d(0, 0, 0), New Point3d(0, 1200, 0), New Point3d(800, 1200, 0), New Point3d(800, 0, 0)}, mdl_vallavan.GetRectanglePoints())
     End Sub

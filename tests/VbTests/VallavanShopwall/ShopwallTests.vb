@@ -216,10 +216,7 @@ Public Class ShopwallTests
             Dim bt = CType(tr.GetObject(Db().BlockTableId, OpenMode.ForWrite), BlockTable)
             Dim btr As New BlockTableRecord() : btr.Name = "COT_" & CInt(x)
             bt.Add(btr) : tr.AddNewlyCreatedDBObject(btr, True)
-            Dim kt As New Polyline()
-            kt.AddVertexAt(0, New Point2d(-200, -200), 0, 0, 0) : kt.AddVertexAt(1, New Point2d(200, -200), 0, 0, 0)
-            kt.AddVertexAt(2, New Point2d(200, 200), 0, 0, 0) : kt.AddVertexAt(3, New Point2d(-200, 200), 0, 0, 0)
-            kt.Closed = True
+            Dim kt = SlabBarTests.Rect(-200, -200, 200, 200)
             btr.AppendEntity(kt) : tr.AddNewlyCreatedDBObject(kt, True)
             Dim ms = CType(tr.GetObject(Db().CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
             Dim br As New BlockReference(New Point3d(x, 0, 0), btr.ObjectId)
@@ -233,11 +230,7 @@ Public Class ShopwallTests
     ' TMOLO_SXCAD on a closed wall (a 6 x 4 m room): the faces break at the door as on an open wall.
     <Fact>
     Public Sub Closed_wall_faces_break_at_the_door()
-        Dim tim As New Polyline()
-        tim.AddVertexAt(0, New Point2d(0, 0), 0, 0, 0) : tim.AddVertexAt(1, New Point2d(6000, 0), 0, 0, 0)
-        tim.AddVertexAt(2, New Point2d(6000, 4000), 0, 0, 0) : tim.AddVertexAt(3, New Point2d(0, 4000), 0, 0, 0)
-        tim.Closed = True
-        Dim id = WallEngine.CreateWall(Db(), tim, WallSettings.Current.TaoWallData(), False)
+        Dim id = WallEngine.CreateWall(Db(), SlabBarTests.Rect(0, 0, 6000, 4000), WallSettings.Current.TaoWallData(), False)
         Assert.Equal("ok", WallEngine.InsertOpening(Db(), id, New Point3d(1000, 0, 0), New Point3d(1900, 0, 0), "D1", 0, 2200, "D", ""))
         Dim mat = Ents(Of Polyline)().Where(Function(p) p.Layer = "SXC_TUONG").Select(Function(p) p.Length).OrderBy(Function(l) l).ToList()
         Assert.Equal({18300.0, 19900.0}, mat)
