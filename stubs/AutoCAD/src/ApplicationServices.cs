@@ -73,6 +73,8 @@ namespace Autodesk.AutoCAD.ApplicationServices
     {
         public DocumentDestroyedEventArgs(string fileName) { FileName = fileName; }
         public string FileName { get; }
+        /// <summary>The drawing is closed when this is raised, so no document is left.</summary>
+        public Document Document => null;
     }
 
     public sealed partial class DocumentCollection : IEnumerable

@@ -1089,6 +1089,11 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public bool IsAnonymous => Name.StartsWith("*");
         public void Append(ObjectId id) { if (!ids.Contains(id)) ids.Add(id); }
         public void InsertAt(int index, ObjectId id) { if (!ids.Contains(id)) ids.Insert(index, id); }
+        /// <summary>Inserts the ids not yet in the group at index, in their order.</summary>
+        public void InsertAt(int index, ObjectIdCollection c)
+        {
+            foreach (ObjectId id in c.Cast<ObjectId>().Reverse()) InsertAt(index, id);
+        }
         public void Append(ObjectIdCollection c) { foreach (ObjectId id in c) Append(id); }
         public void Remove(ObjectId id) => ids.Remove(id);
         public void Remove(ObjectIdCollection c) { foreach (ObjectId id in c) ids.Remove(id); }

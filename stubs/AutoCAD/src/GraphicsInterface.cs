@@ -12,6 +12,8 @@ namespace Autodesk.AutoCAD.GraphicsInterface
     {
         public virtual ObjectId Id => ObjectId.Null;
         public virtual bool IsPersistent => false;
+        /// <summary>The extents of an entity (Panel_in_place's labels read them through Drawable); null for other objects.</summary>
+        public Autodesk.AutoCAD.DatabaseServices.Extents3d? Bounds => (this as Autodesk.AutoCAD.DatabaseServices.Entity)?.Bounds;
         public virtual int SetAttributes(DrawableTraits traits) => 0;
         protected virtual bool SubWorldDraw(WorldDraw wd) => true;
         protected virtual void SubViewportDraw(ViewportDraw vd) { }

@@ -49,6 +49,7 @@ namespace Autodesk.AutoCAD.Windows
     public partial class PaletteSet : Window, IDisposable
     {
         internal readonly System.Windows.Forms.Form form = new System.Windows.Forms.Form();
+        public System.Drawing.Size MaximumSize { get => form.MaximumSize; set => form.MaximumSize = value; }
         private readonly System.Windows.Forms.TabControl tabs = new System.Windows.Forms.TabControl { Dock = System.Windows.Forms.DockStyle.Fill };
         private readonly List<Palette> palettes = new List<Palette>();
         private readonly List<object> visuals = new List<object>();

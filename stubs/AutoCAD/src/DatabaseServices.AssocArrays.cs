@@ -1,5 +1,5 @@
-// A plain stand-in for AutoCAD's .NET API, written for this project: members that the lorlaVik library
-// (013 + 002) and its AutoToc/EVVEFEN plug-in call.
+// A plain stand-in for AutoCAD's .NET API, written for this project: associative arrays, and the members of objects,
+// curves, table cells, views, blocks, attributes and xrefs that the lorlaVik library and its AutoToc/EVVEFEN plug-in call.
 using System;
 using System.Collections.Generic;
 using System.Linq;

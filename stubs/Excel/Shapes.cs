@@ -1,5 +1,5 @@
-// Plain stand-in for Excel's interop (see Excel.csproj): the drawing shapes that the vallavan area shop (Tao_Thep
-// Exportings/DrawShapes: bar shapes beside a steel table) puts on a sheet. Shapes are kept on the worksheet in memory with
+// Plain stand-in for Excel's interop (see Excel.csproj): the drawing shapes that vallavan's steel tables (Tao_Thep
+// Exportings/DrawShapes: bar shapes beside a steel table) put on a sheet. Shapes are kept on the worksheet in memory with
 // their position, size, line, fill and text; ClosedXML writes no drawing shapes, so they are not saved into the file.
 using System;
 using System.Collections.Generic;

@@ -1,11 +1,11 @@
-// A plain stand-in for AutoCAD's .NET API, written for this project: members that 012_PrireTia calls and the
-// rest of the stand-in lacks.
+// A plain stand-in for AutoCAD's .NET API, written for this project: the surfaces of a solid's faces, a face's Brep from
+// its subentity path, and adding an element to a multiline style.
 using System.Collections.Generic;
 using System.Linq;
 
 namespace Autodesk.AutoCAD.DatabaseServices
 {
-    public static class MlineStyleElementsPrireTia
+    public static class MlineStyleElementListExtensions
     {
         /// <summary>MlineStyle.Elements.Add(element, checkIfExists): a second element of the same offset is not added when checked.</summary>
         public static int Add(this List<MlineStyleElement> elements, MlineStyleElement e, bool checkIfExists)

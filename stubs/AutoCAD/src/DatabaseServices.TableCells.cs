@@ -1,4 +1,5 @@
-// Stand-in for AutoCAD's .NET API (see README): members the vallavan area shopwall (Shop_Tuong) calls that the rest lacks.
+// A plain stand-in for AutoCAD's .NET API, written for this project: table cells' colours, borders and blocks, and a
+// solid taking another's shape.
 using System.Linq;
 
 namespace Autodesk.AutoCAD.DatabaseServices

@@ -1,5 +1,5 @@
-// Plain stand-in for Excel's interop (see Excel.csproj): what the vallavan area mbd's quantity exports (Mat_Bang_Dam
-// ExportKL*, XuatDuToanExts) set on the application, borders and fonts. The separators and the standard font are kept
+// Plain stand-in for Excel's interop (see Excel.csproj): what vallavan's quantity exports (Mat_Bang_Dam ExportKL*,
+// XuatDuToanExts) set on the application, borders and fonts. The separators and the standard font are kept
 // as the application's settings; border weights and font colours are written into the workbook through ClosedXML.
 using System;
 using ClosedXML.Excel;

@@ -1,4 +1,4 @@
-// Stand-in for AutoCAD's .NET API (see README): members the vallavan area mbd (Mat_Bang_Dam) calls that the rest lacks.
+// A plain stand-in for AutoCAD's .NET API, written for this project: objects compare by reference; a solid's principal axes.
 namespace Autodesk.AutoCAD.DatabaseServices
 {
     public partial class DBObject

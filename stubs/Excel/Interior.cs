@@ -1,4 +1,5 @@
-// Plain stand-in for Excel's interop (see Excel.csproj): members the vallavan area shopwall (Shop_Tuong quantity workbooks) calls.
+// Plain stand-in for Excel's interop (see Excel.csproj): cell fill, text, selection, the active window and save-as that
+// the wall quantity workbooks (vallavan's Shop_Tuong) use.
 using System;
 using ClosedXML.Excel;
 

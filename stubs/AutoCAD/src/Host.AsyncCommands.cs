@@ -1,5 +1,5 @@
-// A plain stand-in for AutoCAD's .NET API, written for this project: what vallavan's solids, 3D frame and chat
-// (areas `frame3d`, `tools`) need of the host. AutoCAD runs a command on its UI thread; a command written as an
+// A plain stand-in for AutoCAD's .NET API, written for this project: the host's UI thread for commands written as
+// async methods (vallavan's solids, 3D frame and chat). AutoCAD runs a command on its UI thread; a command written as an
 // async method returns at its first await, and AutoCAD runs the rest on that thread when the awaited task ends.
 using System;
 using System.Collections.Concurrent;

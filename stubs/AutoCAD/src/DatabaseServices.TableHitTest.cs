@@ -1,4 +1,4 @@
-// Stand-in for AutoCAD's .NET API (see README): members the vallavan area mbd's scaffolding part (Mod_Draw_Ringlock...) calls that the rest lacks.
+// A plain stand-in for AutoCAD's .NET API, written for this project: Table.HitTest, the cell under a point.
 using Autodesk.AutoCAD.Geometry;
 
 namespace Autodesk.AutoCAD.DatabaseServices

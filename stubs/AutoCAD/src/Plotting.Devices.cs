@@ -1,5 +1,5 @@
-// A plain stand-in for AutoCAD's .NET API, written for this project: members that vallavan's drawing
-// tools and printing call (area `tools`).
+// A plain stand-in for AutoCAD's .NET API, written for this project: the plot device list and configurations, the plot
+// dialog's texts, and an ObjectId from an old id.
 using System;
 using System.Collections.Specialized;
 using Autodesk.AutoCAD.PlottingServices;

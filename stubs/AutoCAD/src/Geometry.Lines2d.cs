@@ -1,4 +1,5 @@
-// A plain stand-in for AutoCAD's .NET API, written for this project: members that vallavan's slabs area calls.
+// A plain stand-in for AutoCAD's .NET API, written for this project: the nearest point on a 2D segment and the distance
+// between 2D lines.
 using System;
 
 namespace Autodesk.AutoCAD.Geometry

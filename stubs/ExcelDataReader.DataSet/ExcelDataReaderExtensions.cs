@@ -1,5 +1,6 @@
-// Plain stand-in for the ExcelDataReader.DataSet package (not served here): the members 012 GalleRia
+// Plain stand-in for the ExcelDataReader.DataSet package, which no registry here serves: the members 012 GalleRia
 // (ThuVien.ReadExcel_API) and vallavan (ReadXlsxFiles) call. Each sheet becomes one DataTable named as the sheet.
+// CutSteelquameLin also embeds and loads this assembly beside ExcelDataReader (CutResultWPF.Window_Loaded).
 using System;
 using System.Data;
 

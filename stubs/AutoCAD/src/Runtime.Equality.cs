@@ -1,4 +1,4 @@
-// A plain stand-in for AutoCAD's .NET API, written for this project: members the vallavan area qty calls that the rest lacks.
+// A plain stand-in for AutoCAD's .NET API, written for this project: wrappers compare by reference.
 namespace Autodesk.AutoCAD.Runtime
 {
     public partial class DisposableWrapper
