@@ -3,7 +3,7 @@ Imports Autodesk.AutoCAD.Geometry
 Imports AcStandIn
 Imports vallavan
 
-' Area tanks: the septic tank (VBP_VALLAVAN). Its draw button, after the licence check, calls
+' The septic tank (VBP_VALLAVAN). Its draw button, after the licence check, calls
 ' Ve_be_phot_ok on the window's values; the quantity take-off (TKL_Be_Tu_Hoai) reads the tank back
 ' from the plan outline's BE_PHOT data.
 <Collection("vallavan")>

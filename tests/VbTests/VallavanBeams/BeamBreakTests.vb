@@ -2,7 +2,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports AcStandIn
 Imports vallavan
 
-' Area beams: the commands that cut up a drawn beam (CHIADAM_VALLAVAN, BreakBeamMirror_1) and
+' The commands that cut up a drawn beam (CHIADAM_VALLAVAN, BreakBeamMirror_1) and
 ' renumber its sections (doitenmatcat_1), on a beam VDAM_VALLAVAN drew.
 Partial Public Class BeamsTests
 

@@ -3,7 +3,7 @@ Imports Autodesk.AutoCAD.Geometry
 Imports AcStandIn
 Imports vallavan
 
-' Area beams of the vallavan plug-in: the commands that work on what the user drew (break lines,
+' The beams of the vallavan plug-in: the commands that work on what the user drew (break lines,
 ' beam dimensions for cbd, the beam's Excel take-off, rebar details) and the beam palettes' drawing
 ' jobs (the WPF palettes do not load under Mono: their buttons' methods are called).
 <Collection("vallavan")>

@@ -1,7 +1,7 @@
 Imports vallavan
 Imports vallavan.Shop_Thep_Dam
 
-' Area beams of the vallavan plug-in: the beams' quantity window (frmKLDamShop), which the beam
+' The beams of the vallavan plug-in: the beams' quantity window (frmKLDamShop), which the beam
 ' quantity palette (KLDamWPF, a WPF window that does not run under Mono) fills with the picked
 ' beams through Lay_khoi_luong_MB, as its button does.
 <Collection("vallavan")>

@@ -2,7 +2,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports AcStandIn
 Imports vallavan
 
-' Area beams of the vallavan plug-in: the beam section window (VCD_SXCAD1, Main_Dam_Mat_Cat) draws a
+' The beams of the vallavan plug-in: the beam section window (VCD_SXCAD1, Main_Dam_Mat_Cat) draws a
 ' beam's section and its bar schedule on the AutoCAD stand-in's drawing, the prompts answered from
 ' Host's answer list.
 <Collection("vallavan")>

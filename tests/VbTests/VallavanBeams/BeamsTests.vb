@@ -3,7 +3,7 @@ Imports Autodesk.AutoCAD.Geometry
 Imports AcStandIn
 Imports vallavan
 
-' Area beams of the vallavan plug-in: the beam drawing program (VDAM_VALLAVAN draws the beams of a
+' The beams of the vallavan plug-in: the beam drawing program (VDAM_VALLAVAN draws the beams of a
 ' project written by cbd.exe), run on the AutoCAD stand-in's drawing as the runner does.
 <Collection("vallavan")>
 Partial Public Class BeamsTests

@@ -2,7 +2,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports AcStandIn
 Imports vallavan
 
-' Area footings of the vallavan plug-in, the jobs run from their windows: each window is shown by its
+' The footings of the vallavan plug-in, the jobs run from their windows: each window is shown by its
 ' command and filled and clicked as a user does, the prompts answered from Host's answer list.
 <Collection("vallavan")>
 Public Class FootingWindowsTests

@@ -2,7 +2,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports AcStandIn
 Imports vallavan
 
-' Area footings of the vallavan plug-in: VCE_VALLAVAN (Main_coc) draws a precast pile, body and tip,
+' The footings of the vallavan plug-in: VCE_VALLAVAN (Main_coc) draws a precast pile, body and tip,
 ' on the AutoCAD stand-in's drawing, at the point picked from Host's answers.
 <Collection("vallavan")>
 Public Class FootingsTests

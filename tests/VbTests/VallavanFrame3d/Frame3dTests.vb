@@ -4,7 +4,7 @@ Imports AcStandIn
 Imports vallavan
 Imports vallavan.HinhKhoi3d
 
-' The solids and the ETABS link of the vallavan plug-in (area frame3d), run on the AutoCAD stand-in's
+' The solids and the ETABS link of the vallavan plug-in, run on the AutoCAD stand-in's
 ' drawing as the runner runs them: prompts are answered from Host's answer list.
 <Collection("vallavan")>
 Public Class Frame3dTests

@@ -4,7 +4,7 @@ Imports Autodesk.AutoCAD.Geometry
 Imports AcStandIn
 Imports vallavan
 
-' Area tanks, 014's lintel set: VLTOV1 draws a lintel between two picks with its sizes in "^"
+' 014's lintel set: VLTOV1 draws a lintel between two picks with its sizes in "^"
 ' XData, TKLANHTO1 reads them back into its schedule, sections and plan labels.
 <Collection("vallavan")>
 Public Class LintelLTTests

@@ -3,7 +3,7 @@ Imports Autodesk.AutoCAD.Geometry
 Imports AcStandIn
 Imports Xl = Microsoft.Office.Interop.Excel
 
-' The plan and slab-rebar tools of the vallavan plug-in (area mbd), run on the AutoCAD stand-in's
+' The plan and slab-rebar tools of the vallavan plug-in, run on the AutoCAD stand-in's
 ' drawing as the runner runs them: prompts are answered from Host's answer list. Each test looks only
 ' at the entities it draws.
 <Collection("vallavan")>

@@ -3,7 +3,7 @@ Imports Autodesk.AutoCAD.Geometry
 Imports AcStandIn
 Imports vallavan.Mat_Bang_Dam
 
-' Scaffolding of the vallavan plug-in (area mbd, Ringlock and wedge shoring), run on the AutoCAD
+' Scaffolding of the vallavan plug-in (Ringlock and wedge shoring), run on the AutoCAD
 ' stand-in's drawing. The drawing commands read the WPF palettes in the same methods, so under Mono
 ' their jobs are followed through the helpers they call: the zone XData (ZoneData), the automatic
 ' frame stack of the sections, the bar layout and the BOM table with its lights.

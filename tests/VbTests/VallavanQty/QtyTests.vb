@@ -5,7 +5,7 @@ Imports vallavan
 Imports vallavan.DuToan
 Imports Xl = Microsoft.Office.Interop.Excel
 
-' Quantities and estimates of the vallavan plug-in (area qty), run on the AutoCAD stand-in's drawing
+' Quantities and estimates of the vallavan plug-in, run on the AutoCAD stand-in's drawing
 ' as the runner runs them: prompts are answered from Host's answer list.
 <Collection("vallavan")>
 Public Class QtyTests

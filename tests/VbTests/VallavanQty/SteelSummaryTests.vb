@@ -3,7 +3,7 @@ Imports AcStandIn
 Imports vallavan
 Imports Xl = Microsoft.Office.Interop.Excel
 
-' Area qty of the vallavan plug-in: the summaries of bar-mark blocks (THT_SXCAD in the drawing,
+' The quantities of the vallavan plug-in: the summaries of bar-mark blocks (THT_SXCAD in the drawing,
 ' A2E_VALLAVAN to Excel), run on the AutoCAD stand-in's drawing with the prompts answered from Host's
 ' answer list.
 <Collection("vallavan")>

@@ -2,7 +2,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 Imports vallavan.Shop_Thep_Dam
 
-' Area shop's shop drawings (Shop_Thep_Dam, Shop_Thep_BatKy, clsThepCoKhoangRai) on the AutoCAD stand-in's drawing.
+' The shop drawings (Shop_Thep_Dam, Shop_Thep_BatKy, clsThepCoKhoangRai) on the AutoCAD stand-in's drawing.
 ' The commands keep their windows (WPF, which Mono cannot load) in shared fields, so the tests call what they call.
 <Collection("vallavan")>
 Public Class ShopThepDamTests

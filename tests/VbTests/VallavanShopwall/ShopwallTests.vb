@@ -5,9 +5,9 @@ Imports AcStandIn
 Imports vallavan.Shop_Tuong
 Imports Xl = Microsoft.Office.Interop.Excel
 
-' Area shopwall (Shop_Tuong): walls, openings, dimensions, checks and quantity tables on the AutoCAD
+' Wall shop drawings (Shop_Tuong): walls, openings, dimensions, checks and quantity tables on the AutoCAD
 ' stand-in's drawing. The commands check the licence first (BanQuyenShop, always refused here);
-' the tests begin behind it and call what the commands call after the check.
+' The tests begin behind it and call what the commands call after the check.
 <Collection("vallavan")>
 Public Class ShopwallTests
     Inherits DrawingTests

@@ -2,7 +2,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports AcStandIn
 Imports vallavan
 
-' Column sections of the vallavan plug-in (area slabs): the palette CotMatCatWPF (GCH_SXCAD's window) is WPF and does not run
+' Column sections of the vallavan plug-in: the palette CotMatCatWPF (GCH_SXCAD's window) is WPF and does not run
 ' here, so its "Vẽ" is followed through the method it calls, VeCotMatCat.bwn, with the CotMatCat it fills from its boxes.
 <Collection("vallavan")>
 Public Class ColumnSectionTests

@@ -4,7 +4,7 @@ Imports vallavan
 Imports Ccd = Concrete_Column_Design.molSYS_VAR
 Imports VC = vallavan.Ve_Cot.molSYS_VAR
 
-' Columns of the vallavan plug-in (area slabs): VCOT1_SXCAD opens a column project (mdl3) and draws the
+' Columns of the vallavan plug-in: VCOT1_SXCAD opens a column project (mdl3) and draws the
 ' column elevation sheets (mdl1) on the AutoCAD stand-in's drawing; prompts are answered from Host's list.
 <Collection("vallavan")>
 Public Class ColumnTests

@@ -3,7 +3,7 @@ Imports Autodesk.AutoCAD.Geometry
 Imports AcStandIn
 Imports vallavan
 
-' The structural grid plan (MBKC_VALLAVAN, frm_MBKC) of the vallavan plug-in (area slabs): axes entered as spans in the
+' The structural grid plan (MBKC_VALLAVAN, frm_MBKC) of the vallavan plug-in: axes entered as spans in the
 ' form's X and Y tables, then drawn at the picked point as "Xuất bản vẽ" draws them.
 <Collection("vallavan")>
 Public Class GridPlanTests

@@ -3,7 +3,7 @@ Imports Autodesk.AutoCAD.Geometry
 Imports AcStandIn
 Imports vallavan
 
-' Slab reinforcement of the vallavan plug-in (area slabs): the slab bars that mdlVeSan draws and reads back by their XData
+' Slab reinforcement of the vallavan plug-in: the slab bars that mdlVeSan draws and reads back by their XData
 ' ("CODE!Fi@spacing#count$length" on LA.TC), and the slab steel schedule of TKS1_SXCAD (myCommandsan).
 <Collection("vallavan")>
 Public Class SlabSteelTests

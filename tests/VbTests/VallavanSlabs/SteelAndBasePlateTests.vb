@@ -4,7 +4,7 @@ Imports AcStandIn
 Imports vallavan
 
 ' The steel-section schedule (TKTH_VALLAVAN, Main_Steel) and the column base plate (VECHANCOT_ZCAD, zCAD_chan_cot) of the
-' vallavan plug-in (area slabs), through their forms as the commands show them; prompts are answered from Host's list.
+' vallavan plug-in, through their forms as the commands show them; prompts are answered from Host's list.
 <Collection("vallavan")>
 Public Class SteelAndBasePlateTests
     Inherits DrawingTests

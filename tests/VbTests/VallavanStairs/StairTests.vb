@@ -3,7 +3,7 @@ Imports Autodesk.AutoCAD.Geometry
 Imports AcStandIn
 Imports vallavan
 
-' Area tanks, stairs: VCT_VALLAVAN's "Xuất bản vẽ" draws the stair (Ve_Thang_Bo, behind the licence
+' The stairs: VCT_VALLAVAN's "Xuất bản vẽ" draws the stair (Ve_Thang_Bo, behind the licence
 ' check) at the picked point; its plan outline carries the THANG_BO data the quantities read back.
 <Collection("vallavan")>
 Public Class StairTests

@@ -2,7 +2,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports vallavan
 Imports vallavan.BE_NUOC_3D
 
-' Area tanks: the 3D water tank window's "Xuất khối lượng" (KL_Main_Be3D.TinhVaHienThi after its
+' The 3D water tank window's "Xuất khối lượng" (KL_Main_Be3D.TinhVaHienThi after its
 ' licence check) shows a WPF window, so the tests run the table it shows (TinhKhoiLuong) on the
 ' tank model the window holds. Rows are found by the norm items of the frame's take-off: walls as
 ' columns (57 formwork, 58 concrete, 59 steel), base as footings (21, 23, 22), lid as slabs (67, 68, 69).

@@ -4,7 +4,7 @@ Imports AcStandIn
 Imports vallavan
 Imports vallavan.BE_NUOC_3D
 
-' Area tanks: the tank wall section (VVB_SXCAD), the 3D tank's wall drawing and the lintels
+' The tank wall section (VVB_SXCAD), the 3D tank's wall drawing and the lintels
 ' (VELANHTO_VALLAVAN, THONGKELANHTO_SXCAD), drawn on the stand-in's drawing after the setup that
 ' their commands run first.
 <Collection("vallavan")>

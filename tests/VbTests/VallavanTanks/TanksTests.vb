@@ -3,7 +3,7 @@ Imports Autodesk.AutoCAD.Geometry
 Imports vallavan
 Imports vallavan.BE_NUOC_3D
 
-' Area tanks: the water-tank grid the 3D tank window (VBN_VALLAVAN) builds its walls from, and the
+' The water-tank grid the 3D tank window (VBN_VALLAVAN) builds its walls from, and the
 ' stair quantities read back from a stair outline's extended data.
 <Collection("vallavan")>
 Public Class TanksTests

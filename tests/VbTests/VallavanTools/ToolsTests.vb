@@ -8,8 +8,8 @@ Imports AcStandIn
 Imports Newtonsoft.Json
 Imports vallavan
 
-' The drawing tools of the vallavan plug-in (area tools), run on the AutoCAD stand-in's drawing as
-' the runner runs them: prompts are answered from Host's answer list.
+' The drawing tools of the vallavan plug-in, run on the AutoCAD stand-in's drawing as
+' The runner runs them: prompts are answered from Host's answer list.
 <Collection("vallavan")>
 Public Class ToolsTests
     Inherits DrawingTests
