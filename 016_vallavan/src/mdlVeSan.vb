@@ -93,7 +93,7 @@ Partial Module mdlVeSan
     Public SYS_GRAPHIC_Select_Object_ID As Integer
     Public SYS_GRAPHIC_Select_Delta As Decimal = 10
 
-#If False Then ' mdlVeSan.10.vb declares SYS_XData_App_SAN, which the build takes
+#If False Then ' mdlVeSan.BarLabelsDims.vb declares SYS_XData_App_SAN, which the build takes
     Public Const SYS_XData_App_SAN As String = "SLABAPP"
 #End If
 

@@ -28,7 +28,7 @@ Partial Public Class main_thang
     End Sub
 
     ''' <summary>
-    ''' 014's thirteen picks (its main_thang.4.vb repeats loai4-6 of the built 015 copy, so it stays
+    ''' 014's thirteen picks (its main_thang.PickDimensionsVersions.vb repeats loai4-6 of the built 015 copy, so it stays
     ''' out): L1-L3, B1-B3 as loai4, L2* from P8 down to P9, H1, H2, H3 from P10 up to P13.
     ''' </summary>
     Public Sub thang_loai2_DaiXY()

@@ -10,7 +10,7 @@ Partial Module mdlVeSan
     ''' <summary>
     ''' Bars are read back only from XData stored under this application name.
     ''' </summary>
-#If False Then ' mdlVeSan.10.vb declares SYS_XData_App_SAN, which the build takes
+#If False Then ' mdlVeSan.BarLabelsDims.vb declares SYS_XData_App_SAN, which the build takes
     Public Const SYS_XData_App_SAN = "ZENVONIX"
 #End If
     '--------------------------------Global Variable --- Các biến toàn cục-----------

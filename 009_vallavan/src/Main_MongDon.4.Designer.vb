@@ -1,4 +1,0 @@
-Partial Class Main_MongDon
-    Inherits System.Windows.Forms.Form
-
-End Class

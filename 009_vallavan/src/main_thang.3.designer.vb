@@ -1,4 +1,0 @@
-Partial Class main_thang
-    Inherits System.Windows.Forms.Form
-
-End Class

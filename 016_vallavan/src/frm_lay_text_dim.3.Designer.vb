@@ -1,4 +1,0 @@
-Partial Class frm_lay_text_dim
-    Inherits System.Windows.Forms.Form
-
-End Class
