@@ -8,7 +8,7 @@ Namespace KHUNG_BTCT_3D
     Partial Public Class BeamSteelDesignForm
         Inherits Window
 
-#If False Then ' BeamSteelDesignForm.2.xaml.vb declares ResultData, which the build takes
+#If False Then ' BeamSteelDesignForm.InitSpanTab.vb declares ResultData, which the build takes
 #Region "Public properties"
         Public Property ResultData As BeamDesignData
 #End Region
