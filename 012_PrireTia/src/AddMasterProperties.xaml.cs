@@ -44,7 +44,7 @@ namespace PrireTia
         public DarkCombobox FamilyName = new DarkCombobox();
         public DarkCombobox MFamilyName = new DarkCombobox();
 
-        public Dictionary<string, selleMex> SyncPros = new Dictionary<string, selleMex>();
+        public Dictionary<string, lhPropertyBase> SyncPros = new Dictionary<string, lhPropertyBase>();
         public bool Freeze = false;
         Button bGetNames = null, bGetLevels = null, bGetDims = null;
         public DispatcherTimer dispatcherTimer = new DispatcherTimer();

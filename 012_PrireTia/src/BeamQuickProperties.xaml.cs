@@ -34,7 +34,7 @@ namespace PrireTia
         public DarkCombobox CreateNewType = new DarkCombobox();
         public DarkTextBox Angle = new DarkTextBox();
 
-        public Dictionary<string, selleMex> SyncPros = new Dictionary<string, selleMex>();
+        public Dictionary<string, lhPropertyBase> SyncPros = new Dictionary<string, lhPropertyBase>();
         public bool Freeze = false;
         public DispatcherTimer dispatcherTimer = new DispatcherTimer();
 

@@ -146,14 +146,14 @@ namespace PrireTia
                 // follows a non-empty one does not add the same handler a second time.
                 if (selectionCount == 0)
                 {
-                    foreach (lorlaVik.Controls.selleMex gr in MyCommands.prcq.SyncPros.Values)
+                    foreach (lorlaVik.Controls.lhPropertyBase gr in MyCommands.prcq.SyncPros.Values)
                     {
                         // The current key path is kept in OldKpath and cleared before values are
                         // loaded for the new selection.
                         gr.OldKpath = gr.kpath;
                         gr.kpath = "";
                     }
-                    foreach (lorlaVik.Controls.selleMex gr in MyCommands.prcq.SyncPros.Values)
+                    foreach (lorlaVik.Controls.lhPropertyBase gr in MyCommands.prcq.SyncPros.Values)
                     {
                         if (gr is DarkTextBox tb) tb.TB.KeyDown += Tb_KeyDown;
                         else
@@ -169,7 +169,7 @@ namespace PrireTia
 
                 MyCommands.ShowPRCQuickPaletteSet();
                 ItemSegment cn0 = MyCommands.prcq.SelectedSet.FirstOrDefault();
-                foreach (selleMex gr in MyCommands.prcq.SyncPros.Values)
+                foreach (lhPropertyBase gr in MyCommands.prcq.SyncPros.Values)
                 {
                     string pros = gr.Name.Remove(new string[] { "Set", "Sync" });
 
@@ -233,7 +233,7 @@ namespace PrireTia
             // mirrors the attach condition above.
             if (selectionCount > 0 && MyCommands.prcq.SelectedSet.Count == 0)
             {
-                foreach (lorlaVik.Controls.selleMex gr in MyCommands.prcq.SyncPros.Values)
+                foreach (lorlaVik.Controls.lhPropertyBase gr in MyCommands.prcq.SyncPros.Values)
                 {
                     if (gr is DarkTextBox tb) tb.TB.KeyDown -= Tb_KeyDown;
                     else
@@ -279,7 +279,7 @@ namespace PrireTia
             List<object> list2Sync = new List<object>();
             foreach (var pair in MyCommands.prcq.SyncPros)
             {
-                lorlaVik.Controls.selleMex gr = pair.Value;
+                lorlaVik.Controls.lhPropertyBase gr = pair.Value;
                 // A field that still contains *VARIES* was not edited to a single value, so it is
                 // skipped to avoid overwriting differing values.
                 if (gr != null && gr.Value.Length > 0 && !gr.Value.Any("*VARIES*"))

@@ -35,7 +35,7 @@ namespace PrireTia
         DarkCombobox FamilyName = new DarkCombobox();
         public CheckCombobox BaseLevel = new CheckCombobox();
         public DarkTextBox RevitTypeName = new DarkTextBox();
-        public Dictionary<string, selleMex> SyncPros = new Dictionary<string, selleMex>();
+        public Dictionary<string, lhPropertyBase> SyncPros = new Dictionary<string, lhPropertyBase>();
         public bool Freeze = false;
         bool NeedUpdate = false;
 
@@ -77,7 +77,7 @@ namespace PrireTia
         {
             var sw = new melteTix("MasterViewer.Apply()");
 
-            SyncPros = new Dictionary<string, selleMex>();
+            SyncPros = new Dictionary<string, lhPropertyBase>();
             DVT = dvt;
             TitleBar.ShortCut = DVT.ToString();
             if (dvt != ItemType.Unknown)

@@ -18,7 +18,7 @@ namespace lorlaVik.Controls
     public static class AssignPropertySync
     {
         public static GroupProperties grPros = null;
-        public static Dictionary<string, selleMex> SyncPros = new Dictionary<string, selleMex>();
+        public static Dictionary<string, lhPropertyBase> SyncPros = new Dictionary<string, lhPropertyBase>();
         public static List<BlockProperties> BPS = new List<BlockProperties>();
         public static TextBoxWithGetDist BlockName = new TextBoxWithGetDist();
         private static List<ObjectId> SelectedSet = new List<ObjectId>();
@@ -268,7 +268,7 @@ namespace lorlaVik.Controls
         {
             if (sender is DependencyObject dp)
             {
-                var tb = (selleMex)dp.GetParent<selleMex>();
+                var tb = (lhPropertyBase)dp.GetParent<lhPropertyBase>();
                 // Empty text and any text still containing "*VARIES*" are never written, so a
                 // mixed value cannot overwrite all blocks.
                 if (tb != null && tb.Value.Length > 0 && !tb.Value.Any("*VARIES*"))

@@ -13,7 +13,7 @@ namespace lorlaVik.Controls
     /// <summary>
     /// Interaction logic for ButtonProperty.xaml
     /// </summary>
-    public partial class ButtonProperty : selleMex
+    public partial class ButtonProperty : lhPropertyBase
     {
         public string Filter1 { get; set; }
         public string Filter2 { get; set; }

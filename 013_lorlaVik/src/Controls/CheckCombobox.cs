@@ -11,7 +11,7 @@ namespace lorlaVik.Controls
     /// A drop-down of check boxes over SelectableObject&lt;string&gt; items. Values are the checked
     /// items; Value is them joined with "|", kept in the registry under kpath\kname when both are set.
     /// </summary>
-    public class CheckCombobox : selleMex
+    public class CheckCombobox : lhPropertyBase
     {
         public ComboBox CBList = new ComboBox();
         /// <summary>The separator of the checked items in Value.</summary>

@@ -9,7 +9,7 @@ namespace lorlaVik.Controls
     /// A drop-down of colours (lhColor items shown by their text): Layers is the list, Layer the
     /// chosen one and OldLayer the one before the last change. Value holds the chosen key.
     /// </summary>
-    public class ColorCombobox : selleMex
+    public class ColorCombobox : lhPropertyBase
     {
         public ComboBox CBList = new ComboBox();
         public lhColor OldLayer;

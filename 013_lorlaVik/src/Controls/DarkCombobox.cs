@@ -11,7 +11,7 @@ using System.Windows.Media;
 using UserControl = System.Windows.Controls.UserControl;
 namespace lorlaVik.Controls
 {
-    public partial class DarkCombobox : selleMex
+    public partial class DarkCombobox : lhPropertyBase
     {
         #region FoldersProperty
         /// <summary>

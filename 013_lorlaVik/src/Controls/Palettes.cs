@@ -92,7 +92,7 @@ namespace lorlaVik.Controls
             {
                 tbb.Value1 = Regs.GetObject(kpath, kname + "TB1").ToString();
             }
-            ((object)o as selleMex).Maybe(x => { if (kpath != "") x.kpath = kpath; x.kname = kname.Replace("|", ""); });
+            ((object)o as lhPropertyBase).Maybe(x => { if (kpath != "") x.kpath = kpath; x.kname = kname.Replace("|", ""); });
             // CheckCombobox refreshes only after kpath and kname are set, since both are needed to
             // work out its stored state.
             if (o is CheckCombobox cb &&  kpath != "" && kname != "") cb.UpdateValue();
@@ -104,7 +104,7 @@ namespace lorlaVik.Controls
             string svalue = value.ToString();
             if (def is double && _values.Any(x => Maths.CDouble(x, 0).Eq(svalue.ToDouble(), 1e-7))) value = _values.FirstOrDefault(x => Maths.CDouble(x, 0).Eq(svalue.ToDouble(), 1e-7));
             T o = AddProperty<T>(gr, row, title, tooltip, kname, value.ToString(), ronly, editable, new[] { _values });
-            ((object)o as selleMex).Maybe(x => { if (kpath != "") x.kpath = kpath; x.kname = kname.Replace("|",""); });
+            ((object)o as lhPropertyBase).Maybe(x => { if (kpath != "") x.kpath = kpath; x.kname = kname.Replace("|",""); });
             return o;
         }
         public static T AddProperty<T>(this GroupProperties gr, int row, string title, string tooltip, string name, string value, bool ronly = false, bool editable = true, params object[] _values) where T : DependencyObject => AddProperty<T>(gr.GR, row, title, tooltip, name, value, ronly, editable, _values);
@@ -153,7 +153,7 @@ namespace lorlaVik.Controls
             string svalue = value?.ToString() ?? "";
             if (def is double && _values.Any(x => Maths.CDouble(x, 0).Eq(svalue.ToDouble(), 1e-7))) value = _values.FirstOrDefault(x => Maths.CDouble(x, 0).Eq(svalue.ToDouble(), 1e-7));
             T o = AddProperty<T>(gr, gr.RowDefinitions.Count, title, tooltip, kname, value?.ToString() ?? "", ronly, editable, _values);
-            ((object)o as selleMex).Maybe(x => { if (kpath != "") x.kpath = kpath; });
+            ((object)o as lhPropertyBase).Maybe(x => { if (kpath != "") x.kpath = kpath; });
             return o;
         }
         public static T AddProperty<T>(this Grid gr, string kpath, string kname, object def, string title, string tooltip, IEnumerable<object> _values, bool ronly = false, bool editable = true, int row = -1) where T : DependencyObject
@@ -162,7 +162,7 @@ namespace lorlaVik.Controls
             string svalue = value.ToString();
             if (def is double && _values.Any(x => Maths.CDouble(x, 0).Eq(svalue.ToDouble(), 1e-7))) value = _values.FirstOrDefault(x => Maths.CDouble(x, 0).Eq(svalue.ToDouble(), 1e-7));
             T o = AddProperty<T>(gr, row, title, tooltip, kname, value.ToString(), ronly, editable, new[] { _values });
-            ((object)o as selleMex).Maybe(x => { if (kpath != "") x.kpath = kpath; });
+            ((object)o as lhPropertyBase).Maybe(x => { if (kpath != "") x.kpath = kpath; });
             return o;
         }
         #endregion  kpath
@@ -519,8 +519,8 @@ namespace lorlaVik.Controls
             else if (o is System.Windows.Controls.ComboBox cb1) res = cb1.Text;
             else if (o is DatePicker dp) res = dp.Text;
             else if (o is Expander exp) res = exp.IsExpanded.ToString();
-            else if (o is selleMex lhc) res = lhc.Value;
-            // The selleMex branch comes after the concrete types, so those read through their own
+            else if (o is lhPropertyBase lhc) res = lhc.Value;
+            // The lhPropertyBase branch comes after the concrete types, so those read through their own
             // inner text boxes first.
             object cpos = null;
             if (getindex == typeof(double)) cpos = res.ToDouble();
@@ -590,7 +590,7 @@ namespace lorlaVik.Controls
 
         /// <summary>
         /// The order of these checks matters: the specific control types must be matched before the
-        /// general ComboBox and selleMex branches would catch them.
+        /// general ComboBox and lhPropertyBase branches would catch them.
         /// </summary>
         public static void SetValue(this Control o, string val)
         {
@@ -600,7 +600,7 @@ namespace lorlaVik.Controls
             else if (o is System.Windows.Controls.ComboBox cb1) cb1.Text = val;
             else if (o is DatePicker dp) dp.Text = val;
             else if (o is Expander exp) exp.IsExpanded = val.IsTrue();
-            else if (o is selleMex lhc) lhc.Value = val;
+            else if (o is lhPropertyBase lhc) lhc.Value = val;
         }
         /// <summary>
         /// Read Object To UI

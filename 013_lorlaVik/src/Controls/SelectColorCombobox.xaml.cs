@@ -16,7 +16,7 @@ namespace lorlaVik.Controls
     /// <summary>
     /// SelectColorCombobox.xaml에 대한 상호 작용 논리
     /// </summary>
-    public partial class SelectColorCombobox : selleMex
+    public partial class SelectColorCombobox : lhPropertyBase
     {
         public bool bRemoveAvaiable = false;
         public ComboBox CBList = null;

@@ -37,7 +37,7 @@ namespace lorlaVik.Controls
     /// <summary>
     /// Interaction logic for TextBoxWithGetDist.xaml
     /// </summary>
-    public partial class TextBoxWithGetDist : selleMex
+    public partial class TextBoxWithGetDist : lhPropertyBase
     {
         // Filter for readfile
         public string Filter1 { get; set; }

@@ -50,9 +50,9 @@ namespace lorlaVik.Controls
             T parent = child.GetParent<T>();
             // The non-short-circuit & still tests the type check, which on its own is false for
             // null.
-            if (parent != null & parent is selleMex)
+            if (parent != null & parent is lhPropertyBase)
             {
-                var p = parent as selleMex;
+                var p = parent as lhPropertyBase;
                 return p.Name;
             }
             return "";

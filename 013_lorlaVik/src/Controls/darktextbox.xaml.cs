@@ -25,7 +25,7 @@ namespace lorlaVik.Controls
     /// <summary>
     /// DarkTextBox.xaml에 대한 상호 작용 논리
     /// </summary>
-    public partial class DarkTextBox : selleMex
+    public partial class DarkTextBox : lhPropertyBase
     {
         /// <summary>
         /// Filter1 and Filter2 hold the file dialog filters for the first and second pick button;

@@ -11,7 +11,7 @@ namespace lorlaVik.Controls
     /// <summary>
     /// Interaction logic for PlotInDWG.xaml
     /// </summary>
-    public partial class PlotInDWG : selleMex
+    public partial class PlotInDWG : lhPropertyBase
     {
         public DarkButton PT = new DarkButton();
         public DarkButton PB = new DarkButton();

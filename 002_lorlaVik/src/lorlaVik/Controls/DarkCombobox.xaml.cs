@@ -15,7 +15,7 @@ namespace lorlaVik.Controls
 	/// <summary>
 	/// Interaction logic for DarkCombobox.xaml
 	/// </summary>
-	public partial class DarkCombobox : selleMex
+	public partial class DarkCombobox : lhPropertyBase
 	{
 		public List<object> bMarkup = new List<object>();
 		public bool bRemoveAvaiable = false;
@@ -41,7 +41,7 @@ namespace lorlaVik.Controls
 			bDist.Visibility = Visibility.Hidden;
 			BTN.Visibility = Visibility.Hidden;
 
-			// The base-class fields are pointed at this control's own parts, so selleMex helpers
+			// The base-class fields are pointed at this control's own parts, so lhPropertyBase helpers
 			// such as AssyncTimerUpdate and UpdateKpath work on them.
 			TB = mTB;
 			CBList = mCBList;

@@ -92,7 +92,7 @@ namespace lorlaVik.Controls
             var ac = AddProperty<T>(gr, gr.GR.RowDefinitions.Count, title, tooltip, kname, f?.ToString() ?? "", ronly, editable, _values);
             // kpath is set after the control is built and filled, so the initial value is not
             // written back under the key.
-            if (ac is selleMex lh2 && kpath != "")
+            if (ac is lhPropertyBase lh2 && kpath != "")
                 lh2.kpath = kpath;
             return ac;
 
@@ -109,7 +109,7 @@ namespace lorlaVik.Controls
             if (def is double && _values.Any(x => Maths.CDouble(x).Eq(Maths.ToDouble(f0), 1e-7)))
                 f = _values.FirstOrDefault(x => Maths.CDouble(x).Eq(Maths.ToDouble(f0), 1e-7));
             var ac = AddProperty<T>(gr, row, title, tooltip, kname, f.ToString(),ronly,editable,_values);
-            if (ac is selleMex lh2 && kpath != "")
+            if (ac is lhPropertyBase lh2 && kpath != "")
                 lh2.kpath = kpath;
             return ac;
 
@@ -178,7 +178,7 @@ namespace lorlaVik.Controls
                 f = _values.FirstOrDefault(x => Maths.CDouble(x).Eq(Maths.ToDouble(f0), 1e-7));
             // Appends after the last row when no row is given.
             T ac = AddProperty<T>(gr, gr.RowDefinitions.Count, title, tooltip, kname, f?.ToString() ?? "", ronly, editable, _values);
-            if (ac is selleMex lh2 && kpath != "")
+            if (ac is lhPropertyBase lh2 && kpath != "")
                 lh2.kpath = kpath;
             return ac;
 
@@ -193,7 +193,7 @@ namespace lorlaVik.Controls
             if (def is double && _values.Any(x => Maths.CDouble(x).Eq(Maths.ToDouble(f0), 1e-7)))
                 f = _values.FirstOrDefault(x => Maths.CDouble(x).Eq(Maths.ToDouble(f0), 1e-7));
             T ac = AddProperty<T>(gr, row, title, tooltip, kname, f.ToString(), ronly, editable, _values);
-            if (ac is selleMex lh2 && kpath != "")
+            if (ac is lhPropertyBase lh2 && kpath != "")
                 lh2.kpath = kpath;
             return ac;
 

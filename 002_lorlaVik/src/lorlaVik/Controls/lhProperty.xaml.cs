@@ -5,7 +5,7 @@ namespace lorlaVik.Controls
 	/// <summary>
 	/// Interaction logic for lhProperty.xaml
 	/// </summary>
-	public partial class lhProperty : selleMex
+	public partial class lhProperty : lhPropertyBase
 	{
 		public GridSplitter Splitter { get; set; }
 		public Grid Contents { get; set; }

@@ -13,7 +13,7 @@ namespace lorlaVik.Controls
     /// <summary>
     /// Interaction logic for TextBoxWithGetDist.xaml
     /// </summary>
-    public partial class TextBoxWithGetDist : selleMex
+    public partial class TextBoxWithGetDist : lhPropertyBase
     {
         /// <summary>
         /// Joined with "|" by the multi-pick modes, and each name is added only if it is not

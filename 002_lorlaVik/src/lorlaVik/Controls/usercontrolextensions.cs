@@ -9,7 +9,7 @@ public static class UserControlExtensions
     /// Walks up the visual tree until it finds an ancestor of type T. It returns null if it reaches
     /// the root without finding one.
     /// </summary>
-    public static T? GetParent<T>(this DependencyObject? child) where T : selleMex
+    public static T? GetParent<T>(this DependencyObject? child) where T : lhPropertyBase
     {
 
         //Get Parent element
@@ -33,7 +33,7 @@ public static class UserControlExtensions
     /// <summary>
     /// Returns "" instead of null when there is no such ancestor.
     /// </summary>
-    public static string GetParentName<T>(this DependencyObject? child) where T : selleMex
+    public static string GetParentName<T>(this DependencyObject? child) where T : lhPropertyBase
     {
         T par = GetParent<T>(child);
         if (par != null) return par.Name;

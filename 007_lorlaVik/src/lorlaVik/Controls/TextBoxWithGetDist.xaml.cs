@@ -9,7 +9,7 @@ namespace lorlaVik.Controls
     /// <summary>
     /// Lógica de interacción para TextBoxWithGetDist.xaml
     /// </summary>
-    public partial class TextBoxWithGetDist : selleMex
+    public partial class TextBoxWithGetDist : lhPropertyBase
     {
         #region Public Properties
 

@@ -8,7 +8,7 @@ namespace lorlaVik.Controls
     /// <summary>
     /// Wrapper control to manage property to a json file
     /// </summary>
-    public partial class lhProperty : selleMex
+    public partial class lhProperty : lhPropertyBase
     {
         public GridSplitter Splitter { get; set; }
         public Grid Contents { get; set; }

@@ -6,7 +6,7 @@ namespace lorlaVik.Controls
     /// <summary>
     /// Wrapper control to manage property to a json file
     /// </summary>
-    public partial class lhProperty : selleMex
+    public partial class lhProperty : lhPropertyBase
     {
         #region Public Constructors
 

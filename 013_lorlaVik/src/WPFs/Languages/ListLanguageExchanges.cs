@@ -89,7 +89,7 @@ namespace lorlaVik.WPFs.Languages
 		/// </summary>
 		public static void SetContentLanguage(this UIElement ui, List<List<string>> lsts, int ind)
 		{
-			if (ui is Controls.selleMex dcb)
+			if (ui is Controls.lhPropertyBase dcb)
 			{
 				var lan = lsts.FirstOrDefault(x => x[0].Eq(dcb.Name));
 				if (lan != null && lan.Count > ind) dcb.lbTitle.Content = lan[ind];
@@ -115,7 +115,7 @@ namespace lorlaVik.WPFs.Languages
 		/// </summary>
 		public static void SetContentLanguage(this UIElement ui, string Content)
 		{
-			if (ui is Controls.selleMex dcb)
+			if (ui is Controls.lhPropertyBase dcb)
 			{
 				dcb.lbTitle.Content = Content;
 				return;

@@ -11,7 +11,7 @@ namespace lorlaVik.Controls
 	/// Shared base for the panel controls. Derived controls point TB, BTN and GR at their own
 	/// parts, and Value raises PropertyChanged for the bindings.
 	/// </summary>
-	public class selleMex : UserControl, INotifyPropertyChanged
+	public class lhPropertyBase : UserControl, INotifyPropertyChanged
 	{
 		public TextBox TB  = new TextBox();
 		public Label BTN = new Label();

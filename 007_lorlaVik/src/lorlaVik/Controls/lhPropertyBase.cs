@@ -10,7 +10,7 @@ namespace lorlaVik.Controls
     /// <summary>
     /// Wrapper control to manage property to a json file
     /// </summary>
-    public class selleMex : UserControl, INotifyPropertyChanged
+    public class lhPropertyBase : UserControl, INotifyPropertyChanged
     {
         #region Public Fields
 

@@ -8,7 +8,7 @@ using System.Windows.Media.Media3D;
 
 namespace lorlaVik.Controls
 {
-    public class selleMex : UserControl ,System.ComponentModel.INotifyPropertyChanged
+    public class lhPropertyBase : UserControl ,System.ComponentModel.INotifyPropertyChanged
 
     {
 
