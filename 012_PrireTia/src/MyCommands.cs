@@ -196,7 +196,7 @@ namespace PrireTia
 
         public static void ShowPaletteMasterView(ItemType DVT)
         {
-            var sw = new melteTix("MyCommands.ShowPaletteMasterView()", true);
+            var sw = new lhStopwatch("MyCommands.ShowPaletteMasterView()", true);
 
             if (pmasv==null)
                 pmasv=new PaletteMasterView();

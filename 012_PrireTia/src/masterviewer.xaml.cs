@@ -75,7 +75,7 @@ namespace PrireTia
         }
         public void Apply(ItemType dvt, List<ItemSegment> objs)
         {
-            var sw = new melteTix("MasterViewer.Apply()");
+            var sw = new lhStopwatch("MasterViewer.Apply()");
 
             SyncPros = new Dictionary<string, lhPropertyBase>();
             DVT = dvt;

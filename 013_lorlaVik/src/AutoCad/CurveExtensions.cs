@@ -887,7 +887,7 @@ namespace lorlaVik.AutoCad
         public static DBObjectCollection BreakInSets(this DBObjectCollection dbs0, params Point3d[] values) => dbs0.BreakInSets(1e-3, values);
         static DBObjectCollection BreakInSets(this DBObjectCollection dbs0, double tol, params Point3d[] values)
         {
-            var stw = dbs0.Count > 1000 ? new melteTix("BreakInSets Count=" + dbs0.Count) : null;
+            var stw = dbs0.Count > 1000 ? new lhStopwatch("BreakInSets Count=" + dbs0.Count) : null;
             DBObjectCollection broke = new DBObjectCollection();
             // The curves are cloned and extended first, so the input is never modified and
             // near-misses within tol still break.

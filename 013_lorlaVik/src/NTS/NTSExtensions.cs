@@ -24,7 +24,7 @@ namespace lorlaVik.NTS
         /// </summary>
         public static void FindBroundaries(this List<ObjectId> ids)
         {
-            melteTix aJob = new melteTix("DrawRegions", true);
+            lhStopwatch aJob = new lhStopwatch("DrawRegions", true);
             List<ObjectId> matchids = new List<ObjectId>();
             List<Curve> recs = new List<Curve>();
             List<Polyline> pls = new List<Polyline>();

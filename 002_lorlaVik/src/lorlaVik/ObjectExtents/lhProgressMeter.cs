@@ -10,8 +10,8 @@ namespace lorlaVik.ObjectExtents
         public int Steps { get; set; }
         public string LastPeriod { get; set; }
         public string Job { get; set; }
-        public melteTix Stopwatch {  get; set; }
-        public lhProgressMeter(melteTix sw,int steps=0)
+        public lhStopwatch Stopwatch {  get; set; }
+        public lhProgressMeter(lhStopwatch sw,int steps=0)
         {            
             LastPeriod = "";
             // ":.." is appended only when missing, so a job name never ends up with the suffix
@@ -29,7 +29,7 @@ namespace lorlaVik.ObjectExtents
             Start(Job);
             $"\n------------------\nBegin Job [{Job.Rem(":...")}]".WriteLine();
             // When sw is false, Stopwatch stays null and the period and end timings are skipped.
-            if (sw) Stopwatch = new melteTix(job);
+            if (sw) Stopwatch = new lhStopwatch(job);
             if (steps > 0) StartJob(steps);
             
         }

@@ -13,7 +13,7 @@ namespace lorlaVik.ObjectExtents
         public int Steps { get; set; }
         public string LastPeriod { get; set; }
         public string Job { get; set; }
-        public melteTix Stopwatch { get; set; }
+        public lhStopwatch Stopwatch { get; set; }
 
         /// <summary>
         /// Steps must be set here before Step or StopPeriod is called, since both divide by it.
@@ -21,7 +21,7 @@ namespace lorlaVik.ObjectExtents
         public void StartJob(int steps)
         {
             Steps = steps;
-            Stopwatch = new melteTix();
+            Stopwatch = new lhStopwatch();
             // Job is whatever was set before the call; the stopwatch's own Job is not set here.
             Start(Job);
             Stopwatch.Start();
@@ -98,7 +98,7 @@ namespace lorlaVik.ObjectExtents
     /// <summary>
     /// Stopwatch that counts named periods and logs how long each one took.
     /// </summary>
-    public class melteTix : Stopwatch
+    public class lhStopwatch : Stopwatch
     {
         public double LastStop { get; set; }
         public int Period { get; set; }

@@ -18,10 +18,10 @@ namespace lorlaVik.AutoCad.ObjectExtents
         public int Steps { get; set; }
         public string LastPeriod { get; set; }
         public string Job { get; set; }
-        public melteTix Stopwatch { get; set; }
+        public lhStopwatch Stopwatch { get; set; }
         public int StepCount = 0;
         public int LastStepCount = 0;
-        public lhProgressMeter(melteTix sw, int steps = 0)
+        public lhProgressMeter(lhStopwatch sw, int steps = 0)
         {
             LastPeriod = "";
             // Adds the ":.." suffix only when it is missing, so the job label is never doubled.
@@ -37,7 +37,7 @@ namespace lorlaVik.AutoCad.ObjectExtents
             Start(Job);
             Messages.Add("\n<ProgressMeterStart [" + Job.Rem(":...") + "]");
             Messages.Last().WriteLine();
-            if (sw) Stopwatch = new melteTix(job, true);
+            if (sw) Stopwatch = new lhStopwatch(job, true);
             if (steps > 0) StartJob(steps);
         }
         public void StartJob(int steps)
@@ -96,13 +96,13 @@ namespace lorlaVik.AutoCad.ObjectExtents
             Messages.Add(">>>>>>> " + mes); Messages.Last().Princ();
         }
     }
-    public class melteTix : Stopwatch
+    public class lhStopwatch : Stopwatch
     {
         public double LastStop { get; set; }
         public int Period { get; set; }
         public string Job { get; set; }
         public bool PrincToDebug = true;
-        public melteTix(string job = "", bool debug_print = true)
+        public lhStopwatch(string job = "", bool debug_print = true)
         {
             Job = job; LastStop = 0; Period = 0;
             PrincToDebug = debug_print;

@@ -3,13 +3,13 @@ using System.Diagnostics;
 
 namespace lorlaVik.ObjectExtents
 {
-    public class melteTix : Stopwatch
+    public class lhStopwatch : Stopwatch
     {
         public double LastStop { get; set; }
         public int Period { get; set; }
 
         public string Job { get; set; }
-        public melteTix(string job="")
+        public lhStopwatch(string job="")
         {
             Job = job;
             LastStop = 0;
