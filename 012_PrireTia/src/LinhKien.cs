@@ -26,7 +26,7 @@ using Autodesk.AutoCAD.DatabaseServices.Filters;
 
 namespace PrireTia
 {
-    public class PRCPalette : lorlaVik.AutoCad.Controls.zenveLor
+    public class PRCPalette : lorlaVik.AutoCad.Controls.lhPaletteSet
     {
         public PRCPalette() : base("🅱 garteRel 🅱 | vallaVan", "sBRT", new Guid("{77CE7F9F-0A70-47A3-9A63-526E47F46272}"))
         {
@@ -327,7 +327,7 @@ namespace PrireTia
         }
     }
 
-    public class AddMasterPalette : lorlaVik.AutoCad.Controls.zenveLor
+    public class AddMasterPalette : lorlaVik.AutoCad.Controls.lhPaletteSet
     {
         public AddMasterPalette() : base("🅱 Master properties 🅱 | vallaVan", "BRAMP", new Guid("{0B70411D-0291-46BF-8ACF-573DC3A03C60}"))
         {

@@ -7,10 +7,10 @@ using System.Windows.Controls;
 
 namespace PrireTia;
 
-public class PRCQuickPalette : zenveLor
+public class PRCQuickPalette : lhPaletteSet
 {
     /// <summary>
-    /// The fixed GUID identifies this zenmelin to AutoCAD, which uses it to keep the palette's
+    /// The fixed GUID identifies this palette set to AutoCAD, which uses it to keep the palette's
     /// layout between sessions.
     /// </summary>
     public PRCQuickPalette() : base("🅱 Item properties 🅱 | sxCAD", "BRCQ", new Guid("{3286DC18-FCAB-40BB-AFEB-FBF9C0A70799}"))

@@ -6,10 +6,10 @@ using System.Windows.Media;
 
 namespace PrireTia
 {
-    public class PaletteItemView : zenveLor
+    public class PaletteItemView : lhPaletteSet
     {
         /// <summary>
-        /// The Guid identifies this zenmelin, so it must stay fixed and differ from the master
+        /// The Guid identifies this palette set, so it must stay fixed and differ from the master
         /// view's Guid.
         /// </summary>
         public PaletteItemView() : base("🅱 Item properties 🅱 | vallaVan", "BRPIV", new Guid("52B92159-D708-41B1-AADF-F7746A25A695"))

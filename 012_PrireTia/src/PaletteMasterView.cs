@@ -7,7 +7,7 @@ using System.Windows.Media;
 
 namespace PrireTia
 {
-    public class PaletteMasterView : zenveLor
+    public class PaletteMasterView : lhPaletteSet
     {
         public PaletteMasterView() : base("🅱 Master manager 🅱 | vallaVan", "BRPMIV", new Guid("0E0CD76B-C357-4EF4-BE04-9A91CB4A8C32"))
         {

@@ -7,10 +7,10 @@ using System.Linq;
 namespace lorlaVik.AutoCad.Controls
 {
     /// <summary>
-    /// Zenmelin that keeps its own visibility across drawing switches: it stores the state as a
+    /// Palette set that keeps its own visibility across drawing switches: it stores the state as a
     /// drawing is left or closed and restores it when another becomes current.
     /// </summary>
-    public class zenveLor : PaletteSet
+    public class lhPaletteSet : PaletteSet
     {
         public string CurrentPaletteName => _currentPalette == null ? "" : _currentPalette.Name;
 
@@ -25,7 +25,7 @@ namespace lorlaVik.AutoCad.Controls
         public int CurrentPaletteIndex => _currentPalette == null ? -1 : PaletteSets.Select(x=>x.Name).ToList().IndexOf(_currentPalette.Name);
 
         public bool wasVisible = false;
-        public zenveLor(string name, string cmd, Guid toolID) : base(name, cmd, toolID)
+        public lhPaletteSet(string name, string cmd, Guid toolID) : base(name, cmd, toolID)
         {
             #region Eivents
             Autodesk.AutoCAD.ApplicationServices.DocumentCollection docs = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager;
