@@ -125,7 +125,7 @@ namespace PrireTia
 
                 var esDvt = new List<Curve>();
 
-                var dmssXee = new List<Dimension>();
+                var foundDims = new List<Dimension>();
 
                 foreach (var txtX in txts)
                 {
@@ -164,7 +164,7 @@ namespace PrireTia
                         // and drawn by Markup so it can be reviewed.
                         if (rd1 != null && rd0 != null)
                         {
-                            dmssXee.Add(new Dimension[] { rd1, rd0 });
+                            foundDims.Add(new Dimension[] { rd1, rd0 });
                             rd1.Highlight();
                             rd0.Highlight();
 
