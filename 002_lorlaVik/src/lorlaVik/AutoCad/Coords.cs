@@ -80,7 +80,7 @@ namespace lorlaVik.AutoCad
         public static Point3d Round1(this Point3d pt, int decimals = -100)
         {
             if (decimals == -100)
-                decimals = (int)Sysvar.Int("LUPREC");
+                decimals = Sysvar.Int("LUPREC");
             return new Point3d(Math.Round(pt.X, decimals), Math.Round(pt.Y, decimals), Math.Round(pt.Z, decimals));
         }
         #endregion
