@@ -268,8 +268,7 @@ namespace AutoToc
 
         public static List<Entity> DrawTOC()
         {
-            List<Entity> mvs = [];
-            return mvs;
+            return [];
         }
     }
 }

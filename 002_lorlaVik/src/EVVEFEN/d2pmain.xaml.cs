@@ -319,8 +319,7 @@ namespace EVVEFEN
 
         private List<BlockToPlot> LoadFileFromList(List<string> PlotTypes)
         {
-            var re = new List<BlockToPlot>();
-            return re;
+            return new List<BlockToPlot>();
         }
         private void bOpenFiles_Click(object sender, RoutedEventArgs e)
         {

@@ -251,8 +251,7 @@ namespace lorlaVik.AutoCad
         public static double Rot0()
         {
             var docEd = Acap.DocumentManager.MdiActiveDocument.Editor;
-            var r = docEd.CurrentUserCoordinateSystem.CoordinateSystem3d.Xaxis.AngleOnPlane(new Plane());
-            return r;
+            return docEd.CurrentUserCoordinateSystem.CoordinateSystem3d.Xaxis.AngleOnPlane(new Plane());
         }
 
         /// <summary>
@@ -503,8 +502,7 @@ namespace lorlaVik.AutoCad
         /// </summary>
         public static Point3d MidPoint(this Point3d p1, Point3d p2)
         {
-            Point3d pt = new Point3d((p1.X + p2.X) * 0.5, (p1.Y + p2.Y) * 0.5, 0);
-            return pt;
+            return new Point3d((p1.X + p2.X) * 0.5, (p1.Y + p2.Y) * 0.5, 0);
         }
         public static Point3d MidPoint(Curve ln)
         {

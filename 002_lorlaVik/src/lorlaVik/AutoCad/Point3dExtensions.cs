@@ -329,8 +329,7 @@ namespace lorlaVik.AutoCad
 
         public static Point3d Polar(this Point3d basepoint, double angle, double distance)
         {
-            var newPoint = new Point3d(basepoint.X + (distance * Math.Cos(angle)), basepoint.Y + (distance * Math.Sin(angle)), basepoint.Z);
-            return newPoint;
+            return new Point3d(basepoint.X + (distance * Math.Cos(angle)), basepoint.Y + (distance * Math.Sin(angle)), basepoint.Z);
         }
 
         /// <summary>
@@ -360,8 +359,7 @@ namespace lorlaVik.AutoCad
         public static Point3d Polar(this Point3d basepoint, Point3d pt, double distance)
         {
             double angle = basepoint.GetAngleTo(pt);
-            var newPoint = new Point3d(basepoint.X + (distance * Math.Cos(angle)), basepoint.Y + (distance * Math.Sin(angle)), basepoint.Z);
-            return newPoint;
+            return new Point3d(basepoint.X + (distance * Math.Cos(angle)), basepoint.Y + (distance * Math.Sin(angle)), basepoint.Z);
         }
         public static Point3d PolarUp(this Point3d basepoint, Point3d pt, double distance)
         {
