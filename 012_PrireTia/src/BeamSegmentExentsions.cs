@@ -78,9 +78,9 @@ namespace PrireTia
             var p02 = pts.Last();
             // This loop leaves the dictionary and p02 unchanged, so once any other curve that is
             // not erased has a point within MaxDistance2 of the end, it never ends.
-            while (cpts.Any(x => x.Key as Curve != cv && !x.Key.IsErased && x.Value.Any(x1 => x1.Dist2d(p02) < MaxDistance2)))
+            while (cpts.Any(x => x.Key != cv && !x.Key.IsErased && x.Value.Any(x1 => x1.Dist2d(p02) < MaxDistance2)))
             {
-                var f = cpts.Where(x => x.Key as Curve != cv && !x.Key.IsErased && x.Value.Any(x1 => x1.Dist2d(p02) < MaxDistance2));
+                var f = cpts.Where(x => x.Key != cv && !x.Key.IsErased && x.Value.Any(x1 => x1.Dist2d(p02) < MaxDistance2));
             }
         }
         /// <summary>

@@ -58,7 +58,7 @@ namespace PrireTia
                 s.ShowDialog();
             });
             GetGrids.ShowBDist(PickType.OpenFilesDia, "+", "Add", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
-            ((lhPropertyBase)GetGrids).BTN.MouseLeftButtonUp += (s1, e1) => cmdUtils.RunCmdAsync(this, "BRGrids");
+            GetGrids.BTN.MouseLeftButtonUp += (s1, e1) => cmdUtils.RunCmdAsync(this, "BRGrids");
             GetLevels = grConstruction.AddButtonProperty("Hệ tầng", "", nameof(GetLevels), "Quản lý");
             GetLevels.BT.Click += new RoutedEventHandler((s1, e1) =>
             {
@@ -66,7 +66,7 @@ namespace PrireTia
                 s.ShowDialog();
             });
             GetLevels.ShowBDist(PickType.OpenFilesDia, "+", "Add", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
-            ((lhPropertyBase)GetLevels).BTN.MouseLeftButtonUp += (s1, e1) => cmdUtils.RunCmdAsync(this, "BRLevels");
+            GetLevels.BTN.MouseLeftButtonUp += (s1, e1) => cmdUtils.RunCmdAsync(this, "BRLevels");
             #endregion grConstruction
             #region grMasters
             TTFamily = grMasters.AddButtonProperty("Thông tin Family", "", "ImportFamilies", "Quản lý");
@@ -81,7 +81,7 @@ namespace PrireTia
                 f.ShowDialog();
             };
             TTFamily.ShowBDist(PickType.OpenFilesDia, "🗁", "Import", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
-            ((lhPropertyBase)TTFamily).BTN.MouseLeftButtonUp += (s1, e1) =>
+            TTFamily.BTN.MouseLeftButtonUp += (s1, e1) =>
             {
                 // InitList runs before the Families check so that Families.Any() is not called on
                 // a null list.
@@ -140,7 +140,7 @@ namespace PrireTia
                 MyCommands.ShowPaletteMasterView(ItemType.Column);
             };
             TTCot.ShowBDist(PickType.OpenFilesDia, "+", "Add", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
-            ((lhPropertyBase)TTCot).BTN.MouseLeftButtonUp += (s1, e1) => ReadTables.ReadTableContents(MyCommands.MS, ItemType.Column);
+            TTCot.BTN.MouseLeftButtonUp += (s1, e1) => ReadTables.ReadTableContents(MyCommands.MS, ItemType.Column);
 
             TTDam = grMasters.AddButtonProperty("Thông tin Dầm", "", "GetBeamInfors", "Quản lý");
             TTDam.BT.Click += (s1, e1) =>
@@ -150,7 +150,7 @@ namespace PrireTia
                 MyCommands.ShowPaletteMasterView(ItemType.Beam);
             };
             TTDam.ShowBDist(PickType.OpenFilesDia, "+", "Add", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
-            ((lhPropertyBase)TTDam).BTN.MouseLeftButtonUp += (s1, e1) => ReadTables.ReadTableContents(MyCommands.MS, ItemType.Beam);
+            TTDam.BTN.MouseLeftButtonUp += (s1, e1) => ReadTables.ReadTableContents(MyCommands.MS, ItemType.Beam);
 
             TTSan = grMasters.AddButtonProperty("Thông tin Sàn", "", "GetFloorInfors", "Quản lý");
             TTSan.BT.Click += (s1, e1) =>
@@ -159,7 +159,7 @@ namespace PrireTia
                 MyCommands.ShowPaletteMasterView(ItemType.Floor);
             };
             TTSan.ShowBDist(PickType.OpenFilesDia, "+", "Add", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
-            ((lhPropertyBase)TTSan).BTN.MouseLeftButtonUp += (s1, e1) => ReadTables.ReadTableContents(MyCommands.MS, ItemType.Floor);
+            TTSan.BTN.MouseLeftButtonUp += (s1, e1) => ReadTables.ReadTableContents(MyCommands.MS, ItemType.Floor);
 
             TTWall = grMasters.AddButtonProperty("Thông tin Tường", "", "GetWallInfors", "Quản lý");
             TTWall.BT.Click += (s1, e1) =>
@@ -168,7 +168,7 @@ namespace PrireTia
                 MyCommands.ShowPaletteMasterView(ItemType.Wall);
             };
             TTWall.ShowBDist(PickType.OpenFilesDia, "+", "Add", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
-            ((lhPropertyBase)TTWall).BTN.MouseLeftButtonUp += (s1, e1) => ReadTables.ReadTableContents(MyCommands.MS, ItemType.Wall);
+            TTWall.BTN.MouseLeftButtonUp += (s1, e1) => ReadTables.ReadTableContents(MyCommands.MS, ItemType.Wall);
 
 
             TTMong = grMasters.AddButtonProperty("Thông tin Móng", "", "GetFoundationInfors", "Quản lý");
@@ -178,7 +178,7 @@ namespace PrireTia
                 MyCommands.ShowPaletteMasterView(ItemType.Foundation);
             };
             TTMong.ShowBDist(PickType.OpenFilesDia, "+", "Add", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
-            ((lhPropertyBase)TTMong).BTN.MouseLeftButtonUp += (s1, e1) => ReadTables.ReadTableContents(MyCommands.MS, ItemType.Foundation);
+            TTMong.BTN.MouseLeftButtonUp += (s1, e1) => ReadTables.ReadTableContents(MyCommands.MS, ItemType.Foundation);
 
             TTModel = grMasters.AddButtonProperty("Thông tin Mô hình", "", "GetModelInfors", "Quản lý");
             TTModel.BT.Click += (s1, e1) =>
@@ -187,7 +187,7 @@ namespace PrireTia
                 MyCommands.ShowPaletteMasterView(ItemType.GenericModel);
             };
             TTModel.ShowBDist(PickType.OpenFilesDia, "+", "Add", "Drawing (*.dwg)|*.dwg|All files (*.*)|*.*");
-            ((lhPropertyBase)TTModel).BTN.MouseLeftButtonUp += (s1, e1) => ReadTables.ReadTableContents(MyCommands.MS, ItemType.GenericModel);
+            TTModel.BTN.MouseLeftButtonUp += (s1, e1) => ReadTables.ReadTableContents(MyCommands.MS, ItemType.GenericModel);
 
             ButtonProperty Export = grExport.AddButtonProperty("Xuất thông tin", "", "ExportMasters", "Export");
             Export.BT.Click += (s1, e1) => ExportToFiles.BRTExport(Defs.ExportType.BRT, ItemType.Master);
