@@ -83,8 +83,7 @@ namespace PrireTia
 
             // leftPoints is never filled here, so the result is the average of the segment
             // midpoints.
-            var minimum = leftPoints.Union(midPoints).ToList().AveragePoint();
-            return minimum;
+            return leftPoints.Union(midPoints).ToList().AveragePoint();
         }
     }
 }

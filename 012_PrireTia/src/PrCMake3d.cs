@@ -299,8 +299,7 @@ namespace PrireTia
             var dd = new DoubleCollection();
             // One zero bulge per vertex, as the constructor needs a bulge for each point.
             foreach (var d in pt3dc) dd.Add(0);
-            var pl = new Polyline2d(Poly2dType.SimplePoly, pt3dc, 0, false, 0, 0, dd);
-            return pl;
+            return new Polyline2d(Poly2dType.SimplePoly, pt3dc, 0, false, 0, 0, dd);
         }
 
         /// <summary>

@@ -371,9 +371,7 @@ namespace GalleRia
                 DataSet dirtyData = reader.AsDataSet(conf);
 
                 // Lấy bảng tính theo tên
-                DataTable dirTbl = dirtyData.Tables[sheet_name];
-
-                return dirTbl;
+                return dirtyData.Tables[sheet_name];
 
             }
         }
