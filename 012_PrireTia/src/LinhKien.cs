@@ -113,7 +113,7 @@ namespace PrireTia
                 // At 1000 or more picked objects no profiles are read and the set stays empty, so
                 // the panel treats a very large pick like no selection while the status still
                 // shows the full total.
-                List<ItemSegment> cns = psr.Value.Count < 1000 ? psr.Value.IDS().ToList().ReadProfiles() : new List<ItemSegment>();
+                List<ItemSegment> cns = psr.Value.Count < Defs.MaxSyncCount ? psr.Value.IDS().ToList().ReadProfiles() : new List<ItemSegment>();
                 if (isdebug) EDs.Princ(MyCommands.prcq.GetType().Namespace + " Doc_ImpliedSelectionChanged: allcns=" + cns.Count);
                 if (cns.Count == 1)
                 {
@@ -137,7 +137,7 @@ namespace PrireTia
             MyCommands.prcq.Selection.lbStatus.Content = MyCommands.prcq.SelectedSet.Count.ToString() + " object(s) was selected / Total: " + total;
             MyCommands.prcq.grPros.lbShortCut.Content = MyCommands.prcq.SelectedSet.Count == 0 ? "" : MyCommands.prcq.SelectedSet.Count.ToString() + (MyCommands.prcq.SelectedSet.Count > 1 ? " objects" : " object");
 
-            if (MyCommands.prcq.SelectedSet.Count > 0 && MyCommands.prcq.SelectedSet.Count < 1000)
+            if (MyCommands.prcq.SelectedSet.Count > 0 && MyCommands.prcq.SelectedSet.Count < Defs.MaxSyncCount)
             {
                 // LastValues is rebuilt for every selection; Sync writes back only the fields
                 // whose text differs from the value recorded here.
