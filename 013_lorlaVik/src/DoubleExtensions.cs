@@ -23,7 +23,7 @@ namespace lorlaVik
         {
             // This subtracts the nearest multiple, not the lower one, so the result can be
             // negative. 7 with 4 gives 7 - 4*2 = -1.
-            return a - (b * Math.Round((double)(a / b)));
+            return a - (b * Math.Round(a / b));
         }
 
         public static bool IsZero(this double d)

@@ -45,7 +45,7 @@ namespace lorlaVik
                 var b = c & 0xff;
                 var g = (c & 0xff00) >> 8;
                 var r = c >> 16;
-                clrs = Color.FromArgb((int)r, (int)g, (int)b);
+                clrs = Color.FromArgb(r, g, b);
 
             }
             catch (Exception e) { AutoCad.EDs.Princ($"Paints.FromIndex: {e.Message} {colIndex}/{layerindex}"); }

@@ -667,7 +667,7 @@ namespace lorlaVik.AutoCad
             // the other, so reversed or shifted vertex orders still count as equal.
             if (Math.Abs(pl.Area - pl1.Area) > tolerance) return false;
             bool exists = true;
-            for (var i = 0; i < (int)pl.NumberOfVertices; i++)
+            for (var i = 0; i < pl.NumberOfVertices; i++)
             {
                 exists = pl1.MinDist(pl.GetPoint3dAt(i)) < tolerance;
                 if (!exists)
@@ -677,7 +677,7 @@ namespace lorlaVik.AutoCad
             }
             if (exists)
             {
-                for (var i = 0; i < (int)pl1.NumberOfVertices; i++)
+                for (var i = 0; i < pl1.NumberOfVertices; i++)
                 {
                     exists = pl.MinDist(pl1.GetPoint3dAt(i)) < tolerance;
                     if (!exists)

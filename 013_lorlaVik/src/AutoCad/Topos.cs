@@ -77,7 +77,7 @@ namespace lorlaVik.AutoCad
                     switch(cutEdges.OgcGeometryType)
                     {
                         case NTSGeometries.OgcGeometryType.LineString:
-                            var lineString = (NTSGeometries.LineString)cutEdges;
+                            var lineString = cutEdges;
                             EDs.Princ("Đường giao cắt, chồng nhau: " + lineString.ToText(), "");
                             break;
                         default:
@@ -89,7 +89,7 @@ namespace lorlaVik.AutoCad
                     switch(danglingLine.OgcGeometryType)
                     {
                         case NTSGeometries.OgcGeometryType.LineString:
-                            var lineString = (NTSGeometries.LineString)danglingLine;
+                            var lineString = danglingLine;
                             EDs.Princ("Đường treo: " + string.Join(" ", lineString.Coordinates.Select(x=>x.X.ToString()+","+ x.Y.ToString())), "");
                             break;
                         default:

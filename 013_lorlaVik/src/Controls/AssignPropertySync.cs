@@ -268,7 +268,7 @@ namespace lorlaVik.Controls
         {
             if (sender is DependencyObject dp)
             {
-                var tb = (lhPropertyBase)dp.GetParent<lhPropertyBase>();
+                var tb = dp.GetParent<lhPropertyBase>();
                 // Empty text and any text still containing "*VARIES*" are never written, so a
                 // mixed value cannot overwrite all blocks.
                 if (tb != null && tb.Value.Length > 0 && !tb.Value.Any("*VARIES*"))

@@ -37,7 +37,7 @@ namespace lorlaVik.Triangulate
             {
                 for (int i = 0; i < ids.Count; i++)
                 {
-                    DBObject db = (DBObject)acTrans.GetObject(ids[i], OpenMode.ForRead, false);
+                    DBObject db = acTrans.GetObject(ids[i], OpenMode.ForRead, false);
                     pts.AddRange(db.GetPositions(ref IDS, skipzero, attribute));
                 }
                 acTrans.Commit();
