@@ -120,8 +120,7 @@ namespace lorlaVik.AutoCad
             }
             // Sorts ascending by tab order, not by name or by dictionary order.
             var sortedDict = from pair in dic orderby pair.Value select pair;
-            var sortedList = sortedDict.Select(x => x.Key).ToList();
-            return sortedList;
+            return sortedDict.Select(x => x.Key).ToList();
         }
         /// <summary>
         /// Open your dwg file.
@@ -174,8 +173,7 @@ namespace lorlaVik.AutoCad
             }
             wasOpened = false;
             // The false argument opens the drawing for writing, not read-only.
-            var adoc = Autodesk.AutoCAD.ApplicationServices.DocumentCollectionExtension.Open(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager, filename, false);
-            return adoc;
+            return Autodesk.AutoCAD.ApplicationServices.DocumentCollectionExtension.Open(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager, filename, false);
         }
     }
 }

@@ -45,8 +45,7 @@ namespace lorlaVik.AutoCad
         public static ObjectId ToDatabase(this Entity e, Matrix3d m3d)
         {
             e.TransformBy(m3d);
-            var obj = SS.ToDatabase(e);
-            return obj;
+            return SS.ToDatabase(e);
         }
 
         public static DBObjectCollection DuplicateBy(this Entity e, Point3d p1, Point3d p2, Point3d p3, Point3d p4)

@@ -168,8 +168,7 @@ namespace lorlaVik.AutoCad
             {
                 if (!pNew.Any(x => x.DistanceTo(p) < tol)) pNew.Add(p);
             }
-            Point3dCollection rt = pNew.ToCollection();
-            return rt;
+            return pNew.ToCollection();
         }
         /// <summary>
         /// The default tol of 1 drawing unit is far coarser than the 0.001 used for collections.
@@ -190,8 +189,7 @@ namespace lorlaVik.AutoCad
             {
                 if (!pNew.Any(x => x.DistanceTo(p) < tol)) pNew.Add(p);
             }
-            Point3dCollection rt = pNew.ToCollection();
-            return rt;
+            return pNew.ToCollection();
         }
         public static Point3dCollection RemoveStraight(this Point3dCollection pts, double tol = 0.001)
         {

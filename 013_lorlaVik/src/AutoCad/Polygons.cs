@@ -125,8 +125,7 @@ namespace lorlaVik.AutoCad
             // its corners back into drawing space.
             var OBB = OBBs.OrderBy(x => x.Key.Area()).FirstOrDefault();
             var newpts = OBB.Key.CoordinatesFull().Transforms(OBB.Value.Inverse()).ToList();
-            var pl= newpts.ToPolygon();
-            return pl;
+            return newpts.ToPolygon();
         }
 
         /// <summary>
@@ -151,8 +150,7 @@ namespace lorlaVik.AutoCad
             // Sorting on negative area puts the largest box first.
             var OBB = OBBs.OrderBy(x => -x.Key.Area()).FirstOrDefault();
             var newpts = OBB.Key.CoordinatesFull().Transforms(OBB.Value.Inverse()).ToList();
-            var pl = newpts.ToPolygon();
-            return pl;
+            return newpts.ToPolygon();
         }
 
         public static Polygon GetOffset(this Polygon pol, double offset)
@@ -412,8 +410,7 @@ namespace lorlaVik.AutoCad
         /// <returns></returns>
         public static Polygon Combine(this Extents3d e3d, IEnumerable<Extents3d> e3dthat)
         {
-            var pol = e3d.CombinePolygon(e3dthat);
-            return pol;
+            return e3d.CombinePolygon(e3dthat);
         }
         //######################################## Polygon ############
         /// <summary>
@@ -635,8 +632,7 @@ namespace lorlaVik.AutoCad
         /// <returns></returns>
         public static Polyline ToPolyline(this NetTopologySuite.Geometries.Polygon pl, double duplicate = 1e-5, double straight = 1e-4)
         {
-            var polyline = StraightPoints(pl, duplicate, straight).ToPolyline(true);
-            return polyline;
+            return StraightPoints(pl, duplicate, straight).ToPolyline(true);
         }
         public static List<Point3d> StraightPoints(this NetTopologySuite.Geometries.Polygon pl, double duplicate = 1e-5, double straight = 1e-4)
         {

@@ -198,8 +198,7 @@ namespace lorlaVik.AutoCad
         {
             // Throws when inputpts is empty, because Nearest then returns the empty input and
             // index 0 is read.
-            Point3d pt = Nearest(bspt, inputpts)[0];
-            return pt;
+            return Nearest(bspt, inputpts)[0];
         }
 
         /// <summary>

@@ -20,8 +20,7 @@ namespace lorlaVik.AutoCad
         {
             // Builds an app name from the type's namespace and name plus any extras. For a type
             // N.Foo with extra "x" it gives "MIVELIA.N.Foo.x".
-            var name = "MIVELIA." + (T is Type t0 ? t0.Namespace + "." + t0.Name : T.GetType().Namespace + "." + T.GetType().Name) + (extras != null ? "." + string.Join(".", extras) : "");
-            return name;
+            return "MIVELIA." + (T is Type t0 ? t0.Namespace + "." + t0.Name : T.GetType().Namespace + "." + T.GetType().Name) + (extras != null ? "." + string.Join(".", extras) : "");
         }
         public static void AddXdata(this ObjectId id, string appname, params object[] objs)
         {

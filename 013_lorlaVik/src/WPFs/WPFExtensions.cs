@@ -226,8 +226,7 @@ namespace lorlaVik.WPFs
             parent.GetLogicalChildCollection(logicalCollection);
             // Only FrameworkElement children can match by name, so panels and text blocks are
             // found too.
-            var child = logicalCollection.FirstOrDefault(x => (((x as FrameworkElement)?.Name) == childname));
-            return child;
+            return logicalCollection.FirstOrDefault(x => (((x as FrameworkElement)?.Name) == childname));
         }
         public static List<T> GetLogicalChildCollection<T>(this DependencyObject parent) where T : DependencyObject
         {
