@@ -28,7 +28,7 @@ namespace lorlaVik
 
         public static bool IsZero(this double d)
         {
-            return (Math.Abs(d) < 1E-10);
+            return (Math.Abs(d) < Epsilon);
         }
 
         public static bool HasValue(this double value)
