@@ -89,7 +89,7 @@ Partial Public Class Xuat_Tien_luong_main
 
     Private Sub Xuat_Tien_luong_main_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Restores the saved control settings stored under this key when the form opens.
-        Call RegistryHelper_melronia.LoadAllSettings("sxCAD\xuat_tien_luong", Me)
+        Call RegistryHelper_lanhto.LoadAllSettings("sxCAD\xuat_tien_luong", Me)
     End Sub
 
 #End Region

@@ -22,7 +22,7 @@ Partial Public Class Xuat_Tien_luong_main
     Private Sub btn_thuc_hien_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_thuc_hien.Click
         ' Settings are saved before any branch runs, so the choices persist even when a branch
         ' exits early or the user cancels.
-        RegistryHelper_melronia.SaveAllSettings("sxCAD\xuat_tien_luong", Me)
+        RegistryHelper_lanhto.SaveAllSettings("sxCAD\xuat_tien_luong", Me)
         If rdo_mong_coc.Checked Then
             If Xuat_excel.Checked Then
                 ' From here to the end of the method, a runtime error resumes at the next

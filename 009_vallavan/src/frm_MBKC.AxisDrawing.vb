@@ -46,7 +46,7 @@ Partial Public Class frm_MBKC
             Dim kc_xa_goc_day As Integer = 1000
             ' Extension lines start 1000 out from the grid. Span dimensions sit at 1800 and the
             ' overall dimension at 2600.
-            Dim kc_xa_melronia_day As Integer = 800 + kc_xa_goc_day
+            Dim kc_xa_lanhto_day As Integer = 800 + kc_xa_goc_day
             Dim kc_xa_mtbang_day As Integer = 1600 + kc_xa_goc_day
 
             Dim kc_ydimd1 As Decimal
@@ -58,9 +58,9 @@ Partial Public Class frm_MBKC
                 kc_ydimd2 = Me.Liv_Y.Items(i + 1).SubItems(2).Text
 
                 ' Rotation 90 gives vertical dimensions; the X-table chains use 0.
-                Call AddDim_MBKC(CInt(pt.X - kc_xa_goc_day), CInt(pt.Y + kc_ydimd1), CInt(pt.X - kc_xa_goc_day), CInt(pt.Y + kc_ydimd2), CInt(pt.X - kc_xa_melronia_day), CInt(pt.Y), 90)
+                Call AddDim_MBKC(CInt(pt.X - kc_xa_goc_day), CInt(pt.Y + kc_ydimd1), CInt(pt.X - kc_xa_goc_day), CInt(pt.Y + kc_ydimd2), CInt(pt.X - kc_xa_lanhto_day), CInt(pt.Y), 90)
                 Call AddDim_MBKC(CInt(pt.X - kc_xa_goc_day), CInt(pt.Y), CInt(pt.X - kc_xa_goc_day), CInt(pt.Y + Length_y), CInt(pt.X - kc_xa_mtbang_day), CInt(pt.Y), 90)
-                Call AddDim_MBKC(CInt(pt.X + kc_xa_goc_day + Length_x), CInt(pt.Y + kc_ydimd1), CInt(pt.X + kc_xa_goc_day + Length_x), CInt(pt.Y + kc_ydimd2), CInt(pt.X + kc_xa_melronia_day + Length_x), CInt(pt.Y), 90)
+                Call AddDim_MBKC(CInt(pt.X + kc_xa_goc_day + Length_x), CInt(pt.Y + kc_ydimd1), CInt(pt.X + kc_xa_goc_day + Length_x), CInt(pt.Y + kc_ydimd2), CInt(pt.X + kc_xa_lanhto_day + Length_x), CInt(pt.Y), 90)
                 Call AddDim_MBKC(CInt(pt.X + kc_xa_goc_day + Length_x), CInt(pt.Y), CInt(pt.X + kc_xa_goc_day + Length_x), CInt(pt.Y + Length_y), CInt(pt.X + kc_xa_mtbang_day + Length_x), CInt(pt.Y), 90)
             End If
             Call Mat_Bang_Dam.NewProject("TX2", "Data\Template.dwg")
@@ -137,7 +137,7 @@ Partial Public Class frm_MBKC
             Call mdlVeMatBang.AddlineNetDut1(CInt(pt.X + m_k), CInt(pt.Y - H_truc), CInt(pt.X + m_k), CInt(pt.Y + Length_y + H_truc), "LA.TRUC", 30)
             'Them dim
             Dim kc_ya_goc_day As Integer = 1000
-            Dim kc_ya_melronia_day As Integer = 800 + kc_ya_goc_day
+            Dim kc_ya_lanhto_day As Integer = 800 + kc_ya_goc_day
             Dim kc_ya_mtbang_day As Integer = 1600 + kc_ya_goc_day
             'v Dim man bk chinh
             Dim kc_xdimd1 As Decimal
@@ -146,10 +146,10 @@ Partial Public Class frm_MBKC
                 kc_xdimd1 = Me.Liv_X.Items(k).SubItems(2).Text
                 kc_xdimd2 = Me.Liv_X.Items(k + 1).SubItems(2).Text
 
-                Call AddDim_MBKC(CInt(pt.X + kc_xdimd1), CInt(pt.Y - kc_ya_goc_day), CInt(pt.X + kc_xdimd2), CInt(pt.Y - kc_ya_goc_day), CInt(pt.X), CInt(pt.Y - kc_ya_melronia_day), 0)
+                Call AddDim_MBKC(CInt(pt.X + kc_xdimd1), CInt(pt.Y - kc_ya_goc_day), CInt(pt.X + kc_xdimd2), CInt(pt.Y - kc_ya_goc_day), CInt(pt.X), CInt(pt.Y - kc_ya_lanhto_day), 0)
                 Call AddDim_MBKC(CInt(pt.X), CInt(pt.Y - kc_ya_goc_day), CInt(pt.X + Length_x), CInt(pt.Y - kc_ya_goc_day), CInt(pt.X), CInt(pt.Y - kc_ya_mtbang_day), 0)
 
-                Call AddDim_MBKC(CInt(pt.X + kc_xdimd1), CInt(pt.Y + Length_y + kc_ya_goc_day), CInt(pt.X + kc_xdimd2), CInt(pt.Y + Length_y + kc_ya_goc_day), CInt(pt.X), CInt(pt.Y + Length_y + kc_ya_melronia_day), 0)
+                Call AddDim_MBKC(CInt(pt.X + kc_xdimd1), CInt(pt.Y + Length_y + kc_ya_goc_day), CInt(pt.X + kc_xdimd2), CInt(pt.Y + Length_y + kc_ya_goc_day), CInt(pt.X), CInt(pt.Y + Length_y + kc_ya_lanhto_day), 0)
                 Call AddDim_MBKC(CInt(pt.X), CInt(pt.Y + Length_y + kc_ya_goc_day), CInt(pt.X + Length_x), CInt(pt.Y + Length_y + kc_ya_goc_day), CInt(pt.X), CInt(pt.Y + Length_y + kc_ya_mtbang_day), 0)
             End If
             '------------------------

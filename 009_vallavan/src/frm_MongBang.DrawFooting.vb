@@ -11,7 +11,7 @@ Partial Public Class frm_MongBang
 
         ' Settings are saved before any input is checked, so the entries are kept even when the
         ' routine stops early below.
-        RegistryHelper_melronia.SaveAllSettings("sxCAD\mong_bang", Me)
+        RegistryHelper_lanhto.SaveAllSettings("sxCAD\mong_bang", Me)
         'tim toa do diem chen   
         Khoi_Tao_Moi_Truong_Do_Hoa()
         Create_Dim_Style_Sub()

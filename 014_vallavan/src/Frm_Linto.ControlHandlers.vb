@@ -48,21 +48,21 @@ Partial Class Frm_Linto
 
     ''' <summary>
     ''' CheckedChanged fires for the radio losing the check as well as the one gaining it.
-    ''' hinh_anh_melronia reads current state, so the repeat call is harmless.
+    ''' hinh_anh_lanhto reads current state, so the repeat call is harmless.
     ''' </summary>
-    Private Sub R_melronia_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles Ra_melronia.CheckedChanged
-        hinh_anh_melronia()
+    Private Sub R_lanhto_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles Ra_melronia.CheckedChanged
+        hinh_anh_lanhto()
     End Sub
 
     Private Sub R_o_vang_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles Ra_o_vang.CheckedChanged
-        hinh_anh_melronia()
+        hinh_anh_lanhto()
     End Sub
 
     Private Sub LinkLabel111_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabel111.LinkClicked
         LinkLabel111.LinkVisited = True
         System.Diagnostics.Process.Start("https://videos.example/playlist?list=huong-dan")
     End Sub
-    Sub hinh_anh_melronia()
+    Sub hinh_anh_lanhto()
         ' Writes type code 1, 2 or 3 to txt_melronia. Only type 3 shows the second-width/height and
         ' extra reinforcement inputs. If no radio is checked, nothing changes.
         If Ra_melronia.Checked = True Then
@@ -195,14 +195,14 @@ Partial Class Frm_Linto
         Pic_facebook.Size += New Size(Pic_facebook.Width * 0.1, Pic_facebook.Height * 0.1)
     End Sub
 
-    Private Sub R_melronia_dung_CheckedChanged(sender As Object, e As EventArgs) Handles Ra_melronia_dung.CheckedChanged
-        hinh_anh_melronia()
+    Private Sub R_lanhto_dung_CheckedChanged(sender As Object, e As EventArgs) Handles Ra_melronia_dung.CheckedChanged
+        hinh_anh_lanhto()
     End Sub
 
     Private Sub Pic_facebook_MouseLeave(sender As Object, e As EventArgs) Handles Pic_facebook.MouseLeave
         Pic_facebook.Size = initialSize
     End Sub
-    Sub Lay_STT_melronia()
+    Sub Lay_STT_lanhto()
         Dim doc = Application.DocumentManager.MdiActiveDocument
         Dim ed = doc.Editor
         ' "*POLYLINE" matches every polyline kind. The xdata entries limit the pick to entities
@@ -223,22 +223,22 @@ Partial Class Frm_Linto
             ' persist only if Commit at the end is reached.
             Dim space As BlockTableRecord = TryCast(t.GetObject(db.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
 
-            Dim Collection_DTHT As New List(Of MelroNia_info)
+            Dim Collection_DTHT As New List(Of LanhTo_info)
             For Each selid As SelectedObject In rs.Value
                 Dim c As Curve = TryCast(t.GetObject(selid.ObjectId, OpenMode.ForRead), Curve)
                 ' Entities that are not Curves, or that carry no MELRONIA_VALLAVAN xdata, are skipped
                 ' rather than grouped.
                 If c Is Nothing OrElse c.GetXDataForApplication("MELRONIA_VALLAVAN") Is Nothing Then Continue For
-                Dim ob As New MelroNia_info(c)
+                Dim ob As New LanhTo_info(c)
                 Collection_DTHT.Add(ob)
             Next
 
-            Dim DT_chuan As New List(Of MelroNia_info)
+            Dim DT_chuan As New List(Of LanhTo_info)
             For Each ob In Collection_DTHT
-                ' Grouping depends only on MelroNia_info.Equals. The first match becomes the
+                ' Grouping depends only on LanhTo_info.Equals. The first match becomes the
                 ' representative: later equal outlines raise its Count and add their curve to its
                 ' CVS, and they never get a CVS of their own.
-                Dim check_lanh As MelroNia_info = (From c In DT_chuan Where c.Equals(ob)).FirstOrDefault
+                Dim check_lanh As LanhTo_info = (From c In DT_chuan Where c.Equals(ob)).FirstOrDefault
                 If check_lanh IsNot Nothing Then
                     check_lanh.Count += 1
                     check_lanh.CVS.Add(ob.Curve)
@@ -270,7 +270,7 @@ Partial Class Frm_Linto
             newdata.Add("m2")
             Dim newdata1 As New List(Of List(Of String))
             Dim tong = 0.0
-            For Each melronia As MelroNia_info In DT_chuan
+            For Each lanhto As LanhTo_info In DT_chuan
 
                 Dim newDoData = New List(Of String)
 
@@ -279,56 +279,56 @@ Partial Class Frm_Linto
                 ' since the member runs into the wall at both ends. Totals use these rounded
                 ' values, but the "= ..." text in each row uses unrounded ones, so the two can
                 ' differ in the last digit.
-                Dim lanhtuong As Double = Draws.ToStr((melronia.lt_Ltuong + 2 * melronia.lt_NgamTuong) / 1000, 2)
-                Dim H1 As Double = Draws.ToStr(melronia.lt_H1 / 1000, 2)
-                Dim H2 As Double = Draws.ToStr(melronia.lt_H2 / 1000, 2)
+                Dim lanhtuong As Double = Draws.ToStr((lanhto.lt_Ltuong + 2 * lanhto.lt_NgamTuong) / 1000, 2)
+                Dim H1 As Double = Draws.ToStr(lanhto.lt_H1 / 1000, 2)
+                Dim H2 As Double = Draws.ToStr(lanhto.lt_H2 / 1000, 2)
 
-                Dim B1 As Double = Draws.ToStr(melronia.lt_B1 / 1000, 2)
-                Dim b2 As Double = Draws.ToStr(melronia.lt_b2 / 1000, 2)
+                Dim B1 As Double = Draws.ToStr(lanhto.lt_B1 / 1000, 2)
+                Dim b2 As Double = Draws.ToStr(lanhto.lt_b2 / 1000, 2)
 
                 '-----Lanh to thuong
                 Dim van_khuon_LT As Double = lanhtuong * (B1 + 2 * H1)
 
                 '-----Lanh to vang
                 Dim van_khuon_LV As Double = lanhtuong * (B1 + b2 + H1 + H2 + H1 - H2)
-                ' Type 3 is the code hinh_anh_melronia writes for Ra_o_vang. It is costed with the
+                ' Type 3 is the code hinh_anh_lanhto writes for Ra_o_vang. It is costed with the
                 ' canopy formulas and labelled LOV-; every other type uses the plain lintel
                 ' formulas and LT-.
-                If Draws.ToStr(melronia.lt_Loai_LT, 2) = 3 Then
+                If Draws.ToStr(lanhto.lt_Loai_LT, 2) = 3 Then
                     newDoData.Add("")
                     ' VB binds + tighter than &, so the 1-based group number is added before
                     ' concatenation; the first group prints "LOV-1". Labels at 289/291 use the
                     ' same number, so table rows and drawing labels match.
-                    newDoData.Add("LOV-" & DT_chuan.IndexOf(melronia) + 1 & ": " & If(melronia.Count > 1, melronia.Count & "*(", "") & Draws.ToStr((melronia.lt_Ltuong + 2 * melronia.lt_NgamTuong) / 1000, 2) & "*" & "(" & Draws.ToStr(melronia.lt_B1 / 1000, 2) & "+" & Draws.ToStr(melronia.lt_b2 / 1000, 2) & "+" & Draws.ToStr(melronia.lt_H1 / 1000, 2) & "+" & Draws.ToStr(melronia.lt_H2 / 1000, 2) & "+" & Draws.ToStr(melronia.lt_H1 / 1000, 2) & "-" & Draws.ToStr(melronia.lt_H2 / 1000, 2) & ")" & If(melronia.Count > 1, ")", "") & " = " & Draws.ToStr((melronia.lt_Ltuong + 2 * melronia.lt_NgamTuong) / 1000 * (melronia.lt_B1 / 1000 + melronia.lt_b2 / 1000 + melronia.lt_H1 / 1000 + melronia.lt_H2 / 1000 + melronia.lt_H1 / 1000 - melronia.lt_H2 / 1000) * melronia.Count, 2))
+                    newDoData.Add("LOV-" & DT_chuan.IndexOf(lanhto) + 1 & ": " & If(lanhto.Count > 1, lanhto.Count & "*(", "") & Draws.ToStr((lanhto.lt_Ltuong + 2 * lanhto.lt_NgamTuong) / 1000, 2) & "*" & "(" & Draws.ToStr(lanhto.lt_B1 / 1000, 2) & "+" & Draws.ToStr(lanhto.lt_b2 / 1000, 2) & "+" & Draws.ToStr(lanhto.lt_H1 / 1000, 2) & "+" & Draws.ToStr(lanhto.lt_H2 / 1000, 2) & "+" & Draws.ToStr(lanhto.lt_H1 / 1000, 2) & "-" & Draws.ToStr(lanhto.lt_H2 / 1000, 2) & ")" & If(lanhto.Count > 1, ")", "") & " = " & Draws.ToStr((lanhto.lt_Ltuong + 2 * lanhto.lt_NgamTuong) / 1000 * (lanhto.lt_B1 / 1000 + lanhto.lt_b2 / 1000 + lanhto.lt_H1 / 1000 + lanhto.lt_H2 / 1000 + lanhto.lt_H1 / 1000 - lanhto.lt_H2 / 1000) * lanhto.Count, 2))
                     newDoData.Add("")
                     newDoData.Add("")
                     ' H2 cancels, so this is L*(B1 + b2 + 2*H1). Example: 1.6*(0.22 + 0.6 + 0.4) =
                     ' 1.952 m2 per member.
-                    tong += lanhtuong * (B1 + b2 + H1 + H2 + H1 - H2) * melronia.Count
+                    tong += lanhtuong * (B1 + b2 + H1 + H2 + H1 - H2) * lanhto.Count
                     newdata1.Add(newDoData)
                 Else
                     newDoData.Add("")
-                    newDoData.Add("LT-" & DT_chuan.IndexOf(melronia) + 1 & ": " & If(melronia.Count > 1, melronia.Count & "*" & "(", "") & Draws.ToStr((melronia.lt_Ltuong + 2 * melronia.lt_NgamTuong) / 1000, 2) & "*" & "(" & Draws.ToStr(melronia.lt_B1 / 1000, 2) & "+" & 2 & "*" & Draws.ToStr(melronia.lt_H1 / 1000, 2) & ")" & If(melronia.Count > 1, ")", "") & " = " & Draws.ToStr((melronia.lt_Ltuong + 2 * melronia.lt_NgamTuong) / 1000 * (melronia.lt_B1 / 1000 + 2 * (melronia.lt_H1 / 1000)) * melronia.Count, 2))
+                    newDoData.Add("LT-" & DT_chuan.IndexOf(lanhto) + 1 & ": " & If(lanhto.Count > 1, lanhto.Count & "*" & "(", "") & Draws.ToStr((lanhto.lt_Ltuong + 2 * lanhto.lt_NgamTuong) / 1000, 2) & "*" & "(" & Draws.ToStr(lanhto.lt_B1 / 1000, 2) & "+" & 2 & "*" & Draws.ToStr(lanhto.lt_H1 / 1000, 2) & ")" & If(lanhto.Count > 1, ")", "") & " = " & Draws.ToStr((lanhto.lt_Ltuong + 2 * lanhto.lt_NgamTuong) / 1000 * (lanhto.lt_B1 / 1000 + 2 * (lanhto.lt_H1 / 1000)) * lanhto.Count, 2))
                     newDoData.Add("")
                     newDoData.Add("")
                     ' Bottom plus two sides. Example: 1.6*(0.22 + 2*0.2) = 0.992 m2, times Count.
-                    tong += lanhtuong * (B1 + 2 * H1) * melronia.Count
+                    tong += lanhtuong * (B1 + 2 * H1) * lanhto.Count
                     newdata1.Add(newDoData)
                 End If
 
                 ' Labels are placed only in the formwork pass, so each curve gets one label per
                 ' run. This method never removes labels from earlier runs.
-                For Each item In melronia.CVS
+                For Each item In lanhto.CVS
                     Dim c = TryCast(item, Curve)
                     If c Is Nothing Then Continue For
 
                     Dim txt As New DBText
                     txt.Height = 150
                     If CType(t.GetObject(db.LayerTableId, OpenMode.ForRead), LayerTable).Has("LA.TEXT") Then txt.Layer = "LA.TEXT"
-                    If melronia.lt_Loai_LT = 3 Then
-                        txt.TextString = "LOV-" & DT_chuan.IndexOf(melronia) + 1
+                    If lanhto.lt_Loai_LT = 3 Then
+                        txt.TextString = "LOV-" & DT_chuan.IndexOf(lanhto) + 1
                     Else
-                        txt.TextString = "LT-" & DT_chuan.IndexOf(melronia) + 1
+                        txt.TextString = "LT-" & DT_chuan.IndexOf(lanhto) + 1
                     End If
                     ' Label goes at the centre of the curve's bounding box, shifted 200 drawing
                     ' units along +X.
@@ -350,34 +350,34 @@ Partial Class Frm_Linto
             newdata.Add("m3")
             newdata1 = New List(Of List(Of String))
             tong = 0.0
-            For Each melronia As MelroNia_info In DT_chuan
+            For Each lanhto As LanhTo_info In DT_chuan
 
                 Dim newDoData = New List(Of String)
 
-                Dim lanhtuong As Double = Draws.ToStr((melronia.lt_Ltuong + 2 * melronia.lt_NgamTuong) / 1000, 2)
-                Dim H1 As Double = Draws.ToStr(melronia.lt_H1 / 1000, 2)
-                Dim H2 As Double = Draws.ToStr(melronia.lt_H2 / 1000, 2)
+                Dim lanhtuong As Double = Draws.ToStr((lanhto.lt_Ltuong + 2 * lanhto.lt_NgamTuong) / 1000, 2)
+                Dim H1 As Double = Draws.ToStr(lanhto.lt_H1 / 1000, 2)
+                Dim H2 As Double = Draws.ToStr(lanhto.lt_H2 / 1000, 2)
 
-                Dim B1 As Double = Draws.ToStr(melronia.lt_B1 / 1000, 2)
-                Dim b2 As Double = Draws.ToStr(melronia.lt_b2 / 1000, 2)
+                Dim B1 As Double = Draws.ToStr(lanhto.lt_B1 / 1000, 2)
+                Dim b2 As Double = Draws.ToStr(lanhto.lt_b2 / 1000, 2)
 
                 '-----Tinh khoi luong
                 Dim be_tong_LT As Double = lanhtuong * B1 * H1
                 ' Cross-section is the beam B1*H1 plus the slab b2*H2, times the length.
                 Dim be_tong_LV As Double = lanhtuong * (B1 * H1 + b2 * H2)
-                If Draws.ToStr(melronia.lt_Loai_LT, 2) = 3 Then
+                If Draws.ToStr(lanhto.lt_Loai_LT, 2) = 3 Then
                     newDoData.Add("")
-                    newDoData.Add("LOV-" & DT_chuan.IndexOf(melronia) + 1 & ": " & If(melronia.Count > 1, melronia.Count & "*" & "(", "") & Draws.ToStr((melronia.lt_Ltuong + 2 * melronia.lt_NgamTuong) / 1000, 2) & "*" & "(" & Draws.ToStr(melronia.lt_B1 / 1000, 2) & "*" & Draws.ToStr(melronia.lt_H1 / 1000, 2) & "+" & Draws.ToStr(melronia.lt_b2 / 1000, 2) & "*" & Draws.ToStr(melronia.lt_H2 / 1000, 2) & ")" & If(melronia.Count > 1, ")", "") & " = " & Draws.ToStr((melronia.lt_Ltuong + 2 * melronia.lt_NgamTuong) / 1000 * (melronia.lt_B1 / 1000 * (melronia.lt_H1 / 1000) + melronia.lt_b2 / 1000 * (melronia.lt_H2 / 1000)) * melronia.Count, 2))
+                    newDoData.Add("LOV-" & DT_chuan.IndexOf(lanhto) + 1 & ": " & If(lanhto.Count > 1, lanhto.Count & "*" & "(", "") & Draws.ToStr((lanhto.lt_Ltuong + 2 * lanhto.lt_NgamTuong) / 1000, 2) & "*" & "(" & Draws.ToStr(lanhto.lt_B1 / 1000, 2) & "*" & Draws.ToStr(lanhto.lt_H1 / 1000, 2) & "+" & Draws.ToStr(lanhto.lt_b2 / 1000, 2) & "*" & Draws.ToStr(lanhto.lt_H2 / 1000, 2) & ")" & If(lanhto.Count > 1, ")", "") & " = " & Draws.ToStr((lanhto.lt_Ltuong + 2 * lanhto.lt_NgamTuong) / 1000 * (lanhto.lt_B1 / 1000 * (lanhto.lt_H1 / 1000) + lanhto.lt_b2 / 1000 * (lanhto.lt_H2 / 1000)) * lanhto.Count, 2))
                     newDoData.Add("")
                     newDoData.Add("")
-                    tong += lanhtuong * (B1 * H1 + b2 * H2) * melronia.Count
+                    tong += lanhtuong * (B1 * H1 + b2 * H2) * lanhto.Count
                     newdata1.Add(newDoData)
                 Else
                     newDoData.Add("")
-                    newDoData.Add("LT-" & DT_chuan.IndexOf(melronia) + 1 & ": " & If(melronia.Count > 1, melronia.Count & "*(", "") & Draws.ToStr((melronia.lt_Ltuong + 2 * melronia.lt_NgamTuong) / 1000, 2) & "*" & Draws.ToStr(melronia.lt_B1 / 1000, 2) & "*" & Draws.ToStr(melronia.lt_H1 / 1000, 2) & If(melronia.Count > 1, ")", "") & " = " & Draws.ToStr((melronia.lt_Ltuong + 2 * melronia.lt_NgamTuong) / 1000 * (melronia.lt_B1 / 1000) * (melronia.lt_H1 / 1000) * melronia.Count, 2))
+                    newDoData.Add("LT-" & DT_chuan.IndexOf(lanhto) + 1 & ": " & If(lanhto.Count > 1, lanhto.Count & "*(", "") & Draws.ToStr((lanhto.lt_Ltuong + 2 * lanhto.lt_NgamTuong) / 1000, 2) & "*" & Draws.ToStr(lanhto.lt_B1 / 1000, 2) & "*" & Draws.ToStr(lanhto.lt_H1 / 1000, 2) & If(lanhto.Count > 1, ")", "") & " = " & Draws.ToStr((lanhto.lt_Ltuong + 2 * lanhto.lt_NgamTuong) / 1000 * (lanhto.lt_B1 / 1000) * (lanhto.lt_H1 / 1000) * lanhto.Count, 2))
                     newDoData.Add("")
                     newDoData.Add("")
-                    tong += lanhtuong * B1 * H1 * melronia.Count
+                    tong += lanhtuong * B1 * H1 * lanhto.Count
                     newdata1.Add(newDoData)
                 End If
 
@@ -393,15 +393,15 @@ Partial Class Frm_Linto
             newdata.Add("kg")
             newdata1 = New List(Of List(Of String))
             tong = 0.0
-            For Each melronia As MelroNia_info In DT_chuan
+            For Each lanhto As LanhTo_info In DT_chuan
                 Dim newDoData = New List(Of String)
                 newDoData.Add("")
                 ' lt_thep is used without unit conversion and multiplied by Count. Both types get
                 ' the "LT" prefix here.
-                newDoData.Add("LT" & DT_chuan.IndexOf(melronia) + 1 & ": " & If(melronia.Count > 1, melronia.Count & "*" & "(", "") & Draws.ToStr(melronia.lt_thep, 2) & If(melronia.Count > 1, ")", "") & " = " & Draws.ToStr(melronia.lt_thep * melronia.Count, 2))
+                newDoData.Add("LT" & DT_chuan.IndexOf(lanhto) + 1 & ": " & If(lanhto.Count > 1, lanhto.Count & "*" & "(", "") & Draws.ToStr(lanhto.lt_thep, 2) & If(lanhto.Count > 1, ")", "") & " = " & Draws.ToStr(lanhto.lt_thep * lanhto.Count, 2))
                 newDoData.Add("")
                 newDoData.Add("")
-                tong += melronia.lt_thep * melronia.Count
+                tong += lanhto.lt_thep * lanhto.Count
                 newdata1.Add(newDoData)
             Next
 
@@ -415,34 +415,34 @@ Partial Class Frm_Linto
             newdata.Add("m2")
             newdata1 = New List(Of List(Of String))
             tong = 0.0
-            For Each melronia As MelroNia_info In DT_chuan
+            For Each lanhto As LanhTo_info In DT_chuan
                 Dim newDoData = New List(Of String)
 
-                Dim lanhtuong As Double = Draws.ToStr((melronia.lt_Ltuong + 2 * melronia.lt_NgamTuong) / 1000, 2)
-                Dim H1 As Double = Draws.ToStr(melronia.lt_H1 / 1000, 2)
-                Dim H2 As Double = Draws.ToStr(melronia.lt_H2 / 1000, 2)
+                Dim lanhtuong As Double = Draws.ToStr((lanhto.lt_Ltuong + 2 * lanhto.lt_NgamTuong) / 1000, 2)
+                Dim H1 As Double = Draws.ToStr(lanhto.lt_H1 / 1000, 2)
+                Dim H2 As Double = Draws.ToStr(lanhto.lt_H2 / 1000, 2)
 
-                Dim B1 As Double = Draws.ToStr(melronia.lt_B1 / 1000, 2)
-                Dim b2 As Double = Draws.ToStr(melronia.lt_b2 / 1000, 2)
+                Dim B1 As Double = Draws.ToStr(lanhto.lt_B1 / 1000, 2)
+                Dim b2 As Double = Draws.ToStr(lanhto.lt_b2 / 1000, 2)
 
                 '-----Lanh to thuong
                 Dim Trat_LT As Double = lanhtuong * (B1 + 2 * H1)
 
                 '-----Lanh to vang
                 Dim Trat_LV As Double = lanhtuong * (B1 + 2 * b2 + H1 + H2 + H1 - H2)
-                If Draws.ToStr(melronia.lt_Loai_LT, 2) = 3 Then
+                If Draws.ToStr(lanhto.lt_Loai_LT, 2) = 3 Then
                     newDoData.Add("")
-                    newDoData.Add("LOV-" & DT_chuan.IndexOf(melronia) + 1 & ": " & If(melronia.Count > 1, melronia.Count & "*(", "") & Draws.ToStr((melronia.lt_Ltuong + 2 * melronia.lt_NgamTuong) / 1000, 2) & "*" & "(" & Draws.ToStr(melronia.lt_B1 / 1000, 2) & "+" & Draws.ToStr(2, 2) & "*" & Draws.ToStr(melronia.lt_b2 / 1000, 2) & "+" & Draws.ToStr(melronia.lt_H1 / 1000, 2) & "+" & Draws.ToStr(melronia.lt_H2 / 1000, 2) & "+" & Draws.ToStr(melronia.lt_H1 / 1000, 2) & "-" & Draws.ToStr(melronia.lt_H2 / 1000, 2) & ")" & If(melronia.Count > 1, ")", "") & " = " & Draws.ToStr((melronia.lt_Ltuong + 2 * melronia.lt_NgamTuong) / 1000 * (melronia.lt_B1 / 1000 + 2 * (melronia.lt_b2 / 1000) + melronia.lt_H1 / 1000 + melronia.lt_H2 / 1000 + melronia.lt_H1 / 1000 - melronia.lt_H2 / 1000) * melronia.Count, 2))
+                    newDoData.Add("LOV-" & DT_chuan.IndexOf(lanhto) + 1 & ": " & If(lanhto.Count > 1, lanhto.Count & "*(", "") & Draws.ToStr((lanhto.lt_Ltuong + 2 * lanhto.lt_NgamTuong) / 1000, 2) & "*" & "(" & Draws.ToStr(lanhto.lt_B1 / 1000, 2) & "+" & Draws.ToStr(2, 2) & "*" & Draws.ToStr(lanhto.lt_b2 / 1000, 2) & "+" & Draws.ToStr(lanhto.lt_H1 / 1000, 2) & "+" & Draws.ToStr(lanhto.lt_H2 / 1000, 2) & "+" & Draws.ToStr(lanhto.lt_H1 / 1000, 2) & "-" & Draws.ToStr(lanhto.lt_H2 / 1000, 2) & ")" & If(lanhto.Count > 1, ")", "") & " = " & Draws.ToStr((lanhto.lt_Ltuong + 2 * lanhto.lt_NgamTuong) / 1000 * (lanhto.lt_B1 / 1000 + 2 * (lanhto.lt_b2 / 1000) + lanhto.lt_H1 / 1000 + lanhto.lt_H2 / 1000 + lanhto.lt_H1 / 1000 - lanhto.lt_H2 / 1000) * lanhto.Count, 2))
                     newDoData.Add("")
                     newDoData.Add("")
-                    tong += lanhtuong * (B1 + 2 * b2 + H1 + H2 + H1 - H2) * melronia.Count
+                    tong += lanhtuong * (B1 + 2 * b2 + H1 + H2 + H1 - H2) * lanhto.Count
                     newdata1.Add(newDoData)
                 Else
                     newDoData.Add("")
-                    newDoData.Add("LT-" & DT_chuan.IndexOf(melronia) + 1 & ": " & If(melronia.Count > 1, melronia.Count & "*(", "") & Draws.ToStr((melronia.lt_Ltuong + 2 * melronia.lt_NgamTuong) / 1000, 2) & "*" & "(" & Draws.ToStr(melronia.lt_B1 / 1000, 2) & "+" & 2 & "*" & Draws.ToStr(melronia.lt_H1 / 1000, 2) & ")" & If(melronia.Count > 1, ")", "") & " = " & Draws.ToStr((melronia.lt_Ltuong + 2 * melronia.lt_NgamTuong) / 1000 * (melronia.lt_B1 / 1000 + 2 * (melronia.lt_H1 / 1000)) * melronia.Count, 2))
+                    newDoData.Add("LT-" & DT_chuan.IndexOf(lanhto) + 1 & ": " & If(lanhto.Count > 1, lanhto.Count & "*(", "") & Draws.ToStr((lanhto.lt_Ltuong + 2 * lanhto.lt_NgamTuong) / 1000, 2) & "*" & "(" & Draws.ToStr(lanhto.lt_B1 / 1000, 2) & "+" & 2 & "*" & Draws.ToStr(lanhto.lt_H1 / 1000, 2) & ")" & If(lanhto.Count > 1, ")", "") & " = " & Draws.ToStr((lanhto.lt_Ltuong + 2 * lanhto.lt_NgamTuong) / 1000 * (lanhto.lt_B1 / 1000 + 2 * (lanhto.lt_H1 / 1000)) * lanhto.Count, 2))
                     newDoData.Add("")
                     newDoData.Add("")
-                    tong += lanhtuong * (B1 + 2 * H1) * melronia.Count
+                    tong += lanhtuong * (B1 + 2 * H1) * lanhto.Count
                     newdata1.Add(newDoData)
                 End If
             Next
@@ -457,13 +457,13 @@ Partial Class Frm_Linto
     End Sub
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
-        Dim KL_Melronia As List(Of List(Of String))
-        KL_Melronia = THONGKELANHTO_VALLAVAN.Lay_Khoi_luong_melronia()
+        Dim KL_Lanhto As List(Of List(Of String))
+        KL_Lanhto = THONGKELANHTO_VALLAVAN.Lay_Khoi_luong_lanhto()
         ' Count > 1 means at least one row beyond the header. Otherwise the grid keeps its
         ' previous content, though the last tab is still shown.
-        If KL_Melronia.Count > 1 Then
+        If KL_Lanhto.Count > 1 Then
             Data123.Rows.Clear()
-            For Each ketqua As List(Of String) In KL_Melronia
+            For Each ketqua As List(Of String) In KL_Lanhto
                 Data123.Rows.Add(ketqua.ToArray)
             Next
         End If

@@ -8,7 +8,7 @@ Partial Public Class Frm_Linto
     Inherits System.Windows.Forms.Form
 
     Private Sub Frm_Linto_FormClosed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.FormClosed
-        RegistryHelper_melronia.SaveAllSettings("sxCAD\melronia", Me)
+        RegistryHelper_lanhto.SaveAllSettings("sxCAD\melronia", Me)
 
     End Sub
 
@@ -16,7 +16,7 @@ Partial Public Class Frm_Linto
         ' If loading the saved settings fails, the form still opens with its designer values, and
         ' the graphics setup still runs.
         On Error GoTo L0
-        RegistryHelper_melronia.LoadAllSettings("sxCAD\melronia", Me)
+        RegistryHelper_lanhto.LoadAllSettings("sxCAD\melronia", Me)
 L0:
         Khoi_Tao_Moi_Truong_Do_Hoa()
     End Sub
@@ -24,7 +24,7 @@ L0:
 
 
     <Autodesk.AutoCAD.Runtime.CommandMethod("LTO_SXCAD")> _
-   Public Sub Ve_Melronia()
+   Public Sub Ve_Lanhto()
         ' Each run opens another modeless dialog, so several can be open at once.
         Dim a As New Frm_Linto
         a.Show()
@@ -35,7 +35,7 @@ L0:
             Khoi_Tao_Moi_Truong_Do_Hoa()
             ' Settings are saved before point picking, so they persist even if the picks are
             ' cancelled.
-            RegistryHelper_melronia.SaveAllSettings("sxCAD\melronia", Me)
+            RegistryHelper_lanhto.SaveAllSettings("sxCAD\melronia", Me)
 
             ' The dialog is hidden so the user can pick on the drawing.
             Me.Hide()
@@ -124,10 +124,10 @@ L0:
         Ptcuoi = Get_Point_LT_with_RLine(Ptdau, ControlChars.Lf & "Chọn điểm thứ hai")
         If SYS_GET_OUT_LT = True Then Exit Sub
 
-        Draw_MelroNia_LT2(Ptdau, Ptcuoi, Ngamtuong, B1, B2, H1, H2, CDO, Sl1, Fi1, Fi2, A2, Fi3, A3, Fi4, A4, Loai_LT)
+        Draw_LanhTo_LT2(Ptdau, Ptcuoi, Ngamtuong, B1, B2, H1, H2, CDO, Sl1, Fi1, Fi2, A2, Fi3, A3, Fi4, A4, Loai_LT)
     End Sub
 
-    Public Sub Draw_MelroNia_LT2(ByVal P1 As Point3d, ByVal P2 As Point3d, ByVal NgamTuong As Double, ByVal b1 As Double, ByVal b2 As Double, ByVal h1 As Double, ByVal h2 As Double, ByVal CDo As Double, ByVal Sl1 As Double, ByVal Fi11 As Double, ByVal Fi2 As Double, ByVal A2 As Double, ByVal Fi3 As Double, ByVal A3 As Double, ByVal Fi4 As Double, ByVal A4 As Double, ByVal Loai_LT As Double)
+    Public Sub Draw_LanhTo_LT2(ByVal P1 As Point3d, ByVal P2 As Point3d, ByVal NgamTuong As Double, ByVal b1 As Double, ByVal b2 As Double, ByVal h1 As Double, ByVal h2 As Double, ByVal CDo As Double, ByVal Sl1 As Double, ByVal Fi11 As Double, ByVal Fi2 As Double, ByVal A2 As Double, ByVal Fi3 As Double, ByVal A3 As Double, ByVal Fi4 As Double, ByVal A4 As Double, ByVal Loai_LT As Double)
         Dim Ltuong, LTo_Full As Double
         Ltuong = CDbl(Return_Khoang_Cach_LT(CDec(P1.X), CDec(P1.Y), CDec(P2.X), CDec(P2.Y)))
         ' LTo_Full is the drawn length: the span plus one embedment at each end.
@@ -437,30 +437,30 @@ L0:
                 ' instead of overwriting each other. Each name is registered just before its
                 ' buffer is assigned, because xdata under an unregistered application name is
                 ' rejected.
-                mdl_melronia.AddRegAppTableRecordLT(mdl_melronia.XData_LT01)
+                mdl_lanhto.AddRegAppTableRecordLT(mdl_lanhto.XData_LT01)
                 ' Build the ResultBuffer that contains the data we want to attach
                 ' to the polyline
 
                 Dim rb1 As New ResultBuffer( _
-                    New TypedValue(1001, mdl_melronia.XData_LT01), _
+                    New TypedValue(1001, mdl_lanhto.XData_LT01), _
                     New TypedValue(1070, Llt))
 
                 ' Set the Xdata to the polyline
                 openPoly.XData = rb1
 
-                mdl_melronia.AddRegAppTableRecordLT(mdl_melronia.XData_LT02)
+                mdl_lanhto.AddRegAppTableRecordLT(mdl_lanhto.XData_LT02)
                 ' Build the ResultBuffer that contains the data we want to attach
                 ' to the polyline
 
                 Dim rb2 As New ResultBuffer( _
-                    New TypedValue(1001, mdl_melronia.XData_LT02), _
+                    New TypedValue(1001, mdl_lanhto.XData_LT02), _
                     New TypedValue(1070, NgamTuong))
 
                 ' Set the Xdata to the polyline
                 openPoly.XData = rb2
 
                 '#########################################
-                mdl_melronia.AddRegAppTableRecordLT("MELRONIA_1")
+                mdl_lanhto.AddRegAppTableRecordLT("MELRONIA_1")
                 ' Build the ResultBuffer that contains the data we want to attach
                 ' to the polyline
 
@@ -471,7 +471,7 @@ L0:
                 ' Set the Xdata to the polyline
                 openPoly.XData = rb3
 
-                mdl_melronia.AddRegAppTableRecordLT("MELRONIA_2")
+                mdl_lanhto.AddRegAppTableRecordLT("MELRONIA_2")
                 ' Build the ResultBuffer that contains the data we want to attach
                 ' to the polyline
 
@@ -482,7 +482,7 @@ L0:
                 ' Set the Xdata to the polyline
                 openPoly.XData = rb4
 
-                mdl_melronia.AddRegAppTableRecordLT("MELRONIA_3")
+                mdl_lanhto.AddRegAppTableRecordLT("MELRONIA_3")
                 ' Build the ResultBuffer that contains the data we want to attach
                 ' to the polyline
 
@@ -493,7 +493,7 @@ L0:
                 ' Set the Xdata to the polyline
                 openPoly.XData = rb5
 
-                mdl_melronia.AddRegAppTableRecordLT("MELRONIA_4")
+                mdl_lanhto.AddRegAppTableRecordLT("MELRONIA_4")
                 ' Build the ResultBuffer that contains the data we want to attach
                 ' to the polyline
 
@@ -504,7 +504,7 @@ L0:
                 ' Set the Xdata to the polyline
                 openPoly.XData = rb6
 
-                mdl_melronia.AddRegAppTableRecordLT("MELRONIA_5")
+                mdl_lanhto.AddRegAppTableRecordLT("MELRONIA_5")
                 ' Build the ResultBuffer that contains the data we want to attach
                 ' to the polyline
 
@@ -515,7 +515,7 @@ L0:
                 ' Set the Xdata to the polyline
                 openPoly.XData = rb7
 
-                mdl_melronia.AddRegAppTableRecordLT("MELRONIA_6")
+                mdl_lanhto.AddRegAppTableRecordLT("MELRONIA_6")
                 ' Build the ResultBuffer that contains the data we want to attach
                 ' to the polyline
 
@@ -526,7 +526,7 @@ L0:
                 ' Set the Xdata to the polyline
                 openPoly.XData = rb8
 
-                mdl_melronia.AddRegAppTableRecordLT("MELRONIA_7")
+                mdl_lanhto.AddRegAppTableRecordLT("MELRONIA_7")
                 ' Build the ResultBuffer that contains the data we want to attach
                 ' to the polyline
 
@@ -538,7 +538,7 @@ L0:
                 openPoly.XData = rb9
 
 
-                mdl_melronia.AddRegAppTableRecordLT("MELRONIA_8")
+                mdl_lanhto.AddRegAppTableRecordLT("MELRONIA_8")
                 ' Build the ResultBuffer that contains the data we want to attach
                 ' to the polyline
 
@@ -549,7 +549,7 @@ L0:
                 ' Set the Xdata to the polyline
                 openPoly.XData = rb10
 
-                mdl_melronia.AddRegAppTableRecordLT("MELRONIA_9")
+                mdl_lanhto.AddRegAppTableRecordLT("MELRONIA_9")
                 ' Build the ResultBuffer that contains the data we want to attach
                 ' to the polyline
 
@@ -560,7 +560,7 @@ L0:
                 ' Set the Xdata to the polyline
                 openPoly.XData = rb11
 
-                mdl_melronia.AddRegAppTableRecordLT("MELRONIA_10")
+                mdl_lanhto.AddRegAppTableRecordLT("MELRONIA_10")
                 ' Build the ResultBuffer that contains the data we want to attach
                 ' to the polyline
 
@@ -571,7 +571,7 @@ L0:
                 ' Set the Xdata to the polyline
                 openPoly.XData = rb12
 
-                mdl_melronia.AddRegAppTableRecordLT("MELRONIA_11")
+                mdl_lanhto.AddRegAppTableRecordLT("MELRONIA_11")
                 ' Build the ResultBuffer that contains the data we want to attach
                 ' to the polyline
 
@@ -583,7 +583,7 @@ L0:
                 openPoly.XData = rb13
 
 
-                mdl_melronia.AddRegAppTableRecordLT("MELRONIA_12")
+                mdl_lanhto.AddRegAppTableRecordLT("MELRONIA_12")
                 ' Build the ResultBuffer that contains the data we want to attach
                 ' to the polyline
 
@@ -595,7 +595,7 @@ L0:
                 openPoly.XData = rb14
 
 
-                mdl_melronia.AddRegAppTableRecordLT("MELRONIA_13")
+                mdl_lanhto.AddRegAppTableRecordLT("MELRONIA_13")
                 ' Build the ResultBuffer that contains the data we want to attach
                 ' to the polyline
 
@@ -606,7 +606,7 @@ L0:
                 ' Set the Xdata to the polyline
                 openPoly.XData = rb15
 
-                mdl_melronia.AddRegAppTableRecordLT("MELRONIA_14")
+                mdl_lanhto.AddRegAppTableRecordLT("MELRONIA_14")
                 ' Build the ResultBuffer that contains the data we want to attach
                 ' to the polyline
 

@@ -123,7 +123,7 @@ Partial Public Class Main_coc
 
     Private Sub Main_coc_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' Saved values are read from the "vallaVan\coc_ep" key into the controls of this form.
-        RegistryHelper_melronia.LoadAllSettings("vallaVan\coc_ep", Me)
+        RegistryHelper_lanhto.LoadAllSettings("vallaVan\coc_ep", Me)
     End Sub
 
 End Class

@@ -53,7 +53,7 @@ Partial Public Class Main_coc
 
     Private Sub btnVe_Click(sender As Object, e As EventArgs) Handles btnVe.Click
         'Tạo ini
-        RegistryHelper_melronia.SaveAllSettings("sxCAD\coc_ep", Me)
+        RegistryHelper_lanhto.SaveAllSettings("sxCAD\coc_ep", Me)
 
         Khoi_Tao_Moi_Truong_Do_Hoa()
         Create_Dim_Style_Sub()

@@ -428,7 +428,7 @@ Partial Public Class Main_mong_bang
         Main1()
     End Sub
 
-    Private Sub R_melronia_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles R_mong_da.CheckedChanged
+    Private Sub R_lanhto_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles R_mong_da.CheckedChanged
         hinh_anh_giang()
     End Sub
     Private Sub R_o_vang_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles R_tuong_gach.CheckedChanged

@@ -183,7 +183,7 @@ Partial Public Class Main_thang_bo
     Private Sub Main_thang_bo_Load(sender As System.Object, e As System.EventArgs)
         ' Uses the same key that FormClosing saves to, so the values restored here are the ones
         ' saved when the dialog was last closed.
-        RegistryHelper_melronia.LoadAllSettings("vallaVan\Ve_thang_bo", Me)
+        RegistryHelper_lanhto.LoadAllSettings("vallaVan\Ve_thang_bo", Me)
     End Sub
 
     Public Sub Project_Open_Thang()
@@ -221,7 +221,7 @@ Partial Public Class Main_thang_bo
 
 
     Private Sub Main_thang_bo_FormClosing(sender As System.Object, e As System.Windows.Forms.FormClosingEventArgs)
-        RegistryHelper_melronia.SaveAllSettings("vallaVan\Ve_thang_bo", Me)
+        RegistryHelper_lanhto.SaveAllSettings("vallaVan\Ve_thang_bo", Me)
     End Sub
 
     Private Sub LinkLabel111_LinkClicked(ByVal sender As System.Object,

@@ -94,7 +94,7 @@ Partial Public Class Xuat_Tien_luong_main
     End Sub
 
     Private Sub Xuat_Tien_luong_main_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        RegistryHelper_melronia.LoadAllSettings("sxCAD\xuat_tien_luong", Me)
+        RegistryHelper_lanhto.LoadAllSettings("sxCAD\xuat_tien_luong", Me)
     End Sub
 
 #Region "XUẤT TIỀN LƯƠNG"

@@ -16,7 +16,7 @@ Partial Public Class Xuat_Tien_luong_main
     Private Sub btn_thuc_hien_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_thuc_hien.Click
         ' Settings are saved first, so the radio choices persist even when the export below leaves
         ' early.
-        RegistryHelper_melronia.SaveAllSettings("sxCAD\xuat_tien_luong", Me)
+        RegistryHelper_lanhto.SaveAllSettings("sxCAD\xuat_tien_luong", Me)
         ' Each structure type branches on the selected output. With no output chosen, a message is
         ' shown instead.
         If rdo_mong_coc.Checked = True Then

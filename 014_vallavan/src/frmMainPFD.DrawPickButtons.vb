@@ -451,7 +451,7 @@ KetThuc:
     End Sub
 
     Private Sub frmMainPFD_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
-        RegistryHelper_melronia.LoadAllSettings("sxCAD\mong_coc_new", Me)
+        RegistryHelper_lanhto.LoadAllSettings("sxCAD\mong_coc_new", Me)
 
     End Sub
 

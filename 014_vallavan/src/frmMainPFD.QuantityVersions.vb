@@ -443,7 +443,7 @@ Partial Public Class frmMainPFD
 
     Private Sub frmMainPFD_FormClosing(sender As Object, e As EventArgs) Handles Me.FormClosing
         ' On close, the form's control settings are written under "vallaVan\mong_coc_new".
-        RegistryHelper_melronia.SaveAllSettings("vallaVan\mong_coc_new", Me)
+        RegistryHelper_lanhto.SaveAllSettings("vallaVan\mong_coc_new", Me)
     End Sub
 
     Private Sub btn_Save_file_Click(sender As Object, e As EventArgs) Handles btn_Save_file.Click

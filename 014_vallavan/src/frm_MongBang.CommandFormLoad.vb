@@ -18,14 +18,14 @@ Partial Public Class frm_MongBang
 #Region "Form_Closing"
     Private Sub frm_MongBang_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
         ' It saves under the same key that the load reads back, so renaming one breaks the other.
-        Call RegistryHelper_melronia.SaveAllSettings("sxCAD\mong_bang", Me)
+        Call RegistryHelper_lanhto.SaveAllSettings("sxCAD\mong_bang", Me)
     End Sub
 #End Region
 #Region "Form_load"
     Private Sub frm_MongBang_Load_1(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         ' This key must match the one saved on close. Later steps rely on values loaded here, so
         ' this call stays first.
-        RegistryHelper_melronia.LoadAllSettings("sxCAD\mong_bang", Me)
+        RegistryHelper_lanhto.LoadAllSettings("sxCAD\mong_bang", Me)
         ' This hides the second-layer inputs without changing either checkbox or the counts, so a
         ' box can be ticked while its inputs stay hidden.
         Call Checkbox_ok()

@@ -5,7 +5,7 @@ Partial Public Class main_Vach_Be
 
     Private Sub btn_new_project_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_new_project.Click
         ' Settings are saved before drawing, so they are kept even if VE_VACH_BE fails.
-        RegistryHelper_melronia.SaveAllSettings("vallaVan\Vach_be", Me)
+        RegistryHelper_lanhto.SaveAllSettings("vallaVan\Vach_be", Me)
         VE_VACH_BE()
     End Sub
 

@@ -161,7 +161,7 @@ Partial Public Class main_Vach_Be
     Private Sub Vach_be_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         ' Saved settings are restored before the first preview, so the picture drawn on opening
         ' uses the restored values.
-        RegistryHelper_melronia.LoadAllSettings("vallaVan\Vach_be", Me)
+        RegistryHelper_lanhto.LoadAllSettings("vallaVan\Vach_be", Me)
         ve_hinh()
     End Sub
 

@@ -76,7 +76,7 @@ Public Class main_detail
     Private Sub main_detail_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' The key must match the one used by SaveAllSettings in btnVe_Click, or saved values are
         ' never restored.
-        RegistryHelper_melronia.LoadAllSettings("vallaVan\Detail_Thep", Me)
+        RegistryHelper_lanhto.LoadAllSettings("vallaVan\Detail_Thep", Me)
     End Sub
 
     ''' <summary>
@@ -285,7 +285,7 @@ Public Class main_detail
         Dim ad As Editor
         ad = Application.DocumentManager.MdiActiveDocument.Editor
         ad.WriteMessage(vbLf & "Cảm ơn bạn đã sử dụng vallaVan!")
-        RegistryHelper_melronia.SaveAllSettings("vallaVan\Detail_Thep", Me)
+        RegistryHelper_lanhto.SaveAllSettings("vallaVan\Detail_Thep", Me)
         Return
     End Sub
 

@@ -1,7 +1,7 @@
 Imports Autodesk.AutoCAD.Geometry
 
 Module molDrawLT
-    Public Sub Draw_MelroNia_LT(P1 As Point3d, P2 As Point3d, Type_ID As Integer, B As Integer, L1 As Integer, T As Integer)
+    Public Sub Draw_LanhTo_LT(P1 As Point3d, P2 As Point3d, Type_ID As Integer, B As Integer, L1 As Integer, T As Integer)
         Dim L As Integer = (molFuncLT.Return_Khoang_Cach_LT(P1.X, P1.Y, P2.X, P2.Y))
         Dim Lth As Integer = L + 2 * SYS_Work_Log_LT.Config_Lke
         ' Fields are "^"-separated in the fixed order Type_ID, L, Lth, B, L1, T. Readers of this
@@ -36,7 +36,7 @@ Module molDrawLT
         ' the L-shaped one.
         For k As Integer = 1 To totalElement
             If Data_Element_List(k).Type_ID = 1 Then 'Neu la Dam dai
-                Draw_Section_MelroNia_Ex(Xo, Yo, k)
+                Draw_Section_LanhTo_Ex(Xo, Yo, k)
             Else 'Neu la Dam vuong , thi ve vuong
                 Draw_Section_O_Vang_Ex(Xo, Yo, k)
             End If
@@ -45,7 +45,7 @@ Module molDrawLT
         Next
 
     End Sub
-    Public Sub Draw_Section_MelroNia_Ex(Xo As Decimal, Yo As Decimal, Ele_ID As Integer)
+    Public Sub Draw_Section_LanhTo_Ex(Xo As Decimal, Yo As Decimal, Ele_ID As Integer)
         Dim Ele_Info As STR_ELEMENT_INFO_LT = Data_Element_List(Ele_ID)
         Dim N As Integer = Ele_Info.WGet_Bar_Num_LT()
         Dim B As Integer = Ele_Info.WGet_Fi_LT()

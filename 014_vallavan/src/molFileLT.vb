@@ -7,7 +7,7 @@ Module molFileLT
         With SYS_Work_Log_LT
 
 
-            .is_Melronia = True
+            .is_Lanhto = True
 
             .Kichthuoc_B = 220
             .Kichthuoc_T = 60
@@ -27,7 +27,7 @@ Module molFileLT
 
         With myPalette_LT
 
-            SYS_Work_Log_LT.is_Melronia = .radMelroNia.Checked
+            SYS_Work_Log_LT.is_Lanhto = .radMelroNia.Checked
 
             ' CDbl raises on empty or non-numeric text. Because the file is deleted and written
             ' only after all fields convert, a bad entry leaves the previous file as it was.
@@ -90,7 +90,7 @@ Module molFileLT
             .txtPlan_DScale.Text = SYS_Work_Log_LT.Config_Plan_DScale
 
 
-            If SYS_Work_Log_LT.is_Melronia Then
+            If SYS_Work_Log_LT.is_Lanhto Then
                 .radMelroNia.Checked = True
             Else
                 .radO_Vang.Checked = True

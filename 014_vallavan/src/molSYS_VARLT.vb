@@ -49,7 +49,7 @@ Module molSYS_VARLT
     ''' </summary>
     Public Const SYS_L_CHI_LT = "LA.KHAC"
     Public Const SYS_L_KHONG_IN = "LA.KHAC"
-    Public Const SYS_L_MELRONIA = "LA.KHAC"
+    Public Const SYS_L_LANHTO = "LA.KHAC"
 
     ''' <summary>
     ''' A single palette instance, shared by the settings save and load.
@@ -73,7 +73,7 @@ Module molSYS_VARLT
     ''' <summary>
     ''' These values match the literal 1 and 2 used in grouping, sorting and the schedule.
     ''' </summary>
-    Public Const SYS_ID_TYPE_01_MELRONIA As Integer = 1
+    Public Const SYS_ID_TYPE_01_LANHTO As Integer = 1
     Public Const SYS_ID_TYPE_02_O_VANG As Integer = 2
 
 

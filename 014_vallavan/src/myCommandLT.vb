@@ -8,7 +8,7 @@ Public Class myCommandLT
     Friend Shared ps As Autodesk.AutoCAD.Windows.PaletteSet = Nothing
 
     <Autodesk.AutoCAD.Runtime.CommandMethod("VELANHTO1")> _
-    Public Sub KCS_LAT_VE_MELRONIA()
+    Public Sub KCS_LAT_VE_LANHTO()
         '------------------------------------------------------+
         '                   Đọc file cấu hình của dự án        |
         Work_Log_Load_LT()
@@ -29,7 +29,7 @@ Public Class myCommandLT
     End Sub
 
     <Autodesk.AutoCAD.Runtime.CommandMethod("VLTOV1")> _
-    Public Sub KCS_LAT_VE_MELRONIA_Ex()
+    Public Sub KCS_LAT_VE_LANHTO_Ex()
         '------------------------------------------------------+
         '                   Đọc file cấu hình của dự án        |
         ' Once VELANHTO1 has shown the palette, its values are the settings (read and saved).
@@ -52,10 +52,10 @@ Public Class myCommandLT
         ' Direction 1 is used when the saved settings mark the element as a cantilever, otherwise
         ' 2.
         Dim Dung_Huong As Integer = 1
-        If Not SYS_Work_Log_LT.is_Melronia Then Dung_Huong = 2
+        If Not SYS_Work_Log_LT.is_Lanhto Then Dung_Huong = 2
         '------------------------------------------------------+
         '                           Goi ham ve                   |
-        Draw_MelroNia_LT(p1, p2, Dung_Huong, SYS_Work_Log_LT.Kichthuoc_B, SYS_Work_Log_LT.Kichthuoc_L1, SYS_Work_Log_LT.Kichthuoc_T)
+        Draw_LanhTo_LT(p1, p2, Dung_Huong, SYS_Work_Log_LT.Kichthuoc_B, SYS_Work_Log_LT.Kichthuoc_L1, SYS_Work_Log_LT.Kichthuoc_T)
         '------------------------------------------------------+
         '                           Ghi cau hinh duan            |
 Ghi_Cau_Hinh:
@@ -64,7 +64,7 @@ Ghi_Cau_Hinh:
     End Sub
 
     <Autodesk.AutoCAD.Runtime.CommandMethod("TKLANHTO1")> _
-    Public Sub KCS_LAT_THONG_KE_MELRONIA_Ex()
+    Public Sub KCS_LAT_THONG_KE_LANHTO_Ex()
 
         Dim ed As Autodesk.AutoCAD.EditorInput.Editor
         Dim p1 As Autodesk.AutoCAD.Geometry.Point3d

@@ -77,15 +77,15 @@ Partial Class Frm_Linto
     End Sub
 
     ''' <summary>
-    ''' CheckedChanged fires on both the radio being cleared and the one being set. hinh_anh_melronia
+    ''' CheckedChanged fires on both the radio being cleared and the one being set. hinh_anh_lanhto
     ''' reads the current state, so calling it twice gives the same result.
     ''' </summary>
-    Private Sub R_melronia_CheckedChanged(sender As Object, e As EventArgs) Handles Ra_melronia.CheckedChanged
-        hinh_anh_melronia()
+    Private Sub R_lanhto_CheckedChanged(sender As Object, e As EventArgs) Handles Ra_melronia.CheckedChanged
+        hinh_anh_lanhto()
     End Sub
 
     Private Sub R_o_vang_CheckedChanged(sender As Object, e As EventArgs) Handles Ra_o_vang.CheckedChanged
-        hinh_anh_melronia()
+        hinh_anh_lanhto()
     End Sub
 
     ''' <summary>
@@ -93,7 +93,7 @@ Partial Class Frm_Linto
     ''' txt_melronia. B2, H2, Fi3, A3, Fi4, A4 and their labels are visible only for type 3. If no
     ''' radio is checked, nothing changes.
     ''' </summary>
-    Sub hinh_anh_melronia()
+    Sub hinh_anh_lanhto()
         If Ra_melronia.Checked = True Then
             txt_melronia.Text = 1
             Pic_MelroNia.Visible = True
@@ -188,8 +188,8 @@ Partial Class Frm_Linto
         OpenBrowser(link_LTO)
     End Sub
 
-    Private Sub R_melronia_dung_CheckedChanged(sender As Object, e As EventArgs) Handles Ra_melronia_dung.CheckedChanged
-        hinh_anh_melronia()
+    Private Sub R_lanhto_dung_CheckedChanged(sender As Object, e As EventArgs) Handles Ra_melronia_dung.CheckedChanged
+        hinh_anh_lanhto()
     End Sub
     Private Sub Button7_Click(sender As Object, e As EventArgs) Handles Button7.Click
         View_AutoCAD()

@@ -20,7 +20,7 @@ Partial Public Class Frm_Linto
     ''' just to call it. The command then builds and shows a separate form.
     ''' </summary>
     <CommandMethod("LTO_VALLAVAN_CU")>
-    Public Sub Ve_Melronia()
+    Public Sub Ve_Lanhto()
         Dim form As New Frm_Linto()
         ' Show is modeless, so the command returns at once while the form stays open. Each run of
         ' the command opens one more form.

@@ -13,27 +13,27 @@ Partial Public Class Frm_Linto
 
     Private Sub btnVe_Click(sender As Object, e As EventArgs) Handles btnVe.Click
         Call SaveFormSertting(Me, "MELRONIA")
-        ' The parameters go through sys_MelroNia because the queued command runs only after this
+        ' The parameters go through sys_LanhTo because the queued command runs only after this
         ' handler returns.
         Dim acDoc As Document = EDs.DOC()
         Using acDoc.LockDocument()
             Me.Hide()
             ' Val parses only a leading number, so empty or non-numeric text becomes 0 and is not
             ' rejected.
-            sys_MelroNia.NgamTuong_LT = Val(txtNgamTuong.Text)
-            sys_MelroNia.B1_LT = Val(txtB1.Text)
-            sys_MelroNia.B2_LT = Val(txtB2.Text)
-            sys_MelroNia.H1_LT = Val(txtH1.Text)
-            sys_MelroNia.H2_LT = Val(txtH2.Text)
-            sys_MelroNia.CDo_LT = Val(txtCDO.Text)
-            sys_MelroNia.SL1_LT = Val(txtSL1.Text)
-            sys_MelroNia.Fi1_LT = Val(txtFi1.Text)
-            sys_MelroNia.Fi2_LT = Val(txtFi2.Text)
-            sys_MelroNia.A2_LT = Val(txtA2.Text)
-            sys_MelroNia.Fi3_LT = Val(txtFi3.Text)
-            sys_MelroNia.A3_LT = Val(txtA3.Text)
-            sys_MelroNia.Fi4_LT = Val(txtFi4.Text)
-            sys_MelroNia.A4_LT = Val(txtA4.Text)
+            sys_LanhTo.NgamTuong_LT = Val(txtNgamTuong.Text)
+            sys_LanhTo.B1_LT = Val(txtB1.Text)
+            sys_LanhTo.B2_LT = Val(txtB2.Text)
+            sys_LanhTo.H1_LT = Val(txtH1.Text)
+            sys_LanhTo.H2_LT = Val(txtH2.Text)
+            sys_LanhTo.CDo_LT = Val(txtCDO.Text)
+            sys_LanhTo.SL1_LT = Val(txtSL1.Text)
+            sys_LanhTo.Fi1_LT = Val(txtFi1.Text)
+            sys_LanhTo.Fi2_LT = Val(txtFi2.Text)
+            sys_LanhTo.A2_LT = Val(txtA2.Text)
+            sys_LanhTo.Fi3_LT = Val(txtFi3.Text)
+            sys_LanhTo.A3_LT = Val(txtA3.Text)
+            sys_LanhTo.Fi4_LT = Val(txtFi4.Text)
+            sys_LanhTo.A4_LT = Val(txtA4.Text)
             ' The codes 1, 2 and 3 pick the polyline colour in Add_PLine_LT_with_XData_LT, and 3
             ' alone adds the stirrup weight in Add_PL_Xdata_LTOV.
             Dim luachon_LT As Integer
@@ -46,12 +46,12 @@ Partial Public Class Frm_Linto
             Else
                 luachon_LT = 0
             End If
-            sys_MelroNia.Loai_LT = luachon_LT
+            sys_LanhTo.Loai_LT = luachon_LT
             Dim ktraUse As Integer = If(cob_tuong_xay.Checked = True, 1, 0) 'Phần kiểm tra chọn sử dụng hay không
-            sys_MelroNia.Tuong_Xay_Chen = ktraUse
+            sys_LanhTo.Tuong_Xay_Chen = ktraUse
             Dim acDocx As Document = Application.DocumentManager.MdiActiveDocument
             ' The trailing space ends the command like Enter. The string is queued, so
-            ' VE_GHI_Xdata reads sys_MelroNia after the form has closed.
+            ' VE_GHI_Xdata reads sys_LanhTo after the form has closed.
             acDocx.SendStringToExecute("VELANHTO_VALLAVAN ", True, False, False)
             Dim ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             ed.WriteMessage(vbLf & "vallaVan chúc bạn làm việc hiệu quả *_*")
@@ -62,7 +62,7 @@ Partial Public Class Frm_Linto
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         ' This is set before the check, so it is stored even when the schedule is not started.
         Dim ktraUse As Integer = If(cob_tuong_xay.Checked = True, 1, 0) 'Phần kiểm tra chọn sử dụng hay không
-        sys_MelroNia.Tuong_Xay_Chen = ktraUse
+        sys_LanhTo.Tuong_Xay_Chen = ktraUse
 
         Dim acDoc As Document = EDs.DOC()
         Using acDoc.LockDocument()
@@ -80,25 +80,25 @@ Partial Public Class Frm_Linto
 
     End Sub
     ''' <summary>
-    ''' This takes its inputs only from sys_MelroNia, so it draws with whatever values the dialog last
+    ''' This takes its inputs only from sys_LanhTo, so it draws with whatever values the dialog last
     ''' stored.
     ''' </summary>
     <CommandMethod("VELANHTO_VALLAVAN")> Public Sub VE_GHI_Xdata()
-        Dim NgamTuong_LT As Double = sys_MelroNia.NgamTuong_LT
-        Dim B1_LT As Double = sys_MelroNia.B1_LT
-        Dim B2_LT As Double = sys_MelroNia.B2_LT
-        Dim H1_LT As Double = sys_MelroNia.H1_LT
-        Dim H2_LT As Double = sys_MelroNia.H2_LT
-        Dim CDo_LT As Double = sys_MelroNia.CDo_LT
-        Dim SL1_LT As Double = sys_MelroNia.SL1_LT
-        Dim Fi1_LT As Double = sys_MelroNia.Fi1_LT
-        Dim Fi2_LT As Double = sys_MelroNia.Fi2_LT
-        Dim A2_LT As Double = sys_MelroNia.A2_LT
-        Dim Fi3_LT As Double = sys_MelroNia.Fi3_LT
-        Dim A3_LT As Double = sys_MelroNia.A3_LT
-        Dim Fi4_LT As Double = sys_MelroNia.Fi4_LT
-        Dim A4_LT As Double = sys_MelroNia.A4_LT
-        Dim Loai_LT As Double = sys_MelroNia.Loai_LT
+        Dim NgamTuong_LT As Double = sys_LanhTo.NgamTuong_LT
+        Dim B1_LT As Double = sys_LanhTo.B1_LT
+        Dim B2_LT As Double = sys_LanhTo.B2_LT
+        Dim H1_LT As Double = sys_LanhTo.H1_LT
+        Dim H2_LT As Double = sys_LanhTo.H2_LT
+        Dim CDo_LT As Double = sys_LanhTo.CDo_LT
+        Dim SL1_LT As Double = sys_LanhTo.SL1_LT
+        Dim Fi1_LT As Double = sys_LanhTo.Fi1_LT
+        Dim Fi2_LT As Double = sys_LanhTo.Fi2_LT
+        Dim A2_LT As Double = sys_LanhTo.A2_LT
+        Dim Fi3_LT As Double = sys_LanhTo.Fi3_LT
+        Dim A3_LT As Double = sys_LanhTo.A3_LT
+        Dim Fi4_LT As Double = sys_LanhTo.Fi4_LT
+        Dim A4_LT As Double = sys_LanhTo.A4_LT
+        Dim Loai_LT As Double = sys_LanhTo.Loai_LT
 
         Khoi_Tao_sxcad()
 
@@ -111,13 +111,13 @@ Partial Public Class Frm_Linto
         PTCUOI = mdl_ve.Get_Point_LT_with_RLine(PTDAU, vbLf & "Chọn điểm thứ hai")
         If SYS_GET_OUT = True Then Exit Sub
 
-        Draw_MelroNia_LT2(PTDAU, PTCUOI, NgamTuong_LT, B1_LT, B2_LT, H1_LT, H2_LT, CDo_LT, SL1_LT, Fi1_LT, Fi2_LT, A2_LT, Fi3_LT, A3_LT, Fi4_LT, A4_LT, Loai_LT)
+        Draw_LanhTo_LT2(PTDAU, PTCUOI, NgamTuong_LT, B1_LT, B2_LT, H1_LT, H2_LT, CDo_LT, SL1_LT, Fi1_LT, Fi2_LT, A2_LT, Fi3_LT, A3_LT, Fi4_LT, A4_LT, Loai_LT)
     End Sub
     ''' <summary>
     ''' This creates two polylines over the same extended points. One carries the sixteen input
     ''' values, the other the computed weight.
     ''' </summary>
-    Public Sub Draw_MelroNia_LT2(ByVal P1 As Point3d, ByVal P2 As Point3d, ByVal NgamTuong As Double, ByVal b1 As Double, ByVal b2 As Double, ByVal h1 As Double, ByVal h2 As Double, ByVal CDo As Double, ByVal Sl1 As Double, ByVal Fi11 As Double, ByVal Fi2 As Double, ByVal A2 As Double, ByVal Fi3 As Double, ByVal A3 As Double, ByVal Fi4 As Double, ByVal A4 As Double, ByVal Loai_LT As Double)
+    Public Sub Draw_LanhTo_LT2(ByVal P1 As Point3d, ByVal P2 As Point3d, ByVal NgamTuong As Double, ByVal b1 As Double, ByVal b2 As Double, ByVal h1 As Double, ByVal h2 As Double, ByVal CDo As Double, ByVal Sl1 As Double, ByVal Fi11 As Double, ByVal Fi2 As Double, ByVal A2 As Double, ByVal Fi3 As Double, ByVal A3 As Double, ByVal Fi4 As Double, ByVal A4 As Double, ByVal Loai_LT As Double)
         Dim Ltuong As Double = CType(mdl_ve.Return_Khoang_Cach_LT(P1.X, P1.Y, P2.X, P2.Y), Double)
         Dim DinhMai_LT As Double = Ltuong + 2 * NgamTuong
 

@@ -261,12 +261,12 @@ Partial Class Frm_Linto
                 Dim Llto_C As Decimal = Llto - 2 * NgamTuong
                 ' Text height is the section scale times 2.5, e.g. scale 20 gives 50. A scale of 0
                 ' or less falls back to caochu_MD.
-                Dim CaoChu As Double = If(sys_MelroNia.TyLeMatCat > 0, sys_MelroNia.TyLeMatCat * 2.5, CDbl(caochu_MD()))
+                Dim CaoChu As Double = If(sys_LanhTo.TyLeMatCat > 0, sys_LanhTo.TyLeMatCat * 2.5, CDbl(caochu_MD()))
                 ' Same rule for the plan, e.g. scale 50 gives 125. It falls back to 150 when no
                 ' plan scale is set.
-                Dim CaoChu_MatBang As Double = If(sys_MelroNia.TyLeMatBang > 0, sys_MelroNia.TyLeMatBang * 2.5, 150)
-                Dim Ty_le_matcat As Double = sys_MelroNia.TyLeMatCat
-                Dim Ty_le_MB As Double = sys_MelroNia.TyLeMatBang
+                Dim CaoChu_MatBang As Double = If(sys_LanhTo.TyLeMatBang > 0, sys_LanhTo.TyLeMatBang * 2.5, 150)
+                Dim Ty_le_matcat As Double = sys_LanhTo.TyLeMatCat
+                Dim Ty_le_MB As Double = sys_LanhTo.TyLeMatBang
                 Khoi_Tao_Dim_Style(Ty_le_matcat)
                 Khoi_Tao_Dim_Style(Ty_le_MB)
                 Dim XA As Double = 0
@@ -310,7 +310,7 @@ Partial Class Frm_Linto
 
                 Using trans As Transaction = db.TransactionManager.StartTransaction()
                     ' The infill wall is drawn only when that setting is exactly 1.
-                    If sys_MelroNia.Tuong_Xay_Chen = 1 Then
+                    If sys_LanhTo.Tuong_Xay_Chen = 1 Then
                         Tuong_Xay_chen(XA, YA, XB, YB, XC, YC, XD, YD, y, X)
                     End If
 
@@ -318,7 +318,7 @@ Partial Class Frm_Linto
                     ' LOV-. Any other type value, including 0 from missing XData, draws nothing
                     ' for the group but still uses a row number.
                     If Loai_LT = 1 Then
-                        cmd_Khoi3D.HinhHopChuNhat(y, X, "Chưa lưu gì", LA_BT, B1, Llto, H1, "MC", Khoi3dMelroNia, 1, SL_CK, "LT-" & i, SL_CK)
+                        cmd_Khoi3D.HinhHopChuNhat(y, X, "Chưa lưu gì", LA_BT, B1, Llto, H1, "MC", Khoi3dLanhTo, 1, SL_CK, "LT-" & i, SL_CK)
                         ' With 4, 6 or 8 bars the bars are split into a top layer and a bottom
                         ' layer inside a closed stirrup. With 2 or 3 bars there is one layer with
                         ' an open tie. Other counts draw no bars.
@@ -483,7 +483,7 @@ Partial Class Frm_Linto
                         Next
                         '------------TKCAU_Ty_Be_Tong:------------------
                     ElseIf Loai_LT = 2 Then
-                        cmd_Khoi3D.HinhHopChuNhat(y, X, "Chưa lưu gì", LA_BT, B1, Llto, H1, "MC", Khoi3dMelroNia, 1, SL_CK, "LT-" & i, SL_CK)
+                        cmd_Khoi3D.HinhHopChuNhat(y, X, "Chưa lưu gì", LA_BT, B1, Llto, H1, "MC", Khoi3dLanhTo, 1, SL_CK, "LT-" & i, SL_CK)
                         ' Type 2 draws its tie upright across H1, not across the width.
                         AddTH3M(y, X, (XB + XC) / 2, YA, (XB + XC) / 2, YB, H1 - 2 * La_th, La_th, "R", "LT-" & i, SL_CK, "2", Fi2, nSApTon, "MIVELIA.MBD.TCT.MB")
                         KyHieuFaL((XB + XC) / 2 - 10, (YA + YB) / 2 - 20, 0, B1 / 2 - La_th, "%%c" & Fi2 & "a" & A2, "2", y, X, CaoChu)

@@ -383,7 +383,7 @@ Public Class Setup_sxcad_new
             TXT_LA_TRATNGOAI.Text = mdl_setup_sxcad.LA_TRATNGOAI1
             TXT_LA_KT_KHAC.Text = mdl_setup_sxcad.LA_KT_KHAC1
             TXT_LA_DAM.Text = mdl_setup_sxcad.LA_DAM1
-            TXT_LA_MELRONIA.Text = mdl_setup_sxcad.LA_MELRONIA1
+            TXT_LA_MELRONIA.Text = mdl_setup_sxcad.LA_LANHTO1
             txt_baove_thep_mong.Text = CStr(mdl_setup_sxcad.sxc_bvthepmong1)
         Catch ex As System.Exception
             mdl_setup_sxcad.Log_Error_SXC("Error in Open_Data_text_sxcad", ex)

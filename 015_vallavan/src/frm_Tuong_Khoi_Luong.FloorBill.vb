@@ -989,7 +989,7 @@ Partial Public Class frm_Tuong_Khoi_Luong
                 ' is subtracted later as its own row. Example: an area of 20,000,000 with
                 ' LTArea 1,000,000 gives 21, and "Trừ ô thủng" then removes 1.
                 Dim sd = ((If(k.Region.IsNN, k.Region.Area, k.Area) + k.LTArea) * 0.000001).ToString(Lds3)
-                Dim DMelroNia As Double = k.LTArea
+                Dim DLanhTo As Double = k.LTArea
 
                 s.Add("")
                 s.Add("")
@@ -1042,10 +1042,10 @@ Partial Public Class frm_Tuong_Khoi_Luong
                     wbs1 = 0
                 End If
 
-                If DMelroNia > 0 Then
+                If DLanhTo > 0 Then
                     s = New List(Of String) From {"", ""}
-                    tongc -= k.Count * DMelroNia * 0.000001
-                    s.Add(ExportKLTuong.WhatType(ItemSegmentType.SanBT) & " Trừ ô thủng : -" & k.Count & "*" & (DMelroNia * 0.000001).ToString(Lds3) & " = -" & (k.Count * DMelroNia * 0.000001).ToString(Lds3))
+                    tongc -= k.Count * DLanhTo * 0.000001
+                    s.Add(ExportKLTuong.WhatType(ItemSegmentType.SanBT) & " Trừ ô thủng : -" & k.Count & "*" & (DLanhTo * 0.000001).ToString(Lds3) & " = -" & (k.Count * DLanhTo * 0.000001).ToString(Lds3))
                     Data.Add(s)
                 End If
             Next
@@ -1083,7 +1083,7 @@ Partial Public Class frm_Tuong_Khoi_Luong
                 Dim sdr = k.Rectangle.Rong.ToString(Lds)
                 Dim c1 As Integer = k.Count
                 Dim sd = ((If(k.Region.IsNN, k.Region.Area, k.Area) + k.LTArea) * 0.000001).ToString(Lds3)
-                Dim DMelroNia As Double = k.LTArea
+                Dim DLanhTo As Double = k.LTArea
 
                 s.Add("")
                 s.Add("")
@@ -1117,12 +1117,12 @@ Partial Public Class frm_Tuong_Khoi_Luong
 
                 s = New List(Of String)
                 s.Add("", "")
-                If DMelroNia > 0 Then
+                If DLanhTo > 0 Then
                     s = New List(Of String) From {"", ""}
                     ' In this volume item the hole is multiplied by the thickness, so the
                     ' deduction is in the same unit as the slab volume.
-                    tongc -= k.Count * DMelroNia * 0.000001 * SDT1
-                    s.Add(ExportKLTuong.WhatType(ItemSegmentType.SanBT) & " Trừ ô thủng : -" & k.Count & "*" & (DMelroNia * 0.000001).ToString(Lds3) & "*" & SDT1 & " = -" & (k.Count * DMelroNia * 0.000001 * SDT1).ToString(Lds3))
+                    tongc -= k.Count * DLanhTo * 0.000001 * SDT1
+                    s.Add(ExportKLTuong.WhatType(ItemSegmentType.SanBT) & " Trừ ô thủng : -" & k.Count & "*" & (DLanhTo * 0.000001).ToString(Lds3) & "*" & SDT1 & " = -" & (k.Count * DLanhTo * 0.000001 * SDT1).ToString(Lds3))
                     Data.Add(s)
                 End If
             Next
@@ -1162,7 +1162,7 @@ Partial Public Class frm_Tuong_Khoi_Luong
                 Dim sdr = k.Rectangle.Rong.ToString(Lds)
                 Dim c1 As Integer = k.Count
                 Dim sd = ((If(k.Region.IsNN, k.Region.Area, k.Area) + k.LTArea) * 0.000001).ToString(Lds3)
-                Dim DMelroNia As Double = k.LTArea
+                Dim DLanhTo As Double = k.LTArea
 
                 s.Add("")
                 s.Add("")
@@ -1200,10 +1200,10 @@ Partial Public Class frm_Tuong_Khoi_Luong
                 s.Add(ExportKLTuong.WhatType(ItemSegmentType.SanBT) & " Biên Sàn " & k.Name & ": " & c1 & "*" & dsl1 & "*" & SDT1 & " = " & (c1 * CDbl(dsl1) * SDT1).ToString(Lds3))
                 Data.Add(s)
 
-                If DMelroNia > 0 Then
+                If DLanhTo > 0 Then
                     s = New List(Of String) From {"", ""}
-                    tongc -= k.Count * DMelroNia * 0.000001
-                    s.Add(ExportKLTuong.WhatType(ItemSegmentType.SanBT) & " Trừ ô thủng : -" & k.Count & "*" & (DMelroNia * 0.000001).ToString(Lds3) & " = -" & (k.Count * DMelroNia * 0.000001).ToString(Lds3))
+                    tongc -= k.Count * DLanhTo * 0.000001
+                    s.Add(ExportKLTuong.WhatType(ItemSegmentType.SanBT) & " Trừ ô thủng : -" & k.Count & "*" & (DLanhTo * 0.000001).ToString(Lds3) & " = -" & (k.Count * DLanhTo * 0.000001).ToString(Lds3))
                     Data.Add(s)
                 End If
             Next

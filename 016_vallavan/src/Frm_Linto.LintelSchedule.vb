@@ -60,39 +60,39 @@ Partial Public Class Frm_Linto
                 ' This is an exact runtime type-name match. Other curve types that passed the cast
                 ' above are skipped here.
                 If curve.GetType().Name = "Polyline" Then '<================ Nếu là Polyline
-                    Dim MelroNia As New MelroNia
+                    Dim LanhTo As New LanhTo
                     Dim pl As Polyline = curve
                     Dim startPoint As Point3d = pl.StartPoint
                     Dim endPoint As Point3d = pl.EndPoint
 
                     ' Any field whose XData is absent stays 0 and still takes part in the
                     ' comparison below.
-                    MelroNia.Llto = 0
-                    MelroNia.NgamTuong = 0
-                    MelroNia.B1 = 0
-                    MelroNia.B2 = 0
-                    MelroNia.H1 = 0
-                    MelroNia.H2 = 0
-                    MelroNia.CDo = 0
-                    MelroNia.SL1 = 0
-                    MelroNia.Fi1 = 0
-                    MelroNia.Fi2 = 0
-                    MelroNia.A2 = 0
-                    MelroNia.Fi3 = 0
-                    MelroNia.A3 = 0
-                    MelroNia.Fi4 = 0
-                    MelroNia.A4 = 0
-                    MelroNia.Loai_LT = 0
+                    LanhTo.Llto = 0
+                    LanhTo.NgamTuong = 0
+                    LanhTo.B1 = 0
+                    LanhTo.B2 = 0
+                    LanhTo.H1 = 0
+                    LanhTo.H2 = 0
+                    LanhTo.CDo = 0
+                    LanhTo.SL1 = 0
+                    LanhTo.Fi1 = 0
+                    LanhTo.Fi2 = 0
+                    LanhTo.A2 = 0
+                    LanhTo.Fi3 = 0
+                    LanhTo.A3 = 0
+                    LanhTo.Fi4 = 0
+                    LanhTo.A4 = 0
+                    LanhTo.Loai_LT = 0
 
                     Dim obj As DBObject = tr.GetObject(pl.ObjectId, OpenMode.ForRead)
                     ' This array and lstinit_xdata are parallel. The application name at position
                     ' n is fed only to the initializer at position n, so both lists must keep the
                     ' same length and order.
                     Dim nameXdatas As String() = {XData_LT01, XData_LT02, "MELRONIA_1", "MELRONIA_2", "MELRONIA_3", "MELRONIA_4", "MELRONIA_5", "MELRONIA_6", "MELRONIA_7", "MELRONIA_8", "MELRONIA_9", "MELRONIA_10", "MELRONIA_11", "MELRONIA_12", "MELRONIA_13", "MELRONIA_14"}
-                    Dim lstinit_xdata As Action(Of TypedValue)() = {AddressOf MelroNia.Init_LT_Xdata01, AddressOf MelroNia.Init_LT_Xdata02,
-                        AddressOf MelroNia.Init_LT_Xdata03, AddressOf MelroNia.Init_LT_Xdata04, AddressOf MelroNia.Init_LT_Xdata05, AddressOf MelroNia.Init_LT_Xdata06, AddressOf MelroNia.Init_LT_Xdata07,
-                        AddressOf MelroNia.Init_LT_Xdata08, AddressOf MelroNia.Init_LT_Xdata09, AddressOf MelroNia.Init_LT_Xdata10, AddressOf MelroNia.Init_LT_Xdata11, AddressOf MelroNia.Init_LT_Xdata12,
-                        AddressOf MelroNia.Init_LT_Xdata13, AddressOf MelroNia.Init_LT_Xdata14, AddressOf MelroNia.Init_LT_Xdata15, AddressOf MelroNia.Init_LT_Xdata16}
+                    Dim lstinit_xdata As Action(Of TypedValue)() = {AddressOf LanhTo.Init_LT_Xdata01, AddressOf LanhTo.Init_LT_Xdata02,
+                        AddressOf LanhTo.Init_LT_Xdata03, AddressOf LanhTo.Init_LT_Xdata04, AddressOf LanhTo.Init_LT_Xdata05, AddressOf LanhTo.Init_LT_Xdata06, AddressOf LanhTo.Init_LT_Xdata07,
+                        AddressOf LanhTo.Init_LT_Xdata08, AddressOf LanhTo.Init_LT_Xdata09, AddressOf LanhTo.Init_LT_Xdata10, AddressOf LanhTo.Init_LT_Xdata11, AddressOf LanhTo.Init_LT_Xdata12,
+                        AddressOf LanhTo.Init_LT_Xdata13, AddressOf LanhTo.Init_LT_Xdata14, AddressOf LanhTo.Init_LT_Xdata15, AddressOf LanhTo.Init_LT_Xdata16}
                     For index = 0 To nameXdatas.Length - 1
                         Dim rbList1 = obj.GetXDataForApplication(nameXdatas(index))
                         If rbList1 IsNot Nothing Then
@@ -113,22 +113,22 @@ Partial Public Class Frm_Linto
                         ' All 16 design fields must be exactly equal to join a group, so any
                         ' difference at all starts a new type. Start and end points are not
                         ' compared.
-                        If MelroNia.Llto = Thong_Ke_List_LT(i).Llto And
-                        MelroNia.NgamTuong = Thong_Ke_List_LT(i).NgamTuong And
-                        MelroNia.B1 = Thong_Ke_List_LT(i).B1 And
-                        MelroNia.B2 = Thong_Ke_List_LT(i).B2 And
-                        MelroNia.H1 = Thong_Ke_List_LT(i).H1 And
-                        MelroNia.H2 = Thong_Ke_List_LT(i).H2 And
-                        MelroNia.CDo = Thong_Ke_List_LT(i).CDo And
-                        MelroNia.SL1 = Thong_Ke_List_LT(i).SL1 And
-                        MelroNia.Fi1 = Thong_Ke_List_LT(i).Fi1 And
-                        MelroNia.Fi2 = Thong_Ke_List_LT(i).Fi2 And
-                        MelroNia.A2 = Thong_Ke_List_LT(i).A2 And
-                        MelroNia.Fi3 = Thong_Ke_List_LT(i).Fi3 And
-                        MelroNia.A3 = Thong_Ke_List_LT(i).A3 And
-                        MelroNia.Fi4 = Thong_Ke_List_LT(i).Fi4 And
-                        MelroNia.A4 = Thong_Ke_List_LT(i).A4 And
-                        MelroNia.Loai_LT = Thong_Ke_List_LT(i).Loai_LT Then
+                        If LanhTo.Llto = Thong_Ke_List_LT(i).Llto And
+                        LanhTo.NgamTuong = Thong_Ke_List_LT(i).NgamTuong And
+                        LanhTo.B1 = Thong_Ke_List_LT(i).B1 And
+                        LanhTo.B2 = Thong_Ke_List_LT(i).B2 And
+                        LanhTo.H1 = Thong_Ke_List_LT(i).H1 And
+                        LanhTo.H2 = Thong_Ke_List_LT(i).H2 And
+                        LanhTo.CDo = Thong_Ke_List_LT(i).CDo And
+                        LanhTo.SL1 = Thong_Ke_List_LT(i).SL1 And
+                        LanhTo.Fi1 = Thong_Ke_List_LT(i).Fi1 And
+                        LanhTo.Fi2 = Thong_Ke_List_LT(i).Fi2 And
+                        LanhTo.A2 = Thong_Ke_List_LT(i).A2 And
+                        LanhTo.Fi3 = Thong_Ke_List_LT(i).Fi3 And
+                        LanhTo.A3 = Thong_Ke_List_LT(i).A3 And
+                        LanhTo.Fi4 = Thong_Ke_List_LT(i).Fi4 And
+                        LanhTo.A4 = Thong_Ke_List_LT(i).A4 And
+                        LanhTo.Loai_LT = Thong_Ke_List_LT(i).Loai_LT Then
                             Thong_Ke_List_LT(i).Soluong_lt += 1
                             If Thong_Ke_List_LT(i).Point3dCollection Is Nothing Then Thong_Ke_List_LT(i).Point3dCollection = New Point3dCollection
                             ' Stores the midpoint of the chord from start to end, flattened to Z =
@@ -143,22 +143,22 @@ Partial Public Class Frm_Linto
                     If Not statusKT Then
                         ' Increment before writing, so new groups start at slot 1.
                         Thong_Ke_Num_lt += 1
-                        Thong_Ke_List_LT(Thong_Ke_Num_lt).Llto = MelroNia.Llto
-                        Thong_Ke_List_LT(Thong_Ke_Num_lt).NgamTuong = MelroNia.NgamTuong
-                        Thong_Ke_List_LT(Thong_Ke_Num_lt).B1 = MelroNia.B1
-                        Thong_Ke_List_LT(Thong_Ke_Num_lt).B2 = MelroNia.B2
-                        Thong_Ke_List_LT(Thong_Ke_Num_lt).H1 = MelroNia.H1
-                        Thong_Ke_List_LT(Thong_Ke_Num_lt).H2 = MelroNia.H2
-                        Thong_Ke_List_LT(Thong_Ke_Num_lt).CDo = MelroNia.CDo
-                        Thong_Ke_List_LT(Thong_Ke_Num_lt).SL1 = MelroNia.SL1
-                        Thong_Ke_List_LT(Thong_Ke_Num_lt).Fi1 = MelroNia.Fi1
-                        Thong_Ke_List_LT(Thong_Ke_Num_lt).Fi2 = MelroNia.Fi2
-                        Thong_Ke_List_LT(Thong_Ke_Num_lt).A2 = MelroNia.A2
-                        Thong_Ke_List_LT(Thong_Ke_Num_lt).Fi3 = MelroNia.Fi3
-                        Thong_Ke_List_LT(Thong_Ke_Num_lt).A3 = MelroNia.A3
-                        Thong_Ke_List_LT(Thong_Ke_Num_lt).Fi4 = MelroNia.Fi4
-                        Thong_Ke_List_LT(Thong_Ke_Num_lt).A4 = MelroNia.A4
-                        Thong_Ke_List_LT(Thong_Ke_Num_lt).Loai_LT = MelroNia.Loai_LT
+                        Thong_Ke_List_LT(Thong_Ke_Num_lt).Llto = LanhTo.Llto
+                        Thong_Ke_List_LT(Thong_Ke_Num_lt).NgamTuong = LanhTo.NgamTuong
+                        Thong_Ke_List_LT(Thong_Ke_Num_lt).B1 = LanhTo.B1
+                        Thong_Ke_List_LT(Thong_Ke_Num_lt).B2 = LanhTo.B2
+                        Thong_Ke_List_LT(Thong_Ke_Num_lt).H1 = LanhTo.H1
+                        Thong_Ke_List_LT(Thong_Ke_Num_lt).H2 = LanhTo.H2
+                        Thong_Ke_List_LT(Thong_Ke_Num_lt).CDo = LanhTo.CDo
+                        Thong_Ke_List_LT(Thong_Ke_Num_lt).SL1 = LanhTo.SL1
+                        Thong_Ke_List_LT(Thong_Ke_Num_lt).Fi1 = LanhTo.Fi1
+                        Thong_Ke_List_LT(Thong_Ke_Num_lt).Fi2 = LanhTo.Fi2
+                        Thong_Ke_List_LT(Thong_Ke_Num_lt).A2 = LanhTo.A2
+                        Thong_Ke_List_LT(Thong_Ke_Num_lt).Fi3 = LanhTo.Fi3
+                        Thong_Ke_List_LT(Thong_Ke_Num_lt).A3 = LanhTo.A3
+                        Thong_Ke_List_LT(Thong_Ke_Num_lt).Fi4 = LanhTo.Fi4
+                        Thong_Ke_List_LT(Thong_Ke_Num_lt).A4 = LanhTo.A4
+                        Thong_Ke_List_LT(Thong_Ke_Num_lt).Loai_LT = LanhTo.Loai_LT
                         ' Only the first member's endpoints are kept. Its direction sets the label
                         ' angle for every member of the type.
                         Thong_Ke_List_LT(Thong_Ke_Num_lt).P1X = startPoint.X
@@ -231,11 +231,11 @@ Partial Public Class Frm_Linto
                 Dim valueDaiThep = mg1 - 2 * mg2
                 ' Text size is 2.5 × the scale when a scale is set. Scale 20 gives 50. Otherwise a
                 ' fallback is used.
-                Dim tylebang As Double = If(sys_MelroNia.TyLeMatCat > 0, sys_MelroNia.TyLeMatCat * 2.5, caochu_MD())
-                Dim tylechu As Double = If(sys_MelroNia.TyLeMatBang > 0, sys_MelroNia.TyLeMatBang * 2.5, 150)
+                Dim tylebang As Double = If(sys_LanhTo.TyLeMatCat > 0, sys_LanhTo.TyLeMatCat * 2.5, caochu_MD())
+                Dim tylechu As Double = If(sys_LanhTo.TyLeMatBang > 0, sys_LanhTo.TyLeMatBang * 2.5, 150)
 
-                Dim curClayer As Double = sys_MelroNia.TyLeMatCat
-                Dim curBlayer As Double = sys_MelroNia.TyLeMatBang
+                Dim curClayer As Double = sys_LanhTo.TyLeMatCat
+                Dim curBlayer As Double = sys_LanhTo.TyLeMatBang
                 ' Dimension styles are prepared for both scales, but the dimensions below use only
                 ' curClayer.
                 Khoi_Tao_Dim_Style(curClayer)
@@ -279,13 +279,13 @@ Partial Public Class Frm_Linto
                 ' Each type is drawn and committed in its own transaction.
                 Using tr As Transaction = db.TransactionManager.StartTransaction()
 
-                    If sys_MelroNia.Tuong_Xay_Chen = 1 Then
+                    If sys_LanhTo.Tuong_Xay_Chen = 1 Then
                         Tuong_Xay_chen(p0x, p0y, p1x, p1y, p2x, p2y, p3x, p3y, x0, y0)
                     End If
                     ' Loai_LT selects the layout: 1 is a straight-bar lintel, 2 a lintel with end
                     ' hooks, 3 a canopy. Any other value draws nothing for that type.
                     If mg16 = 1 Then '<=============Thép đơn có  thanh thẳng
-                        cmd_Khoi3D.HinhHopChuNhat(x0, y0, "Chưa lưu gì", LA_BT, mg3, mg1, mg5, "MC", Khoi3dMelroNia, 1, khoangcach_thep_AA, "LT-" & i, khoangcach_thep_AA)
+                        cmd_Khoi3D.HinhHopChuNhat(x0, y0, "Chưa lưu gì", LA_BT, mg3, mg1, mg5, "MC", Khoi3dLanhTo, 1, khoangcach_thep_AA, "LT-" & i, khoangcach_thep_AA)
                         '<========= Vẽ thêm hình chữ nhật cạnh thép
                         If mg8 = 4 Or mg8 = 6 Or mg8 = 8 Then '<========= Thép đai
                             'Tạo đường bọc thép
@@ -437,7 +437,7 @@ Partial Public Class Frm_Linto
                         Next
                     ElseIf mg16 = 2 Then '<=============Thép đơn có móc ngay đầu
 
-                        cmd_Khoi3D.HinhHopChuNhat(x0, y0, "Chưa lưu gì", LA_BT, mg3, mg1, mg5, "MC", Khoi3dMelroNia, 1, khoangcach_thep_AA, "LT-" & i, khoangcach_thep_AA)
+                        cmd_Khoi3D.HinhHopChuNhat(x0, y0, "Chưa lưu gì", LA_BT, mg3, mg1, mg5, "MC", Khoi3dLanhTo, 1, khoangcach_thep_AA, "LT-" & i, khoangcach_thep_AA)
                         AddTH3M(x0, y0, (p1x + p2x) / 2, p0y, (p1x + p2x) / 2, p1y, mg5 - 2 * LaThep_XLA, LaThep_XLA, "R", "LT-" & i, khoangcach_thep_AA, "2", mg10, so_A1, "MIVELIA.MBD.TCT.MB")
                         KyHieuFaL((p1x + p2x) / 2 - 10, (p0y + p1y) / 2 - 20, 0, mg3 / 2 - LaThep_XLA, "%%c" & mg10 & "a" & mg11, "2", x0, y0, tylebang)
 

@@ -152,7 +152,7 @@ Partial Public Class Main_mong_bang
         Main1()
     End Sub
 
-    Private Sub R_melronia_CheckedChanged(sender As Object, e As EventArgs) Handles R_mong_da.CheckedChanged
+    Private Sub R_lanhto_CheckedChanged(sender As Object, e As EventArgs) Handles R_mong_da.CheckedChanged
         hinh_anh_giang()
     End Sub
 

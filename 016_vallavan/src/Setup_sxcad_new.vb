@@ -388,7 +388,7 @@ Public Class Setup_sxcad_new
             TXT_LA_TRATNGOAI.Text = LA_TRATNGOAI1
             TXT_LA_KT_KHAC.Text = LA_KT_KHAC1
             TXT_LA_DAM.Text = LA_DAM1
-            TXT_LA_MELRONIA.Text = LA_MELRONIA1
+            TXT_LA_MELRONIA.Text = LA_LANHTO1
             txt_baove_thep_mong.Text = sxc_bvthepmong1
         Catch ex As System.Exception
             Log_Error_SXC("Error in Open_Data_text_sxcad", ex)

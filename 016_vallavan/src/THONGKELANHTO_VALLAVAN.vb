@@ -45,14 +45,14 @@ Public Module THONGKELANHTO_VALLAVAN
             ' The sort fixes the numbering. Columns run left to right, then top to bottom inside a
             ' column, because Y is negated. X is rounded to 0.1 so centres that differ by less
             ' than that count as one column.
-            Dim Lanhtos As List(Of MelroNia_info) = selobj.OrderBy(Function(x) Math.Round(x.Bounds.Value.Center.X, 1)).
+            Dim Lanhtos As List(Of LanhTo_info) = selobj.OrderBy(Function(x) Math.Round(x.Bounds.Value.Center.X, 1)).
                                           ThenBy(Function(x) Math.Round(-x.Bounds.Value.Center.Y, 1)).
-                                          Select(Function(x) New MelroNia_info(x)).ToList
-            Dim Lanhtos_gop As New List(Of MelroNia_info)
-            Dim DataLT As New List(Of MelroNia)
-            For Each NHL As MelroNia_info In Lanhtos
+                                          Select(Function(x) New LanhTo_info(x)).ToList
+            Dim Lanhtos_gop As New List(Of LanhTo_info)
+            Dim DataLT As New List(Of LanhTo)
+            For Each NHL As LanhTo_info In Lanhtos
                 '-------------------------LỌC CÁC MELRONIA GIỐNG NHAU---------------------------------
-                Dim existingLT As MelroNia_info = Lanhtos_gop.FirstOrDefault(Function(x) x.lt_Ltuong = NHL.lt_Ltuong AndAlso x.lt_H1 = NHL.lt_H1 AndAlso x.lt_thep = NHL.lt_thep)
+                Dim existingLT As LanhTo_info = Lanhtos_gop.FirstOrDefault(Function(x) x.lt_Ltuong = NHL.lt_Ltuong AndAlso x.lt_H1 = NHL.lt_H1 AndAlso x.lt_thep = NHL.lt_thep)
                 If existingLT IsNot Nothing Then
                     existingLT.Count += 1
                     existingLT.CVS.Add(NHL.Curve)
@@ -65,8 +65,8 @@ Public Module THONGKELANHTO_VALLAVAN
                     NHL.CVS.Add(NHL.Curve)
                 End If
             Next
-            For Each NHL As MelroNia_info In Lanhtos_gop
-                DataLT.Add(NHL.ToMelronia())
+            For Each NHL As LanhTo_info In Lanhtos_gop
+                DataLT.Add(NHL.ToLanhto())
             Next
             '-------------------------------------------------------------------------------
             Dim a As New List(Of String)
@@ -210,7 +210,7 @@ Public Module THONGKELANHTO_VALLAVAN
     ''' also writes a text entity beside every selected lintel. It returns an empty list if the
     ''' selection is cancelled.
     ''' </summary>
-    Public Function Lay_Khoi_luong_melronia() As List(Of List(Of String))
+    Public Function Lay_Khoi_luong_lanhto() As List(Of List(Of String))
         Dim KHOILUONG As New List(Of List(Of String))
         Dim a2 As New List(Of String)
         'Lấy khối lượng lanh tô theo tên
@@ -230,13 +230,13 @@ Public Module THONGKELANHTO_VALLAVAN
                 Dim pline2d As Curve = TryCast(trans.GetObject(it.ObjectId, OpenMode.ForRead), Curve)
                 If pline2d IsNot Nothing AndAlso pline2d.GetXDataForApplication("MELRONIA_VALLAVAN") IsNot Nothing AndAlso pline2d.Bounds.HasValue Then selobj.Add(pline2d)
             Next
-            Dim Lanhtos As List(Of MelroNia_info) = selobj.OrderBy(Function(x) Math.Round(x.Bounds.Value.Center.X, 1)).
+            Dim Lanhtos As List(Of LanhTo_info) = selobj.OrderBy(Function(x) Math.Round(x.Bounds.Value.Center.X, 1)).
                                           ThenBy(Function(x) Math.Round(-x.Bounds.Value.Center.Y, 1)).
-                                          Select(Function(x) New MelroNia_info(x)).ToList
-            Dim Lanhtos_gop As New List(Of MelroNia_info)
-            For Each NHL As MelroNia_info In Lanhtos
+                                          Select(Function(x) New LanhTo_info(x)).ToList
+            Dim Lanhtos_gop As New List(Of LanhTo_info)
+            For Each NHL As LanhTo_info In Lanhtos
                 '-------------------------LỌC CÁC MELRONIA GIỐNG NHAU---------------------------------
-                Dim existingLT As MelroNia_info = Lanhtos_gop.FirstOrDefault(Function(x) Maths.Eq(x.lt_Ltuong, NHL.lt_Ltuong, 0.1) AndAlso Maths.Eq(x.lt_H1, NHL.lt_H1, 0.1) AndAlso Maths.Eq(x.lt_thep, NHL.lt_thep, 0.1))
+                Dim existingLT As LanhTo_info = Lanhtos_gop.FirstOrDefault(Function(x) Maths.Eq(x.lt_Ltuong, NHL.lt_Ltuong, 0.1) AndAlso Maths.Eq(x.lt_H1, NHL.lt_H1, 0.1) AndAlso Maths.Eq(x.lt_thep, NHL.lt_thep, 0.1))
                 If existingLT IsNot Nothing Then
                     existingLT.Count += 1
                     existingLT.CVS.Add(NHL.Curve)
@@ -260,7 +260,7 @@ Public Module THONGKELANHTO_VALLAVAN
             a2.Add("m2")
             Dim kl_tp As New List(Of List(Of String))
             Dim tong_VK As Double = 0
-            For Each NHL As MelroNia_info In Lanhtos_gop
+            For Each NHL As LanhTo_info In Lanhtos_gop
                 Dim a3 As New List(Of String)
 
                 ' Formwork length is the opening plus the wall bearing at both ends, converted
@@ -319,7 +319,7 @@ Public Module THONGKELANHTO_VALLAVAN
             a2.Add("m3")
             kl_tp = New List(Of List(Of String))
             Dim tong_BT As Double = 0
-            For Each NHL As MelroNia_info In Lanhtos_gop
+            For Each NHL As LanhTo_info In Lanhtos_gop
                 Dim a3 As New List(Of String)
                 Dim sums_1 As Double = ToStr((NHL.lt_Ltuong + 2 * NHL.lt_NgamTuong) / 1000, 2)
                 Dim sumH1 As Double = ToStr(NHL.lt_H1 / 1000, 2)
@@ -354,7 +354,7 @@ Public Module THONGKELANHTO_VALLAVAN
             a2.Add("kg")
             kl_tp = New List(Of List(Of String))
             Dim tong_sx As Double = 0
-            For Each NHL As MelroNia_info In Lanhtos_gop
+            For Each NHL As LanhTo_info In Lanhtos_gop
                 Dim a3 As New List(Of String)
                 ' Steel weight comes straight from lt_thep, multiplied by the group count. No
                 ' length factor is applied.
@@ -384,7 +384,7 @@ Public Module THONGKELANHTO_VALLAVAN
             a2.Add("m2")
             kl_tp = New List(Of List(Of String))
             Dim tong_trat As Double = 0
-            For Each NHL As MelroNia_info In Lanhtos_gop
+            For Each NHL As LanhTo_info In Lanhtos_gop
                 Dim a3 As New List(Of String)
 
                 Dim sums_1 As Double = ToStr((NHL.lt_Ltuong + 2 * NHL.lt_NgamTuong) / 1000, 2)

@@ -20,7 +20,7 @@ Public Class KL_du_anWPF
     Private _klDamSan As New TKL_Dam_San
     Private _klCot As New TKL_Cot
     Private _klTuong As New TKL_Tuong
-    Private _klMelroNia As New TKL_MelroNia
+    Private _klLanhTo As New TKL_LanhTo
     Private _klBe As New TKL_Be_Tu_Hoai
     Private _klThang As New TKL_Thang_Bo
     Private dtVLNCM As System.Data.DataTable
@@ -555,7 +555,7 @@ Public Class KL_du_anWPF
                 EnsureDataTable()
 
                 ' Khởi tạo & quét
-                _klMelroNia.TKL_MelroNia_VALLAVAN(dtg_Tong_KL, txt_tong_gia_tri_cong_trinh)
+                _klLanhTo.TKL_LanhTo_VALLAVAN(dtg_Tong_KL, txt_tong_gia_tri_cong_trinh)
 
                 ' Gộp kết quả vào tổng hợp
                 GopKetQua(dtg_Tong_KL, dtTongHop, "LANH TÔ")

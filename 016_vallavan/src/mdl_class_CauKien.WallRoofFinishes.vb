@@ -282,11 +282,11 @@ Partial Public Module mdl_class_CauKien
         End Sub
 
     End Class
-    Public Class MelroNia
+    Public Class LanhTo
         Public Ten As String
         Public sl, L, NgamTuong, B1, B2, H1, H2, thep, Loai_LT As Double
         ''' <summary>
-        ''' Only VK1, BT1 and thep1 and their text are set by KL_MELRONIA.
+        ''' Only VK1, BT1 and thep1 and their text are set by KL_LANHTO.
         ''' </summary>
         Public VK1, thep1, BT1, VK2, thep2, BT2 As Double
         Public VK1s, thep1s, BT1s, VK2s, thep2s, BT2s As String
@@ -304,7 +304,7 @@ Partial Public Module mdl_class_CauKien
             thep = thep_
             Loai_LT = Loai_LT_
         End Sub
-        Public Sub KL_MELRONIA()
+        Public Sub KL_LANHTO()
             ' Type 3 is a two-step section. The formwork sum B1+B2+H1+H2+(H1-H2) covers both
             ' soffits, both outer faces and the exposed step riser, and the concrete is the sum of
             ' the two rectangles B1*H1 and B2*H2.

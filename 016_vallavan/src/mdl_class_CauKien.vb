@@ -31,7 +31,7 @@ Partial Module mdl_class_CauKien
     Public SYS_LIST_MAI As List(Of mai)
     Public SYS_LIST_NOITHAT As List(Of noithat)
     Public SYS_LIST_CODIEN As List(Of codien)
-    Public SYS_LIST_MELRONIA As List(Of MelroNia)
+    Public SYS_LIST_LANHTO As List(Of LanhTo)
     Public SYS_LIST_BE_PHOT As List(Of Be_Phot)
     Public SYS_LIST_COC_KHOAN_NHOI As List(Of Coc_khoan_nhoi)
 

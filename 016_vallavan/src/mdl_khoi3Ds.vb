@@ -15,7 +15,7 @@ Public Module mdl_khoi3Ds
     Public Const Khoi3dGiang As String = "GIANG"
     Public Const Khoi3dDam As String = "DAM"
     Public Const Khoi3dSan As String = "SAN"
-    Public Const Khoi3dMelroNia As String = "LANHTO"
+    Public Const Khoi3dLanhTo As String = "LANHTO"
     Public Const Khoi3dGach As String = "GACH"
     Public Const Khoi3dDa As String = "DA"
 End Module

@@ -134,7 +134,7 @@ Module mdl_webhook_chatbot
             Case mdl_khoi3Ds.Khoi3dCotVuong
                 Return String.Format("Rộng cột cạnh B = {0}, Rộng cột cạnh L = {1}, Cao cột = {2}", obj.L1, obj.L2, obj.H)
 
-            Case mdl_khoi3Ds.Khoi3dMelroNia
+            Case mdl_khoi3Ds.Khoi3dLanhTo
                 Return String.Format("Rộng lanh tô B = {0}, Cao lanh tô H = {1}, Dài lanh tô L = {2}", obj.L1, obj.H, obj.L2)
 
             Case mdl_khoi3Ds.Khoi3dDam

@@ -2,7 +2,7 @@ Imports Autodesk.AutoCAD.Geometry
 
 ''' <summary>
 ''' The records of the 014 lintel set (VELANHTO1, VLTOV1, TKLANHTO1): the settings saved in
-''' Data\Tem_lt.dwg, and one lintel read back from the "^" XData that Draw_MelroNia_LT writes.
+''' Data\Tem_lt.dwg, and one lintel read back from the "^" XData that Draw_LanhTo_LT writes.
 ''' </summary>
 Module molSYS_TYPELT
 
@@ -10,7 +10,7 @@ Module molSYS_TYPELT
     ''' Written whole by FilePut into a Random file, so the width list has a fixed length.
     ''' </summary>
     Public Structure WORK_LOG_INFO_LT
-        Public is_Melronia As Boolean
+        Public is_Lanhto As Boolean
         Public Kichthuoc_B As Integer
         Public Kichthuoc_T As Integer
         Public Kichthuoc_L1 As Integer
@@ -39,7 +39,7 @@ Module molSYS_TYPELT
         Public P2 As Point2d
 
         Public Function WGet_H_LT() As Integer
-            If Type_ID = SYS_ID_TYPE_01_MELRONIA And Kichthuoc_L <= 1000 Then Return 60
+            If Type_ID = SYS_ID_TYPE_01_LANHTO And Kichthuoc_L <= 1000 Then Return 60
             Return Math.Max(150, Math.Ceiling(Kichthuoc_L / 500) * 50)
         End Function
 

@@ -45,7 +45,7 @@ Public Class ItemSegment
         {ItemSegmentType.Layer, LA_OP},
         {ItemSegmentType.Hole, LA_LOTHUNG},
         {ItemSegmentType.Beam, LA_DAM},
-        {ItemSegmentType.Melronia, LA_MELRONIA},
+        {ItemSegmentType.Melronia, LA_LANHTO},
         {ItemSegmentType.OutsideWall, LA_TRATNGOAI},
         {ItemSegmentType.Other, LA_KT_KHAC}
     }

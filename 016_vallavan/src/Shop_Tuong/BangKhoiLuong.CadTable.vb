@@ -24,7 +24,7 @@ Partial Public Module BangKhoiLuong
         ' Đếm thêm phần Cột/Trụ/Vách
         Dim nCol = DsCotGanNhat.Count
         ' Đếm thêm phần Lanh Tô, Giằng Tường, Dầm
-        Dim nLT = DsMelroNiaGanNhat.Count
+        Dim nLT = DsLanhToGanNhat.Count
         Dim nGT = DsGiangGanNhat.Count
         Dim nDam = DsDamGanNhat.Count
         ' Đếm thêm phần Sàn BTCT + Hoàn thiện
@@ -339,7 +339,7 @@ Partial Public Module BangKhoiLuong
             ' ── Phần Lanh Tô ──
             For ii As Integer = 0 To nLT - 1
                 Dim rlt As Integer = rtLT + 1 + ii
-                Dim lt_item = DsMelroNiaGanNhat(ii)
+                Dim lt_item = DsLanhToGanNhat(ii)
                 SC(rlt, 0, CStr(ii + 1), False)
                 SC(rlt, 1, lt_item.KyHieu, True)
                 SC(rlt, 2, "Lanh tô", True)

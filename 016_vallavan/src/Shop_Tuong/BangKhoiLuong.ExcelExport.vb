@@ -47,7 +47,7 @@ Partial Public Module BangKhoiLuong
         ' The column, lintel, tie, beam, slab and finishing rows come from module-level lists, not
         ' parameters, so they reflect whatever those lists hold when this runs.
         Dim soBaseDyCTV As Integer = DsCotGanNhat.Count   ' so dong cot / tru / vach
-        Dim soBaseDyL As Integer = DsMelroNiaGanNhat.Count
+        Dim soBaseDyL As Integer = DsLanhToGanNhat.Count
         Dim soBaseDyG As Integer = DsGiangGanNhat.Count
         Dim soBaseDyD As Integer = DsDamGanNhat.Count
         Dim soBaseDyS As Integer = DsSanGanNhat.Count
@@ -581,7 +581,7 @@ Partial Public Module BangKhoiLuong
                 addRowData.Invoke(rowLanh, tenMuc.Invoke(), "LANH TÔ", {"SL", "Dài", "Rộng", "Cao", "Cao độ đáy", "", "", ""})
                 For iLanh As Integer = 0 To soBaseDyL - 1
                     Dim rowL As Integer = rowLanh + 1 + iLanh
-                    Dim lanh = DsMelroNiaGanNhat(iLanh)
+                    Dim lanh = DsLanhToGanNhat(iLanh)
                     ' STT Ky Hieu, Loai, so luong
                     ws.Cells(rowL, 1).Value = iLanh + 1
                     ws.Cells(rowL, 2).Value = lanh.KyHieu

@@ -43,7 +43,7 @@ Partial Public Module BangKhoiLuong
 
 #Region "Ghi lanh tô: D*E*G, 2*D*E*G hoặc giá trị"
     Friend NotInheritable Class agn
-        Public gst As KLMelroNiaDong
+        Public gst As KLLanhToDong
         Public gsu As Integer
         Public gsv As agj
 
@@ -78,7 +78,7 @@ Partial Public Module BangKhoiLuong
 
 #Region "Ghi lanh tô (cột thứ hai): D*E*G, 2*D*E*G hoặc giá trị"
     Friend NotInheritable Class ago
-        Public gsx As KLMelroNiaDong
+        Public gsx As KLLanhToDong
         Public gsy As Integer
         Public gsz As agj
 

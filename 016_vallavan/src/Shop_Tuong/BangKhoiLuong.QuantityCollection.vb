@@ -346,8 +346,8 @@ Partial Public Module BangKhoiLuong
                           End Function)
 
         ' ================= LANH TÔ / GIẰNG & DẦM =================
-        Dim dsGiangNho As New Dictionary(Of String, KLMelroNiaDong)
-        Dim dsLamNho As New Dictionary(Of String, KLMelroNiaDong)
+        Dim dsGiangNho As New Dictionary(Of String, KLLanhToDong)
+        Dim dsLamNho As New Dictionary(Of String, KLLanhToDong)
         Dim dsDamNho As New Dictionary(Of String, KLDamDong)
 
         Using trl As Transaction = db.TransactionManager.StartTransaction()
@@ -412,15 +412,15 @@ Partial Public Module BangKhoiLuong
                 End If
 
                 ' Rows with symbol "GT" go to dsLamNho and end up in DsGiangGanNhat; every other
-                ' DAM type that is not DM goes to dsGiangNho and DsMelroNiaGanNhat.
+                ' DAM type that is not DM goes to dsGiangNho and DsLanhToGanNhat.
                 Dim giangLam As Boolean = String.Equals(lk.Symbol, "GT", StringComparison.OrdinalIgnoreCase)
                 ' "GT" = giằng tường, "LT" = lanh tô
-                Dim dict As Dictionary(Of String, KLMelroNiaDong) = If(giangLam, dsLamNho, dsGiangNho)
+                Dim dict As Dictionary(Of String, KLLanhToDong) = If(giangLam, dsLamNho, dsGiangNho)
 
                 Dim ky = If(data.Ten, "").Trim() : If ky.Length = 0 Then ky = If(giangLam, "GT", "LT")
-                Dim d2 As KLMelroNiaDong = Nothing
+                Dim d2 As KLLanhToDong = Nothing
                 If Not dict.TryGetValue(ky, d2) Then
-                    d2 = New KLMelroNiaDong With {
+                    d2 = New KLLanhToDong With {
                         .KyHieu = ky, .DaiMm = poly.Length, .RongLo = data.RongX,
                         .Ngam = data.Ngam, .Rong = data.Day, .Cao = data.Cao, .CaoDo = data.CaoDo}
                     dict(ky) = d2
@@ -468,9 +468,9 @@ Partial Public Module BangKhoiLuong
             trl.Commit()
         End Using
 
-        DsMelroNiaGanNhat = New List(Of KLMelroNiaDong)(dsGiangNho.Values)
-        DsMelroNiaGanNhat.Sort(Function(a, b) String.CompareOrdinal(a.KyHieu, b.KyHieu))
-        DsGiangGanNhat = New List(Of KLMelroNiaDong)(dsLamNho.Values)
+        DsLanhToGanNhat = New List(Of KLLanhToDong)(dsGiangNho.Values)
+        DsLanhToGanNhat.Sort(Function(a, b) String.CompareOrdinal(a.KyHieu, b.KyHieu))
+        DsGiangGanNhat = New List(Of KLLanhToDong)(dsLamNho.Values)
         DsGiangGanNhat.Sort(Function(a, b) String.CompareOrdinal(a.KyHieu, b.KyHieu))
         DsDamGanNhat = New List(Of KLDamDong)(dsDamNho.Values)
         DsDamGanNhat.Sort(Function(a, b) String.CompareOrdinal(a.KyHieu, b.KyHieu))
@@ -604,7 +604,7 @@ Partial Public Module BangKhoiLuong
 
         ' Trả về tổng số dòng
         Dim tongSoLuong = dsTuong.Count + dsCua.Count +
-                          DsCotGanNhat.Count + DsMelroNiaGanNhat.Count + DsGiangGanNhat.Count + DsDamGanNhat.Count +
+                          DsCotGanNhat.Count + DsLanhToGanNhat.Count + DsGiangGanNhat.Count + DsDamGanNhat.Count +
                           DsSanGanNhat.Count + DsHoanThienGanNhat.Count
         ' This returns the number of table rows, not summed quantities. The column, lintel,
         ' tie-beam, beam, slab and finish rows are also left in module-level lists.

@@ -8,12 +8,12 @@ Partial Public Module BangKhoiLuong
     ' ============================================
     ' Danh sách chứa dữ liệu cấu kiện gần nhất được xuất ra.
     Public DsCotGanNhat As New List(Of KLCotDong)()
-    Public DsMelroNiaGanNhat As New List(Of KLMelroNiaDong)()
+    Public DsLanhToGanNhat As New List(Of KLLanhToDong)()
     ''' <summary>
-    ''' This list reuses the lintel row type KLMelroNiaDong, so its rows carry the same fields as
-    ''' DsMelroNiaGanNhat.
+    ''' This list reuses the lintel row type KLLanhToDong, so its rows carry the same fields as
+    ''' DsLanhToGanNhat.
     ''' </summary>
-    Public DsGiangGanNhat As New List(Of KLMelroNiaDong)()
+    Public DsGiangGanNhat As New List(Of KLLanhToDong)()
     Public DsDamGanNhat As New List(Of KLDamDong)()
     Public DsSanGanNhat As New List(Of KLSanDong)()
     Public DsHoanThienGanNhat As New List(Of KLHoanThienDong)()

@@ -369,7 +369,7 @@ Public Class CauKienCommands
 
                         ' The lintel is drawn between the picked points plus Ngam at each end.
                         ' Only the stored width, bottom and door id come from the opening.
-                        If TaoMelroNia(db, tr, timTuong, wd.Width, s1, s2, data, tenLayer, mau) Then
+                        If TaoLanhTo(db, tr, timTuong, wd.Width, s1, s2, data, tenLayer, mau) Then
                             ed.WriteMessage(vbLf & "Đã vẽ lanh tô '" & data.Ten & "' (dài = rộng lỗ + 2×" & CInt(data.Ngam) & ").")
                         End If
                         tr.Commit()
@@ -778,7 +778,7 @@ Public Class CauKienCommands
                                     data.IdCua = op.IdHieuLuc()
                                     ' The lintel spans the opening from DistAlong to DistAlong +
                                     ' Width, plus Ngam at each end.
-                                    If TaoMelroNia(db, tr, timTuong, wd.Width, op.DistAlong, op.DistAlong + op.Width, data, tenLayer, mau) Then
+                                    If TaoLanhTo(db, tr, timTuong, wd.Width, op.DistAlong, op.DistAlong + op.Width, data, tenLayer, mau) Then
                                         ' The id is marked at once so a second opening with the
                                         ' same id does not get a second lintel.
                                         daCo.Add(op.IdHieuLuc())
@@ -1327,7 +1327,7 @@ Public Class CauKienCommands
     End Function
 
     ' --- Tạo pline lanh tô trên tim tường từ d1 → d2 (+ ngàm mỗi bên) ---------
-    Private Shared Function TaoMelroNia(db As Database, tr As Transaction, timTuong As Polyline, dayTuong As Double,
+    Private Shared Function TaoLanhTo(db As Database, tr As Transaction, timTuong As Polyline, dayTuong As Double,
                                       d1 As Double, d2 As Double, data As CauKienData, tenLayer As String, mau As Short) As Boolean
         Try
             ' A negative Ngam counts as 0.

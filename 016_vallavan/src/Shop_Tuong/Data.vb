@@ -51,7 +51,7 @@ Public Class KLCotDong
     End Function
 End Class
 
-Public Class KLMelroNiaDong
+Public Class KLLanhToDong
     Public KyHieu As String = ""
     Public SoLuong As Integer
     Public DaiMm As Double             ' daiLT

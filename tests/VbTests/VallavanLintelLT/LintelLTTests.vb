@@ -30,13 +30,13 @@ Public Class LintelLTTests
         Host.AddAnswers({"1000,1000", "2200,1000", "1000,5000", "2200,5000", "5000,1000", "5000,3000", "0,0", "9000,9000", "20000,0"})
         Dim c As New myCommandLT
         For i = 1 To 3
-            c.KCS_LAT_VE_MELRONIA_Ex()
+            c.KCS_LAT_VE_LANHTO_Ex()
         Next
         Dim lintel = Ents(Of Polyline)().First()
         Assert.Equal({New Point3d(850, 1000, 0), New Point3d(2350, 1000, 0)}, {lintel.StartPoint, lintel.EndPoint})
         Assert.Equal("1^1200^1500^220^600^60", lintel.GetXDataForApplication(SYS_XData_App_LT).AsArray()(1).Value)
 
-        c.KCS_LAT_THONG_KE_MELRONIA_Ex()
+        c.KCS_LAT_THONG_KE_LANHTO_Ex()
         Dim straight = Rows("TH.2")
         Assert.Equal({"1470", "2", "4"}, {straight(0)("DAI"), straight(0)("SL1"), straight(0)("SLA")})
         Assert.Equal("2270", straight(1)("DAI"))
@@ -51,12 +51,12 @@ Public Class LintelLTTests
     <Fact>
     Public Sub A_width_typed_in_the_palette_reaches_the_lintel()
         Dim c As New myCommandLT
-        c.KCS_LAT_VE_MELRONIA()
+        c.KCS_LAT_VE_LANHTO()
         Try
             Assert.Equal("220", myPalette_LT.txtB.Text)
             myPalette_LT.txtB.Text = "330"
             Host.AddAnswers({"1000,1000", "2200,1000"})
-            c.KCS_LAT_VE_MELRONIA_Ex()
+            c.KCS_LAT_VE_LANHTO_Ex()
         Finally
             myCommandLT.ps = Nothing
         End Try
@@ -90,7 +90,7 @@ Public Class LintelLTTests
     Public Sub Closed_links_take_their_own_hook()
         Draw("pline 0,500 3300,500 layer=LA.KHAC xdata=LEQUOCBAO|1000:1^3000^3300^220^600^60")
         Host.AddAnswers({"-100,0", "4000,1000", "20000,0"})
-        Call New myCommandLT().KCS_LAT_THONG_KE_MELRONIA_Ex()
+        Call New myCommandLT().KCS_LAT_THONG_KE_LANHTO_Ex()
         Dim links = Rows("TH.14").Single()
         Assert.Equal({"50", "1020", "5.2"}, {links("M"), links("DAI"), links("TL")})
     End Sub
@@ -99,6 +99,6 @@ Public Class LintelLTTests
     <Fact>
     Public Sub Schedule_of_an_empty_window_says_nothing_is_selected()
         Host.AddAnswers({"5000,5000", "6000,6000"})
-        Assert.Contains("[alert] Không có đối tượng nào được chọn!", Output(Sub() Call New myCommandLT().KCS_LAT_THONG_KE_MELRONIA_Ex()))
+        Assert.Contains("[alert] Không có đối tượng nào được chọn!", Output(Sub() Call New myCommandLT().KCS_LAT_THONG_KE_LANHTO_Ex()))
     End Sub
 End Class

@@ -83,7 +83,7 @@ Public Class TankDrawingTests
     ' plan, 100 left of and above its middle. Running the schedule again replaces that label.
     <Fact>
     Public Sub Lintel_schedule_labels_the_plan_once()
-        With sys_MelroNia
+        With sys_LanhTo
             .NgamTuong_LT = 200 : .B1_LT = 220 : .H1_LT = 200 : .CDo_LT = 3300 : .SL1_LT = 4 : .Loai_LT = 1
             .Fi1_LT = 12 : .Fi2_LT = 6 : .A2_LT = 200 : .Fi3_LT = 6 : .A3_LT = 200 : .Fi4_LT = 6 : .A4_LT = 200
             .TyLeMatCat = 20 : .TyLeMatBang = 100
@@ -108,7 +108,7 @@ Public Class TankDrawingTests
     ' read "+300" (the quotient with two zeros added).
     <Fact>
     Public Sub Lintel_schedule_marks_a_whole_metre_level_in_metres()
-        With sys_MelroNia
+        With sys_LanhTo
             .NgamTuong_LT = 200 : .B1_LT = 220 : .H1_LT = 200 : .CDo_LT = 3000 : .SL1_LT = 4 : .Loai_LT = 1
             .Fi1_LT = 12 : .Fi2_LT = 6 : .A2_LT = 200 : .Fi3_LT = 6 : .A3_LT = 200 : .Fi4_LT = 6 : .A4_LT = 200
             .TyLeMatCat = 20 : .TyLeMatBang = 100

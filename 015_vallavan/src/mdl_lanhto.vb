@@ -5,14 +5,14 @@ Imports Autodesk.AutoCAD.Geometry
 
 Imports Autodesk.AutoCAD.Runtime
 
-Module mdl_melronia
-    Public sys_MelroNia As New sys_MelroNia_info
+Module mdl_lanhto
+    Public sys_LanhTo As New sys_LanhTo_info
     ''' <summary>
     ''' VB bounds are inclusive, so this holds 1001 entries, 0 to 1000.
     ''' </summary>
-    Public Thong_Ke_List_LT(1000) As THONG_KE_MELRONIA
+    Public Thong_Ke_List_LT(1000) As THONG_KE_LANHTO
     Public Thong_Ke_Num_lt As Decimal
-    Structure THONG_KE_MELRONIA
+    Structure THONG_KE_LANHTO
         Dim Soluong_lt As Decimal
         Dim Llto As Decimal
         Dim RongCua As Decimal
@@ -77,7 +77,7 @@ Module mdl_melronia
     Public Const XData_LT14 As String = "MELRONIA_14"
 
     ''' <summary>
-    ''' The application name read back by MelroNia_info.
+    ''' The application name read back by LanhTo_info.
     ''' </summary>
     Public Const APP_XDATA_LTOV As String = "MELRONIA_VALLAVAN"
     Public XData_LT01 As String = "MELRONIA_01"
@@ -88,7 +88,7 @@ End Module
 ''' <summary>
 ''' Reads a tagged curve's lintel data back from XData.
 ''' </summary>
-Public Class MelroNia_info
+Public Class LanhTo_info
     Public CVS As New DBObjectCollection
     Public Curve As Curve
     Public Count As Integer = 1
@@ -132,19 +132,19 @@ Public Class MelroNia_info
     End Sub
 
     ''' <summary>
-    ''' Count starts at 1. KL_MELRONIA is run on the new object before it is returned.
+    ''' Count starts at 1. KL_LANHTO is run on the new object before it is returned.
     ''' </summary>
-    Public Function ToMelronia() As MelroNia
-        Dim lt As New MelroNia("LT", Count, lt_Ltuong, lt_NgamTuong, lt_B1, lt_b2, lt_H1, lt_H2, lt_thep, lt_Loai_LT)
-        lt.KL_MELRONIA()
+    Public Function ToLanhto() As LanhTo
+        Dim lt As New LanhTo("LT", Count, lt_Ltuong, lt_NgamTuong, lt_B1, lt_b2, lt_H1, lt_H2, lt_thep, lt_Loai_LT)
+        lt.KL_LANHTO()
         Return lt
     End Function
 End Class
 
 ''' <summary>
-''' Lintel settings shared through the single sys_MelroNia instance in mdl_melronia.
+''' Lintel settings shared through the single sys_LanhTo instance in mdl_lanhto.
 ''' </summary>
-Public Class sys_MelroNia_info
+Public Class sys_LanhTo_info
     Public Property NgamTuong_LT As Double
     Public Property B1_LT As Double
     Public Property B2_LT As Double

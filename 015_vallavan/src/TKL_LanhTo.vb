@@ -7,16 +7,16 @@ Imports vallavan.DuToan
 Imports vallavan.Mat_Bang_Dam
 
 
-Public Class TKL_MelroNia
+Public Class TKL_LanhTo
     Private DMS As New List(Of DinhMuc)
     Public DKL As New List(Of DinhMuc)
     Private DGT As New List(Of DinhMuc)
-    Private DsTang As New List(Of TangMelroNiaInfo)
-    Private Class TangMelroNiaInfo
+    Private DsTang As New List(Of TangLanhToInfo)
+    Private Class TangLanhToInfo
         Public TenTang As String
-        Public LanhTos As List(Of MelroNia)
+        Public LanhTos As List(Of LanhTo)
     End Class
-    Public Sub TKL_MelroNia_VALLAVAN(dtg_Tong_KL As DataGrid,
+    Public Sub TKL_LanhTo_VALLAVAN(dtg_Tong_KL As DataGrid,
                                txt_tong_gia_tri_cong_trinh As TextBox)
         Dim tenTang As String = InputBox("Nhập tên tầng (VD: Tầng 1, Tầng 2, ...):",
                                      "Quét Lanh Tô",
@@ -35,7 +35,7 @@ Public Class TKL_MelroNia
         Dim psr = ed.GetSelection(filter)
         If psr.Status <> PromptStatus.OK Then Exit Sub
         Dim db = HostApplicationServices.WorkingDatabase
-        Dim lstLT = New List(Of MelroNia)
+        Dim lstLT = New List(Of LanhTo)
 
         Using tr = db.TransactionManager.StartTransaction()
 
@@ -61,9 +61,9 @@ Public Class TKL_MelroNia
             ' 10.02 as one column (both 10.0), so Y decides between them.
             Dim lts = cvs.OrderBy(Function(x) Math.Round(x.Bounds.Value.Center().X, 1)) _
                .ThenBy(Function(x) Math.Round(-(x.Bounds.Value.Center().Y), 1)).ToList()
-            Dim ltos = lts.Select(Function(x) New MelroNia_info(x)).ToList()
+            Dim ltos = lts.Select(Function(x) New LanhTo_info(x)).ToList()
             ' ================== GỘP AO NẾP → MỘT LANH TÔ / MỘT BỘ THÉP ==================
-            Dim lstGop = New List(Of MelroNia_info)
+            Dim lstGop = New List(Of LanhTo_info)
             For Each lt In ltos
                 ' Outlines count as identical only when lt_Ltuong, lt_H1 and lt_thep are exactly
                 ' equal. The first one in sorted order represents the group, and later matches
@@ -88,7 +88,7 @@ Public Class TKL_MelroNia
 
             ' ================== TẠO LANH TÔ CHÍNH ==================
             For Each laoto In lstGop
-                lstLT.Add(laoto.ToMelronia)
+                lstLT.Add(laoto.ToLanhto)
             Next
             tr.Commit()
         End Using
@@ -101,7 +101,7 @@ Public Class TKL_MelroNia
 
         ' A floor is stored only when it has at least one lintel. Each call adds a floor even if
         ' the name repeats, and the totals below are rebuilt from every stored floor.
-        DsTang.Add(New TangMelroNiaInfo With {
+        DsTang.Add(New TangLanhToInfo With {
             .TenTang = tenTang,
             .LanhTos = lstLT
         })
@@ -154,25 +154,25 @@ Public Class TKL_MelroNia
 
             For Each tang In DsTang
                 Dim tenTang = tang.TenTang & "."
-                For Each MelroNia In tang.LanhTos
+                For Each LanhTo In tang.LanhTos
                     ' Numbering restarts at 1 on each floor, giving labels such as "Tầng
                     ' 1.<Ten>2".
-                    Dim stt = tang.LanhTos.IndexOf(MelroNia) + 1
-                    Dim RowMelroNia As New List(Of String)
-                    RowMelroNia.Add("")
-                    RowMelroNia.Add("")
-                    RowMelroNia.Add(tenTang & MelroNia.Ten & stt & ": " & MelroNia.VK1s & " = " & Draws.ToStr(MelroNia.VK1, 2))
-                    RowMelroNia.Add("")
-                    RowMelroNia.Add("")
-                    tongkhoiluongLanhTô += MelroNia.VK1
-                    RowMelroNia.Add("")
-                    RowMelroNia.Add("")
-                    RowMelroNia.Add(tenTang & MelroNia.Ten & stt)
-                    RowMelroNia.Add(MelroNia.sl.ToString)
-                    RowMelroNia.Add(MelroNia.L.ToString("0.###"))
-                    RowMelroNia.Add(MelroNia.B1.ToString("0.###"))
-                    RowMelroNia.Add(MelroNia.H1.ToString("0.###"))
-                    dtve10Con1.Add(RowMelroNia)
+                    Dim stt = tang.LanhTos.IndexOf(LanhTo) + 1
+                    Dim RowLanhTo As New List(Of String)
+                    RowLanhTo.Add("")
+                    RowLanhTo.Add("")
+                    RowLanhTo.Add(tenTang & LanhTo.Ten & stt & ": " & LanhTo.VK1s & " = " & Draws.ToStr(LanhTo.VK1, 2))
+                    RowLanhTo.Add("")
+                    RowLanhTo.Add("")
+                    tongkhoiluongLanhTô += LanhTo.VK1
+                    RowLanhTo.Add("")
+                    RowLanhTo.Add("")
+                    RowLanhTo.Add(tenTang & LanhTo.Ten & stt)
+                    RowLanhTo.Add(LanhTo.sl.ToString)
+                    RowLanhTo.Add(LanhTo.L.ToString("0.###"))
+                    RowLanhTo.Add(LanhTo.B1.ToString("0.###"))
+                    RowLanhTo.Add(LanhTo.H1.ToString("0.###"))
+                    dtve10Con1.Add(RowLanhTo)
                 Next
             Next
             row0.Add(Draws.ToStr(tongkhoiluongLanhTô, 2))
@@ -199,24 +199,24 @@ Public Class TKL_MelroNia
 
             For Each tang In DsTang
                 Dim tenTang = tang.TenTang & "."
-                For Each MelroNia In tang.LanhTos
-                    Dim stt = tang.LanhTos.IndexOf(MelroNia) + 1
-                    Dim RowMelroNia As New List(Of String)
-                    RowMelroNia.Add("")
-                    RowMelroNia.Add("")
-                    RowMelroNia.Add(tenTang & MelroNia.Ten & stt & ": " & MelroNia.thep1s & " = " & Draws.ToStr(MelroNia.thep1, 2))
-                    RowMelroNia.Add("")
-                    RowMelroNia.Add("")
-                    tongkhoiluongLanhTô += MelroNia.thep1
-                    RowMelroNia.Add("")
-                    RowMelroNia.Add("")
-                    RowMelroNia.Add(tenTang & MelroNia.Ten & stt)
-                    RowMelroNia.Add(MelroNia.sl.ToString)
+                For Each LanhTo In tang.LanhTos
+                    Dim stt = tang.LanhTos.IndexOf(LanhTo) + 1
+                    Dim RowLanhTo As New List(Of String)
+                    RowLanhTo.Add("")
+                    RowLanhTo.Add("")
+                    RowLanhTo.Add(tenTang & LanhTo.Ten & stt & ": " & LanhTo.thep1s & " = " & Draws.ToStr(LanhTo.thep1, 2))
+                    RowLanhTo.Add("")
+                    RowLanhTo.Add("")
+                    tongkhoiluongLanhTô += LanhTo.thep1
+                    RowLanhTo.Add("")
+                    RowLanhTo.Add("")
+                    RowLanhTo.Add(tenTang & LanhTo.Ten & stt)
+                    RowLanhTo.Add(LanhTo.sl.ToString)
                     ' Steel rows leave length, width and height empty. Only the quantity is shown.
-                    RowMelroNia.Add("")
-                    RowMelroNia.Add("")
-                    RowMelroNia.Add("")
-                    dtve10Con1.Add(RowMelroNia)
+                    RowLanhTo.Add("")
+                    RowLanhTo.Add("")
+                    RowLanhTo.Add("")
+                    dtve10Con1.Add(RowLanhTo)
                 Next
             Next
             row0.Add(Draws.ToStr(tongkhoiluongLanhTô, 2))
@@ -239,23 +239,23 @@ Public Class TKL_MelroNia
 
             For Each tang In DsTang
                 Dim tenTang = tang.TenTang & "."
-                For Each MelroNia In tang.LanhTos
-                    Dim stt = tang.LanhTos.IndexOf(MelroNia) + 1
-                    Dim RowMelroNia As New List(Of String)
-                    RowMelroNia.Add("")
-                    RowMelroNia.Add("")
-                    RowMelroNia.Add(tenTang & MelroNia.Ten & stt & ": " & MelroNia.BT1s & " = " & Draws.ToStr(MelroNia.BT1, 2))
-                    RowMelroNia.Add("")
-                    RowMelroNia.Add("")
-                    tongkhoiluongLanhTô += MelroNia.BT1
-                    RowMelroNia.Add("")
-                    RowMelroNia.Add("")
-                    RowMelroNia.Add(tenTang & MelroNia.Ten & stt)
-                    RowMelroNia.Add(MelroNia.sl.ToString)
-                    RowMelroNia.Add(MelroNia.L.ToString("0.###"))
-                    RowMelroNia.Add(MelroNia.B1.ToString("0.###"))
-                    RowMelroNia.Add(MelroNia.H1.ToString("0.###"))
-                    dtve10Con1.Add(RowMelroNia)
+                For Each LanhTo In tang.LanhTos
+                    Dim stt = tang.LanhTos.IndexOf(LanhTo) + 1
+                    Dim RowLanhTo As New List(Of String)
+                    RowLanhTo.Add("")
+                    RowLanhTo.Add("")
+                    RowLanhTo.Add(tenTang & LanhTo.Ten & stt & ": " & LanhTo.BT1s & " = " & Draws.ToStr(LanhTo.BT1, 2))
+                    RowLanhTo.Add("")
+                    RowLanhTo.Add("")
+                    tongkhoiluongLanhTô += LanhTo.BT1
+                    RowLanhTo.Add("")
+                    RowLanhTo.Add("")
+                    RowLanhTo.Add(tenTang & LanhTo.Ten & stt)
+                    RowLanhTo.Add(LanhTo.sl.ToString)
+                    RowLanhTo.Add(LanhTo.L.ToString("0.###"))
+                    RowLanhTo.Add(LanhTo.B1.ToString("0.###"))
+                    RowLanhTo.Add(LanhTo.H1.ToString("0.###"))
+                    dtve10Con1.Add(RowLanhTo)
                 Next
             Next
             row0.Add(Draws.ToStr(tongkhoiluongLanhTô, 2))

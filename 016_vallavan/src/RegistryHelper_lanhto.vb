@@ -4,7 +4,7 @@ Imports Microsoft.Win32
 ''' Keeps what the user typed, ticked or picked on a form between runs: each text box, check box, option
 ''' button and list box by its name, under HKEY_CURRENT_USER\Software\&lt;key&gt;.
 ''' </summary>
-Public Module RegistryHelper_melronia
+Public Module RegistryHelper_lanhto
     Public Sub SaveAllSettings(key As String, frm As Control)
         Using rk = Registry.CurrentUser.CreateSubKey("Software\" & key)
             For Each c In AllControls(frm)

@@ -5,7 +5,7 @@ Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.Runtime
 Imports vallavan.Mat_Bang_Cot
 
-Public Class MelroNia_info
+Public Class LanhTo_info
 
     Public CVS As New Autodesk.AutoCAD.DatabaseServices.DBObjectCollection
     Public Curve As DatabaseServices.Curve
@@ -47,10 +47,10 @@ Public Class MelroNia_info
         End If
 
     End Sub
-    Public Function ToMelronia() As mdl_class_CauKien.MelroNia
-        Dim _lto As New mdl_class_CauKien.MelroNia("LT", Count, lt_Ltuong, lt_NgamTuong, lt_B1, lt_b2, lt_H1, lt_H2, lt_thep, lt_Loai_LT)
+    Public Function ToLanhto() As mdl_class_CauKien.LanhTo
+        Dim _lto As New mdl_class_CauKien.LanhTo("LT", Count, lt_Ltuong, lt_NgamTuong, lt_B1, lt_b2, lt_H1, lt_H2, lt_thep, lt_Loai_LT)
         ' Quantities are computed here, so the returned lintel already holds them.
-        _lto.KL_MELRONIA()
+        _lto.KL_LANHTO()
         Return _lto
     End Function
 End Class

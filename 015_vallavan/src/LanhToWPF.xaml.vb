@@ -3,7 +3,7 @@ Imports System.Windows.Controls
 Imports System.Windows.Documents
 Imports Autodesk.AutoCAD.ApplicationServices.Core
 Imports Autodesk.AutoCAD.EditorInput
-Partial Public Class MelroNiaWPF
+Partial Public Class LanhToWPF
     Sub New()
         ' This call is required by the designer.
         InitializeComponent()
@@ -24,14 +24,14 @@ Partial Public Class MelroNiaWPF
 
     Private Sub btnXuatKL_Click(sender As Object, e As RoutedEventArgs)
         Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
-        ' This only queues the command. No panel values are copied into sys_MelroNia here.
+        ' This only queues the command. No panel values are copied into sys_LanhTo here.
         doc.SendStringToExecute("TKL_VALLAVAN ", True, False, False)
     End Sub
 
     Private Sub btnVeMB_Click(sender As Object, e As RoutedEventArgs)
         Khoi_Tao_sxcad()
         Using EDs.DOC.LockDocument
-            With sys_MelroNia
+            With sys_LanhTo
                 ' Val reads only the leading number, so "12abc" gives 12. Empty or non-numeric
                 ' text gives 0. Fields collapsed by AnHien keep their old text and are still read
                 ' here.
@@ -57,7 +57,7 @@ Partial Public Class MelroNiaWPF
             End With
             Dim doc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
             ' The trailing space acts as Enter. The command is queued and runs after this handler
-            ' returns, so sys_MelroNia has to be filled before this call.
+            ' returns, so sys_LanhTo has to be filled before this call.
             doc.SendStringToExecute("VELANHTO_VALLAVAN ", True, False, False)
             Dim ed As Editor = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor
             ed.WriteMessage(vbLf & "sxCAD chúc bạn làm việc hiệu quả *_*")
@@ -69,9 +69,9 @@ Partial Public Class MelroNiaWPF
         Khoi_Tao_sxcad()
         ' These values are written before the licence check, so they change even when the command
         ' is not sent.
-        sys_MelroNia.Tuong_Xay_Chen = If(cob_tuong_xay.IsChecked, 1, 0)
-        sys_MelroNia.TyLeMatCat = ToDouble(tbTyLeMatCat.Text, 25)
-        sys_MelroNia.TyLeMatBang = ToDouble(tbTyLeMatBang.Text, 60)
+        sys_LanhTo.Tuong_Xay_Chen = If(cob_tuong_xay.IsChecked, 1, 0)
+        sys_LanhTo.TyLeMatCat = ToDouble(tbTyLeMatCat.Text, 25)
+        sys_LanhTo.TyLeMatBang = ToDouble(tbTyLeMatBang.Text, 60)
         Using EDs.DOC.LockDocument
             Dim formKT As New Active_main
             ' When the licence check fails, the dialog opens and the handler returns without
@@ -102,13 +102,13 @@ Partial Public Class MelroNiaWPF
     Private Sub CheckBox_Checked(sender As Object, e As RoutedEventArgs)
         AnHien()
         If Ra_melronia.IsChecked Then
-            ImgLoaiMelroNia.Source = Tao_Thep.Extras.ToImageSource(My.Resources.Melronia)
+            ImgLoaiLanhTo.Source = Tao_Thep.Extras.ToImageSource(My.Resources.Melronia)
         End If
         If Ra_melronia_dung.IsChecked Then
-            ImgLoaiMelroNia.Source = Tao_Thep.Extras.ToImageSource(My.Resources.lanhtodung)
+            ImgLoaiLanhTo.Source = Tao_Thep.Extras.ToImageSource(My.Resources.lanhtodung)
         End If
         If Ra_o_vang.IsChecked Then
-            ImgLoaiMelroNia.Source = Tao_Thep.Extras.ToImageSource(My.Resources.o_vang)
+            ImgLoaiLanhTo.Source = Tao_Thep.Extras.ToImageSource(My.Resources.o_vang)
         End If
     End Sub
     Private Sub AnHien()
