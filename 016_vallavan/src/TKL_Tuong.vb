@@ -931,44 +931,44 @@ Public Class TKL_Tuong
                     Dim vmat As Double = 0
                     idx += 1 '---------
 
-                    For Each flooDam In FloorMat.Sans
+                    For Each slab In FloorMat.Sans
                         Dim met As New List(Of String)
                         ' Slab thickness is converted from millimetres to metres. If the result is
                         ' still below 0.01 it is scaled by 10 once more, and if it is still below
                         ' that, 0.1 is used. For example, 120 gives 0.12, 5 gives 0.05, and 0
                         ' gives 0.1.
-                        Dim day As Double = flooDam.ItemSegment.T * 0.001
+                        Dim day As Double = slab.ItemSegment.T * 0.001
                         If day < 0.01 Then day *= 10
                         If day < 0.01 Then day = 0.1
-                        Dim soLuong = flooDam.Count
+                        Dim soLuong = slab.Count
 
                         met.Add("") : met.Add("")
 
-                        If flooDam.isRectangle Then
-                            Dim span As String = flooDam.Rectangle.Dai.ToString(dformat)
-                            Dim rong As String = flooDam.Rectangle.Rong.ToString(dformat)
+                        If slab.isRectangle Then
+                            Dim span As String = slab.Rectangle.Dai.ToString(dformat)
+                            Dim rong As String = slab.Rectangle.Rong.ToString(dformat)
 
-                            met.Add($"{tenTang}{ExportKLTuong.WhatType(ItemSegmentType.SanBT)} {flooDam.Name}: {soLuong}*{span}*{rong} = {(soLuong * CDbl(span) * CDbl(rong)).ToString(mformat)}")
+                            met.Add($"{tenTang}{ExportKLTuong.WhatType(ItemSegmentType.SanBT)} {slab.Name}: {soLuong}*{span}*{rong} = {(soLuong * CDbl(span) * CDbl(rong)).ToString(mformat)}")
                             met.Add("") : met.Add("")
 
                             vmat += soLuong * CDbl(span) * CDbl(rong)
                             met.Add("") : met.Add("")
-                            met.Add($"{tenTang}{ExportKLTuong.WhatType(ItemSegmentType.SanBT)} {flooDam.Name}") : met.Add($"{flooDam.Count}") : met.Add($"{span}") : met.Add($"{rong}") : met.Add($"")
+                            met.Add($"{tenTang}{ExportKLTuong.WhatType(ItemSegmentType.SanBT)} {slab.Name}") : met.Add($"{slab.Count}") : met.Add($"{span}") : met.Add($"{rong}") : met.Add($"")
                         Else
-                            Dim Douu As Double = If(flooDam.Region.IsNN, flooDam.Region.Area, flooDam.Area)
+                            Dim Douu As Double = If(slab.Region.IsNN, slab.Region.Area, slab.Area)
                             ' A non-rectangular slab uses the region area when Region is set,
                             ' otherwise Area, plus LTArea. The sum is converted from mm² to m² and
                             ' rounded.
-                            Dim tdtich = ((Douu + flooDam.LTArea) * 10 ^ -6).ToString(mformat)
+                            Dim tdtich = ((Douu + slab.LTArea) * 10 ^ -6).ToString(mformat)
 
-                            met.Add($"{tenTang}{ExportKLTuong.WhatType(ItemSegmentType.SanBT)} {flooDam.Name}: {soLuong}*{tdtich} = {(soLuong * CDbl(tdtich)).ToString(mformat)}")
+                            met.Add($"{tenTang}{ExportKLTuong.WhatType(ItemSegmentType.SanBT)} {slab.Name}: {soLuong}*{tdtich} = {(soLuong * CDbl(tdtich)).ToString(mformat)}")
 
                             met.Add("") : met.Add("")
 
                             vmat += soLuong * CDbl(tdtich)
 
                             met.Add("") : met.Add("")
-                            met.Add($"{tenTang}{ExportKLTuong.WhatType(ItemSegmentType.SanBT)} {flooDam.Name}")
+                            met.Add($"{tenTang}{ExportKLTuong.WhatType(ItemSegmentType.SanBT)} {slab.Name}")
                             ' For non-rectangular slabs, the Số lượng cell holds the total area
                             ' rather than a count.
                             met.Add($"{soLuong * CDbl(tdtich)}")
@@ -1011,31 +1011,31 @@ Public Class TKL_Tuong
                     Dim vmat As Double = 0
                     idx += 1 '---------
 
-                    For Each flooDam In FloorMat.Sans
+                    For Each slab In FloorMat.Sans
                         Dim met As New List(Of String)
-                        Dim day As Double = flooDam.ItemSegment.T * 0.001
+                        Dim day As Double = slab.ItemSegment.T * 0.001
                         If day < 0.01 Then day *= 10
                         If day < 0.01 Then day = 0.1
-                        Dim soLuong = flooDam.Count
+                        Dim soLuong = slab.Count
 
                         met.Add("") : met.Add("")
 
-                        If flooDam.isRectangle Then
-                            Dim span As String = flooDam.Rectangle.Dai.ToString(dformat)
-                            Dim rong As String = flooDam.Rectangle.Rong.ToString(dformat)
+                        If slab.isRectangle Then
+                            Dim span As String = slab.Rectangle.Dai.ToString(dformat)
+                            Dim rong As String = slab.Rectangle.Rong.ToString(dformat)
 
-                            met.Add($"{tenTang}{ExportKLTuong.WhatType(ItemSegmentType.SanBT)} {flooDam.Name}: {soLuong}*{span}*{rong}*{day} = {(soLuong * CDbl(span) * CDbl(rong) * day).ToString(mformat)}")
+                            met.Add($"{tenTang}{ExportKLTuong.WhatType(ItemSegmentType.SanBT)} {slab.Name}: {soLuong}*{span}*{rong}*{day} = {(soLuong * CDbl(span) * CDbl(rong) * day).ToString(mformat)}")
 
                             met.Add("") : met.Add("")
 
                             vmat += soLuong * CDbl(span) * CDbl(rong) * day
                             met.Add("") : met.Add("")
-                            met.Add($"{tenTang}{ExportKLTuong.WhatType(ItemSegmentType.SanBT)} {flooDam.Name}") : met.Add($"{flooDam.Count}") : met.Add($"{span}") : met.Add($"{rong}") : met.Add($"{day}")
+                            met.Add($"{tenTang}{ExportKLTuong.WhatType(ItemSegmentType.SanBT)} {slab.Name}") : met.Add($"{slab.Count}") : met.Add($"{span}") : met.Add($"{rong}") : met.Add($"{day}")
                         Else
-                            Dim Douu As Double = If(flooDam.Region.IsNN, flooDam.Region.Area, flooDam.Area)
-                            Dim tdtich = ((Douu + flooDam.LTArea) * 10 ^ -6).ToString(mformat)
+                            Dim Douu As Double = If(slab.Region.IsNN, slab.Region.Area, slab.Area)
+                            Dim tdtich = ((Douu + slab.LTArea) * 10 ^ -6).ToString(mformat)
 
-                            met.Add($"{tenTang}{ExportKLTuong.WhatType(ItemSegmentType.SanBT)} {flooDam.Name}: {soLuong}*{tdtich}*{day} = {(soLuong * CDbl(tdtich) * day).ToString(mformat)}")
+                            met.Add($"{tenTang}{ExportKLTuong.WhatType(ItemSegmentType.SanBT)} {slab.Name}: {soLuong}*{tdtich}*{day} = {(soLuong * CDbl(tdtich) * day).ToString(mformat)}")
 
                             met.Add("") : met.Add("")
 
@@ -1043,7 +1043,7 @@ Public Class TKL_Tuong
                             ' the printed formula.
                             vmat += soLuong * CDbl(tdtich) * day
                             met.Add("") : met.Add("")
-                            met.Add($"{tenTang}{ExportKLTuong.WhatType(ItemSegmentType.SanBT)} {flooDam.Name}")
+                            met.Add($"{tenTang}{ExportKLTuong.WhatType(ItemSegmentType.SanBT)} {slab.Name}")
                             met.Add($"{soLuong}")
                             met.Add($"{soLuong * CDbl(tdtich)}")
                             met.Add($"")
