@@ -84,9 +84,9 @@ Partial Public Class Main_mong_don
                     Dim xd_data_XData_App01 As ResultBuffer = DBObj.GetXDataForApplication(XData_App01)
                     If xd_data_XData_App01 IsNot Nothing Then
                         Dim typedVal As TypedValue
-                        Dim blobEnum As ResultBufferEnumerator = xd_data_XData_App01.GetEnumerator()
-                        While blobEnum.MoveNext()
-                            typedVal = blobEnum.Current()
+                        Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App01.GetEnumerator()
+                        While xdEnum.MoveNext()
+                            typedVal = xdEnum.Current()
                             If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
                                 Lx = CType(typedVal.Value, Decimal)
                             End If
@@ -96,9 +96,9 @@ Partial Public Class Main_mong_don
                     Dim xd_data_XData_App02 As ResultBuffer = DBObj.GetXDataForApplication(XData_App02)
                     If xd_data_XData_App02 IsNot Nothing Then
                         Dim typedVal As TypedValue
-                        Dim blobEnum As ResultBufferEnumerator = xd_data_XData_App02.GetEnumerator()
-                        While blobEnum.MoveNext()
-                            typedVal = blobEnum.Current()
+                        Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App02.GetEnumerator()
+                        While xdEnum.MoveNext()
+                            typedVal = xdEnum.Current()
                             If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
                                 Ly = CType(typedVal.Value, Decimal)
                             End If
@@ -108,9 +108,9 @@ Partial Public Class Main_mong_don
                     Dim xd_data_XData_App1 As ResultBuffer = DBObj.GetXDataForApplication(XData_App1)
                     If xd_data_XData_App1 IsNot Nothing Then
                         Dim typedVal As TypedValue
-                        Dim blobEnum As ResultBufferEnumerator = xd_data_XData_App1.GetEnumerator()
-                        While blobEnum.MoveNext()
-                            typedVal = blobEnum.Current()
+                        Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App1.GetEnumerator()
+                        While xdEnum.MoveNext()
+                            typedVal = xdEnum.Current()
                             If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
                                 Xcc = CType(typedVal.Value, Decimal)
                             End If
@@ -120,9 +120,9 @@ Partial Public Class Main_mong_don
                     Dim xd_data_XData_App2 As ResultBuffer = DBObj.GetXDataForApplication(XData_App2)
                     If xd_data_XData_App2 IsNot Nothing Then
                         Dim typedVal As TypedValue
-                        Dim blobEnum As ResultBufferEnumerator = xd_data_XData_App2.GetEnumerator()
-                        While blobEnum.MoveNext()
-                            typedVal = blobEnum.Current()
+                        Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App2.GetEnumerator()
+                        While xdEnum.MoveNext()
+                            typedVal = xdEnum.Current()
                             If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
                                 Ycc = CType(typedVal.Value, Decimal)
                             End If
@@ -132,9 +132,9 @@ Partial Public Class Main_mong_don
                     Dim xd_data_XData_App3 As ResultBuffer = DBObj.GetXDataForApplication(XData_App3)
                     If xd_data_XData_App3 IsNot Nothing Then
                         Dim typedVal As TypedValue
-                        Dim blobEnum As ResultBufferEnumerator = xd_data_XData_App3.GetEnumerator()
-                        While blobEnum.MoveNext()
-                            typedVal = blobEnum.Current()
+                        Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App3.GetEnumerator()
+                        While xdEnum.MoveNext()
+                            typedVal = xdEnum.Current()
                             If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
                                 BTL = CType(typedVal.Value, Decimal)
                             End If
@@ -144,9 +144,9 @@ Partial Public Class Main_mong_don
                     Dim xd_data_XData_App4 As ResultBuffer = DBObj.GetXDataForApplication(XData_App4)
                     If xd_data_XData_App4 IsNot Nothing Then
                         Dim typedVal As TypedValue
-                        Dim blobEnum As ResultBufferEnumerator = xd_data_XData_App4.GetEnumerator()
-                        While blobEnum.MoveNext()
-                            typedVal = blobEnum.Current()
+                        Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App4.GetEnumerator()
+                        While xdEnum.MoveNext()
+                            typedVal = xdEnum.Current()
                             If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
                                 HDM = CType(typedVal.Value, Decimal)
                             End If
@@ -156,9 +156,9 @@ Partial Public Class Main_mong_don
                     Dim xd_data_XData_App5 As ResultBuffer = DBObj.GetXDataForApplication(XData_App5)
                     If xd_data_XData_App5 IsNot Nothing Then
                         Dim typedVal As TypedValue
-                        Dim blobEnum As ResultBufferEnumerator = xd_data_XData_App5.GetEnumerator()
-                        While blobEnum.MoveNext()
-                            typedVal = blobEnum.Current()
+                        Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App5.GetEnumerator()
+                        While xdEnum.MoveNext()
+                            typedVal = xdEnum.Current()
                             If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
                                 HCM = CType(typedVal.Value, Decimal)
                             End If
@@ -168,9 +168,9 @@ Partial Public Class Main_mong_don
                     Dim xd_data_XData_App6 As ResultBuffer = DBObj.GetXDataForApplication(XData_App6)
                     If xd_data_XData_App6 IsNot Nothing Then
                         Dim typedVal As TypedValue
-                        Dim blobEnum As ResultBufferEnumerator = xd_data_XData_App6.GetEnumerator()
-                        While blobEnum.MoveNext()
-                            typedVal = blobEnum.Current()
+                        Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App6.GetEnumerator()
+                        While xdEnum.MoveNext()
+                            typedVal = xdEnum.Current()
                             If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
                                 Hcom = CType(typedVal.Value, Decimal)
                             End If
@@ -180,9 +180,9 @@ Partial Public Class Main_mong_don
                     Dim xd_data_XData_App7 As ResultBuffer = DBObj.GetXDataForApplication(XData_App7)
                     If xd_data_XData_App7 IsNot Nothing Then
                         Dim typedVal As TypedValue
-                        Dim blobEnum As ResultBufferEnumerator = xd_data_XData_App7.GetEnumerator()
-                        While blobEnum.MoveNext()
-                            typedVal = blobEnum.Current()
+                        Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App7.GetEnumerator()
+                        While xdEnum.MoveNext()
+                            typedVal = xdEnum.Current()
                             If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
                                 Hg = CType(typedVal.Value, Decimal)
                             End If
@@ -192,9 +192,9 @@ Partial Public Class Main_mong_don
                     Dim xd_data_XData_App8 As ResultBuffer = DBObj.GetXDataForApplication(XData_App8)
                     If xd_data_XData_App8 IsNot Nothing Then
                         Dim typedVal As TypedValue
-                        Dim blobEnum As ResultBufferEnumerator = xd_data_XData_App8.GetEnumerator()
-                        While blobEnum.MoveNext()
-                            typedVal = blobEnum.Current()
+                        Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App8.GetEnumerator()
+                        While xdEnum.MoveNext()
+                            typedVal = xdEnum.Current()
                             If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
                                 Xcot = CType(typedVal.Value, Decimal)
                             End If
@@ -204,9 +204,9 @@ Partial Public Class Main_mong_don
                     Dim xd_data_XData_App9 As ResultBuffer = DBObj.GetXDataForApplication(XData_App9)
                     If xd_data_XData_App9 IsNot Nothing Then
                         Dim typedVal As TypedValue
-                        Dim blobEnum As ResultBufferEnumerator = xd_data_XData_App9.GetEnumerator()
-                        While blobEnum.MoveNext()
-                            typedVal = blobEnum.Current()
+                        Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App9.GetEnumerator()
+                        While xdEnum.MoveNext()
+                            typedVal = xdEnum.Current()
                             If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
                                 Ycot = CType(typedVal.Value, Decimal)
                             End If
@@ -216,9 +216,9 @@ Partial Public Class Main_mong_don
                     Dim xd_data_XData_App10 As ResultBuffer = DBObj.GetXDataForApplication(XData_App10)
                     If xd_data_XData_App10 IsNot Nothing Then
                         Dim typedVal As TypedValue
-                        Dim blobEnum As ResultBufferEnumerator = xd_data_XData_App10.GetEnumerator()
-                        While blobEnum.MoveNext()
-                            typedVal = blobEnum.Current()
+                        Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App10.GetEnumerator()
+                        While xdEnum.MoveNext()
+                            typedVal = xdEnum.Current()
                             If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
                                 X1 = CType(typedVal.Value, Decimal)
                             End If
@@ -228,9 +228,9 @@ Partial Public Class Main_mong_don
                     Dim xd_data_XData_App11 As ResultBuffer = DBObj.GetXDataForApplication(XData_App11)
                     If xd_data_XData_App11 IsNot Nothing Then
                         Dim typedVal As TypedValue
-                        Dim blobEnum As ResultBufferEnumerator = xd_data_XData_App11.GetEnumerator()
-                        While blobEnum.MoveNext()
-                            typedVal = blobEnum.Current()
+                        Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App11.GetEnumerator()
+                        While xdEnum.MoveNext()
+                            typedVal = xdEnum.Current()
                             If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
                                 Y1 = CType(typedVal.Value, Decimal)
                             End If
@@ -240,9 +240,9 @@ Partial Public Class Main_mong_don
                     Dim xd_data_XData_App12 As ResultBuffer = DBObj.GetXDataForApplication(XData_App12)
                     If xd_data_XData_App12 IsNot Nothing Then
                         Dim typedVal As TypedValue
-                        Dim blobEnum As ResultBufferEnumerator = xd_data_XData_App12.GetEnumerator()
-                        While blobEnum.MoveNext()
-                            typedVal = blobEnum.Current()
+                        Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App12.GetEnumerator()
+                        While xdEnum.MoveNext()
+                            typedVal = xdEnum.Current()
                             If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
                                 FaX = CType(typedVal.Value, Decimal)
                             End If
@@ -252,9 +252,9 @@ Partial Public Class Main_mong_don
                     Dim xd_data_XData_App13 As ResultBuffer = DBObj.GetXDataForApplication(XData_App13)
                     If xd_data_XData_App13 IsNot Nothing Then
                         Dim typedVal As TypedValue
-                        Dim blobEnum As ResultBufferEnumerator = xd_data_XData_App13.GetEnumerator()
-                        While blobEnum.MoveNext()
-                            typedVal = blobEnum.Current()
+                        Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App13.GetEnumerator()
+                        While xdEnum.MoveNext()
+                            typedVal = xdEnum.Current()
                             If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
                                 FaY = CType(typedVal.Value, Decimal)
                             End If
@@ -264,9 +264,9 @@ Partial Public Class Main_mong_don
                     Dim xd_data_XData_App14 As ResultBuffer = DBObj.GetXDataForApplication(XData_App14)
                     If xd_data_XData_App14 IsNot Nothing Then
                         Dim typedVal As TypedValue
-                        Dim blobEnum As ResultBufferEnumerator = xd_data_XData_App14.GetEnumerator()
-                        While blobEnum.MoveNext()
-                            typedVal = blobEnum.Current()
+                        Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App14.GetEnumerator()
+                        While xdEnum.MoveNext()
+                            typedVal = xdEnum.Current()
                             If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
                                 A_Fa_X = CType(typedVal.Value, Decimal)
                             End If
@@ -276,9 +276,9 @@ Partial Public Class Main_mong_don
                     Dim xd_data_XData_App15 As ResultBuffer = DBObj.GetXDataForApplication(XData_App15)
                     If xd_data_XData_App15 IsNot Nothing Then
                         Dim typedVal As TypedValue
-                        Dim blobEnum As ResultBufferEnumerator = xd_data_XData_App15.GetEnumerator()
-                        While blobEnum.MoveNext()
-                            typedVal = blobEnum.Current()
+                        Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App15.GetEnumerator()
+                        While xdEnum.MoveNext()
+                            typedVal = xdEnum.Current()
                             If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
                                 A_Fa_Y = CType(typedVal.Value, Decimal)
                             End If
@@ -288,9 +288,9 @@ Partial Public Class Main_mong_don
                     Dim xd_data_XData_App16 As ResultBuffer = DBObj.GetXDataForApplication(XData_App16)
                     If xd_data_XData_App16 IsNot Nothing Then
                         Dim typedVal As TypedValue
-                        Dim blobEnum As ResultBufferEnumerator = xd_data_XData_App16.GetEnumerator()
-                        While blobEnum.MoveNext()
-                            typedVal = blobEnum.Current()
+                        Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App16.GetEnumerator()
+                        While xdEnum.MoveNext()
+                            typedVal = xdEnum.Current()
                             If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
                                 SL_FA_X_CC = CType(typedVal.Value, Decimal)
                             End If
@@ -300,9 +300,9 @@ Partial Public Class Main_mong_don
                     Dim xd_data_XData_App17 As ResultBuffer = DBObj.GetXDataForApplication(XData_App17)
                     If xd_data_XData_App17 IsNot Nothing Then
                         Dim typedVal As TypedValue
-                        Dim blobEnum As ResultBufferEnumerator = xd_data_XData_App17.GetEnumerator()
-                        While blobEnum.MoveNext()
-                            typedVal = blobEnum.Current()
+                        Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App17.GetEnumerator()
+                        While xdEnum.MoveNext()
+                            typedVal = xdEnum.Current()
                             If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
                                 SL_FA_Y_CC = CType(typedVal.Value, Decimal)
                             End If
@@ -312,9 +312,9 @@ Partial Public Class Main_mong_don
                     Dim xd_data_XData_App18 As ResultBuffer = DBObj.GetXDataForApplication(XData_App18)
                     If xd_data_XData_App18 IsNot Nothing Then
                         Dim typedVal As TypedValue
-                        Dim blobEnum As ResultBufferEnumerator = xd_data_XData_App18.GetEnumerator()
-                        While blobEnum.MoveNext()
-                            typedVal = blobEnum.Current()
+                        Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App18.GetEnumerator()
+                        While xdEnum.MoveNext()
+                            typedVal = xdEnum.Current()
                             If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
                                 FA_CC = CType(typedVal.Value, Decimal)
                             End If
@@ -324,9 +324,9 @@ Partial Public Class Main_mong_don
                     Dim xd_data_XData_App19 As ResultBuffer = DBObj.GetXDataForApplication(XData_App19)
                     If xd_data_XData_App19 IsNot Nothing Then
                         Dim typedVal As TypedValue
-                        Dim blobEnum As ResultBufferEnumerator = xd_data_XData_App19.GetEnumerator()
-                        While blobEnum.MoveNext()
-                            typedVal = blobEnum.Current()
+                        Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App19.GetEnumerator()
+                        While xdEnum.MoveNext()
+                            typedVal = xdEnum.Current()
                             If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
                                 FA_DAI_CC = CType(typedVal.Value, Decimal)
                             End If
@@ -336,9 +336,9 @@ Partial Public Class Main_mong_don
                     Dim xd_data_XData_App20 As ResultBuffer = DBObj.GetXDataForApplication(XData_App20)
                     If xd_data_XData_App20 IsNot Nothing Then
                         Dim typedVal As TypedValue
-                        Dim blobEnum As ResultBufferEnumerator = xd_data_XData_App20.GetEnumerator()
-                        While blobEnum.MoveNext()
-                            typedVal = blobEnum.Current()
+                        Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App20.GetEnumerator()
+                        While xdEnum.MoveNext()
+                            typedVal = xdEnum.Current()
                             If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
                                 A_FA_DAI_CC = CType(typedVal.Value, Decimal)
                             End If
