@@ -32,7 +32,7 @@ Partial Module mdl_thep_thay_doi_chieu_dai
                     Dim h As Double = 20
                     Dim p1x, p1y, p1xc, p1yc, p1xc2, p1yc2, p2x, p2y, p2xc, p2yc, p2xc2, p2yc2 As Double
                     Dim d1, d2 As Double
-                    Dim bugleReal As Double
+                    Dim bulge As Double
 
                     ' HuongMoc 1 to 4 picks which corner of the box (x1,y1)-(x2,y2) the L wraps.
                     ' Every leg sits Lopbv inside the box edges, and each hook tip is offset h in
@@ -57,7 +57,7 @@ Partial Module mdl_thep_thay_doi_chieu_dai
                         d1 = System.Math.Round(d1, 0)
                         d2 = Math.Abs(x2 - x1) - 2 * Lopbv
                         d2 = System.Math.Round(d2, 0)
-                        bugleReal = 0.41421123542850447
+                        bulge = 0.41421123542850447
 
                     ElseIf HuongMoc = 2 Then
                         p1x = x2 + Lopbv + h : p1y = y1 + Lopbv + h
@@ -74,7 +74,7 @@ Partial Module mdl_thep_thay_doi_chieu_dai
                         d2 = Math.Abs(x2 - x1) - 2 * Lopbv
                         d2 = System.Math.Round(d2, 0)
 
-                        bugleReal = -0.41421123542850447
+                        bulge = -0.41421123542850447
                     ElseIf HuongMoc = 3 Then
                         p1x = x1 - Lopbv - h : p1y = y2 + Lopbv + h
                         p1xc = x1 - Lopbv : p1yc = y2 + Lopbv
@@ -89,7 +89,7 @@ Partial Module mdl_thep_thay_doi_chieu_dai
                         d1 = System.Math.Round(d1, 0)
                         d2 = Math.Abs(y1 - y2) - 2 * Lopbv
                         d2 = System.Math.Round(d2, 0)
-                        bugleReal = -0.41421123542850447
+                        bulge = -0.41421123542850447
                     ElseIf HuongMoc = 4 Then
                         p1x = x1 + Lopbv + h : p1y = y1 + Lopbv + h
                         p1xc = x1 + Lopbv : p1yc = y1 + Lopbv
@@ -104,7 +104,7 @@ Partial Module mdl_thep_thay_doi_chieu_dai
                         d1 = System.Math.Round(d1, 0)
                         d2 = Math.Abs(y1 - y2) - 2 * Lopbv
                         d2 = System.Math.Round(d2, 0)
-                        bugleReal = 0.41421123542850447
+                        bulge = 0.41421123542850447
                     End If
 
                     Dim PL As New Polyline
@@ -122,7 +122,7 @@ Partial Module mdl_thep_thay_doi_chieu_dai
                     ' both x and y, so it rounds the corner of the L. A positive bulge turns
                     ' counterclockwise, so modes 2 and 3 negate it to keep the arc following the
                     ' turn of the bar.
-                    PL.SetBulgeAt(2, bugleReal)
+                    PL.SetBulgeAt(2, bulge)
                     PL.SetStartWidthAt(5, 0)
                     PL.SetEndWidthAt(5, 0)
                     PL.Layer = LA_TC()
