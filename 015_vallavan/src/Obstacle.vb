@@ -130,9 +130,9 @@ Public Class Obstacle
                     ' The arc is centred 15 units from the inner edge, radius 20, from 36 to 144
                     ' degrees. Its lowest points are near inner + 26.8, inside the barrier. The
                     ' lower side mirrors this from 216 to 324 degrees.
-                    Dim primWave As Entity = New Arc(center, 20.0, If(isTop, Math.PI / 5, 6 * Math.PI / 5), If(isTop, 4 * Math.PI / 5, 9 * Math.PI / 5))
-                    DirectCast(primWave, Entity).ColorIndex = GetRandomBrightColor()
-                    _entities.Add(primWave)
+                    Dim primaryWave As Entity = New Arc(center, 20.0, If(isTop, Math.PI / 5, 6 * Math.PI / 5), If(isTop, 4 * Math.PI / 5, 9 * Math.PI / 5))
+                    DirectCast(primaryWave, Entity).ColorIndex = GetRandomBrightColor()
+                    _entities.Add(primaryWave)
 
                     ' 2. Zigzag Layer Wave along the inner edge
                     Dim layerWave As New Polyline()
