@@ -816,16 +816,16 @@ Public Class KL_du_anWPF
             For i As Integer = 0 To dtTongHop.Rows.Count - 1
                 Dim row As System.Data.DataRow = dtTongHop.Rows(i)
                 Dim maHieu As String = (If(row("MaHieu"), "")).ToString.Trim
-                Dim straCong As String = (If(row("Cong"), "")).ToString.Trim
+                Dim strCong As String = (If(row("Cong"), "")).ToString.Trim
                 Dim tenHangMuc As String = (If(row("NoiDung"), "")).ToString.Trim
                 Dim donVi As String = (If(row("DonVi"), "")).ToString.Trim
                 Dim strThanhTien As String = (If(row("ThanhTien"), "")).ToString.Trim
 
                 ' Group title rows have an empty MaHieu and Cong, so they are skipped here. Rows
                 ' whose Cong does not parse, or is 0 or less, add nothing.
-                If String.IsNullOrEmpty(maHieu) OrElse String.IsNullOrEmpty(straCong) Then Continue For
+                If String.IsNullOrEmpty(maHieu) OrElse String.IsNullOrEmpty(strCong) Then Continue For
                 Dim dCong As Double
-                If Not Double.TryParse(straCong.Replace(",", ""), dCong) Then Continue For
+                If Not Double.TryParse(strCong.Replace(",", ""), dCong) Then Continue For
                 If dCong <= 0.00001 Then Continue For
 
                 ' Base cost (đã trừ GT-LN-VAT): chuẩn hóa về giá thô để tách tỉ lệ VL/NC/M
@@ -1039,15 +1039,15 @@ Public Class KL_du_anWPF
             For i As Integer = 0 To dtTongHop.Rows.Count - 1
                 Dim row As System.Data.DataRow = dtTongHop.Rows(i)
                 Dim strDonGiaCu As String = (If(row("DonGia"), "")).ToString.Trim
-                Dim straCong As String = (If(row("Cong"), "")).ToString.Trim
+                Dim strCong As String = (If(row("Cong"), "")).ToString.Trim
 
-                If String.IsNullOrEmpty(strDonGiaCu) OrElse String.IsNullOrEmpty(straCong) Then Continue For
+                If String.IsNullOrEmpty(strDonGiaCu) OrElse String.IsNullOrEmpty(strCong) Then Continue For
 
                 Dim donGiaCu As Double
                 If Not Double.TryParse(strDonGiaCu.Replace(",", ""), donGiaCu) Then Continue For
 
                 Dim dCong As Double
-                If Not Double.TryParse(straCong.Replace(",", ""), dCong) Then Continue For
+                If Not Double.TryParse(strCong.Replace(",", ""), dCong) Then Continue For
 
                 ' Đơn giá mới = đơn giá cũ × tỉ lệ
                 Dim donGiaMới As Double = donGiaCu * tyLe
