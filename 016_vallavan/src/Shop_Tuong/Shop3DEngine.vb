@@ -702,17 +702,17 @@ Public Module Shop3DEngine
             ' is kept and the other is disposed. Any failure returns the solid unsliced.
             Dim second As Solid3d = s3d.Slice(mat, True)
             If second Is Nothing Then Return s3d
-            Dim quaiSet As Solid3d = s3d
-            Dim phuKeo As Solid3d = second
+            Dim keptHalf As Solid3d = s3d
+            Dim droppedHalf As Solid3d = second
             Try
                 If second.MassProperties.Centroid.Z < s3d.MassProperties.Centroid.Z Then
-                    quaiSet = second
-                    phuKeo = s3d
+                    keptHalf = second
+                    droppedHalf = s3d
                 End If
             Catch
             End Try
-            phuKeo.Dispose()
-            Return quaiSet
+            droppedHalf.Dispose()
+            Return keptHalf
         Catch
         End Try
         Return s3d
