@@ -199,13 +199,13 @@ Partial Public Class MongDonNew
                         Dim H_co As Double = Hcom
 
                         '………………………………………………
-                        Dim contdTang As String = (Name_md & "$" & Dang_md & "$" & XMong & "$" & YMong & "$" & Xccot & "$" & Yccot & "$" & Xcot & "$" & Ycot & "$" & Hcom & "$" & Hcm & "$" & Hdm & "$" & Xcc & "$" & Ycc & "$" & X1 & "$" & Y1 & "$" & CDN & "$" & CDTN & "$" & CoGiang & "$" & CDG & "$" & HGiang & "$" & btl & "$" & HaiLop & "$" & sl_thep_x & "$" & sl_thep_y & "$" & d_thep_Cx_Cy & "$" & Fa_Dai & "$" & a_Dai & "$" & Fa_Thep_Cau_Tao & "$" & Fa_thep_phuong_Y & "$" & a_Thep_cau_tao_X & "$" & a_thep_Y & "$" & d_thepM1X1 & "$" & d_thepM2X2 & "$" & d_thepM3Y1 & "$" & d_thepM4Y2 & "$" & bv & "$" & ThepCotSoLe & "$" & ThepDeCoNeo & "$" & MongNhaCongNghiep & "$" & Thep_lopduoi_x & "$" & bvc & "$" & CoCuTram & "$" & Lcutram & "$" & DKcutram & "$" & MatDocutram & "$" & DayDemCat & "$" & NenDemCat)
+                        Dim strtenthamso As String = (Name_md & "$" & Dang_md & "$" & XMong & "$" & YMong & "$" & Xccot & "$" & Yccot & "$" & Xcot & "$" & Ycot & "$" & Hcom & "$" & Hcm & "$" & Hdm & "$" & Xcc & "$" & Ycc & "$" & X1 & "$" & Y1 & "$" & CDN & "$" & CDTN & "$" & CoGiang & "$" & CDG & "$" & HGiang & "$" & btl & "$" & HaiLop & "$" & sl_thep_x & "$" & sl_thep_y & "$" & d_thep_Cx_Cy & "$" & Fa_Dai & "$" & a_Dai & "$" & Fa_Thep_Cau_Tao & "$" & Fa_thep_phuong_Y & "$" & a_Thep_cau_tao_X & "$" & a_thep_Y & "$" & d_thepM1X1 & "$" & d_thepM2X2 & "$" & d_thepM3Y1 & "$" & d_thepM4Y2 & "$" & bv & "$" & ThepCotSoLe & "$" & ThepDeCoNeo & "$" & MongNhaCongNghiep & "$" & Thep_lopduoi_x & "$" & bvc & "$" & CoCuTram & "$" & Lcutram & "$" & DKcutram & "$" & MatDocutram & "$" & DayDemCat & "$" & NenDemCat)
                         ' The label sits at the middle of the column neck in X (dX1 + dX2/2) and
                         ' halfway across the far strip in Y, relative to the footing corner pt -
                         ' (Xcc, Ycc); e.g. X1=700, Xccot=600 gives X=1000.
                         AddTextSXC(dX1 + dX2 / 2, dY1 + dY2 + dY0 / 2, Name_md, CDbl(caochu_MD() * 3), LA_TEXT(), 0.7, 0, pt.X - Xcc, pt.Y - Ycc, False)
                         'Thêm khối móng đơn
-                        cmd_Khoi3D.HinhMongDon(pt.X - Xcc, pt.Y - Ycc, contdTang, LA_BT(), dY1, dY2, dY0, dX1, dX2, dX0, H_de, H_canh, H_co, n_M1X1, n_M2X2, n_M3Y1, n_M4Y2, "MB", Khoi3dMongDon, 1, 1, Name_md, 1)
+                        cmd_Khoi3D.HinhMongDon(pt.X - Xcc, pt.Y - Ycc, strtenthamso, LA_BT(), dY1, dY2, dY0, dX1, dX2, dX0, H_de, H_canh, H_co, n_M1X1, n_M2X2, n_M3Y1, n_M4Y2, "MB", Khoi3dMongDon, 1, 1, Name_md, 1)
                         'Thêm khối BT lót
                         cmd_Khoi3D.HinhHopChuNhat(pt.X - Xcc - d_thepM1X1, pt.Y - Ycc - d_thepM3Y1, "", LA_KHAC(), d_thepM3Y1 + dY1 + dY2 + dY0 + d_thepM4Y2, d_thepM1X1 + dX1 + dX2 + dX0 + d_thepM2X2, btl, "MB", Khoi3dBeTongLot, 1, 1, Name_md, 1)
 
