@@ -348,7 +348,7 @@ Partial Public Module WallEngine
             Dim B As Point3d = A + ls * (dir * w)
 
             ' Cung mo cua tam A, tu B den diem mep tuong tai cuoi moc.
-            Dim bardEnd As Point3d = pE + le * (mep * dir)
+            Dim arcEnd As Point3d = pE + le * (mep * dir)
 
             Dim lnOpen = New Line(A, B)
             lnOpen.LayerId = doorLayerId
@@ -357,10 +357,10 @@ Partial Public Module WallEngine
             lnOpen.XData = MakeMarkerXData(appName, MARK_FACE, parentHandle, "")
 
             Dim a1 As Double = Math.Atan2(B.Y - A.Y, B.X - A.X)
-            Dim a2 As Double = Math.Atan2(bardEnd.Y - A.Y, bardEnd.X - A.X)
+            Dim a2 As Double = Math.Atan2(arcEnd.Y - A.Y, arcEnd.X - A.X)
             ' Arc runs counterclockwise from its start angle, so the cross sign picks the order
             ' that sweeps between the open leaf and the closed position.
-            Dim crossZ As Double = (B.X - A.X) * (bardEnd.Y - A.Y) - (B.Y - A.Y) * (bardEnd.X - A.X)
+            Dim crossZ As Double = (B.X - A.X) * (arcEnd.Y - A.Y) - (B.Y - A.Y) * (arcEnd.X - A.X)
             Dim arc As New Arc(A, w, If(crossZ > 0, a1, a2), If(crossZ > 0, a2, a1))
             arc.LayerId = doorLayerId
             arc.ColorIndex = 8
