@@ -205,7 +205,7 @@ Partial Public Module CmdTaoMatCatDams
                                 Dim intercc = Curves.Intersects(New Line(ptStart, ptEnd), line_AN, Intersect.OnBothOperands)
                                 If intercc.Count = 1 Then
                                     Dim ptCot1 = New Point3d
-                                    Dim pcotOld As Double = 0
+                                    Dim halfStep As Double = 0
                                     If lineAn1 Is Nothing Then
 
                                         ' Along the span the dots run from 25 in to 25 short of
@@ -229,10 +229,10 @@ Partial Public Module CmdTaoMatCatDams
                                                 pl1 = MatCatDam.MakeDonut(acDoc, New Point2d(listPoi(0).X + 25 + disCot * i, pInsertTop.Y - 35 - stR.Level), 0, 10)
 
                                                 ' The note anchor sits half a step past dot
-                                                ' Floor(SL1/2). pcotOld keeps that half step for
+                                                ' Floor(SL1/2). halfStep keeps that half step for
                                                 ' GhiChuThepTop2.
                                                 ptCot1 = New Point3d(listPoi(0).X + 25 + disCot * Math.Floor(dktruc / 2) + disCot / 2, pInsertTop.Y - stR.Level - 35, 0)
-                                                pcotOld = disCot / 2
+                                                halfStep = disCot / 2
                                                 AddXdata(pl1, "PRC.Temp.Donut",
                                                                    {"X.LD.DotTopSteels.numBenTrai.MepDam", i, "st:" & stR.SteelInfor.SH & " Buoc=" & stR.SteelInfor.Buoc, "beam=" & EDs.ToXY(line_AN), "ps=" & EDs.ToXY(listPoi)}
                                                            )
@@ -243,7 +243,7 @@ Partial Public Module CmdTaoMatCatDams
                                                 AddXdata(pl1, "PRC.Temp.Donut",
                                                                    {"X.LD.DotTopSteels.numBenPhai.MepDam", i, "st:" & stR.SteelInfor.SH & " Buoc=" & stR.SteelInfor.Buoc, "beam=" & EDs.ToXY(line_AN), "ps=" & EDs.ToXY(listPoi)}
                                                            )
-                                                pcotOld = disCot / 2
+                                                halfStep = disCot / 2
                                             End If
                                             listPolyDouColumn.Add(pl1)
                                             pl1.TransformBy(Matrix3d.Displacement(vBackTop))
@@ -252,8 +252,8 @@ Partial Public Module CmdTaoMatCatDams
 
                                         ' With more than 3 bars the anchor moves back by one full
                                         ' step, which is two half steps.
-                                        If dktruc > 3 Then ptCot1 = ptCot1.Move(-2 * pcotOld, 0, 0)
-                                        Dim ghichu = GhiChuThepTop2(acDoc, ptCot1, stR, height, pcotOld, True)
+                                        If dktruc > 3 Then ptCot1 = ptCot1.Move(-2 * halfStep, 0, 0)
+                                        Dim ghichu = GhiChuThepTop2(acDoc, ptCot1, stR, height, halfStep, True)
                                         ghichu.ForEach(Sub(x) x.TransformBy(Matrix3d.Displacement(vBackTop)))
                                         ents.AddRange(ghichu)
 
@@ -301,7 +301,7 @@ Partial Public Module CmdTaoMatCatDams
                                                     ' Recomputed on every pass; the value left after the
                                                     ' loop is the one passed to the note.
                                                     ptCot1 = New Point3d(listPoi(0).X + 10 + disCot1 * Math.Ceiling(dktruc / 2) - disCot1 / 2, pInsertTop.Y - stR.Level - 35, 0)
-                                                    pcotOld = disCot1 / 2
+                                                    halfStep = disCot1 / 2
                                                 Next
                                             End If
 
@@ -318,14 +318,14 @@ Partial Public Module CmdTaoMatCatDams
                                                 Next
                                                 If n1 = 0 Then
                                                     ptCot1 = New Point3d(listPointCot(1).X + 25 + disCot2 * Math.Ceiling(dktruc / 2) - disCot2 / 2, pInsertTop.Y - stR.Level - 35, 0)
-                                                    pcotOld = disCot2 / 2
+                                                    halfStep = disCot2 / 2
                                                 End If
                                             End If
                                             ents.AddRange(listPolyDouColumn)
                                             ' In this split layout the anchor moves back by two
                                             ' full steps when there are more than 3 bars.
-                                            If dktruc > 3 Then ptCot1 = ptCot1.Move(-4 * pcotOld, 0, 0)
-                                            Dim ghichu = GhiChuThepTop2(acDoc, ptCot1, stR, height, pcotOld, True)
+                                            If dktruc > 3 Then ptCot1 = ptCot1.Move(-4 * halfStep, 0, 0)
+                                            Dim ghichu = GhiChuThepTop2(acDoc, ptCot1, stR, height, halfStep, True)
                                             ghichu.ForEach(Sub(x) x.TransformBy(Matrix3d.Displacement(vBackTop)))
                                             ents.AddRange(ghichu)
 
@@ -695,7 +695,7 @@ Partial Public Module CmdTaoMatCatDams
                                 Dim intercc = Curves.Intersects(New Line(ptStart, ptEnd), line_AN, Intersect.OnBothOperands)
                                 If intercc.Count = 1 Then
                                     Dim ptCot1 = New Point3d
-                                    Dim pcotOld As Double = 0
+                                    Dim halfStep As Double = 0
                                     If lineAn1 Is Nothing Then
 
                                         'Hình tròn LD
@@ -716,22 +716,22 @@ Partial Public Module CmdTaoMatCatDams
                                                                    {"Y.LT.DotTopSteels.numBenTrai.MepDam", i, "st:" & stR.SteelInfor.SH & " Buoc=" & stR.SteelInfor.Buoc, "beam=" & EDs.ToXY(line_AN), "ps=" & EDs.ToXY(listPoi)}
                                                            )
                                                 ptCot1 = New Point3d(pInsertTop.X + stR.Level + 35, listPoi(0).Y + 25 + disCot * Math.Floor(dktruc / 2) + disCot / 2, 0)
-                                                pcotOld = disCot / 2
+                                                halfStep = disCot / 2
                                             Else
                                                 pl1 = MatCatDam.MakeDonut(acDoc, New Point2d(pInsertTop.X + 35 + stR.Level, listPoi(0).Y + 10 + disCot * i), 0, 10)
                                                 AddXdata(pl1, "PRC.Temp.Donut",
                                                                    {"Y.LT.DotTopSteels.numBenPhai.MepDam", i, "st:" & stR.SteelInfor.SH & " Buoc=" & stR.SteelInfor.Buoc, "beam=" & EDs.ToXY(line_AN), "ps=" & EDs.ToXY(listPoi)}
                                                            )
                                                 ptCot1 = New Point3d(pInsertTop.X + stR.Level + 35, listPoi(0).Y + 10 + disCot * Math.Floor(dktruc / 2) + disCot / 2, 0)
-                                                pcotOld = disCot / 2
+                                                halfStep = disCot / 2
                                             End If
                                             listPolyDouColumn.Add(pl1)
                                             pl1.TransformBy(Matrix3d.Displacement(vBackTop))
                                         Next
                                         ents.AddRange(listPolyDouColumn)
 
-                                        If dktruc > 3 Then ptCot1 = ptCot1.Move(0, -2 * pcotOld, 0)
-                                        Dim ghichu = GhiChuThepTop2(acDoc, ptCot1, stR, height, pcotOld, False)
+                                        If dktruc > 3 Then ptCot1 = ptCot1.Move(0, -2 * halfStep, 0)
+                                        Dim ghichu = GhiChuThepTop2(acDoc, ptCot1, stR, height, halfStep, False)
                                         ghichu.ForEach(Sub(x) x.TransformBy(Matrix3d.Displacement(vBackTop)))
                                         ents.AddRange(ghichu)
 
@@ -761,7 +761,7 @@ Partial Public Module CmdTaoMatCatDams
                                                              {"Y.LD.DotTopSteels.numBenTrai.DiQua2net", i, "st:" & stR.SteelInfor.SH & " Buoc=" & stR.SteelInfor.Buoc})
 
                                                 ptCot1 = New Point3d(pInsertTop.X + stR.Level + 35, listPoi(0).Y + 10 + disCot1 * Math.Ceiling(dktruc / 2) - disCot1 / 2, 0)
-                                                pcotOld = disCot1 / 2
+                                                halfStep = disCot1 / 2
                                             Next
                                             End If
 
@@ -775,13 +775,13 @@ Partial Public Module CmdTaoMatCatDams
                                                          {"Y.LD.DotTopSteels.numBenPhai.DiQua2net", i, "st:" & stR.SteelInfor.SH & " Buoc=" & stR.SteelInfor.Buoc})
                                                 If n1 = 0 Then
                                                     ptCot1 = New Point3d(pInsertTop.X + stR.Level + 35, listPointCot(1).Y + 25 + disCot2 * Math.Ceiling(dktruc / 2) - disCot2 / 2, 0)
-                                                    pcotOld = disCot2 / 2
+                                                    halfStep = disCot2 / 2
                                                 End If
                                             Next
                                             End If
                                             ents.AddRange(listPolyDouColumn)
-                                            If dktruc > 3 Then ptCot1 = ptCot1.Move(0, -2 * pcotOld, 0)
-                                            Dim ghichu = GhiChuThepTop2(acDoc, ptCot1, stR, height, pcotOld, False)
+                                            If dktruc > 3 Then ptCot1 = ptCot1.Move(0, -2 * halfStep, 0)
+                                            Dim ghichu = GhiChuThepTop2(acDoc, ptCot1, stR, height, halfStep, False)
                                             ghichu.ForEach(Sub(x) x.TransformBy(Matrix3d.Displacement(vBackTop)))
                                             ents.AddRange(ghichu)
 
