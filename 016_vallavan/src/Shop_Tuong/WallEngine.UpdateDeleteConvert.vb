@@ -153,7 +153,7 @@ Partial Public Module WallEngine
         hadFill = False : hadPlaster = False
         Dim btr = GetModelSpace(db, tr, OpenMode.ForRead)
         ' gioi han diem nho: khoang cach mep tuong + 300mm
-        Dim gioiHase As Double = If(widthGoc > 0, widthGoc + 300, 500)
+        Dim gioiHan As Double = If(widthGoc > 0, widthGoc + 300, 500)
         Dim dels As New List(Of ObjectId)
         For Each id In btr
             Dim ent = TryCast(tr.GetObject(id, OpenMode.ForRead), Entity)
@@ -174,7 +174,7 @@ Partial Public Module WallEngine
                     ' its band or opening zone, and is already orphaned from its own parent.
                     If Not GanTimGoc(timGoc, ent, 5500) Then Continue For
                     ' Nam ngoai nguong quanh tim thi phai thuoc vung cua cua tuong nay
-                    If Not ThuocVeTim(timGoc, ent, gioiHase) Then
+                    If Not ThuocVeTim(timGoc, ent, gioiHan) Then
                         If Not ThuocVungCua(timGoc, ent, dataGoc, widthGoc) Then Continue For
                     End If
                     ' Chi xoa khi entity da mo coi (nam xa tim cha cua no)
