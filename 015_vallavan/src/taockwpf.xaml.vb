@@ -455,26 +455,26 @@ Partial Public Class TaoCKWPF
         Using EDs.DOC().LockDocument()
 
             Dim tp As Mat_Bang_Dam.ItemSegmentType = GetCurrentType()
-            Dim itOthro As Mat_Bang_Dam.ItemSegment = GetCurrentItemSegment(Mat_Bang_Dam.ItemSegmentType.Other)
+            Dim itOther As Mat_Bang_Dam.ItemSegment = GetCurrentItemSegment(Mat_Bang_Dam.ItemSegmentType.Other)
 
             ' Columns and all other types are converted as polylines with the type from the list
             ' position. Walls go through WallInfor, with B and H formatted to two decimals.
             If tp = Mat_Bang_Dam.ItemSegmentType.Column Then
-                If itOthro IsNot Nothing Then
-                    itOthro.ItemSegmentType = ItemTypes(lbLoaiKhac.SelectedIndex)
-                    vallavan.Mat_Bang_Tuong.DrawMBWOffsets.ConvertPline(itOthro, ItemSelectedSet, True)
+                If itOther IsNot Nothing Then
+                    itOther.ItemSegmentType = ItemTypes(lbLoaiKhac.SelectedIndex)
+                    vallavan.Mat_Bang_Tuong.DrawMBWOffsets.ConvertPline(itOther, ItemSelectedSet, True)
                 End If
                 ' Leaving here still disposes the document lock, because the Using block ends.
                 Return
-            ElseIf tp = Mat_Bang_Dam.ItemSegmentType.Wall AndAlso itOthro IsNot Nothing Then
-                Dim col As WallInfor = WallInfor.ReadColumn(lbTenCKKhac.Text, itOthro.B.ToString("0.00"), itOthro.H.ToString("0.00"), "")
-                col.Name = itOthro.Name
-                col.Prefix = itOthro.Prefix
+            ElseIf tp = Mat_Bang_Dam.ItemSegmentType.Wall AndAlso itOther IsNot Nothing Then
+                Dim col As WallInfor = WallInfor.ReadColumn(lbTenCKKhac.Text, itOther.B.ToString("0.00"), itOther.H.ToString("0.00"), "")
+                col.Name = itOther.Name
+                col.Prefix = itOther.Prefix
                 vallavan.Mat_Bang_Tuong.DrawMBWOffsets.ConvertWallPline(col, ItemSelectedSet)
             Else
-                If itOthro IsNot Nothing Then
-                    itOthro.ItemSegmentType = ItemTypes(lbLoaiKhac.SelectedIndex)
-                    vallavan.Mat_Bang_Tuong.DrawMBWOffsets.ConvertPline(itOthro, ItemSelectedSet, True)
+                If itOther IsNot Nothing Then
+                    itOther.ItemSegmentType = ItemTypes(lbLoaiKhac.SelectedIndex)
+                    vallavan.Mat_Bang_Tuong.DrawMBWOffsets.ConvertPline(itOther, ItemSelectedSet, True)
                 End If
             End If
 
