@@ -507,12 +507,12 @@ Public Module DamEngine
         If Not pl.Closed Then
             For Each dauIdx As Integer In {0, 1}
                 Dim t As Double = If(dauIdx = 0, 0.01, pl.Length - 0.01)
-                Dim dauHuc As Point3d = If(dauIdx = 0, pl.StartPoint, pl.EndPoint)
-                If myRects.Count > 0 AndAlso GanThan(dauHuc, myRects, 1.0) Then Continue For
+                Dim dauMut As Point3d = If(dauIdx = 0, pl.StartPoint, pl.EndPoint)
+                If myRects.Count > 0 AndAlso GanThan(dauMut, myRects, 1.0) Then Continue For
                 Try
                     Dim huong As Vector3d = pl.GetFirstDerivative(pl.GetParameterAtDistance(t)).GetNormal()
                     Dim ph As New Vector3d(-huong.Y, huong.X, 0)
-                    Dim nap As New Line(dauHuc + ph * (w1 / 2.0), dauHuc - ph * (w1 / 2.0))
+                    Dim nap As New Line(dauMut + ph * (w1 / 2.0), dauMut - ph * (w1 / 2.0))
                     GanTheMep(db, tr, mspace, nap, tenLayer, hTim)
                 Catch
                 End Try
