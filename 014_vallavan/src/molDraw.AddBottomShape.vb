@@ -48,7 +48,7 @@ Partial Module molDraw
                             bar_add.I_Shape.B_X1 = xR
                             bar_add.I_Shape.G_Xt1 = xR
                         Case 2 'shape 3
-                            Dim findNguc As Boolean = False
+                            Dim findNguoc As Boolean = False
                             For j = 1 To Bar_Main_Bottom_Num
                                 'Tim kiem neo cung thang hang
                                 If sNode = Bar_Main_Bottom_List(j).D_SNode Then
@@ -66,12 +66,12 @@ Partial Module molDraw
                                     Else
                                         bar_add.I_Shape.A_Type = 1
                                     End If
-                                    findNguc = True
+                                    findNguoc = True
                                     'Neu tin thay neo cung thang hang thi dung lai
                                     Exit For
                                 End If
                             Next
-                            If Not findNguc Then
+                            If Not findNguoc Then
                                 Select Case Support_List(sNode).A_Type
                                     ' For types 3, 5 and 6 nothing is set, so the start keeps
                                     ' whatever values bar_add already held.
