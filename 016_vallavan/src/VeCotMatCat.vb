@@ -339,11 +339,11 @@ Public Module VeCotMatCat
                 Dim blkName As String = If(SoLe = 1, "BLOCK.TC_1", "BLOCK.TC") ' block thép thẳng trên/cuối
 
                 Dim blockMainId As ObjectId = Tbls.Search(HostApplicationServices.WorkingDatabase, "BLOCK.TC", Tbls.TBType.Block)
-                Dim blockGuaiId As ObjectId = Tbls.Search(HostApplicationServices.WorkingDatabase, blkName, Tbls.TBType.Block)
+                Dim blockAltId As ObjectId = Tbls.Search(HostApplicationServices.WorkingDatabase, blkName, Tbls.TBType.Block)
 
                 ' Both blocks must exist. Return leaves the transaction uncommitted, so no bar is
                 ' drawn.
-                If blockMainId = ObjectId.Null Or blockGuaiId = ObjectId.Null Then
+                If blockMainId = ObjectId.Null Or blockAltId = ObjectId.Null Then
                     MsgBox("Không tìm thấy block BLOCK.TC hoặc BLOCK.TC1!", MsgBoxStyle.Exclamation, "Lỗi")
                     Return
                 End If
@@ -358,7 +358,7 @@ Public Module VeCotMatCat
                 For thepCounter = 0 To SoThanh - 1
                     ' Bars alternate between the two blocks by index. With an odd SoThanh, the
                     ' first and last bars sit next to each other and both use the main block.
-                    Dim currentBlkId As ObjectId = If(thepCounter Mod 2 = 0, blockMainId, blockGuaiId)
+                    Dim currentBlkId As ObjectId = If(thepCounter Mod 2 = 0, blockMainId, blockAltId)
                     Dim L2 As Double
                     Dim SH As String
                     Dim SoThanh2 As Double
@@ -450,9 +450,9 @@ Public Module VeCotMatCat
                 Dim blkName As String = If(SoLe = 1, "BLOCK.TC_1", "BLOCK.TC") ' block thép thẳng trên/cuối
 
                 Dim blockMainId As ObjectId = Tbls.Search(HostApplicationServices.WorkingDatabase, "BLOCK.TC", Tbls.TBType.Block)
-                Dim blockGuaiId As ObjectId = Tbls.Search(HostApplicationServices.WorkingDatabase, blkName, Tbls.TBType.Block)
+                Dim blockAltId As ObjectId = Tbls.Search(HostApplicationServices.WorkingDatabase, blkName, Tbls.TBType.Block)
 
-                If blockMainId = ObjectId.Null Or blockGuaiId = ObjectId.Null Then
+                If blockMainId = ObjectId.Null Or blockAltId = ObjectId.Null Then
                     MsgBox("Không tìm thấy block BLOCK.TC hoặc BLOCK.TC1!", MsgBoxStyle.Exclamation, "Lỗi")
                     Return
                 End If
@@ -461,7 +461,7 @@ Public Module VeCotMatCat
                 Dim octhep As Double = 2 * Math.PI / SoThanh ' Góc phân đều
 
                 For thepCounter = 0 To SoThanh - 1
-                    Dim currentBlkId As ObjectId = If(thepCounter Mod 2 = 0, blockMainId, blockGuaiId)
+                    Dim currentBlkId As ObjectId = If(thepCounter Mod 2 = 0, blockMainId, blockAltId)
                     Dim L2 As Double
                     Dim SH As String
                     Dim SoThanh2 As Double
@@ -555,9 +555,9 @@ Public Module VeCotMatCat
                 Dim blkName As String = If(SoLe = 1, "BLOCK.TC_1", "BLOCK.TC") ' block thép thẳng trên/cuối
 
                 Dim blockMainId As ObjectId = Tbls.Search(HostApplicationServices.WorkingDatabase, "BLOCK.TC", Tbls.TBType.Block)
-                Dim blockGuaiId As ObjectId = Tbls.Search(HostApplicationServices.WorkingDatabase, blkName, Tbls.TBType.Block)
+                Dim blockAltId As ObjectId = Tbls.Search(HostApplicationServices.WorkingDatabase, blkName, Tbls.TBType.Block)
 
-                If blockMainId = ObjectId.Null Or blockGuaiId = ObjectId.Null Then
+                If blockMainId = ObjectId.Null Or blockAltId = ObjectId.Null Then
                     MsgBox("Không tìm thấy block BLOCK.TC hoặc BLOCK.TC1!", MsgBoxStyle.Exclamation, "Lỗi")
                     Return
                 End If
@@ -566,7 +566,7 @@ Public Module VeCotMatCat
                 Dim octhep As Double = 2 * Math.PI / SoThanh ' Góc phân đều
 
                 For thepCounter = 0 To SoThanh - 1
-                    Dim currentBlkId As ObjectId = If(thepCounter Mod 2 = 0, blockMainId, blockGuaiId)
+                    Dim currentBlkId As ObjectId = If(thepCounter Mod 2 = 0, blockMainId, blockAltId)
                     Dim L2 As Double
                     Dim SH As String
                     Dim SoThanh2 As Double
@@ -749,8 +749,8 @@ Public Module VeCotMatCat
                 Dim blkName As String = If(SoLe = 1, "BLOCK.TC_1", "BLOCK.TC")
 
                 Dim blockMainId As ObjectId = Tbls.Search(HostApplicationServices.WorkingDatabase, "BLOCK.TC", Tbls.TBType.Block)
-                Dim blockGuaiId As ObjectId = Tbls.Search(HostApplicationServices.WorkingDatabase, blkName, Tbls.TBType.Block)
-                If blockMainId = ObjectId.Null Or blockGuaiId = ObjectId.Null Then
+                Dim blockAltId As ObjectId = Tbls.Search(HostApplicationServices.WorkingDatabase, blkName, Tbls.TBType.Block)
+                If blockMainId = ObjectId.Null Or blockAltId = ObjectId.Null Then
                     MsgBox("Không tìm thấy block BLOCK.TC hoặc BLOCK.TC1!", MsgBoxStyle.Exclamation, "Lỗi")
                     Return
                 End If
@@ -764,7 +764,7 @@ Public Module VeCotMatCat
                     For j As Integer = 0 To SLY - 1
                         ' Bars alternate in a checkerboard by (i + j) parity. When SoLe is not 1,
                         ' both ids point at BLOCK.TC, so every bar gets the same block.
-                        Dim currentBlkId As ObjectId = If((i + j) Mod 2 = 0, blockMainId, blockGuaiId)
+                        Dim currentBlkId As ObjectId = If((i + j) Mod 2 = 0, blockMainId, blockAltId)
 
                         Dim L2 As Double
                         Dim Dk1 As Double
@@ -857,8 +857,8 @@ Public Module VeCotMatCat
                 Dim blkName As String = If(SoLe = 1, "BLOCK.TC_1", "BLOCK.TC")
 
                 Dim blockMainId As ObjectId = Tbls.Search(HostApplicationServices.WorkingDatabase, "BLOCK.TC", Tbls.TBType.Block)
-                Dim blockGuaiId As ObjectId = Tbls.Search(HostApplicationServices.WorkingDatabase, blkName, Tbls.TBType.Block)
-                If blockMainId = ObjectId.Null Or blockGuaiId = ObjectId.Null Then
+                Dim blockAltId As ObjectId = Tbls.Search(HostApplicationServices.WorkingDatabase, blkName, Tbls.TBType.Block)
+                If blockMainId = ObjectId.Null Or blockAltId = ObjectId.Null Then
                     MsgBox("Không tìm thấy block BLOCK.TC hoặc BLOCK.TC1!", MsgBoxStyle.Exclamation, "Lỗi")
                     Return
                 End If
@@ -868,7 +868,7 @@ Public Module VeCotMatCat
                 Dim D_dungTuDat As New List(Of ObjectId)
                 For i As Integer = 0 To SLX - 1
                     For j As Integer = 0 To SLY - 1
-                        Dim currentBlkId As ObjectId = If((i + j) Mod 2 = 0, blockMainId, blockGuaiId)
+                        Dim currentBlkId As ObjectId = If((i + j) Mod 2 = 0, blockMainId, blockAltId)
 
                         Dim L2sua As Double
                         Dim Dk1 As Double
@@ -950,8 +950,8 @@ Public Module VeCotMatCat
                 Dim blkName As String = If(SoLe = 1, "BLOCK.TC_1", "BLOCK.TC")
 
                 Dim blockMainId As ObjectId = Tbls.Search(HostApplicationServices.WorkingDatabase, "BLOCK.TC", Tbls.TBType.Block)
-                Dim blockGuaiId As ObjectId = Tbls.Search(HostApplicationServices.WorkingDatabase, blkName, Tbls.TBType.Block)
-                If blockMainId = ObjectId.Null Or blockGuaiId = ObjectId.Null Then
+                Dim blockAltId As ObjectId = Tbls.Search(HostApplicationServices.WorkingDatabase, blkName, Tbls.TBType.Block)
+                If blockMainId = ObjectId.Null Or blockAltId = ObjectId.Null Then
                     MsgBox("Không tìm thấy block BLOCK.TC hoặc BLOCK.TC1!", MsgBoxStyle.Exclamation, "Lỗi")
                     Return
                 End If
@@ -961,7 +961,7 @@ Public Module VeCotMatCat
                 Dim D_dungTuDat As New List(Of ObjectId)
                 For i As Integer = 0 To SLX - 1
                     For j As Integer = 0 To SLY - 1
-                        Dim currentBlkId As ObjectId = If((i + j) Mod 2 = 0, blockMainId, blockGuaiId)
+                        Dim currentBlkId As ObjectId = If((i + j) Mod 2 = 0, blockMainId, blockAltId)
 
                         Dim L2sua As Double
                         Dim Dk1 As Double
@@ -1038,13 +1038,13 @@ Public Module VeCotMatCat
                 Dim bt As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
                 Dim btr As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
 
-                Dim bubaQH As New Circle()
-                bubaQH.SetDatabaseDefaults()
-                bubaQH.Center = New Point3d(x1 + x0, y1 + y0, 0)
-                bubaQH.Radius = Bankinh
-                bubaQH.Layer = Layer
-                btr.AppendEntity(bubaQH)
-                tr.AddNewlyCreatedDBObject(bubaQH, True)
+                Dim vongTron As New Circle()
+                vongTron.SetDatabaseDefaults()
+                vongTron.Center = New Point3d(x1 + x0, y1 + y0, 0)
+                vongTron.Radius = Bankinh
+                vongTron.Layer = Layer
+                btr.AppendEntity(vongTron)
+                tr.AddNewlyCreatedDBObject(vongTron, True)
 
                 tr.Commit()
             End Using
@@ -1065,13 +1065,13 @@ Public Module VeCotMatCat
 
                 Dim bt As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
                 Dim btr As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-                Dim bubaQH As New Circle()
-                bubaQH.SetDatabaseDefaults()
-                bubaQH.Center = New Point3d(x1 + x0, y1 + y0, 0)
-                bubaQH.Radius = R
-                bubaQH.Layer = LA_TD()
-                btr.AppendEntity(bubaQH)
-                tr.AddNewlyCreatedDBObject(bubaQH, True)
+                Dim vongTron As New Circle()
+                vongTron.SetDatabaseDefaults()
+                vongTron.Center = New Point3d(x1 + x0, y1 + y0, 0)
+                vongTron.Radius = R
+                vongTron.Layer = LA_TD()
+                btr.AppendEntity(vongTron)
+                tr.AddNewlyCreatedDBObject(vongTron, True)
                 Dim M As Double
                 ' Hook length M by stirrup diameter: 6 gives 50, 8 gives 60, 10 gives 80, and any
                 ' other gives 100.
@@ -1100,8 +1100,8 @@ Public Module VeCotMatCat
                     .DK = DK,
                     .SL1 = SL
                 }
-                If dt.IsNN Then dt.SaveTo(bubaQH)
-                If xmb.IsNN Then Xdatas.AddXdata(bubaQH, xmb, "")
+                If dt.IsNN Then dt.SaveTo(vongTron)
+                If xmb.IsNN Then Xdatas.AddXdata(vongTron, xmb, "")
                 tr.Commit()
 
             End Using
