@@ -442,19 +442,19 @@ Public Class KL_du_anWPF
                 EnsureDataTable()
 
                 ' Đọc checkbox và textbox chiều cao cột
-                Dim caoDzi As Double? = Nothing
+                Dim caoCot As Double? = Nothing
                 ' The height is passed only when the box is ticked and the text parses; otherwise
                 ' Nothing is passed. A comma is read as the decimal point, so "3,3" gives 3.3.
                 If cCaoCot.IsChecked.GetValueOrDefault(False) Then
                     Dim dGiaTri As Double
                     Dim sText As String = tbChieuCaoCot.Text.Replace(",", ".")
                     If Double.TryParse(sText, Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture, dGiaTri) Then
-                        caoDzi = dGiaTri
+                        caoCot = dGiaTri
                     End If
                 End If
 
                 ' Khởi tạo & quét
-                _klCot.TKL_Cot_VALLAVAN(dtg_Tong_KL, txt_tong_gia_tri_cong_trinh, caoDzi)
+                _klCot.TKL_Cot_VALLAVAN(dtg_Tong_KL, txt_tong_gia_tri_cong_trinh, caoCot)
 
                 ' Gộp kết quả vào tổng hợp
                 GopKetQua(dtg_Tong_KL, dtTongHop, "CỘT")
