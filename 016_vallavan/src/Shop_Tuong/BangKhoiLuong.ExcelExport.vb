@@ -788,13 +788,13 @@ Partial Public Module BangKhoiLuong
                             ws.Cells(rowCurrHT, 5).Value = Mv(entryHT.DaiMm)
                             ws.Cells(rowCurrHT, 6).Value = Mv(entryHT.CaoMm)
 
-                            Dim watExcel As String = "=D" & rowCurrHT & "*E" & rowCurrHT & "*F" & rowCurrHT
+                            Dim congThuc As String = "=D" & rowCurrHT & "*E" & rowCurrHT & "*F" & rowCurrHT
                             ' "TT" and "TN" go to inner and outer plaster; any other Loai becomes
                             ' a finish area in U.
                             If String.Equals(entryHT.Loai, "TT", StringComparison.OrdinalIgnoreCase) Then
-                                ws.Cells(rowCurrHT, 17).Formula = watExcel
+                                ws.Cells(rowCurrHT, 17).Formula = congThuc
                             ElseIf String.Equals(entryHT.Loai, "TN", StringComparison.OrdinalIgnoreCase) Then
-                                ws.Cells(rowCurrHT, 18).Formula = watExcel
+                                ws.Cells(rowCurrHT, 18).Formula = congThuc
                             Else
                                 ' Tru phan cua trong dien tich
                                 If entryHT.TruCua.Count > 0 Then
@@ -823,16 +823,16 @@ Partial Public Module BangKhoiLuong
 
                                     ' The deductions sit inside the parentheses, so they apply per
                                     ' unit and are scaled by D.
-                                    If truTran.Length > 0 Then watExcel = "=D" & rowCurrHT & "*(E" & rowCurrHT & "*F" & rowCurrHT & truTran & ")"
+                                    If truTran.Length > 0 Then congThuc = "=D" & rowCurrHT & "*(E" & rowCurrHT & "*F" & rowCurrHT & truTran & ")"
                                 End If
 
-                                ws.Cells(rowCurrHT, 21).Formula = watExcel
+                                ws.Cells(rowCurrHT, 21).Formula = congThuc
                                 ' The same area also goes to M or N, so the total row deducts it
                                 ' from wall plaster. This mode comparison is case-sensitive.
                                 If entryHT.TruTratMode = "Trong" Then
-                                    ws.Cells(rowCurrHT, 13).Formula = watExcel
+                                    ws.Cells(rowCurrHT, 13).Formula = congThuc
                                 ElseIf entryHT.TruTratMode = "Ngoai" Then
-                                    ws.Cells(rowCurrHT, 14).Formula = watExcel
+                                    ws.Cells(rowCurrHT, 14).Formula = congThuc
                                 End If
                             End If
 
