@@ -313,11 +313,11 @@ Namespace Shop_Tuong
             Dim dem As New Dictionary(Of String, Integer)(StringComparer.OrdinalIgnoreCase)
             For Each dong In dsOrd
                 If If(dong.KyHieu, "").Trim().Length > 0 Then Continue For   ' đã có tên đặt riêng
-                Dim semTong = dong.Loai & If(dong.LaLo, "|L", "")          ' "OP|L" cho lỗ OP
+                Dim khoaDem = dong.Loai & If(dong.LaLo, "|L", "")          ' "OP|L" cho lỗ OP
                 Dim n As Integer = 0
-                dem.TryGetValue(semTong, n)
+                dem.TryGetValue(khoaDem, n)
                 n += 1
-                dem(semTong) = n
+                dem(khoaDem) = n
                 ' Lỗ: OP-L1, OP-L2... | Thường: OP-1, OP-2...
                 dong.KyHieu = dong.Loai & If(dong.LaLo, "-L", "-") & n
             Next
