@@ -117,17 +117,17 @@ Public Class frm_MongBangS
             UpdateRowIndex(Liv_MB, index)
 
             ' --- Bước 3: Đồng bộ hóa List<DanhSachInfo> bên trong ---
-            Dim aityCK = SYS_LIST_MB.FirstOrDefault(Function(x) x.TenCK = TenCK)
+            Dim itemCK = SYS_LIST_MB.FirstOrDefault(Function(x) x.TenCK = TenCK)
             ' When no stored entry has this name, the list keeps the edit but nothing is stored.
-            If aityCK Is Nothing Then Exit Sub
+            If itemCK Is Nothing Then Exit Sub
 
             ' The stored spans are rebuilt from every row, so their order and numbers always match
             ' the list. Val turns text it cannot read into 0.
             ' Lặp lại qua tất cả các item trong ListView đã được cập nhật và thêm lại vào List một cách nhất quán
             Dim dsMoi As List(Of DanhSachInfo) = ChuyenListViewThanhDanhSach(Liv_MB)
 
-            aityCK.DanhSachTruc.Clear() ' Xóa tất cả các item cũ
-            aityCK.DanhSachTruc.AddRange(dsMoi)
+            itemCK.DanhSachTruc.Clear() ' Xóa tất cả các item cũ
+            itemCK.DanhSachTruc.AddRange(dsMoi)
 
         Catch ex As Exception
             MessageBox.Show(ex.Message)
@@ -162,14 +162,14 @@ Public Class frm_MongBangS
             UpdateRowIndex(Liv_MB, index)
 
             ' --- Bước 3: Đồng bộ hóa List<DanhSachInfo> bên trong ---
-            Dim aityCK = SYS_LIST_MB.FirstOrDefault(Function(x) x.TenCK = TenCK)
-            If aityCK Is Nothing Then Exit Sub
+            Dim itemCK = SYS_LIST_MB.FirstOrDefault(Function(x) x.TenCK = TenCK)
+            If itemCK Is Nothing Then Exit Sub
 
             ' Lặp lại qua tất cả các item trong ListView đã được cập nhật và thêm lại vào List một cách nhất quán
             Dim dsMoi As List(Of DanhSachInfo) = ChuyenListViewThanhDanhSach(Liv_MB)
 
-            aityCK.DanhSachTruc.Clear() ' Xóa tất cả các item cũ
-            aityCK.DanhSachTruc.AddRange(dsMoi)
+            itemCK.DanhSachTruc.Clear() ' Xóa tất cả các item cũ
+            itemCK.DanhSachTruc.AddRange(dsMoi)
 
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.ApplicationModal, "Thông báo!")
