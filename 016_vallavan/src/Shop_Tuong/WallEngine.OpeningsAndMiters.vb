@@ -282,9 +282,9 @@ Partial Public Module WallEngine
             If hP.Length < 1.0 Then Return False
             hP = hP.GetNormal()
             ' Hai tuyến gần song song (chênh < ~3°) → không có giao xác định.
-            Dim sinDocTape As Double = Math.Abs(hC.CrossProduct(hP).Z)
+            Dim sinGoc As Double = Math.Abs(hC.CrossProduct(hP).Z)
             ' A |sin| below 0.05 is about 2.9 degrees between the two lines.
-            If sinDocTape < 0.05 Then Return False
+            If sinGoc < 0.05 Then Return False
 
             ' Mép offset của tường tâm tại đầu đang xét.
             Dim tatC As DBObjectCollection = Nothing
