@@ -721,12 +721,12 @@ Public Class MyCommands
             '0. Đảm bảo Layer Định - Change to Black Color
             AddLayer(acDb, LA_DEF(), False, 8, "CONTINUOUS", False)
             Dim DamBTs = MienChiuLucExts.GetMienChiuLucs(acEd, Nothing)
-            Dim isCalBobTach = True
+            Dim isCalBocTach = True
             Dim isFirst = True
             Dim pt0 = Geo.Point3d.Origin
             Dim idLine = Db.ObjectId.Null
             Dim ten = ""
-            While isCalBobTach
+            While isCalBocTach
                 ' kiểm tra xem hiện trường, chọn 1 đối tượng
                 'Đầu tiên nếu chưa có PolyLine xác định  mới chọn
                 If idLine = Db.ObjectId.Null Then
@@ -777,7 +777,7 @@ Public Class MyCommands
                         OfType(Of Db.Polyline)().OrderBy(Function(x) -x.Length).FirstOrDefault
                     ' Nothing could be joined into a polyline, so the loop ends.
                     If pl Is Nothing Then
-                        isCalBobTach = False
+                        isCalBocTach = False
                         tr.TransactionManager.QueueForGraphicsFlush()
                         tr.Dispose()
                         Exit While
@@ -796,7 +796,7 @@ Public Class MyCommands
                     If Not prSt.Status = Edt.PromptStatus.OK Then
                         pl.Visible = True
                         tr.TransactionManager.QueueForGraphicsFlush()
-                        isCalBobTach = False
+                        isCalBocTach = False
                         ' Disposing without Commit aborts the transaction, so the hidden source
                         ' curve comes back unchanged.
                         tr.Dispose()
@@ -817,7 +817,7 @@ Public Class MyCommands
                         pl2.Visible = True
                         '3. Draw nếu dư >Khổ thép thì mới gọi tiếp hàm đệ quy
                         ' Nếu dư >Khổ thép thì mới gọi tiếp hàm đệ quy
-                        isCalBobTach = pl2.Length > CutSteelJig.OverLapSteel * CDbl(infor.DK) + 1
+                        isCalBocTach = pl2.Length > CutSteelJig.OverLapSteel * CDbl(infor.DK) + 1
 
                         ' Ghi chú
 
