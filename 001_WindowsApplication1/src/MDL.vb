@@ -147,8 +147,7 @@ Module MDL
     ''' </summary>
     Public Function Tinh_CiR(ByVal Rb As Decimal, ByVal Rs As Decimal) As Decimal
         Dim Omega As Decimal = 0.85 - 0.008 * Rb
-        Dim CiR As Decimal = Omega / (1 + (Rs / 400) * (1 - Omega / 1.1))
-        Return CiR
+        Return Omega / (1 + (Rs / 400) * (1 - Omega / 1.1))
     End Function
 
     Public Structure STR_DIEN_TICH_THEP_DAM
