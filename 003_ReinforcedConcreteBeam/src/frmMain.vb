@@ -83,7 +83,7 @@ Public Class frmMain
                 Return
             End If
         End If
-        SYS_Beam_Editor_Status = 1
+        SYS_Beam_Editor_Status = SYS_ID_BEAM_EDITOR_STATUS_01_NEW
 
         frmBeam_Full.tabMain.SelectedIndex = 0
         ' Setting the text to 3 and then to 1 makes the text really change even when the box
@@ -126,7 +126,7 @@ Public Class frmMain
             End If
         End If
 
-        SYS_Beam_Editor_Status = 1
+        SYS_Beam_Editor_Status = SYS_ID_BEAM_EDITOR_STATUS_01_NEW
         General_Info.C_Quantity = 1
         General_Info.D_EL = Plan_List(SYS_Current_Plan_ID).C_Level
         General_Info.E_Axis_Label.B_Enable = False
@@ -501,7 +501,7 @@ Public Class frmMain
                 Return
             End If
         End If
-        SYS_Beam_Editor_Status = 1
+        SYS_Beam_Editor_Status = SYS_ID_BEAM_EDITOR_STATUS_01_NEW
 
         frmBeam_Full.tabMain.SelectedIndex = 0
         ' Same change from 3 to 1 as in butAdd_Full_Beam_Click, so the span count change is always
@@ -530,7 +530,7 @@ Public Class frmMain
                 Return
             End If
         End If
-        SYS_Beam_Editor_Status = 1
+        SYS_Beam_Editor_Status = SYS_ID_BEAM_EDITOR_STATUS_01_NEW
         General_Info.C_Quantity = 1
         General_Info.D_EL = Plan_List(SYS_Current_Plan_ID).C_Level
         General_Info.E_Axis_Label.B_Enable = False

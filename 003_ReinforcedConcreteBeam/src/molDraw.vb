@@ -149,16 +149,16 @@ Module molDraw
             Draw_Beam_Model_Span_Ex(bm)
             Draw_Beam_Model_Support_Ex(bm)
             Draw_Beam_Model_Select_Ex(bm)
-            If SYS_Tab_Section = 4 Then
+            If SYS_Tab_Section = SYS_ID_TAB_SECTION_04_BAR_MAIN_BOT Then
                 Draw_Bar_Main_Bottom(bm)
             End If
-            If SYS_Tab_Section = 5 Then
+            If SYS_Tab_Section = SYS_ID_TAB_SECTION_05_BAR_ADD_BOT Then
                 Draw_Bar_Add_Bottom(bm)
             End If
-            If SYS_Tab_Section = 6 Then
+            If SYS_Tab_Section = SYS_ID_TAB_SECTION_06_BAR_MAIN_TOP Then
                 Draw_Bar_Main_Top(bm)
             End If
-            If SYS_Tab_Section = 7 Then
+            If SYS_Tab_Section = SYS_ID_TAB_SECTION_07_BAR_ADD_TOP Then
                 Draw_Bar_Add_Top(bm)
             End If
             Dim oldImage As Image = frmBeam_Full.picModel.Image

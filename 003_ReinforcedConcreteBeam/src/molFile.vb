@@ -521,7 +521,7 @@ Module molFile
 
         'Check Final
         Select Case SYS_Beam_Editor_Status
-            Case 1
+            Case SYS_ID_BEAM_EDITOR_STATUS_01_NEW
                 'Check Name
                 For i = 1 To Plan_List(SYS_Current_Plan_ID).D_Beam_Num
                     ' For a new beam, every existing beam in the current plan is checked. Matching
@@ -547,7 +547,7 @@ Module molFile
                 Plan_Beam_List(SYS_Current_Plan_ID, New_Beam_ID).B_CODE = Return_Beam_New_Code(SYS_Current_Plan_ID)
                 Plan_Beam_List(SYS_Current_Plan_ID, New_Beam_ID).F_Full_Beam = True
                 Beam_Full_Save_Ex(SYS_Current_Plan_ID, New_Beam_ID)
-            Case 2
+            Case SYS_ID_BEAM_EDITOR_STATUS_02_MOD
                 'Check Name
                 For i = 1 To Plan_List(SYS_Current_Plan_ID).D_Beam_Num
                     ' Names are compared after trimming. The beam being edited is skipped, so
@@ -1051,7 +1051,7 @@ Module molFile
 
         'Check Final
         Select Case SYS_Beam_Editor_Status
-            Case 1
+            Case SYS_ID_BEAM_EDITOR_STATUS_01_NEW
                 'Check Name
                 For i = 1 To Plan_List(SYS_Current_Plan_ID).D_Beam_Num
                     If Plan_Beam_List(SYS_Current_Plan_ID, i).A_Label.Trim = frmBeam_Section.txtName.Text.Trim Then
@@ -1069,7 +1069,7 @@ Module molFile
                 Plan_Beam_List(SYS_Current_Plan_ID, New_Beam_ID) = General_Info
                 Plan_Beam_List(SYS_Current_Plan_ID, New_Beam_ID).B_CODE = Return_Beam_New_Code(SYS_Current_Plan_ID)
                 Beam_Section_Save_Ex(SYS_Current_Plan_ID, New_Beam_ID)
-            Case 2
+            Case SYS_ID_BEAM_EDITOR_STATUS_02_MOD
                 'Check Name
                 For i = 1 To Plan_List(SYS_Current_Plan_ID).D_Beam_Num
                     If Plan_Beam_List(SYS_Current_Plan_ID, i).A_Label.Trim = frmBeam_Section.txtName.Text.Trim And i <> SYS_Current_Beam_ID Then

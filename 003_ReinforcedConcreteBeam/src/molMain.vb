@@ -2311,9 +2311,9 @@ Break_i:
 
         General_Info = Plan_Beam_List(Plan_ID, Beam_ID)
         If Make_Copy = False Then
-            SYS_Beam_Editor_Status = 2
+            SYS_Beam_Editor_Status = SYS_ID_BEAM_EDITOR_STATUS_02_MOD
         Else
-            SYS_Beam_Editor_Status = 1
+            SYS_Beam_Editor_Status = SYS_ID_BEAM_EDITOR_STATUS_01_NEW
         End If
         SYS_Load_File_Status = True
 
@@ -2339,9 +2339,9 @@ Break_i:
 
         General_Info = Plan_Beam_List(Plan_ID, Beam_ID)
         If Make_Copy = False Then
-            SYS_Beam_Editor_Status = 2
+            SYS_Beam_Editor_Status = SYS_ID_BEAM_EDITOR_STATUS_02_MOD
         Else
-            SYS_Beam_Editor_Status = 1
+            SYS_Beam_Editor_Status = SYS_ID_BEAM_EDITOR_STATUS_01_NEW
         End If
         SYS_Load_File_Status = True
 
