@@ -149,7 +149,7 @@ Public Class frmMain
             .lblBar_As.Text = Math.Round(Return_Tong_Hop_Dien_Tich_Thep_Doc(SYS_Current_Column_ID, SYS_Current_GStory_ID), 2)
             ' Reinforcement ratio from the rounded area label, scaled by 10000 to give a percent.
             ' For example, 20 over a 400 × 400 section gives 20 / 400 / 400 × 10000 = 1.25 %.
-            Dim t1 As Double = Math.Round(CDbl(CDbl(.lblBar_As.Text) / P1.B_Section.A_Cx / P1.B_Section.B_Cy * 10000), 2)
+            Dim t1 As Double = Math.Round(CDbl(.lblBar_As.Text) / P1.B_Section.A_Cx / P1.B_Section.B_Cy * 10000, 2)
             .lblBar_Muy.Text = CStr(t1) & " %"
             '=====Thep dai
             FORM_Set_Combo_Select_Item(.cboFi_STI_Main, P1.D_Stirrup.A_Fi_Main)
