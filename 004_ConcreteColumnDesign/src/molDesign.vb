@@ -39,7 +39,7 @@ Module molDesign
                 If NUMBER_Check_So_Chan(numBar_Y) = True And numBar_Y > 5 Then numBar_Y -= 1
 
                 'Save data 
-                .C_Bar.A_Kieu_Bo_Tri = 1
+                .C_Bar.A_Kieu_Bo_Tri = SYS_ID_BAR_KIEU_BO_TRI_01_DEU
                 .C_Bar.B_Fi_Main = SYS_DESIGN_Bar_Fi_Main
                 .C_Bar.D_Fi_Use_Sub = False
                 .C_Bar.E_nCx = numBar_X
@@ -77,21 +77,21 @@ Module molDesign
                             ' One inner tie of type 2 on bar 3.
                             Case 1
                                 .D_Stirrup.G_Sub_Nx = 1
-                                Data_Column_Stirrup_X_List(Col_ID, GStory_ID, 1).B_Type = 2
+                                Data_Column_Stirrup_X_List(Col_ID, GStory_ID, 1).B_Type = SYS_ID_STIRRUP_TYPE_02_DAIMOC
                                 Data_Column_Stirrup_X_List(Col_ID, GStory_ID, 1).C_Bar_ID_1 = 3
                             ' One inner tie of type 1 spanning bars 3 and 5.
                             Case 2
                                 .D_Stirrup.G_Sub_Nx = 1
-                                Data_Column_Stirrup_X_List(Col_ID, GStory_ID, 1).B_Type = 1
+                                Data_Column_Stirrup_X_List(Col_ID, GStory_ID, 1).B_Type = SYS_ID_STIRRUP_TYPE_01_DAIKIN
                                 Data_Column_Stirrup_X_List(Col_ID, GStory_ID, 1).C_Bar_ID_1 = 3
                                 Data_Column_Stirrup_X_List(Col_ID, GStory_ID, 1).D_Bar_ID_2 = 5
                             ' Two inner ties: type 1 over bars 3 and 7, then type 2 on bar 5.
                             Case 3
                                 .D_Stirrup.G_Sub_Nx = 2
-                                Data_Column_Stirrup_X_List(Col_ID, GStory_ID, 1).B_Type = 1
+                                Data_Column_Stirrup_X_List(Col_ID, GStory_ID, 1).B_Type = SYS_ID_STIRRUP_TYPE_01_DAIKIN
                                 Data_Column_Stirrup_X_List(Col_ID, GStory_ID, 1).C_Bar_ID_1 = 3
                                 Data_Column_Stirrup_X_List(Col_ID, GStory_ID, 1).D_Bar_ID_2 = 7
-                                Data_Column_Stirrup_X_List(Col_ID, GStory_ID, 2).B_Type = 2
+                                Data_Column_Stirrup_X_List(Col_ID, GStory_ID, 2).B_Type = SYS_ID_STIRRUP_TYPE_02_DAIMOC
                                 Data_Column_Stirrup_X_List(Col_ID, GStory_ID, 2).C_Bar_ID_1 = 5
                             Case Else
                                 'Khi So A phu la So Chan
@@ -165,19 +165,19 @@ Module molDesign
                             Case 0
                             Case 1
                                 .D_Stirrup.H_Sub_Ny = 1
-                                Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, 1).B_Type = 2
+                                Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, 1).B_Type = SYS_ID_STIRRUP_TYPE_02_DAIMOC
                                 Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, 1).C_Bar_ID_1 = 3
                             Case 2
                                 .D_Stirrup.H_Sub_Ny = 1
-                                Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, 1).B_Type = 1
+                                Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, 1).B_Type = SYS_ID_STIRRUP_TYPE_01_DAIKIN
                                 Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, 1).C_Bar_ID_1 = 3
                                 Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, 1).D_Bar_ID_2 = 5
                             Case 3
                                 .D_Stirrup.H_Sub_Ny = 2
-                                Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, 1).B_Type = 1
+                                Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, 1).B_Type = SYS_ID_STIRRUP_TYPE_01_DAIKIN
                                 Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, 1).C_Bar_ID_1 = 3
                                 Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, 1).D_Bar_ID_2 = 7
-                                Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, 2).B_Type = 2
+                                Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, 2).B_Type = SYS_ID_STIRRUP_TYPE_02_DAIMOC
                                 Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, 2).C_Bar_ID_1 = 5
                             Case Else
                                 'Khi So A phu la So Chan

@@ -309,7 +309,7 @@ Module molDraw_Main
             tEND_X = Return_SNode_Position_by_ID(Col_ID, GStory_ID, tBarJ).A_X * Scale_Dimension + tCenter_X
             tSTC_Y = Return_SNode_Position_by_ID(Col_ID, GStory_ID, tBarI).B_Y * Scale_Dimension * (-1) + tCenter_Y
             tEND_Y = Return_SNode_Position_by_ID(Col_ID, GStory_ID, tB_Top).B_Y * Scale_Dimension * (-1) + tCenter_Y
-            If tCol_Stirrup_X.B_Type = 1 Then
+            If tCol_Stirrup_X.B_Type = SYS_ID_STIRRUP_TYPE_01_DAIKIN Then
                 Add_Line(bm, A_X - tPadding, tSTC_Y, A_X - tPadding, tEND_Y, tPen_Tie)
                 Add_Line(bm, tEND_X + tPadding, tSTC_Y, tEND_X + tPadding, tEND_Y, tPen_Tie)
                 Add_Arc(bm, A_X, tSTC_Y, tPadding, 180, 90, tPen_Tie)
@@ -317,7 +317,7 @@ Module molDraw_Main
                 Add_Arc(bm, tEND_X, tSTC_Y, tPadding, 270, 90, tPen_Tie)
                 Add_Arc(bm, tEND_X, tEND_Y, tPadding, 0, 90, tPen_Tie)
                 '
-            ElseIf tCol_Stirrup_X.B_Type = 2 Then
+            ElseIf tCol_Stirrup_X.B_Type = SYS_ID_STIRRUP_TYPE_02_DAIMOC Then
                 Add_Line(bm, A_X + tPadding, tSTC_Y, A_X + tPadding, tEND_Y, tPen_Tie)
                 Add_Arc(bm, A_X, tSTC_Y, tPadding, 180, 180, tPen_Tie)
                 Add_Arc(bm, A_X, tEND_Y, tPadding, 0, 180, tPen_Tie)
@@ -346,7 +346,7 @@ Module molDraw_Main
             tEND_Y = Return_SNode_Position_by_ID(Col_ID, GStory_ID, tRBarJ).B_Y * Scale_Dimension * (-1) + tCenter_Y
             ' Same shapes as the X ties, turned so the legs run horizontally above and below the
             ' bars.
-            If tCol_Stirrup_Y.B_Type = 1 Then
+            If tCol_Stirrup_Y.B_Type = SYS_ID_STIRRUP_TYPE_01_DAIKIN Then
                 Add_Line(bm, A_X, tSTC_Y - tPadding, tEND_X, tSTC_Y - tPadding, tPen_Tie)
                 Add_Line(bm, A_X, tEND_Y + tPadding, tEND_X, tEND_Y + tPadding, tPen_Tie)
                 '
@@ -355,7 +355,7 @@ Module molDraw_Main
                 Add_Arc(bm, tEND_X, tSTC_Y, tPadding, 270, 90, tPen_Tie)
                 Add_Arc(bm, tEND_X, tEND_Y, tPadding, 0, 90, tPen_Tie)
                 '
-            ElseIf tCol_Stirrup_Y.B_Type = 2 Then
+            ElseIf tCol_Stirrup_Y.B_Type = SYS_ID_STIRRUP_TYPE_02_DAIMOC Then
                 Add_Line(bm, A_X, tSTC_Y + tPadding, tEND_X, tSTC_Y + tPadding, tPen_Tie)
                 Add_Arc(bm, A_X, tSTC_Y, tPadding, 90, 180, tPen_Tie)
                 Add_Arc(bm, tEND_X, tSTC_Y, tPadding, 270, 180, tPen_Tie)
