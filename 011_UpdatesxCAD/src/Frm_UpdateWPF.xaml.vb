@@ -335,8 +335,7 @@ Partial Public Class Frm_UpdateWPF
         If socialIcon IsNot Nothing Then
             socialIcon.Background = New SolidColorBrush(Color.FromRgb(&H2E, &H34, &H40))
             ' Hiệu ứng phóng to nhẹ
-            Dim scaleTransform = New ScaleTransform(1.15, 1.15, socialIcon.ActualWidth / 2, socialIcon.ActualHeight / 2)
-            socialIcon.RenderTransform = scaleTransform
+            socialIcon.RenderTransform = New ScaleTransform(1.15, 1.15, socialIcon.ActualWidth / 2, socialIcon.ActualHeight / 2)
         End If
     End Sub
 

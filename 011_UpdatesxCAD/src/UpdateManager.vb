@@ -209,8 +209,7 @@ Public Class UpdateManager
         Try
             ' Gửi request tải nội dung HTML
             Using reader As New StreamReader(Await _client.OpenReadTaskAsync(url))
-                Dim content = Await reader.ReadToEndAsync()
-                Return content
+                Return Await reader.ReadToEndAsync()
             End Using
         Catch ex As Exception
             Return "Không thể tải thông tin phiên bản."
