@@ -294,8 +294,7 @@ Module ThuVien_Scale
     ''' <param name="p">3D point.</param>
     ''' <returns>Same point with Z = 0.</returns>
     Public Function NoZ(ByVal p As Point3d) As Point3d
-        Dim result As Point3d = New Autodesk.AutoCAD.Geometry.Point3d(p.X, p.Y, 0)
-        Return result
+        Return New Autodesk.AutoCAD.Geometry.Point3d(p.X, p.Y, 0)
     End Function
 
     Public Function IDS(ss As SelectionSet) As ObjectIdCollection
@@ -719,8 +718,7 @@ Module ThuVien_Scale
     End Function
 
     Public Function To2d(p As Point3d) As Point2d
-        Dim result As Point2d = New Autodesk.AutoCAD.Geometry.Point2d(p.X, p.Y)
-        Return result
+        Return New Autodesk.AutoCAD.Geometry.Point2d(p.X, p.Y)
     End Function
 
     Private Function BulgeFromCurve(cv As Curve, clockwise As Boolean) As Double
@@ -769,13 +767,11 @@ Module ThuVien_Scale
     End Function
 
     Public Function TopLeft(ext As Extents3d) As Point3d
-        Dim result As Point3d = New Autodesk.AutoCAD.Geometry.Point3d(ext.MinPoint.X, ext.MaxPoint.Y, 0)
-        Return result
+        Return New Autodesk.AutoCAD.Geometry.Point3d(ext.MinPoint.X, ext.MaxPoint.Y, 0)
     End Function
 
     Public Function BottomRight(ext As Extents3d) As Point3d
-        Dim result As Point3d = New Autodesk.AutoCAD.Geometry.Point3d(ext.MaxPoint.X, ext.MinPoint.Y, 0)
-        Return result
+        Return New Autodesk.AutoCAD.Geometry.Point3d(ext.MaxPoint.X, ext.MinPoint.Y, 0)
     End Function
 
     Public Function Center1(ext As Extents3d) As Point3d
@@ -791,8 +787,7 @@ Module ThuVien_Scale
 
     Public Function Polar(basepoint As Point3d, pt As Point3d, distance As Double) As Point3d
         Dim angle As Double = GetAngleTo(basepoint, pt)
-        Dim result As Point3d = New Autodesk.AutoCAD.Geometry.Point3d(basepoint.X + distance * Math.Cos(angle), basepoint.Y + distance * Math.Sin(angle), basepoint.Z)
-        Return result
+        Return New Autodesk.AutoCAD.Geometry.Point3d(basepoint.X + distance * Math.Cos(angle), basepoint.Y + distance * Math.Sin(angle), basepoint.Z)
     End Function
 
     Public Function GetAngleTo(pt1 As Point3d, pt2 As Point3d) As Double
@@ -838,8 +833,7 @@ Module ThuVien_Scale
     End Function
 
     Public Function ToPoint3d(p As Vector) As Point3d
-        Dim result As Point3d = New Autodesk.AutoCAD.Geometry.Point3d(p.X, p.Y, 0)
-        Return result
+        Return New Autodesk.AutoCAD.Geometry.Point3d(p.X, p.Y, 0)
 
     End Function
 
@@ -910,8 +904,7 @@ Module ThuVien_Scale
     End Function
 
     Public Function To3d(p As Point2d) As Point3d
-        Dim result As Point3d = New Autodesk.AutoCAD.Geometry.Point3d(p.X, p.Y, 0)
-        Return result
+        Return New Autodesk.AutoCAD.Geometry.Point3d(p.X, p.Y, 0)
 
     End Function
 
