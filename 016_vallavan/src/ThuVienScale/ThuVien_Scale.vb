@@ -415,7 +415,7 @@ Module ThuVien_Scale
             ret = res.Status
 
         ElseIf res.Status = Autodesk.AutoCAD.EditorInput.PromptStatus.Keyword Then
-            retkword = CType(res.StringResult, String)
+            retkword = res.StringResult
             ret = res.Status
 
         End If
@@ -991,7 +991,7 @@ Module ThuVien_Scale
             ret = res.Status
 
         ElseIf res.Status = Autodesk.AutoCAD.EditorInput.PromptStatus.Keyword Then
-            retkword = CType(res.StringResult, String)
+            retkword = res.StringResult
             ret = res.Status
 
         End If
