@@ -44,8 +44,7 @@ Module Coords
         ' A full circle is built as an elliptical arc with equal radii. Line3d is unbounded, so
         ' hits beyond p1 and p2 are returned too.
         Dim arc = New EllipticalArc3d(pt, Vector3d.XAxis, Vector3d.YAxis, r, r)
-        Dim cross = arc.IntersectWith(ln)
-        Return cross
+        Return arc.IntersectWith(ln)
     End Function
     Public Function Intersect1(p1 As Point3d, p2 As Point3d, p3 As Point3d, p4 As Point3d) As Point3d
         Dim ln1 As New Autodesk.AutoCAD.DatabaseServices.Line(p1, p2)
@@ -64,19 +63,16 @@ Module Coords
     Public Function IntersectX(p1 As Point3d, p2 As Point3d, x As Double) As Point3d
         Dim p3 As New Point3d(x, p1.Y, 0)
         Dim p4 As New Point3d(x, p1.Y + 1000, 0)
-        Dim res As Point3d = Intersect1(p1, p2, p3, p4)
-        Return res
+        Return Intersect1(p1, p2, p3, p4)
     End Function
     Public Function IntersectY(p1 As Point3d, p2 As Point3d, y As Double) As Point3d
         Dim p3 As New Point3d(p1.Y, y, 0)
         Dim p4 As New Point3d(p1.Y + 1000, y, 0)
-        Dim res As Point3d = Intersect1(p1, p2, p3, p4)
-        Return res
+        Return Intersect1(p1, p2, p3, p4)
     End Function
     Public Function Rot0() As Double
         ' This returns the angle of the current UCS X axis measured on the WCS XY plane.
-        Dim Rot As Double = acadApp.DocumentManager.MdiActiveDocument.Editor.CurrentUserCoordinateSystem.CoordinateSystem3d.Xaxis.AngleOnPlane(New Plane())
-        Return Rot
+        Return acadApp.DocumentManager.MdiActiveDocument.Editor.CurrentUserCoordinateSystem.CoordinateSystem3d.Xaxis.AngleOnPlane(New Plane())
     End Function
     ''' <summary>
     ''' This returns a closed ring of five points, with the first point repeated at the end.
@@ -283,8 +279,7 @@ Module Coords
     Public Function MidPoint(ByVal ln As Autodesk.AutoCAD.DatabaseServices.Curve) As Point3d
         ' This is the midpoint of the chord, not of the curve, so a closed curve returns its start
         ' point.
-        Dim cen As Point3d = MidPoint(ln.StartPoint, ln.EndPoint)
-        Return cen
+        Return MidPoint(ln.StartPoint, ln.EndPoint)
     End Function
     ' = = = 3
     Public Function MidPoint(ByVal ext As Autodesk.AutoCAD.DatabaseServices.Extents3d) As Point3d
@@ -314,8 +309,7 @@ Module Coords
     ' = = = 6
     Public Function Polar(ByVal basepoint As Point3d, ByVal angle As Double, ByVal distance As Double) As Point3d
         ' The angle is in radians, measured counterclockwise from +X. Z is taken from basepoint.
-        Dim Toado As Point3d = New Point3d(basepoint.X + distance * Math.Cos(angle), basepoint.Y + distance * Math.Sin(angle), basepoint.Z)
-        Return Toado
+        Return New Point3d(basepoint.X + distance * Math.Cos(angle), basepoint.Y + distance * Math.Sin(angle), basepoint.Z)
     End Function
     ' = = = 7
     <System.Runtime.CompilerServices.Extension>
@@ -330,8 +324,7 @@ Module Coords
     End Function
     ' = = = 9
     Public Function VectorPolar(ByVal angle As Double, ByVal distance As Double) As Vector3d
-        Dim v As Vector3d = New Vector3d(distance * Math.Cos(angle), distance * Math.Sin(angle), 0)
-        Return v
+        Return New Vector3d(distance * Math.Cos(angle), distance * Math.Sin(angle), 0)
     End Function
     ' = = = 10
     Public Function VectorPolar(ByVal pt1 As Point3d, ByVal pt2 As Point3d, ByVal distance As Double) As Vector3d

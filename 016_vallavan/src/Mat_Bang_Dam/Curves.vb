@@ -9,14 +9,12 @@ Public Module Curves
     <System.Runtime.CompilerServices.Extension>
     Public Function RecOffset(ln As Line, left As Double, right As Double) As Polyline
         Dim pl = FromVertexs(ln.StartPoint, ln.EndPoint)
-        Dim rc = WallInforExtensions.RecOffset(pl, left, right)
-        Return rc
+        Return WallInforExtensions.RecOffset(pl, left, right)
     End Function
     <System.Runtime.CompilerServices.Extension>
     Public Function RecOffset(_p1 As Point3d, _p2 As Point3d, left As Double, Optional extend As Boolean = False, Optional closed As Boolean = True) As Polyline
         Dim pts = RecOffsetTo(_p1, _p2, left, -If(extend, 1, 0), False)
-        Dim pl = FromVertexs(pts.ToArray)
-        Return pl
+        Return FromVertexs(pts.ToArray)
     End Function
     <System.Runtime.CompilerServices.Extension>
     Public Function RecOffsetTo(_p1 As Point3d, _p2 As Point3d, left As Double, Optional extend As Double = 0, Optional closed As Boolean = True) As List(Of Point3d)
@@ -165,8 +163,7 @@ line1:
         Next
 
         Dim ccc = cvs.ToList()
-        Dim lst = ccc.ToList(Of Curve)()
-        Return lst
+        Return ccc.ToList(Of Curve)()
     End Function
 
     <Runtime.CompilerServices.Extension()>

@@ -31,8 +31,7 @@ Module Intersect2dExtension
         Dim pt2 = pt.Polar(p1.GetAngleTo(p2) - Math.PI / 2, dimClose)
         ' ExtendBoth finds the foot of the perpendicular even when it falls outside p1–p2, so the
         ' distance is to the whole line rather than to the segment.
-        Dim b = CrossP(pt1, pt2, p1, p2, outpt, Intersect.ExtendBoth)
-        Return b
+        Return CrossP(pt1, pt2, p1, p2, outpt, Intersect.ExtendBoth)
     End Function
     <Extension()>
     Function Project2d(pt As Point3d, p1 As Point3d, p2 As Point3d) As Point3d

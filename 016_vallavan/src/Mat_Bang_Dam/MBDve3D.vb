@@ -473,8 +473,7 @@ Module MBDve3D
 
         If _col IsNot Nothing AndAlso _col.Count > 0 Then
             Dim regions As IEnumerable(Of Region) = _col.OfType(Of Region)
-            Dim r As Region = regions.OrderBy(Function(x) -x.Area).FirstOrDefault
-            Return r
+            Return regions.OrderBy(Function(x) -x.Area).FirstOrDefault
         End If
         Return Nothing
     End Function

@@ -713,8 +713,7 @@ Public Class MatCatDam
         Dim x As Double = (point1.X + point2.X) / 2.0
         Dim y As Double = (point1.Y + point2.Y) / 2.0
         Dim z As Double = (point1.Z + point2.Z) / 2.0
-        Dim midPoint As Point3d = New Point3d(x, y, z)
-        Return midPoint
+        Return New Point3d(x, y, z)
     End Function
     ''' <summary>
     ''' With OnBothOperands, only points lying on both entities are returned. When there are none,
@@ -786,8 +785,7 @@ Public Class MatCatDam
         Dim pPtRes As PromptPointResult
         ' GetPoint returns the point in current UCS coordinates.
         pPtRes = ed.GetPoint(pPtOpts)
-        Dim P As Point3d = pPtRes.Value
-        Return P
+        Return pPtRes.Value
     End Function
 #Region "Khai Norlazo"
 

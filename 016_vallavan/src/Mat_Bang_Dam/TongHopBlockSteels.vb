@@ -472,8 +472,7 @@ Module TongHopBlockSteels
     Public Function GetPath() As String
         Dim assemblyPath As String = System.Reflection.Assembly.GetExecutingAssembly().Location
         Dim projectDirectory As String = System.IO.Path.GetDirectoryName(assemblyPath)
-        Dim rs As String = projectDirectory
-        Return rs
+        Return projectDirectory
     End Function
 
     Public Sub InitBLocks(db As Database)
