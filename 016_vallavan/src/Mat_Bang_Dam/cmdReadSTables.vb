@@ -127,7 +127,7 @@ Public Module cmdReadSTables
                                 ar.TextString = vals
                             End If
                             If tagName.Any("DK") Then
-                                ar.TextString = CType(ar.TextString, String).GetIncrement
+                                ar.TextString = ar.TextString.GetIncrement
                             End If
                         Else
                             Continue For
