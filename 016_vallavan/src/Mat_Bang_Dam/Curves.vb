@@ -29,10 +29,10 @@ Public Module Curves
         End If
         ' Rotating the direction a quarter turn about Z gives the side normals, so the rectangle
         ' lies in the XY plane.
-        Dim pt1 = p1 + v.RotateBy(1.5707963267948966, Vector3d.ZAxis) * left
-        Dim pt2 = p1 + v.RotateBy(-1.5707963267948966, Vector3d.ZAxis) * left
-        Dim pt3 = p2 + v.RotateBy(1.5707963267948966, Vector3d.ZAxis) * left
-        Dim pt4 = p2 + v.RotateBy(-1.5707963267948966, Vector3d.ZAxis) * left
+        Dim pt1 = p1 + v.RotateBy(HALFPI, Vector3d.ZAxis) * left
+        Dim pt2 = p1 + v.RotateBy(-HALFPI, Vector3d.ZAxis) * left
+        Dim pt3 = p2 + v.RotateBy(HALFPI, Vector3d.ZAxis) * left
+        Dim pt4 = p2 + v.RotateBy(-HALFPI, Vector3d.ZAxis) * left
         ' The corners go left-start, right-start, right-end, left-end, so the outline runs round
         ' the rectangle without crossing itself. For (0,0) to (10,0) with left = 2 this gives
         ' (0,2), (0,-2), (10,-2), (10,2), which is 2 * left wide.

@@ -123,7 +123,7 @@ Module DrawGrids2
                 baseDim.XLine2Point = New Point3d(x2, y2, 0)
                 baseDim.DimLinePoint = New Point3d(kcX, kcY, 0)
                 ' The factor is pi/180, so 90 gives pi/2 and the dimension measures vertically.
-                baseDim.Rotation = 0.017453292519943295 * Goc
+                baseDim.Rotation = cDegree * Goc
                 baseDim.DimensionStyle = db1.Dimstyle
 
                 ' The style name is SYS_DIMSTYLE_SXC plus the text height. If no such style
