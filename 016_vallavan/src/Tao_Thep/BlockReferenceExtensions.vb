@@ -12,8 +12,7 @@ Namespace Tao_Thep
         ''' the template file does not exist.
         ''' </summary>
         Public Sub InitialDWG(dwgpath As String, Optional dimstyle As Boolean = True, Optional layer As Boolean = True, Optional block As Boolean = True)
-            Dim dwg = dwgpath
-            If Not File.Exists(dwg) Then Return
+            If Not File.Exists(dwgpath) Then Return
 
             Dim db As Database = HostApplicationServices.WorkingDatabase
             Using tr As Transaction = db.TransactionManager.StartTransaction

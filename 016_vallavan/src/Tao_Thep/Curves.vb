@@ -141,8 +141,7 @@ Public Module Curves
     ''' <returns>Middle Point</returns>
     <Extension()>
     Public Function MiddleCenter(ext As Extents3d) As Point3d
-        Dim pt = New Point3d(0.5 * (ext.MaxPoint.X + ext.MinPoint.X), 0.5 * (ext.MinPoint.Y + ext.MaxPoint.Y), 0)
-        Return pt
+        Return New Point3d(0.5 * (ext.MaxPoint.X + ext.MinPoint.X), 0.5 * (ext.MinPoint.Y + ext.MaxPoint.Y), 0)
     End Function
 
     ''' <summary>
@@ -152,8 +151,7 @@ Public Module Curves
     ''' <returns>Middle-Left Point</returns>
     <Extension()>
     Public Function MiddleLeft(ext As Extents3d) As Point3d
-        Dim pt = New Point3d(ext.MinPoint.X, 0.5 * (ext.MinPoint.Y + ext.MaxPoint.Y), 0)
-        Return pt
+        Return New Point3d(ext.MinPoint.X, 0.5 * (ext.MinPoint.Y + ext.MaxPoint.Y), 0)
     End Function
 
     ''' <summary>
@@ -163,8 +161,7 @@ Public Module Curves
     ''' <returns>Middle-Right Point</returns>
     <Extension()>
     Public Function MiddleRight(ext As Extents3d) As Point3d
-        Dim pt = New Point3d(ext.MaxPoint.X, 0.5 * (ext.MinPoint.Y + ext.MaxPoint.Y), 0)
-        Return pt
+        Return New Point3d(ext.MaxPoint.X, 0.5 * (ext.MinPoint.Y + ext.MaxPoint.Y), 0)
     End Function
     ''' <summary>
     ''' Returns top-left point of Extents.
@@ -173,8 +170,7 @@ Public Module Curves
     ''' <returns>Top-Left Point</returns>
     <Extension()>
     Public Function TopLeft(ext As Extents3d) As Point3d
-        Dim pt = New Point3d(ext.MinPoint.X, ext.MaxPoint.Y, 0)
-        Return pt
+        Return New Point3d(ext.MinPoint.X, ext.MaxPoint.Y, 0)
     End Function
     ''' <summary>
     ''' Returns top-center point of Extents.
@@ -183,8 +179,7 @@ Public Module Curves
     ''' <returns>Top-Center Point</returns>
     <Extension()>
     Public Function TopCenter(ext As Extents3d) As Point3d
-        Dim pt = New Point3d(0.5 * (ext.MinPoint.X + ext.MaxPoint.X), ext.MaxPoint.Y, 0)
-        Return pt
+        Return New Point3d(0.5 * (ext.MinPoint.X + ext.MaxPoint.X), ext.MaxPoint.Y, 0)
     End Function
 
     ''' <summary>
@@ -194,8 +189,7 @@ Public Module Curves
     ''' <returns>Bottom-Center Point</returns>
     <Extension()>
     Public Function BottomCenter(ext As Extents3d) As Point3d
-        Dim pt = New Point3d(0.5 * (ext.MinPoint.X + ext.MaxPoint.X), ext.MinPoint.Y, 0)
-        Return pt
+        Return New Point3d(0.5 * (ext.MinPoint.X + ext.MaxPoint.X), ext.MinPoint.Y, 0)
     End Function
 
     ''' <summary>
@@ -206,8 +200,7 @@ Public Module Curves
     <Extension()>
     Public Function TopRight(ext As Extents3d) As Point3d
         ' Unlike the other helpers, this one keeps MaxPoint.Z.
-        Dim pt = ext.MaxPoint
-        Return pt
+        Return ext.MaxPoint
     End Function
 
     ''' <summary>
@@ -217,8 +210,7 @@ Public Module Curves
     ''' <returns>Bottom-Right Point</returns>
     <Extension()>
     Public Function BottomRight(ext As Extents3d) As Point3d
-        Dim pt = New Point3d(ext.MaxPoint.X, ext.MinPoint.Y, 0)
-        Return pt
+        Return New Point3d(ext.MaxPoint.X, ext.MinPoint.Y, 0)
     End Function
 
     ''' <summary>

@@ -335,11 +335,9 @@ Public Class SteelInfor
                 If cv.IsNN Then cv.TransformBy(Matrix3d.Rotation(-Math.PI / 2, Vector3d.ZAxis, Point3d.Origin))
                 Return cv
             ElseIf Block.Eq("TH.14") Then
-                Dim cv = Curves.FromVertexs(Point3d.Origin, Point3d.Origin.Move(0, CDouble(L2, 0), 0))
-                Return cv
+                Return Curves.FromVertexs(Point3d.Origin, Point3d.Origin.Move(0, CDouble(L2, 0), 0))
             ElseIf Block.Eq("TH.16") Then
-                Dim cv = Curves.FromVertexs(Point3d.Origin, Point3d.Origin.Move(0, CDouble(D, 0), 0))
-                Return cv
+                Return Curves.FromVertexs(Point3d.Origin, Point3d.Origin.Move(0, CDouble(D, 0), 0))
             End If
         Else
             If Block.Eq("TH.2") OrElse Block.Eq("TH.3") OrElse Block.Eq("TH.6") OrElse Block.Eq("TH.9") Then
@@ -347,15 +345,12 @@ Public Class SteelInfor
                 If id <> ObjectId.Null Then
                     ' The new reference is in no database, so the caller must append it. If
                     ' BLOCK.TC is not defined, the method falls through to Nothing.
-                    Dim br = New BlockReference(Point3d.Origin, id)
-                    Return br
+                    Return New BlockReference(Point3d.Origin, id)
                 End If
             ElseIf Block.Eq("TH.14") Then
-                Dim cv = Curves.FromVertexs(Point3d.Origin, Point3d.Origin.Move(CDouble(L1, 0), 0, 0))
-                Return cv
+                Return Curves.FromVertexs(Point3d.Origin, Point3d.Origin.Move(CDouble(L1, 0), 0, 0))
             ElseIf Block.Eq("TH.16") Then
-                Dim cv = Curves.FromVertexs(Point3d.Origin, Point3d.Origin.Move(CDouble(D, 0), 0, 0))
-                Return cv
+                Return Curves.FromVertexs(Point3d.Origin, Point3d.Origin.Move(CDouble(D, 0), 0, 0))
             End If
         End If
 

@@ -12,8 +12,7 @@ Namespace Tao_Thep
         Function GetPath() As String
             'Get path from Assembly
             Dim aPath As String = Reflection.Assembly.GetExecutingAssembly().Location
-            Dim folder = System.IO.Path.GetDirectoryName(aPath)
-            Return folder
+            Return System.IO.Path.GetDirectoryName(aPath)
         End Function
         Sub InitBLocks()
             ' The library sits in a Data folder beside the add-in assembly, and is written there
