@@ -78,11 +78,11 @@ Public Class SteelInfor
             Me.DAI = Hieu_Chinh_Chieu_Daitk(CDbl(DAI), ToDouble(DK, 0)).ToString
             Me.DT = Me.L2
         ElseIf Me.RealName.Any("THEP-LOAI 2") Then
-            Me.DAI = Round(CDbl(ToDouble(L1, 0) + ToDouble(L2, 0) + ToDouble(L3, 0)), 1).ToString
+            Me.DAI = Round(ToDouble(L1, 0) + ToDouble(L2, 0) + ToDouble(L3, 0), 1).ToString
             Me.DAI = Hieu_Chinh_Chieu_Daitk(CDbl(DAI), ToDouble(DK, 0)).ToString
             Me.DT = Me.DAI
         ElseIf Me.RealName.Any("THEP-LOAI 3") Then
-            Me.DAI = Round(CDbl(ToDouble(L2, 0) + 2 * ToDouble(M, 0)), 1).ToString
+            Me.DAI = Round(ToDouble(L2, 0) + 2 * ToDouble(M, 0), 1).ToString
             Me.DAI = Hieu_Chinh_Chieu_Daitk(CDbl(DAI), ToDouble(DK, 0)).ToString
             Me.DT = Me.DAI
         ElseIf Me.RealName.Any("THEP-LOAI 4") Then
