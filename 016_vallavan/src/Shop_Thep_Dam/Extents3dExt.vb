@@ -150,8 +150,7 @@ Public Module Extents3dExt
     Public Function GetOffset(ByVal extents As Extents3d, ByVal offset As Double) As Extents3d
         ' X and Y grow by offset on every side while Z stays. For (0,0)-(10,10) with offset 500
         ' the result is (-500,-500)-(510,510).
-        Dim ex = New Extents3d(New Point3d(extents.MinPoint.X - offset, extents.MinPoint.Y - offset, extents.MinPoint.Z), New Point3d(extents.MaxPoint.X + offset, extents.MaxPoint.Y + offset, extents.MaxPoint.Z))
-        Return ex
+        Return New Extents3d(New Point3d(extents.MinPoint.X - offset, extents.MinPoint.Y - offset, extents.MinPoint.Z), New Point3d(extents.MaxPoint.X + offset, extents.MaxPoint.Y + offset, extents.MaxPoint.Z))
     End Function
 
     ''' <summary>
