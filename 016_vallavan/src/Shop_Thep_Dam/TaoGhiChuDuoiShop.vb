@@ -64,7 +64,7 @@ Public Module TaoGhiChuDuoiShop
 
             ' Thêm text số hiệu
             Dim tx0 As New DBText
-            tx0.Height = CDbl(ha)
+            tx0.Height = ha
             tx0.TextString = If(Not String.IsNullOrWhiteSpace(st.SH), st.SH, "???")
             Tbls.SetTextStyle(tx0, "STEXT")
             Tbls.SetLayer(tx0, LA_TEXT)
