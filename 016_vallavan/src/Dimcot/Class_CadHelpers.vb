@@ -36,8 +36,7 @@ End Module
 Public Module Point3dExt
     Public Function ToPoint2d(pt As Point3d) As Point2d
         ' Z is dropped.
-        Dim res As Point2d = New Point2d(pt.X, pt.Y)
-        Return res
+        Return New Point2d(pt.X, pt.Y)
     End Function
 End Module
 End Namespace

@@ -87,8 +87,7 @@ Public Module DimCotMethod
     ' Hàm tính khoảng cách giữa hai đường thẳng song song (giả sử chúng đã song song)
     Private Function TinhKhoangCach(line1 As Line2d, line2 As Line2d) As Double
         ' Line2d is unbounded, so non-parallel lines meet and give 0.
-        Dim khoangCach As Double = line1.GetDistanceTo(line2)
-        Return khoangCach
+        Return line1.GetDistanceTo(line2)
     End Function
 
     Public Function LocKhoangCach(points As List(Of Point2d), line As LineSegment2d, d As Double) As List(Of Point2d)
