@@ -1311,8 +1311,7 @@ Module Draw_Column_Type3s
     ''' Plain coordinate midpoint of two points.
     ''' </summary>
     Function MidPointTo(ByVal p1 As Point3d, ByVal p2 As Point3d) As Point3d
-        Dim Result As Point3d = New Point3d(0.5 * (p1.X + p2.X), 0.5 * (p1.Y + p2.Y), 0.5 * (p1.Z + p2.Z))
-        Return Result
+        Return New Point3d(0.5 * (p1.X + p2.X), 0.5 * (p1.Y + p2.Y), 0.5 * (p1.Z + p2.Z))
     End Function
 
     ''' <summary>
