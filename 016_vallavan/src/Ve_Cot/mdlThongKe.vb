@@ -75,7 +75,7 @@ Namespace Ve_Cot
 							'-- 1. ten cot
 							TK_Numc += 1
 							With TK_Listc(TK_Numc)
-								.A_Symbol = 1
+								.A_Symbol = SYS_ID_TK_SYMBOL_01_CKc
 								.B_Name = Data_Column_List(c).A_Label.Trim
 								.E_SL = Data_Column_List(c).D_Quantity
 							End With
@@ -86,7 +86,7 @@ Namespace Ve_Cot
 							' This With stays on the "1" row even after TK_Numc moves on. The
 							' "1*", "1A" and stirrup rows get their own With blocks.
 							With TK_Listc(TK_Numc)
-								.A_Symbol = 2
+								.A_Symbol = SYS_ID_TK_SYMBOL_02_TKc
 								.B_Name = 1
 								.D_Fi = SET_i.C_Bar.B_Fi_Main
 								.E_SL = SET_i.C_Bar.NS1(c)
@@ -148,7 +148,7 @@ Namespace Ve_Cot
 
 										TK_Numc += 1
 										With TK_Listc(TK_Numc)
-											.A_Symbol = 2
+											.A_Symbol = SYS_ID_TK_SYMBOL_02_TKc
 											.B_Name = "1*"
 											.C_Type = 5
 											.D_Fi = SET_i.C_Bar.B_Fi_Main
@@ -182,7 +182,7 @@ Namespace Ve_Cot
 								If Data_Column_Properties_List(c, i).C_Bar.D_Fi_Use_Sub Then
 									TK_Numc += 1
 									With TK_Listc(TK_Numc)
-										.A_Symbol = 2
+										.A_Symbol = SYS_ID_TK_SYMBOL_02_TKc
 										.B_Name = "1A"
 										If SET_i.C_Bar.D_Fi_Use_Sub Then
 											.D_Fi = SET_i.C_Bar.C_Fi_Sub
@@ -213,7 +213,7 @@ Namespace Ve_Cot
 
 								TK_Numc += 1
 								With TK_Listc(TK_Numc)
-									.A_Symbol = 2
+									.A_Symbol = SYS_ID_TK_SYMBOL_02_TKc
 									.B_Name = 2
 									.C_Type = If(Data_Column_List(c).F_Rectangle, 13, 15)
 									.D_Fi = SET_i.D_Stirrup.A_Fi_Main
@@ -283,7 +283,7 @@ Namespace Ve_Cot
 												TK_Numc = i_tk
 											End If
 											With TK_Listc(i_tk)
-												.A_Symbol = 2
+												.A_Symbol = SYS_ID_TK_SYMBOL_02_TKc
 
 												.B_Name = Stirrup_X_j.A_Label
 												.D_Fi = SET_i.D_Stirrup.E_Sub_Fi
@@ -330,7 +330,7 @@ Namespace Ve_Cot
 												TK_Numc = i_tk
 											End If
 											With TK_Listc(i_tk)
-												.A_Symbol = 2
+												.A_Symbol = SYS_ID_TK_SYMBOL_02_TKc
 												.B_Name = Stirrup_Y_j.A_Label
 												.D_Fi = SET_i.D_Stirrup.E_Sub_Fi
 												.E_SL = Int(Data_Story_List(j).B_Height / SYS_DESIGN_Stirrup_A_Sub) + 1
@@ -442,7 +442,7 @@ Namespace Ve_Cot
 							'-- 1. ten cot
 							TK_Numc += 1
 							With TK_Listc(TK_Numc)
-								.A_Symbol = 1
+								.A_Symbol = SYS_ID_TK_SYMBOL_01_CKc
 								.B_Name = Data_Column_List(c).A_Label.Trim
 								.E_SL = Data_Column_List(c).D_Quantity
 							End With
@@ -451,7 +451,7 @@ Namespace Ve_Cot
 							'--3. thep doc + thep dai
 							TK_Numc += 1
 							With TK_Listc(TK_Numc)
-								.A_Symbol = 2
+								.A_Symbol = SYS_ID_TK_SYMBOL_02_TKc
 								.B_Name = 1
 								.D_Fi = SET_i.C_Bar.B_Fi_Main
 								.E_SL = SET_i.C_Bar.NS1(c)
@@ -486,7 +486,7 @@ Namespace Ve_Cot
 								If Data_Column_Properties_List(c, i).C_Bar.D_Fi_Use_Sub Then
 									TK_Numc += 1
 									With TK_Listc(TK_Numc)
-										.A_Symbol = 2
+										.A_Symbol = SYS_ID_TK_SYMBOL_02_TKc
 										.B_Name = "1A"
 										If SET_i.C_Bar.D_Fi_Use_Sub Then
 											.D_Fi = SET_i.C_Bar.C_Fi_Sub
@@ -518,7 +518,7 @@ Namespace Ve_Cot
 
 								TK_Numc += 1
 								With TK_Listc(TK_Numc)
-									.A_Symbol = 2
+									.A_Symbol = SYS_ID_TK_SYMBOL_02_TKc
 									.B_Name = 2
 									.C_Type = If(Data_Column_List(c).F_Rectangle, 13, 15)
 									.D_Fi = SET_i.D_Stirrup.A_Fi_Main
@@ -567,7 +567,7 @@ Namespace Ve_Cot
 												TK_Numc = i_tk
 											End If
 											With TK_Listc(i_tk)
-												.A_Symbol = 2
+												.A_Symbol = SYS_ID_TK_SYMBOL_02_TKc
 
 												.B_Name = Stirrup_X_j.A_Label
 												.D_Fi = SET_i.D_Stirrup.E_Sub_Fi
@@ -609,7 +609,7 @@ Namespace Ve_Cot
 												TK_Numc = i_tk
 											End If
 											With TK_Listc(i_tk)
-												.A_Symbol = 2
+												.A_Symbol = SYS_ID_TK_SYMBOL_02_TKc
 												.B_Name = Stirrup_Y_j.A_Label
 												.D_Fi = SET_i.D_Stirrup.E_Sub_Fi
 												.E_SL = Int(Data_Story_List(j).B_Height / SYS_DESIGN_Stirrup_A_Sub) + 1
