@@ -504,8 +504,7 @@ Module createW3D
         ' line it is swept along.
         pl.Normal = ln.EndPoint.GetVectorTo(ln.StartPoint).GetNormal
         Dim ls2 = Region.CreateFromCurves(pl.Explode).OfType(Of Region).OrderBy(Function(x) -x.Area)
-        Dim red2 As Region = ls2.FirstOrDefault
-        Return red2
+        Return ls2.FirstOrDefault
     End Function
 End Module
 End Namespace
