@@ -450,7 +450,7 @@ Public Class MyCommands
                     allpts.Last
                 }
                 For Each pt As Point3d In secs2.Coordinates
-                    Dim to_ As Point3d = CType(pt, Point3d)
+                    Dim to_ As Point3d = pt
                     Dim fr As Point3d = allpts.Last
                     Dim pt0 As New Point3d(fr.X, to_.Y, 0)
                     If Not TimGiaoCat.Any(Others, pt0, 1) Then Others.Add(pt0)

@@ -183,7 +183,7 @@ Namespace Mat_Bang_Tuong
                                             If curve.IsNN Then
                                                 item.P01 = curve.StartPoint
                                                 item.P02 = curve.EndPoint
-                                                item.L = CDbl(Curves.Length(curve))
+                                                item.L = Curves.Length(curve)
                                             End If
                                             itemlist.Add(item)
                                             MyCommands._TaoCKWPF.ItemSelectedSet.Add(objId)
