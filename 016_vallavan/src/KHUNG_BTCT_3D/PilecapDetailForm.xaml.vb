@@ -334,8 +334,8 @@ Partial Public Class PilecapDetailForm
     Private Shared Sub DrawThumb(cv As Canvas, soCanh As Integer, phuongVe As Integer)
         cv.Children.Clear()
         ' Đọc kích thước thật của canvas — không hardcode
-        Dim W As Double = CDbl(cv.Width)
-        Dim H As Double = CDbl(cv.Height)
+        Dim W As Double = cv.Width
+        Dim H As Double = cv.Height
 
         ' Padding và đơn vị cạnh vát tỷ lệ theo kích thước thực
         Dim pad As Double = 10.0
@@ -584,7 +584,7 @@ Partial Public Class PilecapDetailForm
     Private Sub AddModelLine(x1 As Double, y1 As Double, x2 As Double, y2 As Double,
                               clr As Color, thick As Double)
         Dim ln As New Line() With {
-            .X1 = CDbl(x1), .Y1 = CDbl(y1), .X2 = CDbl(x2), .Y2 = CDbl(y2),
+            .X1 = x1, .Y1 = y1, .X2 = x2, .Y2 = y2,
             .Stroke = New SolidColorBrush(clr), .StrokeThickness = thick
         }
         cvModel.Children.Add(ln)
