@@ -324,12 +324,12 @@ Partial Public Module WallEngine
         ' This is the shoelace sum, which equals twice the signed area. A positive value means the
         ' outline runs counter-clockwise.
         For i = 0 To bd.Count - 1
-            Dim pa As Point2d = bd(i), pb As Point2d = bd(CInt((i + 1) Mod bd.Count))
+            Dim pa As Point2d = bd(i), pb As Point2d = bd((i + 1) Mod bd.Count)
             areaB += pa.X * pb.Y - pb.X * pa.Y
         Next
         Dim chieuDuong As Boolean = areaB > 0
         For i = 0 To bd.Count - 1
-            Dim a As Point2d = bd(i), b As Point2d = bd(CInt((i + 1) Mod bd.Count))
+            Dim a As Point2d = bd(i), b As Point2d = bd((i + 1) Mod bd.Count)
             Dim doDai As Double = a.GetDistanceTo(b)
             ' Edges shorter than 1 are skipped, which also avoids dividing by a near-zero length.
             If doDai < 1 Then Continue For
