@@ -42,7 +42,7 @@ Namespace CatThep
                 End If
                 ' Marks need not be unique, and when duplicates exist the last matching entry
                 ' wins.
-                Dim bdobj As BarDetail = barDetails.LastOrDefault(Function(b) Equals(b.Mark, bd.ToString()))
+                Dim bdobj As BarDetail = barDetails.LastOrDefault(Function(b) Equals(b.Mark, bd))
                 If bdobj Is Nothing Then
                     Continue For
                 End If
