@@ -173,7 +173,7 @@ Module Maths
         End If
         Dim b As Double = def
         Try
-            If Not Double.TryParse(obj.ToString(), b) Then b = def
+            If Not Double.TryParse(obj, b) Then b = def
         Catch
         End Try
         Return b
