@@ -46,8 +46,8 @@ Public Class EtabsBuffer
                 ' as the class defaults.
                 If dict.ContainsKey("DL1") Then cfg.DL1 = TaiTrongWPF_Parse(dict("DL1"), 1.1)
                 If dict.ContainsKey("DW1") Then cfg.DW1 = TaiTrongWPF_Parse(dict("DW1"), 1.2)
-                If dict.ContainsKey("Gamma") Then cfg.Gamma_Brick = TaiTrongWPF_Parse(dict("Gamma"), 18.0)
-                If dict.ContainsKey("QTrat") Then cfg.Q_Trat = TaiTrongWPF_Parse(dict("QTrat"), 0.6)
+                If dict.ContainsKey("Gamma") Then cfg.Gamma_Brick = TaiTrongWPF_Parse(dict("Gamma"), WallLoadCalculator.GAMMA_DEFAULT)
+                If dict.ContainsKey("QTrat") Then cfg.Q_Trat = TaiTrongWPF_Parse(dict("QTrat"), WallLoadCalculator.Q_TRAT_PER_M2)
             Catch
             End Try
         End If

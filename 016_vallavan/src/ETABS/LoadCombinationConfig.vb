@@ -29,8 +29,8 @@ Public Class LoadCombinationConfig
     ' --- Tải trọng tường gạch ---
     Public Property THPrefix As String = "TH"
     Public Property THBName As String = "THB"
-    Public Property Gamma_Brick As Double = 18.0 ' kN/m3 (Trọng lượng riêng tường gạch xây)
-    Public Property Q_Trat As Double = 0.6       ' kN/m2 (Tải trọng lớp trát)
+    Public Property Gamma_Brick As Double = WallLoadCalculator.GAMMA_DEFAULT ' kN/m3 (Trọng lượng riêng tường gạch xây)
+    Public Property Q_Trat As Double = WallLoadCalculator.Q_TRAT_PER_M2       ' kN/m2 (Tải trọng lớp trát)
 
     Public Property CCT As Double = 1.0
 End Class

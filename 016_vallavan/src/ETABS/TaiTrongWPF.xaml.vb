@@ -80,8 +80,8 @@ Public Class TaiTrongWPF
             _config.THPrefix = txtTH.Text
             _config.THBName = txtTHB.Text
             _config.CCT = SafeParseDouble(txtCapCT.Text, 1.0)
-            _config.Gamma_Brick = SafeParseDouble(txtGamma.Text, 18.0)
-            _config.Q_Trat = SafeParseDouble(txtQTrat.Text, 0.6)
+            _config.Gamma_Brick = SafeParseDouble(txtGamma.Text, WallLoadCalculator.GAMMA_DEFAULT)
+            _config.Q_Trat = SafeParseDouble(txtQTrat.Text, WallLoadCalculator.Q_TRAT_PER_M2)
 
             ' The export runs before saving, so an export that throws leaves the settings file
             ' unchanged.
