@@ -82,8 +82,7 @@ Module Coords
     End Function
 
     <System.Runtime.CompilerServices.Extension> Public Function Move(p3 As Point3d, Optional x As Double = 0, Optional y As Double = 0, Optional z As Double = 0) As Point3d
-        Dim p4 As New Point3d(p3.X + x, p3.Y + y, p3.Z + z)
-        Return p4
+        Return New Point3d(p3.X + x, p3.Y + y, p3.Z + z)
     End Function
 
     ''' <summary>
