@@ -791,8 +791,7 @@ Public Class EtabsExportService
     ' ═══════════════════════════════════════════════════════════
     Public Shared Function ConvertToEtabsPoint(cadPt As Point3d, origin As Point3d) As Point3d
         ' Trừ gốc tọa độ origin khỏi X, Y; giữ nguyên Z.
-        Dim etPt As New Point3d(cadPt.X - origin.X, cadPt.Y - origin.Y, cadPt.Z)
-        Return etPt
+        Return New Point3d(cadPt.X - origin.X, cadPt.Y - origin.Y, cadPt.Z)
     End Function
 
     Private Shared Function SafeDouble(value As Object) As Double
