@@ -50,16 +50,14 @@ Module ExportHelper
 
     ' ── Helper: model coord → AutoCAD ──
     Public Function ToAcad(mx As Double, my As Double, origin As Point3d) As Point3d
-        Dim pt As New Point3d(origin.X + mx, origin.Y + my, 0)
-        Return pt
+        Return New Point3d(origin.X + mx, origin.Y + my, 0)
     End Function
 
     ' ── Helper: swap toạ độ thẳng ĐỨNG thành toạ độ NẰM NGANG ──
     Public Function ToAcadObl(mx As Double, my As Double, origin As Point3d) As Point3d
         ' Model Y becomes drawing X and model X becomes drawing Y, so the Y axes set the
         ' horizontal width of the plan.
-        Dim pt As New Point3d(origin.X + my, origin.Y + mx, 0)
-        Return pt
+        Return New Point3d(origin.X + my, origin.Y + mx, 0)
     End Function
 
     ' ── Helper: find the story below ──
