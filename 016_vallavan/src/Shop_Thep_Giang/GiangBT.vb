@@ -216,8 +216,7 @@ Public Class GiangBT
             End If
         Next
         ' The overall extents come from the vertical lines only.
-        Dim kq As New GiangBT With {.Danhsachnhip = cacnhip, .Goi = New Goi With {.Extents = GetExtentsAll(p3.Cast(Of Curve).ToList)}, .Gois = listgoi}
-        Return kq
+        Return New GiangBT With {.Danhsachnhip = cacnhip, .Goi = New Goi With {.Extents = GetExtentsAll(p3.Cast(Of Curve).ToList)}, .Gois = listgoi}
     End Function
 End Class
 End Namespace
