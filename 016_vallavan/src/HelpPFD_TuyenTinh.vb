@@ -195,7 +195,7 @@ Friend Class HelpPFD_TuyenTinh
         For Each l As Double In lengths
             ' Rounds up to the next multiple of 5, so near-equal lengths share one schedule row.
             ' Example: 1231.2 and 1235 both become 1235.
-            Dim key As Double = CDbl(Math.Ceiling(l / 5) * 5)
+            Dim key As Double = Math.Ceiling(l / 5) * 5
             If dict.ContainsKey(key) Then
                 dict(key) += 1
             Else
@@ -295,7 +295,7 @@ Friend Class HelpPFD_TuyenTinh
                     Dim xTT As Double = extmax.Y + 1000 + ShiftOffset + (m * 3 * caochu_MD())
                     ' Same rounding as GroupLinearLengths, so the lookup finds the group number.
                     ' baseSoHieu is used if it misses.
-                    Dim groupKey As Double = CDbl(Math.Ceiling(st / 5) * 5)
+                    Dim groupKey As Double = Math.Ceiling(st / 5) * 5
                     Dim groupedShHieu As String = baseSoHieu
                     If dict2.ContainsKey(groupKey) Then
                         groupedShHieu = dict2(groupKey)
@@ -343,7 +343,7 @@ Friend Class HelpPFD_TuyenTinh
                     Else
                         xTT = extmin.X - 1000 - ShiftOffset - (m * 3 * caochu_MD())
                     End If
-                    Dim groupKey As Double = CDbl(Math.Ceiling(st / 5) * 5)
+                    Dim groupKey As Double = Math.Ceiling(st / 5) * 5
                     Dim groupedShHieu As String = baseSoHieu
                     If dict2.ContainsKey(groupKey) Then
                         groupedShHieu = dict2(groupKey)

@@ -172,7 +172,7 @@ Public Module Utils
         ' An empty name becomes "NEO" plus 8 random characters.
         Dim name As String = If(blkname = "", "NEO" + RandomString(8), blkname)
         ' An invalid name throws here, before the database is touched.
-        SymbolUtilityServices.ValidateSymbolName(CStr(name), False)
+        SymbolUtilityServices.ValidateSymbolName(name, False)
         blkname = name
         Dim db As Database = HostApplicationServices.WorkingDatabase
         Using tr As Transaction = db.TransactionManager.StartTransaction()

@@ -353,7 +353,7 @@ Module VeDamMatCat
                     ' adaiphinh must be nonzero, because the side tie count divides L by it.
                     Dim SL_Ph2 As Double = Math.Round(L / adaiphinh, 0) + 1
                     Dim SLthep_Ph2 As Double = SL_Ph2 * SoLuongCK
-                    Dim DaiTong_Ph2 As Double = Dai_Ph2 * CDbl(SLthep_Ph2)
+                    Dim DaiTong_Ph2 As Double = Dai_Ph2 * SLthep_Ph2
                     Dim TLtshep_Ph2 As Double = Math.Round(DaiTong_Ph2 * Tl * (DK_Ph2 ^ 2), 2)
                     Add_TK_Type3_MCD(Xbang, Ybang - Cocph, Cfph, CV_Ph2, Moc(DKdaiphinh), DK_Ph2, SL_Ph2, SoLuongCK)
                 End If

@@ -38,7 +38,7 @@ Public Class clsThongKe
                     TenBlock = acBlkTblRec.Name
                     ' The shape number is the text after the first three characters, so "TH.14"
                     ' gives 14. A name with no number there gives 0.
-                    SYS_TkID = CDbl(Val(Right(TenBlock, Len(TenBlock) - 3)))
+                    SYS_TkID = Val(Right(TenBlock, Len(TenBlock) - 3))
                     ' Leaving here, or at any Exit Sub below, disposes the transaction without
                     ' Commit, so no attribute change is kept.
                     If Left(TenBlock, 3) <> "TH." Then
@@ -339,7 +339,7 @@ Public Class clsThongKe
                         Dim TenBlock As String
                         TenBlock = acBlkTblRec.Name
                         ' The shape number is read the same way as in the single-block case.
-                        SYS_TkID = CDbl(Val(Right(TenBlock, Len(TenBlock) - 3)))
+                        SYS_TkID = Val(Right(TenBlock, Len(TenBlock) - 3))
                         If Left(TenBlock, 3) <> "TH." Then Continue For
                         Dim Col1 As AttributeCollection
                         Col1 = acBlkRef.AttributeCollection
@@ -659,8 +659,8 @@ Public Class clsThongKe
                 ' drawn.
                 If SYS_GET_OUT = True Then Exit Sub
                 Dim x_toa_do, y_toa_do As Decimal
-                x_toa_do = CDbl(Center_Point.X)
-                y_toa_do = CDbl(Center_Point.Y)
+                x_toa_do = Center_Point.X
+                y_toa_do = Center_Point.Y
                 Dim str1, str2, str3 As String
                 str1 = "" : str2 = "" : str3 = ""
 

@@ -129,8 +129,8 @@ Partial Module mdlVeSan
         ' keeps a value a hair above π/2 from being flipped. Example: 2.3562 (3π/4) becomes
         ' -0.7854, and 1.0 stays 1.0. Inputs at or below -π/2 are shifted too: -2.3562 becomes
         ' -5.4978, which points the same way as 0.7854.
-        If Math.Round(Anfa, 4) > Math.Round(CDbl(Math.PI / 2), 4) Or _
-                Math.Round(Anfa, 4) <= Math.Round(CDbl(-Math.PI / 2), 4) Then Xoay_Goc_Ve_Chuan_Quy_Uoc = Anfa - Math.PI Else Xoay_Goc_Ve_Chuan_Quy_Uoc = Anfa
+        If Math.Round(Anfa, 4) > Math.Round(Math.PI / 2, 4) Or _
+                Math.Round(Anfa, 4) <= Math.Round(-Math.PI / 2, 4) Then Xoay_Goc_Ve_Chuan_Quy_Uoc = Anfa - Math.PI Else Xoay_Goc_Ve_Chuan_Quy_Uoc = Anfa
     End Function
 
 

@@ -185,8 +185,8 @@ Partial Module molDraw
             'Mat khac phuong tien phia duoi
             Call AddTH14DaiY(0, 0, XR - 50, Y0 + CDbl(SYS_Bar_Ao1), Len_Bar_1, D_H - 2 * SYS_Bar_Ao1, General_Info.A_Label.Trim, General_Info.C_Quantity, N_Count, Dk, SO_BUOC_3, "MIVELIA.MBD.TCT.MD")
             Call Add_Line(CDec(XL + 50), S, CDec(XR - 50), S, LA_KHAC)
-            Call Add_Stick(CDec(XL + 50), CDec(S))
-            Call Add_Stick(CDec(XR - 50), CDec(S))
+            Call Add_Stick(CDec(XL + 50), S)
+            Call Add_Stick(CDec(XR - 50), S)
 
             '- Chu thich so nhanh----------------------------------------------------
             Dim Ghi_Chu_The_Dai_Dam = CStr(My.Computer.Registry.GetValue(REGEDIT_MD, "ghi_chu_the_dai_dam", Nothing))
@@ -224,8 +224,8 @@ Partial Module molDraw
                 Call AddTH14DaiY(0, 0, XA, Y0 + CDbl(SYS_Bar_Ao1), Len_Bar_1, D_H - 2 * SYS_Bar_Ao1, General_Info.A_Label.Trim, General_Info.C_Quantity, N_Count, Dk, A, "MIVELIA.MBD.TCT.MD")
                 'Mat khac phuong tien phia duoi
                 Call AddTH14DaiY(0, 0, XB, Y0 + CDbl(SYS_Bar_Ao1), Len_Bar_1, D_H - 2 * SYS_Bar_Ao1, General_Info.A_Label.Trim, General_Info.C_Quantity, N_Count, Dk, B, "MIVELIA.MBD.TCT.MD")
-                Call Add_Stick(CDec(XA), CDec(S))
-                Call Add_Stick(CDec(XB), CDec(S))
+                Call Add_Stick(CDec(XA), S)
+                Call Add_Stick(CDec(XB), S)
 
                 '*** SO THEP PHAN 1
                 Dim Xt As Decimal = (XL + XA) / 2 - 2.96 * CDbl(SYS_D_TextH_SM)
