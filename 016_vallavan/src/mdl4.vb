@@ -38,8 +38,7 @@ Module mdl4
     ' Lấy diện tích thép theo Fi 
     Public Function Return_As_by_Fi(ByVal Fi As Integer) As Decimal
         ' Fi=20 gives about 314.16, and divided by 100 as the callers do, 3.1416.
-        Dim As_Buff As Decimal = Math.PI * Fi ^ 2 / 4
-        Return As_Buff
+        Return Math.PI * Fi ^ 2 / 4
     End Function
 
     'Lấy ra tầng có số liệu

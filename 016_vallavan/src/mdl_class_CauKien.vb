@@ -86,8 +86,7 @@ Partial Module mdl_class_CauKien
         Dim tongcty As Decimal = cttly * DaiY
         Dim t2 As Decimal = Round((tongcty * kl_thep * Phiy ^ 2), 2)
         '--------------------------
-        Dim tonglg_ = SL_LOP_Thep * SoLuongCK * (t1 + t2)
-        Return tonglg_
+        Return SL_LOP_Thep * SoLuongCK * (t1 + t2)
     End Function
     ''' <summary>
     ''' Weight of stirrups along a member of length Dai at spacing A. B and H must be in the units

@@ -254,8 +254,7 @@ Partial Module mdl_thep_thay_doi_chieu_dai
         Dim dy As Double = yB - yA
 
         ' Halves round to even: a distance of 2.5 returns 2, and 3.5 returns 4.
-        Dim DAI As Double = Math.Round(Math.Sqrt(dx * dx + dy * dy), 0)
-        Return DAI
+        Return Math.Round(Math.Sqrt(dx * dx + dy * dy), 0)
     End Function
 
     ''' <summary>

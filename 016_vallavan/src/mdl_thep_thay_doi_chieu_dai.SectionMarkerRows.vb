@@ -318,8 +318,7 @@ Partial Module mdl_thep_thay_doi_chieu_dai
     ''' </summary>
     Public Function Lay_Vi_Tri_Thep_tron(ByVal x0 As Double, y0 As Double, x1 As Double, y1 As Double, L_rai As Double, A_rai As Double)
         Dim sLR As Integer = Math.Ceiling(L_rai / A_rai)
-        Dim dL As Double = If(sLR = 0, 0, L_rai / sLR)
-        Return dL
+        Return If(sLR = 0, 0, L_rai / sLR)
     End Function
 
     Public Sub AddTH2MC_Ar1(ByVal x0 As Double, y0 As Double, L As Double, L_rai As Double, A_rai As Double, TENCK As String, SLCK As Double, SH As String, DK As Double, SL As Double, Optional xmb As String = "MIVELIA.MBD.TCT.MC")

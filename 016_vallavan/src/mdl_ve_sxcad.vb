@@ -145,8 +145,7 @@ Partial Module mdl_ve
         ' Tính khoảng cách giữa hai điểm
         Dim distance As Double = P1.DistanceTo(P2)
         ' Math.Round defaults to round-half-to-even, so 2.5 becomes 2 and 3.5 becomes 4.
-        Dim dai As Double = Math.Round(distance, 0)
-        Return dai
+        Return Math.Round(distance, 0)
     End Function
 
     ''' <summary>
