@@ -195,7 +195,7 @@ Partial Module molDraw
     End Sub
     Public Sub Draw_CosCD(ByVal Xo As Decimal, ByVal Yo As Decimal)
         Dim Xc As Decimal = Xo + XR_Node(molSYS_VAR.Span_Num)
-        If (molSYS_VAR.Support_List(molSYS_VAR.Span_Num).A_Type = 3) Then Xc = Xc + (2 * molSYS_VAR.SYS_D_TextH_SM)
+        If (molSYS_VAR.Support_List(molSYS_VAR.Span_Num).A_Type = molSYS_VAR.SYS_ID_SUPPORT_TYPE_03_WALL2) Then Xc = Xc + (2 * molSYS_VAR.SYS_D_TextH_SM)
         ' The mark's dimension line sits 6.4 text heights past the last support, using the same
         ' type-3 offset as the end label.
         Xc = Xc + 6.4 * molSYS_VAR.SYS_D_TextH_SM

@@ -47,10 +47,10 @@ Partial Module molDraw
 
             ' Span i lies between supports i-1 and i, so the support list must hold entries 0 to
             ' Span_Num. A type 5 support adds its width to the length at that end.
-            If Support_List(Span - 1).A_Type = 5 Then
+            If Support_List(Span - 1).A_Type = SYS_ID_SUPPORT_TYPE_05_CONSOLE Then
                 l += (Support_List(Span - 1).B_Section.A_B / 1000)
             End If
-            If Support_List(Span).A_Type = 5 Then
+            If Support_List(Span).A_Type = SYS_ID_SUPPORT_TYPE_05_CONSOLE Then
                 l += (Support_List(Span).B_Section.A_B / 1000)
             End If
             Ket_Qua += (l * h * b)

@@ -58,11 +58,11 @@ Partial Module molDraw
                 Dim Num As Integer = 0
                 ' A type 5 support with typical stirrups takes (n - 1) * 50 + S1 off the spaced
                 ' length and adds n stirrups directly. For example, n = 4 and S1 = 150 remove 300.
-                If Support_List(i - 1).A_Type = 5 And Support_List(i - 1).D_Has_Stirrup_Typical Then
+                If Support_List(i - 1).A_Type = SYS_ID_SUPPORT_TYPE_05_CONSOLE And Support_List(i - 1).D_Has_Stirrup_Typical Then
                     So_Dau_Garb -= (Support_List(i - 1).E_Stirrup_Typical_Num - 1) * 50 + S1
                     Num = Support_List(i - 1).E_Stirrup_Typical_Num
                 End If
-                If Support_List(i).A_Type = 5 And Support_List(i).D_Has_Stirrup_Typical Then
+                If Support_List(i).A_Type = SYS_ID_SUPPORT_TYPE_05_CONSOLE And Support_List(i).D_Has_Stirrup_Typical Then
                     So_Dau_Garb -= (Support_List(i).E_Stirrup_Typical_Num - 1) * 50 + S1
                     Num += Support_List(i).E_Stirrup_Typical_Num
                 End If
@@ -112,7 +112,7 @@ Partial Module molDraw
                         End If
                     End If
                 Next
-                If Support_List(i - 1).A_Type = 5 And Support_List(i - 1).D_Has_Stirrup_Typical Then
+                If Support_List(i - 1).A_Type = SYS_ID_SUPPORT_TYPE_05_CONSOLE And Support_List(i - 1).D_Has_Stirrup_Typical Then
                     So_Dau_Garb_1 -= (Support_List(i - 1).E_Stirrup_Typical_Num - 1) * 50 + S1
                     Num_1 += Support_List(i - 1).E_Stirrup_Typical_Num
                 End If
@@ -152,7 +152,7 @@ Partial Module molDraw
                         End If
                     End If
                 Next
-                If Support_List(i).A_Type = 5 And Support_List(i).D_Has_Stirrup_Typical Then
+                If Support_List(i).A_Type = SYS_ID_SUPPORT_TYPE_05_CONSOLE And Support_List(i).D_Has_Stirrup_Typical Then
                     So_Dau_Garb_3 -= (Support_List(i).E_Stirrup_Typical_Num - 1) * 50 + S1
                     Num_3 += Support_List(i).E_Stirrup_Typical_Num
                 End If

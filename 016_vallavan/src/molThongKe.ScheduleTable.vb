@@ -169,7 +169,7 @@ Partial Module molThongKe
         ' Walks back to the nearest row with A_Symbol = 1. If none is found, Ss stays 0 and row 0
         ' is read.
         For j = TK_ID To 1 Step -1
-            If TK_List(j).A_Symbol = 1 Then
+            If TK_List(j).A_Symbol = SYS_ID_TK_SYMBOL_01_CK Then
                 Ss = j
                 Exit For
             End If
@@ -183,8 +183,8 @@ Partial Module molThongKe
         ' Counts A_Symbol = 2 rows after CK_ID up to the next A_Symbol = 1 row. For symbols
         ' 1,2,2,1,2 from CK_ID = 1 this gives 2.
         For i = CK_ID + 1 To TK_Num Step 1
-            If TK_List(i).A_Symbol = 2 Then GET_CK_SLTK = GET_CK_SLTK + 1
-            If TK_List(i).A_Symbol = 1 Then
+            If TK_List(i).A_Symbol = SYS_ID_TK_SYMBOL_02_TK Then GET_CK_SLTK = GET_CK_SLTK + 1
+            If TK_List(i).A_Symbol = SYS_ID_TK_SYMBOL_01_CK Then
                 Exit For
             End If
         Next
@@ -195,14 +195,14 @@ Partial Module molThongKe
         Dim newPoint As Point3d
 
         ' The title takes the top 350 units.
-        newPoint = New Point3d(insPoint.X, insPoint.Y - 350, 0)
+        newPoint = New Point3d(insPoint.X, insPoint.Y - SYS_TK_TITLE_HEIGHT, 0)
         For i = 1 To TK_Num
-            If TK_List(i).A_Symbol = 1 Then Call Draw_TK_Unit(i, newPoint)
+            If TK_List(i).A_Symbol = SYS_ID_TK_SYMBOL_01_CK Then Call Draw_TK_Unit(i, newPoint)
         Next
         ' Border lines run down to newPoint.Y, at X offsets 0, 150 and 1890.
-        Add_Line(insPoint.X, insPoint.Y - 350, insPoint.X, newPoint.Y, LA_BT())
-        Add_Line(insPoint.X + 150, insPoint.Y - 350, insPoint.X + 150, newPoint.Y, LA_BT())
-        Add_Line(insPoint.X + 1890, insPoint.Y - 350, insPoint.X + 1890, newPoint.Y, LA_BT())
+        Add_Line(insPoint.X, insPoint.Y - SYS_TK_TITLE_HEIGHT, insPoint.X, newPoint.Y, LA_BT())
+        Add_Line(insPoint.X + 150, insPoint.Y - SYS_TK_TITLE_HEIGHT, insPoint.X + 150, newPoint.Y, LA_BT())
+        Add_Line(insPoint.X + 1890, insPoint.Y - SYS_TK_TITLE_HEIGHT, insPoint.X + 1890, newPoint.Y, LA_BT())
     End Sub
 
 End Module
