@@ -163,21 +163,21 @@ Partial Public Class Main_mong_doi
                 Dim ChieuDaiBlock1 As Double = Y1 + Y2 + Y3
                 ' The block is picked by total width W in steps of 200 up to 2200, e.g. W = 1300
                 ' takes X1400.
-                If (CDbl(ChieuDaiBlock1) <= 1000) Then
-                    Insert_Block1(CDbl(ChieuDaiBlock), CDbl(ChieuDaiBlock1), "X1000", pt.X, pt.Y)
-                ElseIf (CDbl(ChieuDaiBlock1) <= 1200) Then
-                    Insert_Block1(CDbl(ChieuDaiBlock), CDbl(ChieuDaiBlock1), "X1200", pt.X, pt.Y)
-                ElseIf (CDbl(ChieuDaiBlock1) <= 1400) Then
-                    Insert_Block1(CDbl(ChieuDaiBlock), CDbl(ChieuDaiBlock1), "X1400", pt.X, pt.Y)
-                ElseIf (CDbl(ChieuDaiBlock1) <= 1600) Then
-                    Insert_Block1(CDbl(ChieuDaiBlock), CDbl(ChieuDaiBlock1), "X1600", pt.X, pt.Y)
-                ElseIf (CDbl(ChieuDaiBlock1) <= 1800) Then
-                    Insert_Block1(CDbl(ChieuDaiBlock), CDbl(ChieuDaiBlock1), "X1800", pt.X, pt.Y)
-                ElseIf (CDbl(ChieuDaiBlock1) <= 2000) Then
-                    Insert_Block1(CDbl(ChieuDaiBlock), CDbl(ChieuDaiBlock1), "X2000", pt.X, pt.Y)
-                ElseIf (CDbl(ChieuDaiBlock1) <= 2200) Then
-                    Insert_Block1(CDbl(ChieuDaiBlock), CDbl(ChieuDaiBlock1), "X2200", pt.X, pt.Y)
-                Else : Insert_Block1(CDbl(ChieuDaiBlock), CDbl(ChieuDaiBlock1), "X1000", pt.X, pt.Y)
+                If (ChieuDaiBlock1 <= 1000) Then
+                    Insert_Block1(ChieuDaiBlock, ChieuDaiBlock1, "X1000", pt.X, pt.Y)
+                ElseIf (ChieuDaiBlock1 <= 1200) Then
+                    Insert_Block1(ChieuDaiBlock, ChieuDaiBlock1, "X1200", pt.X, pt.Y)
+                ElseIf (ChieuDaiBlock1 <= 1400) Then
+                    Insert_Block1(ChieuDaiBlock, ChieuDaiBlock1, "X1400", pt.X, pt.Y)
+                ElseIf (ChieuDaiBlock1 <= 1600) Then
+                    Insert_Block1(ChieuDaiBlock, ChieuDaiBlock1, "X1600", pt.X, pt.Y)
+                ElseIf (ChieuDaiBlock1 <= 1800) Then
+                    Insert_Block1(ChieuDaiBlock, ChieuDaiBlock1, "X1800", pt.X, pt.Y)
+                ElseIf (ChieuDaiBlock1 <= 2000) Then
+                    Insert_Block1(ChieuDaiBlock, ChieuDaiBlock1, "X2000", pt.X, pt.Y)
+                ElseIf (ChieuDaiBlock1 <= 2200) Then
+                    Insert_Block1(ChieuDaiBlock, ChieuDaiBlock1, "X2200", pt.X, pt.Y)
+                Else : Insert_Block1(ChieuDaiBlock, ChieuDaiBlock1, "X1000", pt.X, pt.Y)
                 End If
 
 

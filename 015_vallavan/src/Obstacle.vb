@@ -131,7 +131,7 @@ Public Class Obstacle
                     ' degrees. Its lowest points are near inner + 26.8, inside the barrier. The
                     ' lower side mirrors this from 216 to 324 degrees.
                     Dim primaryWave As Entity = New Arc(center, 20.0, If(isTop, Math.PI / 5, 6 * Math.PI / 5), If(isTop, 4 * Math.PI / 5, 9 * Math.PI / 5))
-                    DirectCast(primaryWave, Entity).ColorIndex = GetRandomBrightColor()
+                    primaryWave.ColorIndex = GetRandomBrightColor()
                     _entities.Add(primaryWave)
 
                     ' 2. Zigzag Layer Wave along the inner edge
