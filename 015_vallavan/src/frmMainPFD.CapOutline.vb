@@ -203,7 +203,7 @@ Partial Public Class frmMainPFD
                     ' Indexes run from 1 to TK_Num2 inclusive. Only entries with A_Symbol = 1 add
                     ' to the weight.
                     For i = 1 To TK_Num2 Step 1
-                        If TK_List2(i).A_Symbol = 1 Then total_weight_rebar += Tinh_Tong_Khoi_Luong_Thep_Dai_Mong(i)
+                        If TK_List2(i).A_Symbol = SYS_ID_TK_SYMBOL_01_CK2 Then total_weight_rebar += Tinh_Tong_Khoi_Luong_Thep_Dai_Mong(i)
                     Next
                     ' This set is tagged MONGCOC_VALLAVAN. The set built below uses MONGCOC_VALLAVAN.TH.
                     curve_large.XData = Xdatas.InitXdata("MONGCOC_VALLAVAN",

@@ -132,7 +132,7 @@ Partial Public Class frmMainPFD
                     ' The statistics list is 1-based. Only entries with A_Symbol = 1 count toward
                     ' the cap's steel weight.
                     For i As Integer = 1 To molThongKe2.TK_Num2
-                        If molThongKe2.TK_List2(i).A_Symbol = 1 Then
+                        If molThongKe2.TK_List2(i).A_Symbol = molThongKe2.SYS_ID_TK_SYMBOL_01_CK2 Then
                             KL_mong = KL_mong + molThongKe2.Tinh_Tong_Khoi_Luong_Thep_Dai_Mong(i)
                         End If
                     Next
