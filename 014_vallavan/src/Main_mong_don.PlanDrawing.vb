@@ -68,15 +68,15 @@ Partial Public Class Main_mong_don
         ' Geometry is in footing-local coordinates with the lower-left corner at 0,0. The picked
         ' point sits at (c2, c3) from that corner. A pick at (1000, 2000) with c2 = 600 and c3 =
         ' 500 puts the corner at (400, 1500).
-        Addline1(0, 0, d1, 0, "LA.BT", (pt.X - CDec(c2)), (pt.Y - CDec(c3)))
-        Addline1(d1, 0, d1, c1, "LA.BT", (pt.X - CDec(c2)), (pt.Y - CDec(c3)))
-        Addline1(d1, c1, 0, c1, "LA.BT", (pt.X - CDec(c2)), (pt.Y - CDec(c3)))
-        Addline1(0, c1, 0, 0, "LA.BT", (pt.X - CDec(c2)), (pt.Y - CDec(c3)))
+        Addline1(0, 0, d1, 0, "LA.BT", (pt.X - c2), (pt.Y - c3))
+        Addline1(d1, 0, d1, c1, "LA.BT", (pt.X - c2), (pt.Y - c3))
+        Addline1(d1, c1, 0, c1, "LA.BT", (pt.X - c2), (pt.Y - c3))
+        Addline1(0, c1, 0, 0, "LA.BT", (pt.X - c2), (pt.Y - c3))
 
         ' Cover comes from the registry, not from the form. A missing value converts from Nothing
         ' to zero.
         Dim c24 As Decimal = CDec(My.Computer.Registry.GetValue(REGEDIT_MD, "baove_thep_MD", Nothing))
-        Dim b1 As Double = CDec(c24)
+        Dim b1 As Double = c24
         '---------------------------------------------       
         '-ve thep hai phuong
         AddPL4(c2 + c11 - c9, c3 + c12, c2 + c11, c3 + c12, c2 + c11, c3 + c12 - c10, c2 + c11 - c9, c3 + c12 - c10, "LA.BT", 0, True, pt.X - c2, pt.Y - c3)

@@ -29,7 +29,7 @@ Partial Public Class frm_MongBang
             ' position from the left end, so the last row is the right end (compare the Chieu_Rong
             ' = LmDai tests in the loop). Double.Parse runs before On Error Resume Next, so a
             ' blank or non-numeric cell raises here, before the form is hidden.
-            Lm = Double.Parse(Liv_MB.Items(Liv_MB.Items.Count - 1).SubItems.Item(2).Text.ToString())
+            Lm = Double.Parse(Liv_MB.Items(Liv_MB.Items.Count - 1).SubItems.Item(2).Text)
             txtL.Text = Lm
         Else
             MsgBox("Chưa có thông tin chiều dài móng!", MsgBoxStyle.OkOnly, "Thông báo")
@@ -657,7 +657,7 @@ Partial Public Class frm_MongBang
         ' One elevation pass per row. Column 0 is the mark, 1 the span to the previous row, 2 the
         ' position from the left end, 3 the pedestal width and 4 its offset.
         For ii = 0 To Liv_MB.Items.Count - 1
-            Dim LmDai As Integer = Double.Parse(Liv_MB.Items(Liv_MB.Items.Count - 1).SubItems.Item(2).Text.ToString())
+            Dim LmDai As Integer = Double.Parse(Liv_MB.Items(Liv_MB.Items.Count - 1).SubItems.Item(2).Text)
             Dim Ccong_phai As Integer = txt_Phai.Text
             Dim Ccong_trai As Integer = txt_Trai.Text
             Dim Ma_Hieu As String = Liv_MB.Items(ii).SubItems.Item(0).Text
@@ -847,7 +847,7 @@ Partial Public Class frm_MongBang
         Next
         '****************
         '--Vẽ thép mới cho phần móng
-        Dim LmDai_new As Integer = Double.Parse(Liv_MB.Items(Liv_MB.Items.Count - 1).SubItems.Item(2).Text.ToString())
+        Dim LmDai_new As Integer = Double.Parse(Liv_MB.Items(Liv_MB.Items.Count - 1).SubItems.Item(2).Text)
         Dim pX_BangNK_new As Decimal = pt.X - LmDai_new - Cp_phai - 2000
         Dim pY_BangNK_new As Decimal = pt.Y + 0
         Dim So_mong As Integer = Liv_MB.Items.Count - 1
