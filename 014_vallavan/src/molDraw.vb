@@ -24,7 +24,7 @@ Partial Module molDraw
         ' Support_List runs from 0 to Span_Num, one more entry than the spans. Supports of other
         ' types do not widen the limits.
         For j As Integer = 0 To Span_Num
-            If Support_List(j).A_Type = 3 Or Support_List(j).A_Type = 4 Or Support_List(j).A_Type = 5 Then
+            If Support_List(j).A_Type = SYS_ID_SUPPORT_TYPE_03_WALL2 Or Support_List(j).A_Type = SYS_ID_SUPPORT_TYPE_04_BEAM Or Support_List(j).A_Type = SYS_ID_SUPPORT_TYPE_05_CONSOLE Then
                 If Max_Y < Support_List(j).B_Section.D_Dy Then Max_Y = Support_List(j).B_Section.D_Dy
                 If Min_Y > Support_List(j).B_Section.D_Dy - Support_List(j).B_Section.B_H Then Min_Y = Support_List(j).B_Section.D_Dy - Support_List(j).B_Section.B_H
             End If

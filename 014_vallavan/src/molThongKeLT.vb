@@ -1957,7 +1957,7 @@ Module molThongKeLT
         End If
         ' The weight summary sits in one extra 90-high band under the bar rows (two bands when six
         ' or more diameters are listed), with each line of text 60 below its band's top.
-        y = y - 90
+        y = y - SYS_TK_ROW_HEIGHT_LT
         ' The name is centred halfway between the element's top and the new bottom, so it must be
         ' drawn after y is final.
         Call Add_CK_Name_LT(TK_List_LT(CK_ID).B_Name_LT.Trim, TK_List_LT(CK_ID).E_SL_LT, ox, (y + oy) / 2)
