@@ -29,8 +29,8 @@ Partial Public Class frm_MBKC
         On Error Resume Next
         ' Assigning the Double to an Integer rounds to the nearest whole number, with halves going
         ' to even, so 12000.5 becomes 12000.
-        Dim Length_x As Integer = Double.Parse(Me.Liv_X.Items(Me.Liv_X.Items.Count - 1).SubItems(2).Text.ToString())
-        Dim Length_y As Integer = Double.Parse(Me.Liv_Y.Items(Me.Liv_Y.Items.Count - 1).SubItems(2).Text.ToString())
+        Dim Length_x As Integer = Double.Parse(Me.Liv_X.Items(Me.Liv_X.Items.Count - 1).SubItems(2).Text)
+        Dim Length_y As Integer = Double.Parse(Me.Liv_Y.Items(Me.Liv_Y.Items.Count - 1).SubItems(2).Text)
         ' Axis lines run 700 past the outer axes at both ends.
         Dim H_truc As Integer = 700
         '--------------------------------------
@@ -164,10 +164,10 @@ Partial Public Class frm_MBKC
             Call mdl_ve.Addtext(CInt(pt.X + m_k - 110), CInt(pt.Y + 310 + Length_y + kc_ya_mtbang_day), 300, Y_aiph, "LA.TEXT", 0.7)
         Next
         'Dam doc
-        Dim x_max As Decimal = CDbl(Double.Parse(Me.Liv_X.Items(Me.Liv_X.Items.Count - 1).SubItems(2).Text.ToString()))
-        Dim y_max As Decimal = CDbl(Double.Parse(Me.Liv_Y.Items(Me.Liv_Y.Items.Count - 1).SubItems(2).Text.ToString()))
-        Dim x_min As Decimal = CDbl(Double.Parse(Me.Liv_X.Items(0).SubItems(2).Text.ToString()))
-        Dim y_min As Decimal = CDbl(Double.Parse(Me.Liv_Y.Items(0).SubItems(2).Text.ToString()))
+        Dim x_max As Decimal = Double.Parse(Me.Liv_X.Items(Me.Liv_X.Items.Count - 1).SubItems(2).Text)
+        Dim y_max As Decimal = Double.Parse(Me.Liv_Y.Items(Me.Liv_Y.Items.Count - 1).SubItems(2).Text)
+        Dim x_min As Decimal = Double.Parse(Me.Liv_X.Items(0).SubItems(2).Text)
+        Dim y_min As Decimal = Double.Parse(Me.Liv_Y.Items(0).SubItems(2).Text)
         Dim j As Integer
         For j = 0 To Me.Liv_X.Items.Count - 1
             If j < Me.Liv_X.Items.Count - 1 Then

@@ -149,7 +149,7 @@ Partial Public Class frm_MBKC
 
                     g.DrawLine(penDuoi, CInt(Leftalg + CDbl(Liv_X.Items(i).SubItems(2).Text) * u) + mox, CInt(PictureBox1.Height - Topalg) + moy, CInt(Leftalg + CDbl(Liv_X.Items(i).SubItems(2).Text) * u) + mox, CInt(PictureBox1.Height - Topalg + 50) + moy)
                     '==Ve cac duong tu khung len X
-                    g.DrawLine(penTruc, CInt(Leftalg + CDbl(Liv_X.Items(i).SubItems(2).Text) * u) + mox, CInt(Topalg) + moy, CInt(Leftalg + CDbl(Liv_X.Items(i).SubItems(2).Text) * u) + mox, CInt(PictureBox1.Height - Topalg) + moy)
+                    g.DrawLine(penTruc, CInt(Leftalg + CDbl(Liv_X.Items(i).SubItems(2).Text) * u) + mox, Topalg + moy, CInt(Leftalg + CDbl(Liv_X.Items(i).SubItems(2).Text) * u) + mox, CInt(PictureBox1.Height - Topalg) + moy)
 
 
                     If i < Liv_X.Items.Count - 1 Then
@@ -181,8 +181,8 @@ Partial Public Class frm_MBKC
                 For i = 0 To Liv_Y.Items.Count - 1
                     ' Y coordinates are measured upward from the frame's bottom edge, so they are
                     ' subtracted from PictureBox1.Height - Topalg.
-                    g.DrawLine(penDuoi, CInt(Leftalg - 50) + mox, CInt(PictureBox1.Height - Topalg - CDbl(Liv_Y.Items(i).SubItems(2).Text) * u) + moy, CInt(Leftalg) + mox, CInt(PictureBox1.Height - Topalg - CDbl(Liv_Y.Items(i).SubItems(2).Text) * u) + moy)
-                    g.DrawLine(penTruc, CInt(Leftalg) + mox, CInt(PictureBox1.Height - Topalg - CDbl(Liv_Y.Items(i).SubItems(2).Text) * u) + moy, CInt(PictureBox1.Width - Leftalg) + mox, CInt(PictureBox1.Height - Topalg - CDbl(Liv_Y.Items(i).SubItems(2).Text) * u) + moy)
+                    g.DrawLine(penDuoi, CInt(Leftalg - 50) + mox, CInt(PictureBox1.Height - Topalg - CDbl(Liv_Y.Items(i).SubItems(2).Text) * u) + moy, Leftalg + mox, CInt(PictureBox1.Height - Topalg - CDbl(Liv_Y.Items(i).SubItems(2).Text) * u) + moy)
+                    g.DrawLine(penTruc, Leftalg + mox, CInt(PictureBox1.Height - Topalg - CDbl(Liv_Y.Items(i).SubItems(2).Text) * u) + moy, CInt(PictureBox1.Width - Leftalg) + mox, CInt(PictureBox1.Height - Topalg - CDbl(Liv_Y.Items(i).SubItems(2).Text) * u) + moy)
 
                     If i < Liv_Y.Items.Count - 1 Then
                         g.DrawLine(pen, CInt(Leftalg - 40) + mox, CInt(PictureBox1.Height - Topalg - CDbl(Liv_Y.Items(i).SubItems(2).Text) * u) + moy, CInt(Leftalg - 40) + mox, CInt(PictureBox1.Height - Topalg - CDbl(Liv_Y.Items(i + 1).SubItems(2).Text) * u) + moy)
