@@ -94,7 +94,7 @@ Public Class frmMain
         ' A new beam starts at the current plan's level.
         General_Info.D_EL = Plan_List(SYS_Current_Plan_ID).C_Level
         General_Info.E_Axis_Label.B_Enable = False
-        SYS_Tab_Section = 1
+        SYS_Tab_Section = SYS_ID_TAB_SECTION_01_GEOMETRY
 
         SYS_Current_Span = 1
         Return_Span_Info(SYS_Current_Span)
@@ -511,7 +511,7 @@ Public Class frmMain
         General_Info.C_Quantity = 1
         General_Info.D_EL = Plan_List(SYS_Current_Plan_ID).C_Level
         General_Info.E_Axis_Label.B_Enable = False
-        SYS_Tab_Section = 1
+        SYS_Tab_Section = SYS_ID_TAB_SECTION_01_GEOMETRY
 
         SYS_Current_Span = 1
         Return_Span_Info(SYS_Current_Span)

@@ -338,7 +338,7 @@ Module molDraw
         ' boxes the current support's faces, widened by 5 px, and a zero-width type 6 gets a 10 px
         ' box around its axis. Other tabs draw no box.
         Select Case SYS_Tab_Section
-            Case 1, 2, 8, 9
+            Case SYS_ID_TAB_SECTION_01_GEOMETRY, SYS_ID_TAB_SECTION_02_SLAB, SYS_ID_TAB_SECTION_08_STIRRUP, SYS_ID_TAB_SECTION_09_SUB_POINT
                 X_Node_Left = X_Node(SYS_Current_Span - 1)
                 X_Node_Right = X_Node(SYS_Current_Span)
                 X_Node_Left = Design_Doi_Toa_Do_X(X_Node_Left) + 5
@@ -346,7 +346,7 @@ Module molDraw
                 Y_Node_Top = SYS_Draw_Ymax - 10
                 Y_Node_Bot = SYS_Draw_Ymin + 10
                 Add_Rectangule(bm, X_Node_Left, Y_Node_Top, X_Node_Right, Y_Node_Bot, New Pen(Color.Blue, 1))
-            Case 3
+            Case SYS_ID_TAB_SECTION_03_SUPPORT
                 Select Case Support_List(SYS_Current_Support).A_Type
                     Case 1, 2, 3, 4, 5, 7
                         X_Node_Left = XL_Node(SYS_Current_Support)

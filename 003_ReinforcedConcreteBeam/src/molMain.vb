@@ -2318,7 +2318,7 @@ Break_i:
         SYS_Load_File_Status = True
 
         frmBeam_Full.txtSPAN_Quantity.Text = Span_Num
-        SYS_Tab_Section = 1
+        SYS_Tab_Section = SYS_ID_TAB_SECTION_01_GEOMETRY
         SYS_Current_Span = 1
         Return_Span_Info(SYS_Current_Span)
         ' Return_Span_Info has already cleared the flag; this sets it False again.

@@ -103,7 +103,7 @@ Module molDesign
                                     ' gives entry 1 bars 3,5 and entry 2 bars 7,9, two entries to
                                     ' match G_Sub_Nx.
                                     For j = 1 To Num_Sub_X - 1 Step 2
-                                        Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt(System.Math.Round((j + 1) / 2))).B_Type = 1
+                                        Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt(System.Math.Round((j + 1) / 2))).B_Type = SYS_ID_STIRRUP_TYPE_01_DAIKIN
                                         Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt(System.Math.Round((j + 1) / 2))).C_Bar_ID_1 = 1 + 2 * j
                                         Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt(System.Math.Round((j + 1) / 2))).D_Bar_ID_2 = 3 + 2 * j
                                     Next j
@@ -114,7 +114,7 @@ Module molDesign
                                     If NUMBER_Check_So_Chan(CInt((Num_Sub_X - 1) / 2)) = True Then
 
                                         For j = 1 To CInt((Num_Sub_X - 1) / 2) Step 2
-                                            Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt((j + 1) / 2)).B_Type = 1
+                                            Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt((j + 1) / 2)).B_Type = SYS_ID_STIRRUP_TYPE_01_DAIKIN
                                             Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt((j + 1) / 2)).C_Bar_ID_1 = 1 + 2 * j
                                             Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt((j + 1) / 2)).D_Bar_ID_2 = 3 + 2 * j
                                         Next j
@@ -123,30 +123,30 @@ Module molDesign
                                         ' bars 3,5, entry CInt(4 / 4 + 1) = 2 takes bar 7 alone as
                                         ' type 2, and the loop below gives entry 3 bars 9,11. That
                                         ' matches G_Sub_Nx = Round(2.5 + 0.5) = 3.
-                                        Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt((Num_Sub_X - 1) / 4 + 1)).B_Type = 2
+                                        Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt((Num_Sub_X - 1) / 4 + 1)).B_Type = SYS_ID_STIRRUP_TYPE_02_DAIMOC
                                         Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt((Num_Sub_X - 1) / 4 + 1)).C_Bar_ID_1 = 2 + Num_Sub_X
                                         For j = CInt((Num_Sub_X - 1) / 2 + 2) To Num_Sub_X Step 2
-                                            Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt(j / 2 + 1)).B_Type = 1
+                                            Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt(j / 2 + 1)).B_Type = SYS_ID_STIRRUP_TYPE_01_DAIKIN
                                             Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt(j / 2 + 1)).C_Bar_ID_1 = 1 + 2 * j
                                             Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt(j / 2 + 1)).D_Bar_ID_2 = 3 + 2 * j
                                         Next j
                                     Else  'So le trong truong hop So A phu l 3 4 5 7 ...
                                         For j = 1 To CInt((Num_Sub_X - 3) / 2) Step 2
-                                            Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt((j + 1) / 2)).B_Type = 1
+                                            Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt((j + 1) / 2)).B_Type = SYS_ID_STIRRUP_TYPE_01_DAIKIN
                                             Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt((j + 1) / 2)).C_Bar_ID_1 = 1 + 2 * j
                                             Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt((j + 1) / 2)).D_Bar_ID_2 = 3 + 2 * j
                                         Next j
                                         ' If this branch runs with Num_Sub_X = 7, it writes four
                                         ' entries with bars 3,5 | 7,11 | 9 alone as type 2 |
                                         ' 13,15, which matches G_Sub_Nx = Round(3.5 + 0.5) = 4.
-                                        Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt((Num_Sub_X - 3) / 4 + 1)).B_Type = 1
+                                        Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt((Num_Sub_X - 3) / 4 + 1)).B_Type = SYS_ID_STIRRUP_TYPE_01_DAIKIN
                                         Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt((Num_Sub_X - 3) / 4 + 1)).C_Bar_ID_1 = Num_Sub_X
                                         Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt((Num_Sub_X - 3) / 4 + 1)).D_Bar_ID_2 = 4 + Num_Sub_X
 
-                                        Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt((Num_Sub_X - 3) / 4 + 2)).B_Type = 2
+                                        Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt((Num_Sub_X - 3) / 4 + 2)).B_Type = SYS_ID_STIRRUP_TYPE_02_DAIMOC
                                         Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt((Num_Sub_X - 3) / 4 + 2)).C_Bar_ID_1 = 2 + Num_Sub_X
                                         For j = CInt((Num_Sub_X + 1) / 2 + 2) To Num_Sub_X Step 2
-                                            Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt(j / 2 + 1)).B_Type = 1
+                                            Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt(j / 2 + 1)).B_Type = SYS_ID_STIRRUP_TYPE_01_DAIKIN
                                             Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt(j / 2 + 1)).C_Bar_ID_1 = 1 + 2 * j
                                             Data_Column_Stirrup_X_List(Col_ID, GStory_ID, CInt(j / 2 + 1)).D_Bar_ID_2 = 3 + 2 * j
                                         Next j
@@ -184,7 +184,7 @@ Module molDesign
                                 If NUMBER_Check_So_Chan(Num_Sub_Y) = True Then
                                     .D_Stirrup.H_Sub_Ny = CInt(System.Math.Round(Num_Sub_Y / 2))
                                     For i = 1 To Num_Sub_Y - 1 Step 2
-                                        Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt(System.Math.Round((i + 1) / 2))).B_Type = 1
+                                        Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt(System.Math.Round((i + 1) / 2))).B_Type = SYS_ID_STIRRUP_TYPE_01_DAIKIN
                                         Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt(System.Math.Round((i + 1) / 2))).C_Bar_ID_1 = 1 + 2 * i
                                         Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt(System.Math.Round((i + 1) / 2))).D_Bar_ID_2 = 3 + 2 * i
                                     Next i
@@ -195,33 +195,33 @@ Module molDesign
                                     If NUMBER_Check_So_Chan(CInt((Num_Sub_Y - 1) / 2)) = True Then
 
                                         For i = 1 To CInt((Num_Sub_Y - 1) / 2) Step 2
-                                            Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt((i + 1) / 2)).B_Type = 1
+                                            Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt((i + 1) / 2)).B_Type = SYS_ID_STIRRUP_TYPE_01_DAIKIN
                                             Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt((i + 1) / 2)).C_Bar_ID_1 = 1 + 2 * i
                                             Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt((i + 1) / 2)).D_Bar_ID_2 = 3 + 2 * i
                                         Next i
 
-                                        Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt((Num_Sub_Y - 1) / 4 + 1)).B_Type = 2
+                                        Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt((Num_Sub_Y - 1) / 4 + 1)).B_Type = SYS_ID_STIRRUP_TYPE_02_DAIMOC
                                         Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt((Num_Sub_Y - 1) / 4 + 1)).C_Bar_ID_1 = 2 + Num_Sub_Y
                                         For i = CInt((Num_Sub_Y - 1) / 2 + 2) To Num_Sub_Y Step 2
-                                            Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt(i / 2 + 1)).B_Type = 1
+                                            Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt(i / 2 + 1)).B_Type = SYS_ID_STIRRUP_TYPE_01_DAIKIN
                                             Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt(i / 2 + 1)).C_Bar_ID_1 = 1 + 2 * i
                                             Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt(i / 2 + 1)).D_Bar_ID_2 = 3 + 2 * i
                                         Next i
                                     Else  'So le trong truong hop So A phu l 3 4 5 7 ...
                                         For i = 1 To CInt((Num_Sub_Y - 3) / 2) Step 2
-                                            Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt((i + 1) / 2)).B_Type = 1
+                                            Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt((i + 1) / 2)).B_Type = SYS_ID_STIRRUP_TYPE_01_DAIKIN
                                             Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt((i + 1) / 2)).C_Bar_ID_1 = 1 + 2 * i
                                             Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt((i + 1) / 2)).D_Bar_ID_2 = 3 + 2 * i
                                         Next i
-                                        Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt((Num_Sub_Y - 3) / 4 + 1)).B_Type = 1
+                                        Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt((Num_Sub_Y - 3) / 4 + 1)).B_Type = SYS_ID_STIRRUP_TYPE_01_DAIKIN
                                         Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt((Num_Sub_Y - 3) / 4 + 1)).C_Bar_ID_1 = Num_Sub_Y
                                         Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt((Num_Sub_Y - 3) / 4 + 1)).D_Bar_ID_2 = 4 + Num_Sub_Y
 
-                                        Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt((Num_Sub_Y - 3) / 4 + 2)).B_Type = 2
+                                        Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt((Num_Sub_Y - 3) / 4 + 2)).B_Type = SYS_ID_STIRRUP_TYPE_02_DAIMOC
                                         Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt((Num_Sub_Y - 3) / 4 + 2)).C_Bar_ID_1 = 2 + Num_Sub_Y
 
                                         For i = CInt((Num_Sub_Y + 1) / 2 + 2) To Num_Sub_Y Step 2
-                                            Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt(i / 2 + 1)).B_Type = 1
+                                            Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt(i / 2 + 1)).B_Type = SYS_ID_STIRRUP_TYPE_01_DAIKIN
                                             Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt(i / 2 + 1)).C_Bar_ID_1 = 1 + 2 * i
                                             Data_Column_Stirrup_Y_List(Col_ID, GStory_ID, CInt(i / 2 + 1)).D_Bar_ID_2 = 3 + 2 * i
                                         Next i
