@@ -4,8 +4,8 @@ Imports System.Xml
 Public Class Updater
     Dim reader As XmlTextReader
     Private WithEvents _Downloader As New WebFileDownloader
-    Dim XMLlink As String = "http://downloads.example/sxcad/Update.xml"
-    Dim UpdateFolderLink As String = "http://downloads.example/sxcad/"
+    Dim XMLlink As String = "https://downloads.example/sxcad/Update.xml"
+    Dim UpdateFolderLink As String = "https://downloads.example/sxcad/"
     Private Sub Timer1_Tick(sender As Object, e As EventArgs) Handles Timer1.Tick
         Timer1.Stop()
         If System.IO.File.Exists(My.Application.Info.DirectoryPath & "\Update.xml") = True Then

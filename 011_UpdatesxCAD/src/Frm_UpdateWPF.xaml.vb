@@ -22,7 +22,7 @@ Partial Public Class Frm_UpdateWPF
     Private ReadOnly _updateManager As New UpdateManager()
     Private _updateInfo As UpdateManager.UpdateInfo
 
-    Private ReadOnly CONST_VERSION_URL As String = "http://updates.example/sxcad/update/version.sxc"
+    Private ReadOnly CONST_VERSION_URL As String = "https://updates.example/sxcad/update/version.sxc"
     Private ReadOnly LOCAL_VERSION_PATH As String = Path.Combine(Return_App_Path(), "version.sxc")
     Private ReadOnly ZIP_STORAGE_PATH As String = Path.Combine(Return_App_Path(), "sxcad.zip")
     Private ReadOnly EXTRACT_PATH As String = Return_App_Path()
@@ -73,7 +73,7 @@ Partial Public Class Frm_UpdateWPF
         If selectedItem Is Nothing Then Return
 
         ' Cập nhật URL tải xuống tương ứng với phiên bản được chọn
-        Const CONST_BASE_URL As String = "http://updates.example/sxcad/update/"
+        Const CONST_BASE_URL As String = "https://updates.example/sxcad/update/"
         _updateInfo.DownloadUrl = CONST_BASE_URL & selectedItem.FileName
 
         ' Cập nhật giao diện dựa trên việc chọn bản mới hay bản cũ
