@@ -443,7 +443,7 @@ L0:
 
                 Dim rb1 As New ResultBuffer( _
                     New TypedValue(1001, mdl_lanhto.XData_LT01), _
-                    New TypedValue(1070, Llt))
+                    New TypedValue(1040, CDbl(Llt)))
 
                 ' Set the Xdata to the polyline
                 openPoly.XData = rb1
@@ -454,7 +454,7 @@ L0:
 
                 Dim rb2 As New ResultBuffer( _
                     New TypedValue(1001, mdl_lanhto.XData_LT02), _
-                    New TypedValue(1070, NgamTuong))
+                    New TypedValue(1040, CDbl(NgamTuong)))
 
                 ' Set the Xdata to the polyline
                 openPoly.XData = rb2
@@ -466,7 +466,7 @@ L0:
 
                 Dim rb3 As New ResultBuffer( _
                     New TypedValue(1001, "MELRONIA_1"), _
-                    New TypedValue(1070, B1))
+                    New TypedValue(1040, CDbl(B1)))
 
                 ' Set the Xdata to the polyline
                 openPoly.XData = rb3
@@ -477,7 +477,7 @@ L0:
 
                 Dim rb4 As New ResultBuffer( _
                     New TypedValue(1001, "MELRONIA_2"), _
-                    New TypedValue(1070, B2))
+                    New TypedValue(1040, CDbl(B2)))
 
                 ' Set the Xdata to the polyline
                 openPoly.XData = rb4
@@ -488,7 +488,7 @@ L0:
 
                 Dim rb5 As New ResultBuffer( _
                     New TypedValue(1001, "MELRONIA_3"), _
-                    New TypedValue(1070, H1))
+                    New TypedValue(1040, CDbl(H1)))
 
                 ' Set the Xdata to the polyline
                 openPoly.XData = rb5
@@ -499,7 +499,7 @@ L0:
 
                 Dim rb6 As New ResultBuffer( _
                     New TypedValue(1001, "MELRONIA_4"), _
-                    New TypedValue(1070, H2))
+                    New TypedValue(1040, CDbl(H2)))
 
                 ' Set the Xdata to the polyline
                 openPoly.XData = rb6
@@ -510,7 +510,7 @@ L0:
 
                 Dim rb7 As New ResultBuffer( _
                     New TypedValue(1001, "MELRONIA_5"), _
-                    New TypedValue(1070, CDo))
+                    New TypedValue(1040, CDbl(CDo)))
 
                 ' Set the Xdata to the polyline
                 openPoly.XData = rb7
@@ -521,7 +521,7 @@ L0:
 
                 Dim rb8 As New ResultBuffer( _
                     New TypedValue(1001, "MELRONIA_6"), _
-                    New TypedValue(1070, SL1))
+                    New TypedValue(1040, CDbl(SL1)))
 
                 ' Set the Xdata to the polyline
                 openPoly.XData = rb8
@@ -532,7 +532,7 @@ L0:
 
                 Dim rb9 As New ResultBuffer( _
                     New TypedValue(1001, "MELRONIA_7"), _
-                    New TypedValue(1070, Fi1))
+                    New TypedValue(1040, CDbl(Fi1)))
 
                 ' Set the Xdata to the polyline
                 openPoly.XData = rb9
@@ -544,7 +544,7 @@ L0:
 
                 Dim rb10 As New ResultBuffer( _
                     New TypedValue(1001, "MELRONIA_8"), _
-                    New TypedValue(1070, Fi2))
+                    New TypedValue(1040, CDbl(Fi2)))
 
                 ' Set the Xdata to the polyline
                 openPoly.XData = rb10
@@ -555,7 +555,7 @@ L0:
 
                 Dim rb11 As New ResultBuffer( _
                     New TypedValue(1001, "MELRONIA_9"), _
-                    New TypedValue(1070, A2))
+                    New TypedValue(1040, CDbl(A2)))
 
                 ' Set the Xdata to the polyline
                 openPoly.XData = rb11
@@ -566,7 +566,7 @@ L0:
 
                 Dim rb12 As New ResultBuffer( _
                     New TypedValue(1001, "MELRONIA_10"), _
-                    New TypedValue(1070, Fi3))
+                    New TypedValue(1040, CDbl(Fi3)))
 
                 ' Set the Xdata to the polyline
                 openPoly.XData = rb12
@@ -577,7 +577,7 @@ L0:
 
                 Dim rb13 As New ResultBuffer( _
                     New TypedValue(1001, "MELRONIA_11"), _
-                    New TypedValue(1070, A3))
+                    New TypedValue(1040, CDbl(A3)))
 
                 ' Set the Xdata to the polyline
                 openPoly.XData = rb13
@@ -589,7 +589,7 @@ L0:
 
                 Dim rb14 As New ResultBuffer( _
                     New TypedValue(1001, "MELRONIA_12"), _
-                    New TypedValue(1070, Fi4))
+                    New TypedValue(1040, CDbl(Fi4)))
 
                 ' Set the Xdata to the polyline
                 openPoly.XData = rb14
@@ -601,7 +601,7 @@ L0:
 
                 Dim rb15 As New ResultBuffer( _
                     New TypedValue(1001, "MELRONIA_13"), _
-                    New TypedValue(1070, A4))
+                    New TypedValue(1040, CDbl(A4)))
 
                 ' Set the Xdata to the polyline
                 openPoly.XData = rb15
@@ -612,7 +612,7 @@ L0:
 
                 Dim rb16 As New ResultBuffer( _
                     New TypedValue(1001, "MELRONIA_14"), _
-                    New TypedValue(1070, Loai_LT))
+                    New TypedValue(1040, CDbl(Loai_LT)))
 
                 ' Set the Xdata to the polyline
                 openPoly.XData = rb16

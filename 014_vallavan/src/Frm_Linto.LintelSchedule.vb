@@ -90,14 +90,13 @@ Partial Public Class Frm_Linto
 
                     Dim dbo As DBObject = acTrans.GetObject(pl1.ObjectId, OpenMode.ForRead)
 
-                    ' Each XData application carries one field. If it holds several Integer16
+                    ' Each XData application carries one field. If it holds several Real
                     ' entries the last one wins, and a missing application leaves the field at 0.
-                    ' Being Integer16, every stored value lies in -32768..32767.
                     Dim rb As ResultBuffer = dbo.GetXDataForApplication(XData_LT01)
                     If rb IsNot Nothing Then
                         For Each tv As TypedValue In rb
                             ' Only do conversion for numeric data
-                            If tv.TypeCode = CInt(DxfCode.ExtendedDataInteger16) Then
+                            If tv.TypeCode = CInt(DxfCode.ExtendedDataReal) Then
                                 Dim value As Decimal = CDec(tv.Value)
                                 ' Convert type
                                 Llto = value
@@ -109,7 +108,7 @@ Partial Public Class Frm_Linto
                     If rb2 IsNot Nothing Then
                         For Each tv2 As TypedValue In rb2
                             ' Only do conversion for numeric data
-                            If tv2.TypeCode = CInt(DxfCode.ExtendedDataInteger16) Then
+                            If tv2.TypeCode = CInt(DxfCode.ExtendedDataReal) Then
                                 Dim value2 As Decimal = CDec(tv2.Value)
                                 ' Convert type
                                 NgamTuong = value2
@@ -123,7 +122,7 @@ Partial Public Class Frm_Linto
                     If rb IsNot Nothing Then
                         For Each tv As TypedValue In rb
                             ' Only do conversion for numeric data
-                            If tv.TypeCode = CInt(DxfCode.ExtendedDataInteger16) Then
+                            If tv.TypeCode = CInt(DxfCode.ExtendedDataReal) Then
                                 Dim value As Decimal = CDec(tv.Value)
                                 ' Convert type
                                 B1 = value
@@ -135,7 +134,7 @@ Partial Public Class Frm_Linto
                     If rb IsNot Nothing Then
                         For Each tv As TypedValue In rb
                             ' Only do conversion for numeric data
-                            If tv.TypeCode = CInt(DxfCode.ExtendedDataInteger16) Then
+                            If tv.TypeCode = CInt(DxfCode.ExtendedDataReal) Then
                                 Dim value As Decimal = CDec(tv.Value)
                                 ' Convert type
                                 B2 = value
@@ -147,7 +146,7 @@ Partial Public Class Frm_Linto
                     If rb IsNot Nothing Then
                         For Each tv As TypedValue In rb
                             ' Only do conversion for numeric data
-                            If tv.TypeCode = CInt(DxfCode.ExtendedDataInteger16) Then
+                            If tv.TypeCode = CInt(DxfCode.ExtendedDataReal) Then
                                 Dim value As Decimal = CDec(tv.Value)
                                 ' Convert type
                                 H1 = value
@@ -159,7 +158,7 @@ Partial Public Class Frm_Linto
                     If rb IsNot Nothing Then
                         For Each tv As TypedValue In rb
                             ' Only do conversion for numeric data
-                            If tv.TypeCode = CInt(DxfCode.ExtendedDataInteger16) Then
+                            If tv.TypeCode = CInt(DxfCode.ExtendedDataReal) Then
                                 Dim value As Decimal = CDec(tv.Value)
                                 ' Convert type
                                 H2 = value
@@ -171,7 +170,7 @@ Partial Public Class Frm_Linto
                     If rb IsNot Nothing Then
                         For Each tv As TypedValue In rb
                             ' Only do conversion for numeric data
-                            If tv.TypeCode = CInt(DxfCode.ExtendedDataInteger16) Then
+                            If tv.TypeCode = CInt(DxfCode.ExtendedDataReal) Then
                                 Dim value As Decimal = CDec(tv.Value)
                                 ' Convert type
                                 CDo = value
@@ -183,7 +182,7 @@ Partial Public Class Frm_Linto
                     If rb IsNot Nothing Then
                         For Each tv As TypedValue In rb
                             ' Only do conversion for numeric data
-                            If tv.TypeCode = CInt(DxfCode.ExtendedDataInteger16) Then
+                            If tv.TypeCode = CInt(DxfCode.ExtendedDataReal) Then
                                 Dim value As Decimal = CDec(tv.Value)
                                 ' Convert type
                                 SL1 = value
@@ -195,7 +194,7 @@ Partial Public Class Frm_Linto
                     If rb IsNot Nothing Then
                         For Each tv As TypedValue In rb
                             ' Only do conversion for numeric data
-                            If tv.TypeCode = CInt(DxfCode.ExtendedDataInteger16) Then
+                            If tv.TypeCode = CInt(DxfCode.ExtendedDataReal) Then
                                 Dim value As Decimal = CDec(tv.Value)
                                 ' Convert type
                                 Fi1 = value
@@ -207,7 +206,7 @@ Partial Public Class Frm_Linto
                     If rb IsNot Nothing Then
                         For Each tv As TypedValue In rb
                             ' Only do conversion for numeric data
-                            If tv.TypeCode = CInt(DxfCode.ExtendedDataInteger16) Then
+                            If tv.TypeCode = CInt(DxfCode.ExtendedDataReal) Then
                                 Dim value As Decimal = CDec(tv.Value)
                                 ' Convert type
                                 Fi2 = value
@@ -219,7 +218,7 @@ Partial Public Class Frm_Linto
                     If rb IsNot Nothing Then
                         For Each tv As TypedValue In rb
                             ' Only do conversion for numeric data
-                            If tv.TypeCode = CInt(DxfCode.ExtendedDataInteger16) Then
+                            If tv.TypeCode = CInt(DxfCode.ExtendedDataReal) Then
                                 Dim value As Decimal = CDec(tv.Value)
                                 ' Convert type
                                 A2 = value
@@ -231,7 +230,7 @@ Partial Public Class Frm_Linto
                     If rb IsNot Nothing Then
                         For Each tv As TypedValue In rb
                             ' Only do conversion for numeric data
-                            If tv.TypeCode = CInt(DxfCode.ExtendedDataInteger16) Then
+                            If tv.TypeCode = CInt(DxfCode.ExtendedDataReal) Then
                                 Dim value As Decimal = CDec(tv.Value)
                                 ' Convert type
                                 Fi3 = value
@@ -243,7 +242,7 @@ Partial Public Class Frm_Linto
                     If rb IsNot Nothing Then
                         For Each tv As TypedValue In rb
                             ' Only do conversion for numeric data
-                            If tv.TypeCode = CInt(DxfCode.ExtendedDataInteger16) Then
+                            If tv.TypeCode = CInt(DxfCode.ExtendedDataReal) Then
                                 Dim value As Decimal = CDec(tv.Value)
                                 ' Convert type
                                 A3 = value
@@ -255,7 +254,7 @@ Partial Public Class Frm_Linto
                     If rb IsNot Nothing Then
                         For Each tv As TypedValue In rb
                             ' Only do conversion for numeric data
-                            If tv.TypeCode = CInt(DxfCode.ExtendedDataInteger16) Then
+                            If tv.TypeCode = CInt(DxfCode.ExtendedDataReal) Then
                                 Dim value As Decimal = CDec(tv.Value)
                                 ' Convert type
                                 Fi4 = value
@@ -267,7 +266,7 @@ Partial Public Class Frm_Linto
                     If rb IsNot Nothing Then
                         For Each tv As TypedValue In rb
                             ' Only do conversion for numeric data
-                            If tv.TypeCode = CInt(DxfCode.ExtendedDataInteger16) Then
+                            If tv.TypeCode = CInt(DxfCode.ExtendedDataReal) Then
                                 Dim value As Decimal = CDec(tv.Value)
                                 ' Convert type
                                 A4 = value
@@ -279,7 +278,7 @@ Partial Public Class Frm_Linto
                     If rb IsNot Nothing Then
                         For Each tv As TypedValue In rb
                             ' Only do conversion for numeric data
-                            If tv.TypeCode = CInt(DxfCode.ExtendedDataInteger16) Then
+                            If tv.TypeCode = CInt(DxfCode.ExtendedDataReal) Then
                                 Dim value As Decimal = CDec(tv.Value)
                                 ' Convert type
                                 Loai_LT = value
