@@ -643,19 +643,18 @@ Partial Public Class TaoThepFrm
 
         Dim len As Double = SumVis(block)
 
-        ' AndAlso binds tighter than OrElse, so this branch takes every block not in the list plus
-        ' TH.32. TH.3, 8, 20, 23, 26, 27, 31 and 58 reach no branch and keep only the
-        ' visible-field sum.
-        If Not block.ToUpper = "TH.3" AndAlso
-            Not block.ToUpper = "TH.8" AndAlso
-            Not block.ToUpper = "TH.20" AndAlso
-            Not block.ToUpper = "TH.23" AndAlso
-            Not block.ToUpper = "TH.26" AndAlso
-            Not block.ToUpper = "TH.27" AndAlso
-            Not block.ToUpper = "TH.31" AndAlso
-            Not block.ToUpper = "TH.32" AndAlso
-            Not block.ToUpper = "TH.52" AndAlso
-            Not block.ToUpper = "TH.58" OrElse
+        ' This branch takes TH.3, 8, 20, 23, 26, 27, 31, 32, 52 and 58; every other block goes on
+        ' to its own branch below, or keeps only the visible-field sum.
+        If block.ToUpper = "TH.3" OrElse
+            block.ToUpper = "TH.8" OrElse
+            block.ToUpper = "TH.20" OrElse
+            block.ToUpper = "TH.23" OrElse
+            block.ToUpper = "TH.26" OrElse
+            block.ToUpper = "TH.27" OrElse
+            block.ToUpper = "TH.31" OrElse
+            block.ToUpper = "TH.32" OrElse
+            block.ToUpper = "TH.52" OrElse
+            block.ToUpper = "TH.58" OrElse
             block.ToUpper = "TH.32" Then
 
             len += M.Text.ToDouble(0)
