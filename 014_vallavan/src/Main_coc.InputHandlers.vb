@@ -122,8 +122,8 @@ Partial Public Class Main_coc
     End Sub
 
     Private Sub Main_coc_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        ' Saved values are read from the "vallaVan\coc_ep" key into the controls of this form.
-        RegistryHelper_lanhto.LoadAllSettings("vallaVan\coc_ep", Me)
+        ' Saved values are read from the "sxCAD\coc_ep" key into the controls of this form.
+        RegistryHelper_lanhto.LoadAllSettings("sxCAD\coc_ep", Me)
     End Sub
 
 End Class
