@@ -76,9 +76,9 @@ namespace PrireTia
             var pts = cpts[cv];
             var Vx = pts.VectorLast();
             var p02 = pts.Last();
-            // This loop leaves the dictionary and p02 unchanged, so once any other curve that is
-            // not erased has a point within MaxDistance2 of the end, it never ends.
-            while (cpts.Any(x => x.Key != cv && !x.Key.IsErased && x.Value.Any(x1 => x1.Dist2d(p02) < MaxDistance2)))
+            // The body leaves the dictionary and p02 unchanged, so it is run once, not looped
+            // while another curve that is not erased has a point within MaxDistance2 of the end.
+            if (cpts.Any(x => x.Key != cv && !x.Key.IsErased && x.Value.Any(x1 => x1.Dist2d(p02) < MaxDistance2)))
             {
                 var f = cpts.Where(x => x.Key != cv && !x.Key.IsErased && x.Value.Any(x1 => x1.Dist2d(p02) < MaxDistance2));
             }

@@ -152,5 +152,21 @@ namespace CsTests.P012
             Assert.True(p1.TransformBy(m).IsEqualTo(Point3d.Origin, new Tolerance(1e-6, 1e-6)));
             Assert.True(p2.TransformBy(m).IsEqualTo(new Point3d(System.Math.Sqrt(2e6), 0, 0), new Tolerance(1e-6, 1e-6)));
         }
+
+        [Fact]
+        public void TryingToConnectACurveWithANeighbourAtItsEndReturns()
+        {
+            var a = new Line(Point3d.Origin, new Point3d(1000, 0, 0));
+            var b = new Line(new Point3d(1005, 0, 0), new Point3d(2000, 0, 0));
+            var cpts = new Dictionary<Curve, Point3dCollection>
+            {
+                [a] = new Point3dCollection { a.StartPoint, a.EndPoint },
+                [b] = new Point3dCollection { b.StartPoint, b.EndPoint },
+            };
+
+            var run = System.Threading.Tasks.Task.Run(() => a.TryToConnect(cpts, 10));
+
+            Assert.True(run.Wait(5000));
+        }
     }
 }
