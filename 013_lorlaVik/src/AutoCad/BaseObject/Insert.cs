@@ -191,9 +191,9 @@ namespace lorlaVik.AutoCad.BaseObject
         }
         /// <summary>
         /// Stored under the class name as a single string record in the object's extension
-        /// dictionary.
+        /// dictionary, as the XML text that Read parses.
         /// </summary>
-        public void Save(DBObject db) => db.SetXDictionaryXrecordData(GetType().Name, new TypedValue(1000, ToString()));
+        public void Save(DBObject db) => db.SetXDictionaryXrecordData(GetType().Name, new TypedValue(1000, XmlIOs.ToXE(this).ToString()));
         public void Read(DBObject cv)
         {
             ResultBuffer rb = cv.GetXDictionaryXrecordData(GetType().Name);
