@@ -35,20 +35,21 @@ namespace lorlaVik.AutoCad
         }
 
         /// <summary>
-        /// Extents3d is a struct, so TransformBy here changes only a local copy and the caller's
-        /// value stays the same.
+        /// Extents3d is a struct, so it is taken by reference and the caller's value is the one
+        /// transformed.
         /// </summary>
-        public static void Transforms(this Extents3d pt, params Matrix3d[] m3ds)
+        public static void Transforms(this ref Extents3d pt, params Matrix3d[] m3ds)
         {
             var p = pt;
             foreach (var m in m3ds)
                 p.TransformBy(m);
+            pt = p;
         }
         /// <summary>
-        /// The parameter is a copy of the caller's struct, so the transformed extents do not reach
-        /// the caller.
+        /// The caller's extents are taken by reference, so the transformed extents reach the
+        /// caller.
         /// </summary>
-        public static void Transforms(this Extents3d pt, IEnumerable<Matrix3d> m3ds)
+        public static void Transforms(this ref Extents3d pt, IEnumerable<Matrix3d> m3ds)
         {
             foreach (var m in m3ds)
                 pt.TransformBy(m);

@@ -1,0 +1,27 @@
+using System.Collections.Generic;
+using Autodesk.AutoCAD.DatabaseServices;
+using Autodesk.AutoCAD.Geometry;
+using lorlaVik.AutoCad;
+using Xunit;
+using Assert = Xunit.Assert;
+
+namespace CsTests.P002lorlaVik
+{
+    /// <summary>The lorlaVik library's helpers that no job of 002 reaches below its palettes.</summary>
+    public class LibraryTests
+    {
+        [Fact]
+        public void ExtentsAreMovedByTheGivenMatrices()
+        {
+            var move = Matrix3d.Displacement(new Vector3d(1000, 0, 0));
+            var a = new Extents3d(new Point3d(0, 0, 0), new Point3d(10, 10, 0));
+            var b = a;
+
+            a.Transforms(move, move);
+            b.Transforms(new List<Matrix3d> { move });
+
+            Assert.Equal(new Point3d(2000, 0, 0), a.MinPoint);
+            Assert.Equal(new Point3d(1010, 10, 0), b.MaxPoint);
+        }
+    }
+}
