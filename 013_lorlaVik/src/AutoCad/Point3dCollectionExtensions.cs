@@ -17,7 +17,7 @@ namespace lorlaVik.AutoCad
         }
         /// <summary>
         /// X decides first, with a 0.00001 tolerance. Only on a tie in X does Y decide, with the
-        /// looser 0.001 tolerance. On a full tie, p2 is returned.
+        /// looser 0.001 tolerance, the upper point winning. On a full tie, p2 is returned.
         /// </summary>
         public static Point3d GetUpperLeft(this Point3d p1, Point3d p2)
         {
@@ -27,8 +27,8 @@ namespace lorlaVik.AutoCad
             }
             else if (p1.X.Eq(p2.X, 0.00001))
             {
-                // A smaller Y wins here. For example, (0, 1) beats (0, 5).
-                if (p1.Y < p2.Y - 0.001)
+                // A larger Y wins here. For example, (0, 5) beats (0, 1).
+                if (p1.Y > p2.Y + 0.001)
                 {
                     return p1;
                 }

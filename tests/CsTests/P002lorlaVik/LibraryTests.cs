@@ -11,6 +11,16 @@ namespace CsTests.P002lorlaVik
     public class LibraryTests
     {
         [Fact]
+        public void OfTwoPointsOnOneVerticalTheUpperIsUpperLeft()
+        {
+            var low = new Point3d(100, 0, 0); var high = new Point3d(100, 500, 0);
+
+            Assert.Equal(high, low.GetUpperLeft(high));
+            Assert.Equal(low, low.GetLowerRight(high));
+            Assert.Equal(new Point3d(0, 0, 0), high.GetUpperLeft(new Point3d(0, 0, 0)));
+        }
+
+        [Fact]
         public void ExtentsAreMovedByTheGivenMatrices()
         {
             var move = Matrix3d.Displacement(new Vector3d(1000, 0, 0));
