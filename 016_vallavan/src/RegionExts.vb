@@ -281,10 +281,10 @@ Module RegionExts
             Dim h1 = TryCast(target, Hatch)
             If h0 IsNot Nothing AndAlso h1 IsNot Nothing Then
                 h1.SetPropertiesFrom(h0)
-                h1.SetHatchPattern(h0.PatternType, h0.PatternName)
                 h1.PatternScale = h0.PatternScale
                 h1.PatternAngle = h0.PatternAngle
                 h1.PatternSpace = h0.PatternSpace
+                h1.SetHatchPattern(h0.PatternType, h0.PatternName)
             Else
                 Dim b0 = TryCast(source, BlockReference)
                 Dim b1 = TryCast(target, BlockReference)

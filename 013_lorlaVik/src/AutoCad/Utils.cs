@@ -149,14 +149,13 @@ namespace lorlaVik.AutoCad
                 var hatchDst = target as Hatch;
                 if (hatchSrc != null && hatchDst != null)
                 {
-                    // Hatch settings are set in this order: common entity properties, then the
-                    // pattern, then scale, angle and spacing, which are applied to the pattern
-                    // just set.
+                    // Hatch settings are set in this order: common entity properties, then scale,
+                    // angle and spacing, then the pattern, which is built from them.
                     hatchDst.SetPropertiesFrom(hatchSrc);
-                    hatchDst.SetHatchPattern(hatchSrc.PatternType, hatchSrc.PatternName);
                     hatchDst.PatternScale = hatchSrc.PatternScale;
                     hatchDst.PatternAngle = hatchSrc.PatternAngle;
                     hatchDst.PatternSpace = hatchSrc.PatternSpace;
+                    hatchDst.SetHatchPattern(hatchSrc.PatternType, hatchSrc.PatternName);
                 }
                 else
                 {
