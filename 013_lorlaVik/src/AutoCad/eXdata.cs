@@ -280,7 +280,7 @@ namespace lorlaVik.AutoCad
                         // These checks run in order. A type none of them matches keeps the
                         // ASCII-string code.
                         if (o is string) tv = (int) DxfCode.ExtendedDataAsciiString;
-                        if (o is int) tv = (int) DxfCode.ExtendedDataInteger16;
+                        if (o is int) tv = (int) DxfCode.ExtendedDataInteger32;
                         if (o is double) tv = (int) DxfCode.ExtendedDataReal;
                         if (o is Point3d) tv = (int)DxfCode.ExtendedDataXCoordinate;
                         if (o is Handle) tv = (int) DxfCode.ExtendedDataHandle;

@@ -816,7 +816,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         Int32 = 90, Subclass = 100, UcsOrg = 110, NormalX = 210, NormalY = 220, Bool = 290, LineWeight = 370,
         LayoutName = 410, ColorRgb = 420, ColorName = 430, Alpha = 440, Comment = 999, ExtendedDataAsciiString = 1000,
         ExtendedDataRegAppName = 1001, ExtendedDataHandle = 1005, ExtendedDataXCoordinate = 1010,
-        ExtendedDataReal = 1040, ExtendedDataInteger16 = 1070
+        ExtendedDataReal = 1040, ExtendedDataInteger16 = 1070, ExtendedDataInteger32 = 1071
     }
 
     // ---------- owners: symbol tables, block records, dictionaries ----------
