@@ -13,12 +13,13 @@ public static class Sysvar
         return osmode != 0;
     }
     /// <summary>
-    /// Passing false leaves OSMODE unchanged; true sets the fixed mode value.
+    /// Passing false leaves OSMODE unchanged; true sets AutoCAD's default modes (4133: endpoint,
+    /// center, intersection, extension).
     /// </summary>
     public static bool OsnapOn(bool on)
     {
         if(on)
-            Set("osmode", 94588);
+            Set("osmode", 4133);
         return on;
     }
     public static double Double(string sysvar)
