@@ -109,7 +109,8 @@ Partial Public Class frm_MongBang
     ''' Every character with a code above 122 is first swapped for a "[code]" placeholder, and its
     ''' position in one lookup table is recorded. Each placeholder is then replaced by the entry at
     ''' that same position in the other table, or by an "&amp;#n;" reference when isISO is set. The
-    ''' default mode looks up in tempAsc2 and writes tempAsc. isReversed does the opposite.
+    ''' default mode looks up in tempAsc2 and writes tempAsc. isReversed does the opposite. A character
+    ''' that the lookup table lacks stays as it was.
     ''' </summary>
     Public Function ToUnicode(ByVal txtString As String, Optional ByVal isReversed As Boolean = False, Optional ByVal isISO As Boolean = False) As String
         Dim strExchange As String
@@ -179,7 +180,10 @@ Partial Public Class frm_MongBang
             bm = UBound(arrTemp, 2)
             j = 0
             Do While j <= bm
-                If isReversed Then
+                If arrTemp(0, j) Is Nothing Then
+                    ' Not in the table: the placeholder goes back to the character it stood for.
+                    txtString = Replace(txtString, arrTemp(1, j), ChrW(Val(Mid(arrTemp(1, j), 2))))
+                ElseIf isReversed Then
                     txtString = Replace(txtString, arrTemp(1, j), ChrW(tempAsc2(Val(arrTemp(0, j)))))
                 Else
                     If isISO Then

@@ -232,6 +232,15 @@ Public Class SingleFootingWindowTests
         Assert.Equal({-200.0, 0.0, 200.0}, stirrups)
     End Sub
 
+    ' The strip footing's title takes its name through ToUnicode(name, True), as Ve_Mong_Bang calls it: a sign
+    ' that the font table lacks, such as the tilde of MB~1, stays as typed.
+    <Fact>
+    Public Sub DRAWMONGBANG11_keeps_a_sign_of_the_name_that_the_font_table_lacks()
+        Using f As New frm_MongBang()
+            Assert.Equal("MB~1", f.ToUnicode("MB~1", True, False))
+        End Using
+    End Sub
+
     ' The strip footing window's preview, with both overhangs 0: adding the first axis (at 0) draws an empty
     ' sketch rather than failing on a zero length.
     <Fact>
