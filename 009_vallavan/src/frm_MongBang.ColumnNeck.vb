@@ -213,9 +213,9 @@ Partial Public Class frm_MongBang
 
     Private Sub Cao_do_1_TextChanged(sender As Object, e As EventArgs)
         ' Lower levels are derived downward from the top level. For example, Cao_do_1 = 1500, L1 =
-        ' 700 and hdam = 500 give 800 and 300. CDbl raises when any of the three boxes is empty or
-        ' non-numeric, such as when the top level is cleared mid-edit.
-        Me.Cao_do_2.Text = CDbl(Me.Cao_do_1.Text) - CDbl(Me.L1cc.Text)
-        Me.Cao_do_3.Text = CDbl(Me.Cao_do_1.Text) - CDbl(Me.L1cc.Text) - CDbl(Me.hdamMB.Text)
+        ' 700 and hdam = 500 give 800 and 300. Val reads an empty or non-numeric box as 0, such as
+        ' when the top level is cleared mid-edit.
+        Me.Cao_do_2.Text = Val(Me.Cao_do_1.Text) - Val(Me.L1cc.Text)
+        Me.Cao_do_3.Text = Val(Me.Cao_do_1.Text) - Val(Me.L1cc.Text) - Val(Me.hdamMB.Text)
     End Sub
 End Class
