@@ -128,7 +128,7 @@ Partial Public Class Xuat_Tien_luong_main
         ' The prompt asks where the estimate table goes. Its X and Y are passed on as the table's
         ' insertion point.
         ChonDiemChen(Point3d.Origin, pt, "Chọn vị trí đặt bảng dự toán móng băng")
-        Call xuat_tien_luong_ra_cad.EX_DT_TL_MBKC(pt.X, pt.Y, "KL_MAT_BANG_KET_CAU", dat_tinh_phuong_phap_xac_dinh_KL_vua_mong_M1)
+        Call xuat_tien_luong_ra_cad.EX_DT_TL_MBKC(pt.X, pt.Y, "KL_MAT_BANG_KET_CAU", dat_tinh_phuong_phap_xac_dinh_KL_vua_mong_M1, dat_tinh_phuong_phap_xac_dinh_KL_bt_cot_M3, dat_tinh_phuong_phap_xac_dinh_KL_bt_mong_M8, tong_the_tich_1_1, dat_tinh_phuong_phap_xac_dinh_KL_de_mong_M9, dat_tinh_phuong_phap_xac_dinh_KL_bt_mong_M10, dat_tinh_phuong_phap_xac_dinh_KL_cot_M2, tong_the_tich_1_2)
         Exit Sub
 
 Loi_xuat_tien_luong:

@@ -113,7 +113,7 @@ Partial Public Class Xuat_Tien_luong_main
         Call ChonDiemChen(Point3d.Origin, pt, {"Chọn vị trí đặt bảng dự toán móng băng"})
         ' Only the X and Y of the picked point are passed, so the table is placed by plan
         ' position.
-        Call EX_DT_TL_MBKC(pt.X, pt.Y, "KL_MAT_BANG_KET_CAU", ctTTBTLR)
+        Call EX_DT_TL_MBKC(pt.X, pt.Y, "KL_MAT_BANG_KET_CAU", ctTTBTLR, CTTTBTCM, CTTTBTGM, Tong_the_tich_bt, ctTTVNTNLR, CTTTVNTNCM, ctTTVNTNGM, Tong_VNTN)
         Exit Sub
 
 Loi_xuat_tien_luong:

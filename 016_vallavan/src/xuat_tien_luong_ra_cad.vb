@@ -46,13 +46,16 @@ Module xuat_tien_luong_ra_cad
     End Sub
 
     ''' <summary>
-    ''' Structural plan: the column formwork row, its quantity being the result after " = " in the
-    ''' formula. tenKhoi is the template block the caller copies first (KhoiTao); the table is drawn
-    ''' whole here.
+    ''' Structural plan: formwork of column, beam and slab and their total, concrete of column, beam
+    ''' and slab and their total. tenKhoi is the template block the caller copies first (KhoiTao); the
+    ''' table is drawn whole here.
     ''' </summary>
-    Public Sub EX_DT_TL_MBKC(x As Double, y As Double, tenKhoi As String, vkCot As String)
-        Dim i = vkCot.LastIndexOf(" = ")
-        VeBang(x, y, TIEU_DE & "CỘT, DẦM, SÀN", New List(Of String()) From {New String() {"1. Ván khuôn cột (m2)", vkCot, If(i < 0, "", vkCot.Substring(i + 3))}})
+    Public Sub EX_DT_TL_MBKC(x As Double, y As Double, tenKhoi As String, vkCot As String, vkDam As String, vkSan As String, klVanKhuon As String,
+                             btCot As String, btDam As String, btSan As String, klBeTong As String)
+        Dim hang As New List(Of String())
+        Nhom(hang, "1. Ván khuôn cột, dầm, sàn (m2)", klVanKhuon, "- Ván khuôn ", {"cột", "dầm", "sàn"}, {vkCot, vkDam, vkSan})
+        Nhom(hang, "2. Bê tông cột, dầm, sàn đá 1x2 mác ...# (m3)", klBeTong, "- Bê tông ", {"cột", "dầm", "sàn"}, {btCot, btDam, btSan})
+        VeBang(x, y, TIEU_DE & "CỘT, DẦM, SÀN", hang)
     End Sub
 
     ''' <summary>A group row with its total, then one row a part with its formula.</summary>

@@ -50,7 +50,8 @@ Public Class XtlTests
     End Sub
 
     ' Structural plan to AutoCAD: only MAT_BANG_KET_CAU data feeds it (a footing line after it is
-    ' not read), and the quantity is the formula's result.
+    ' not read); the formwork and the concrete of column, beam and slab each hold their formula, and
+    ' each group the total of its three.
     <Fact>
     Public Sub Structural_plan_table_reads_the_plan_line()
         Draw("line 0,0 1000,0 xdata=MAT_BANG_KET_CAU|1000:2^24300^12000^120^4^24300^220^400^5^12000^220^380^20^3600^220^220",
@@ -59,8 +60,12 @@ Public Class XtlTests
         Run(Function(f) f.rdo_cot_dam_san, Function(f) f.Xuat_autocad)
 
         Dim t = Texts().Select(Function(x) x.TextString).ToList()
-        Assert.Equal({"BẢNG TIÊN LƯỢNG DỰ TOÁN CỘT, DẦM, SÀN", "Nội dung công việc", "Diễn giải", "Khối lượng", "1. Ván khuôn cột (m2)",
-                      "10*3.6*2*(0.22+0.22)-2*0.12*2*(0.22+0.22) = 31.469", "31.469"}, t)
+        Assert.Equal("BẢNG TIÊN LƯỢNG DỰ TOÁN CỘT, DẦM, SÀN", t(0))
+        Assert.Equal("10*3.6*2*(0.22+0.22)-2*0.12*2*(0.22+0.22) = 31.469", t(t.IndexOf("- Ván khuôn cột") + 1))
+        Assert.Equal("712.861", t(t.IndexOf("1. Ván khuôn cột, dầm, sàn (m2)") + 1))
+        Assert.Equal("2*24.3*12*0.12 = 69.984", t(t.IndexOf("- Bê tông sàn") + 1))
+        Assert.Equal("98.362", t(t.IndexOf("2. Bê tông cột, dầm, sàn đá 1x2 mác ...# (m3)") + 1))
+        Assert.Equal(20, t.Count)
     End Sub
 
     ' Single footing to Excel: formulas in column B and totals in column D of the TL_MD copy.
