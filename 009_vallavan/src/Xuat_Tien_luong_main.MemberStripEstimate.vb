@@ -37,7 +37,7 @@ Partial Public Class Xuat_Tien_luong_main
                 If ent.GetType().Name = "Line" Then
                     Dim line As Line = TryCast(ent, Line)
                     Dim objDbObject As DBObject = acTrans.GetObject(line.ObjectId, OpenMode.ForRead)
-                    Dim xdata As ResultBuffer = objDbObject.GetXDataForApplication(mdl_mongdon.XData_mongdon)
+                    Dim xdata As ResultBuffer = objDbObject.GetXDataForApplication(mdl_mongdon.XData_MAT_BANG_KET_CAU)
                     If xdata IsNot Nothing Then
                         Dim str As String = ""
 
@@ -94,7 +94,7 @@ Partial Public Class Xuat_Tien_luong_main
         Dim dat_tinh_phuong_phap_xac_dinh_KL_bt_cot_M3, dat_tinh_kq_phuong_phap_xac_dinh_KL_bt_cot_M3 As String
         Dim V_cot As Decimal
         phuong_phap_xac_dinh_KL_bt_cot_M3 = Math.Round(l * n * (o + 2 * p) + g * i * (j + 2 * k) - r * (k * 2 * (u + x)), 3)
-        dat_tinh_phuong_phap_xac_dinh_KL_bt_cot_M3 = l & "*" & n & "*" & "(" & o & "+" & 2 & "*" & p & ")+" & g & "*" & i & "*" & "(" & j & "+" & 2 & "*" & k & ")" & "-" & r & "*" & "(" & k & "*" & 2 & "*" & "(" & u & "*+" & x & ")" & ")" & " = " & phuong_phap_xac_dinh_KL_bt_cot_M3
+        dat_tinh_phuong_phap_xac_dinh_KL_bt_cot_M3 = l & "*" & n & "*" & "(" & o & "+" & 2 & "*" & p & ")+" & g & "*" & i & "*" & "(" & j & "+" & 2 & "*" & k & ")" & "-" & r & "*" & "(" & k & "*" & 2 & "*" & "(" & u & "+" & x & ")" & ")" & " = " & phuong_phap_xac_dinh_KL_bt_cot_M3
 
         '-----------------------------------------------------------------
 
