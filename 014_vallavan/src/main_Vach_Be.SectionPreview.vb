@@ -94,9 +94,8 @@ Partial Public Class main_Vach_Be
 
             ' Example: Btv = 200 gives CDN_V = 2 * 700 + 200 = 1600.
             Dim CDN_V As Decimal = (2 * CDD_V1) + Btv
-            ' Example: Hnap 200, Hday 300, CDD 3000, CDN 1000 give H_V = 2500. The outline itself
-            ' spans Hnap + CDD + Hday = 3500, so it matches the box height only when CDN is 0.
-            Dim H_V As Decimal = (Hnap + Hday) + (CDD - CDN)
+            ' Example: Hnap 200, Hday 300, CDD 3000 give H_V = 3500, the height the outline spans.
+            Dim H_V As Decimal = (Hnap + Hday) + CDD
 
             ' Width and height get separate scales, so the aspect ratio is not kept. Example:
             ' width 330 and CDN_V 1600 give 300 / 1630, about 0.184 px per unit. Decimal division
