@@ -222,6 +222,7 @@ Partial Module molDraw
         Section_polyline.Add(New Autodesk.AutoCAD.Geometry.Point2d(Xo + xd / 2, Yo + yd - SH))
         Section_polyline.Add(New Autodesk.AutoCAD.Geometry.Point2d(Xo - xd / 2, Yo + yd - SH))
         Section_polyline.Add(New Autodesk.AutoCAD.Geometry.Point2d(Xo - xd / 2, Yo + yd))
+        Add_PLine(Section_polyline, "LA.KHAC")
     End Sub
 
 
