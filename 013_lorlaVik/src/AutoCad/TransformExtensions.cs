@@ -40,10 +40,8 @@ namespace lorlaVik.AutoCad
         /// </summary>
         public static void Transforms(this ref Extents3d pt, params Matrix3d[] m3ds)
         {
-            var p = pt;
             foreach (var m in m3ds)
-                p.TransformBy(m);
-            pt = p;
+                pt.TransformBy(m);
         }
         /// <summary>
         /// The caller's extents are taken by reference, so the transformed extents reach the
