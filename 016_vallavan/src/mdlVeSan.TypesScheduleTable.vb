@@ -411,24 +411,24 @@ Partial Module mdlVeSan
 
             For i = 1 To Size_Thep_Nhom
                 Text_Size = "%%c" & Arr_Fi(i).ToString.Trim & ": " & Math.Round(Arr_Sl_Thep_Fi(i), 1).ToString.Trim
-
+                Add_Text_Left_with_Height_Style_Layer(Start_Point + 650 + (i - 1) * 220, Current_Y - 74, Text_Size, 25, "STEXT", SYS_L_VTS_TEXT_TK)
             Next
         Else
 
             For i = 1 To 5
                 Text_Size = "%%c" & Arr_Fi(i).ToString.Trim & ": " & Math.Round(Arr_Sl_Thep_Fi(i), 1).ToString.Trim
-
+                Add_Text_Left_with_Height_Style_Layer(Start_Point + 650 + (i - 1) * 220, Current_Y - 43, Text_Size, 25, "STEXT", SYS_L_VTS_TEXT_TK)
             Next
 
             For i = 1 To Size_Thep_Nhom - 5
                 Text_Size = "%%c" & Arr_Fi(i + 5).ToString.Trim & ": " & Math.Round(Arr_Sl_Thep_Fi(i + 5), 1).ToString.Trim
-
+                Add_Text_Left_with_Height_Style_Layer(Start_Point + 650 + (i - 1) * 220, Current_Y - 83, Text_Size, 25, "STEXT", SYS_L_VTS_TEXT_TK)
             Next
 
         End If
 
         ' Adds one more row height (the same 90 as SYS_TK_ROW_HEIGHT) below the table for the
-        ' element name strip. The name is centred vertically between Start_Y and this new bottom.
+        ' weights by diameter. The name is centred vertically between Start_Y and this new bottom.
         Current_Y = Current_Y - 90
         Add_CK_Name(TK_List_SAN(CK_ID).B_Name.Trim, TK_List_SAN(CK_ID).E_SL, Start_Point, (Current_Y + Start_Y) / 2)
         Add_Line_SAN(Start_Point, Current_Y, Start_Point + 1890, Current_Y, SYS_L_VTS_BORDER)

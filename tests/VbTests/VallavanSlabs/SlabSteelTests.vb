@@ -40,6 +40,20 @@ Public Class SlabSteelTests
         Assert.Contains(Ents(Of BlockReference)(), Function(b) b.Name = "TIEUDE.BTKD" AndAlso b.Position = New Point3d(0, -3000, 0))
     End Sub
 
+    ' TKS1_SXCAD: under the element's rows the schedule writes the steel weight of each diameter (two 10@200 bars of
+    ' 16 x 3000: 59.2 kg), in the strip below the last row.
+    <Fact>
+    Public Sub TKS1_writes_the_weight_of_each_diameter_under_the_rows()
+        SetUpDrawing()
+        Draw("pline 0,0 3000,0 layer=LA.TC xdata=ZENVONIX|1000:B1!10@200#16$3000|1070:2",
+             "pline 0,500 3000,500 layer=LA.TC xdata=ZENVONIX|1000:B2!10@200#16$3000|1070:2")
+        Host.AddAnswers({"-100,-100", "5000,2000", "0,-3000"})
+        SlabPanelTests.RunButton("Button4")
+
+        Dim weight = Ents(Of DBText)().Single(Function(t) t.TextString = "%%c10: 59.2")
+        Assert.Equal(New Point3d(650, -3514, 0), weight.Position)
+    End Sub
+
     ' TKS1_SXCAD on a window with no bars says so and asks for no schedule point.
     <Fact>
     Public Sub TKS1_of_an_empty_window_says_nothing_is_selected()
