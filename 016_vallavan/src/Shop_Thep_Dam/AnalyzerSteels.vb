@@ -244,8 +244,8 @@ Partial Module AnalyzerSteels
         Return pc
     End Function
     Public Function IntersectOrNearThan(cv As Curve, pl As Curve, Optional d As Double = 20) As Boolean
-        ' This is true when the curves cross or when pl's end point lies within 10 units of cv.
-        Return Curves.IntersectP(cv, pl, Intersect.OnBothOperands) OrElse MinDist(cv, pl.EndPoint, False) < 10
+        ' This is true when the curves cross or when pl's end point lies within d units of cv.
+        Return Curves.IntersectP(cv, pl, Intersect.OnBothOperands) OrElse MinDist(cv, pl.EndPoint, False) < d
     End Function
     Public Function FirstIntersects(db1 As DBObject, db2 As DBObject, Optional itype As Intersect = Intersect.OnBothOperands) As Object
         Dim pc3s As Point3dCollection = Curves.Intersects(db1, db2, itype)

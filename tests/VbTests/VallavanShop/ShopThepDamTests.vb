@@ -74,6 +74,15 @@ Public Class ShopThepDamTests
         Assert.Equal({shortTop}, groups(1))
     End Sub
 
+    ' A curve whose end point stops short of another is near it within the distance given (20 unless passed).
+    <Fact>
+    Public Sub Curve_ending_short_of_another_is_near_within_the_given_distance()
+        Dim cv As New Line(New Point3d(0, 0, 0), New Point3d(1000, 0, 0))
+        Dim pl As New Line(New Point3d(500, 300, 0), New Point3d(500, 15, 0))
+        Assert.True(AnalyzerSteels.IntersectOrNearThan(cv, pl))
+        Assert.False(AnalyzerSteels.IntersectOrNearThan(cv, pl, 12))
+    End Sub
+
     ' Two cuts clash within the lap plus half the safety distance; with no lap the safety distance is the least.
     <Fact>
     Public Sub Cuts_clash_within_the_lap_and_half_the_safety_distance()
