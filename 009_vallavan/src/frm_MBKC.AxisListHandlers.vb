@@ -339,6 +339,8 @@ Partial Public Class frm_MBKC
         ' then one support record for each axis.
         For ix = 1 To Beam_DIM_Axis_Num - 1
 
+            ' A span runs from its axis to the next one in the sorted list.
+            BeamDimInfo0.A_L = Beam_DIM_Axis_List(ix + 1) - Beam_DIM_Axis_List(ix)
             FilePut(fileNo, BeamDimInfo0, ix)
 
         Next
@@ -361,6 +363,7 @@ Partial Public Class frm_MBKC
 
         For iy = 1 To Beam_DIM_Axis_Num
 
+            ColSuppInfo0 = Beam_DIM_SUP_List(iy)
             FilePut(fileNo, ColSuppInfo0, iy)
 
         Next

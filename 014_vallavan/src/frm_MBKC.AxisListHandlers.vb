@@ -325,6 +325,8 @@ Partial Public Class frm_MBKC
         ' support records.
         FileOpen(FileNum, VER_AD_FILE, OpenMode.Random, OpenAccess.Write, , Len(Beam_DIM_Span_List(0)))
         For i = 1 To Beam_DIM_Axis_Num - 1
+            ' A span runs from its axis to the next one in the sorted list.
+            STR_BEAM_DIM_SPAN_INFO_EMPTY.A_L = Beam_DIM_Axis_List(i + 1) - Beam_DIM_Axis_List(i)
             FilePut(FileNum, STR_BEAM_DIM_SPAN_INFO_EMPTY, i) ''''''Export to File
         Next i
         FileClose(FileNum)
@@ -337,6 +339,7 @@ Partial Public Class frm_MBKC
 
         FileOpen(FileNum, VER_TD_FILE, OpenMode.Random, OpenAccess.Write, , Len(Beam_DIM_SUP_List(0)))
         For i = 1 To Beam_DIM_Axis_Num
+            STR_BEAM_DIM_SUP_INFO_EMPTY = Beam_DIM_SUP_List(i)
             FilePut(FileNum, STR_BEAM_DIM_SUP_INFO_EMPTY, i) ''''''Export to File
         Next i
         FileClose(FileNum)

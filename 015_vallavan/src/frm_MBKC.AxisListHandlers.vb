@@ -330,6 +330,8 @@ Partial Public Class frm_MBKC
         ' 1, with one record per span, so there are Beam_DIM_Axis_Num - 1 records.
         FileOpen(FNum, str_axis_x, OpenMode.Random, OpenAccess.Write, , Len(Beam_DIM_Span_List(0)))
         For i = 1 To Beam_DIM_Axis_Num - 1
+            ' A span runs from its axis to the next one in the sorted list.
+            Span.A_L = Beam_DIM_Axis_List(i + 1) - Beam_DIM_Axis_List(i)
             FilePut(FNum, Span, i)
         Next
         FileClose(FNum)
@@ -343,6 +345,7 @@ Partial Public Class frm_MBKC
         FileOpen(FNum, str_axis_x1, OpenMode.Random, OpenAccess.Write, , Len(Beam_DIM_SUP_List(0)))
         ' One support record per axis, which is one more than the span count.
         For i = 1 To Beam_DIM_Axis_Num
+            Sup = Beam_DIM_SUP_List(i)
             FilePut(FNum, Sup, i)
         Next
         FileClose(FNum)

@@ -149,4 +149,24 @@ Public Class GridPlanTests
         End Using
     End Sub
 
+    ' Saving after the X axes 6000, 0 and 10000 are picked writes their spans 6000 and 4000 beside the plug-in
+    ' (Axisx1.arx), where every record was written blank.
+    <Fact>
+    Public Sub Saving_the_picked_axes_writes_their_spans()
+        Using frm As New frm_MBKC
+            Host.AddAnswers({"6000,0", "0,0", "10000,0", "enter"})
+            VbTests.Ui.Click(frm.btn_Get_data_x)
+            frm.Save_Beam_DIM()
+        End Using
+        Dim n = FreeFile(), spans As New List(Of Decimal)
+        FileOpen(n, IO.Path.Combine(IO.Path.GetDirectoryName(GetType(frm_MBKC).Assembly.Location), "Axisx1.arx"), Microsoft.VisualBasic.OpenMode.Random, OpenAccess.Read, , Len(New STR_BEAM_DIM_SPAN_INFO))
+        For i = 1 To 2
+            Dim s As ValueType = New STR_BEAM_DIM_SPAN_INFO
+            FileGet(n, s, i)
+            spans.Add(CType(s, STR_BEAM_DIM_SPAN_INFO).A_L)
+        Next
+        FileClose(n)
+        Assert.Equal({6000D, 4000D}, spans)
+    End Sub
+
 End Class
