@@ -101,8 +101,8 @@ namespace GeometryGym.Ifc
 
     public abstract class IfcSpatialElement : IfcProduct
     {
-        protected IfcSpatialElement(IfcObjectDefinition host, string name, IfcObjectPlacement relTo)
-            : base(host.Database, name, new IfcLocalPlacement(relTo, new IfcAxis2Placement3D(new IfcCartesianPoint(host.Database, 0, 0, 0)))) { Decomposes = host; }
+        protected IfcSpatialElement(IfcObjectDefinition host, string name, IfcObjectPlacement relTo, double z = 0)
+            : base(host.Database, name, new IfcLocalPlacement(relTo, new IfcAxis2Placement3D(new IfcCartesianPoint(host.Database, 0, 0, z)))) { Decomposes = host; }
         internal override string Args() => ProductArgs() + ",$,.ELEMENT.";
     }
 
@@ -154,7 +154,8 @@ namespace GeometryGym.Ifc
     public class IfcBuildingStorey : IfcSpatialElement
     {
         private readonly double elevation;
-        public IfcBuildingStorey(IfcBuilding building, string name, double elevation) : base(building, name, building.ObjectPlacement) { this.elevation = elevation; }
+        /// <summary>A storey placed at the elevation its caller gives, in the building.</summary>
+        public IfcBuildingStorey(IfcBuilding building, string name, double elevation) : base(building, name, building.ObjectPlacement, elevation) { this.elevation = elevation; }
         internal override string Args() => base.Args() + "," + DatabaseIfc.Num(elevation);
     }
 

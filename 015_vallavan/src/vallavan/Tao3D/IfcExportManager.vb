@@ -177,9 +177,11 @@ Public Class IfcExportManager
                         storeyCounts(sIdx) += 1
 
                         ' ✅ SHIFT GỐC: Tính tọa độ tương đối so với gốc tham chiếu
+                        ' Z is measured from the storey's elevation, since the placement below is
+                        ' relative to the storey, which stands at that elevation.
                         Dim relX As Double = minPt.X - refX
                         Dim relY As Double = minPt.Y - refY
-                        Dim relZ As Double = absMinZObj
+                        Dim relZ As Double = absMinZObj - storeyElevations(sIdx)
 
                         ' ✅ PlacementRelTo: Kết nối local placement -> storey placement
                         ' Điều này làm model hiển thị đúng BÊN TRONG tầng trong viewer IFC
