@@ -247,7 +247,9 @@ Module RaiThepSanMdl
         Next
         scanLine.Dispose()
 
-        If tList.Count = 2 Then
+        ' A bar crossing no hole edge is kept whole unless its midpoint lies in a hole; such a bar
+        ' goes on to the walk below, which drops it.
+        If tList.Count = 2 AndAlso Not PointInsideAnyHole(s.Polar(e, s.Dist2d(e) / 2), holes) Then
             results.Add(New BarSeg With {.A = s, .B = e, .CutA = False, .CutB = False})
             Return results
         End If

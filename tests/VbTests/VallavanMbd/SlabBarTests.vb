@@ -29,4 +29,14 @@ Public Class SlabBarTests
         Assert.Equal({"0,1000 6000,1000"}, plan.GetCrossingLines(New Point3d(100, 1000, 0), False).Select(seg).ToArray())
     End Sub
 
+    ' RaiThepPline's clip of a bar against the slab's holes: a bar lying wholly inside a hole (a beam
+    ' zone across the slab) crosses no hole edge and gives no piece; one clear of the holes is kept whole.
+    <Fact>
+    Public Sub A_bar_wholly_inside_a_hole_gives_no_piece()
+        Dim clip = GetType(Plan).Assembly.GetType("vallavan.Mat_Bang_Dam.RaiThepSanMdl").GetMethod("ClipBarAgainstHoles", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+        Dim holes As New List(Of Curve) From {Rect(-100, 400, 6100, 600)}
+        Assert.Empty(CType(clip.Invoke(Nothing, {New Point3d(0, 500, 0), New Point3d(6000, 500, 0), holes, 25.0}), IList))
+        Assert.Single(CType(clip.Invoke(Nothing, {New Point3d(0, 1000, 0), New Point3d(6000, 1000, 0), holes, 25.0}), IList))
+    End Sub
+
 End Class
