@@ -138,7 +138,7 @@ Public Class FloorInfor
                 ' BooleanOperation changes clone1 in place, so working on clones keeps Region
                 ' unchanged.
                 Dim clone1 As Region = Region.Clone
-                Dim clone2 As Region = Region.Clone
+                Dim clone2 As Region = that.Region.Clone
                 Dim a As Double = clone1.Area
                 ' The clones are aligned at their middle centres and united; an area unchanged
                 ' within 1 means the second adds nothing outside the first.
