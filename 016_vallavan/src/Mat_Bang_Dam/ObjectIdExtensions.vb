@@ -402,6 +402,7 @@ Module ObjectIdExtensions
     Public Function GetExtent(ids As ObjectIdCollection) As Extents3d
 
         GetExtent = New Extents3d
+        Dim found As Boolean = False
 
         Dim db As Database = HostApplicationServices.WorkingDatabase
 
@@ -423,7 +424,9 @@ Module ObjectIdExtensions
                     Continue For
                 End If
 
-                GetExtent.AddExtents(drable.Bounds.Value)
+                ' The first bounds start the box, so the empty extents' origin is not taken in.
+                If found Then GetExtent.AddExtents(drable.Bounds.Value) Else GetExtent = drable.Bounds.Value
+                found = True
 
             Next
 
@@ -447,7 +450,7 @@ Module ObjectIdExtensions
                 Dim drable As Entity = TryCast(ent, Entity)
 
                 If drable IsNot Nothing AndAlso drable.Bounds IsNot Nothing Then
-                    GetExtent.AddExtents(drable.Bounds.Value)
+                    GetExtent = drable.Bounds.Value
                 End If
             End If
 
