@@ -166,7 +166,17 @@ Module RegionExts
         Dim reg As Region = Nothing
         Try
             Dim dbc As DBObjectCollection = hatch.GetBoundaries
-            reg = dbc.FromCurves
+            ' Loops are taken largest first; one lying within the area filled so far is an island
+            ' and is cut out, any other is added.
+            For Each r In dbc.OfType(Of Curve).Select(Function(x) x.FromCurve).Where(Function(x) x IsNot Nothing).OrderBy(Function(x) -x.Area).ToList
+                If reg Is Nothing Then
+                    reg = r
+                Else
+                    Dim common As Region = TryCast(reg.Clone, Region)
+                    common.BooleanOperation(BooleanOperationType.BoolIntersect, TryCast(r.Clone, Region))
+                    reg.BooleanOperation(If(common.Area > r.Area / 2, BooleanOperationType.BoolSubtract, BooleanOperationType.BoolUnite), r)
+                End If
+            Next
         Catch ex As Exception
         End Try
         Return reg

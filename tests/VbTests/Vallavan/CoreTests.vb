@@ -214,4 +214,15 @@ Public Class CoreTests
         Load_Config_Info()
         Assert.Equal({30, 20}, {SYS_Bar_Lov_Bottom, SYS_Bar_Lod_Bottom})
     End Sub
+
+    ' FromHatch (the region TrimByRegion cuts a hatch with): an island of the hatch is left out of
+    ' the region, so a 100 x 100 hatch around a 20 x 20 island gives 9600.
+    <Fact>
+    Public Sub Hatch_region_leaves_out_the_islands()
+        Dim square = Function(a As Double, b As Double) New Point2dCollection({New Point2d(a, a), New Point2d(b, a), New Point2d(b, b), New Point2d(a, b)})
+        Dim h As New Hatch()
+        h.AppendLoop(HatchLoopTypes.External, square(0, 100), Nothing)
+        h.AppendLoop(HatchLoopTypes.Default, square(40, 60), Nothing)
+        Assert.Equal(9600.0, RegionExts.FromHatch(h).Area, 6)
+    End Sub
 End Class
