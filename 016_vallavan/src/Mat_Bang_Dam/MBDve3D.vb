@@ -162,7 +162,8 @@ Module MBDve3D
                 If reg IsNot Nothing Then
                     Dim sld As Solid3d = NewSolid3d(ln2, mb, reg, tr, btr, color)
 
-                    s3ds.Add(sld, mb)
+                    ' A beam whose sweep failed (Nothing) is left out, as the joint loop below skips it.
+                    If sld IsNot Nothing Then s3ds.Add(sld, mb)
                 End If
             Next
 
