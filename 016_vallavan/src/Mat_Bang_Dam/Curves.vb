@@ -831,6 +831,9 @@ line1:
             Dim numOfCurve = 0 : Dim num0OfCurve = 0
             Dim n As Integer = -1
             For i As Integer = 0 To cvs.Count - 1
+                ' As in TryCombine: closed curves are removed and i steps back, so i is kept inside
+                ' the shrinking collection.
+                If i > cvs.Count - 1 Then Exit For
                 Dim cv = TryCast(cvs.Item(i), Curve)
                 If cv Is Nothing Then
                     num0OfCurve += 1

@@ -117,4 +117,19 @@ Public Class MbdTests
         Assert.True(vallavan.Mat_Bang_Dam.CheckOverrides.IsLieOn(arc(30, 150), arc(30, 150), 3))
         Assert.True(vallavan.Mat_Bang_Dam.CheckOverrides.IsLieOn(arc(30, 150), arc(0, 180), 3))
     End Sub
+
+    ' A region bounded by one circle, which AutoCAD explodes into that circle (the stand-in's region gives two arcs).
+    Private Class CircleRegion
+        Inherits Region
+        Public Overrides Sub Explode(result As DBObjectCollection)
+            result.Add(New Circle(Point3d.Origin, Vector3d.ZAxis, 500))
+        End Sub
+    End Class
+
+    ' Curves.ToPolyline (the outline of a region, as ToPolylineSingle takes it): a circular region gives its circle.
+    <Fact>
+    Public Sub ToPolyline_of_a_circular_region_gives_its_circle()
+        Dim rc = vallavan.Mat_Bang_Dam.Curves.ToPolyline(New CircleRegion())
+        Assert.Equal(500.0, CType(Assert.Single(rc.Cast(Of DBObject)()), Circle).Radius)
+    End Sub
 End Class
