@@ -77,7 +77,8 @@ Namespace Mat_Bang_Dam
             ' At least two lines are needed to form a pair.
             If dbs.Count < 2 Then Exit Sub
             'Stp 1:'Kéo để trùng với lộc
-            Dim dExtend = 1.5 * ctlall.Max(Function(x) x.Item2 + 20)
+            ' With no strip given, the widest strip counts as 0 wide, leaving the 20 margin.
+            Dim dExtend = 1.5 * (ctlall.Select(Function(x) x.Item2).DefaultIfEmpty().Max() + 20)
             For i = 0 To dbs.Count - 1 - 1
                 For j = i + 1 To dbs.Count - 1
                     Dim dbi = dbs(i)

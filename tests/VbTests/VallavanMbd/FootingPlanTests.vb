@@ -96,4 +96,13 @@ Public Class FootingPlanTests
         Assert.Equal({-1000.0, -900.0, -1800.0, 1000.0, 900.0, 0.0},
                      {box.MinPoint.X, box.MinPoint.Y, box.MinPoint.Z, box.MaxPoint.X, box.MaxPoint.Y, box.MaxPoint.Z}.Select(Function(v) Math.Round(v, 6)))
     End Sub
+
+    ' FCIDSGM run on tie-beam outlines alone (no strip dimension among them, find_outside off): two outlines that stop
+    ' 10 short of their corner are extended to meet there.
+    <Fact>
+    Public Sub FCIDSGM_joins_outlines_at_a_corner_when_no_strip_is_given()
+        Draw("line 0,0 990,0 xdata=MIVELIA.MBD.GM.MIA|1005:1", "line 1000,10 1000,1000 xdata=MIVELIA.MBD.GM.MIA|1005:2")
+        FCExtendGMs1.FCIDSGM(New ObjectIdCollection(Ents(Of Line)().Select(Function(l) l.ObjectId).ToArray()), False)
+        Assert.Equal({"0,0 1000,0", "1000,0 1000,1000"}, Outlines(Db(), GiangMong.XMIA))
+    End Sub
 End Class
