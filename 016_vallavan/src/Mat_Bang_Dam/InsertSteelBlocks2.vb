@@ -138,6 +138,7 @@ Public Module InsertSteelBlocks2
         Dim blkID = db.Search(blkname, Tbls.TBType.Block)
 
         If blkID = Adb.ObjectId.Null Then Khoi_Tao_sxcad()
+        blkID = db.Search(blkname, Tbls.TBType.Block)
 
         '-------------------------------------------------------------
 

@@ -132,4 +132,18 @@ Public Class MbdTests
         Dim rc = vallavan.Mat_Bang_Dam.Curves.ToPolyline(New CircleRegion())
         Assert.Equal(500.0, CType(Assert.Single(rc.Cast(Of DBObject)()), Circle).Radius)
     End Sub
+
+    ' A slab bar (InsertSteel, of the slab plan) in a drawing without the bar blocks yet: the set-up template's blocks
+    ' are brought in and a 10 bar is placed as "THEP-LOAI 1" at the middle of its line.
+    <Fact>
+    Public Sub InsertSteel_brings_in_the_bar_block_and_places_the_bar()
+        Dim docs = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager
+        docs.MdiActiveDocument = Autodesk.AutoCAD.ApplicationServices.DocumentCollectionExtension.Add(docs, "")
+        Dim id = vallavan.Mat_Bang_Dam.InsertSteelBlocks2.InsertSteel(New Line(Point3d.Origin, New Point3d(4000, 0, 0)), "", "10a200", "400|400",
+                                                                     New Line(New Point3d(2000, -1000, 0), New Point3d(2000, 1000, 0)))
+        Assert.False(id.IsNull)
+        Dim bar = CType(id.GetObject(OpenMode.ForRead), BlockReference)
+        Assert.Equal("THEP-LOAI 1", bar.Name)
+        Assert.True(bar.Position.DistanceTo(New Point3d(2000, 0, 0)) < 0.001, bar.Position.ToString())
+    End Sub
 End Class
