@@ -14,17 +14,17 @@ Partial Public Module CmdTaoMatCatDams
             Using acTrans As acDb.Transaction = acCurDb.TransactionManager.StartTransaction()
                 ' Radius 84 is also where the four ticks start, so changing it means updating the
                 ' 84 offsets in the tick lines too.
-                MatCatDam.DrawCirle(acDoc, pInsert, 84, LA_KHAC(), 256)
-                MatCatDam.DrawCirle(acDoc, pInsert, 74, LA_BT(), 256)
+                entLst.Add(MatCatDam.DrawCirle(acDoc, pInsert, 84, LA_KHAC(), 256))
+                entLst.Add(MatCatDam.DrawCirle(acDoc, pInsert, 74, LA_BT(), 256))
                 ' MiddleCenter attachment centers the label on the insertion point, inside the
                 ' 74-radius circle.
-                MatCatDam.CreatText(acDoc, NameSection, 70, pInsert, 0.7, 256, LA_TEXT(), acDb.AttachmentPoint.MiddleCenter)
+                entLst.Add(MatCatDam.CreatText(acDoc, NameSection, 70, pInsert, 0.7, 256, LA_TEXT(), acDb.AttachmentPoint.MiddleCenter))
                 ' Each tick runs from 84 to 109 units from the point (84 + 25), always at Z 0
                 ' whatever pInsert.Z is.
-                MatCatDam.DrawLine(acDoc, New AcGe.Point3d(pInsert.X, pInsert.Y + 84, 0), New AcGe.Point3d(pInsert.X, pInsert.Y + 84 + 25, 0), 256, LA_KHAC)
-                MatCatDam.DrawLine(acDoc, New AcGe.Point3d(pInsert.X, pInsert.Y - 84, 0), New AcGe.Point3d(pInsert.X, pInsert.Y - 84 - 25, 0), 256, LA_KHAC)
-                MatCatDam.DrawLine(acDoc, New AcGe.Point3d(pInsert.X - 84, pInsert.Y, 0), New AcGe.Point3d(pInsert.X - 84 - 25, pInsert.Y, 0), 256, LA_KHAC)
-                MatCatDam.DrawLine(acDoc, New AcGe.Point3d(pInsert.X + 84, pInsert.Y, 0), New AcGe.Point3d(pInsert.X + 84 + 25, pInsert.Y, 0), 256, LA_KHAC)
+                entLst.Add(MatCatDam.DrawLine(acDoc, New AcGe.Point3d(pInsert.X, pInsert.Y + 84, 0), New AcGe.Point3d(pInsert.X, pInsert.Y + 84 + 25, 0), 256, LA_KHAC).ConverToEntity)
+                entLst.Add(MatCatDam.DrawLine(acDoc, New AcGe.Point3d(pInsert.X, pInsert.Y - 84, 0), New AcGe.Point3d(pInsert.X, pInsert.Y - 84 - 25, 0), 256, LA_KHAC).ConverToEntity)
+                entLst.Add(MatCatDam.DrawLine(acDoc, New AcGe.Point3d(pInsert.X - 84, pInsert.Y, 0), New AcGe.Point3d(pInsert.X - 84 - 25, pInsert.Y, 0), 256, LA_KHAC).ConverToEntity)
+                entLst.Add(MatCatDam.DrawLine(acDoc, New AcGe.Point3d(pInsert.X + 84, pInsert.Y, 0), New AcGe.Point3d(pInsert.X + 84 + 25, pInsert.Y, 0), 256, LA_KHAC).ConverToEntity)
                 acTrans.Commit()
             End Using
         Catch ex As Exception

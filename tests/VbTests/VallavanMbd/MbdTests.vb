@@ -118,6 +118,15 @@ Public Class MbdTests
         Assert.True(vallavan.Mat_Bang_Dam.CheckOverrides.IsLieOn(arc(30, 150), arc(0, 180), 3))
     End Sub
 
+    ' The section mark of the beam sections (CreateSection): the caller gets back what it drew, the two circles, the
+    ' name and the four ticks.
+    <Fact>
+    Public Sub CreateSection_returns_the_circles_name_and_ticks_it_draws()
+        Dim doc = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument
+        Dim ents = vallavan.Mat_Bang_Dam.CmdTaoMatCatDams.CreateSection(doc, New Point3d(1000, 500, 0), "A")
+        Assert.Equal({"Circle", "Circle", "DBText", "Line", "Line", "Line", "Line"}, ents.Select(Function(e) e.GetType().Name).ToArray())
+    End Sub
+
     ' A region bounded by one circle, which AutoCAD explodes into that circle (the stand-in's region gives two arcs).
     Private Class CircleRegion
         Inherits Region
