@@ -264,7 +264,7 @@ Public Class Command
                     File.Copy(sourceFilePath, destinationFilePath, True) ' ghi đè file nếu đã tồn tại
                 End If
             Next
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
         End Try
     End Sub
 

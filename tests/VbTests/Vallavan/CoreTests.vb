@@ -173,6 +173,24 @@ Public Class CoreTests
         Assert.Equal({"Không thể kết nối đến máy chủ cập nhật."}, said)
     End Sub
 
+    ' DANGKY_SXCAD copies the help pictures to the fixed folder C:\sxCAD once the registration dialog
+    ' is closed; a folder that cannot be made there (here a file holds its name) leaves the command to end.
+    <Fact>
+    Public Sub DANGKY_SXCAD_ends_when_the_help_folder_cannot_be_made()
+        Dim cwd = Environment.CurrentDirectory
+        Dim dir = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())).FullName
+        Try
+            Environment.CurrentDirectory = dir
+            IO.File.WriteAllText("blocker", "")
+            IO.File.Move("blocker", "C:\sxCAD")
+            Ui.OnShown(Of Active_main)(Sub(a) a.Close())
+            Call New Command().Dang_Ky()
+        Finally
+            Environment.CurrentDirectory = cwd
+            IO.Directory.Delete(dir, True)
+        End Try
+    End Sub
+
     ' The licence stays in force: no guard DLL, no key and no server here.
     <Fact>
     Public Sub Licence_check_refuses()
