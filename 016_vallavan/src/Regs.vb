@@ -107,7 +107,7 @@ Public Class Regs
         ''' <summary>
         ''' Base Registry Key to work with
         ''' </summary>
-        Property BaseRegistryKey As Microsoft.Win32.RegistryKey
+        Property BaseRegistryKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser
         ''' <summary>
         ''' read the subkey value
         ''' </summary>

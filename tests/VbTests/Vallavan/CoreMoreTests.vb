@@ -40,6 +40,19 @@ Public Class CoreMoreTests
         Assert.Contains(Ents(Of Line)(), Function(x) Math.Abs(x.Length - 100) < 0.001 AndAlso Math.Min(x.StartPoint.X, x.EndPoint.X) > 499)
     End Sub
 
+    ' SGK_VALLAVAN starts at the scale kept from the last time it was typed.
+    <Fact>
+    Public Sub SGK_copies_at_the_kept_scale()
+        Regs.Set("vallaVan\vallavan", "DT1.Scale", 2.0)
+        Draw("line -50,20 150,20")
+        Host.AddAnswers({"0,0", "100,50", "500,0"})
+
+        cls_ScaleBanVe.Tao_hinhve_chi_tiet_SP()
+
+        Regs.Set("vallaVan\vallavan", "DT1.Scale", 1.0)
+        Assert.Contains(Ents(Of Line)(), Function(x) Math.Abs(x.Length - 200) < 0.001 AndAlso Math.Min(x.StartPoint.X, x.EndPoint.X) > 499)
+    End Sub
+
     ' A window smaller than one unit is no pick: nothing is drawn.
     <Fact>
     Public Sub SGK_ignores_a_window_thinner_than_one_unit()
