@@ -420,7 +420,7 @@ Partial Public Class Ve_Mong_bang_CAD
                 ' ML1gTren is the leg of every TH.9 and TH.6 entry below. ML1gDuoi and ML1gGiua
                 ' feed ML5Trai and ML5Phai.
                 Dim ML1gTren As Double = Math.Round(HD - (2 * mdl_setup_sxcad.bv_thep_mong), 1)
-                Dim ML1gDuoi As Double = x3 + mdl_setup_sxcad.bv_thep_mong
+                Dim ML1gDuoi As Double = -x3 - mdl_setup_sxcad.bv_thep_mong
                 Dim ML1gGiua As Double = x8 - RcX3 - mdl_setup_sxcad.bv_thep_mong
 
                 ' This is the length of every full-length longitudinal bar, from x3 to x8 less

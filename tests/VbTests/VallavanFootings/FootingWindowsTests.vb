@@ -440,9 +440,9 @@ Public Class FootingWindowsTests
 
     ' The strip footing window's footing MB2 (its axes of an earlier run cleared): axes picked at 0,
     ' 4000 and 9000, overhangs 500 and 800, the rest as the window has it (1400 wide, heights 250,
-    ' 250 and 700, beam 300, necks 440 x 300 x 1000); its draw button keeps it and queues
-    ' VEMONGBANG_VALLAVAN past the licence check, which draws it at 0,0.
-    Friend Shared Sub DrawStripFooting()
+    ' 250 and 700, beam 300, necks 440 x 300 x 1000, and what More sets); its draw button keeps it
+    ' and queues VEMONGBANG_VALLAVAN past the licence check, which draws it at 0,0.
+    Friend Shared Sub DrawStripFooting(Optional more As Action(Of Mong_bang_new) = Nothing)
         Dim window As Mong_bang_new = Nothing
         Ui.OnShown(Of Mong_bang_new)(
             Sub(f)
@@ -451,6 +451,7 @@ Public Class FootingWindowsTests
                 Host.AddAnswers({"0,0", "4000,0", "9000,0", ""})
                 CType(Ctl(f, "btn_Get_dataX"), Windows.Forms.Button).PerformClick()
                 Fill(f, "txtTenCauKien", "MB2", "txtSoLuong", "1", "txt_Trai", "500", "txt_Phai", "800")
+                If more IsNot Nothing Then more(f)
                 Ui.OnShown(Of Active_main)(Sub(a) a.Close())
                 CType(Ctl(f, "btnVe"), Windows.Forms.Button).PerformClick()
                 If f.Visible Then f.Close()
@@ -459,6 +460,35 @@ Public Class FootingWindowsTests
         window.Dispose()    ' with the licence window it owns (see VMD_refuses_an_odd_column_bar_count)
         Host.AddAnswers({"0,0"})
         Call New Ve_Mong_bang_CAD().Ve_Mot_MongBang()
+    End Sub
+
+    ' Runs Act and puts back the strip footing window's kept inputs and lists (its Settings files),
+    ' which its next opening reads, as they were.
+    Private Shared Sub KeepingStripFootingWindow(act As Action)
+        Dim dir = Path.Combine(Path.GetDirectoryName(GetType(Mong_bang_new).Assembly.Location), "Settings")
+        Dim kept = {".sxc", ".dat"}.Select(Function(x) Path.Combine(dir, "Mong_bang_new" & x)).ToDictionary(Function(f) f, Function(f) If(File.Exists(f), File.ReadAllBytes(f), Nothing))
+        Try
+            act()
+        Finally
+            For Each f In kept
+                If f.Value Is Nothing Then File.Delete(f.Key) Else File.WriteAllBytes(f.Key, f.Value)
+            Next
+        End Try
+    End Sub
+
+    ' MB2 with its beam flush with the footing's ends and the top bars in saving layout (2 full
+    ' length, the rest as pieces): the left end piece (3.1) reaches a third of the 4000 span past the
+    ' first axis and back over the 500 overhang, less a cover at the end and one more, as the right
+    ' one (3.2) does over the 800 overhang: 1333.33 + 450 - 50 and 1666.67 + 750 - 50.
+    <Fact>
+    Public Sub VMB_saving_layout_end_pieces_reach_over_both_overhangs()
+        KeepingStripFootingWindow(Sub() DrawStripFooting(Sub(f)
+                                                             f.cb_TietKiem3.Checked = True
+                                                             f.cob_dam_mep.Checked = True
+                                                         End Sub))
+        Dim rows = Ents(Of BlockReference)().Select(Function(b) Atts(b)).Where(Function(a) a.ContainsKey("TL")).ToDictionary(Function(a) a("SH"))
+        Assert.Equal("1733.33", rows("3.1")("L2"))
+        Assert.Equal("2366.7", rows("3.2")("L2"))
     End Sub
 
     ' The strip footing window's left overhang box left empty: the footing takes the window's 700.
