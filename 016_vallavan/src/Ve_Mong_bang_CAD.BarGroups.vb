@@ -111,14 +111,13 @@ Partial Public Class Ve_Mong_bang_CAD
         Next
 
         If NhaCongNghiep = True Then
-            ' The count rounds up, then the height is split over count - 1 gaps, so the first
-            ' stirrup sits at 0 and the last at the full height. The real spacing is therefore
-            ' larger than Adai: 1350 with Adai 200 gives 7 stirrups 225 apart. The count has to
-            ' come out at 2 or more, or the spacing divides by zero.
-            slDoan = Math.Ceiling((Hcc + Hm - bv - 1 * 100) / (Adai))
+            ' The gap count rounds up and one stirrup is added, then the height is split over
+            ' count - 1 gaps, so the first stirrup sits at 0, the last at the full height, and
+            ' the spacing is at most Adai: 1350 with Adai 200 gives 8 stirrups 192.9 apart.
+            slDoan = Math.Ceiling((Hcc + Hm - bv - 1 * 100) / (Adai)) + 1
             DacachDoan = (Hcc + Hm - bv - 1 * 100) / (slDoan - 1)
         Else
-            slDoan = Math.Ceiling((Hcc + Hm + 50 - 1 * 100) / (Adai))
+            slDoan = Math.Ceiling((Hcc + Hm + 50 - 1 * 100) / (Adai)) + 1
             DacachDoan = (Hcc + Hm + 50 - 1 * 100) / (slDoan - 1)
         End If
 

@@ -491,6 +491,43 @@ Public Class FootingWindowsTests
         Assert.Equal("2366.7", rows("3.2")("L2"))
     End Sub
 
+    ' The necks' stirrups (mark 2.) in the neck details, set at 200 by the window, span 1650 (the
+    ' 1000 neck and the 700 beam, from 100 above the bottom to 50 above the top): 10 of them, none
+    ' further apart than the 200 their label states.
+    <Fact>
+    Public Sub VMB_neck_stirrups_are_no_further_apart_than_labelled()
+        KeepingStripFootingWindow(
+            Sub()
+                Dim window As Mong_bang_new = Nothing
+                Ui.OnShown(Of Mong_bang_new)(
+                    Sub(f)
+                        window = f
+                        Fill(f, "txtTenCauKien", "MB1", "txtSoLuong", "1")
+                        CType(Ctl(f, "btn_del_all"), Windows.Forms.Button).PerformClick()
+                        For Each span In {"0", "3600"}
+                            Fill(f, "txt_L_phu", span)
+                            CType(Ctl(f, "btnThem"), Windows.Forms.Button).PerformClick()
+                        Next
+                        Ui.OnShown(Of Active_main)(Sub(a) a.Close())
+                        CType(Ctl(f, "btnVe"), Windows.Forms.Button).PerformClick()
+                        If f.Visible Then f.Close()
+                    End Sub)
+                Call New Mong_bang_new().Ve_Mong_Bang1()
+                window.Dispose()
+            End Sub)
+        Host.AddAnswers({"0,0"})
+        Call New Ve_Mong_bang_CAD().Ve_Mot_MongBang()
+
+        Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString = "%%c6a200")
+        Dim details = Ents(Of Polyline)().Where(Function(p) p.NumberOfVertices = 2 AndAlso p.StartPoint.Y = p.EndPoint.Y AndAlso Tao_Thep.SteelInfor.ReadFrom(p)?.SH = "2.").
+            GroupBy(Function(p) p.StartPoint.X).Select(Function(g) g.Select(Function(p) p.StartPoint.Y).OrderBy(Function(y) y).ToList()).ToList()
+        Assert.NotEmpty(details)
+        For Each ys In details
+            Assert.Equal(10, ys.Count)
+            Assert.Equal(1650.0, ys.Last() - ys.First(), 6)
+        Next
+    End Sub
+
     ' The strip footing window's left overhang box left empty: the footing takes the window's 700.
     <Fact>
     Public Sub VMB_empty_overhang_takes_its_default()
