@@ -45,6 +45,7 @@ Partial Public Class Main_mong_bang
                 ratioH = ratio
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
             End Try
+            If Wtong = 0 Then Exit Sub
 
             '===========================
             g.DrawLine(New Pen(color, 2), algleft + mox, PicMB.Height - algbottom + moy, algleft + CInt(Wtong * ratio) + mox, PicMB.Height - algbottom + moy)
