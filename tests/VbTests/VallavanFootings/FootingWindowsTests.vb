@@ -443,15 +443,38 @@ Public Class FootingWindowsTests
     ' 250 and 700, beam 300, necks 440 x 300 x 1000, and what More sets); its draw button keeps it
     ' and queues VEMONGBANG_VALLAVAN past the licence check, which draws it at 0,0.
     Friend Shared Sub DrawStripFooting(Optional more As Action(Of Mong_bang_new) = Nothing)
-        Dim window As Mong_bang_new = Nothing
-        Ui.OnShown(Of Mong_bang_new)(
+        DrawFromWindow(
             Sub(f)
-                window = f
                 CType(Ctl(f, "btn_del_all"), Windows.Forms.Button).PerformClick()
                 Host.AddAnswers({"0,0", "4000,0", "9000,0", ""})
                 CType(Ctl(f, "btn_Get_dataX"), Windows.Forms.Button).PerformClick()
                 Fill(f, "txtTenCauKien", "MB2", "txtSoLuong", "1", "txt_Trai", "500", "txt_Phai", "800")
                 If more IsNot Nothing Then more(f)
+            End Sub)
+    End Sub
+
+    ' The strip footing window's footing Name (Count of it) on axes added with "Thêm" at the given spans,
+    ' drawn as DrawFromWindow draws it.
+    Private Shared Sub DrawStripFootingOnAxes(name As String, count As String, spans As String())
+        DrawFromWindow(
+            Sub(f)
+                Fill(f, "txtTenCauKien", name, "txtSoLuong", count)
+                CType(Ctl(f, "btn_del_all"), Windows.Forms.Button).PerformClick()
+                For Each span In spans
+                    Fill(f, "txt_L_phu", span)
+                    CType(Ctl(f, "btnThem"), Windows.Forms.Button).PerformClick()
+                Next
+            End Sub)
+    End Sub
+
+    ' The strip footing window as SetUp fills it; its draw button keeps the footing and queues
+    ' VEMONGBANG_VALLAVAN past the licence check, which draws it at 0,0.
+    Private Shared Sub DrawFromWindow(setUp As Action(Of Mong_bang_new))
+        Dim window As Mong_bang_new = Nothing
+        Ui.OnShown(Of Mong_bang_new)(
+            Sub(f)
+                window = f
+                setUp(f)
                 Ui.OnShown(Of Active_main)(Sub(a) a.Close())
                 CType(Ctl(f, "btnVe"), Windows.Forms.Button).PerformClick()
                 If f.Visible Then f.Close()
@@ -496,27 +519,7 @@ Public Class FootingWindowsTests
     ' further apart than the 200 their label states.
     <Fact>
     Public Sub VMB_neck_stirrups_are_no_further_apart_than_labelled()
-        KeepingStripFootingWindow(
-            Sub()
-                Dim window As Mong_bang_new = Nothing
-                Ui.OnShown(Of Mong_bang_new)(
-                    Sub(f)
-                        window = f
-                        Fill(f, "txtTenCauKien", "MB1", "txtSoLuong", "1")
-                        CType(Ctl(f, "btn_del_all"), Windows.Forms.Button).PerformClick()
-                        For Each span In {"0", "3600"}
-                            Fill(f, "txt_L_phu", span)
-                            CType(Ctl(f, "btnThem"), Windows.Forms.Button).PerformClick()
-                        Next
-                        Ui.OnShown(Of Active_main)(Sub(a) a.Close())
-                        CType(Ctl(f, "btnVe"), Windows.Forms.Button).PerformClick()
-                        If f.Visible Then f.Close()
-                    End Sub)
-                Call New Mong_bang_new().Ve_Mong_Bang1()
-                window.Dispose()
-            End Sub)
-        Host.AddAnswers({"0,0"})
-        Call New Ve_Mong_bang_CAD().Ve_Mot_MongBang()
+        KeepingStripFootingWindow(Sub() DrawStripFootingOnAxes("MB1", "1", {"0", "3600"}))
 
         Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString = "%%c6a200")
         Dim details = Ents(Of Polyline)().Where(Function(p) p.NumberOfVertices = 2 AndAlso p.StartPoint.Y = p.EndPoint.Y AndAlso Tao_Thep.SteelInfor.ReadFrom(p)?.SH = "2.").
@@ -580,24 +583,7 @@ Public Class FootingWindowsTests
     <Fact>
     Public Sub VMB_each_footing_has_its_own_necks_and_its_line_one_footing()
         For Each name In {"MB1", "MB3"}
-            Dim window As Mong_bang_new = Nothing
-            Ui.OnShown(Of Mong_bang_new)(
-                Sub(f)
-                    window = f
-                    Fill(f, "txtTenCauKien", name, "txtSoLuong", "2")
-                    CType(Ctl(f, "btn_del_all"), Windows.Forms.Button).PerformClick()
-                    For Each span In {"0", "3600", "4200"}
-                        Fill(f, "txt_L_phu", span)
-                        CType(Ctl(f, "btnThem"), Windows.Forms.Button).PerformClick()
-                    Next
-                    Ui.OnShown(Of Active_main)(Sub(a) a.Close())
-                    CType(Ctl(f, "btnVe"), Windows.Forms.Button).PerformClick()
-                    If f.Visible Then f.Close()
-                End Sub)
-            Call New Mong_bang_new().Ve_Mong_Bang1()
-            window.Dispose()
-            Host.AddAnswers({"0,0"})
-            Call New Ve_Mong_bang_CAD().Ve_Mot_MongBang()
+            DrawStripFootingOnAxes(name, "2", {"0", "3600", "4200"})
         Next
 
         Dim rows = Ents(Of BlockReference)().Select(Function(b) Atts(b)).Where(Function(a) a.ContainsKey("TL")).ToList()
