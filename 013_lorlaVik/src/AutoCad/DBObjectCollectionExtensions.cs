@@ -78,7 +78,7 @@ namespace lorlaVik.AutoCad
 			}
 			return (from x in dbs
 				where x is T
-				select x).ToArray().Where((global::Autodesk.AutoCAD.DatabaseServices.DBObject x) => x is T)
+				select x).ToArray().Where(x => x is T)
 				.Cast<T>()
 				.Where(predicate)
 				.ToList();
@@ -146,7 +146,7 @@ namespace lorlaVik.AutoCad
 			}
 			return (from x in dbs
 				where x is T
-				select x).ToArray().Where((global::Autodesk.AutoCAD.DatabaseServices.Entity x) => x is T)
+				select x).ToArray().Where(x => x is T)
 				.Cast<T>()
 				.Where(predicate)
 				.ToList();
@@ -162,7 +162,7 @@ namespace lorlaVik.AutoCad
 			}
 			return (from x in dbs
 				where x is T
-				select x).ToArray().Where((global::Autodesk.AutoCAD.DatabaseServices.Curve x) => x is T)
+				select x).ToArray().Where(x => x is T)
 				.Cast<T>()
 				.Where(predicate)
 				.ToList();
@@ -178,7 +178,7 @@ namespace lorlaVik.AutoCad
 			}
 			return (from x in dbs
 				where x is T
-				select x).ToArray().Where((global::Autodesk.AutoCAD.DatabaseServices.DBObject x) => x is T)
+				select x).ToArray().Where(x => x is T)
 				.Cast<T>()
 				.FirstOrDefault(predicate);
 		}
@@ -193,7 +193,7 @@ namespace lorlaVik.AutoCad
 			}
 			return (from x in dbs
 				where x is T
-				select x).ToArray().Where((global::Autodesk.AutoCAD.DatabaseServices.Entity x) => x is T)
+				select x).ToArray().Where(x => x is T)
 				.Cast<T>()
 				.FirstOrDefault(predicate);
 		}
@@ -208,7 +208,7 @@ namespace lorlaVik.AutoCad
 			}
 			return (from x in dbs
 				where x is T
-				select x).ToArray().Where((global::Autodesk.AutoCAD.DatabaseServices.Curve x) => x is T)
+				select x).ToArray().Where(x => x is T)
 				.Cast<T>()
 				.FirstOrDefault(predicate);
 		}
@@ -223,7 +223,7 @@ namespace lorlaVik.AutoCad
 			}
 			return (from x in dbs.ToArray()
 				where x is T
-				select x).ToArray().Where((global::Autodesk.AutoCAD.DatabaseServices.DBObject x) => x is T)
+				select x).ToArray().Where(x => x is T)
 				.Cast<T>()
 				.FirstOrDefault(predicate);
 		}

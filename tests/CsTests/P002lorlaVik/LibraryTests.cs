@@ -33,5 +33,14 @@ namespace CsTests.P002lorlaVik
             Assert.Equal(new Point3d(2000, 0, 0), a.MinPoint);
             Assert.Equal(new Point3d(1010, 10, 0), b.MaxPoint);
         }
+
+        [Fact]
+        public void EntitiesAreKeptByTypeAndPredicate()
+        {
+            var ents = new List<Entity> { new Line(new Point3d(0, 0, 0), new Point3d(500, 0, 0)),
+                new Circle(new Point3d(0, 0, 0), Vector3d.ZAxis, 2000), new Line(new Point3d(0, 0, 0), new Point3d(3000, 0, 0)) };
+
+            Assert.Equal(3000, Assert.Single(ents.Where<Line>(x => x.Length > 1000)).Length);
+        }
     }
 }
