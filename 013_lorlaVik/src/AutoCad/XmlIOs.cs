@@ -329,7 +329,8 @@ public static class XmlIOs {
             // nested objects up by that name.
             XElement xe = new(obj.GetType().ToString().RemoveInvalidXmlChars());
 
-            // A non-empty Name replaces the property name on every attribute written below.
+            // Each attribute is named after its property, which ReadXML reads back; Name names
+            // only a list's element.
             foreach (PropertyInfo p in obj.GetType().GetProperties(BindingFlags.Instance | BindingFlags.Public)) {
                 object pValue = null;
                 try {
@@ -345,25 +346,25 @@ public static class XmlIOs {
                 switch (pValue) {
                     // Enums are matched first, so they are written by their name text.
                     case var _x when p.PropertyType.IsEnum:
-                        xe.Add(new XAttribute(Name == "" ? p.Name : Name, pValue));
+                        xe.Add(new XAttribute(p.Name, pValue));
                         break;
                     case ObjectId o:
-                        xe.Add(new XAttribute(Name == "" ? p.Name : Name, o.Handle.ToString()));
+                        xe.Add(new XAttribute(p.Name, o.Handle.ToString()));
                         break;
                     case ObjectIdCollection b:
-                        xe.Add(new XAttribute(Name == "" ? p.Name : Name,
+                        xe.Add(new XAttribute(p.Name,
                          b.ToList().ToString(",", x => x.Handle.ToString())));
                         break;
                     case List<ObjectId> b:
-                        xe.Add(new XAttribute(Name == "" ? p.Name : Name,
+                        xe.Add(new XAttribute(p.Name,
                          b.ToList().ToString(",", x => x.Handle.ToString())));
                         break;
                     case String a:
-                        xe.Add(new XAttribute(Name == "" ? p.Name : Name, a));
+                        xe.Add(new XAttribute(p.Name, a));
                         break;
 
                     case SolidColorBrush a:
-                        xe.Add(new XAttribute(Name == "" ? p.Name : Name, a.ToString()));
+                        xe.Add(new XAttribute(p.Name, a.ToString()));
                         break;
 
                     // Points go into a child element named after the property, one Point3d element
@@ -409,7 +410,7 @@ public static class XmlIOs {
                     // ConvertToValue accepting that text.
                     default:
                         if (pValue != null)
-                            xe.Add(new XAttribute(Name == "" ? p.Name : Name, pValue.ToString()));
+                            xe.Add(new XAttribute(p.Name, pValue.ToString()));
                         break;
                 }
             }
