@@ -263,13 +263,13 @@ Partial Public Class Form1
         If cob_Loai_Dam.SelectedIndex = 0 Then
             txt_L1.Text = 10
             txt_L2.Text = 15
-            txt_B1.Text = 0.3
-            txt_B2.Text = 0.5
+            txt_B1.Text = "0.3"
+            txt_B2.Text = "0.5"
         ElseIf cob_Loai_Dam.SelectedIndex = 1 Then
             txt_L1.Text = 15
             txt_L2.Text = 20
-            txt_B1.Text = 0.3
-            txt_B2.Text = 0.5
+            txt_B1.Text = "0.3"
+            txt_B2.Text = "0.5"
         End If
         ' Height range is span / ratio. Example: span 6000 with ratios 10 and 15 gives 600 and
         ' 400. Math.Round with 0 digits rounds halves to even, so 2.5 becomes 2.
@@ -311,23 +311,23 @@ Partial Public Class Form1
         ' This combo sets only the compressive strength used for the column. It is separate from
         ' cboCapDoBen. A text that matches no grade keeps the previous value.
         If cob_cap_do_ben_bt.Text = "B15" Then
-            txt_Nen_BT.Text = 8.5
+            txt_Nen_BT.Text = "8.5"
         ElseIf cob_cap_do_ben_bt.Text = "B20" Then
-            txt_Nen_BT.Text = 11.5
+            txt_Nen_BT.Text = "11.5"
         ElseIf cob_cap_do_ben_bt.Text = "B22.5" Then
             txt_Nen_BT.Text = 13
         ElseIf cob_cap_do_ben_bt.Text = "B25" Then
-            txt_Nen_BT.Text = 14.5
+            txt_Nen_BT.Text = "14.5"
         ElseIf cob_cap_do_ben_bt.Text = "B30" Then
             txt_Nen_BT.Text = 17
         ElseIf cob_cap_do_ben_bt.Text = "B35" Then
-            txt_Nen_BT.Text = 19.5
+            txt_Nen_BT.Text = "19.5"
         ElseIf cob_cap_do_ben_bt.Text = "B40" Then
             txt_Nen_BT.Text = 22
         ElseIf cob_cap_do_ben_bt.Text = "B45" Then
             txt_Nen_BT.Text = 25
         ElseIf cob_cap_do_ben_bt.Text = "B50" Then
-            txt_Nen_BT.Text = 27.5
+            txt_Nen_BT.Text = "27.5"
         End If
         ' The strength is written before this call, because chon_tiet_dien_cot reads it back from
         ' txt_Nen_BT.

@@ -130,6 +130,26 @@ Namespace P001
         End Sub
 
         <Fact>
+        Public Sub Tab3And4_CommaCulture_ReadsBackTheRatiosAndStrengthTheyWrite()
+            Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("vi-VN")
+            Try
+                f.TabControl1.SelectedTab = f.TabPage3
+                f.txt_Hd.Text = "500"
+                f.cob_Loai_Dam.SelectedIndex = 1
+                Assert.Equal("150", f.txt_B11.Text)
+                Assert.Equal("250", f.txt_B22.Text)
+                f.TabControl1.SelectedTab = f.TabPage4
+                f.txt_B_cot.Text = "20"
+                f.txt_tai_trongTB.Text = "10" : f.txt_Dien_Chiu_Tai_Cot.Text = "20" : f.txt_An_toan_BT.Text = "1.2"
+                f.cob_cap_do_ben_bt.SelectedItem = "B25"
+                Assert.Equal("166", f.txt_Dien_tich_cot.Text)
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = culture
+            End Try
+        End Sub
+
+        <Fact>
         Public Sub RebarTableButton_ShowsTableDialog()
             Dim table = WindowsApplication1.My.MyProject.Forms.frmTra_thep
             Dim shown = False
