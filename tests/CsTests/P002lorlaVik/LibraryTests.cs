@@ -1,4 +1,6 @@
+using System;
 using System.Collections.Generic;
+using System.Linq;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using lorlaVik.AutoCad;
@@ -41,6 +43,16 @@ namespace CsTests.P002lorlaVik
                 new Circle(new Point3d(0, 0, 0), Vector3d.ZAxis, 2000), new Line(new Point3d(0, 0, 0), new Point3d(3000, 0, 0)) };
 
             Assert.Equal(3000, Assert.Single(ents.Where<Line>(x => x.Length > 1000)).Length);
+        }
+
+        [Fact]
+        public void ASquareIsSplitInTwoHalvesByALineAcrossIt()
+        {
+            var square = new[] { new Point3d(0, 0, 0), new Point3d(10, 0, 0), new Point3d(10, 10, 0), new Point3d(0, 10, 0) }.FromVertexs(true);
+
+            var halves = Curves.SplitCurveByCurve(square, new Line(new Point3d(5, -1, 0), new Point3d(5, 30, 0)));
+
+            Assert.Equal(new[] { 50.0, 50.0 }, halves.Cast<Curve>().Select(x => Math.Round(x.Area, 6)));
         }
     }
 }

@@ -1289,16 +1289,16 @@ namespace lorlaVik.AutoCad
         {
             DBObjectCollection res = new DBObjectCollection();
             DBObjectCollection inter = GetIntersectionCurves(Bound_Curve, pl);
-            Polyline boundary = null;
+            Curve boundary = null;
             if (inter.Count > 1)
             {
                 for (int i = 0; i < inter.Count - 1; i++)
                 {
                     for (int j = i + 1; j < inter.Count; j++)
                     {
-                        Polyline p1 = inter[i] as Polyline;
-                        Polyline p2 = inter[j] as Polyline;
-                        if (p1.Length < p2.Length)
+                        Curve p1 = inter[i] as Curve;
+                        Curve p2 = inter[j] as Curve;
+                        if (Length(p1) < Length(p2))
                         {
                             inter[i] = p2;
                             inter[j] = p1;
@@ -1306,10 +1306,10 @@ namespace lorlaVik.AutoCad
                     }
                 }
 
-                boundary = inter[1] as Polyline;
+                boundary = inter[1] as Curve;
             }
             else
-                boundary = inter[0] as Polyline;
+                boundary = inter[0] as Curve;
 
             Point3dCollection bcoor = Coords.Get(boundary);
             inter = GetIntersectionCurves(pl, boundary);
