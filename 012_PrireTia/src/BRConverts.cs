@@ -89,6 +89,7 @@ namespace PrireTia
                             // The new Mline joins the found ones so it is labelled in the same
                             // passes below.
                             mlns.Add(ml);
+                            skips.Add(cv);
                             skips.Add(cvres);
                         }
                     }

@@ -85,6 +85,7 @@ namespace PrireTia
                         seg.Scale = MinDist;
                         seg.ToDatabase(tr, ms);
                         mls.Add(seg);
+                        skips.Add(x);
                         skips.Add(y);
                     }
                 }

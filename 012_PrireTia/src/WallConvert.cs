@@ -80,7 +80,8 @@ public static class WallConvert
             mls.Scale = dist;
             mls.ToDatabase(tr, moveSpace);
             brs.Add(mls);
-            // Only db is marked here. ci is not revisited because the outer loop moves past it.
+            // Both edges are marked, so no later line pairs with either of them again.
+            skips.Add(ci);
             skips.Add(db);
         }
         foreach (var cu in curs)
