@@ -422,11 +422,9 @@ namespace lanroRia
                     var thickParam = t.get_Parameter(BuiltInParameter.HOST_THICKNESS_PARAM);
                     if (thickParam != null) thick = thickParam.AsDouble() * 0.3048;
                     
-                    // Doors and windows are split by host wall thickness, not by category.
-                    // Anything hosted in a wall thicker than 5 cm goes to the window list and
-                    // everything else to the door list. Inserts with no host-thickness parameter
-                    // therefore count as doors.
-                    if (thick > 0.05) cswList.Add(Tuple.Create(lv, rongM, caoM));
+                    // Doors and windows are split by category: windows go to the window list and
+                    // doors and openings to the door list.
+                    if (IsWindow(t)) cswList.Add(Tuple.Create(lv, rongM, caoM));
                     else cdList.Add(Tuple.Create(lv, rongM, caoM));
                 }
 
