@@ -139,13 +139,14 @@ namespace PrireTia
             };
 
             // The saved project is read from the drawing database only on first use; after that
-            // the loaded MyCommands.MS is reused.
-            if (MyCommands.MS == null) MyCommands.MS = Profile.ReadFromDatabase<PrireTia.BRSave>();
+            // the loaded MyCommands.MS is reused. A drawing with none starts an empty project.
+            if (MyCommands.MS == null) MyCommands.MS = Profile.ReadFromDatabase<PrireTia.BRSave>() ?? new PrireTia.BRSave();
             if (MyCommands.MS != null && MyCommands.MS.Levels != null)
             {
                 BaseLevel.CBList.ItemsSource = MyCommands.MS.Levels.Select(x => new SelectableObject<string>(x.Name, false)).ToList();
                 BaseLevel.UpdateValue(null, false);
             }
+            MyCommands.MS.InitList();
             BRSaveExtensions.LevelsCCBS.Add(BaseLevel);
 
 
