@@ -57,11 +57,11 @@ namespace PrireTia
         private List<FamilySymbolItem> GetAllFPT()
         {
             var list = new List<FamilySymbolItem>();
-            // The grid can hold the same item in more than one row, so each item is added only
+            // The grid's rows are parameter items of the family shown, so that family is added,
             // once.
             foreach (object item in Result.ItemsSource)
             {
-                var fpt = item as FamilySymbolItem;
+                var fpt = item is ParameterItem ? FamilySymbolItem : null;
                 if (fpt != null && !list.Contains(fpt))
                     list.Add(fpt);
             }
