@@ -69,8 +69,9 @@ namespace lorlaVik
                         
                         // The expanded height is the sum of the child grid's row heights plus 2,
                         // e.g. rows of 20 and 30 give 52. Only the numeric part of each height is
-                        // used, so Auto or star rows add their raw value.
-                        kvp.Value.Height = kvp.Value.RowDefinitions.Select(x => x.Height.Value).Sum() + 2;
+                        // used, so Auto or star rows add their raw value. An expander collapsed in
+                        // the markup starts at 0.
+                        kvp.Value.Height = kvp.Key.IsExpanded ? kvp.Value.RowDefinitions.Select(x => x.Height.Value).Sum() + 2 : 0;
                         gbParent.RowDefinitions[Grid.GetRow(kvp.Value)].Height = new GridLength(kvp.Value.Height);
                         kvp.Key.Expanded += (s, e) =>
                         {
@@ -86,8 +87,10 @@ namespace lorlaVik
                             gbParent.RowDefinitions[Grid.GetRow(kvp.Value)].Height = new GridLength(kvp.Value.Height);
                             
                         };
-                        // Setting IsExpanded last raises Expanded or Collapsed, which fires the
-                        // handlers above, sizes the row and rewrites the same registry value.
+                        // Setting IsExpanded last raises Expanded or Collapsed when the stored state
+                        // differs from the markup's, which fires the handlers above, sizes the row
+                        // and rewrites the same registry value. Otherwise no event fires and the
+                        // row keeps the size set above.
                         kvp.Key.IsExpanded = Regs.Get(kpath, kvp.Key.Name, true);
                     }
                 }

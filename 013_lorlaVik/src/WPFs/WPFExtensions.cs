@@ -79,7 +79,8 @@ namespace lorlaVik.WPFs
                         if (gbParent == null) gbParent = gbMain;
                         // Sums each row's Height.Value plus 2. Rows of 20, 20 and 30 pixels give
                         // 72. Star and Auto rows add their factor (1 for Auto), not a pixel size.
-                        pair.g.Height = pair.g.RowDefinitions.Select(x => x.Height.Value).Sum() + 2;
+                        // An expander collapsed in the markup starts at 0.
+                        pair.g.Height = pair.ex.IsExpanded ? pair.g.RowDefinitions.Select(x => x.Height.Value).Sum() + 2 : 0;
                         gbParent.RowDefinitions[Grid.GetRow(pair.g)].Height = new GridLength(pair.g.Height);
                         pair.ex.Expanded += (s, e) =>
                         {
@@ -95,7 +96,8 @@ namespace lorlaVik.WPFs
 
                         };
                         // Set after the handlers are attached, so a change from the current state
-                        // runs them and sizes the row.
+                        // runs them and sizes the row; without a change the row keeps the size
+                        // set above.
                         pair.ex.IsExpanded = Regs.Get(kpath, pair.ex.Name, true, RegTFType.YesNo);
                     }
                 }
