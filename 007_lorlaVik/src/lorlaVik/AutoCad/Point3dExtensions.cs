@@ -121,8 +121,9 @@ public static class Point3dExtensions
         => pts.Add(new Point3d(x, y, z));
 
     /// <summary>
-    /// Counts the edges that have p on their left and returns true for an odd count. The last edge
-    /// closes back to the first point.
+    /// Counts the edges that straddle p's Y and pass right of p (p on the left of an upward edge,
+    /// on the right of a downward one) and returns true for an odd count, so a point inside the
+    /// outline gives true. The last edge closes back to the first point.
     /// </summary>
     public static bool IsOnLeftSide(this Point3d p, Point3dCollection pts)
     {
@@ -134,7 +135,7 @@ public static class Point3dExtensions
             Point3d p1 = pts[i];
             Point3d p2 = pts[i == n - 1 ? 0 : i + 1];
 
-            if (p.IsLeft(p1, p2))
+            if ((p1.Y > p.Y) != (p2.Y > p.Y) && p.IsLeft(p1, p2) == (p2.Y > p1.Y))
                 wn++;
         }
 
@@ -151,7 +152,7 @@ public static class Point3dExtensions
             // The last step ends at the final integer parameter.
             Point3d p2 = pl.GetPointAtParameter(i + 1);
 
-            if (p.IsLeft(p1, p2))
+            if ((p1.Y > p.Y) != (p2.Y > p.Y) && p.IsLeft(p1, p2) == (p2.Y > p1.Y))
                 wn++;
         }
 
