@@ -199,7 +199,7 @@ namespace lorlaVik.AutoCad
         #region JigTranslation
         public static PromptStatus JigTranslation(this List<ObjectId> source, ref Point3d basePoint, string kword, ref string retkword, string mes = "")
         {
-            DBObjectCollection source1 = source.ToCollection().ToDBS();
+            DBObjectCollection source1 = source.ToCollection().Clone();
             return JigTranslation(source1, ref basePoint, kword, ref retkword, mes);
         }
 
@@ -212,7 +212,7 @@ namespace lorlaVik.AutoCad
         public static PromptStatus JigTranslation(this List<ObjectId> source, ref Point3d basePoint, string mes = "")
         {
             string retkword = "";
-            DBObjectCollection source1 = source.ToCollection().ToDBS();
+            DBObjectCollection source1 = source.ToCollection().Clone();
             return JigTranslation(source1, ref basePoint, "", ref retkword, mes);
         }
 
