@@ -66,13 +66,13 @@ Partial Public Class Main_MongDon
                     Dim FA_DAI_CC As Decimal : FA_DAI_CC = 0
                     Dim A_FA_DAI_CC As Decimal : A_FA_DAI_CC = 0
                     Dim DBObject_1 As DBObject = mT.GetObject(ln.ObjectId, OpenMode.ForRead)
-                    ' Each parameter sits under its own registered application name as a 1070
-                    ' (16-bit integer) value. If an entry holds several, the last one wins; a
-                    ' missing entry leaves the parameter at zero.
+                    ' Each parameter sits under its own registered application name as a 1040
+                    ' (real) or 1070 (16-bit integer) value. If an entry holds several, the last
+                    ' one wins; a missing entry leaves the parameter at zero.
                     Dim xData_01 As ResultBuffer = DBObject_1.GetXDataForApplication(XData_App01)
                     If Not xData_01 Is Nothing Then
                         For Each TV As TypedValue In xData_01
-                            If TV.TypeCode = 1070 Then
+                            If TV.TypeCode = 1070 Or TV.TypeCode = 1040 Then
                                 Lx = (TV.Value)
                             End If
                         Next
@@ -80,7 +80,7 @@ Partial Public Class Main_MongDon
                     Dim xData_02 As ResultBuffer = DBObject_1.GetXDataForApplication(XData_App02)
                     If Not xData_02 Is Nothing Then
                         For Each TV As TypedValue In xData_02
-                            If TV.TypeCode = 1070 Then
+                            If TV.TypeCode = 1070 Or TV.TypeCode = 1040 Then
                                 Ly = (TV.Value)
                             End If
                         Next
@@ -90,7 +90,7 @@ Partial Public Class Main_MongDon
                     Dim xData_1 As ResultBuffer = DBObject_1.GetXDataForApplication(XData_App1)
                     If Not xData_1 Is Nothing Then
                         For Each TV As TypedValue In xData_1
-                            If TV.TypeCode = 1070 Then
+                            If TV.TypeCode = 1070 Or TV.TypeCode = 1040 Then
                                 Xcc = (TV.Value)
                             End If
                         Next
@@ -98,7 +98,7 @@ Partial Public Class Main_MongDon
                     Dim xData_2 As ResultBuffer = DBObject_1.GetXDataForApplication(XData_App2)
                     If Not xData_2 Is Nothing Then
                         For Each TV As TypedValue In xData_2
-                            If TV.TypeCode = 1070 Then
+                            If TV.TypeCode = 1070 Or TV.TypeCode = 1040 Then
                                 Ycc = (TV.Value)
                             End If
                         Next
@@ -106,7 +106,7 @@ Partial Public Class Main_MongDon
                     Dim xData_3 As ResultBuffer = DBObject_1.GetXDataForApplication(XData_App3)
                     If Not xData_3 Is Nothing Then
                         For Each TV As TypedValue In xData_3
-                            If TV.TypeCode = 1070 Then
+                            If TV.TypeCode = 1070 Or TV.TypeCode = 1040 Then
                                 BTL = (TV.Value)
                             End If
                         Next
@@ -114,7 +114,7 @@ Partial Public Class Main_MongDon
                     Dim xData_4 As ResultBuffer = DBObject_1.GetXDataForApplication(XData_App4)
                     If Not xData_4 Is Nothing Then
                         For Each TV As TypedValue In xData_4
-                            If TV.TypeCode = 1070 Then
+                            If TV.TypeCode = 1070 Or TV.TypeCode = 1040 Then
                                 HDM = (TV.Value)
                             End If
                         Next
@@ -122,7 +122,7 @@ Partial Public Class Main_MongDon
                     Dim xData_5 As ResultBuffer = DBObject_1.GetXDataForApplication(XData_App5)
                     If Not xData_5 Is Nothing Then
                         For Each TV As TypedValue In xData_5
-                            If TV.TypeCode = 1070 Then
+                            If TV.TypeCode = 1070 Or TV.TypeCode = 1040 Then
                                 HCM = (TV.Value)
                             End If
                         Next
@@ -130,7 +130,7 @@ Partial Public Class Main_MongDon
                     Dim xData_6 As ResultBuffer = DBObject_1.GetXDataForApplication(XData_App6)
                     If Not xData_6 Is Nothing Then
                         For Each TV As TypedValue In xData_6
-                            If TV.TypeCode = 1070 Then
+                            If TV.TypeCode = 1070 Or TV.TypeCode = 1040 Then
                                 Hcom = (TV.Value)
                             End If
                         Next
@@ -138,7 +138,7 @@ Partial Public Class Main_MongDon
                     Dim xData_7 As ResultBuffer = DBObject_1.GetXDataForApplication(XData_App7)
                     If Not xData_7 Is Nothing Then
                         For Each TV As TypedValue In xData_7
-                            If TV.TypeCode = 1070 Then
+                            If TV.TypeCode = 1070 Or TV.TypeCode = 1040 Then
                                 Hg = (TV.Value)
                             End If
                         Next
@@ -146,7 +146,7 @@ Partial Public Class Main_MongDon
                     Dim xData_8 As ResultBuffer = DBObject_1.GetXDataForApplication(XData_App8)
                     If Not xData_8 Is Nothing Then
                         For Each TV As TypedValue In xData_8
-                            If TV.TypeCode = 1070 Then
+                            If TV.TypeCode = 1070 Or TV.TypeCode = 1040 Then
                                 Xcot = (TV.Value)
                             End If
                         Next
@@ -154,7 +154,7 @@ Partial Public Class Main_MongDon
                     Dim xData_9 As ResultBuffer = DBObject_1.GetXDataForApplication(XData_App9)
                     If Not xData_9 Is Nothing Then
                         For Each TV As TypedValue In xData_9
-                            If TV.TypeCode = 1070 Then
+                            If TV.TypeCode = 1070 Or TV.TypeCode = 1040 Then
                                 Ycot = (TV.Value)
                             End If
                         Next
@@ -162,7 +162,7 @@ Partial Public Class Main_MongDon
                     Dim xData_10 As ResultBuffer = DBObject_1.GetXDataForApplication(XData_App10)
                     If Not xData_10 Is Nothing Then
                         For Each TV As TypedValue In xData_10
-                            If TV.TypeCode = 1070 Then
+                            If TV.TypeCode = 1070 Or TV.TypeCode = 1040 Then
                                 X1 = (TV.Value)
                             End If
                         Next
@@ -170,7 +170,7 @@ Partial Public Class Main_MongDon
                     Dim xData_11 As ResultBuffer = DBObject_1.GetXDataForApplication(XData_App11)
                     If Not xData_11 Is Nothing Then
                         For Each TV As TypedValue In xData_11
-                            If TV.TypeCode = 1070 Then
+                            If TV.TypeCode = 1070 Or TV.TypeCode = 1040 Then
                                 Y1 = (TV.Value)
                             End If
                         Next
@@ -178,7 +178,7 @@ Partial Public Class Main_MongDon
                     Dim xData_12 As ResultBuffer = DBObject_1.GetXDataForApplication(XData_App12)
                     If Not xData_12 Is Nothing Then
                         For Each TV As TypedValue In xData_12
-                            If TV.TypeCode = 1070 Then
+                            If TV.TypeCode = 1070 Or TV.TypeCode = 1040 Then
                                 FaX = (TV.Value)
                             End If
                         Next
@@ -186,7 +186,7 @@ Partial Public Class Main_MongDon
                     Dim xData_13 As ResultBuffer = DBObject_1.GetXDataForApplication(XData_App13)
                     If Not xData_13 Is Nothing Then
                         For Each TV As TypedValue In xData_13
-                            If TV.TypeCode = 1070 Then
+                            If TV.TypeCode = 1070 Or TV.TypeCode = 1040 Then
                                 FaY = (TV.Value)
                             End If
                         Next
@@ -194,7 +194,7 @@ Partial Public Class Main_MongDon
                     Dim xData_14 As ResultBuffer = DBObject_1.GetXDataForApplication(XData_App14)
                     If Not xData_14 Is Nothing Then
                         For Each TV As TypedValue In xData_14
-                            If TV.TypeCode = 1070 Then
+                            If TV.TypeCode = 1070 Or TV.TypeCode = 1040 Then
                                 A_Fa_X = (TV.Value)
                             End If
                         Next
@@ -202,7 +202,7 @@ Partial Public Class Main_MongDon
                     Dim xData_15 As ResultBuffer = DBObject_1.GetXDataForApplication(XData_App15)
                     If Not xData_15 Is Nothing Then
                         For Each TV As TypedValue In xData_15
-                            If TV.TypeCode = 1070 Then
+                            If TV.TypeCode = 1070 Or TV.TypeCode = 1040 Then
                                 A_Fa_Y = (TV.Value)
                             End If
                         Next
@@ -210,7 +210,7 @@ Partial Public Class Main_MongDon
                     Dim xData_16 As ResultBuffer = DBObject_1.GetXDataForApplication(XData_App16)
                     If Not xData_16 Is Nothing Then
                         For Each TV As TypedValue In xData_16
-                            If TV.TypeCode = 1070 Then
+                            If TV.TypeCode = 1070 Or TV.TypeCode = 1040 Then
                                 SL_FA_X_CC = (TV.Value)
                             End If
                         Next
@@ -218,7 +218,7 @@ Partial Public Class Main_MongDon
                     Dim xData_17 As ResultBuffer = DBObject_1.GetXDataForApplication(XData_App17)
                     If Not xData_17 Is Nothing Then
                         For Each TV As TypedValue In xData_17
-                            If TV.TypeCode = 1070 Then
+                            If TV.TypeCode = 1070 Or TV.TypeCode = 1040 Then
                                 SL_FA_Y_CC = (TV.Value)
                             End If
                         Next
@@ -226,7 +226,7 @@ Partial Public Class Main_MongDon
                     Dim xData_18 As ResultBuffer = DBObject_1.GetXDataForApplication(XData_App18)
                     If Not xData_18 Is Nothing Then
                         For Each TV As TypedValue In xData_18
-                            If TV.TypeCode = 1070 Then
+                            If TV.TypeCode = 1070 Or TV.TypeCode = 1040 Then
                                 FA_CC = (TV.Value)
                             End If
                         Next
@@ -234,7 +234,7 @@ Partial Public Class Main_MongDon
                     Dim xData_19 As ResultBuffer = DBObject_1.GetXDataForApplication(XData_App19)
                     If Not xData_19 Is Nothing Then
                         For Each TV As TypedValue In xData_19
-                            If TV.TypeCode = 1070 Then
+                            If TV.TypeCode = 1070 Or TV.TypeCode = 1040 Then
                                 FA_DAI_CC = (TV.Value)
                             End If
                         Next
@@ -242,7 +242,7 @@ Partial Public Class Main_MongDon
                     Dim xData_20 As ResultBuffer = DBObject_1.GetXDataForApplication(XData_App20)
                     If Not xData_20 Is Nothing Then
                         For Each TV As TypedValue In xData_20
-                            If TV.TypeCode = 1070 Then
+                            If TV.TypeCode = 1070 Or TV.TypeCode = 1040 Then
                                 A_FA_DAI_CC = (TV.Value)
                             End If
                         Next

@@ -99,10 +99,9 @@ Partial Public Class Main_MongDon
 
                     Dim Obj = tr.GetObject(enLine.ObjectId, OpenMode.ForRead)
                     ' Each footing parameter sits under its own registered application name, and
-                    ' only the 1070 item is read. DXF code 1070 is a 16-bit integer, so each value
-                    ' lies between -32768 and 32767. 1010 point items are skipped. If an
-                    ' application holds several 1070 items, the last one wins. If an application
-                    ' is absent, the parameter stays 0.
+                    ' only the 1040 (real) or 1070 (16-bit integer) item is read. 1010 point items
+                    ' are skipped. If an application holds several such items, the last one wins.
+                    ' If an application is absent, the parameter stays 0.
                     Dim rXData As ResultBuffer = Obj.GetXDataForApplication(XData_App01)
 
                     If Not (rXData Is Nothing) Then
@@ -113,7 +112,7 @@ Partial Public Class Main_MongDon
 
                             Select Case rp.TypeCode
                                 Case 1010
-                                Case 1070
+                                Case 1070, 1040
                                     Lx = CType(rp.Value, Decimal)
                                 Case Else
                             End Select
@@ -131,7 +130,7 @@ Partial Public Class Main_MongDon
 
                             Select Case rp.TypeCode
                                 Case 1010
-                                Case 1070
+                                Case 1070, 1040
                                     Ly = CType(rp.Value, Decimal)
                                 Case Else
                             End Select
@@ -149,7 +148,7 @@ Partial Public Class Main_MongDon
 
                             Select Case rp.TypeCode
                                 Case 1010
-                                Case 1070
+                                Case 1070, 1040
                                     Xcc = CType(rp.Value, Decimal)
                                 Case Else
                             End Select
@@ -167,7 +166,7 @@ Partial Public Class Main_MongDon
 
                             Select Case rp.TypeCode
                                 Case 1010
-                                Case 1070
+                                Case 1070, 1040
                                     Ycc = CType(rp.Value, Decimal)
                                 Case Else
                             End Select
@@ -185,7 +184,7 @@ Partial Public Class Main_MongDon
 
                             Select Case rp.TypeCode
                                 Case 1010
-                                Case 1070
+                                Case 1070, 1040
                                     BTL = CType(rp.Value, Decimal)
                                 Case Else
                             End Select
@@ -203,7 +202,7 @@ Partial Public Class Main_MongDon
 
                             Select Case rp.TypeCode
                                 Case 1010
-                                Case 1070
+                                Case 1070, 1040
                                     HDM = CType(rp.Value, Decimal)
                                 Case Else
                             End Select
@@ -221,7 +220,7 @@ Partial Public Class Main_MongDon
 
                             Select Case rp.TypeCode
                                 Case 1010
-                                Case 1070
+                                Case 1070, 1040
                                     HCM = CType(rp.Value, Decimal)
                                 Case Else
                             End Select
@@ -239,7 +238,7 @@ Partial Public Class Main_MongDon
 
                             Select Case rp.TypeCode
                                 Case 1010
-                                Case 1070
+                                Case 1070, 1040
                                     Hcom = CType(rp.Value, Decimal)
                                 Case Else
                             End Select
@@ -257,7 +256,7 @@ Partial Public Class Main_MongDon
 
                             Select Case rp.TypeCode
                                 Case 1010
-                                Case 1070
+                                Case 1070, 1040
                                     Hg = CType(rp.Value, Decimal)
                                 Case Else
                             End Select
@@ -275,7 +274,7 @@ Partial Public Class Main_MongDon
 
                             Select Case rp.TypeCode
                                 Case 1010
-                                Case 1070
+                                Case 1070, 1040
                                     Xcot = CType(rp.Value, Decimal)
                                 Case Else
                             End Select
@@ -293,7 +292,7 @@ Partial Public Class Main_MongDon
 
                             Select Case rp.TypeCode
                                 Case 1010
-                                Case 1070
+                                Case 1070, 1040
                                     Ycot = CType(rp.Value, Decimal)
                                 Case Else
                             End Select
@@ -311,7 +310,7 @@ Partial Public Class Main_MongDon
 
                             Select Case rp.TypeCode
                                 Case 1010
-                                Case 1070
+                                Case 1070, 1040
                                     X1 = CType(rp.Value, Decimal)
                                 Case Else
                             End Select
@@ -329,7 +328,7 @@ Partial Public Class Main_MongDon
 
                             Select Case rp.TypeCode
                                 Case 1010
-                                Case 1070
+                                Case 1070, 1040
                                     Y1 = CType(rp.Value, Decimal)
                                 Case Else
                             End Select
@@ -347,7 +346,7 @@ Partial Public Class Main_MongDon
 
                             Select Case rp.TypeCode
                                 Case 1010
-                                Case 1070
+                                Case 1070, 1040
                                     FaX = CType(rp.Value, Decimal)
                                 Case Else
                             End Select
@@ -365,7 +364,7 @@ Partial Public Class Main_MongDon
 
                             Select Case rp.TypeCode
                                 Case 1010
-                                Case 1070
+                                Case 1070, 1040
                                     FaY = CType(rp.Value, Decimal)
                                 Case Else
                             End Select
@@ -383,7 +382,7 @@ Partial Public Class Main_MongDon
 
                             Select Case rp.TypeCode
                                 Case 1010
-                                Case 1070
+                                Case 1070, 1040
                                     A_Fa_X = CType(rp.Value, Decimal)
                                 Case Else
                             End Select
@@ -401,7 +400,7 @@ Partial Public Class Main_MongDon
 
                             Select Case rp.TypeCode
                                 Case 1010
-                                Case 1070
+                                Case 1070, 1040
                                     A_Fa_Y = CType(rp.Value, Decimal)
                                 Case Else
                             End Select
@@ -419,7 +418,7 @@ Partial Public Class Main_MongDon
 
                             Select Case rp.TypeCode
                                 Case 1010
-                                Case 1070
+                                Case 1070, 1040
                                     SL_FA_X_CC = CType(rp.Value, Decimal)
                                 Case Else
                             End Select
@@ -437,7 +436,7 @@ Partial Public Class Main_MongDon
 
                             Select Case rp.TypeCode
                                 Case 1010
-                                Case 1070
+                                Case 1070, 1040
                                     SL_FA_Y_CC = CType(rp.Value, Decimal)
                                 Case Else
                             End Select
@@ -455,7 +454,7 @@ Partial Public Class Main_MongDon
 
                             Select Case rp.TypeCode
                                 Case 1010
-                                Case 1070
+                                Case 1070, 1040
                                     FA_CC = CType(rp.Value, Decimal)
                                 Case Else
                             End Select
@@ -473,7 +472,7 @@ Partial Public Class Main_MongDon
 
                             Select Case rp.TypeCode
                                 Case 1010
-                                Case 1070
+                                Case 1070, 1040
                                     FA_DAI_CC = CType(rp.Value, Decimal)
                                 Case Else
                             End Select
@@ -491,7 +490,7 @@ Partial Public Class Main_MongDon
 
                             Select Case rp.TypeCode
                                 Case 1010
-                                Case 1070
+                                Case 1070, 1040
                                     A_FA_DAI_CC = CType(rp.Value, Decimal)
                                 Case Else
                             End Select

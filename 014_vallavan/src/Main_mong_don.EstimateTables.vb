@@ -77,17 +77,17 @@ Partial Public Class Main_mong_don
                     Dim FA_DAI_CC As Decimal = 0
                     Dim A_FA_DAI_CC As Decimal = 0
                     Dim DBObj As DBObject = Trans.GetObject(spLine.ObjectId, OpenMode.ForRead)
-                    ' Each parameter sits in its own registered XData application as a 16-bit
-                    ' integer, so values lie in −32768..32767 (mm, as the /1000 conversions below
-                    ' assume). Other type codes are ignored, and a missing application leaves the
-                    ' value at 0. If several Integer16 entries exist, the last one wins.
+                    ' Each parameter sits in its own registered XData application as a real or a
+                    ' 16-bit integer, in mm (as the /1000 conversions below assume). Other type
+                    ' codes are ignored, and a missing application leaves the value at 0. If
+                    ' several such entries exist, the last one wins.
                     Dim xd_data_XData_App01 As ResultBuffer = DBObj.GetXDataForApplication(XData_App01)
                     If xd_data_XData_App01 IsNot Nothing Then
                         Dim typedVal As TypedValue
                         Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App01.GetEnumerator()
                         While xdEnum.MoveNext()
                             typedVal = xdEnum.Current()
-                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
+                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Or typedVal.TypeCode = DxfCode.ExtendedDataReal Then
                                 Lx = CType(typedVal.Value, Decimal)
                             End If
 
@@ -99,7 +99,7 @@ Partial Public Class Main_mong_don
                         Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App02.GetEnumerator()
                         While xdEnum.MoveNext()
                             typedVal = xdEnum.Current()
-                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
+                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Or typedVal.TypeCode = DxfCode.ExtendedDataReal Then
                                 Ly = CType(typedVal.Value, Decimal)
                             End If
 
@@ -111,7 +111,7 @@ Partial Public Class Main_mong_don
                         Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App1.GetEnumerator()
                         While xdEnum.MoveNext()
                             typedVal = xdEnum.Current()
-                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
+                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Or typedVal.TypeCode = DxfCode.ExtendedDataReal Then
                                 Xcc = CType(typedVal.Value, Decimal)
                             End If
 
@@ -123,7 +123,7 @@ Partial Public Class Main_mong_don
                         Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App2.GetEnumerator()
                         While xdEnum.MoveNext()
                             typedVal = xdEnum.Current()
-                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
+                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Or typedVal.TypeCode = DxfCode.ExtendedDataReal Then
                                 Ycc = CType(typedVal.Value, Decimal)
                             End If
 
@@ -135,7 +135,7 @@ Partial Public Class Main_mong_don
                         Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App3.GetEnumerator()
                         While xdEnum.MoveNext()
                             typedVal = xdEnum.Current()
-                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
+                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Or typedVal.TypeCode = DxfCode.ExtendedDataReal Then
                                 BTL = CType(typedVal.Value, Decimal)
                             End If
 
@@ -147,7 +147,7 @@ Partial Public Class Main_mong_don
                         Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App4.GetEnumerator()
                         While xdEnum.MoveNext()
                             typedVal = xdEnum.Current()
-                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
+                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Or typedVal.TypeCode = DxfCode.ExtendedDataReal Then
                                 HDM = CType(typedVal.Value, Decimal)
                             End If
 
@@ -159,7 +159,7 @@ Partial Public Class Main_mong_don
                         Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App5.GetEnumerator()
                         While xdEnum.MoveNext()
                             typedVal = xdEnum.Current()
-                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
+                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Or typedVal.TypeCode = DxfCode.ExtendedDataReal Then
                                 HCM = CType(typedVal.Value, Decimal)
                             End If
 
@@ -171,7 +171,7 @@ Partial Public Class Main_mong_don
                         Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App6.GetEnumerator()
                         While xdEnum.MoveNext()
                             typedVal = xdEnum.Current()
-                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
+                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Or typedVal.TypeCode = DxfCode.ExtendedDataReal Then
                                 Hcom = CType(typedVal.Value, Decimal)
                             End If
 
@@ -183,7 +183,7 @@ Partial Public Class Main_mong_don
                         Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App7.GetEnumerator()
                         While xdEnum.MoveNext()
                             typedVal = xdEnum.Current()
-                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
+                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Or typedVal.TypeCode = DxfCode.ExtendedDataReal Then
                                 Hg = CType(typedVal.Value, Decimal)
                             End If
 
@@ -195,7 +195,7 @@ Partial Public Class Main_mong_don
                         Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App8.GetEnumerator()
                         While xdEnum.MoveNext()
                             typedVal = xdEnum.Current()
-                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
+                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Or typedVal.TypeCode = DxfCode.ExtendedDataReal Then
                                 Xcot = CType(typedVal.Value, Decimal)
                             End If
 
@@ -207,7 +207,7 @@ Partial Public Class Main_mong_don
                         Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App9.GetEnumerator()
                         While xdEnum.MoveNext()
                             typedVal = xdEnum.Current()
-                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
+                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Or typedVal.TypeCode = DxfCode.ExtendedDataReal Then
                                 Ycot = CType(typedVal.Value, Decimal)
                             End If
 
@@ -219,7 +219,7 @@ Partial Public Class Main_mong_don
                         Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App10.GetEnumerator()
                         While xdEnum.MoveNext()
                             typedVal = xdEnum.Current()
-                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
+                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Or typedVal.TypeCode = DxfCode.ExtendedDataReal Then
                                 X1 = CType(typedVal.Value, Decimal)
                             End If
 
@@ -231,7 +231,7 @@ Partial Public Class Main_mong_don
                         Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App11.GetEnumerator()
                         While xdEnum.MoveNext()
                             typedVal = xdEnum.Current()
-                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
+                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Or typedVal.TypeCode = DxfCode.ExtendedDataReal Then
                                 Y1 = CType(typedVal.Value, Decimal)
                             End If
 
@@ -243,7 +243,7 @@ Partial Public Class Main_mong_don
                         Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App12.GetEnumerator()
                         While xdEnum.MoveNext()
                             typedVal = xdEnum.Current()
-                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
+                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Or typedVal.TypeCode = DxfCode.ExtendedDataReal Then
                                 FaX = CType(typedVal.Value, Decimal)
                             End If
 
@@ -255,7 +255,7 @@ Partial Public Class Main_mong_don
                         Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App13.GetEnumerator()
                         While xdEnum.MoveNext()
                             typedVal = xdEnum.Current()
-                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
+                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Or typedVal.TypeCode = DxfCode.ExtendedDataReal Then
                                 FaY = CType(typedVal.Value, Decimal)
                             End If
 
@@ -267,7 +267,7 @@ Partial Public Class Main_mong_don
                         Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App14.GetEnumerator()
                         While xdEnum.MoveNext()
                             typedVal = xdEnum.Current()
-                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
+                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Or typedVal.TypeCode = DxfCode.ExtendedDataReal Then
                                 A_Fa_X = CType(typedVal.Value, Decimal)
                             End If
 
@@ -279,7 +279,7 @@ Partial Public Class Main_mong_don
                         Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App15.GetEnumerator()
                         While xdEnum.MoveNext()
                             typedVal = xdEnum.Current()
-                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
+                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Or typedVal.TypeCode = DxfCode.ExtendedDataReal Then
                                 A_Fa_Y = CType(typedVal.Value, Decimal)
                             End If
 
@@ -291,7 +291,7 @@ Partial Public Class Main_mong_don
                         Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App16.GetEnumerator()
                         While xdEnum.MoveNext()
                             typedVal = xdEnum.Current()
-                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
+                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Or typedVal.TypeCode = DxfCode.ExtendedDataReal Then
                                 SL_FA_X_CC = CType(typedVal.Value, Decimal)
                             End If
 
@@ -303,7 +303,7 @@ Partial Public Class Main_mong_don
                         Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App17.GetEnumerator()
                         While xdEnum.MoveNext()
                             typedVal = xdEnum.Current()
-                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
+                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Or typedVal.TypeCode = DxfCode.ExtendedDataReal Then
                                 SL_FA_Y_CC = CType(typedVal.Value, Decimal)
                             End If
 
@@ -315,7 +315,7 @@ Partial Public Class Main_mong_don
                         Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App18.GetEnumerator()
                         While xdEnum.MoveNext()
                             typedVal = xdEnum.Current()
-                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
+                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Or typedVal.TypeCode = DxfCode.ExtendedDataReal Then
                                 FA_CC = CType(typedVal.Value, Decimal)
                             End If
 
@@ -327,7 +327,7 @@ Partial Public Class Main_mong_don
                         Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App19.GetEnumerator()
                         While xdEnum.MoveNext()
                             typedVal = xdEnum.Current()
-                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
+                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Or typedVal.TypeCode = DxfCode.ExtendedDataReal Then
                                 FA_DAI_CC = CType(typedVal.Value, Decimal)
                             End If
 
@@ -339,7 +339,7 @@ Partial Public Class Main_mong_don
                         Dim xdEnum As ResultBufferEnumerator = xd_data_XData_App20.GetEnumerator()
                         While xdEnum.MoveNext()
                             typedVal = xdEnum.Current()
-                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Then
+                            If typedVal.TypeCode = DxfCode.ExtendedDataInteger16 Or typedVal.TypeCode = DxfCode.ExtendedDataReal Then
                                 A_FA_DAI_CC = CType(typedVal.Value, Decimal)
                             End If
 

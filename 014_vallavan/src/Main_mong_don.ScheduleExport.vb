@@ -96,17 +96,17 @@ Partial Public Class Main_mong_don
                     Dim lot As ObjectId = line.ObjectId
                     Dim entry As DBObject = tr.GetObject(lot, OpenMode.ForRead)
                     ' Each value sits under its own registered application name. Only items
-                    ' with group code 1070, a 16-bit integer, are read, so stored values are
-                    ' whole numbers from -32768 to 32767. If an application holds several 1070
-                    ' items, the last one wins. The 21 blocks below repeat this pattern for
-                    ' the other values.
+                    ' with group code 1040 (a real, as the window writes them) or 1070 (a
+                    ' 16-bit integer) are read. If an application holds several such items,
+                    ' the last one wins. The 21 blocks below repeat this pattern for the other
+                    ' values.
                     Dim xd1 As ResultBuffer = entry.GetXDataForApplication(XData_App01)
                     If xd1 IsNot Nothing Then
                         Dim xds As ResultBufferEnumerator = xd1.GetEnumerator()
                         Dim ts As TypedValue
                         While xds.MoveNext()
                             ts = xds.Current
-                            If (ts.TypeCode = 1070) Then
+                            If (ts.TypeCode = 1070 Or ts.TypeCode = 1040) Then
                                 lxx = CDec(ts.Value)
                             End If
                         End While
@@ -117,7 +117,7 @@ Partial Public Class Main_mong_don
                         Dim ts As TypedValue
                         While xds.MoveNext()
                             ts = xds.Current
-                            If (ts.TypeCode = 1070) Then
+                            If (ts.TypeCode = 1070 Or ts.TypeCode = 1040) Then
                                 lyy = CDec(ts.Value)
                             End If
                         End While
@@ -128,7 +128,7 @@ Partial Public Class Main_mong_don
                         Dim ts As TypedValue
                         While xds.MoveNext()
                             ts = xds.Current
-                            If (ts.TypeCode = 1070) Then
+                            If (ts.TypeCode = 1070 Or ts.TypeCode = 1040) Then
                                 xccx = CDec(ts.Value)
                             End If
                         End While
@@ -139,7 +139,7 @@ Partial Public Class Main_mong_don
                         Dim ts As TypedValue
                         While xds.MoveNext()
                             ts = xds.Current
-                            If (ts.TypeCode = 1070) Then
+                            If (ts.TypeCode = 1070 Or ts.TypeCode = 1040) Then
                                 yccy = CDec(ts.Value)
                             End If
                         End While
@@ -150,7 +150,7 @@ Partial Public Class Main_mong_don
                         Dim ts As TypedValue
                         While xds.MoveNext()
                             ts = xds.Current
-                            If (ts.TypeCode = 1070) Then
+                            If (ts.TypeCode = 1070 Or ts.TypeCode = 1040) Then
                                 btl = CDec(ts.Value)
                             End If
                         End While
@@ -161,7 +161,7 @@ Partial Public Class Main_mong_don
                         Dim ts As TypedValue
                         While xds.MoveNext()
                             ts = xds.Current
-                            If (ts.TypeCode = 1070) Then
+                            If (ts.TypeCode = 1070 Or ts.TypeCode = 1040) Then
                                 hdmx = CDec(ts.Value)
                             End If
                         End While
@@ -172,7 +172,7 @@ Partial Public Class Main_mong_don
                         Dim ts As TypedValue
                         While xds.MoveNext()
                             ts = xds.Current
-                            If (ts.TypeCode = 1070) Then
+                            If (ts.TypeCode = 1070 Or ts.TypeCode = 1040) Then
                                 hcmy = CDec(ts.Value)
                             End If
                         End While
@@ -183,7 +183,7 @@ Partial Public Class Main_mong_don
                         Dim ts As TypedValue
                         While xds.MoveNext()
                             ts = xds.Current
-                            If (ts.TypeCode = 1070) Then
+                            If (ts.TypeCode = 1070 Or ts.TypeCode = 1040) Then
                                 hcomy = CDec(ts.Value)
                             End If
                         End While
@@ -194,7 +194,7 @@ Partial Public Class Main_mong_don
                         Dim ts As TypedValue
                         While xds.MoveNext()
                             ts = xds.Current
-                            If (ts.TypeCode = 1070) Then
+                            If (ts.TypeCode = 1070 Or ts.TypeCode = 1040) Then
                                 hgx = CDec(ts.Value)
                             End If
                         End While
@@ -205,7 +205,7 @@ Partial Public Class Main_mong_don
                         Dim ts As TypedValue
                         While xds.MoveNext()
                             ts = xds.Current
-                            If (ts.TypeCode = 1070) Then
+                            If (ts.TypeCode = 1070 Or ts.TypeCode = 1040) Then
                                 xcotx = CDec(ts.Value)
                             End If
                         End While
@@ -216,7 +216,7 @@ Partial Public Class Main_mong_don
                         Dim ts As TypedValue
                         While xds.MoveNext()
                             ts = xds.Current
-                            If (ts.TypeCode = 1070) Then
+                            If (ts.TypeCode = 1070 Or ts.TypeCode = 1040) Then
                                 ycoty = CDec(ts.Value)
                             End If
                         End While
@@ -227,7 +227,7 @@ Partial Public Class Main_mong_don
                         Dim ts As TypedValue
                         While xds.MoveNext()
                             ts = xds.Current
-                            If (ts.TypeCode = 1070) Then
+                            If (ts.TypeCode = 1070 Or ts.TypeCode = 1040) Then
                                 x1y1 = CDec(ts.Value)
                             End If
                         End While
@@ -238,7 +238,7 @@ Partial Public Class Main_mong_don
                         Dim ts As TypedValue
                         While xds.MoveNext()
                             ts = xds.Current
-                            If (ts.TypeCode = 1070) Then
+                            If (ts.TypeCode = 1070 Or ts.TypeCode = 1040) Then
                                 y1y1 = CDec(ts.Value)
                             End If
                         End While
@@ -249,7 +249,7 @@ Partial Public Class Main_mong_don
                         Dim ts As TypedValue
                         While xds.MoveNext()
                             ts = xds.Current
-                            If (ts.TypeCode = 1070) Then
+                            If (ts.TypeCode = 1070 Or ts.TypeCode = 1040) Then
                                 faxx = CDec(ts.Value)
                             End If
                         End While
@@ -260,7 +260,7 @@ Partial Public Class Main_mong_don
                         Dim ts As TypedValue
                         While xds.MoveNext()
                             ts = xds.Current
-                            If (ts.TypeCode = 1070) Then
+                            If (ts.TypeCode = 1070 Or ts.TypeCode = 1040) Then
                                 fayy = CDec(ts.Value)
                             End If
                         End While
@@ -271,7 +271,7 @@ Partial Public Class Main_mong_don
                         Dim ts As TypedValue
                         While xds.MoveNext()
                             ts = xds.Current
-                            If (ts.TypeCode = 1070) Then
+                            If (ts.TypeCode = 1070 Or ts.TypeCode = 1040) Then
                                 a_fa_xx = CDec(ts.Value)
                             End If
                         End While
@@ -282,7 +282,7 @@ Partial Public Class Main_mong_don
                         Dim ts As TypedValue
                         While xds.MoveNext()
                             ts = xds.Current
-                            If (ts.TypeCode = 1070) Then
+                            If (ts.TypeCode = 1070 Or ts.TypeCode = 1040) Then
                                 a_fa_yy = CDec(ts.Value)
                             End If
                         End While
@@ -293,7 +293,7 @@ Partial Public Class Main_mong_don
                         Dim ts As TypedValue
                         While xds.MoveNext()
                             ts = xds.Current
-                            If (ts.TypeCode = 1070) Then
+                            If (ts.TypeCode = 1070 Or ts.TypeCode = 1040) Then
                                 sl_fa_x_ccxx = CDec(ts.Value)
                             End If
                         End While
@@ -304,7 +304,7 @@ Partial Public Class Main_mong_don
                         Dim ts As TypedValue
                         While xds.MoveNext()
                             ts = xds.Current
-                            If (ts.TypeCode = 1070) Then
+                            If (ts.TypeCode = 1070 Or ts.TypeCode = 1040) Then
                                 sl_fa_y_ccyy = CDec(ts.Value)
                             End If
                         End While
@@ -315,7 +315,7 @@ Partial Public Class Main_mong_don
                         Dim ts As TypedValue
                         While xds.MoveNext()
                             ts = xds.Current
-                            If (ts.TypeCode = 1070) Then
+                            If (ts.TypeCode = 1070 Or ts.TypeCode = 1040) Then
                                 fa_ccxx = CDec(ts.Value)
                             End If
                         End While
@@ -326,7 +326,7 @@ Partial Public Class Main_mong_don
                         Dim ts As TypedValue
                         While xds.MoveNext()
                             ts = xds.Current
-                            If (ts.TypeCode = 1070) Then
+                            If (ts.TypeCode = 1070 Or ts.TypeCode = 1040) Then
                                 fa_dai_ccxx = CDec(ts.Value)
                             End If
                         End While
@@ -337,7 +337,7 @@ Partial Public Class Main_mong_don
                         Dim ts As TypedValue
                         While xds.MoveNext()
                             ts = xds.Current
-                            If (ts.TypeCode = 1070) Then
+                            If (ts.TypeCode = 1070 Or ts.TypeCode = 1040) Then
                                 a_fa_dai_ccxx = CDec(ts.Value)
                             End If
                         End While

@@ -52,94 +52,94 @@ Partial Module mdl_ve
             acLine.SetDatabaseDefaults()
             '
             AddRegAppTableRecord(XData_App01)
-            Dim resultBuffer01 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App01), New TypedValue(CInt(DxfCode.ExtendedDataInteger16), Lx))
+            Dim resultBuffer01 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App01), New TypedValue(CInt(DxfCode.ExtendedDataReal), CDbl(Lx)))
             ' Assigning XData replaces only the group for the application named in the buffer.
             ' That is why the twenty assignments below build up twenty separate groups rather than
             ' overwriting each other.
             acLine.XData = resultBuffer01
             '
             AddRegAppTableRecord(XData_App02)
-            Dim resultBuffer02 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App02), New TypedValue(CInt(DxfCode.ExtendedDataInteger16), Ly))
+            Dim resultBuffer02 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App02), New TypedValue(CInt(DxfCode.ExtendedDataReal), CDbl(Ly)))
             acLine.XData = resultBuffer02
             '
             AddRegAppTableRecord(XData_App1)
-            Dim resultBuffer1 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App1), New TypedValue(CInt(DxfCode.ExtendedDataInteger16), Xcc))
+            Dim resultBuffer1 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App1), New TypedValue(CInt(DxfCode.ExtendedDataReal), CDbl(Xcc)))
             acLine.XData = resultBuffer1
             '
             AddRegAppTableRecord(XData_App2)
-            Dim resultBuffer2 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App2), New TypedValue(CInt(DxfCode.ExtendedDataInteger16), Ycc))
+            Dim resultBuffer2 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App2), New TypedValue(CInt(DxfCode.ExtendedDataReal), CDbl(Ycc)))
             acLine.XData = resultBuffer2
             '
             AddRegAppTableRecord(XData_App3)
-            Dim resultBuffer3 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App3), New TypedValue(CInt(DxfCode.ExtendedDataInteger16), BTL))
+            Dim resultBuffer3 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App3), New TypedValue(CInt(DxfCode.ExtendedDataReal), CDbl(BTL)))
             acLine.XData = resultBuffer3
             '
             AddRegAppTableRecord(XData_App4)
-            Dim resultBuffer4 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App4), New TypedValue(CInt(DxfCode.ExtendedDataInteger16), HDM))
+            Dim resultBuffer4 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App4), New TypedValue(CInt(DxfCode.ExtendedDataReal), CDbl(HDM)))
             acLine.XData = resultBuffer4
             '
             AddRegAppTableRecord(XData_App5)
-            Dim resultBuffer5 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App5), New TypedValue(CInt(DxfCode.ExtendedDataInteger16), HCM))
+            Dim resultBuffer5 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App5), New TypedValue(CInt(DxfCode.ExtendedDataReal), CDbl(HCM)))
             acLine.XData = resultBuffer5
             '
             AddRegAppTableRecord(XData_App6)
-            Dim resultBuffer6 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App6), New TypedValue(CInt(DxfCode.ExtendedDataInteger16), Hcom))
+            Dim resultBuffer6 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App6), New TypedValue(CInt(DxfCode.ExtendedDataReal), CDbl(Hcom)))
             acLine.XData = resultBuffer6
             '
             AddRegAppTableRecord(XData_App7)
-            Dim resultBuffer7 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App7), New TypedValue(CInt(DxfCode.ExtendedDataInteger16), Hg))
+            Dim resultBuffer7 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App7), New TypedValue(CInt(DxfCode.ExtendedDataReal), CDbl(Hg)))
             acLine.XData = resultBuffer7
             '
             AddRegAppTableRecord(XData_App8)
-            Dim resultBuffer8 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App8), New TypedValue(CInt(DxfCode.ExtendedDataInteger16), Xcot))
+            Dim resultBuffer8 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App8), New TypedValue(CInt(DxfCode.ExtendedDataReal), CDbl(Xcot)))
             acLine.XData = resultBuffer8
             '
             AddRegAppTableRecord(XData_App9)
-            Dim resultBuffer9 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App9), New TypedValue(CInt(DxfCode.ExtendedDataInteger16), Ycot))
+            Dim resultBuffer9 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App9), New TypedValue(CInt(DxfCode.ExtendedDataReal), CDbl(Ycot)))
             acLine.XData = resultBuffer9
             '
             AddRegAppTableRecord(XData_App10)
-            Dim resultBuffer10 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App10), New TypedValue(CInt(DxfCode.ExtendedDataInteger16), X1M))
+            Dim resultBuffer10 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App10), New TypedValue(CInt(DxfCode.ExtendedDataReal), CDbl(X1M)))
             acLine.XData = resultBuffer10
             '
             AddRegAppTableRecord(XData_App11)
-            Dim resultBuffer11 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App11), New TypedValue(CInt(DxfCode.ExtendedDataInteger16), Y1M))
+            Dim resultBuffer11 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App11), New TypedValue(CInt(DxfCode.ExtendedDataReal), CDbl(Y1M)))
             acLine.XData = resultBuffer11
             '
             AddRegAppTableRecord(XData_App12)
-            Dim resultBuffer12 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App12), New TypedValue(CInt(DxfCode.ExtendedDataInteger16), FaX))
+            Dim resultBuffer12 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App12), New TypedValue(CInt(DxfCode.ExtendedDataReal), CDbl(FaX)))
             acLine.XData = resultBuffer12
             '
             AddRegAppTableRecord(XData_App13)
-            Dim resultBuffer13 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App13), New TypedValue(CInt(DxfCode.ExtendedDataInteger16), FaY))
+            Dim resultBuffer13 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App13), New TypedValue(CInt(DxfCode.ExtendedDataReal), CDbl(FaY)))
             acLine.XData = resultBuffer13
             '
             AddRegAppTableRecord(XData_App14)
-            Dim resultBuffer14 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App14), New TypedValue(CInt(DxfCode.ExtendedDataInteger16), A_Fa_X))
+            Dim resultBuffer14 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App14), New TypedValue(CInt(DxfCode.ExtendedDataReal), CDbl(A_Fa_X)))
             acLine.XData = resultBuffer14
             '
             AddRegAppTableRecord(XData_App15)
-            Dim resultBuffer15 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App15), New TypedValue(CInt(DxfCode.ExtendedDataInteger16), A_Fa_Y))
+            Dim resultBuffer15 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App15), New TypedValue(CInt(DxfCode.ExtendedDataReal), CDbl(A_Fa_Y)))
             acLine.XData = resultBuffer15
             '
             AddRegAppTableRecord(XData_App16)
-            Dim resultBuffer16 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App16), New TypedValue(CInt(DxfCode.ExtendedDataInteger16), SL_FA_X_CC))
+            Dim resultBuffer16 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App16), New TypedValue(CInt(DxfCode.ExtendedDataReal), CDbl(SL_FA_X_CC)))
             acLine.XData = resultBuffer16
             '
             AddRegAppTableRecord(XData_App17)
-            Dim resultBuffer17 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App17), New TypedValue(CInt(DxfCode.ExtendedDataInteger16), SL_FA_Y_CC))
+            Dim resultBuffer17 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App17), New TypedValue(CInt(DxfCode.ExtendedDataReal), CDbl(SL_FA_Y_CC)))
             acLine.XData = resultBuffer17
             '
             AddRegAppTableRecord(XData_App18)
-            Dim resultBuffer18 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App18), New TypedValue(CInt(DxfCode.ExtendedDataInteger16), FA_CC))
+            Dim resultBuffer18 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App18), New TypedValue(CInt(DxfCode.ExtendedDataReal), CDbl(FA_CC)))
             acLine.XData = resultBuffer18
             '
             AddRegAppTableRecord(XData_App19)
-            Dim resultBuffer19 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App19), New TypedValue(CInt(DxfCode.ExtendedDataInteger16), FA_DAI_CC))
+            Dim resultBuffer19 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App19), New TypedValue(CInt(DxfCode.ExtendedDataReal), CDbl(FA_DAI_CC)))
             acLine.XData = resultBuffer19
             '
             AddRegAppTableRecord(XData_App20)
-            Dim resultBuffer20 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App20), New TypedValue(CInt(DxfCode.ExtendedDataInteger16), A_FA_DAI_CC))
+            Dim resultBuffer20 As New ResultBuffer(New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), XData_App20), New TypedValue(CInt(DxfCode.ExtendedDataReal), CDbl(A_FA_DAI_CC)))
             acLine.XData = resultBuffer20
 
             ' The line is appended only after all xdata is attached, so it enters the database

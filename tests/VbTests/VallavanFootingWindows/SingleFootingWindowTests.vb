@@ -17,10 +17,10 @@ Public Class SingleFootingWindowTests
 
     ' "Vẽ MB 1 móng" of the VMD_SXCAD1 window: a centred 2000 x 1800 footing (lean concrete 100, heights 300,
     ' 250 and 1200), 400 x 300 column, at 0,0.
-    Private Shared Sub DrawFooting()
+    Private Shared Sub DrawFooting(Optional xmong As String = "2000")
         Ui.OnShown(Of Main_mong_don)(
             Sub(f)
-                For Each kv In {({"txt_Xmong", "2000"}), ({"txt_Ymong", "1800"}), ({"txt_Xcot1", "400"}), ({"txt_Ycot1", "300"}),
+                For Each kv In {({"txt_Xmong", xmong}), ({"txt_Ymong", "1800"}), ({"txt_Xcot1", "400"}), ({"txt_Ycot1", "300"}),
                                 ({"txt_Btl", "100"}), ({"txt_Hdm1", "300"}), ({"txt_Hcm", "250"}), ({"txt_Hcom", "1200"})}
                     Ui.Ctl(f, kv(0)).Text = kv(1)
                 Next
@@ -84,6 +84,15 @@ Public Class SingleFootingWindowTests
             Assert.Equal(CDbl(data(8)), ws.Cell("D22").GetDouble(), 6)
         End Using
         IO.File.Delete(file)
+    End Sub
+
+    ' The footing's data line keeps its sizes as reals: a 2000.5 wide footing keeps its half millimetre, which a
+    ' 16-bit integer (1070) cannot hold.
+    <Fact>
+    Public Sub The_data_line_keeps_a_size_with_a_fraction()
+        DrawFooting("2000.5")
+        Dim line = Ents(Of Line)().Single(Function(l) l.GetXDataForApplication("mongdon01") IsNot Nothing)
+        Assert.Equal(New TypedValue(1040, 2000.5), line.GetXDataForApplication("mongdon01").AsArray()(1))
     End Sub
 
     ' "Vẽ nhiều móng" on first use (no drawing values kept) fills the defaults as "Vẽ MB 1 móng" does: in XMD_SXCAD1's
