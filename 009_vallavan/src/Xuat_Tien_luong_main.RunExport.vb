@@ -49,7 +49,7 @@ Partial Public Class Xuat_Tien_luong_main
                                 Dim acline As Line = ent
                                 Dim objPoly As DBObject = tr.GetObject(acline.ObjectId, OpenMode.ForRead)
                                 Dim rb As ResultBuffer
-                                rb = objPoly.GetXDataForApplication(XData_mongdon)
+                                rb = objPoly.GetXDataForApplication(XData_MONGCOC)
                                 If Not (rb Is Nothing) Then
                                     Err.Clear()
                                     Dim strData As String = ""

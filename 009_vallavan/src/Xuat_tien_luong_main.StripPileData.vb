@@ -143,7 +143,7 @@ Partial Public Class Xuat_Tien_luong_main
                 If objTemp.GetType().Name = "Line" Then
                     Dim line As Autodesk.AutoCAD.DatabaseServices.Line = CType(objTemp, Autodesk.AutoCAD.DatabaseServices.Line)
                     Dim objt As Autodesk.AutoCAD.DatabaseServices.DBObject = tr.GetObject(line.ObjectId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
-                    Dim rb As Autodesk.AutoCAD.DatabaseServices.ResultBuffer = objt.GetXDataForApplication(mdl_mongdon.XData_mongdon)
+                    Dim rb As Autodesk.AutoCAD.DatabaseServices.ResultBuffer = objt.GetXDataForApplication(mdl_mongdon.XData_MONGCOC)
                     If rb <> Nothing Then
                         Dim data_xd As String = ""
                         For Each tv As Autodesk.AutoCAD.DatabaseServices.TypedValue In rb

@@ -38,7 +38,7 @@ Public Class excel_coc
                 If entity.GetType().Name = "Line" Then
                     Dim mn1 As Line = entity
                             Dim ent As DBObject = acTrans.GetObject(mn1.ObjectId, OpenMode.ForRead)
-                            Dim xdatas As ResultBuffer = ent.GetXDataForApplication(mdl_mongdon.XData_mongdon)
+                            Dim xdatas As ResultBuffer = ent.GetXDataForApplication(mdl_mongdon.XData_MONGCOC)
                             If xdatas IsNot Nothing Then
                                 Dim makeBlock1 As String = ""
                                 For Each rb As TypedValue In xdatas

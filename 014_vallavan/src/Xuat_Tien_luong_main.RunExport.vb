@@ -42,7 +42,7 @@ Partial Public Class Xuat_Tien_luong_main
                             Dim objs As DBObject = tr.GetObject(mline.ObjectId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
                             ' Only XData registered under this application name is read. Lines
                             ' without it return Nothing and are skipped.
-                            Dim rb As Autodesk.AutoCAD.DatabaseServices.ResultBuffer = objs.GetXDataForApplication(mdl_mongdon.XData_mongdon)
+                            Dim rb As Autodesk.AutoCAD.DatabaseServices.ResultBuffer = objs.GetXDataForApplication(mdl_mongdon.XData_MONGCOC)
                             If rb IsNot Nothing Then
                                 Err.Clear()
                                 Dim the As String = ""
@@ -329,8 +329,8 @@ Partial Public Class Xuat_Tien_luong_main
                         If em.GetType().Name = "Line" Then
                             Dim mline As Line = CType(em, Line)
                             Dim objs As DBObject = tr.GetObject(mline.ObjectId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
-                            ' This branch reads the same XData application name as the
-                            ' rdo_mong_coc branch, but with its own field order.
+                            ' This branch reads the single-footing data, the rdo_mong_coc
+                            ' branch the pile caps' (XData_MONGCOC), each in its own field order.
                             Dim rb As Autodesk.AutoCAD.DatabaseServices.ResultBuffer = objs.GetXDataForApplication(mdl_mongdon.XData_mongdon)
                             If rb IsNot Nothing Then
                                 Err.Clear()

@@ -168,7 +168,7 @@ Loi_du_lieu:
 
 #Region "Class móng cọc"
     ''' <summary>
-    ''' Same flow as Create_Data_MBANG, but it reads XData_mongdon and expects 9 fields.
+    ''' Same flow as Create_Data_MBANG, but it reads XData_MONGCOC and expects 9 fields.
     ''' </summary>
     Private Function Create_Data_COC(ByVal originData As String) As DataTable
         On Error GoTo Loi_du_lieu
@@ -188,8 +188,8 @@ Loi_du_lieu:
                     Dim obj As DBObject
                     obj = trans.GetObject(oL.ObjectId, OpenMode.ForRead)
                     Dim rb As ResultBuffer
-                    rb = obj.GetXDataForApplication(XData_mongdon)
-                    'Kiểm tra xem có tồn tại Xdata của móng đơn không.
+                    rb = obj.GetXDataForApplication(XData_MONGCOC)
+                    'Kiểm tra xem có tồn tại Xdata của móng cọc không.
                     If Not rb Is Nothing Then
                         Dim xdataValue As String = ""
                         For Each rbItem As TypedValue In rb
@@ -197,7 +197,7 @@ Loi_du_lieu:
                                 xdataValue = rbItem.Value
                             End If
                         Next
-                        'Khai báo tập thông tin Xdata của móng đơn
+                        'Khai báo tập thông tin Xdata của móng cọc
                         Dim arrInfor() As String = xdataValue.Split("^")
                         ''''''''''''''''''''''''''''''''''''''MÓNG CỌC'''''''''''''''''''''''''''''''''''''''''
                         Dim dai_de_mc As Decimal = CDbl(arrInfor(0)) / 1000

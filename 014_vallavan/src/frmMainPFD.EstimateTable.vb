@@ -38,7 +38,7 @@ Partial Public Class frmMainPFD
                     Dim ln As Line = ent
                     Id = ln.ObjectId
                     Dim DbjObject2 As DBObject = tr.GetObject(Id, OpenMode.ForRead)
-                    rv_dulieu_xdata = DbjObject2.GetXDataForApplication(mdl_mongdon.XData_mongdon)
+                    rv_dulieu_xdata = DbjObject2.GetXDataForApplication(mdl_mongdon.XData_MONGCOC)
                     If rv_dulieu_xdata <> Nothing Then
                         Dim str_DL As String = ""
 

@@ -4,7 +4,7 @@ Imports Autodesk.AutoCAD.EditorInput
 Partial Module mdl_ve
     Public Thong_Ke_Num As Decimal
     Public XData_mongdon As String = "MONG_DON"
-    Public XData_MONGCOC As String = "MONG_DON"
+    Public XData_MONGCOC As String = "MONG_COC"
     Public XData_TL_MONGBANG As String = "MONG_BANG_TL"
     ''' <summary>
     ''' The array bounds 0 to 1000 give 1001 slots.

@@ -115,6 +115,23 @@ Public Class XtlTests
         Assert.False(IO.File.Exists(file))
     End Sub
 
+    ' Pile caps to a text file: the take-off is the pile cap's (MONG_COC, 1.2 x 1.0 x 0.8), not that of the single
+    ' footing (MONG_DON) selected before it.
+    <Fact>
+    Public Sub Pile_cap_take_off_reads_the_pile_cap_not_a_single_footing()
+        Draw("line 0,0 1000,0 xdata=MONG_DON|1000:100^1000^1200^300^500^400^500^600^85.2",
+             "line 0,500 1000,500 xdata=MONG_COC|1000:1200^1000^800^400^400^300^300^660^50")
+        Dim file = Path.Combine(Path.GetTempPath(), "xtl_mc.txt")
+        IO.File.Delete(file)
+        Host.StartDialogDriver()
+        Host.AddAnswers({"all", "file " & file})
+        Run(Function(f) f.rdo_mong_coc, Function(f) f.Xuat_txt)
+
+        Dim lines = IO.File.ReadAllLines(file)
+        Assert.Equal("BẢNG TIÊN LƯỢNG DỰ TOÁN MÓNG CỌC", lines(0))
+        Assert.Equal("1.4*1.2*0.1 = 0.168", lines(4))
+    End Sub
+
     ' Pile caps, single footings and beams to AutoCAD go to the project quantity window, columns to
     ' the plan's quantity palette.
     <Fact>
