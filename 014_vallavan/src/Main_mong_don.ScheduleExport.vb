@@ -414,6 +414,7 @@ Partial Public Class Main_mong_don
         ChonDiemChen(Point3d.Origin, pt, New String() {"Chọn điểm đặt"})
 
         If Thong_Ke_Num > 0 Then
+            Dim dich_md As Decimal = 0
             For i As Decimal = 1 To Thong_Ke_Num
                 ' The unpacking below reads this array by position. Inserting or reordering an
                 ' element shifts every index from 0 to 24.
@@ -454,9 +455,10 @@ Partial Public Class Main_mong_don
                 ' 1000, DuongKinhDaiMD 30 and fa_cc 16, it is -(4000 + 2000 + 1000 + 1500 +
                 ' 480) = -8980.
                 Dim kc_md As Decimal = -(4000 + ly + 1000 + hdmxxx + hcmyyy + hcomxxx + DuongKinhDaiMD * fa_cc)
-                ' The offset is this type's own pitch times i - 1. With the pitch above, type
-                ' 3 is placed 17960 below pt.
-                Dim dich_md As Decimal = (i - 1) * kc_md
+                ' From type 2 on, each type sits its own pitch below the one before, so the
+                ' offsets add up. For example, types 2 and 3 with the pitch above sit 8980
+                ' and 17960 below pt.
+                If i > 1 Then dich_md += kc_md
                 Addline1(0, 0, lx, 0, "LA.BT", pt.X, pt.Y + dich_md)
                 Addline1(lx, 0, lx, ly, "LA.BT", pt.X, pt.Y + dich_md)
                 Addline1(lx, ly, 0, ly, "LA.BT", pt.X, pt.Y + dich_md)

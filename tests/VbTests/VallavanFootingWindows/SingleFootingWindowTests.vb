@@ -121,6 +121,31 @@ Public Class SingleFootingWindowTests
         Assert.All(Ents(Of DBText)().Where(Function(t) t.TextString.StartsWith("%%uMẶT")), Sub(t) Assert.Equal(105, t.Height))
     End Sub
 
+    ' XMD_SXCAD1 stacks the footing types downwards, each in a row as tall as its own plan and sections: a small
+    ' type after a tall one stands below the tall one's plan title, not over it.
+    <Fact>
+    Public Sub XMD_stacks_a_small_type_below_a_tall_one()
+        For Each kv In {({"1500", "1200", "0,0"}), ({"3000", "1500", "10000,0"}), ({"1200", "800", "20000,0"})}
+            Ui.OnShown(Of Main_mong_don)(
+                Sub(f)
+                    For Each t In {({"txt_Xmong", kv(0)}), ({"txt_Ymong", kv(0)}), ({"txt_Hcom", kv(1)})}
+                        Ui.Ctl(f, t(0)).Text = t(1)
+                    Next
+                    CType(Ui.Ctl(f, "rdo_Dung_Tam"), Windows.Forms.RadioButton).Checked = True
+                    Host.AddAnswers({kv(2)})
+                    Ui.Click(Ui.Ctl(f, "btn_vemong"))
+                End Sub)
+            Call New Main_mong_don().Ve_Mong_Don()
+        Next
+        Host.AddAnswers({"all", "0,-10000"})
+        Call New Main_mong_don().Xuat_Mong_Don()
+
+        Dim y = Function(title As String) Ents(Of DBText)().Where(Function(t) t.TextString.StartsWith(title)).Select(Function(t) t.Position.Y).ToList()
+        Dim plans = y("%%uMẶT BẰNG MÓNG MĐ"), sections = y("%%uMẶT CẮT A-A")
+        Assert.Equal(3, plans.Count)
+        Assert.True(sections(1) < plans(0) AndAlso sections(2) < plans(1), String.Join(" ", plans.Concat(sections)))
+    End Sub
+
     ' "Vẽ nhiều móng" with the footing's Y size left empty is refused with a message while the window is
     ' still up, and nothing is drawn.
     <Fact>
