@@ -776,7 +776,8 @@ Partial Public Class Main_coc
     Dim sl_ban_noi2 As Decimal = sl_ban_noi * ty_le_coc
     Dim Ma10 As Decimal = ""
     Dim Ma11 As Decimal = ""
-    TK_BANNOI_COC(kc1, kc2 - 990, 12, duong_kinh_coc0, Ma8, sl_ban_noi, ty_le_coc)
+    ' Like the rows above, joint plates are counted over all piles: 4 for each body pile's joint.
+    TK_BANNOI_COC(kc1, kc2 - 990, 12, duong_kinh_coc0, Ma8, sl_ban_noi, so_coc1)
 
     Lc_than = CDec(txt_Lc_than.Text)
     Lc_mui = CDec(txt_Lc_mui.Text)
