@@ -33,7 +33,7 @@ Partial Public Class Main_MongDon
 #Region "funtion "
     Public Shared Sub xuat_tien_luong_mong_don()
 
-        Dim mangkey As String = "HKEY_CURRENT_USER\Software\sxcad_vendor.example\mong_don"
+        Dim mangkey As String = "HKEY_CURRENT_USER\Software\sxcad_altarix.com\mong_don"
         ' From here on, any runtime error resumes at the next statement. A failed assignment
         ' leaves its variable at its previous value, which is 0 for the Decimals declared below.
         On Error Resume Next
