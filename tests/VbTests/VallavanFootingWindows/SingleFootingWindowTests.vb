@@ -86,6 +86,25 @@ Public Class SingleFootingWindowTests
         IO.File.Delete(file)
     End Sub
 
+    ' Draws a square footing of each size (and column height, where one is given) at its point with the window's
+    ' button, then details them all with XMD_SXCAD1 at 0,-10000.
+    Private Shared Sub DrawEachThenDetail(button As String, footings As String()())
+        For Each kv In footings
+            Ui.OnShown(Of Main_mong_don)(
+                Sub(f)
+                    Ui.Ctl(f, "txt_Xmong").Text = kv(0)
+                    Ui.Ctl(f, "txt_Ymong").Text = kv(0)
+                    If kv.Length > 2 Then Ui.Ctl(f, "txt_Hcom").Text = kv(2)
+                    CType(Ui.Ctl(f, "rdo_Dung_Tam"), Windows.Forms.RadioButton).Checked = True
+                    Host.AddAnswers({kv(1)})
+                    Ui.Click(Ui.Ctl(f, button))
+                End Sub)
+            Call New Main_mong_don().Ve_Mong_Don()
+        Next
+        Host.AddAnswers({"all", "0,-10000"})
+        Call New Main_mong_don().Xuat_Mong_Don()
+    End Sub
+
     ' The footing's data line keeps its sizes as reals: a 2000.5 wide footing keeps its half millimetre, which a
     ' 16-bit integer (1070) cannot hold.
     <Fact>
@@ -101,19 +120,7 @@ Public Class SingleFootingWindowTests
     <Fact>
     Public Sub XMD_details_the_footings_of_Ve_nhieu_mong_with_the_first_use_defaults()
         Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\sxcad_altarix.com", True)?.DeleteSubKeyTree("mong_don", False)
-        For Each kv In {({"950", "0,0"}), ({"2500", "5000,0"})}
-            Ui.OnShown(Of Main_mong_don)(
-                Sub(f)
-                    Ui.Ctl(f, "txt_Xmong").Text = kv(0)
-                    Ui.Ctl(f, "txt_Ymong").Text = kv(0)
-                    CType(Ui.Ctl(f, "rdo_Dung_Tam"), Windows.Forms.RadioButton).Checked = True
-                    Host.AddAnswers({kv(1)})
-                    Ui.Click(Ui.Ctl(f, "btn_ve_nhieu_mong"))
-                End Sub)
-            Call New Main_mong_don().Ve_Mong_Don()
-        Next
-        Host.AddAnswers({"all", "0,-10000"})
-        Call New Main_mong_don().Xuat_Mong_Don()
+        DrawEachThenDetail("btn_ve_nhieu_mong", {({"950", "0,0"}), ({"2500", "5000,0"})})
 
         Dim att = Function(block As String, tag As String) Ents(Of BlockReference)().Where(Function(b) b.Name = block).Select(Function(b) Atts(b)(tag))
         Assert.Equal({"890", "890", "2440", "2440"}, att("TH.2", "L2"))
@@ -125,20 +132,7 @@ Public Class SingleFootingWindowTests
     ' type after a tall one stands below the tall one's plan title, not over it.
     <Fact>
     Public Sub XMD_stacks_a_small_type_below_a_tall_one()
-        For Each kv In {({"1500", "1200", "0,0"}), ({"3000", "1500", "10000,0"}), ({"1200", "800", "20000,0"})}
-            Ui.OnShown(Of Main_mong_don)(
-                Sub(f)
-                    For Each t In {({"txt_Xmong", kv(0)}), ({"txt_Ymong", kv(0)}), ({"txt_Hcom", kv(1)})}
-                        Ui.Ctl(f, t(0)).Text = t(1)
-                    Next
-                    CType(Ui.Ctl(f, "rdo_Dung_Tam"), Windows.Forms.RadioButton).Checked = True
-                    Host.AddAnswers({kv(2)})
-                    Ui.Click(Ui.Ctl(f, "btn_vemong"))
-                End Sub)
-            Call New Main_mong_don().Ve_Mong_Don()
-        Next
-        Host.AddAnswers({"all", "0,-10000"})
-        Call New Main_mong_don().Xuat_Mong_Don()
+        DrawEachThenDetail("btn_vemong", {({"1500", "0,0", "1200"}), ({"3000", "10000,0", "1500"}), ({"1200", "20000,0", "800"})})
 
         Dim y = Function(title As String) Ents(Of DBText)().Where(Function(t) t.TextString.StartsWith(title)).Select(Function(t) t.Position.Y).ToList()
         Dim plans = y("%%uMẶT BẰNG MÓNG MĐ"), sections = y("%%uMẶT CẮT A-A")

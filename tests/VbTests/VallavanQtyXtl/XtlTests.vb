@@ -20,6 +20,16 @@ Public Class XtlTests
         End Using
     End Sub
 
+    ' Writes the selected lines' take-off of the kind to a text file of the name in the temporary folder; its path.
+    Private Shared Function ToTextFile(kind As Func(Of Xuat_Tien_luong_main, Windows.Forms.RadioButton), name As String) As String
+        Dim file = Path.Combine(Path.GetTempPath(), name)
+        IO.File.Delete(file)
+        Host.StartDialogDriver()
+        Host.AddAnswers({"all", "file " & file})
+        Run(kind, Function(f) f.Xuat_txt)
+        Return file
+    End Function
+
     Private Shared Function Texts() As List(Of DBText)
         Return Ents(Of DBText)()
     End Function
@@ -91,13 +101,7 @@ Public Class XtlTests
     <Fact>
     Public Sub Strip_footing_take_off_is_written_to_a_text_file()
         Draw(MONG_BANG)
-        Dim file = Path.Combine(Path.GetTempPath(), "xtl_mb.txt")
-        IO.File.Delete(file)
-        Host.StartDialogDriver()
-        Host.AddAnswers({"all", "file " & file})
-        Run(Function(f) f.rdo_mong_bang, Function(f) f.Xuat_txt)
-
-        Dim lines = IO.File.ReadAllLines(file)
+        Dim lines = IO.File.ReadAllLines(ToTextFile(Function(f) f.rdo_mong_bang, "xtl_mb.txt"))
         Assert.Equal("BẢNG TIÊN LƯỢNG DỰ TOÁN MÓNG BĂNG", lines(0))
         Assert.Equal("(0.5+1+0.5)*0.2*0.1 = 0.04", lines(4))
         Assert.Equal(30, lines.Length)
@@ -107,12 +111,7 @@ Public Class XtlTests
     <Fact>
     Public Sub Strip_footing_with_short_data_writes_no_text_file()
         Draw("line 0,0 1000,0 xdata=MONG_BANG_TL|1000:1000^1000^500^500")
-        Dim file = Path.Combine(Path.GetTempPath(), "xtl_mb_short.txt")
-        IO.File.Delete(file)
-        Host.StartDialogDriver()
-        Host.AddAnswers({"all", "file " & file})
-        Run(Function(f) f.rdo_mong_bang, Function(f) f.Xuat_txt)
-        Assert.False(IO.File.Exists(file))
+        Assert.False(IO.File.Exists(ToTextFile(Function(f) f.rdo_mong_bang, "xtl_mb_short.txt")))
     End Sub
 
     ' Pile caps to a text file: the take-off is the pile cap's (MONG_COC, 1.2 x 1.0 x 0.8), not that of the single
@@ -121,13 +120,7 @@ Public Class XtlTests
     Public Sub Pile_cap_take_off_reads_the_pile_cap_not_a_single_footing()
         Draw("line 0,0 1000,0 xdata=MONG_DON|1000:100^1000^1200^300^500^400^500^600^85.2",
              "line 0,500 1000,500 xdata=MONG_COC|1000:1200^1000^800^400^400^300^300^660^50")
-        Dim file = Path.Combine(Path.GetTempPath(), "xtl_mc.txt")
-        IO.File.Delete(file)
-        Host.StartDialogDriver()
-        Host.AddAnswers({"all", "file " & file})
-        Run(Function(f) f.rdo_mong_coc, Function(f) f.Xuat_txt)
-
-        Dim lines = IO.File.ReadAllLines(file)
+        Dim lines = IO.File.ReadAllLines(ToTextFile(Function(f) f.rdo_mong_coc, "xtl_mc.txt"))
         Assert.Equal("BẢNG TIÊN LƯỢNG DỰ TOÁN MÓNG CỌC", lines(0))
         Assert.Equal("1.4*1.2*0.1 = 0.168", lines(4))
     End Sub
