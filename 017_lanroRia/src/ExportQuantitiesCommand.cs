@@ -418,9 +418,6 @@ namespace lanroRia
                     double rongM = 0, caoM = 0;
                     GetDoorWindowDimM(t, out rongM, out caoM);
                     string lv = GetLevelName(doc, t);
-                    double thick = 0;
-                    var thickParam = t.get_Parameter(BuiltInParameter.HOST_THICKNESS_PARAM);
-                    if (thickParam != null) thick = thickParam.AsDouble() * 0.3048;
                     
                     // Doors and windows are split by category: windows go to the window list and
                     // doors and openings to the door list.
