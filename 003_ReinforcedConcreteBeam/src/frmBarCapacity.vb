@@ -9,6 +9,7 @@ Public Class frmBarCapacity
     ''' </summary>
     Private Sub butOK_Click(sender As Object, e As EventArgs) Handles butOK.Click
 
+        Dim Old_List = molSYS_VAR.Config_Bar_Capacity_List.Clone()
         Try
             molSYS_VAR.Config_Bar_Capacity_List(1).A_B = TextBox1.Text
             molSYS_VAR.Config_Bar_Capacity_List(1).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox1.SelectedItem)
@@ -25,11 +26,13 @@ Public Class frmBarCapacity
             molSYS_VAR.Config_Bar_Capacity_List(7).A_B = TextBox7.Text
             molSYS_VAR.Config_Bar_Capacity_List(7).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox7.SelectedItem)
             ' The save runs only after all seven rows have been assigned. If any line above
-            ' throws, the save and the close are skipped and the form stays open with no message.
-            ' Rows assigned before the failing line keep their new values in memory.
+            ' throws, the save and the close are skipped, every row gets back its old value and
+            ' the form stays open with the error shown.
             molFile.Save_Config_Bar_Capatity()
             Me.Close()
         Catch ex As Exception
+            molSYS_VAR.Config_Bar_Capacity_List = Old_List
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "Thông báo!")
         End Try
     End Sub
 
@@ -59,6 +62,7 @@ Public Class frmBarCapacity
     ''' This runs the same steps as butOK_Click.
     ''' </summary>
     Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button4.Click
+        Dim Old_List = molSYS_VAR.Config_Bar_Capacity_List.Clone()
         Try
             molSYS_VAR.Config_Bar_Capacity_List(1).A_B = TextBox1.Text
             molSYS_VAR.Config_Bar_Capacity_List(1).B_Bar_Capacity_Case = molFunc.Return_CONFIG_Bar_Capacity_ID_by_Name(ComboBox1.SelectedItem)
@@ -77,6 +81,8 @@ Public Class frmBarCapacity
             molFile.Save_Config_Bar_Capatity()
             Me.Close()
         Catch ex As Exception
+            molSYS_VAR.Config_Bar_Capacity_List = Old_List
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "Thông báo!")
         End Try
     End Sub
 

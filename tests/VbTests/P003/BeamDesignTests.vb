@@ -223,6 +223,23 @@ Namespace Global.Reinforced_Concrete_Beam.Tests
             ' The stored setup goes, as on a new install (the beam drawings take the program's defaults then).
             File.Delete(Path.Combine(Path.GetDirectoryName(GetType(frmMain).Assembly.Location), "Data", "cbd1.arx"))
         End Sub
+        ' A width that is no number is refused with a message; the rows typed before it keep their old values.
+        <Fact>
+        Sub Bar_capacity_setup_refuses_a_width_that_is_no_number()
+            Dim Main = NewProject()
+            Default_Bar_Capa()
+            Dim Said As New List(Of String)
+            VbTests.Ui.OnShown(Of frmBarCapacity)(Sub(f)
+                                                      f.TextBox1.Text = "160"
+                                                      f.TextBox2.Text = "2x0"
+                                                      VbTests.Ui.Answer("OK", Said)
+                                                      f.butOK.PerformClick()
+                                                      f.butCancel.PerformClick()
+                                                  End Sub)
+            VbTests.Ui.Click(Main.Button2)
+            Assert.Equal(1, Said.Count)
+            Assert.Equal(150, Config_Bar_Capacity_List(1).A_B)
+        End Sub
         <Fact>
         Sub Copy_from_plan_needs_another_plan_and_a_chosen_beam()
             Dim Main = NewProject()
