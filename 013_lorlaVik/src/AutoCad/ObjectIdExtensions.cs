@@ -738,13 +738,12 @@ namespace lorlaVik.AutoCad
         }
 
         /// <summary>
-        /// The returned collection is a copy taken before the removal, so it still holds o, while
-        /// the collection passed in loses it.
+        /// The returned collection is a copy of ids without o; the collection passed in is left as it is.
         /// </summary>
         public static ObjectIdCollection Skip(this ObjectIdCollection ids, ObjectId o)
         {
             var ret = new ObjectIdCollection(ids.ToArray());
-            ids.Remove(o);
+            ret.Remove(o);
             return ret;
         }
         public static void Add(this ObjectIdCollection ids, DBObjectCollection dbs)

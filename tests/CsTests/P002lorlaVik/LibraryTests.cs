@@ -54,5 +54,16 @@ namespace CsTests.P002lorlaVik
 
             Assert.Equal(new[] { 50.0, 50.0 }, halves.Cast<Curve>().Select(x => Math.Round(x.Area, 6)));
         }
+
+        [Fact]
+        public void SkippingOneIdGivesTheOthersAndLeavesTheCollection()
+        {
+            var db = new Database();
+            ObjectId a = db.BlockTableId, b = db.LayerTableId;
+            var ids = new ObjectIdCollection(new[] { a, b });
+
+            Assert.Equal(new[] { b }, ids.Skip(a).ToArray());
+            Assert.Equal(new[] { a, b }, ids.ToArray());
+        }
     }
 }
