@@ -137,6 +137,10 @@ namespace lorlaVik.WPFs.Languages
 			{
 				resul = gp.lbTitle.Content;
 			}
+			else if (m is Controls.lhProperty property)
+			{
+				resul = property.lbTitle.Content;
+			}
 
 			// A caption that is itself an element is resolved recursively down to its innermost
 			// caption.
@@ -146,8 +150,7 @@ namespace lorlaVik.WPFs.Languages
 		public static void SetTitleContent(this UIElement m, object value)
 		{
 			var b = m.GetTitleContent();
-			// Elements without a readable caption are left unchanged, including lhProperty, which
-			// GetTitleContent does not recognise.
+			// Elements without a readable caption are left unchanged.
 			if (b == null) return;
 
 			// Nested caption elements receive the value instead of the outer control.
