@@ -347,10 +347,10 @@ Public Module VeDamCong
 
         ' Bars sit a further 15 inside the cover line.
         Dim PT As Double = 15
-        ' Bar spacing is (B - 2*cover) / (SL1 - 1), the same as the plan layout, so it assumes two
-        ' or more bars.
-        Call AddTH9MC_Ar(x0 + PT + cl.NorlazoVeThep, y0 + cl.H - cl.NorlazoVeThep - PT, cl.H - 2 * cl.NorlazoVeThep, LDam - 2 * cl.NorlazoVeThep, cl.H - 2 * cl.NorlazoVeThep, cl.B - 2 * (cl.NorlazoVeThep + PT), (cl.B - 2 * cl.NorlazoVeThep) / (cl.SL1 - 1), cl.TenCK, cl.SoLuongCK, 1, cl.DK1, 1, "MIVELIA.MBD.TCT.MC")    'SH=1, SV2=1
-        Call AddTH2MC_Ar(x0 + PT + cl.NorlazoVeThep, y0 + cl.NorlazoVeThep + PT, LDam - 2 * cl.NorlazoVeThep, cl.B - 2 * (cl.NorlazoVeThep + PT), (cl.B - 2 * cl.NorlazoVeThep) / (cl.SL2 - 1), cl.TenCK, cl.SoLuongCK, 2, cl.DK2, 1, "MIVELIA.MBD.TCT.MC")  'SH=2, SV2=1
+        ' Bar spacing is (B - 2*cover) / (SL1 - 1), the same as the plan layout. One bar makes it
+        ' infinite, so the row is that one bar, set at mid-width as the plan layout sets it.
+        Call AddTH9MC_Ar(x0 + If(cl.SL1 = 1, cl.B / 2, PT + cl.NorlazoVeThep), y0 + cl.H - cl.NorlazoVeThep - PT, cl.H - 2 * cl.NorlazoVeThep, LDam - 2 * cl.NorlazoVeThep, cl.H - 2 * cl.NorlazoVeThep, cl.B - 2 * (cl.NorlazoVeThep + PT), (cl.B - 2 * cl.NorlazoVeThep) / (cl.SL1 - 1), cl.TenCK, cl.SoLuongCK, 1, cl.DK1, 1, "MIVELIA.MBD.TCT.MC")    'SH=1, SV2=1
+        Call AddTH2MC_Ar(x0 + If(cl.SL2 = 1, cl.B / 2, PT + cl.NorlazoVeThep), y0 + cl.NorlazoVeThep + PT, LDam - 2 * cl.NorlazoVeThep, cl.B - 2 * (cl.NorlazoVeThep + PT), (cl.B - 2 * cl.NorlazoVeThep) / (cl.SL2 - 1), cl.TenCK, cl.SoLuongCK, 2, cl.DK2, 1, "MIVELIA.MBD.TCT.MC")  'SH=2, SV2=1
 
         Call AddDimSXC(x8 + kc2dim(), y10, x8 + kc2dim(), y8, x8 + 2 * kc2dim(), 0, 90, x0, y0, 0)
         Call AddDimSXC(x8 + kc2dim(), y8, x7 + kc2dim(), y7, x8 + 2 * kc2dim(), 0, 90, x0, y0, 0)

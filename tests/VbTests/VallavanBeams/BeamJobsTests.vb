@@ -212,6 +212,19 @@ Public Class BeamJobsTests
         Assert.Contains("%%c6a200", Texts())
     End Sub
 
+    ' DamCongWPF's "Vẽ" on a beam of one bar a face: the sections (1500 past the dimension 300 right of
+    ' the 4000 line, so from X 5800) set each face's bar at mid-width, as the plan does.
+    <Fact>
+    Public Sub Curved_beam_of_one_bar_a_face_has_it_at_mid_width_in_the_sections()
+        Setup()
+        Draw("line 0,0 4000,0")
+        Host.AddAnswers({"all"})
+        VeDamCong.ChonVeDamCong(New DamCong With {.TenCK = "DC1", .SoLuongCK = 1, .H = 350, .B = 220, .Hs = 100, .Bc = 250,
+            .NorlazoVeThep = 25, .SL1 = 1, .DK1 = 18, .SL2 = 1, .DK2 = 18, .DKdai = 6, .adai = 200, .Lneo = 40, .Lnoi = 30, .CVeChieuDuong = True})
+        Dim bars = Ents(Of BlockReference)().Where(Function(b) b.Name = "BLOCK.TC").Select(Function(b) b.Position.X).Distinct()
+        Assert.Equal({5910.0}, bars)
+    End Sub
+
     ' DamMatCatWPF's "Vẽ + thống kê": the section of the 220 x 300 beam at the picked point, its three
     ' bars a face 40 in from the faces (cover 25, stirrup Ø6, half a Ø18).
     <Fact>
