@@ -318,7 +318,7 @@ Partial Module mdlVeSan
                         Case 1
                             PT1 = acPline.GetPoint2dAt(5)
                             PT2 = acPline.GetPoint2dAt(6)
-                        Case 2, 3, 9
+                        Case 2, 3, 4, 9
                             PT1 = acPline.GetPoint2dAt(0)
                             PT2 = acPline.GetPoint2dAt(1)
                         Case 5, 6, 7, 8

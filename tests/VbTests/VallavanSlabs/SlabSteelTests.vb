@@ -170,6 +170,18 @@ Public Class SlabSteelTests
         Assert.Contains(Ents(Of DBText)(), Function(t) t.TextString = "%%C10a150")
     End Sub
 
+    ' STS_SXCAD on a straight bar of type 4 (run on past both ends): its new label sits at the bar's middle, as a
+    ' type 2's does.
+    <Fact>
+    Public Sub STS_labels_a_type_4_bar_at_its_middle()
+        SetUpDrawing()
+        Draw("pline 0,0 3000,0 layer=LA.TC xdata=ZENVONIX|1000:B1!10@200#16$3000|1070:4")
+        VbTests.Ui.OnShown(Of frmBarModify)(Sub(f) f.btnOK.PerformClick())
+        Host.AddAnswers({"all"})
+        Call New myCommandsan().VTS_Hieu_Chinh_Thep_San()
+        Assert.Equal(1500, Ents(Of DBText)().Single(Function(t) t.TextString = "%%C10a200").AlignmentPoint.X, 6)
+    End Sub
+
     ' CDS_SXCAD: the settings window saves the slab settings (Data\csd1.arx beside the plug-in), which CONFIG_Load gives the
     ' slab commands; a text height of 0 is refused with a message and saves nothing, and so is a bar spacing that
     ' rounds to 0. The file and settings are put back.
