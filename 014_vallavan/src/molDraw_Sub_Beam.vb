@@ -141,7 +141,7 @@ Partial Module molDraw
                     Call Add_Line(R_Al + 4 * Yc2, Yc, R_Al + 4 * Yc2 - 0.5 * Dc, Yc + Dc, "LA.KHAC")
 
                 End If
-                If BarInfo.C_Quantity = 6 Then
+                If BarInfo.C_Quantity = 7 Then
                     Call Add_SNode(R_Al + Yc2, Yc)
                     Call Add_Line(R_Al + Yc2, Yc, R_Al + Yc2 - 0.5 * Dc, Yc + Dc, "LA.KHAC")
 
@@ -167,7 +167,7 @@ Partial Module molDraw
                     Call Add_Line(R_Al + 5 * Yc2, Yc, R_Al + 5 * Yc2 - 0.5 * Dc, Yc + Dc, "LA.KHAC")
 
                 End If
-                If BarInfo.C_Quantity = 6 Then
+                If BarInfo.C_Quantity = 9 Then
                     Call Add_SNode(R_Al + Yc2, Yc)
                     Call Add_Line(R_Al + Yc2, Yc, R_Al + Yc2 - 0.5 * Dc, Yc + Dc, "LA.KHAC")
 
