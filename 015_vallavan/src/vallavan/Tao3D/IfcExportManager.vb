@@ -149,10 +149,11 @@ Public Class IfcExportManager
                     End If
                 Next
 
-                ' Gốc tham chiếu = Min point toàn model (giúp model gần gốc tọa độ)
+                ' Gốc tham chiếu = Min point toàn model theo X, Y (giúp model gần gốc tọa độ)
                 Dim refX As Double = absMinX
                 Dim refY As Double = absMinY
-                Dim refZ As Double = absMinZ
+                ' Z stays unshifted, since the storeys stand at their absolute elevations.
+                Dim refZ As Double = 0.0
                 ed.WriteMessage(vbLf & $"[*] Gốc tham chiếu: ({refX:F0}, {refY:F0}, {refZ:F0})")
                 ed.WriteMessage(vbLf & $"[*] Kích thước model: ({absMaxX - absMinX:F0} x {absMaxY - absMinY:F0} x {absMaxZ - absMinZ:F0}) mm")
 
