@@ -317,8 +317,8 @@ Public Class IfcExportManager
                         ' Drawing volume is taken as cubic millimetres, so dividing by 1e9 gives
                         ' m3. For example, 2,400,000,000 becomes 2.4.
                         pSet.AddProperty(New IfcPropertySingleValue(ifcDb, "The tich thuc (Volume m3)", New IfcVolumeMeasure(vol / 1000000000.0)))
-                        ' Sizes and coordinates are written in drawing units and labelled mm, even
-                        ' though the project unit assignment is metre.
+                        ' Sizes and coordinates are written in drawing units and labelled mm, as the
+                        ' project unit assignment is.
                         pSet.AddProperty(New IfcPropertySingleValue(ifcDb, "Chieu rong (Width X mm)", New IfcLengthMeasure(lx)))
                         pSet.AddProperty(New IfcPropertySingleValue(ifcDb, "Chieu dai (Length Y mm)", New IfcLengthMeasure(ly)))
                         pSet.AddProperty(New IfcPropertySingleValue(ifcDb, "Chieu cao (Height Z mm)", New IfcLengthMeasure(lz)))
