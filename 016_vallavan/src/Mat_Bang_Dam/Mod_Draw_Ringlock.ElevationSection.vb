@@ -532,12 +532,12 @@ Partial Public Module Mod_Draw_Ringlock
                         Dim x_dam_phai As Double = x_cen + b_dam / 2.0
 
                         ' 1. Ván khuôn Dầm BTCT (AR-CONC -> 8)
-                        Dim ppBe As Autodesk.AutoCAD.DatabaseServices.ObjectId = DrawRectPl(btr, tr, x_dam_trai, y_san_top + 168, x_dam_phai, y_san_top + 168 + b_van, 8, "VK_MATCAT_BETONG")
-                        Dim ppVanTren As Autodesk.AutoCAD.DatabaseServices.ObjectId = DrawRectPl(btr, tr, x_dam_trai - 18, y_san_top + 150, x_dam_phai + 18, y_san_top + 168, 7, "VK_MATCAT_COPPHA")
-                        Dim ppVanTrai As Autodesk.AutoCAD.DatabaseServices.ObjectId = DrawRectPl(btr, tr, x_dam_trai - 18, y_san_top + 168, x_dam_trai, y_san_top + 168 + b_van, 7, "VK_MATCAT_COPPHA")
-                        Dim ppVanPhai As Autodesk.AutoCAD.DatabaseServices.ObjectId = DrawRectPl(btr, tr, x_dam_phai, y_san_top + 168, x_dam_phai + 18, y_san_top + 168 + b_van, 7, "VK_MATCAT_COPPHA")
+                        Dim ppBe As Autodesk.AutoCAD.DatabaseServices.ObjectId = DrawRectPl(btr, tr, x_dam_trai, y_san_top + h_chinh + h_phu + l_day_van, x_dam_phai, y_san_top + h_chinh + h_phu + l_day_van + b_van, 8, "VK_MATCAT_BETONG")
+                        Dim ppVanTren As Autodesk.AutoCAD.DatabaseServices.ObjectId = DrawRectPl(btr, tr, x_dam_trai - l_day_van, y_san_top + h_chinh + h_phu, x_dam_phai + l_day_van, y_san_top + h_chinh + h_phu + l_day_van, 7, "VK_MATCAT_COPPHA")
+                        Dim ppVanTrai As Autodesk.AutoCAD.DatabaseServices.ObjectId = DrawRectPl(btr, tr, x_dam_trai - l_day_van, y_san_top + h_chinh + h_phu + l_day_van, x_dam_trai, y_san_top + h_chinh + h_phu + l_day_van + b_van, 7, "VK_MATCAT_COPPHA")
+                        Dim ppVanPhai As Autodesk.AutoCAD.DatabaseServices.ObjectId = DrawRectPl(btr, tr, x_dam_phai, y_san_top + h_chinh + h_phu + l_day_van, x_dam_phai + l_day_van, y_san_top + h_chinh + h_phu + l_day_van + b_van, 7, "VK_MATCAT_COPPHA")
                         ' 2. Xà gồ chính
-                        DrawRectPl(btr, tr, x_cen - l_xa_go_chinh / 2.0, y_san_top, x_cen + l_xa_go_chinh / 2.0, y_san_top + 100, 4, "VK_XAGO")
+                        DrawRectPl(btr, tr, x_cen - l_xa_go_chinh / 2.0, y_san_top, x_cen + l_xa_go_chinh / 2.0, y_san_top + h_chinh, 4, "VK_XAGO")
 
                         ' Áp HATCH
                         CreateHatch(btr, tr, ppBe, "AR-CONC", 10, 8)
@@ -547,14 +547,14 @@ Partial Public Module Mod_Draw_Ringlock
                         ' DIM
                         Dim currDim = x_dam_trai
                         While currDim <= x_dam_phai
-                            ' The block sits at the middle (+125) of the 100 to 150 purlin layer.
-                            InsertElevBlockR(db, btr, tr, currDim + 25, y_san_top + 125, "MCXGP-50x50", 0.0, 1.0, 1.0)
+                            ' The block sits at the middle of the secondary purlin layer.
+                            InsertElevBlockR(db, btr, tr, currDim + 25, y_san_top + h_chinh + h_phu / 2.0, "MCXGP-50x50", 0.0, 1.0, 1.0)
                             Dim nextDim = currDim + kc_xa_go_phu
                             If nextDim > x_dam_phai - 50 Then nextDim = x_dam_phai - 50
                             If nextDim - currDim > 1.0 Then
                                 Try
                                     ' Spacing dimensions sit 200 above the top of the concrete.
-                                    Dim yDimVanDam = y_san_top + 168 + b_van
+                                    Dim yDimVanDam = y_san_top + h_chinh + h_phu + l_day_van + b_van
                                     Dim dimL2 As New AlignedDimension()
                                     dimL2.XLine1Point = New Point3d(currDim + 25, yDimVanDam, 0)
                                     dimL2.XLine2Point = New Point3d(nextDim + 25, yDimVanDam, 0)
@@ -577,21 +577,21 @@ Partial Public Module Mod_Draw_Ringlock
 
                     Else
                         ' MẶT CẮT SÀN CẠNH NGẮN
-                        Dim ppBe2 As Autodesk.AutoCAD.DatabaseServices.ObjectId = DrawRectPl(btr, tr, x1_kich, y_san_top + 168, x2_kich, y_san_top + 168 + b_xa_go, 8, "VK_MATCAT_BETONG")
-                        Dim ppVn As Autodesk.AutoCAD.DatabaseServices.ObjectId = DrawRectPl(btr, tr, x1_kich, y_san_top + 150, x2_kich, y_san_top + 168, 7, "VK_MATCAT_COPPHA")
-                        DrawRectPl(btr, tr, x1_kich, y_san_top, x2_kich, y_san_top + 100, 4, "VK_XAGO")
+                        Dim ppBe2 As Autodesk.AutoCAD.DatabaseServices.ObjectId = DrawRectPl(btr, tr, x1_kich, y_san_top + h_chinh + h_phu + l_day_van, x2_kich, y_san_top + h_chinh + h_phu + l_day_van + b_xa_go, 8, "VK_MATCAT_BETONG")
+                        Dim ppVn As Autodesk.AutoCAD.DatabaseServices.ObjectId = DrawRectPl(btr, tr, x1_kich, y_san_top + h_chinh + h_phu, x2_kich, y_san_top + h_chinh + h_phu + l_day_van, 7, "VK_MATCAT_COPPHA")
+                        DrawRectPl(btr, tr, x1_kich, y_san_top, x2_kich, y_san_top + h_chinh, 4, "VK_XAGO")
 
                         CreateHatch(btr, tr, ppBe2, "AR-CONC", 10, 8)
                         CreateHatch(btr, tr, ppVn, "ANSI31", 100, 7)
                         ' DIM
                         Dim currDim = x1_kich
                         While currDim <= x2_kich
-                            InsertElevBlockR(db, btr, tr, currDim + 25, y_san_top + 125, "MCXGP-50x50", 0.0, 1.0, 1.0)
+                            InsertElevBlockR(db, btr, tr, currDim + 25, y_san_top + h_chinh + h_phu / 2.0, "MCXGP-50x50", 0.0, 1.0, 1.0)
                             Dim nextDim = currDim + kc_xa_go_phu
                             If nextDim > x2_kich - 50 Then nextDim = x2_kich - 50
                             If nextDim - currDim > 1.0 Then
                                 Try
-                                    Dim yDimVanSan = y_san_top + 168 + b_xa_go
+                                    Dim yDimVanSan = y_san_top + h_chinh + h_phu + l_day_van + b_xa_go
                                     Dim dimL2 As New AlignedDimension()
                                     dimL2.XLine1Point = New Point3d(currDim + 25, yDimVanSan, 0)
                                     dimL2.XLine2Point = New Point3d(nextDim + 25, yDimVanSan, 0)
@@ -615,7 +615,7 @@ Partial Public Module Mod_Draw_Ringlock
                 Else
                     ' MẶT CẮT CẠNH DÀI
                     '    XÀ GỒ NGANG
-                    DrawRectPl(btr, tr, x1_kich, y_san_top + 100, x2_kich, y_san_top + 150, 3, "VK_XAGO")
+                    DrawRectPl(btr, tr, x1_kich, y_san_top + h_chinh, x2_kich, y_san_top + h_chinh + h_phu, 3, "VK_XAGO")
 
                     '    XÀ GỒ CHÍNH TẠI MỖI CỘT
                     For i = 0 To gCount - 1
@@ -623,17 +623,17 @@ Partial Public Module Mod_Draw_Ringlock
                         ' A value of 2 draws a pair of main purlins 60 apart at each post. Any
                         ' other value draws one.
                         If so_xa_go = 2 Then
-                            InsertElevBlockR(db, btr, tr, x_lung - 30, y_san_top + 50, "MCXGC-50x100", 0.0, 1.0, 1.0)
-                            InsertElevBlockR(db, btr, tr, x_lung + 30, y_san_top + 50, "MCXGC-50x100", 0.0, 1.0, 1.0)
+                            InsertElevBlockR(db, btr, tr, x_lung - 30, y_san_top + h_chinh / 2.0, "MCXGC-50x100", 0.0, 1.0, 1.0)
+                            InsertElevBlockR(db, btr, tr, x_lung + 30, y_san_top + h_chinh / 2.0, "MCXGC-50x100", 0.0, 1.0, 1.0)
                         Else
-                            InsertElevBlockR(db, btr, tr, x_lung, y_san_top + 50, "MCXGC-50x100", 0.0, 1.0, 1.0)
+                            InsertElevBlockR(db, btr, tr, x_lung, y_san_top + h_chinh / 2.0, "MCXGC-50x100", 0.0, 1.0, 1.0)
                         End If
                     Next
 
                     ' Bê tông và ván khuôn
                     Dim kich_w = If(is_dam, b_van, b_xa_go)
-                    Dim lblBe As Autodesk.AutoCAD.DatabaseServices.ObjectId = DrawRectPl(btr, tr, x1_kich, y_san_top + 168, x2_kich, y_san_top + 168 + kich_w, 8, "VK_MATCAT_BETONG")
-                    Dim lblVn As Autodesk.AutoCAD.DatabaseServices.ObjectId = DrawRectPl(btr, tr, x1_kich, y_san_top + 150, x2_kich, y_san_top + 168, 7, "VK_MATCAT_COPPHA")
+                    Dim lblBe As Autodesk.AutoCAD.DatabaseServices.ObjectId = DrawRectPl(btr, tr, x1_kich, y_san_top + h_chinh + h_phu + l_day_van, x2_kich, y_san_top + h_chinh + h_phu + l_day_van + kich_w, 8, "VK_MATCAT_BETONG")
+                    Dim lblVn As Autodesk.AutoCAD.DatabaseServices.ObjectId = DrawRectPl(btr, tr, x1_kich, y_san_top + h_chinh + h_phu, x2_kich, y_san_top + h_chinh + h_phu + l_day_van, 7, "VK_MATCAT_COPPHA")
                     CreateHatch(btr, tr, lblBe, "AR-CONC", 10, 8)
                     CreateHatch(btr, tr, lblVn, "ANSI31", 100, 7)
 
@@ -660,12 +660,12 @@ Partial Public Module Mod_Draw_Ringlock
                 ' This meets y_san_top only when the stack fits. Otherwise the next dimension
                 ' covers the overlap.
                 If kich_L1_thuc_te > 1 Then yLevels.Add(yTemp + kich_L1_thuc_te)
-                ' The offsets 100, 150 and 168 equal the default h_chinh, h_chinh + h_phu, and
-                ' that plus l_day_van.
-                yLevels.Add(y_san_top + 100) ' Xà gồ chính
-                yLevels.Add(y_san_top + 150) ' Xà gồ phụ
-                yLevels.Add(y_san_top + 168) ' Ván khuôn
-                yLevels.Add(y_san_top + 168 + h_kich_w) ' Mặt bê tông
+                ' The main purlin, secondary purlin and form layers stand on the jack heads, so
+                ' the concrete top meets the floor above.
+                yLevels.Add(y_san_top + h_chinh) ' Xà gồ chính
+                yLevels.Add(y_san_top + h_chinh + h_phu) ' Xà gồ phụ
+                yLevels.Add(y_san_top + h_chinh + h_phu + l_day_van) ' Ván khuôn
+                yLevels.Add(y_san_top + h_chinh + h_phu + l_day_van + h_kich_w) ' Mặt bê tông
 
                 For i = 0 To yLevels.Count - 2
                     If Math.Abs(yLevels(i + 1) - yLevels(i)) < 1 Then Continue For
