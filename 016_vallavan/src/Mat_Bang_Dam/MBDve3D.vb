@@ -66,7 +66,12 @@ Module MBDve3D
                         For Each objId As ObjectId In btr
                             If objId.Handle.Value <= entlast.Handle.Value Then Continue For
                             Dim ent As Entity = TryCast(tr.GetObject(objId, OpenMode.ForWrite, False, True), Entity)
-                            If ent.IsNN AndAlso ent.Bounds.IsNN Then ents.Add(ent) : ext.AddExtents(ent.Bounds.Value)
+                            If ent.IsNN AndAlso ent.Bounds.IsNN Then
+                                ' The first bounds start the box, so the empty extents' origin is
+                                ' not taken in.
+                                If ents.Count = 0 Then ext = ent.Bounds.Value Else ext.AddExtents(ent.Bounds.Value)
+                                ents.Add(ent)
+                            End If
                         Next
                         ' planA is the plan nearest pt and planB is the plan nearest the new
                         ' content. The move maps planB's minimum corner onto planA's.
