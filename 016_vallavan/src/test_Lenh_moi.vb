@@ -25,7 +25,7 @@ Public Class test_Lenh_moi
 
             ' Handle objects in ModelSpace
             Dim processObject = Sub(objId As ObjectId)
-                                    Dim ent As Entity = TryCast(tr.GetObject(objId, OpenMode.ForWrite), Entity)
+                                    Dim ent As Entity = TryCast(tr.GetObject(objId, OpenMode.ForWrite, False, True), Entity)
                                     If ent IsNot Nothing Then
                                         ' The ByLayer color must be copied while ent.Layer still
                                         ' names the old layer. Once it is "0", lt(ent.Layer) would
@@ -67,7 +67,7 @@ Public Class test_Lenh_moi
                     Next
 
                     For Each objId As ObjectId In btr
-                        Dim attDef As AttributeDefinition = TryCast(tr.GetObject(objId, OpenMode.ForWrite), AttributeDefinition)
+                        Dim attDef As AttributeDefinition = TryCast(tr.GetObject(objId, OpenMode.ForWrite, False, True), AttributeDefinition)
                         If attDef IsNot Nothing Then
                             If attDef.Color.IsByLayer Then
                                 Dim lt As LayerTable = tr.GetObject(db.LayerTableId, OpenMode.ForRead)
@@ -77,7 +77,7 @@ Public Class test_Lenh_moi
                             attDef.Layer = "0"
                         End If
 
-                        Dim dimObj As Dimension = TryCast(tr.GetObject(objId, OpenMode.ForWrite), Dimension)
+                        Dim dimObj As Dimension = TryCast(tr.GetObject(objId, OpenMode.ForWrite, False, True), Dimension)
                         If dimObj IsNot Nothing Then
                             If dimObj.Color.IsByLayer Then
                                 Dim lt As LayerTable = tr.GetObject(db.LayerTableId, OpenMode.ForRead)
@@ -104,7 +104,7 @@ Public Class test_Lenh_moi
         ' Handle AttributeReference in AttributeCollection
         If blockRef.AttributeCollection IsNot Nothing Then
             For Each objId As ObjectId In blockRef.AttributeCollection
-                Dim attRef As AttributeReference = TryCast(tr.GetObject(objId, OpenMode.ForWrite), AttributeReference)
+                Dim attRef As AttributeReference = TryCast(tr.GetObject(objId, OpenMode.ForWrite, False, True), AttributeReference)
                 If attRef IsNot Nothing Then
                     If attRef.Color.IsByLayer Then
                         Dim lt As LayerTable = tr.GetObject(db.LayerTableId, OpenMode.ForRead)
@@ -121,7 +121,7 @@ Public Class test_Lenh_moi
         ' A definition is walked once for each insert that uses it. Repeat passes change nothing
         ' further, because the color is no longer ByLayer and the layer is already "0".
         For Each objId As ObjectId In blockDef
-            Dim ent As Entity = TryCast(tr.GetObject(objId, OpenMode.ForWrite), Entity)
+            Dim ent As Entity = TryCast(tr.GetObject(objId, OpenMode.ForWrite, False, True), Entity)
             If ent IsNot Nothing Then
                 If TypeOf ent Is BlockReference Then
                     ' Recursively process nested blocks
@@ -167,7 +167,7 @@ Public Class test_Lenh_moi
                 Dim ss As SelectionSet = psr.Value
                 For Each objId As ObjectId In ss.GetObjectIds()
                     ' A selection set holds only entity ids, so this cast does not fail.
-                    Dim ent As Entity = DirectCast(tr.GetObject(objId, OpenMode.ForWrite, False), Entity)
+                    Dim ent As Entity = DirectCast(tr.GetObject(objId, OpenMode.ForWrite, False, True), Entity)
                     If TypeOf ent Is DBPoint Then
                         Dim point = DirectCast(ent, DBPoint)
                         point.Position = New Point3d(point.Position.X, point.Position.Y, 0)

@@ -131,6 +131,28 @@ Public Class CoreTests
         End Using
     End Sub
 
+    ' FLAT and TTT also change an entity whose layer is locked, as they change every other one.
+    <Fact>
+    Public Sub FLAT_and_TTT_change_an_entity_on_a_locked_layer()
+        Host.AddDrawingLine(Db(), "layer VV_LOCKED")
+        Dim pt = DrawingTests.Add(New DBPoint(New Point3d(1, 2, 30)) With {.Layer = "VV_LOCKED"})
+        Using tr = Db().TransactionManager.StartTransaction()
+            Dim lt = CType(tr.GetObject(Db().LayerTableId, OpenMode.ForRead), LayerTable)
+            CType(tr.GetObject(lt("VV_LOCKED"), OpenMode.ForWrite), LayerTableRecord).IsLocked = True
+            tr.Commit()
+        End Using
+        Host.AddAnswers({"last"})
+
+        Call New test_Lenh_moi().FlattenToZero()
+        Call New test_Lenh_moi().ConvertAllToLayer0KeepColor()
+
+        Using tr = Db().TransactionManager.StartTransaction()
+            Dim p = CType(tr.GetObject(pt, OpenMode.ForRead), DBPoint)
+            Assert.Equal(New Point3d(1, 2, 0), p.Position)
+            Assert.Equal("0", p.Layer)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub FLAT_sets_Z_of_points_only()
         Dim pt = DrawingTests.Add(New DBPoint(New Point3d(1, 2, 30)))
