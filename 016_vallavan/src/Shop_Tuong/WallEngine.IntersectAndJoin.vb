@@ -194,6 +194,8 @@ Partial Public Module WallEngine
 
             Dim allPush As New List(Of Region)()
             Dim allPop As New List(Of Region)()
+            ' Only walls that gave a region are erased once the joined shape is in place.
+            Dim gopIds As New List(Of ObjectId)()
 
             For Each cid As ObjectId In allIds
                 Dim pl As Polyline = TryCast(tr.GetObject(cid, OpenMode.ForRead), Polyline)
@@ -209,8 +211,11 @@ Partial Public Module WallEngine
 
                 ' The outline is never added to the database, so it is disposed once its region
                 ' exists.
+                Dim truoc As Integer = allPush.Count
                 ThemRegionTuOutline(outline, allPush)
                 outline.Dispose()
+                If allPush.Count = truoc Then Continue For
+                gopIds.Add(cid)
 
                 ' Moi lo mo thanh region de tru sau khi gop
                 For Each o As WallOpening In wd.Openings
@@ -266,7 +271,7 @@ Partial Public Module WallEngine
             huger.Dispose()
 
             ' Xoa tuong goc va cac doi tuong phai sinh
-            For Each cid As ObjectId In allIds
+            For Each cid As ObjectId In gopIds
                 Dim ent As Entity = TryCast(tr.GetObject(cid, OpenMode.ForRead), Entity)
                 If ent Is Nothing Then Continue For
                 Dim wallHandle As String = ent.Handle.ToString()
@@ -292,7 +297,7 @@ Partial Public Module WallEngine
         Dim dbc As New DBObjectCollection()
         dbc.Add(outline)
         Try
-            ' Region creation failures are ignored; the outline then adds nothing.
+            ' Region creation failures are ignored; the outline then adds nothing, and its wall is kept.
             Dim lst As DBObjectCollection = Region.CreateFromCurves(dbc)
             For Each obj As DBObject In lst
                 Dim r As Region = TryCast(obj, Region)

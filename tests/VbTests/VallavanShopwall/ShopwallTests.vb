@@ -236,6 +236,16 @@ Public Class ShopwallTests
         Assert.Equal({18300.0, 19900.0}, mat)
     End Sub
 
+    ' TXUATBAO_SXCAD on a straight wall and a closed wall (a room), which gives no outline to join:
+    ' the straight wall is joined, the closed one stays.
+    <Fact>
+    Public Sub Join_keeps_a_wall_it_cannot_join()
+        Dim thang = VeTuong(New Point2d(0, 10000), New Point2d(6000, 10000))
+        Dim id = WallEngine.CreateWall(Db(), SlabBarTests.Rect(0, 0, 6000, 4000), WallSettings.Current.TaoWallData(), False)
+        WallEngine.JoinWalls(Db(), New ObjectIdCollection({thang, id}))
+        Assert.Equal({id}, Ents(Of Polyline)().Where(Function(p) p.Layer <> "SXC_TUONG").Select(Function(p) p.ObjectId))
+    End Sub
+
     ' TKLEXCEL_SXCAD with a plastered column and no wall: the total row still sums the column's
     ' outside plaster, 4 x 0.4 x 3 = 4.8 m2.
     <Fact>
