@@ -142,6 +142,43 @@ Public Class MbdTests
         Assert.Equal(500.0, CType(Assert.Single(rc.Cast(Of DBObject)()), Circle).Radius)
     End Sub
 
+    ' A one-face region around a circle at x, which AutoCAD explodes into that circle.
+    Private Class FaceRegion
+        Inherits Region
+        Private ReadOnly x As Double
+        Sub New(Optional x As Double = 0)
+            Me.x = x
+            BooleanOperation(BooleanOperationType.BoolUnite, CType(Region.CreateFromCurves(New DBObjectCollection From {Face()})(0), Region))
+        End Sub
+        Private Function Face() As Circle
+            Return New Circle(New Point3d(x, 0, 0), Vector3d.ZAxis, 500)
+        End Function
+        Public Overrides Sub Explode(result As DBObjectCollection)
+            result.Add(Face())
+        End Sub
+    End Class
+
+    ' A region of two separate faces, which AutoCAD explodes into one subregion per face.
+    Private Class TwoFaceRegion
+        Inherits FaceRegion
+        Public Overrides Sub Explode(result As DBObjectCollection)
+            result.Add(New FaceRegion(0)) : result.Add(New FaceRegion(2000))
+        End Sub
+    End Class
+
+    ' Curves.GetPolylines (as TryCombine takes a region): each face of a two-face region gives its loop once.
+    <Fact>
+    Public Sub GetPolylines_of_a_two_face_region_gives_each_loop_once()
+        Assert.Equal(2, vallavan.Mat_Bang_Dam.Curves.GetPolylines(New TwoFaceRegion()).Count)
+    End Sub
+
+    ' Curves.TryCombine of an exploded two-face region (as the wall plan takes a region's loops), and ToPolyline: both loops.
+    <Fact>
+    Public Sub TryCombine_and_ToPolyline_of_a_two_face_region_give_both_loops()
+        Assert.Equal(2, vallavan.Mat_Bang_Dam.Curves.TryCombine(vallavan.Mat_Bang_Dam.Curves.Explode(New TwoFaceRegion()), False, 0.01).Count)
+        Assert.Equal(2, vallavan.Mat_Bang_Dam.Curves.ToPolyline(New TwoFaceRegion()).Count)
+    End Sub
+
     ' A slab bar (InsertSteel, of the slab plan) in a drawing without the bar blocks yet: the set-up template's blocks
     ' are brought in and a 10 bar is placed as "THEP-LOAI 1" at the middle of its line.
     <Fact>
