@@ -439,17 +439,13 @@ Module Coords
             Case TypeOf obj Is Circle
                 Dim c = TryCast(obj, Circle)
                 c.Center = pts(0)
+            Case TypeOf obj Is Curve
+                ' Other curves, such as arcs and splines, are left as they are.
             Case TypeOf obj Is Entity
+                ' Any other entity, such as a text or a block reference, is moved so that its
+                ' point as Coordinates gives it lands on pts(0).
                 Dim ent = TryCast(obj, Entity)
-                Dim ext As Extents3d = ent.GeometricExtents
-                ext.TransformBy(ucs)
-                Dim minpt = ext.MinPoint
-                Dim maxpt = ext.MaxPoint
-                pts.Add(minpt)
-                pts.Add(New Point3d(minpt.X, maxpt.Y, 0))
-                pts.Add(maxpt)
-                pts.Add(New Point3d(maxpt.X, minpt.Y, 0))
-                pts.Add(minpt)
+                ent.TransformBy(Matrix3d.Displacement(pts(0) - Curves.Coordinates(ent)(0)))
         End Select
     End Sub
     Public Function GetOffsetVertexs(c As Autodesk.AutoCAD.DatabaseServices.Curve) As Point3dCollection

@@ -179,6 +179,18 @@ Public Class MbdTests
         Assert.Equal(2, vallavan.Mat_Bang_Dam.Curves.ToPolyline(New TwoFaceRegion()).Count)
     End Sub
 
+    ' Coords.Set on a text moves it to the given point and leaves the caller's points as they are.
+    <Fact>
+    Public Sub Set_moves_a_text_to_the_point()
+        Dim docs = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager
+        docs.MdiActiveDocument = Autodesk.AutoCAD.ApplicationServices.DocumentCollectionExtension.Add(docs, "")
+        Dim txt As New DBText With {.Position = New Point3d(10, 10, 0), .Height = 2.5, .TextString = "A"}
+        Dim pts As New Point3dCollection From {New Point3d(300, 200, 0)}
+        vallavan.Mat_Bang_Dam.Coords.Set(txt, pts)
+        Assert.True(txt.Position.IsEqualTo(New Point3d(300, 200, 0)), txt.Position.ToString())
+        Assert.Equal(1, pts.Count)
+    End Sub
+
     ' A slab bar (InsertSteel, of the slab plan) in a drawing without the bar blocks yet: the set-up template's blocks
     ' are brought in and a 10 bar is placed as "THEP-LOAI 1" at the middle of its line.
     <Fact>
