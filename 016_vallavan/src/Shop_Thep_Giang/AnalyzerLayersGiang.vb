@@ -218,7 +218,8 @@ Public Module AnalyzerLayersGiang
 
             Dim vungThep As Extents3d = New Extents3d()
             For Each l In lst
-                vungThep.AddExtents(l.Curve.Bounds.Value)
+                ' The first bar's bounds start the box, so the empty extents' origin is not taken in.
+                If l Is lst(0) Then vungThep = l.Curve.Bounds.Value Else vungThep.AddExtents(l.Curve.Bounds.Value)
             Next
 
             'Vẽ các vùng bê tông theo gói cắt
