@@ -75,6 +75,7 @@ Module RegionExts
                             Dim byt As New DBText
                             byt.SetPropertiesFrom(ab_def)
                             byt.TextString = ab_def.TextString
+                            byt.Position = ab_def.Position : byt.Height = ab_def.Height : byt.Rotation = ab_def.Rotation
                             If Not flag Then byt.TransformBy(tol_t)
                             ret.Add(byt)
                         End If
@@ -92,6 +93,7 @@ Module RegionExts
                         Dim byt As New DBText
                         byt.SetPropertiesFrom(attRef)
                         byt.TextString = attRef.TextString
+                        byt.Position = attRef.Position : byt.Height = attRef.Height : byt.Rotation = attRef.Rotation
                         ret.Add(byt)
                     End If
                 End If

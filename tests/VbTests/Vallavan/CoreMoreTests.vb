@@ -27,6 +27,22 @@ Public Class CoreMoreTests
         Assert.Contains(frames, Function(x) x.Bounds.Value.MinPoint.IsEqualTo(New Point3d(500, 0, 0)))
     End Sub
 
+    ' SGK_VALLAVAN bursts a block crossing the window; its constant attribute text keeps its place
+    ' and height in the block.
+    <Fact>
+    Public Sub SGK_bursts_a_crossing_block_with_its_constant_text_in_place()
+        Regs.Set("vallaVan\vallavan", "DT1.Scale", 1.0)
+        Draw("block TAG", "line 0,0 40,0", "attdef NO 10,5 2.5 ""K1""", "endblock", "insert TAG 80,20")
+        For Each id As ObjectId In CType(CType(Db().BlockTableId.GetObject(OpenMode.ForRead), BlockTable)("TAG").GetObject(OpenMode.ForRead), BlockTableRecord)
+            If TypeOf id.GetObject(OpenMode.ForWrite) Is AttributeDefinition Then CType(id.GetObject(OpenMode.ForWrite), AttributeDefinition).Constant = True
+        Next
+        Host.AddAnswers({"0,0", "100,50", "500,0"})
+
+        cls_ScaleBanVe.Tao_hinhve_chi_tiet_SP()
+
+        Assert.Contains(Ents(Of DBText)(), Function(x) x.TextString = "K1" AndAlso x.Position.IsEqualTo(New Point3d(590, 25, 0)) AndAlso x.Height = 2.5)
+    End Sub
+
     ' SGK_VALLAVAN's Scale keyword answered with Enter keeps the current scale, so the copy comes
     ' out full size.
     <Fact>
