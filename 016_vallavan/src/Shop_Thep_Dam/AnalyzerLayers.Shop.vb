@@ -159,7 +159,8 @@ Partial Module AnalyzerLayers
 
             Dim e3d As New Extents3d()
             For Each st In STSN
-                e3d.AddExtents(st.Curve.Bounds.Value)
+                ' The first bar's bounds start the box, so the empty extents' origin is not taken in.
+                If st Is STSN(0) Then e3d = st.Curve.Bounds.Value Else e3d.AddExtents(st.Curve.Bounds.Value)
             Next
             Dim space = KhoangCachVungHatch_Dam()
 
@@ -558,7 +559,8 @@ Partial Module AnalyzerLayers
                 ' out.
                 If ee.Any(Function(x) CBool(InsideX(e3d0, x, CDbl(d1000)))) Then nextch += 1
                 ee.Add(e3d0)
-                e3d.AddExtents(e3d0)
+                ' The level's first set starts its box, so the origin is not taken in.
+                If ee.Count = 1 Then e3d = e3d0 Else e3d.AddExtents(e3d0)
 
                 Dim vtf As Vector3d = MoveVector + CType(nextch * d1000 * vector, Vector3d)
 
