@@ -41,11 +41,11 @@ Module DocMatBangDam
 
 					For Each bi In b.Items
 						bi.Curve = New Line(bi.P01, bi.P02)
-						' Only the first and last segments reach out to the edges. Inner segments
-						' end at neighbouring segments.
+						' Only the first segment's start and the last segment's end reach out to the
+						' edges. Inner ends meet neighbouring segments.
 						If b.Items.IndexOf(bi) = 0 OrElse b.Items.IndexOf(bi) = b.Items.Count - 1 Then
 							ExtendTo(bi.Curve, lines, 500,
-									 Intersect.ExtendThis, True, True)
+									 Intersect.ExtendThis, b.Items.IndexOf(bi) = 0, b.Items.IndexOf(bi) = b.Items.Count - 1)
 						End If
 						If todatabase Then bi.Curve.ToDatabase(tr, btr, colorindex)
 
@@ -169,8 +169,6 @@ Module DocMatBangDam
 				' The curve is extended only when there is exactly one intersection.
 				If p34.Count = 1 Then
 					ln.MCRTryExtend(p34(0))
-					' Once the start is extended, the end is left as it is.
-					Return
 				End If
 			End If
 		End If

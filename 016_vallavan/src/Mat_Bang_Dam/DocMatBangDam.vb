@@ -50,10 +50,10 @@ Module DocMatBangDam
                     For Each CBeamInfor In b.Items
                         CBeamInfor.Curve = New Line(CBeamInfor.P01, CBeamInfor.P02)
 
-                        ' Only the first and last segment of a beam are stretched to an edge
-                        ' within 500 units; inner segments keep their ends.
+                        ' Only the beam's outer ends, the start of its first segment and the end of
+                        ' its last, are stretched to an edge within 500 units; inner ends stay.
                         If b.Items.IndexOf(CBeamInfor) = 0 OrElse b.Items.IndexOf(CBeamInfor) = (b.Items.Count - 1) Then
-                            ExtendTo(CBeamInfor.Curve, boundsExtends, 500, Intersect.ExtendThis, True, True)
+                            ExtendTo(CBeamInfor.Curve, boundsExtends, 500, Intersect.ExtendThis, b.Items.IndexOf(CBeamInfor) = 0, b.Items.IndexOf(CBeamInfor) = (b.Items.Count - 1))
                         End If
 
                         ' This draws the centre line, before CurveVK replaces anything.
@@ -182,8 +182,6 @@ Module DocMatBangDam
                 Dim pts = Curves.Intersects(ln, e, howIntersect)
                 If pts.Count = 1 Then
                     FCExtends.MCRTryExtend(ln, pts(0))
-                    ' Once the start is extended the end is left unchanged.
-                    Exit Sub
                 End If
             End If
         End If

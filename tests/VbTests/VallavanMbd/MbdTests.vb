@@ -204,4 +204,15 @@ Public Class MbdTests
         Assert.Equal("THEP-LOAI 1", bar.Name)
         Assert.True(bar.Position.DistanceTo(New Point3d(2000, 0, 0)) < 0.001, bar.Position.ToString())
     End Sub
+
+    ' The beam lengths of a floor (CalculateLength, as the storey quantities TKL_VALLAVAN take them)
+    ' stretch the outer ends of a beam to the floor outline: a one-span beam whose line stops 200 short
+    ' of the outline at both ends reaches it at both.
+    <Fact>
+    Public Sub CalculateLength_takes_a_one_span_beam_to_the_outline_at_both_ends()
+        Dim edges = vallavan.Mat_Bang_Dam.Curves.Explode(SlabBarTests.Rect(0, 0, 6000, 3000)).Cast(Of Curve)().ToList()
+        Dim span As Curve = New Line(New Point3d(200, 1500, 0), New Point3d(5800, 1500, 0))
+        vallavan.Mat_Bang_Dam.DocMatBangDam.ExtendTo(span, edges, 500, Intersect.ExtendThis, True, True)
+        Assert.Equal({0.0, 6000.0}, {span.StartPoint.X, span.EndPoint.X})
+    End Sub
 End Class
