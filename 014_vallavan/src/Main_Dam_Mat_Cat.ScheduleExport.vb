@@ -10,11 +10,10 @@ Partial Public Class Main_Dam_Mat_Cat
     ''' <summary>
     ''' Reads the beam dimensions stored as XData on each selected Line and groups lines whose
     ''' values all match. After the user picks a point, it draws one schedule table per group plus a
-    ''' section title. On Error Resume Next means a failing statement is skipped rather than ending
-    ''' the command, so bad data can yield partial or zero-valued output instead of an exception.
+    ''' section title. A failing statement, such as a division by a zero stirrup spacing, ends the
+    ''' command with its error.
     ''' </summary>
     Public Shared Sub XuatThongKe_MC_Dam()
-        On Error Resume Next
         Dim ed As Editor = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor
         Dim prSso As PromptSelectionResult = ed.GetSelection()
         If prSso.Status <> PromptStatus.OK Then Exit Sub
@@ -389,7 +388,6 @@ Partial Public Class Main_Dam_Mat_Cat
                 Dim pY As Decimal = Thong_Ke_List_MCD(i).P1Y
                 '-----------------------------------
 
-                On Error Resume Next
                 'Chen bien dac
                 Dim dX As Decimal = 4000
                 Dim d1 As Decimal = i * dX
@@ -497,7 +495,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 ' The count is L divided by the mean of S55 and S555, rounded, plus one. For
                 ' example, L = 3000 with spacings 150 and 250 gives 3000 / 200 = 15, plus 1 = 16.
                 ' Math.Round rounds halves to even, so 12.5 becomes 12. If both spacings are 0,
-                ' the division fails, the line is skipped, and the count stays 0.
+                ' the division fails and the command stops with that error.
                 Dim w22222222225 As Decimal = System.Math.Round(L / ((S555 + S55) / 2), 0) + 1
                 Dim so_luong5 As Decimal = w22222222225 * sl_dam
                 Dim tong_dai5 As Decimal = w1111111111111 * so_luong5
@@ -532,9 +530,9 @@ Partial Public Class Main_Dam_Mat_Cat
                 Dim w111111111 As Decimal = B - 2 * bv
                 Dim d7 As Decimal = S7
                 Dim w222222222222 As Decimal = w111111111 + 100
-                ' Rounded to even at halves, like the count above. If S77 is 0, the division
-                ' fails, the line is skipped, and L2 stays 0.
-                Dim L2 As Decimal = System.Math.Round(L / S77, 0)
+                ' Rounded to even at halves, like the count above. A beam without side bars (S6 =
+                ' 0) has no ties, and L2 is 0 whatever its tie spacing S77.
+                Dim L2 As Decimal = If(S6 = 0, 0, System.Math.Round(L / S77, 0))
                 Dim so_luong7 As Decimal = L2 * sl_dam
                 Dim tong_dai7 As Decimal = w222222222222 * so_luong7
                 Dim kl7 As Decimal = System.Math.Round(tong_dai7 * r * (d7 ^ 2), 2)

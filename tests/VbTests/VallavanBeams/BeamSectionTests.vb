@@ -52,6 +52,17 @@ Public Class BeamSectionTests
         Assert.Equal({"170", "50", "6", "270", "10", "50"}, {"L2", "M", "DK", "DAI", "SL1", "SLA"}.Select(Function(t) Att(tie, t)))
     End Sub
 
+    ' The schedule (Button7, on the window's drawing set-up) of a beam whose stirrup spacings were
+    ' left at 0: its stirrup count cannot be worked out, and the user gets the error instead of a
+    ' schedule with no stirrups.
+    <Fact>
+    Public Sub VCD_schedule_stops_on_a_beam_with_zero_stirrup_spacing()
+        Khoi_Tao_sxcad()
+        Add_Line_With_XData_MCD(0, 0, 10, 0, 3900, 400, 0, 0, 0, 220, 0, 25, 3, 2, 0, 0, 6, 18, 16, 0, 0, 0, 0, 0, 0, 0, 0, "D1", 5, 0, 0)
+        Host.AddAnswers({"all", "0,-20000"})
+        Assert.Throws(Of DivideByZeroException)(Sub() Main_Dam_Mat_Cat.XuatThongKe_MC_Dam())
+    End Sub
+
     ' A section's pair of C ties (stirrup type 4): the right one is drawn mirrored (Left_Site False)
     ' and, like the left one, turns its bottom tail back up into its hook.
     <Fact>
