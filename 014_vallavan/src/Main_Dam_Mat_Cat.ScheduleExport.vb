@@ -11,9 +11,10 @@ Partial Public Class Main_Dam_Mat_Cat
     ''' Reads the beam dimensions stored as XData on each selected Line and groups lines whose
     ''' values all match. After the user picks a point, it draws one schedule table per group plus a
     ''' section title. A failing statement, such as a division by a zero stirrup spacing, ends the
-    ''' command with its error.
+    ''' command and its error is written on the command line.
     ''' </summary>
     Public Shared Sub XuatThongKe_MC_Dam()
+        On Error GoTo Loi_Xuat
         Dim ed As Editor = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor
         Dim prSso As PromptSelectionResult = ed.GetSelection()
         If prSso.Status <> PromptStatus.OK Then Exit Sub
@@ -388,6 +389,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 Dim pY As Decimal = Thong_Ke_List_MCD(i).P1Y
                 '-----------------------------------
 
+                On Error GoTo Loi_Xuat
                 'Chen bien dac
                 Dim dX As Decimal = 4000
                 Dim d1 As Decimal = i * dX
@@ -495,7 +497,7 @@ Partial Public Class Main_Dam_Mat_Cat
                 ' The count is L divided by the mean of S55 and S555, rounded, plus one. For
                 ' example, L = 3000 with spacings 150 and 250 gives 3000 / 200 = 15, plus 1 = 16.
                 ' Math.Round rounds halves to even, so 12.5 becomes 12. If both spacings are 0,
-                ' the division fails and the command stops with that error.
+                ' the division fails and the command stops, writing that error.
                 Dim w22222222225 As Decimal = System.Math.Round(L / ((S555 + S55) / 2), 0) + 1
                 Dim so_luong5 As Decimal = w22222222225 * sl_dam
                 Dim tong_dai5 As Decimal = w1111111111111 * so_luong5
@@ -547,6 +549,9 @@ Partial Public Class Main_Dam_Mat_Cat
                 THAYTENBLOCKATT_DAM(New Point3d(pX, pY, 0), "TEN_MAT_CAT_DAM_ATT", "MAT_CAT_DAM", "%%uDẦM D" & tendam & "(L=" & L & ")")
             Next
         End If
+        Exit Sub
+Loi_Xuat:
+        ed.WriteMessage(vbLf & "Lỗi: " & Err.Description)
     End Sub
 
 End Class

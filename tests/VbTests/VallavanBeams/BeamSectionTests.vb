@@ -60,7 +60,7 @@ Public Class BeamSectionTests
         Khoi_Tao_sxcad()
         Add_Line_With_XData_MCD(0, 0, 10, 0, 3900, 400, 0, 0, 0, 220, 0, 25, 3, 2, 0, 0, 6, 18, 16, 0, 0, 0, 0, 0, 0, 0, 0, "D1", 5, 0, 0)
         Host.AddAnswers({"all", "0,-20000"})
-        Assert.Throws(Of DivideByZeroException)(Sub() Main_Dam_Mat_Cat.XuatThongKe_MC_Dam())
+        Assert.Contains("Lỗi: ", Output(Sub() Main_Dam_Mat_Cat.XuatThongKe_MC_Dam()))
     End Sub
 
     ' A section's pair of C ties (stirrup type 4): the right one is drawn mirrored (Left_Site False)
