@@ -229,10 +229,10 @@ Namespace Global.Reinforced_Concrete_Beam.Tests
             Dim Main = NewProject()
             Default_Bar_Capa()
             Dim Said As New List(Of String)
+            VbTests.Ui.Answer("OK", Said)
             VbTests.Ui.OnShown(Of frmBarCapacity)(Sub(f)
                                                       f.TextBox1.Text = "160"
                                                       f.TextBox2.Text = "2x0"
-                                                      VbTests.Ui.Answer("OK", Said)
                                                       f.butOK.PerformClick()
                                                       f.butCancel.PerformClick()
                                                   End Sub)

@@ -201,11 +201,7 @@ Public Class BeamJobsTests
     ' width at cover 25 (radius 5025, 5110, 5195), and 40 stirrups stand 200 apart along it.
     <Fact>
     Public Sub Curved_beam_is_drawn_along_the_curve()
-        Setup()
-        Draw("arc 0,0 5000 0 90")
-        Host.AddAnswers({"all"})
-        VeDamCong.ChonVeDamCong(New DamCong With {.TenCK = "DC1", .SoLuongCK = 1, .H = 350, .B = 220, .Hs = 100, .Bc = 250,
-            .NorlazoVeThep = 25, .SL1 = 3, .DK1 = 18, .SL2 = 3, .DK2 = 18, .DKdai = 6, .adai = 200, .Lneo = 40, .Lnoi = 30, .CVeChieuDuong = True})
+        DrawCurvedBeam("arc 0,0 5000 0 90", 3)
         Dim radii = Ents(Of Arc)().Where(Function(a) a.Layer = LA_TC()).Select(Function(a) a.Radius).Distinct().OrderBy(Function(r) r)
         Assert.Equal({5025.0, 5110.0, 5195.0}, radii)
         Assert.Equal(40, Ents(Of Line)().Where(Function(l) l.Layer = LA_TD()).Count())
@@ -216,13 +212,18 @@ Public Class BeamJobsTests
     ' the 4000 line, so from X 5800) set each face's bar at mid-width, as the plan does.
     <Fact>
     Public Sub Curved_beam_of_one_bar_a_face_has_it_at_mid_width_in_the_sections()
-        Setup()
-        Draw("line 0,0 4000,0")
-        Host.AddAnswers({"all"})
-        VeDamCong.ChonVeDamCong(New DamCong With {.TenCK = "DC1", .SoLuongCK = 1, .H = 350, .B = 220, .Hs = 100, .Bc = 250,
-            .NorlazoVeThep = 25, .SL1 = 1, .DK1 = 18, .SL2 = 1, .DK2 = 18, .DKdai = 6, .adai = 200, .Lneo = 40, .Lnoi = 30, .CVeChieuDuong = True})
+        DrawCurvedBeam("line 0,0 4000,0", 1)
         Dim bars = Ents(Of BlockReference)().Where(Function(b) b.Name = "BLOCK.TC").Select(Function(b) b.Position.X).Distinct()
         Assert.Equal({5910.0}, bars)
+    End Sub
+
+    ' The 220 x 350 curved beam of Ø18 bars, the given count a face, on the drawn curve.
+    Private Shared Sub DrawCurvedBeam(curve As String, bars As Integer)
+        Setup()
+        Draw(curve)
+        Host.AddAnswers({"all"})
+        VeDamCong.ChonVeDamCong(New DamCong With {.TenCK = "DC1", .SoLuongCK = 1, .H = 350, .B = 220, .Hs = 100, .Bc = 250,
+            .NorlazoVeThep = 25, .SL1 = bars, .DK1 = 18, .SL2 = bars, .DK2 = 18, .DKdai = 6, .adai = 200, .Lneo = 40, .Lnoi = 30, .CVeChieuDuong = True})
     End Sub
 
     ' DamMatCatWPF's "Vẽ + thống kê": the section of the 220 x 300 beam at the picked point, its three
