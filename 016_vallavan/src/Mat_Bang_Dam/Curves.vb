@@ -748,7 +748,7 @@ line1:
                 End If
             End If
             If num0OfCurve > 0 AndAlso cvs.Count > 0 Then
-                For Each dbx As DBObject In cvs.Cast(Of DBObject).ToList
+                For Each dbx As DBObject In cvs.ToList()
                     Dim reg1 = TryCast(dbx, Region)
                     If reg1 IsNot Nothing Then
                         ' Regions cannot be chained, so each one is turned into its own polylines
@@ -772,7 +772,7 @@ line1:
         ' A null or zero-area region gives an empty collection.
         If reg Is Nothing OrElse reg.Area = 0 Then Return rc
         Dim cvs = Explode(reg)
-        For Each dbx As DBObject In cvs.Cast(Of DBObject).ToList
+        For Each dbx As DBObject In cvs.ToList()
             Dim reg1 = TryCast(dbx, Region)
             If reg1 IsNot Nothing Then
                 ' Loops from nested regions take the nested region's place among the pieces
@@ -894,7 +894,7 @@ line1:
                 End If
             End If
             If num0OfCurve > 0 AndAlso cvs.Count > 0 Then
-                For Each dbx As DBObject In cvs.Cast(Of DBObject).ToList
+                For Each dbx As DBObject In cvs.ToList()
                     Dim reg1 = TryCast(dbx, Region)
                     If reg1 IsNot Nothing Then
                         ' Nested regions are turned into polylines recursively and disposed once

@@ -157,11 +157,8 @@ Partial Module AnalyzerLayers
             Draw(STSN.Where(Function(x) x.IsUp).ToList, Vector3d.YAxis, tr, btr)
             Draw(STSN.Where(Function(x) Not x.IsUp).ToList, -Vector3d.YAxis, tr, btr)
 
-            Dim e3d As New Extents3d()
-            For Each st In STSN
-                ' The first bar's bounds start the box, so the empty extents' origin is not taken in.
-                If st Is STSN(0) Then e3d = st.Curve.Bounds.Value Else e3d.AddExtents(st.Curve.Bounds.Value)
-            Next
+            ' GetExtentsAll starts the box from the first bar, so the origin is not taken in.
+            Dim e3d As Extents3d = GetExtentsAll(STSN.Select(Function(st) st.Curve).ToList())
             Dim space = KhoangCachVungHatch_Dam()
 
             Dim mcl As New DamBT

@@ -216,11 +216,8 @@ Public Module AnalyzerLayersGiang
             lst.Where(Function(x) Not x.IsUp).ToList.Draw(-Vector3d.YAxis, tr, btr)
 
 
-            Dim vungThep As Extents3d = New Extents3d()
-            For Each l In lst
-                ' The first bar's bounds start the box, so the empty extents' origin is not taken in.
-                If l Is lst(0) Then vungThep = l.Curve.Bounds.Value Else vungThep.AddExtents(l.Curve.Bounds.Value)
-            Next
+            ' GetExtentsAll starts the box from the first bar, so the origin is not taken in.
+            Dim vungThep As Extents3d = Shop_Thep_Dam.ListCurveExt.GetExtentsAll(lst.Select(Function(l) l.Curve).ToList())
 
             'Vẽ các vùng bê tông theo gói cắt
             Dim _d1000 As Double = SteelItemExts.KhoangCachVungHatch_Dam()
